@@ -1,0 +1,6 @@
+Imports GarroTix.ReportingServices.ReportingServices2005
+
+Partial Public Class Report
+    Inherits CatalogItem
+
+End Class

@@ -1,0 +1,61 @@
+Partial Class FrmMiniGraphConfiguration
+    Inherits C1.Win.C1Ribbon.C1RibbonForm
+
+    Friend WithEvents LabelBarSize As System.Windows.Forms.Label
+    Friend WithEvents NumBarSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ChkSingleSerieColor As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSingleSeriesColor As System.Windows.Forms.Label
+    Friend WithEvents LabelMinimumColor As System.Windows.Forms.Label
+    Friend WithEvents LabelForecastColor As System.Windows.Forms.Label
+    Friend WithEvents LabelAverageColor As System.Windows.Forms.Label
+    Friend WithEvents LabelMaximumColor As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents NumBarWidthPixel As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents ChkYnumbers As System.Windows.Forms.CheckBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents NumFontSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelFontSize As System.Windows.Forms.Label
+    Friend WithEvents ChkBackground As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents ChkDataBarNumericNKM As System.Windows.Forms.CheckBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents NumLegendWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_Legend_Width As System.Windows.Forms.Label
+    Friend WithEvents Label_Legend_Font_Size As System.Windows.Forms.Label
+    Friend WithEvents NumLegendFontSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumFontSizeX As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ChkXLabels As System.Windows.Forms.CheckBox
+    Friend WithEvents NumXrotation As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelRotation As System.Windows.Forms.Label
+    Friend WithEvents NumYrotation As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ChkSrafure As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkSrafure1 As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkSrafure3 As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkSrafure2 As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkPinRelativeSize As System.Windows.Forms.CheckBox
+
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents LblGraphType As System.Windows.Forms.Label
+    Friend WithEvents ChkMMValues As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkFirstLast As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkAvg As System.Windows.Forms.CheckBox
+    Friend WithEvents LablFontSizeNumerSize As System.Windows.Forms.Label
+    Friend WithEvents numFontSizeNumbersValues As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents ChkNumericValuesShortFormat As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkNMKNoDecimal As System.Windows.Forms.CheckBox
+    Friend WithEvents btnConfigurationSave As System.Windows.Forms.Button
+    Friend WithEvents btnConfigurationLoad As System.Windows.Forms.Button
+    Friend WithEvents ButtonAddDefaultMGforMeasure As System.Windows.Forms.Button
+End Class

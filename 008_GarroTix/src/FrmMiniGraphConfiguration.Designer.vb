@@ -1,0 +1,56 @@
+Partial Class FrmMiniGraphConfiguration
+    Inherits C1.Win.C1Ribbon.C1RibbonForm
+
+    Friend WithEvents LabelMGType As System.Windows.Forms.Label
+    Friend WithEvents btnSettings As System.Windows.Forms.Button
+    Friend WithEvents btnSchema As System.Windows.Forms.Button
+    Friend WithEvents btnReset As System.Windows.Forms.Button
+    Friend WithEvents chkMaxY As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbType As System.Windows.Forms.ComboBox
+    Friend WithEvents chkMergeRows As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMergeColumns As System.Windows.Forms.CheckBox
+    Friend WithEvents chkInverted As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStacked As System.Windows.Forms.CheckBox
+    Friend WithEvents chkGrayscale As System.Windows.Forms.CheckBox
+    Friend WithEvents chkExceptions As System.Windows.Forms.CheckBox
+    Friend WithEvents chkRedish As System.Windows.Forms.CheckBox
+    Friend WithEvents picPreview As System.Windows.Forms.PictureBox
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnOk As System.Windows.Forms.Button
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents chkSpread As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelWidth As System.Windows.Forms.Label
+    Friend WithEvents numWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkWidthAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMinMaxDots As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents chkPolynom As System.Windows.Forms.CheckBox
+    Friend WithEvents chkFourier As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPower As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLogarithmic As System.Windows.Forms.CheckBox
+    Friend WithEvents chkExponent As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMovingAverage As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAverage As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMaximum As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMinimum As System.Windows.Forms.CheckBox
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Public WithEvents ImageList16 As System.Windows.Forms.ImageList
+    Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
+    Friend WithEvents chkHightAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents NumenumHight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelHight As System.Windows.Forms.Label
+    Friend WithEvents numHight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelForecast As System.Windows.Forms.Label
+    Friend WithEvents NumForecast As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ComboAverageColor As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboMaksimumColor As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboMinimumColor As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboTrendColor As System.Windows.Forms.ComboBox
+    Friend WithEvents chKLegend As System.Windows.Forms.CheckBox
+    Friend WithEvents chkXaxis As System.Windows.Forms.CheckBox
+    Friend WithEvents chkYaxis As System.Windows.Forms.CheckBox
+    Friend WithEvents chkOutline As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboSingleSerieColor As System.Windows.Forms.ComboBox
+    Friend WithEvents NumOverlap As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LabelOverlap As System.Windows.Forms.Label
+End Class

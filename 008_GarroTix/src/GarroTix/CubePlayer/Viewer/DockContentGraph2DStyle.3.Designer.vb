@@ -1,0 +1,6 @@
+Namespace GarroTix.CubePlayer.Viewer
+Partial Class DockContentGraph2DStyle
+    Inherits DockingManager.DockContent
+
+End Class
+End Namespace

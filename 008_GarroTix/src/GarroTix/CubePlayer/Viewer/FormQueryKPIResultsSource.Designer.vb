@@ -1,0 +1,87 @@
+Namespace GarroTix.CubePlayer.Viewer
+    <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+    Partial Class FormQueryKPIResultsSource
+        Inherits GarroTix.Forms.MSOlap80.InteropAdomd.FormKPIResultSource
+
+        'Form overrides dispose to clean up the component list.
+        <System.Diagnostics.DebuggerNonUserCode()> _
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            Try
+                If disposing Then
+                    If Not Me.TabPagePopupMenu.Items Is Nothing AndAlso Me.TabPagePopupMenu.Items.Count > 0 Then
+                        Me.TabPagePopupMenu.Items.Clear()
+                    End If
+                    If Not (components Is Nothing) Then
+                        components.Dispose()
+                    End If
+                End If
+            Catch ex As Exception
+
+            Finally
+                MyBase.Dispose(disposing)
+            End Try
+        End Sub
+
+        'Required by the Windows Form Designer
+        Private components As System.ComponentModel.IContainer
+
+        'NOTE: The following procedure is required by the Windows Form Designer
+        'It can be modified using the Windows Form Designer.  
+        'Do not modify it using the code editor.
+        <System.Diagnostics.DebuggerStepThrough()> _
+        Private Sub InitializeComponent()
+            Me.components = New System.ComponentModel.Container
+            Me.TabPagePopupMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
+            Me.MenuClose = New System.Windows.Forms.ToolStripMenuItem
+            Me.MenuCloseAll = New System.Windows.Forms.ToolStripMenuItem
+            Me.MenuCloseAllExceptMe = New System.Windows.Forms.ToolStripMenuItem
+            CType(Me.MainPanelViewer, System.ComponentModel.ISupportInitialize).BeginInit()
+            Me.TabPagePopupMenu.SuspendLayout()
+            Me.SuspendLayout()
+            '
+            'TabPagePopupMenu
+            '
+            Me.TabPagePopupMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuClose, Me.MenuCloseAll, Me.MenuCloseAllExceptMe})
+            Me.TabPagePopupMenu.Name = "PopupMenu"
+            Me.TabPagePopupMenu.Size = New System.Drawing.Size(167, 92)
+            '
+            'MenuClose
+            '
+            Me.MenuClose.Name = "MenuClose"
+            Me.MenuClose.Size = New System.Drawing.Size(166, 22)
+            Me.MenuClose.Text = "Close"
+            '
+            'MenuCloseAll
+            '
+            Me.MenuCloseAll.Name = "MenuCloseAll"
+            Me.MenuCloseAll.Size = New System.Drawing.Size(166, 22)
+            Me.MenuCloseAll.Text = "Close All"
+            '
+            'MenuCloseAllExceptMe
+            '
+            Me.MenuCloseAllExceptMe.Name = "MenuCloseAllExceptMe"
+            Me.MenuCloseAllExceptMe.Size = New System.Drawing.Size(166, 22)
+            Me.MenuCloseAllExceptMe.Text = "Close All But This"
+            '
+            'FormQueryKPIResultsSource
+            '
+            Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+            Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+            Me.ClientSize = New System.Drawing.Size(279, 417)
+            Me.DockAreas = DockingManager.DockAreas.Document
+            Me.Name = "FormQueryKPIResultsSource"
+            Me.TabText = "FormQueryKPIResultsSource"
+            Me.Text = "FormQueryKPIResultsSource"
+            Me.Controls.SetChildIndex(Me.MainPanelViewer, 0)
+            CType(Me.MainPanelViewer, System.ComponentModel.ISupportInitialize).EndInit()
+            Me.TabPagePopupMenu.ResumeLayout(False)
+            Me.ResumeLayout(False)
+
+        End Sub
+        Friend WithEvents TabPagePopupMenu As System.Windows.Forms.ContextMenuStrip
+        Friend WithEvents MenuClose As System.Windows.Forms.ToolStripMenuItem
+        Friend WithEvents MenuCloseAll As System.Windows.Forms.ToolStripMenuItem
+        Friend WithEvents MenuCloseAllExceptMe As System.Windows.Forms.ToolStripMenuItem
+
+    End Class
+End Namespace

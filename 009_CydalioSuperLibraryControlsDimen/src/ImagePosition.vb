@@ -1,0 +1,9 @@
+''' <summary>
+''' Values are implicit, so Left = 0 is what an unset field holds.
+''' </summary>
+Public Enum ImagePosition
+    Left
+    Top
+    Right
+    Bottom
+End Enum

@@ -1,0 +1,9 @@
+Namespace Controls.SuperToolbar
+    ''' <summary>
+    ''' NoGradient is 0, so any unset field of this type means no gradient.
+    ''' </summary>
+    Public Enum GradientStyleEnum
+        NoGradient
+        Gradient
+    End Enum
+End Namespace

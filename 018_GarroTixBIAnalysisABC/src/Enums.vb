@@ -1,0 +1,161 @@
+#Region " Enums "
+
+''' <summary>
+''' Values follow declaration order, so inserting a member renumbers every member after it.
+''' </summary>
+Public Enum ABCAnalysisProperty
+
+    Analysing
+    Executing
+    Displaying
+    Preparing
+
+    Analysed
+    Executed
+    Displayed
+    Prepared
+
+    NoResults
+    ShowSegments
+    ShowGraph2DSegments
+    ShowGraph2DPareto
+    ErrorOccured
+    PrintPicture
+
+    ConnectABC
+    ConnectABCExpected
+    ConnectABCFound
+    ConnectABCAsDashboard
+    ConnectABCExpectedAsDashboard
+    ConnectABCFoundAsDashboard
+
+End Enum
+
+''' <summary>
+''' ABCSegment_None takes 0, so segments A to F are 1 to 6.
+''' </summary>
+Public Enum ABCSegmentTypeEnum
+
+    ABCSegment_None
+    ABCSegment_A
+    ABCSegment_B
+    ABCSegment_C
+    ABCSegment_D
+    ABCSegment_E
+    ABCSegment_F
+
+End Enum
+
+''' <summary>
+''' The explicit values keep member, measure and filter numbers fixed if entries are reordered;
+''' Undefined sits outside them at -1.
+''' </summary>
+Public Enum DataTypeEnum
+    Undefined = -1
+    MemberData = 0
+    MeasureData = 1
+    FilterData = 2
+End Enum
+
+Public Enum NodeTypeEnum
+
+    None
+    Header
+    Root
+    Parent
+    Data
+    Summary
+End Enum
+
+Public Enum NodeSizeEnum
+
+    Small
+    Medium
+    Large
+
+End Enum
+
+Public Enum ObjectTypeEnum
+
+    ABCAnalysis_BaseObject
+    ABCAnalysis_BaseCollectionSObject
+    ABCAnalysis_Client
+    ABCAnalysis_Group
+    ABCAnalysis_Groups
+    ABCAnalysis_Parameters
+    ABCAnalysis_Parameter
+    ABCAnalysis_Members
+    ABCAnalysis_Member
+    ABCAnalysis_Measures
+    ABCAnalysis_Measure
+    ABCAnalysis_FilterMembers
+    ABCAnalysis_FilterMember
+    ABCAnalysis_DescendantLevels
+    ABCAnalysis_DescendantLevel
+
+End Enum
+
+Public Enum SelectionEnum
+
+    None
+    Member
+    Level
+
+End Enum
+
+Public Enum ImagePosition
+    Left
+    Top
+    Right
+    Bottom
+End Enum
+
+Public Enum LevelTypeEnum
+
+    None
+    Root
+    Header
+    Data
+
+End Enum
+
+''' <summary>
+''' Within this namespace an unqualified LinearGradientMode means this enum, not the
+''' System.Drawing one.
+''' </summary>
+Public Enum LinearGradientMode
+    Horizontal
+    Vertical
+    ForwardDiagonal
+    BackwardDiagonal
+    None
+End Enum
+
+
+''' <summary>
+''' Values run 0 to 3, and each step adds one segment letter: Simulation_ABC has three segments,
+''' Simulation_ABCDEF six.
+''' </summary>
+Public Enum SimulationType
+    Simulation_ABC
+    Simulation_ABCD
+    Simulation_ABCDE
+    Simulation_ABCDEF
+End Enum
+
+#End Region
+
+#Region " Delegates "
+
+Public Delegate Sub CollectionChange(ByVal MyIndex As Integer, ByVal MyValue As Object)
+Public Delegate Sub CollectionClear()
+
+Public Delegate Sub LevelCollectionChange(ByVal MyIndex As Integer, ByVal MyValue As ABCAnalysisLevel)
+Public Delegate Sub LevelCollectionClear()
+
+Public Delegate Sub NodeCollectionChange(ByVal MyIndex As Integer, ByVal MyValue As ABCAnalysisNode)
+Public Delegate Sub NodeCollectionClear()
+
+Public Delegate Sub ScrollPositionChangedEventHandler(ByVal sender As Object, ByVal e As ScrollPositionChangedEventArgs)
+
+#End Region

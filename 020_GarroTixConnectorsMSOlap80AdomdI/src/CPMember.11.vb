@@ -1,0 +1,424 @@
+Option Strict Off
+Option Explicit On
+
+Imports Microsoft.VisualBasic
+Imports System
+Imports System.Data.SqlClient
+Imports Microsoft.AnalysisServices.AdomdClient
+
+Imports System.Windows.Forms
+Imports GarroTix.Utility
+
+Imports Microsoft.AnalysisServices.BackEnd
+Imports GarroTix.QueryObjects.Inherited
+Imports GarroTix.Connectors.MSOlap80
+
+
+
+Partial Public Class CPMember
+        Inherits CPFunctionMember
+        Implements ILocalization
+
+        ''' <summary>
+        ''' Builds one calculated member from the items in lview. Items(0) is the base and every
+        ''' later item is combined onto it by ReturnCPmember. Returns Nothing when no calculated
+        ''' member results, including when any step throws, because every exception is caught here.
+        ''' </summary>
+        Public Function CreateSimpleCalculation(ByVal lv As ListViewItem, _
+                                         ByVal lview As ListView, _
+                                         ByVal baseMember As IHierarchy, _
+                                         ByVal addedMember As IHierarchy, _
+                                         ByVal cpm As CPMember, _
+                                         ByVal myMeasureName As String, _
+                                         ByVal myFormat As String, _
+                                         ByVal mySolveOrder As String, _
+                                         ByVal operation As String) As CPMember
+
+
+            Dim myMember As CPMember = Nothing
+            Dim s As CPMember = Nothing
+
+            ' An empty list view makes Items(0) throw. That exception is caught below, so the
+            ' method returns Nothing instead of failing.
+            Try
+
+                ' Select Case True runs only the first branch whose test holds. GetType Is
+                ' compares exact types, so a subclass of any listed type matches no branch and
+                ' falls to Case Else, which returns Nothing.
+                Select Case True
+                    Case lview.Items(0).Tag.GetType Is GetType(CPMember)
+                        Try
+                            Dim mymember1 As CPMember = CType(lview.Items(0).Tag, CPMember)
+                            myMember = ReturnCPmember(lview, mymember1, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+
+                    Case lview.Items(0).Tag.GetType Is GetType(Measure)
+                        Try
+                            Dim mymesure As Measure = CType(lview.Items(0).Tag, Measure)
+
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+
+                    Case lview.Items(0).Tag.GetType Is GetType(Member)
+                        Try
+                            Dim mymember1 As Member = CType(lview.Items(0).Tag, Member)
+                            ' The Member is wrapped as a CPMember first, because ReturnCPmember
+                            ' only combines CPMember bases.
+                            myMember = New CPMember(mymember1, True, True)
+                            Dim mamams As Object = CType(lview.Items(0).Tag, IHierarchy)
+                            Dim jj As Object = Nothing
+                            Dim c As Boolean = False
+                            Dim ss As IHierarchy
+                            ss = CType(mamams, IHierarchy)
+
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+
+                    Case lview.Items(0).Tag.GetType Is GetType(RangeMember)
+                        Dim myRangemember As RangeMember = CType(lview.Items(0).Tag, RangeMember)
+                        Try
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+                        Catch ex As Exception
+
+                        End Try
+
+                    Case lview.Items(0).Tag.GetType Is GetType(TimeMember)
+                        Dim mytimemember As TimeMember = CType(lview.Items(0).Tag, TimeMember)
+                        Try
+
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+                    Case lview.Items(0).Tag.GetType Is GetType(Level)
+                        Try
+                            Dim mylevel As Level = CType(lview.Items(0).Tag, Level)
+                            ' A level first item is turned into a CPMember, taking this instance's
+                            ' IsAllMember, before items are combined onto it.
+                            myMember = CreateLevel(mylevel, IsAllMember)
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+
+                    Case lview.Items(0).Tag.GetType Is GetType(CPLevel)
+                        Try
+                            Dim mylevel As CPLevel = CType(lview.Items(0).Tag, CPLevel)
+                            myMember = CreateLevel(mylevel, IsAllMember)
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+                        Catch ex As Exception
+
+                        End Try
+
+                    Case lview.Items(0).Tag.GetType Is GetType(LocalCalculatedMember)
+                        Try
+                            Dim mylevel As LocalCalculatedMember = CType(lview.Items(0).Tag, LocalCalculatedMember)
+                            myMember = CreateCPMemberLCM(mylevel)
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+
+                        Catch ex As Exception
+
+                        End Try
+
+
+                    Case lview.Items(0).Tag.GetType Is GetType(LocalCalculatedSet)
+                        Try
+                            Dim mylevel As LocalCalculatedSet = CType(lview.Items(0).Tag, LocalCalculatedSet)
+                            myMember = CreateCPSet(mylevel, IsAllMember, Nothing)
+                            myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
+                            s = myMember
+                            If s Is Nothing Then
+                                Return Nothing
+                            End If
+                        Catch ex As Exception
+
+                        End Try
+
+                    Case Else
+
+                End Select
+
+
+            Catch ex As Exception
+
+            End Try
+            Return s
+        End Function
+
+        ''' <summary>
+        ''' Combines every item after the first onto myCPmember, building a chain of Math members.
+        ''' Because myCPmember is ByRef, the caller's variable ends up pointing at the latest base
+        ''' used.
+        ''' </summary>
+        Private Function ReturnCPmember(ByVal Lview As ListView, ByRef myCPmember As CPMember, ByVal myMemberName As String, ByVal myFormatString As String, ByVal mySolveOrder As String, ByVal myOperator As String) As CPMember
+            Dim s As CPMember = Nothing
+            Dim nom As CPMember = Nothing
+            Dim kj As String = ".Members"
+            If IsAllMember = True Then
+                kj = ".AllMembers"
+            End If
+
+
+            Dim tmpcptype As CPOption = CPOption.CPOption_Math
+            Dim k As Integer
+            Try
+                k = -1
+                ' k counts the items so that index 0, the base already held in myCPmember, is
+                ' skipped.
+                For Each lv As ListViewItem In Lview.Items
+                    k += 1
+                    If k = 0 Then
+                        Continue For
+                    End If
+
+
+                    Select Case True
+                        ' Each plain Member wraps the current base in a new Math member and then
+                        ' becomes part of the base. Example: items A, B, C with operation "+" give
+                        ' (A + B) + C. The inner member is the base and C is the added member.
+                        Case lv.Tag.GetType Is GetType(Member)
+                            ' The user caption, format string and operation are stamped on every
+                            ' link of the chain, not only the last one.
+                            nom = New CPMember(myCPmember.Parent, myCPmember, myCPmember.IsAllMember, myCPmember.IsShortName)
+                            nom.CPMemberOption = tmpcptype
+                            nom.MathCaptionByUser = myMemberName
+                            nom.MathFormatStringByUser = myFormatString
+                            nom.MathOperationType = myOperator
+                            nom.MathBaseMemberCaption = myCPmember.Caption
+                            nom.MathBaseMemberUniqueName = myCPmember.UniqueName
+                            nom.MathBaseMemberWithExpression = myCPmember.WithMemberExpression
+                            nom.MathAddedMemberCaption = CType(lv.Tag, Member).Caption
+                            nom.MathAddedMemberUniqueName = CType(lv.Tag, Member).UniqueName
+                            nom.MathAddedMemberWithExpression = CType(lv.Tag, Member).WithMemberExpression
+                            ' Advancing the base here is what makes the next item combine with the
+                            ' result so far rather than with the first item.
+                            myCPmember = nom
+                        Case lv.Tag.GetType Is GetType(Level), lv.Tag.GetType Is GetType(CPLevel)
+                        Case lv.Tag.GetType Is GetType(RangeMember)
+                            s = CreateCPRangeMember(CType(lv.Tag, RangeMember))
+                            If CType(lv.Tag, RangeMember).DefaultAction = CPParallelPeriod.CPOption.CPOption_Aggregate Then
+
+                            Else
+
+                            End If
+                        Case lv.Tag.GetType Is GetType(TimeMember)
+                            s = CreateCPTimeMember(CType(lv.Tag, TimeMember))
+                        Case lv.Tag.GetType Is GetType(CPMember)
+                            s = CType(lv.Tag, CPMember)
+                            ' CPMembers with these options are skipped and add nothing to the
+                            ' chain. Any other option is combined like a plain Member.
+                            If s.CPMemberOption = CPMember.CPOption.CPOption_Children Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_Children Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_CPLevel Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_CPRangeMember Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_Descendants Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_InnerFunction Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_LastPeriods Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_Level Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_RangeMember Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_Set Or
+                                    s.CPMemberOption = CPMember.CPOption.CPOption_CPSet Then
+
+                            Else
+                                nom = New CPMember(myCPmember.Parent, myCPmember, myCPmember.IsAllMember, myCPmember.IsShortName)
+                                nom.CPMemberOption = tmpcptype
+                                nom.MathCaptionByUser = myMemberName
+                                nom.MathFormatStringByUser = myFormatString
+                                nom.MathOperationType = myOperator
+                                nom.MathBaseMemberCaption = myCPmember.Caption
+                                nom.MathBaseMemberUniqueName = myCPmember.UniqueName
+                                nom.MathBaseMemberWithExpression = myCPmember.WithMemberExpression
+                                nom.MathAddedMemberCaption = CType(lv.Tag, CPMember).Caption
+                                nom.MathAddedMemberUniqueName = CType(lv.Tag, CPMember).UniqueName
+                                nom.MathAddedMemberWithExpression = CType(lv.Tag, CPMember).WithMemberExpression
+                            End If
+                        Case lv.Tag.GetType Is GetType(LocalCalculatedMember)
+                            s = CreateCPMemberLCM(CType(lv.Tag, LocalCalculatedMember))
+                        Case lv.Tag.GetType Is GetType(LocalCalculatedSet)
+                            s = CreateCPSet(CType(lv.Tag, LocalCalculatedSet), IsAllMember, Nothing)
+                        Case lv.Tag.GetType Is GetType(NamedSet)
+                            s = CreateCPSet(CType(lv.Tag, NamedSet), IsAllMember, Nothing)
+                    End Select
+
+                Next
+            Catch ex As Exception
+
+            End Try
+            ' Returns the last Math member built, or Nothing when the list has a single item or no
+            ' later item produced one. If an exception stops the loop, the member built before it
+            ' is returned.
+            Return nom
+        End Function
+
+        ''' <summary>
+        ''' ReturnCPmember marks every member it builds with CPOption_Math. CPOption_Children,
+        ''' CPOption_Descendants, CPOption_LastPeriods, CPOption_Level, CPOption_CPLevel,
+        ''' CPOption_RangeMember, CPOption_CPRangeMember, CPOption_InnerFunction, CPOption_Set and
+        ''' CPOption_CPSet decide which CPMember items it leaves uncombined.
+        ''' </summary>
+        Public Enum CPOption As Integer
+            CPOption_None = 0
+            CPOption_Children = 1
+            CPOption_Descendants = 2
+            CPOption_Filter = 3
+            CPOption_PrevMember = 4
+            CPOption_NextMember = 5
+            CPOption_LastPeriods = 6
+            CPOption_FirstChild = 7
+            CPOption_FirstSibling = 8
+            CPOption_LastChild = 9
+            CPOption_LastSibling = 10
+            CPOption_InnerFunction = 11
+            CPOption_Aggregate = 12
+            CPOption_PreviousYMD = 13
+            CPOption_ServerMember = 14
+            CPOption_Tuple = 15
+            CPOption_Union = 16
+            CPOption_Set = 17
+            CPOption_MathMinus = 18
+            CPOption_MathPlus = 19
+            CPOption_MathPodijeli = 20
+            CPOption_MathPuta = 21
+            CPOption_Level = 22
+            CPOption_CPLevel = 23
+            CPOption_TimeMember = 24
+            CPOption_RangeMember = 25
+            CPOption_CPSet = 26
+            CPOption_CPTimeMember = 27
+            CPOption_CPRangeMember = 28
+            CPOption_Aggregate_New = 29
+            CPOption_Parallel_Member = 30
+            CPOption_Math = 31
+            CPOption_Ascendants = 32
+        End Enum
+
+        Public Enum MathematicOperationType As Integer
+            MathOperationPlus = 0
+            MathOperationMinus = 1
+            MathOperationM2_MdivM2 = 2
+            MathOperationDivide = 3
+            MathOperationM2_M1divM1 = 4
+            MathOperationM1xM2 = 5
+            MathOperationUser = 6
+        End Enum
+End Class
+
+''' <summary>
+''' List of CPMember where Add can refuse a second entry with the same ObjectID.
+''' </summary>
+Public Class CPMembers
+	Inherits System.Collections.CollectionBase
+	''' <summary>
+	''' With MyCheck True, an ObjectID already present is not added again. With MyCheck False,
+	''' duplicates are appended. New items always go to the end.
+	''' </summary>
+	Public Function Add(ByVal MyCategory As CPMember, Optional ByVal MyCheck As Boolean = True) As Integer
+		If MyCheck Then
+			If CheckingExistingItem(MyCategory.ObjectID) = False Then
+				Insert(List.Count, MyCategory)
+				Add = List.Count - 1
+			Else
+				' The index is found by List.IndexOf on the passed instance, not by ObjectID. If
+				' an equal ObjectID belongs to a different stored instance, the result can be -1.
+				Add = IndexOf(MyCategory)
+			End If
+		Else
+			Insert(List.Count, MyCategory)
+			Add = List.Count - 1
+		End If
+	End Function
+	Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As CPMember)
+		Call List.Insert(MyIndex, MyCategory)
+	End Sub
+	Default ReadOnly Property Item(ByVal Index As Integer) As CPMember
+		Get
+			Item = List(Index)
+		End Get
+	End Property
+	''' <summary>
+	''' Linear search by ObjectID that returns the first match, or Nothing when the list is empty or
+	''' holds no match.
+	''' </summary>
+	Default ReadOnly Property Item(ByVal Mykey As String) As CPMember
+		Get
+			Dim i As Integer
+			Dim myCat As CPMember
+
+			If Me.Count <= 0 Then Return Nothing
+			For i = 0 To Me.Count - 1
+				myCat = Item(i)
+				If myCat.ObjectID.Equals(Mykey) Then
+					Return myCat
+				End If
+			Next
+			Return Nothing
+		End Get
+	End Property
+	Public Sub Remove(ByVal Category As CPMember)
+		Call List.Remove(Category)
+	End Sub
+	Public Function Contains(ByVal Category As CPMember) As Boolean
+		Contains = List.Contains(Category)
+	End Function
+	Public Function IndexOf(ByVal Category As CPMember) As Integer
+		IndexOf = List.IndexOf(Category)
+	End Function
+	Friend Function CheckingExistingItem(ByVal Key As String) As Boolean
+		Dim i As Integer
+		Dim myCat As CPMember
+		If Me.Count <= 0 Then Return False
+		For i = 0 To Me.Count - 1
+			myCat = Item(i)
+			If myCat.ObjectID.Equals(Key) Then
+				Return True
+			End If
+		Next
+		Return False
+	End Function
+End Class

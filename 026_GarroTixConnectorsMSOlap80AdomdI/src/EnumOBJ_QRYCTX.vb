@@ -1,0 +1,53 @@
+Option Explicit On
+Option Strict On
+
+
+''' <summary>
+''' None is declared first, so it is 0 and the value of any unset field of this type.
+''' </summary>
+Public Enum CubeAxisIndexEnum
+
+    None
+
+    Measures
+
+    Filters
+    Columns
+    Rows
+
+End Enum
+
+Public Enum QueryShowLevelEnum
+
+    DimensionCaption
+    DimensionName
+
+    LevelCaption
+    LevelName
+
+End Enum
+
+''' <summary>
+''' This is the value returned by each class's ObjectType property.
+''' </summary>
+Public Enum ObjectTypeEnum
+
+    BaseObject
+    BaseCollection
+
+    QueryTableCellMembers
+    CubeMeasures
+    ParserParameter
+
+    QueryTableParserMember
+    QueryTableParserMembers
+
+    TableMember
+    TableMembers
+
+    TableAxisColMember
+
+    TableAxisCollection
+
+    QueryTable
+End Enum

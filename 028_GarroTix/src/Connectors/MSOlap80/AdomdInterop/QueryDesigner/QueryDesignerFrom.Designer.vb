@@ -1,0 +1,34 @@
+Imports TD.SandBar
+Imports GarroTix.WinForms
+
+Namespace Connectors.MSOlap80.AdomdInterop.QueryDesigner
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class QueryDesignerFrom
+    Inherits System.Windows.Forms.Form
+
+    Private components As System.ComponentModel.IContainer
+     
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent() 
+
+    End Sub
+   
+End Class
+End Namespace

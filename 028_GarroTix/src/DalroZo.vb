@@ -1,0 +1,2 @@
+Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
+<Assembly: CLSCompliant(True)> 

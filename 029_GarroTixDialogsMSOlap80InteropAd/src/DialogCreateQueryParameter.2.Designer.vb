@@ -1,0 +1,61 @@
+Partial Class DialogCreateQueryParameter
+       Inherits GarroTix.Forms.FormBase.DialogPopupBaseNoTab
+       Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
+
+       Friend WithEvents tabMain As GarroTix.Controls.ControlBase.SuperTabStandard
+       Friend WithEvents tpGeneral As GarroTix.Controls.ControlBase.SuperTabPage
+       Friend WithEvents tpMdxCommand As GarroTix.Controls.ControlBase.SuperTabPage
+       Friend WithEvents tpSubstitutionList As GarroTix.Controls.ControlBase.SuperTabPage
+       Friend WithEvents tpSubstitutionCommand As GarroTix.Controls.ControlBase.SuperTabPage
+       Friend WithEvents GroupBoxMemberProperty As System.Windows.Forms.GroupBox
+       Friend WithEvents txtMemberPropertyName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelMPUniqueName As System.Windows.Forms.Label
+       Friend WithEvents txtMemberPropertyLevelName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelMPLevelUniqueName As System.Windows.Forms.Label
+       Friend WithEvents cmbParameterDatatype As System.Windows.Forms.ComboBox
+       Friend WithEvents LabelDataType As System.Windows.Forms.Label
+       Friend WithEvents cmbItemType As System.Windows.Forms.ComboBox
+       Friend WithEvents cmbSubstitutionMode As System.Windows.Forms.ComboBox
+       Friend WithEvents LabelItemType As System.Windows.Forms.Label
+       Friend WithEvents LabelSubstitution As System.Windows.Forms.Label
+       Friend WithEvents txtParameterDefaultValue As System.Windows.Forms.TextBox
+       Friend WithEvents LabelDefault As System.Windows.Forms.Label
+       Friend WithEvents txtParameterStartingPosition As System.Windows.Forms.TextBox
+       Friend WithEvents LabelIndex As System.Windows.Forms.Label
+       Friend WithEvents txtParameterDescription As System.Windows.Forms.TextBox
+       Friend WithEvents txtParameterName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelDescription As System.Windows.Forms.Label
+       Friend WithEvents LabelName As System.Windows.Forms.Label
+       Friend WithEvents chkExtendedSelection As System.Windows.Forms.CheckBox
+       Friend WithEvents cmdReset As System.Windows.Forms.Button
+       Friend WithEvents cmdSelect As System.Windows.Forms.Button
+       Friend WithEvents C1FlexSubstitutionList As C1.Win.C1FlexGrid.C1FlexGrid
+       Friend WithEvents LabelSubsitutionList As System.Windows.Forms.Label
+       Friend WithEvents cmdListItemAdd As System.Windows.Forms.Button
+       Friend WithEvents cmdListItemDelete As System.Windows.Forms.Button
+       Friend WithEvents GroupBoxTarget As System.Windows.Forms.GroupBox
+       Friend WithEvents LabelConnect As System.Windows.Forms.Button
+       Friend WithEvents cboServers As System.Windows.Forms.ComboBox
+       Friend WithEvents cmdSearchServer As GarroTix.Controls.ControlBase.SuperButton
+       Friend WithEvents txtDatabaseName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelDatabseName As System.Windows.Forms.Label
+       Friend WithEvents txtCubeName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelCubeName As System.Windows.Forms.Label
+       Friend WithEvents txtServerName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelServerName As System.Windows.Forms.Label
+       Friend WithEvents cmbMdxSubstitutionKey As System.Windows.Forms.ComboBox
+       Friend WithEvents LabelReplace As System.Windows.Forms.Label
+       Friend WithEvents cmbMdxSubstitutionDisplay As System.Windows.Forms.ComboBox
+       Friend WithEvents LabelDisplay As System.Windows.Forms.Label
+       Friend WithEvents LabelExecuteMDX As System.Windows.Forms.Label
+       Friend WithEvents cmdSelectCube As System.Windows.Forms.Button
+       Friend WithEvents cmdTest As System.Windows.Forms.Button
+       Public WithEvents ImageList16 As System.Windows.Forms.ImageList
+       Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
+       Friend WithEvents Panel1 As System.Windows.Forms.Panel
+       Friend WithEvents txtDisplayName As System.Windows.Forms.TextBox
+       Friend WithEvents LabelDisplayName As System.Windows.Forms.Label
+       Friend WithEvents Label1 As System.Windows.Forms.Label
+       Friend WithEvents Label2 As System.Windows.Forms.Label
+       Friend WithEvents ComboBoxAllow As System.Windows.Forms.ComboBox
+   End Class

@@ -1,0 +1,148 @@
+Imports System.ComponentModel
+
+
+Namespace Dialogs.MSOlap80.InteropAdomd
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class DialogPopupInstances
+    Inherits C1.Win.C1Ribbon.C1RibbonForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.PanelTop = New GarroTix.Controls.ControlBase.SuperPanelView
+        Me.PanelBottom = New System.Windows.Forms.Panel
+        Me.ButtonCancel = New System.Windows.Forms.Button
+        Me.ButtonOk = New System.Windows.Forms.Button
+        Me.ListViewControl = New System.Windows.Forms.ListView
+        Me.CHName = New System.Windows.Forms.ColumnHeader
+        Me.ImageList16 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImageList16Olap = New System.Windows.Forms.ImageList(Me.components)
+        Me.PanelBottom.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelTop
+        '
+        Me.PanelTop.BackColor = System.Drawing.Color.Transparent
+        Me.PanelTop.BackColor1 = System.Drawing.Color.DimGray
+        Me.PanelTop.BackColor2 = System.Drawing.Color.DarkGray
+        Me.PanelTop.CurveMode = GarroTix.Controls.ControlBase.CornerCurveMode.Sharp90Degrees
+        Me.PanelTop.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PanelTop.DrawBounds = New System.Drawing.Rectangle(0, 0, 292, 26)
+        Me.PanelTop.GradientMode = GarroTix.Controls.ControlBase.LinearGradientMode.Vertical
+        Me.PanelTop.Image = Nothing
+        Me.PanelTop.ImageAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.PanelTop.ImageList = Nothing
+        Me.PanelTop.ImagePositionLeft = True
+        Me.PanelTop.Location = New System.Drawing.Point(0, 0)
+        Me.PanelTop.Name = "PanelTop"
+        Me.PanelTop.PanelBackgroundImage = Nothing
+        Me.PanelTop.PanelFont = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
+        Me.PanelTop.PanelForeColor = System.Drawing.Color.White
+        Me.PanelTop.PanelText = "Available Instances"
+        Me.PanelTop.Size = New System.Drawing.Size(292, 26)
+        Me.PanelTop.SuperGradientColors = Nothing
+        Me.PanelTop.TabIndex = 3
+        Me.PanelTop.TextAlign = System.Drawing.ContentAlignment.TopLeft
+        '
+        'PanelBottom
+        '
+        Me.PanelBottom.BackColor = System.Drawing.Color.LightSteelBlue
+        Me.PanelBottom.Controls.Add(Me.ButtonCancel)
+        Me.PanelBottom.Controls.Add(Me.ButtonOk)
+        Me.PanelBottom.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.PanelBottom.Location = New System.Drawing.Point(0, 252)
+        Me.PanelBottom.Name = "PanelBottom"
+        Me.PanelBottom.Size = New System.Drawing.Size(292, 40)
+        Me.PanelBottom.TabIndex = 4
+        '
+        'ButtonCancel
+        '
+        Me.ButtonCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonCancel.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonCancel.Location = New System.Drawing.Point(192, 7)
+        Me.ButtonCancel.Name = "ButtonCancel"
+        Me.ButtonCancel.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonCancel.TabIndex = 1
+        Me.ButtonCancel.Text = "Cancel"
+        Me.ButtonCancel.UseVisualStyleBackColor = True
+        '
+        'ButtonOk
+        '
+        Me.ButtonOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonOk.Enabled = False
+        Me.ButtonOk.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonOk.Location = New System.Drawing.Point(98, 7)
+        Me.ButtonOk.Name = "ButtonOk"
+        Me.ButtonOk.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonOk.TabIndex = 0
+        Me.ButtonOk.Text = "Accept"
+        Me.ButtonOk.UseVisualStyleBackColor = True
+        '
+        'ListViewControl
+        '
+        Me.ListViewControl.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.CHName})
+        Me.ListViewControl.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ListViewControl.FullRowSelect = True
+        Me.ListViewControl.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
+        Me.ListViewControl.Location = New System.Drawing.Point(0, 26)
+        Me.ListViewControl.Name = "ListViewControl"
+        Me.ListViewControl.Size = New System.Drawing.Size(292, 226)
+        Me.ListViewControl.TabIndex = 5
+        Me.ListViewControl.UseCompatibleStateImageBehavior = False
+        Me.ListViewControl.View = System.Windows.Forms.View.Details
+        '
+        'ImageList16
+        '
+        Me.ImageList16.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
+        Me.ImageList16.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList16.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'ImageList16Olap
+        '
+        Me.ImageList16Olap.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
+        Me.ImageList16Olap.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList16Olap.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'DialogPopupInstances
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(292, 292)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.ListViewControl)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Controls.Add(Me.PanelTop)
+        Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
+        Me.Name = "DialogPopupInstances"
+        Me.PanelBottom.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PanelTop As GarroTix.Controls.ControlBase.SuperPanelView
+    Friend WithEvents PanelBottom As System.Windows.Forms.Panel
+    Friend WithEvents ButtonCancel As System.Windows.Forms.Button
+    Friend WithEvents ButtonOk As System.Windows.Forms.Button
+    Friend WithEvents ListViewControl As System.Windows.Forms.ListView
+    Friend WithEvents CHName As System.Windows.Forms.ColumnHeader
+    Public WithEvents ImageList16 As System.Windows.Forms.ImageList
+    Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
+End Class
+
+End Namespace

@@ -1,0 +1,168 @@
+Namespace Dialogs.MSOlap80.InteropAdomd
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class DialogPopupSelectServer
+    Inherits C1.Win.C1Ribbon.C1RibbonForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            If Not (mvarWorkerThread Is Nothing) Then
+                If mvarWorkerThread.ThreadState = Threading.ThreadState.SuspendRequested Then
+                    OnButtonStop(Nothing, EventArgs.Empty)
+                End If
+            End If
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.PanelTop = New GarroTix.Controls.ControlBase.SuperPanelView
+        Me.PanelBottom = New System.Windows.Forms.Panel
+        Me.ButtonStop = New System.Windows.Forms.Button
+        Me.ButtonRefresh = New System.Windows.Forms.Button
+        Me.ButtonCancel = New System.Windows.Forms.Button
+        Me.ButtonOk = New System.Windows.Forms.Button
+        Me.ImageList16 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImageList16Olap = New System.Windows.Forms.ImageList(Me.components)
+        Me.TreeViewControl = New System.Windows.Forms.TreeView
+        Me.PanelBottom.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelTop
+        '
+        Me.PanelTop.BackColor = System.Drawing.Color.Transparent
+        Me.PanelTop.BackColor1 = System.Drawing.Color.SteelBlue
+        Me.PanelTop.BackColor2 = System.Drawing.Color.LightSteelBlue
+        Me.PanelTop.CurveMode = GarroTix.Controls.ControlBase.CornerCurveMode.TopCorners
+        Me.PanelTop.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PanelTop.DrawBounds = New System.Drawing.Rectangle(0, 0, 392, 26)
+        Me.PanelTop.GradientMode = GarroTix.Controls.ControlBase.LinearGradientMode.Vertical
+        Me.PanelTop.Image = Nothing
+        Me.PanelTop.ImageAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.PanelTop.ImageList = Nothing
+        Me.PanelTop.ImagePositionLeft = True
+        Me.PanelTop.Location = New System.Drawing.Point(0, 0)
+        Me.PanelTop.Name = "PanelTop"
+        Me.PanelTop.PanelBackgroundImage = Nothing
+        Me.PanelTop.PanelFont = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Bold)
+        Me.PanelTop.PanelForeColor = System.Drawing.Color.White
+        Me.PanelTop.PanelText = "Entire Network"
+        Me.PanelTop.Size = New System.Drawing.Size(392, 26)
+        Me.PanelTop.SuperGradientColors = Nothing
+        Me.PanelTop.TabIndex = 4
+        Me.PanelTop.TextAlign = System.Drawing.ContentAlignment.TopLeft
+        '
+        'PanelBottom
+        '
+        Me.PanelBottom.BackColor = System.Drawing.Color.LightSteelBlue
+        Me.PanelBottom.Controls.Add(Me.ButtonStop)
+        Me.PanelBottom.Controls.Add(Me.ButtonRefresh)
+        Me.PanelBottom.Controls.Add(Me.ButtonCancel)
+        Me.PanelBottom.Controls.Add(Me.ButtonOk)
+        Me.PanelBottom.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.PanelBottom.Location = New System.Drawing.Point(0, 302)
+        Me.PanelBottom.Name = "PanelBottom"
+        Me.PanelBottom.Size = New System.Drawing.Size(392, 40)
+        Me.PanelBottom.TabIndex = 5
+        '
+        'ButtonStop
+        '
+        Me.ButtonStop.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonStop.Location = New System.Drawing.Point(97, 7)
+        Me.ButtonStop.Name = "ButtonStop"
+        Me.ButtonStop.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonStop.TabIndex = 3
+        Me.ButtonStop.Text = "Stop"
+        Me.ButtonStop.UseVisualStyleBackColor = True
+        '
+        'ButtonRefresh
+        '
+        Me.ButtonRefresh.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonRefresh.Location = New System.Drawing.Point(3, 7)
+        Me.ButtonRefresh.Name = "ButtonRefresh"
+        Me.ButtonRefresh.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonRefresh.TabIndex = 2
+        Me.ButtonRefresh.Text = "Refresh"
+        Me.ButtonRefresh.UseVisualStyleBackColor = True
+        '
+        'ButtonCancel
+        '
+        Me.ButtonCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonCancel.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonCancel.Location = New System.Drawing.Point(302, 7)
+        Me.ButtonCancel.Name = "ButtonCancel"
+        Me.ButtonCancel.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonCancel.TabIndex = 1
+        Me.ButtonCancel.Text = "Cancel"
+        Me.ButtonCancel.UseVisualStyleBackColor = True
+        '
+        'ButtonOk
+        '
+        Me.ButtonOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonOk.Enabled = False
+        Me.ButtonOk.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ButtonOk.Location = New System.Drawing.Point(212, 7)
+        Me.ButtonOk.Name = "ButtonOk"
+        Me.ButtonOk.Size = New System.Drawing.Size(88, 26)
+        Me.ButtonOk.TabIndex = 0
+        Me.ButtonOk.Text = "Accept"
+        Me.ButtonOk.UseVisualStyleBackColor = True
+        '
+        'ImageList16
+        '
+        Me.ImageList16.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
+        Me.ImageList16.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList16.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'ImageList16Olap
+        '
+        Me.ImageList16Olap.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
+        Me.ImageList16Olap.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList16Olap.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'TreeViewControl
+        '
+        Me.TreeViewControl.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TreeViewControl.Location = New System.Drawing.Point(0, 26)
+        Me.TreeViewControl.Name = "TreeViewControl"
+        Me.TreeViewControl.Size = New System.Drawing.Size(392, 276)
+        Me.TreeViewControl.TabIndex = 6
+        '
+        'DialogPopupSelectServer
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(392, 342)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.TreeViewControl)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Controls.Add(Me.PanelTop)
+        Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
+        Me.Name = "DialogPopupSelectServer"
+        Me.Text = "Select Server"
+        Me.PanelBottom.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PanelTop As GarroTix.Controls.ControlBase.SuperPanelView
+    Friend WithEvents PanelBottom As System.Windows.Forms.Panel
+    Friend WithEvents ButtonCancel As System.Windows.Forms.Button
+    Friend WithEvents ButtonOk As System.Windows.Forms.Button
+    Friend WithEvents ButtonRefresh As System.Windows.Forms.Button
+    Public WithEvents ImageList16 As System.Windows.Forms.ImageList
+    Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
+    Friend WithEvents TreeViewControl As System.Windows.Forms.TreeView
+    Friend WithEvents ButtonStop As System.Windows.Forms.Button
+End Class
+End Namespace

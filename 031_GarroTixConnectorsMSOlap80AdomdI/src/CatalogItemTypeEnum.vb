@@ -1,0 +1,17 @@
+''' <summary>
+''' Every value is explicit, so reordering the lines keeps each number.
+''' </summary>
+Public Enum CatalogItemTypeEnum
+    Measure = 0
+    Member = 1
+    LocalSet = 2
+    NamedSet = 3
+    Dashboard = 4
+    DynDoc = 5
+    StaticReport = 6
+    ABC = 7
+    Designer = 8
+    TableStyle = 9
+    GraphStyle = 10
+    GraphSetting = 11
+End Enum

@@ -1,0 +1,6 @@
+Namespace My
+
+    Partial Friend Class MyApplication
+
+    End Class
+End Namespace
