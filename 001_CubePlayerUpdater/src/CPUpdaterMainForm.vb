@@ -20,16 +20,16 @@ Public Class CPUpdaterMainForm
         Me.Cursor = Cursors.WaitCursor
 
         'back-up existing files
-        If Directory.Exists(CPLocation & "\BackUpCurrent") Then
+        If Directory.Exists(IO.Path.Combine(CPLocation, "BackUpCurrent")) Then
             Label1.Text = "Clearing backup location ..."
             ' A recursive Directory.Delete fails on read-only files, so they are cleared first.
-            SetNormalFiles(CPLocation & "\BackUpCurrent")
+            SetNormalFiles(IO.Path.Combine(CPLocation, "BackUpCurrent"))
             ProgressBar1.Value = 3
-            Directory.Delete(CPLocation & "\BackUpCurrent", True)
+            Directory.Delete(IO.Path.Combine(CPLocation, "BackUpCurrent"), True)
             ProgressBar1.Value += 1
         End If
         Try
-            Directory.CreateDirectory(CPLocation & "\BackUpCurrent")
+            Directory.CreateDirectory(IO.Path.Combine(CPLocation, "BackUpCurrent"))
             Label1.Text = "Backup location cleared ..."
             ProgressBar1.Value += 1
         Catch exp As Exception
@@ -42,7 +42,7 @@ Public Class CPUpdaterMainForm
 
         Try
             Label1.Text = "Transfering content to backup location ..."
-            CopyDirectory(CPupdateLocation, CPLocation & "\BackUpCurrent")
+            CopyDirectory(CPLocation, IO.Path.Combine(CPLocation, "BackUpCurrent"))
             Label1.Text = "Transfering content to backup location done ..."
         Catch exp As Exception
             MessageBox.Show("Step - 2: You do not have sufficient rights to perform update operation." & vbNewLine & _
@@ -61,8 +61,8 @@ Public Class CPUpdaterMainForm
                 ProgressBar1.Value += 0.5
                 ' Case is ignored as on Windows paths. This matches only when CPLocation has no
                 ' trailing separator, since GetDirectories builds paths from it as given.
-                If deldir.ToUpper = (CPLocation & "\BackUpCurrent").ToUpper Or _
-                    deldir.ToUpper = (CPLocation & "\CPUpdater").ToUpper Then
+                If deldir.ToUpper = (IO.Path.Combine(CPLocation, "BackUpCurrent")).ToUpper Or _
+                    deldir.ToUpper = (IO.Path.Combine(CPLocation, "CPUpdater")).ToUpper Then
                 Else
                     SetNormalFiles(deldir)
                     Directory.Delete(deldir, True)
@@ -144,8 +144,8 @@ Public Class CPUpdaterMainForm
             Dim destFile As String = System.IO.Path.Combine(destinationPath, fsi.Name)
 
             ' Any file or folder whose path ends in CUBEPLAYERUPDATER.EXE, in any letter case, is
-            ' never copied.
-            If fsi.FullName.ToUpper.EndsWith("CUBEPLAYERUPDATER.EXE") Then
+            ' never copied, nor the folder being copied into (the backup inside the destination).
+            If fsi.FullName.ToUpper.EndsWith("CUBEPLAYERUPDATER.EXE") Or fsi.FullName.ToUpper = destinationPath.ToUpper Then
             Else
                 If TypeOf fsi Is FileInfo Then
                     ProgressBar1.Value += 0.4
