@@ -1,4 +1,4 @@
-Imports GarroTix.Math.Standard
+Imports GarroTix.Math.Statistics.Standard
 
 Namespace Math
 Public Class ComplexNumbers

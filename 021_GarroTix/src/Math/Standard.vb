@@ -2,7 +2,7 @@ Option Explicit On
 Imports System.Math
 Imports System.Drawing
 
-Namespace Math
+Namespace Math.Statistics
 
 ''' <summary>
 ''' Only Shared members and constants, so no state is kept between calls.

@@ -75,6 +75,8 @@ Namespace Math.Statistics
             StudentT
             Triangular
             Weinbull
+            Discrete
+            General
         End Enum
 
         '-----------------------------------------------------------------------------------

@@ -58,7 +58,7 @@ Public Class Frequency
             mvarDataMemberCount += mvarFrequencyValues(I)
         Next I
 
-        mvarFrequencyValuesOrdered = SortNumericArray(mvarFrequencyValues)
+        mvarFrequencyValuesOrdered = Standard.SortNumericArray(mvarFrequencyValues)
 
         ' Minimum and maximum are the first and last entries of the ordered array, so
         ' SortNumericArray must return ascending order.
@@ -738,7 +738,7 @@ Public Class Frequency
                 Else
                     aProb = Double.NaN
                 End If
-            Case Distribution.DistributionTypeEnum.DoubleWeibull
+            Case Distribution.DistributionTypeEnum.DoubleWeinbull
                 If (Parameters Is Nothing) = False Then
                     aProb = Distribution.DoubleWeinbullPDF(X, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0))
                 Else
@@ -885,7 +885,7 @@ Public Class Frequency
                 Return System.Math.Abs(Distribution.CosineCDF(X2, Me.FrequencyMedian, Me.FrequencyStdDev) - Distribution.CosineCDF(X1, Me.FrequencyMedian, Me.FrequencyStdDev))
             Case Distribution.DistributionTypeEnum.DoubleGamma
                 Return System.Math.Abs(Distribution.DoubleGammaCDF(X2, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0)) - Distribution.DoubleGammaCDF(X1, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0)))
-            Case Distribution.DistributionTypeEnum.DoubleWeibull
+            Case Distribution.DistributionTypeEnum.DoubleWeinbull
                 Return System.Math.Abs(Distribution.DoubleWeinbullCDF(X2, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0)) - Distribution.DoubleWeinbullCDF(X1, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0)))
             Case Distribution.DistributionTypeEnum.Exponential
                 Return System.Math.Abs(Distribution.ExponentialCDF(X2, Me.FrequencyMedian, Me.FrequencyStdDev) - Distribution.ExponentialCDF(X1, Me.FrequencyMedian, Me.FrequencyStdDev))
@@ -983,7 +983,7 @@ Public Class Frequency
                 aProb = Distribution.CosineCDF(X, Me.FrequencyMedian, Me.FrequencyStdDev)
             Case Distribution.DistributionTypeEnum.DoubleGamma
                 aProb = Distribution.DoubleGammaCDF(X, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0))
-            Case Distribution.DistributionTypeEnum.DoubleWeibull
+            Case Distribution.DistributionTypeEnum.DoubleWeinbull
                 aProb = Distribution.DoubleWeinbullCDF(X, Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0))
             Case Distribution.DistributionTypeEnum.Exponential
                 aProb = Distribution.ExponentialCDF(X, Me.FrequencyMedian, Me.FrequencyStdDev)
@@ -1073,7 +1073,7 @@ Public Class Frequency
                 aCharValues = Distribution.CosineCV(Me.FrequencyMedian, Me.FrequencyStdDev)
             Case Distribution.DistributionTypeEnum.DoubleGamma
                 aCharValues = Distribution.DoubleGammaCV(Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0))
-            Case Distribution.DistributionTypeEnum.DoubleWeibull
+            Case Distribution.DistributionTypeEnum.DoubleWeinbull
                 aCharValues = Distribution.DoubleWeinbullCV(Me.FrequencyMedian, Me.FrequencyStdDev, Parameters(0))
             Case Distribution.DistributionTypeEnum.Exponential
                 aCharValues = Distribution.ExponentialCV(Me.FrequencyMedian, Me.FrequencyStdDev)

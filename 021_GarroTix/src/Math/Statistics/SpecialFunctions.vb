@@ -1,6 +1,6 @@
 Imports GarroTix.Math.Statistics.Standard
 
-Namespace Math.Statistics
+Namespace Math
 Public Class SpecialFunctions
 
     Private Const ERR_CRITICAL_ARGUMENT As Double = 3.481353963319071

@@ -7,7 +7,7 @@ Namespace Math.Statistics.Distributions
     ''' Holds a location, a scale and two shape parameters.
     ''' </summary>
     Public Class Bradford
-        Inherits GarroTix.Math.Statistics.Distributions.DistributionBase
+        Inherits DistributionBase
 
         Private mvarLocation As Double
         Private mvarScale As Double

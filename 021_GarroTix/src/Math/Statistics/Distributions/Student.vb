@@ -13,7 +13,7 @@ Namespace Math.Statistics.Distributions
     ''' degrees of freedom in the density and CDF formulas.
     ''' </summary>
     Public Class Student
-        Inherits GarroTix.Math.Statistics.Distributions.DistributionBase
+        Inherits DistributionBase
 
         Private mvarLocation As Double
         Private mvarScale As Double
@@ -134,7 +134,7 @@ Namespace Math.Statistics.Distributions
         Public Overrides ReadOnly Property Kurtosis As Double
             Get
                 Dim D As Double = mvarShape - 2
-                Kurtosis = 3*(D^2*Gamma(mvarShape/2-2)/4*Gamma(mvarShape/2)-1)
+                Kurtosis = 3*(D^2*SpecialFunctions.Gamma(mvarShape/2-2)/4*SpecialFunctions.Gamma(mvarShape/2)-1)
             End Get
         End Property
 
@@ -171,9 +171,9 @@ Namespace Math.Statistics.Distributions
             If mvarScale > 0 Then
                 If mvarShape > 0 Then
                     If mvarShape <= 100 Then
-                        A = Gamma((mvarShape + 1) / 2)
+                        A = SpecialFunctions.Gamma((mvarShape + 1) / 2)
                         B = Scale * Sqrt(PI * mvarShape)
-                        B = B * Gamma(mvarShape / 2)
+                        B = B * SpecialFunctions.Gamma(mvarShape / 2)
                         C = ((X - Location) / Scale) ^ 2 / mvarShape
                         C = 1 + C
                         C = Power(C, -1 * (mvarShape + 1) / 2)
@@ -201,9 +201,9 @@ Namespace Math.Statistics.Distributions
             If B > 0 Then
                 If C > 0 Then
                     If C <= 100 Then
-                        Gamma1 = Gamma((C + 1) / 2)
+                        Gamma1 = SpecialFunctions.Gamma((C + 1) / 2)
                         Gamma2 = B * Sqrt(PI * C)
-                        Gamma2 = Gamma2 * Gamma(C / 2)
+                        Gamma2 = Gamma2 * SpecialFunctions.Gamma(C / 2)
                         One = ((X - A) / B) ^ 2 / C
                         One = 1 + One
                         One = Power(One, -1 * (C + 1) / 2)

@@ -12,7 +12,7 @@ Namespace Math.Statistics.Distributions
     ''' Implement the Triangular Distribution
     ''' </summary>
     Public Class Triangular
-        Inherits GarroTix.Math.Statistics.Distributions.DistributionBase
+        Inherits DistributionBase
 
 
         ''' <summary>

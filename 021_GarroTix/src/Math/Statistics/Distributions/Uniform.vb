@@ -13,7 +13,7 @@ Namespace Math.Statistics.Distributions
     ''' constructor nor the setters check that Location is below Scale.
     ''' </summary>
     Public Class Uniform
-        Inherits GarroTix.Math.Statistics.Distributions.DistributionBase
+        Inherits DistributionBase
 
         Private mvarLocation As Double
         Private mvarScale As Double

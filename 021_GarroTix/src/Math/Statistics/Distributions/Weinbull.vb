@@ -92,7 +92,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Mean As Double
             Get
-                Return mvarLocation + (mvarScale * Gamma(mvarShape / (mvarShape - 1)))
+                Return mvarLocation + (mvarScale * SpecialFunctions.Gamma(mvarShape / (mvarShape - 1)))
             End Get
         End Property
 
@@ -123,8 +123,8 @@ Namespace Math.Statistics.Distributions
                 Dim A As Double
                 ' Computes Scale^2 * (Gamma(1 + 2/k) - Gamma(1 + 1/k)^2) with k = Shape; Location
                 ' does not affect it. Example: k = 1 and scale 1 give 2 - 1 = 1.
-                A = Gamma((mvarShape + 2) / mvarShape)
-                A = A - Gamma((mvarShape + 1) / mvarShape) ^ 2
+                A = SpecialFunctions.Gamma((mvarShape + 2) / mvarShape)
+                A = A - SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 2
                 A = A * mvarScale ^ 2
                 Return A
             End Get
@@ -136,11 +136,11 @@ Namespace Math.Statistics.Distributions
                 ' The numerator is 2 G1^3 - 3 G1 G2 + G3 with Gi = Gamma(1 + i/k), and the
                 ' denominator is the variance factor raised to 3/2. Example: k = 1 gives (2 - 6 +
                 ' 6) / 1 = 2.
-                B = 2 * Gamma((mvarShape + 1) / mvarShape) ^ 3
-                B = B - 3 * Gamma((mvarShape + 1) / mvarShape) * Gamma((mvarShape + 2) / mvarShape)
-                B = B + Gamma((mvarShape + 3) / mvarShape)
-                A = Gamma((mvarShape + 2) / mvarShape)
-                A = A - Gamma((mvarShape + 1) / mvarShape) ^ 2
+                B = 2 * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 3
+                B = B - 3 * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) * SpecialFunctions.Gamma((mvarShape + 2) / mvarShape)
+                B = B + SpecialFunctions.Gamma((mvarShape + 3) / mvarShape)
+                A = SpecialFunctions.Gamma((mvarShape + 2) / mvarShape)
+                A = A - SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 2
                 A = A ^ 3
                 A = Sqrt(A)
                 Skew = B / A
@@ -154,12 +154,12 @@ Namespace Math.Statistics.Distributions
                 ' The fourth central moment factor is divided by the squared variance factor and
                 ' then reduced by 3, giving excess kurtosis. A squares (G1^2 - G2), so its sign
                 ' does not matter. Example: k = 1 gives (-3 + 12 - 24 + 24) / 1 - 3 = 6.
-                B = -3 * Gamma((mvarShape + 1) / mvarShape) ^ 4
-                B = B + 6 * Gamma((mvarShape + 1) / mvarShape) ^ 2 * Gamma((mvarShape + 2) / mvarShape)
-                B = B - 4 * Gamma((mvarShape + 1) / mvarShape) * Gamma((mvarShape + 3) / mvarShape)
-                B = B + Gamma((mvarShape + 4) / mvarShape)
-                A = Gamma((mvarShape + 1) / mvarShape) ^ 2
-                A = A - Gamma((mvarShape + 2) / mvarShape)
+                B = -3 * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 4
+                B = B + 6 * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 2 * SpecialFunctions.Gamma((mvarShape + 2) / mvarShape)
+                B = B - 4 * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) * SpecialFunctions.Gamma((mvarShape + 3) / mvarShape)
+                B = B + SpecialFunctions.Gamma((mvarShape + 4) / mvarShape)
+                A = SpecialFunctions.Gamma((mvarShape + 1) / mvarShape) ^ 2
+                A = A - SpecialFunctions.Gamma((mvarShape + 2) / mvarShape)
                 A = A ^ 2
                 Kurtosis = B / A - 3
 
