@@ -1,0 +1,84 @@
+// Stand-in for the missing docking library GarroTix.DockingManager: a pane is a tab control that
+// holds one or more contents of the same dock state, hidden ones included.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+
+namespace GarroTix.DockingManager
+{
+    public class DockPane : TabControl
+    {
+        readonly List<IDockContent> contents = new List<IDockContent>();
+
+        internal DockPane(DockPanel panel, DockState state)
+        {
+            DockPanel = panel;
+            DockState = state;
+            Weight = 1;
+            ImageList = new ImageList { ColorDepth = ColorDepth.Depth32Bit };
+        }
+
+        /// <summary>All contents of the pane in tab order, hidden ones included.</summary>
+        public List<IDockContent> Contents { get { return contents; } }
+
+        internal DockPanel DockPanel { get; private set; }
+        public DockState DockState { get; private set; }
+        /// <summary>Share of its area's length, against the other panes there.</summary>
+        internal double Weight { get; set; }
+        internal bool HasVisibleContent { get { return TabPages.Count > 0; } }
+        /// <summary>The content whose tab is shown.</summary>
+        public DockContent ActiveContent { get { return SelectedTab == null ? null : (DockContent)SelectedTab.Tag; } }
+
+        internal void Add(DockContent content, int index)
+        {
+            contents.Insert(index < 0 || index > contents.Count ? contents.Count : index, content);
+            content.Page.Controls.Add(content);
+            if (DockState == DockState.Document && DockPanel.ShowDocumentIcon && content.Icon != null)
+            {
+                ImageList.Images.Add(content.Icon.ToBitmap());
+                content.Page.ImageIndex = ImageList.Images.Count - 1;
+            }
+            Sync(content);
+        }
+
+        internal void Remove(DockContent content)
+        {
+            contents.Remove(content);
+            TabPages.Remove(content.Page);
+        }
+
+        /// <summary>Shows or takes away the content's tab as its hidden flag says.</summary>
+        internal void Sync(DockContent content)
+        {
+            bool shown = TabPages.Contains(content.Page);
+            if (content.IsHidden && shown) TabPages.Remove(content.Page);
+            if (content.IsHidden || shown) return;
+            int at = contents.TakeWhile(c => c != content).Count(c => !c.DockHandler.IsHidden);
+            TabPages.Insert(at, content.Page);
+        }
+
+        protected override void OnSelectedIndexChanged(EventArgs e)
+        {
+            base.OnSelectedIndexChanged(e);
+            if (ActiveContent != null && !DockPanel.Loading) DockPanel.SetActiveContent(ActiveContent);
+        }
+
+        /// <summary>A right click selects the tab and opens the content's tab menu; a middle click
+        /// closes the content where it has a close button.</summary>
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            for (int i = 0; i < TabCount; i++)
+            {
+                if (!GetTabRect(i).Contains(e.Location)) continue;
+                var content = (DockContent)TabPages[i].Tag;
+                if (e.Button == MouseButtons.Middle && content.CloseButton) content.DockHandler.Close();
+                if (e.Button != MouseButtons.Right) return;
+                content.Activate();
+                if (content.TabPageContextMenuStrip != null) content.TabPageContextMenuStrip.Show(this, e.Location);
+                return;
+            }
+        }
+    }
+}
