@@ -1106,8 +1106,8 @@ Namespace Math.Statistics
             mvarMeanGeometric = System.Math.Pow(SumLogarithmic, (1 / mvarCount))
             mvarMeanHarmonic = 1 / (SumHarmonic / mvarCount)
 
-            'Determine Middle Value
-            MySortedValues = Standard.SortNumericArray(mvarValuesY)
+            'Determine Middle Value (SortNumericArray1 fills 1 to Count, as the indices below need)
+            MySortedValues = Standard.SortNumericArray1(mvarValuesY)
             If mvarCount Mod 2 <> 0 Then
                 mvarMedian = MySortedValues((mvarCount + 1) / 2)
             Else

@@ -61,8 +61,9 @@ Public Class Frequency
         mvarFrequencyValuesOrdered = Standard.SortNumericArray(mvarFrequencyValues)
 
         ' Minimum and maximum are the first and last entries of the ordered array, so
-        ' SortNumericArray must return ascending order.
-        mvarFrequencyMinimum = mvarFrequencyValuesOrdered(LBound(mvarFrequencyValuesOrdered))
+        ' SortNumericArray must return ascending order. The Integer overload fills 1 to Count and
+        ' leaves index 0 at 0, so the first entry is at LBound + 1.
+        mvarFrequencyMinimum = mvarFrequencyValuesOrdered(LBound(mvarFrequencyValuesOrdered) + 1)
         mvarFrequencyMaximum = mvarFrequencyValuesOrdered(UBound(mvarFrequencyValuesOrdered))
         ' Example: counts {2, 5, 3} give a minimum of 2, a maximum of 5 and an interval of 3.
         mvarFrequencyInterval = mvarFrequencyMaximum - mvarFrequencyMinimum

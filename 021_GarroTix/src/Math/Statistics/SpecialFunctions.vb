@@ -235,13 +235,13 @@ Public Class SpecialFunctions
         T = 1.0 / A
         Series = T
         For R = 1 To 169                                        'MAX_ITERATIONS
-            T = X / (A + R)
+            T *= X / (A + R)
             Series += T
             If System.Math.Abs(T) < Double.Epsilon Then _
                         Return (Series * System.Math.Exp(-X + A * _
                         System.Math.Log(X) - LnGamma(A)))
         Next R
-        Return (Series)
+        Return (Series * System.Math.Exp(-X + A * System.Math.Log(X) - LnGamma(A)))
     End Function
 
     ''' <summary>

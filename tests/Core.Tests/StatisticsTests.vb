@@ -1,0 +1,90 @@
+Imports GarroTix.Math.Statistics
+Imports GarroTix.Strings
+Imports Xunit
+
+' 021: the statistics behind the range and distribution analyses, and the string helpers.
+Public Class StatisticsTests
+    <Fact>
+    Public Sub DescriptiveStatisticsGivesMedianOfOddAndEvenSeries()
+        Dim odd As New DescriptiveStatistics(New Double() {5, 1, 4, 2, 3})
+        Assert.Equal(3.0, odd.Median)
+        Dim even As New DescriptiveStatistics(New Double() {9, 2, 4, 7, 4, 5, 4, 5})
+        Assert.Equal(4.5, even.Median)
+    End Sub
+
+    <Fact>
+    Public Sub DescriptiveStatisticsUsesSampleDeviation()
+        Dim ds As New DescriptiveStatistics(New Double() {2, 4, 4, 4, 5, 5, 7, 9})
+        Assert.Equal(5.0, ds.MeanAverage)
+        Assert.Equal(2, ds.Min)
+        Assert.Equal(9, ds.Max)
+        Assert.Equal(System.Math.Sqrt(32 / 7), ds.StdDev, 10)
+    End Sub
+
+    <Fact>
+    Public Sub SplittedFrequencyRangesMeetAtTheSplitValue()
+        Dim ds As New DescriptiveStatistics(New Double() {0, 5, 10, 15, 20, 25, 30, 30, 0, 10})
+        Dim ranges As Double(,) = ds.GetSplittedFrequencyRanges(5, 5, 10)
+        Assert.Equal(9, ranges.GetUpperBound(0))
+        Assert.Equal(0.0, ranges(0, 0))
+        Assert.Equal(2.0, ranges(0, 1), 10)
+        Assert.Equal(10.0, ranges(4, 1), 10)
+        Assert.Equal(10.0, ranges(5, 0))
+        Assert.Equal(14.0, ranges(5, 1), 10)
+        Assert.Equal(30.0, ranges(9, 1), 10)
+    End Sub
+
+    <Fact>
+    Public Sub InvalidSeriesGivesNoRanges()
+        Dim ds As New DescriptiveStatistics(New Double() {1, 2, 3})
+        Assert.False(ds.IsValidData)
+        Assert.Null(ds.GetSplittedFrequencyRanges())
+    End Sub
+
+    <Fact>
+    Public Sub FrequencyTakesMinimumAndMaximumOfTheCounts()
+        Dim ranges(,) As Double = {{0, 0, 1}, {1, 1, 2}, {2, 2, 3}}
+        Dim f As New Frequency(ranges, New Integer() {2, 5, 3}, 1.5, 1.5, 1)
+        Assert.Equal(10, f.DataMemberCount)
+        Assert.Equal(2, f.FrequencyValuesMinimum)
+        Assert.Equal(5, f.FrequencyValuesMaximum)
+        Assert.Equal(3, f.FrequencyValuesInterval)
+    End Sub
+
+    <Fact>
+    Public Sub NormalDistributionStandardizesX()
+        Assert.Equal(0.5, Distribution.NormalCDF(10, 10, 2), 6)
+        Assert.Equal(0.933193, Distribution.NormalCDF(13, 10, 2), 5)
+        Assert.Equal(Distribution.NormalCDF(13, 10, 2), Distribution.CDF(13, Distribution.DistributionTypeEnum.Normal, 10, 2), 10)
+        Assert.Equal(1 / (2 * System.Math.Sqrt(2 * System.Math.PI)), Distribution.NormalPDF(10, 10, 2), 10)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionNamesLookUpBothWays()
+        Dim info As New DistributionInfo
+        Assert.Equal("Log-normal", DistributionInfo.Name(Distribution.DistributionTypeEnum.LogNormal))
+        Assert.Equal(CInt(Distribution.DistributionTypeEnum.LogNormal), info.GetEnumByName("log-NORMAL"))
+        Assert.Equal(-1, info.GetEnumByName("no such distribution"))
+    End Sub
+
+    <Fact>
+    Public Sub GuidHelperGivesUniqueUpperCaseNames()
+        Dim a As String = GuidHelper.GetGUID(False, True)
+        Dim b As String = GuidHelper.GetGUID(False, True)
+        Assert.NotEqual(a, b)
+        Assert.StartsWith("_", a)
+        Assert.Equal(a.ToUpperInvariant(), a)
+        Assert.False(GuidHelper.GetGUID(False, False).StartsWith("_"))
+    End Sub
+
+    <Fact>
+    Public Sub StringCollectionHoldsOnlyStrings()
+        Dim names As New StringCollection
+        names.Add("Normal")
+        names.Add("Gauss")
+        Assert.Equal(1, names.IndexOf("Gauss"))
+        Assert.True(names.Contains("Normal"))
+        Assert.Throws(Of ArgumentException)(Sub() CType(names, IList).Add(42))
+        Assert.Equal(2, names.Count)
+    End Sub
+End Class
