@@ -6,4 +6,6 @@ Public Enum ImagePosition
     Top
     Right
     Bottom
+    MiddleLeft
+    MiddleRight
 End Enum

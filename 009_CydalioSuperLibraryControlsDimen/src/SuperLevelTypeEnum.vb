@@ -8,4 +8,12 @@ Public Enum SuperLevelTypeEnum
     Report = 3
     Empty = 4
     Header = 5
+    ' The level types below are those the program's explorers test.
+    Custom = 6
+    CategoricalGroup = 7
+    Nodes = 8
+    Local = 9
+    Catalog = 10
+    Repository = 11
+    FirstLeavesLevel = 12
 End Enum

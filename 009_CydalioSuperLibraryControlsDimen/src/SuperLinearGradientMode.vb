@@ -10,4 +10,8 @@ Public Enum SuperLinearGradientMode
     ''' LinearGradientMode equivalent.
     ''' </summary>
     None = 4
+    ''' <summary>
+    ''' A vertical blend from BackColor1 at the edges to BackColor2 in the middle.
+    ''' </summary>
+    ToCenter = 5
 End Enum

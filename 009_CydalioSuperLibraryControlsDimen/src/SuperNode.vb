@@ -84,6 +84,23 @@ Imports System.ComponentModel
 #Region "Constructors, Initializers and Cloners ..."
 
     ''' <summary>
+    ''' A node of no tree yet, with the plain style that ParseString falls back to: Tahoma 8, window
+    ''' colours, no gradient and no image. Caption and Font are never Nothing, as their setters
+    ''' require.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        mvarCaption = ""
+        mvarToolTip = ""
+        mvarFont = New Font("Tahoma", 8)
+        mvarBackColour1 = SystemColors.Window
+        mvarBackColour2 = SystemColors.Window
+        mvarGradientMode = SuperLinearGradientMode.None
+        mvarImageIndex = -1
+    End Sub
+
+    ''' <summary>
     ''' Ties the node to its tree and level. Both can be replaced later through SuperTree and
     ''' SuperLevel.
     ''' </summary>
@@ -471,6 +488,37 @@ Imports System.ComponentModel
         Return False
     End Function
 
+    ''' <summary>
+    ''' Splits the node's bound, after the indent, into the image and text areas. The image keeps
+    ''' a 2-pixel gap on each side and lies at the side ImagePosition names; the text takes the
+    ''' rest, or the whole area when there is no image.
+    ''' </summary>
+    Friend Sub CalculateHeaderBounds(ByVal MyNodeBound As Rectangle)
+        Dim myArea As Rectangle = New Rectangle(MyNodeBound.X + mvarIndent, MyNodeBound.Y, Math.Max(0, MyNodeBound.Width - mvarIndent), MyNodeBound.Height)
+        mvarImageBounds = Rectangle.Empty
+        mvarTextBounds = myArea
+        If Not HasImage() Then Exit Sub
+
+        Dim myImageSize As Size = ImageList.ImageSize
+        If Not Image Is Nothing Then myImageSize = Image.Size
+        Dim myWidth As Integer = Math.Min(myImageSize.Width, Math.Max(0, myArea.Width - 4))
+        Dim myHeight As Integer = Math.Min(myImageSize.Height, Math.Max(0, myArea.Height - 4))
+        Select Case mvarImagePosition
+            Case ImagePosition.Top
+                mvarImageBounds = New Rectangle(myArea.X, myArea.Y + 2, myArea.Width, myHeight)
+                mvarTextBounds = New Rectangle(myArea.X, myArea.Y + myHeight + 4, myArea.Width, myArea.Height - myHeight - 4)
+            Case ImagePosition.Bottom
+                mvarImageBounds = New Rectangle(myArea.X, myArea.Bottom - myHeight - 2, myArea.Width, myHeight)
+                mvarTextBounds = New Rectangle(myArea.X, myArea.Y, myArea.Width, myArea.Height - myHeight - 4)
+            Case ImagePosition.Right, ImagePosition.MiddleRight
+                mvarImageBounds = New Rectangle(myArea.Right - myWidth - 2, myArea.Y, myWidth, myArea.Height)
+                mvarTextBounds = New Rectangle(myArea.X, myArea.Y, myArea.Width - myWidth - 4, myArea.Height)
+            Case Else
+                mvarImageBounds = New Rectangle(myArea.X + 2, myArea.Y, myWidth, myArea.Height)
+                mvarTextBounds = New Rectangle(myArea.X + myWidth + 4, myArea.Y, myArea.Width - myWidth - 4, myArea.Height)
+        End Select
+    End Sub
+
 #End Region
 
 #Region "String Append and Parse ..."
@@ -643,6 +691,8 @@ Imports System.ComponentModel
                                     MyGradientMode = SuperLinearGradientMode.None
                                 ElseIf StrVal = SuperLinearGradientMode.Vertical.ToString.ToUpper Then
                                     MyGradientMode = SuperLinearGradientMode.Vertical
+                                ElseIf StrVal = SuperLinearGradientMode.ToCenter.ToString.ToUpper Then
+                                    MyGradientMode = SuperLinearGradientMode.ToCenter
                                 End If
                             End If
 #End Region
@@ -693,6 +743,14 @@ Imports System.ComponentModel
         ImagePosition
         Indent
         BoldSelected
+        Tag
+        Navigate
+        TextBounds
+        FromPath
+        ImageBounds
+        HeaderBounds
+        Bounds
+        HeaderLevels
     End Enum
 #End Region
 

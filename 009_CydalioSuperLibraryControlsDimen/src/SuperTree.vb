@@ -20,6 +20,11 @@ Public Class SuperTree
     ''' makes older saved strings fall back to the current size.
     ''' </summary>
     Public Enum SuperNodeSizeEnum
+        ' Short names of the three plain sizes. They stand first: of two names for one value,
+        ' ToString gives the one declared last, so saved strings keep the NodeSize names.
+        Small = 0
+        Medium = 1
+        Large = 2
         NodeSizeSmall = 0
         NodeSizeMedium = 1
         NodeSizeLarge = 2
@@ -1104,7 +1109,9 @@ Public Class SuperTree
 
             ' The cast relies on each non-None value of SuperLinearGradientMode sharing its number
             ' with the matching LinearGradientMode member.
-            If Not MySuperNode.GradientMode = SuperLinearGradientMode.None Then
+            If MySuperNode.GradientMode = SuperLinearGradientMode.ToCenter Then
+                myBrush = Me.GetToCenterBrush(myNodeBound1, MySuperNode.BackColor1, MySuperNode.BackColor2)
+            ElseIf Not MySuperNode.GradientMode = SuperLinearGradientMode.None Then
                 myBrush = New LinearGradientBrush(myNodeBound1, MySuperNode.BackColor1, MySuperNode.BackColor2, CType(MySuperNode.GradientMode, LinearGradientMode))
             Else
                 myBrush = New SolidBrush(MySuperNode.BackColor1)
@@ -1365,6 +1372,63 @@ Public Class SuperTree
     Private mvarAbsoluteDrawRect As Rectangle
 
     ''' <summary>
+    ''' Paints the container: the background in BackColor1 and BackColor2, then the nodes of the
+    ''' levels in view. The drawing is shifted by CustomScrollPosition, so the DrawBounds set here
+    ''' are layout coordinates: the container's own at scroll (0, 0), and the scrolled hit tests
+    ''' subtract the position first. mvarAbsoluteDrawRect is the part of the layout in view, and
+    ''' mvarStartLevel to mvarEndLevel the levels it crosses (an empty range when none).
+    ''' </summary>
+    Protected Overridable Sub OnSuperTreeContainerPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Dim myPosition As Point = Me.CustomScrollPosition
+        Dim myClient As Rectangle = Me.SuperTreeContainerControl.ClientRectangle
+        If Not Me.mvarGradientMode = SuperLinearGradientMode.None AndAlso myClient.Width > 0 AndAlso myClient.Height > 0 Then
+            Dim myBrush As Brush
+            If Me.mvarGradientMode = SuperLinearGradientMode.ToCenter Then
+                myBrush = Me.GetToCenterBrush(myClient, Me.mvarBackColour1, Me.mvarBackColour2)
+            Else
+                myBrush = New LinearGradientBrush(myClient, Me.mvarBackColour1, Me.mvarBackColour2, CType(Me.mvarGradientMode, LinearGradientMode))
+            End If
+            e.Graphics.FillRectangle(myBrush, myClient)
+            myBrush.Dispose()
+        End If
+
+        Me.mvarAbsoluteDrawRect = New Rectangle(-myPosition.X, -myPosition.Y, myClient.Width, myClient.Height)
+        Me.GetLevelRangeFromAbsoluteRectangle(Me.mvarAbsoluteDrawRect, Me.mvarStartLevel, Me.mvarEndLevel)
+        ' An edge in the gap between two levels, or past the last one, gives -1: the range then
+        ' starts at the first level below the top edge and ends at the last one above the bottom.
+        If Me.mvarStartLevel = -1 Then
+            Me.mvarStartLevel = Me.mvarSuperLevels.Count
+            For myIndex As Integer = Me.mvarSuperLevels.Count - 1 To 0 Step -1
+                If Me.mvarSuperLevels(myIndex).Bounds.Y > Me.mvarAbsoluteDrawRect.Y Then Me.mvarStartLevel = myIndex
+            Next
+        End If
+        If Me.mvarEndLevel = -1 Then
+            For myIndex As Integer = 0 To Me.mvarSuperLevels.Count - 1
+                If Me.mvarSuperLevels(myIndex).Bounds.Y <= Me.mvarAbsoluteDrawRect.Bottom Then Me.mvarEndLevel = myIndex
+            Next
+        End If
+
+        Dim myState As Drawing2D.GraphicsState = e.Graphics.Save()
+        e.Graphics.TranslateTransform(myPosition.X, myPosition.Y)
+        For myIndex As Integer = Me.mvarStartLevel To Me.mvarEndLevel
+            Dim mySuperLevel As SuperLevel = Me.mvarSuperLevels(myIndex)
+            mySuperLevel.DrawBounds = mySuperLevel.Bounds
+            Me.DrawSuperNodes(mySuperLevel, mySuperLevel.Bounds, e)
+        Next
+        e.Graphics.Restore(myState)
+    End Sub
+
+    ''' <summary>
+    ''' The SuperLinearGradientMode.ToCenter brush: BackColor1 at the top and bottom edges, blending
+    ''' to BackColor2 in the middle.
+    ''' </summary>
+    Private Function GetToCenterBrush(ByVal MyRectangle As Rectangle, ByVal MyColor1 As Color, ByVal MyColor2 As Color) As LinearGradientBrush
+        Dim myBrush As New LinearGradientBrush(MyRectangle, MyColor1, MyColor2, LinearGradientMode.Vertical)
+        myBrush.SetBlendTriangularShape(0.5!)
+        Return myBrush
+    End Function
+
+    ''' <summary>
     ''' Sets the start and end indices of the levels crossed by the top and bottom of the rectangle.
     ''' Either index is -1 when its edge falls outside every level.
     ''' </summary>
@@ -1488,6 +1552,8 @@ Public Class SuperTree
                                 myGradientMode = SuperLinearGradientMode.None
                             ElseIf myValue = SuperLinearGradientMode.Vertical.ToString.ToUpper Then
                                 myGradientMode = SuperLinearGradientMode.Vertical
+                            ElseIf myValue = SuperLinearGradientMode.ToCenter.ToString.ToUpper Then
+                                myGradientMode = SuperLinearGradientMode.ToCenter
                             End If
                         End If
                     Case myItems(myIndex).Contains("SuperNodeSize:")
