@@ -18,7 +18,7 @@ Public MustInherit Class CatalogItem
         End Set
     End Property
 
-    Public Property a() As ReportingServices2005.CatalogItem
+    Public Property CatalogItem() As ReportingServices2005.CatalogItem
         Get
             Return mvarCatalogItem
         End Get

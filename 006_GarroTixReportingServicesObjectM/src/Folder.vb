@@ -16,7 +16,7 @@ Public Class Folder
 
         Try
             ' False limits the listing to direct children, not the whole subtree.
-            Dim mChildren() As ReportingServices2005.CatalogItem = Server.ListChildren(a.Path, False)
+            Dim mChildren() As ReportingServices2005.CatalogItem = Server.ListChildren(CatalogItem.Path, False)
 
             Dim child As ReportingServices2005.CatalogItem
             For Each child In mChildren
@@ -40,7 +40,7 @@ Public Class Folder
                         ci = New Unknown
                 End Select
 
-                ci.a = child
+                ci.CatalogItem = child
                 ci.Server = Server
 
                 If ci.Name.ToUpper().Equals(MyName.ToUpper()) Then
@@ -74,7 +74,7 @@ Public Class Folder
 
             Try
                 If mvarCatalogItems.Count = 0 Then
-                    Dim mChildren() As ReportingServices2005.CatalogItem = Server.ListChildren(a.Path, False)
+                    Dim mChildren() As ReportingServices2005.CatalogItem = Server.ListChildren(CatalogItem.Path, False)
 
                     Dim child As ReportingServices2005.CatalogItem
                     For Each child In mChildren
@@ -99,7 +99,7 @@ Public Class Folder
                                 ci = New Unknown
                         End Select
 
-                        ci.a = child
+                        ci.CatalogItem = child
                         ci.Server = Server
                         mvarCatalogItems.Add(ci)
 

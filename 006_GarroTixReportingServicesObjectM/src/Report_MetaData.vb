@@ -14,7 +14,7 @@ Partial Public Class Report
 
             If mvarRDL Is Nothing Then
                 ' The definition comes from the server as raw bytes and is parsed from memory.
-                Dim mbyDefinition() As Byte = Me.Server.GetReportDefinition(a.Path)
+                Dim mbyDefinition() As Byte = Me.Server.GetReportDefinition(CatalogItem.Path)
                 Dim ms As New System.IO.MemoryStream(mbyDefinition)
 
                 mvarRDL = New Garrotix.Orion.Core.CubePlayerXmlDocument
@@ -195,7 +195,7 @@ Partial Public Class Report
                 End If
                 ' Without server-side entries no node can be matched, so the collection is
                 ' returned empty.
-                Dim mavailableSoftlyBondedDSNames() As ReportingServices2005.DataSource = Server.GetItemDataSources(a.Path)
+                Dim mavailableSoftlyBondedDSNames() As ReportingServices2005.DataSource = Server.GetItemDataSources(CatalogItem.Path)
                 If mavailableSoftlyBondedDSNames Is Nothing Then Return mvarReportDataSources
                 If mavailableSoftlyBondedDSNames.Length <= 0 Then Return mvarReportDataSources
                 Dim sharedDS As String = ""
