@@ -205,7 +205,7 @@ Public Class SequenceDeclaration
         RaiseError
         Stack
     End Enum
-    Public Sub New(StartTag As String, EndTag As String, NestingBehaviour As NestingBehaviourEnum)
+    Public Sub New(StartTag As String, EndTag As String, Optional NestingBehaviour As NestingBehaviourEnum = NestingBehaviourEnum.CommitAll)
         mvarStartTag = StartTag
         mvarEndTag = EndTag
         mvarNestingBehaviour = NestingBehaviour
@@ -349,7 +349,7 @@ Public Class Rule
     Private mvarGotoRule As Integer
     Private mvarMakeNextNecessary As Boolean
 
-    Public Sub New(RuleName As String, IsOptional As Boolean, GotoRule As Integer, MakeNextNecessary As Boolean)
+    Public Sub New(RuleName As String, Optional IsOptional As Boolean = False, Optional GotoRule As Integer = -1, Optional MakeNextNecessary As Boolean = False)
         mvarRuleName = RuleName
         mvarIsOptional = IsOptional
         mvarGotoRule = GotoRule
@@ -469,7 +469,7 @@ Public Class Messages : Implements IEnumerable(Of ParserMessage), IEnumerator(Of
     ''' <summary>
     ''' Index is a position in the whole list, not among the matching messages.
     ''' </summary>
-    Default Public Property Message(Index As Integer) As ParserMessage
+    Default Public Property Item(Index As Integer) As ParserMessage
         Get
             Return mvarMessages(Index)
         End Get

@@ -6,11 +6,11 @@ Public Class ExpressionWithArguments
   Private mvarCurrentArgument As ExpressionWithArguments
 
 
-  Public Overrides Function Copy() As ExpressionBase
+  Public Overrides Function Copy() As Expression
     Dim myReturn As ExpressionWithArguments
     myReturn = Activator.CreateInstance(Me.GetType)
-    Dim MyArgument As ExpressionBase
-    For Each Argument As ExpressionBase In Me.Arguments
+    Dim MyArgument As Expression
+    For Each Argument As Expression In Me.Arguments
       MyArgument = Argument.Copy
       MyArgument.ParentExpression = Me
       myReturn.Arguments.Add(MyArgument)
@@ -74,12 +74,12 @@ Public Class ExpressionWithArguments
     Dim RuleCount As Integer = Expression.Rules.Count
     Dim RuleIndex As Integer = 0
     Dim ErrorOccured As Boolean = False
-    For Each Argument As ExpressionBase In Expression.Arguments
+    For Each Argument As Expression In Expression.Arguments
       If TypeOf Argument Is PrimaryExpression Then
         If RuleCount > RuleIndex Then
           Dim myOk As Boolean = False
           Do While RuleCount >= RuleIndex + 1
-            For Each myRule As ExpressionBase In Expression.Rules(RuleIndex)
+            For Each myRule As Expression In Expression.Rules(RuleIndex)
               If Argument.GetType.Name = myRule.GetType.Name Then
                 If TypeOf Argument Is ParameterExpression Then
                   myOk = True
@@ -154,7 +154,7 @@ Public Class ExpressionWithArguments
   ''' This returns the next sibling. After the last child it asks the parent for the sibling that
   ''' follows this expression, and the root returns Nothing.
   ''' </summary>
-  Default Friend ReadOnly Property NextOfChild(ByVal Child As ExpressionBase) As ExpressionBase
+  Default Friend ReadOnly Property NextOfChild(ByVal Child As Expression) As Expression
     Get
       If mvarArguments.IndexOf(Child) < Me.Arguments.Count - 1 Then
         Return mvarArguments(Child.Index + 1)
@@ -181,7 +181,7 @@ Public Class ExpressionWithArguments
   Public Overrides Property Expression() As String
     Get
       Dim myReturn As String = ""
-      For Each Argument As ExpressionBase In mvarArguments
+      For Each Argument As Expression In mvarArguments
         myReturn &= Argument.Expression
       Next
       Return myReturn
@@ -214,15 +214,15 @@ Public Class ExpressionWithArguments
     End Get
   End Property
 
-  Friend Overridable Sub OnArgument(ByVal Argument As ExpressionBase)
+  Friend Overridable Sub OnArgument(ByVal Argument As Expression)
     Arguments.Add(Argument)
   End Sub
 
-  Friend Overridable Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As ExpressionBase) As Boolean
+  Friend Overridable Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As Expression) As Boolean
     Return True
   End Function
 
-  Private Function IsMemberFunction(ByVal Argument As ExpressionBase) As Boolean
+  Private Function IsMemberFunction(ByVal Argument As Expression) As Boolean
     If Argument Is Nothing Then
       Return False
     Else
@@ -258,7 +258,7 @@ Public Class ExpressionWithArguments
   ''' <returns>Position nach der Parameterliste</returns>
   Function GetArguments(ByVal CharIndex As Integer, ByVal Expression As String) As Integer
     Dim Separated As Boolean
-    Dim mvarArgument As ExpressionBase
+    Dim mvarArgument As Expression
     Dim Sequence As SequenceDeclaration = Nothing
     Dim quotedFunction As QuotedFunctionExpression = Nothing
 
@@ -290,7 +290,7 @@ Public Class ExpressionWithArguments
           CurrentArgument.OnArgument(Word)
         ElseIf DocumentRuleSet.SequenceDeclarations.Contains(Mid(Expression, Start, CharIndex - Start)) Then
           Sequence = DocumentRuleSet.SequenceDeclarations.Item(Mid(Expression, Start, CharIndex - Start))
-          Dim mySequenceExpression As ExpressionBase
+          Dim mySequenceExpression As Expression
           Dim mvarBracketCharIndex As Integer
 
           mySequenceExpression = New CommentaryExpression("")
@@ -329,7 +329,7 @@ Public Class ExpressionWithArguments
           ' it is kept as a stray bracket and reported.
           If theStackSequence.StartTag = theStackEntry.StartTag Then
             theStackEntry = DocumentRuleSet.Stack.Pop
-            Dim myExpression As ExpressionBase
+            Dim myExpression As Expression
             myExpression = CurrentArgument
             ' This climbs from the current expression to the expression that holds the opening
             ' bracket. If the climb runs out, the close happened in a different block.
@@ -337,7 +337,7 @@ Public Class ExpressionWithArguments
               myExpression = myExpression.ParentExpression
             Loop
             If myExpression Is Nothing Then
-              Dim IllegalBracket As ExpressionBase
+              Dim IllegalBracket As Expression
               IllegalBracket = New BracketExpression(myChar)
               CurrentArgument.OnArgument(IllegalBracket)
               DocumentRuleSet.Messages.Add(New ErrorUnclosedSequence("bracket", theStackEntry.StartTag, theStackEntry.Argument.Start + 1, Mid(Expression, theStackEntry.Argument.Start + 1, 100), IllegalBracket))
@@ -353,14 +353,14 @@ Public Class ExpressionWithArguments
               CharIndex += 1
             End If
           Else
-            Dim EndTagBracket As ExpressionBase
+            Dim EndTagBracket As Expression
             EndTagBracket = New BracketExpression(myChar)
             CurrentArgument.OnArgument(EndTagBracket)
             DocumentRuleSet.Messages.Add(New ErrorSequenceEndWithoutSequenceStart(myChar, CharIndex, Mid(Expression, CharIndex + 1, 100), EndTagBracket))
             CharIndex += 1
           End If
         Else
-          Dim EndTagBracket As ExpressionBase
+          Dim EndTagBracket As Expression
           EndTagBracket = New WordExpression(myChar)
           CurrentArgument.OnArgument(EndTagBracket)
           DocumentRuleSet.Messages.Add(New ErrorSequenceEndWithoutSequenceStart(myChar, CharIndex, Mid(Expression, CharIndex + 1, 100), EndTagBracket))
@@ -376,7 +376,7 @@ Public Class ExpressionWithArguments
       ElseIf myChar = "." Then
         Dim myMemberExpression As MemberExpression
         Dim myExpression As ExpressionWithArguments
-        Dim mySeparatorExpression As ExpressionBase
+        Dim mySeparatorExpression As Expression
         Dim myIndex As Integer = 1
 
         myExpression = CurrentArgument
@@ -433,7 +433,7 @@ Public Class ExpressionWithArguments
           ' And binds tighter than Or, so the quoted-function and WithBaseExpression checks apply
           ' only to the apostrophe.
           If Sequence.StartTag = "(" Or Sequence.StartTag = "{" Or Sequence.StartTag = "'" And quotedFunction Is Nothing And TypeOf CurrentArgument Is WithBaseExpression Then
-            Dim ArgumentExpression As ExpressionBase = Nothing
+            Dim ArgumentExpression As Expression = Nothing
             ' The last primary argument becomes the function name only if it is a word or a member
             ' expression. Any other primary argument ends the search with no name.
             For Start = CurrentArgument.Arguments.Count - 1 To 0 Step -1
@@ -463,7 +463,7 @@ Public Class ExpressionWithArguments
                 mvarArgument = CurrentArgument.Arguments.Item(Start)
                 myFunction.OnArgument(mvarArgument)
               Next
-              For Each Argument As ExpressionBase In myFunction.Arguments
+              For Each Argument As Expression In myFunction.Arguments
                 CurrentArgument.Arguments.Remove(Argument)
               Next
             End If
@@ -476,7 +476,7 @@ Public Class ExpressionWithArguments
             CurrentArgument = myFunction
             CharIndex += 1
           Else
-            Dim mySequenceExpression As ExpressionBase
+            Dim mySequenceExpression As Expression
             Dim mvarBracketCharIndex As Integer
             If Sequence.StartTag = "/*" Or Sequence.StartTag = "--" Or Sequence.StartTag = "//" Or Sequence.StartTag = "REM" Then
               mySequenceExpression = New CommentaryExpression("")
@@ -494,7 +494,7 @@ Public Class ExpressionWithArguments
               Dim mySequenceExpressionBefore As ExpressionWithArguments
               mySequenceExpressionBefore = CurrentArgument
               If mySequenceExpressionBefore.Arguments.Count > 0 Then
-                Dim bra As ExpressionBase
+                Dim bra As Expression
                 bra = mySequenceExpressionBefore.Arguments.Item(mySequenceExpressionBefore.Arguments.Count - 1)
                 If TypeOf bra Is MemberExpression Then
                   Dim memberBra As MemberExpression
@@ -540,7 +540,7 @@ Public Class ExpressionWithArguments
   ''' <summary>
   ''' If no primary expression lies to the left, the first argument is returned.
   ''' </summary>
-  Friend Function FindLeftOperand(ByVal OperatorIndex As Integer) As ExpressionBase
+  Friend Function FindLeftOperand(ByVal OperatorIndex As Integer) As Expression
     Dim Index As Integer
     For Index = OperatorIndex - 1 To 0 Step -1
       If (TypeOf mvarArguments.Item(Index) Is PrimaryExpression) Then
@@ -553,7 +553,7 @@ Public Class ExpressionWithArguments
   ''' <summary>
   ''' If no primary expression lies to the right, the last argument is returned.
   ''' </summary>
-  Friend Function FindRightOperand(ByVal OperatorIndex As Integer) As ExpressionBase
+  Friend Function FindRightOperand(ByVal OperatorIndex As Integer) As Expression
     Dim Index As Integer
     For Index = OperatorIndex + 1 To mvarArguments.Count - 1
       If (TypeOf mvarArguments.Item(Index) Is PrimaryExpression) Then
@@ -567,7 +567,7 @@ Public Class ExpressionWithArguments
   ''' This returns the 1-based position just after the end tag, or the position past the text if the
   ''' sequence never closes.
   ''' </summary>
-  Private Function m_FindSequenceEnd(ByVal MyExpression As GarroTix.CP3.Expressions.ExpressionBase, ByVal Sequence As SequenceDeclaration, ByVal Expression As String, ByVal Start As Integer) As Integer
+  Private Function m_FindSequenceEnd(ByVal MyExpression As GarroTix.CP3.Expressions.Expression, ByVal Sequence As SequenceDeclaration, ByVal Expression As String, ByVal Start As Integer) As Integer
     Dim Level As Integer = 1
     Dim Index As Integer
 
@@ -636,7 +636,7 @@ Public Class ExpressionWithArguments
   ''' This parses inside a temporary root with one required rule for t. It throws the first error
   ''' message, or "Invalid type" when no primary expression results.
   ''' </summary>
-  Public Shared Function TryParse(ByVal t As System.Type, ByVal expressionText As String) As ExpressionBase
+  Public Shared Function TryParse(ByVal t As System.Type, ByVal expressionText As String) As Expression
     Dim temp As New ExpressionWithArguments(New MDXDocumentRuleSet)
     Dim r As New Rule(t.Name, False, -1, False)
     r.Add(Activator.CreateInstance(t))
@@ -658,7 +658,7 @@ Public Class ExpressionWithArguments
   ''' t must accept a DocumentRuleSet in its constructor and be an ExpressionWithArguments. Rules
   ''' are checked before errors are looked at.
   ''' </summary>
-  Public Shared Function TryParse2(ByVal t As System.Type, ByVal expressionText As String) As ExpressionBase
+  Public Shared Function TryParse2(ByVal t As System.Type, ByVal expressionText As String) As Expression
     Dim temp As ExpressionWithArguments
     temp = Activator.CreateInstance(t, New MDXDocumentRuleSet)
     temp.GetArguments(1, expressionText)

@@ -597,7 +597,7 @@ End Class
 
 Public Class UseLibraryExpression
     Inherits KeywordArgumentsExpression
-    Sub New(ByVal DeclarationOnly As Boolean)
+    Sub New(Optional ByVal DeclarationOnly As Boolean = False)
         ' The declaration-only form registers no rules.
         If DeclarationOnly Then Return
         Dim Rule As Rule

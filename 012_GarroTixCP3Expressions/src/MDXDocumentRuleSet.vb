@@ -213,7 +213,7 @@ Public Class MDXDocumentRuleSet
 		' keyword or word is one of the declaration's first words.
 		If Me.DoubleKeywordDeclarations.Contains(Keyword) Then
 			Dim crCurrentKeywordDeclaration As DoubleKeywordDeclaration = Me.DoubleKeywordDeclarations.Item(Keyword)
-			Dim crKeywordExpression As Expressions.a
+			Dim crKeywordExpression As Expressions.Expression
 			Dim crPrevKeyword As String
 			If Argument.Arguments.Count > 0 Then
 				crKeywordExpression = Argument.Arguments.Item(Argument.Arguments.Count - 1)
@@ -709,7 +709,7 @@ Public Class MDXDocumentRuleSet
 						Argument.OnArgument(crKeywordArguments)
 					Else
 						Dim crExpression As ExpressionWithArguments
-						Dim crAlias As Expressions.a
+						Dim crAlias As Expressions.Expression
 						Dim crArgumentIndex As Integer
 						' Scans back past trailing secondaries to find the alias candidate. It
 						' ends at -1 when there is none.
@@ -823,7 +823,7 @@ Public Class MDXDocumentRuleSet
 		Return Type.Name
 	End Function
 
-	Public Shared Function GetUserFriendlyTypeName(ByVal Expression As Expressions.a) As String
+	Public Shared Function GetUserFriendlyTypeName(ByVal Expression As Expressions.Expression) As String
 		Return GetUserFriendlyTypeName(Expression.GetType)
 	End Function
 
@@ -831,9 +831,9 @@ Public Class MDXDocumentRuleSet
 	''' Parses Expression as one expression of the given type, using a fresh rule set. Type must
 	''' have a public parameterless constructor for Activator.CreateInstance.
 	''' </summary>
-	Public Shared Function CreateExpression(ByVal Type As Type, ByVal Expression As String) As Expressions.a
+	Public Shared Function CreateExpression(ByVal Type As Type, ByVal Expression As String) As Expressions.Expression
 		Dim crExpressionWithArguments As ExpressionWithArguments
-		Dim crExpression As Expressions.a
+		Dim crExpression As Expressions.Expression
 		crExpressionWithArguments = New ExpressionWithArguments(New MDXDocumentRuleSet)
 		Dim crRule As Rule = New Rule(Type.Name)
 		crRule.Add(System.Activator.CreateInstance(Type))
@@ -848,7 +848,7 @@ Public Class MDXDocumentRuleSet
 			' gives the position in the message. Mid is 1-based, so Start + 2 starts the
 			' snippet one character later: Start 4 gives position 5 and a snippet from
 			' character 6, at most 100 characters plus "...".
-			For Each cr As DocumentRuleSet.StackEntry In crExpressionWithArguments.DocumentRuleSet.Stack
+			For Each cr As StackEntry In crExpressionWithArguments.DocumentRuleSet.Stack
 				crExpressionWithArguments.DocumentRuleSet.Messages.Add(New ErrorUnclosedSequence("bracket", _
 																						cr.StartTag, _
 																						cr.Argument.Start + 1, _
@@ -866,7 +866,7 @@ Public Class MDXDocumentRuleSet
 		' alternatives. For MemberExpression a WordExpression also matches. Nothing is
 		' returned when none match.
 		For Each crExpression In crExpressionWithArguments.Arguments
-			For Each crRuleExpression As Expressions.a In crExpressionWithArguments.Rules.Item(0)
+			For Each crRuleExpression As Expressions.Expression In crExpressionWithArguments.Rules.Item(0)
 				If crExpression.GetType.Name = crRuleExpression.GetType.Name Then
 					Return crExpression
 				End If

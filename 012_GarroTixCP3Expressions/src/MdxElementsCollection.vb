@@ -6,9 +6,9 @@ Imports System.Collections.Generic
 ''' Keys are lower-cased on every access, so "REM" and "rem" are the same key.
 ''' </summary>
 Public Class MdxElementsCollection
-    Implements IEnumerable(Of MdxElement)
+    Implements IEnumerable(Of Expression)
 
-    Private mvarDictionary As New Dictionary(Of String, MdxElement)
+    Private mvarDictionary As New Dictionary(Of String, Expression)
 
     Public Function Contains(ByVal Key As String) As Boolean
 
@@ -19,13 +19,13 @@ Public Class MdxElementsCollection
     ''' A key that matches an existing one apart from case makes Add throw, and a Nothing key fails
     ''' at ToLower.
     ''' </summary>
-    Public Sub Add(ByVal Item As MdxElement, ByVal Key As String)
+    Public Sub Add(ByVal Item As Expression, ByVal Key As String)
 
         mvarDictionary.Add(Key.ToLower, Item)
 
     End Sub
 
-    Default Public ReadOnly Property Item(ByVal Key As String) As MdxElement
+    Default Public ReadOnly Property Item(ByVal Key As String) As Expression
         Get
             Return mvarDictionary.Item(Key.ToLower)
         End Get
@@ -40,7 +40,7 @@ Public Class MdxElementsCollection
     ''' <summary>
     ''' Only the values are enumerated, in dictionary order rather than insertion order.
     ''' </summary>
-    Public Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of GarroTix.CP3.Expressions.MdxElement) Implements System.Collections.Generic.IEnumerable(Of GarroTix.CP3.Expressions.MdxElement).GetEnumerator
+    Public Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of GarroTix.CP3.Expressions.Expression) Implements System.Collections.Generic.IEnumerable(Of GarroTix.CP3.Expressions.Expression).GetEnumerator
         Return mvarDictionary.Values.GetEnumerator()
     End Function
 

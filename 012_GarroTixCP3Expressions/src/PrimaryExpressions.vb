@@ -2,7 +2,7 @@
 ''' Several of these classes serve only as return-type markers, compared through GetType.
 ''' </summary>
 Public Class WordExpression : Inherits PrimaryExpression
-    Public Sub New(Expression As String)
+    Public Sub New(Optional Expression As String = "")
         MyBase.New(Expression)
     End Sub
 End Class

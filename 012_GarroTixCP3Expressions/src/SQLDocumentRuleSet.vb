@@ -55,7 +55,7 @@ Public Class SQLDocumentRuleSet
     ''' </summary>
     Public Overrides Function HandleKeywordArgument(ByVal Argument As ExpressionWithArguments, ByVal Keyword As String, ByVal Expression As String, ByVal CharIndex As Integer) As Integer
 
-        Argument.OnArgument(New MdxElement(Keyword))
+        Argument.OnArgument(New Expression(Keyword))
 
         Return CharIndex
 

@@ -1,7 +1,7 @@
 Public Class MemberNameExpression
-    Private mvarExpression As IExpression
+    Private mvarExpression As Expression
 
-    Public Sub New(ByVal Expression As IExpression)
+    Public Sub New(ByVal Expression As Expression)
         mvarExpression = Expression
     End Sub
 
@@ -13,7 +13,7 @@ Public Class MemberNameExpression
         Get
             If TypeOf mvarExpression Is MemberExpression Then
                 If DirectCast(mvarExpression, MemberExpression).Words.Count > 1 Then
-                    Dim mcolHierarchy As IExpression = DirectCast(mvarExpression, MemberExpression).Words(0)
+                    Dim mcolHierarchy As Expression = DirectCast(mvarExpression, MemberExpression).Words(0)
                     Dim lstrHierarchy As String
                     ' Brackets are stripped. "[Time]" has length 6, so Mid from 2 for 4 gives
                     ' "Time". A lone opening bracket, as in "[Time", gives Mid from 2 for 4,
@@ -50,7 +50,7 @@ Public Class MemberNameExpression
                 If DirectCast(mvarExpression, MemberExpression).Words.Count = 2 Then
                     Return "measureslevel"
                 ElseIf DirectCast(mvarExpression, MemberExpression).Words.Count = 3 Then
-                    Dim mcolLevel As IExpression = DirectCast(mvarExpression, MemberExpression).Words(1)
+                    Dim mcolLevel As Expression = DirectCast(mvarExpression, MemberExpression).Words(1)
                     Dim lstrLevel As String
                     If Left(mcolLevel.Expression, 1) = "[" Then
                         If Right(mcolLevel.Expression, 1) = "]" Then
@@ -77,7 +77,7 @@ Public Class MemberNameExpression
     ''' </summary>
     Public ReadOnly Property Name() As String
         Get
-            Dim mcolMember As IExpression
+            Dim mcolMember As Expression
             If TypeOf mvarExpression Is MemberExpression Then
                 If DirectCast(mvarExpression, MemberExpression).Words.Count = 3 Then
                     mcolMember = DirectCast(mvarExpression, MemberExpression).Words(2)
@@ -124,8 +124,8 @@ End Class
 Public Class WithMemberExpression
     Inherits WithBaseExpression
 
-    Private mvarNameExpression As IExpression
-    Private mvarFormulaExpression As IExpression
+    Private mvarNameExpression As Expression
+    Private mvarFormulaExpression As Expression
     ''' <summary>
     ''' Starts as an empty properties expression, so MemberPropertiesExpression is not Nothing
     ''' before rule 5 matches.
@@ -183,7 +183,7 @@ Public Class WithMemberExpression
 
     End Sub
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
 
         ' A WithBaseExpression marks the start of the next WITH definition. It is passed up to
         ' the parent, and the parent becomes current for the tokens that follow. Without a
@@ -224,7 +224,7 @@ Public Class WithMemberExpression
 
             If Argument.Expression.ToLower = "as" Then
 
-                Dim mobjArgument As IExpression
+                Dim mobjArgument As Expression
                 'if the current agruments is an 'as' then get all arguments that are present and then remove them from
                 'this expression
                 For Each mobjArgument In Me.Arguments
@@ -278,7 +278,7 @@ Public Class WithMemberExpression
     ''' 4 is Member Expression and 5 is Member properties. Any reordering or inserted rule there
     ''' must be matched here.
     ''' </summary>
-    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As IExpression) As Boolean
+    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As Expression) As Boolean
 
         Select Case RuleIndex
             Case 2
@@ -295,11 +295,11 @@ Public Class WithMemberExpression
 
     End Function
 
-    Public Property NameExpression() As IExpression
+    Public Property NameExpression() As Expression
         Get
             Return mvarNameExpression
         End Get
-        Set(ByVal Value As IExpression)
+        Set(ByVal Value As Expression)
             ' Requires a name already parsed. Its Index is used as its position in Arguments,
             ' so the new name takes the same place in the argument order.
             Dim lintIndex As Integer = mvarNameExpression.Index
@@ -320,11 +320,11 @@ Public Class WithMemberExpression
         End Get
     End Property
 
-    Public Property FormulaExpression() As IExpression
+    Public Property FormulaExpression() As Expression
         Get
             Return mvarFormulaExpression
         End Get
-        Set(ByVal Value As IExpression)
+        Set(ByVal Value As Expression)
             ' Requires a formula already parsed. Its Index is used as its position in
             ' Arguments, so the replacement keeps the argument order.
             Dim lintIndex As Integer = mvarFormulaExpression.Index
@@ -347,8 +347,8 @@ End Class
 Public Class WithSetExpression
     Inherits WithBaseExpression
 
-    Private mvarNameExpression As IExpression
-    Private mvarFormulaExpression As IExpression
+    Private mvarNameExpression As Expression
+    Private mvarFormulaExpression As Expression
 
     Public Sub New()
         MyBase.New()
@@ -394,7 +394,7 @@ Public Class WithSetExpression
     ''' The cases follow the zero-based rule order in m_InitRules: 1 is the set name and 3 is
     ''' the set expression.
     ''' </summary>
-    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As IExpression) As Boolean
+    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As Expression) As Boolean
 
         Select Case RuleIndex
             Case 1
@@ -407,7 +407,7 @@ Public Class WithSetExpression
 
     End Function
 
-    Public ReadOnly Property NameExpression() As IExpression
+    Public ReadOnly Property NameExpression() As Expression
         Get
             Return mvarNameExpression
         End Get
@@ -419,13 +419,13 @@ Public Class WithSetExpression
         End Get
     End Property
 
-    Public ReadOnly Property FormulaExpression() As IExpression
+    Public ReadOnly Property FormulaExpression() As Expression
         Get
             Return mvarFormulaExpression
         End Get
     End Property
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
 
         ' A WithBaseExpression starts the next WITH definition, so it goes to the parent,
         ' which becomes current. Without a parent it is kept here.
@@ -449,7 +449,7 @@ Public Class WithSetExpression
 
             If Argument.Expression.ToLower = "as" Then
 
-                Dim mobjArgument As IExpression
+                Dim mobjArgument As Expression
                 'if the current agruments is an 'as' then get all arguments that are present and then remove them from
                 'this expression
                 For Each mobjArgument In Me.Arguments
@@ -503,7 +503,7 @@ End Class
 Public Class WithCacheExpression
     Inherits WithBaseExpression
 
-    Private mvarCacheExpression As IExpression
+    Private mvarCacheExpression As Expression
 
     Public Sub New()
         MyBase.New()
@@ -541,7 +541,7 @@ Public Class WithCacheExpression
     ''' <summary>
     ''' Rule 2 is the cache expression, the third rule added in m_InitRules.
     ''' </summary>
-    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As IExpression) As Boolean
+    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As Expression) As Boolean
 
         Select Case RuleIndex
             Case 2
@@ -552,13 +552,13 @@ Public Class WithCacheExpression
 
     End Function
 
-    Public ReadOnly Property CacheExpression() As IExpression
+    Public ReadOnly Property CacheExpression() As Expression
         Get
             Return mvarCacheExpression
         End Get
     End Property
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
 
         ' A WithBaseExpression starts the next WITH definition, so it is passed to the parent,
         ' which becomes current.
@@ -598,9 +598,9 @@ End Class
 Public Class WithCellCalculationExpression
     Inherits WithBaseExpression
 
-    Private mvarNameExpression As IExpression
-    Private mvarFormulaNameExpression As IExpression
-    Private mvarFormulaExpression As IExpression
+    Private mvarNameExpression As Expression
+    Private mvarFormulaNameExpression As Expression
+    Private mvarFormulaExpression As Expression
     ''' <summary>
     ''' Starts empty, so CellCalculationPropertiesExpression is not Nothing before rule 7
     ''' matches.
@@ -667,7 +667,7 @@ Public Class WithCellCalculationExpression
     ''' The cases follow the zero-based rule order in m_InitRules: 2 is the identifier, 4 is the
     ''' set after the for keyword, 6 is the formula and 7 is the properties.
     ''' </summary>
-    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As IExpression) As Boolean
+    Friend Overloads Overrides Function OnRuleOk(ByVal RuleIndex As Integer, ByVal Expression As Expression) As Boolean
 
         Select Case RuleIndex
             Case 2
@@ -692,7 +692,7 @@ Public Class WithCellCalculationExpression
         End Get
     End Property
 
-    Public ReadOnly Property NameExpression() As IExpression
+    Public ReadOnly Property NameExpression() As Expression
         Get
             Return mvarNameExpression
         End Get
@@ -701,13 +701,13 @@ Public Class WithCellCalculationExpression
     ''' <summary>
     ''' Holds the set that follows the for keyword (rule 4), not a formula name.
     ''' </summary>
-    Public ReadOnly Property SetExpression() As IExpression
+    Public ReadOnly Property SetExpression() As Expression
         Get
             Return mvarFormulaNameExpression
         End Get
     End Property
 
-    Public ReadOnly Property FormulaExpression() As IExpression
+    Public ReadOnly Property FormulaExpression() As Expression
         Get
             Return mvarFormulaExpression
         End Get
@@ -719,7 +719,7 @@ Public Class WithCellCalculationExpression
         End Get
     End Property
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
 
         ' A WithBaseExpression starts the next WITH definition, so it goes to the parent,
         ' which becomes current. Without a parent it is kept here.
@@ -759,7 +759,7 @@ Public Class WithCellCalculationExpression
 
             If Argument.Expression.ToLower = "as" Then
 
-                Dim mobjArgument As IExpression
+                Dim mobjArgument As Expression
                 'if the current agruments is an 'as' then get all arguments that are present and then remove them from
                 'this expression
                 For Each mobjArgument In Me.Arguments
@@ -839,7 +839,7 @@ Public Class WithPropertiesExpression
         End Get
     End Property
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
         MyBase.OnArgument(Argument)
     End Sub
 
@@ -945,7 +945,7 @@ Public Class SelectExpression
         End Get
     End Property
 
-    Friend Overloads Overrides Sub OnArgument(ByVal Argument As IExpression)
+    Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
         Dim mobjAxisExpression As AxisExpression
         Dim i, intIndex As Integer
 
@@ -1016,7 +1016,7 @@ Public Class AxesExpressions
         End Get
     End Property
 
-    Public Overloads Sub Remove(ByVal item As IExpression)
+    Public Overloads Sub Remove(ByVal item As Expression)
         Dim mobjSelect As SelectExpression = Me.SelectExpression
 
         ' With a single axis there is no delimiter to take, so only the axis itself is removed
@@ -1026,7 +1026,7 @@ Public Class AxesExpressions
             Dim lintIndex As Integer
             Dim lintStartIndex, lintEndIndex, lintDirection As Integer
             Dim i As Integer
-            Dim mobjArgument As IExpression
+            Dim mobjArgument As Expression
             ' IndexOf here is the position among the axes only, while Arguments.IndexOf below
             ' is the position among all arguments of the SELECT, with the keyword and
             ' delimiters counted.

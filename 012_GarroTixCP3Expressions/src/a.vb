@@ -1,4 +1,4 @@
-Public Class ExpressionBase
+Public Class Expression
     Private mvarExpression As String
     Private mvarParentExpression As ExpressionWithArguments
 
@@ -8,8 +8,8 @@ Public Class ExpressionBase
     ''' The copy gets only the text and no parent. Every subclass needs a public constructor taking
     ''' one String, or CreateInstance throws at run time.
     ''' </summary>
-    Public Overridable Function Copy() As ExpressionBase
-        Return CType(Activator.CreateInstance(Me.GetType, mvarExpression), ExpressionBase)
+    Public Overridable Function Copy() As Expression
+        Return CType(Activator.CreateInstance(Me.GetType, mvarExpression), Expression)
     End Function
 
     Sub New()
@@ -78,10 +78,10 @@ Public Class ExpressionBase
     End Property
 
     ''' <summary>
-    ''' A node with arguments steps down to its first child. Otherwise the parent's Item decides
+    ''' A node with arguments steps down to its first child. Otherwise the parent's NextOfChild decides
     ''' what comes next.
     ''' </summary>
-    Public ReadOnly Property NextExpression() As ExpressionBase
+    Public ReadOnly Property NextExpression() As Expression
         Get
             If TypeOf Me Is ExpressionWithArguments Then
                 If CType(Me, ExpressionWithArguments).Arguments.Count > 0 Then
@@ -89,13 +89,13 @@ Public Class ExpressionBase
                 ElseIf mvarParentExpression Is Nothing Then
                     Return Nothing
                 Else
-                    Return mvarParentExpression.Item(Me)
+                    Return mvarParentExpression.NextOfChild(Me)
                 End If
             Else
                 If mvarParentExpression Is Nothing Then
                     Return Nothing
                 Else
-                    Return mvarParentExpression.Item(Me)
+                    Return mvarParentExpression.NextOfChild(Me)
                 End If
             End If
         End Get
@@ -105,7 +105,7 @@ Public Class ExpressionBase
     ''' A previous sibling is returned as it is, not its last child. A first child skips its parent
     ''' and takes the parent's previous node.
     ''' </summary>
-    Public ReadOnly Property PreviousExpression() As ExpressionBase
+    Public ReadOnly Property PreviousExpression() As Expression
         Get
             If mvarParentExpression Is Nothing Then
                 Return Nothing
@@ -135,7 +135,7 @@ End Class
 #Region "Вторичные выражения"
 
 Public MustInherit Class SecondaryExpression
-    Inherits ExpressionBase
+    Inherits Expression
 
     Public Sub New(ByVal Expression As String)
         MyBase.New(Expression)
@@ -166,7 +166,7 @@ End Class
 #Region "Первичные выражения"
 
 Public MustInherit Class PrimaryExpression
-    Inherits ExpressionBase
+    Inherits Expression
 
     Public Sub New()
     End Sub
@@ -180,7 +180,7 @@ End Class
 Public Class ParameterExpression
     Inherits PrimaryExpression
     ' Константы, переменные, классы
-    Public Sub New(ByVal Expression As String)
+    Public Sub New(Optional ByVal Expression As String = "")
         MyBase.New(Expression)
     End Sub
 
@@ -198,7 +198,7 @@ End Class
 Public Class KeywordExpression
     Inherits PrimaryExpression
     ' Служебные слова (ключевые слова режимы)
-    Public Sub New(ByVal Expression As String)
+    Public Sub New(Optional ByVal Expression As String = "")
         MyBase.New(Expression)
     End Sub
 
