@@ -18,9 +18,9 @@ Public Class MemberCache
         mvarHeirarchy = MyHeirarchy
         mvarMember = Nothing
     End Sub
-    Public Overrides ReadOnly Property ObjectType() As Constants.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return CommonDefinitions.ObjectTypeEnum.MemberCache
+            Return ObjectTypeEnum.MemberCache
         End Get
     End Property
     Public Property Member() As Member
@@ -38,7 +38,7 @@ Public Class NamedSet
     Private mvarNamedSetGroup As NamedSetGroup
     Private mvarOlapType As OlapType
     Private mvarSetExpression As String
-    Private mvarSetScope As CommonDefinitions.NamedSetScopeType
+    Private mvarSetScope As NamedSetScopeType
     Private mvarSetDimensions As String
     Private mvarDisplayFolder As String
     Private mvarHeirarchies As ArrayList
@@ -61,7 +61,7 @@ Public Class NamedSet
         mvarNamedSetGroup = MyNamedSetGroup
         mvarOlapType = OlapType.NamedSet
         mvarSetExpression = ""
-        mvarSetScope = CommonDefinitions.NamedSetScopeType.Undefined
+        mvarSetScope = NamedSetScopeType.Undefined
         mvarSetDimensions = ""
         mvarDisplayFolder = ""
     End Sub
@@ -102,9 +102,9 @@ Public Class NamedSet
         End Set
     End Property
 
-    Public Overrides ReadOnly Property ObjectType() As Constants.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return CommonDefinitions.ObjectTypeEnum.NamedSet
+            Return ObjectTypeEnum.NamedSet
         End Get
     End Property
 
@@ -142,7 +142,7 @@ Public Class NamedSet
         End If
         mvarShortTooltip &= "Expression        : " & vbCrLf
         If CBool(Me.SetExpression.Length > 100) Then
-            mvarShortTooltip &= Me.SetExpression.Substring(0, Math.Min(100, Me.SetExpression.Length)) & "..."
+            mvarShortTooltip &= Me.SetExpression.Substring(0, System.Math.Min(100, Me.SetExpression.Length)) & "..."
         Else
             mvarShortTooltip &= Me.SetExpression
         End If
@@ -279,11 +279,11 @@ Public Class NamedSet
             mvarSetExpression = Value
         End Set
     End Property
-    Public Property SetScope() As CommonDefinitions.NamedSetScopeType
+    Public Property SetScope() As NamedSetScopeType
         Get
             Return mvarSetScope
         End Get
-        Set(ByVal Value As CommonDefinitions.NamedSetScopeType)
+        Set(ByVal Value As NamedSetScopeType)
             mvarSetScope = Value
         End Set
     End Property
@@ -308,7 +308,7 @@ Public Class NamedSet
         End Get
         Set(ByVal Value As Constants.LanguageEnum)
             ' The culture changes only when the language changes. CreateSpecificCulture("")
-            ' gives the invariant culture, so DefaultLang uses neutral resources. A first
+            ' gives the invariant culture, so Default uses neutral resources. A first
             ' change to a language not listed below also gets the invariant culture, and a
             ' later one keeps the previous culture.
             If mvarSelectedLanguage <> Value Then
@@ -318,15 +318,15 @@ Public Class NamedSet
                     mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
                 End If
                 Select Case mvarSelectedLanguage
-                    Case CommonDefinitions.LanguageEnum.DefaultLang
+                    Case Constants.LanguageEnum.[Default]
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case CommonDefinitions.LanguageEnum.Croatian
+                    Case Constants.LanguageEnum.Croatian
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case CommonDefinitions.LanguageEnum.French
+                    Case Constants.LanguageEnum.French
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case CommonDefinitions.LanguageEnum.German
+                    Case Constants.LanguageEnum.German
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("de-DE")
-                    Case CommonDefinitions.LanguageEnum.Spanish
+                    Case Constants.LanguageEnum.Spanish
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
             End If
@@ -373,7 +373,7 @@ Public Class NamedSet
                 ' Expressions longer than 500 characters are cut to 500 and end with "...".
                 ' For example, 620 characters show as the first 500 plus "...".
                 If CBool(Me.SetExpression.Length > 500) Then
-                    mvarShortTooltip &= Me.SetExpression.Substring(0, Math.Min(500, Me.SetExpression.Length)) & "..."
+                    mvarShortTooltip &= Me.SetExpression.Substring(0, System.Math.Min(500, Me.SetExpression.Length)) & "..."
                 Else
                     mvarShortTooltip &= Me.SetExpression
                 End If
@@ -417,12 +417,12 @@ Public Class NamedSet
     ''' Returns a new hierarchy on each read. It hangs on its own Server, Database, Cube and
     ''' Dimension chain built here from fixed values, not on the real cube.
     ''' </summary>
-    Public ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
         Get
             Dim MyCube As Cube
             Dim MyDimension As Dimension
             Dim MyDatabase As Database
-            Dim MyServer As New Server(New Client, "NamedSet", "NamedSet", "NamedSet", "NamedSet", Date.Now, "", CommonDefinitions.OlapOriginTypeEnum.None, "", "", "", "")
+            Dim MyServer As New Server(New Client, "NamedSet", "NamedSet", "NamedSet", "NamedSet", Date.Now, "", OlapOriginTypeEnum.None, "", "", "", "")
             MyDatabase = New Database(MyServer)
             MyCube = New Cube(MyDatabase)
             MyDimension = New Dimension(MyCube)
@@ -459,13 +459,13 @@ Public Class NamedSetGroup
 
     Private mvarCube As Cube
     Private mvarNamedSets As NamedSets
-    Private mvarNamedSetGroupType As CommonDefinitions.NamedSetGroupEnum
+    Private mvarNamedSetGroupType As NamedSetGroupEnum
 
     ''' <summary>
     ''' Groups default to the DefaultGroup type. Database, Server and Client are read through
     ''' the cube, so they need one.
     ''' </summary>
-    Public Sub New(ByRef MyCube As Cube, Optional ByVal MyNamedSetGroupType As CommonDefinitions.NamedSetGroupEnum = CommonDefinitions.NamedSetGroupEnum.DefaultGroup)
+    Public Sub New(ByRef MyCube As Cube, Optional ByVal MyNamedSetGroupType As NamedSetGroupEnum = NamedSetGroupEnum.DefaultGroup)
         mvarCube = MyCube
         mvarNamedSetGroupType = MyNamedSetGroupType
         Me.mvarNamedSets = New NamedSets(Me)
@@ -495,7 +495,7 @@ Public Class NamedSetGroup
             Return mvarCube.Client
         End Get
     End Property
-    Public ReadOnly Property NamedSetGroupType() As CommonDefinitions.NamedSetGroupEnum
+    Public ReadOnly Property NamedSetGroupType() As NamedSetGroupEnum
         Get
             Return mvarNamedSetGroupType
         End Get

@@ -721,7 +721,7 @@ Public Class CPAsynQuery
                                 mvarErrorInfo = New ErrorInfo.ApplicationError( _
                                             ErrorInfo.ErrorTypeEnum.None, _
                                             ErrorInfo.ErrorSeverityEnum.Information, _
-                                            -1, "RESPONSE ERROR FROM XMLA COMMAND", "CPAsynQuery.vb.GetCellSet()", Orion.Utility.EMSG(ae))
+                                            -1, "RESPONSE ERROR FROM XMLA COMMAND", "CPAsynQuery.vb.GetCellSet()", GarroTix.Utility.Ostalo.ExceptionToString(ae))
                             End Try
 
 

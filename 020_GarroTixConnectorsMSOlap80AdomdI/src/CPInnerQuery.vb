@@ -113,7 +113,7 @@ Public Class CPInnerQuery
 	''' linked to the real cube. Name "Top10" gives "[CPInnerQuery - Top10]" for name and unique
 	''' name. Results of separate calls are different objects.
 	''' </summary>
-	Public ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
+	Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
 		Get
 			Dim SSS As New Client
 			Dim tmpD As Dimension

@@ -31,6 +31,15 @@ Partial Public Class CPLevel
         IsShortName = useShortName
         IsAllMember = useAllMembers
     End Sub
+
+    ''' <summary>
+    ''' A level that wraps another computed level: it stands on the same server level and keeps
+    ''' the wrapped one as its ParentCPLevel.
+    ''' </summary>
+    Public Sub New(ByRef MyParentCPLevel As CPLevel, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
+        Me.New(MyParentCPLevel.Level, useAllMembers, useShortName)
+        mvarParentCPLevel = MyParentCPLevel
+    End Sub
     Public Property IsIncluded() As Boolean
         Get
             IsIncluded = mvarIncluded
@@ -652,19 +661,19 @@ Partial Public Class CPLevel
     Private Function GetParameterOperator(ByVal MyParserFunction As CPInnerFunction) As String
         Dim outputString As String = ""
         Select Case MyParserFunction.FunctionParameters(0).ParameterOperator
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorNotEqual
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorDifferent
                 outputString = " <> "
             Case CPInnerFunction.CPInnerFunctionOperator.OperatorEqual
                 outputString = " = "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorLessThan
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorLess
                 outputString = " < "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorLessThanOrEqualTo
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorLessOrEqual
                 outputString = " <= "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorGreaterThan
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorMore
                 outputString = " > "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorGreaterThanOrEqualTo
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOrEqual
                 outputString = " >= "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorNothing
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorNone
                 outputString = " none "
         End Select
         Return outputString

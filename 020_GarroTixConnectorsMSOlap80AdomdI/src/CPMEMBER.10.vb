@@ -85,7 +85,7 @@ Partial Public Class CPMember
                     End If
 
                     If tM.CPPeriodsToDates.Count > 0 And tM.CPParallelPeriods.Count > 0 Then
-                        time_cp_parallel_window &= tM.GetFullSetForTimeMember(False, True)
+                        time_cp_parallel_window &= tM.GetMdx(False, True)
                     End If
                     time_cp_parallel_window &= "}"
                     cpm.TupleMembersUN = "{" & time_cp_parallel_window & "}"

@@ -16,7 +16,7 @@ Public Class CPMeasureGroup
     Private mvarMeasureGroupType As MeasureGroupEnum
     Private mvarMeasureDisplayFolders As MeasureDisplayFolders
     Private mvarIncluded As Boolean = True
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.en_US
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English
     Private mvarCulture As System.Globalization.CultureInfo
 #End Region
 
@@ -78,7 +78,7 @@ Public Class CPMeasureGroup
             Return mvarLevel
         End Get
     End Property
-    Public ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
         Get
             Return mvarLevel.Heirarchy
         End Get
@@ -170,7 +170,7 @@ Public Class CPMeasureGroup
             'Check if measure is default.
             MyMeasure = Nothing
             Select Case MyItem.Scope
-                Case MeasureScopeEnum.Default
+                Case MeasureScopeEnum.Server
                     Try
                         'Default measures that are not register measures, cube default measures.
                         Dim MyLevelDefaultGroup As CPMeasureGroup = Nothing
@@ -597,15 +597,15 @@ Public Class CPMeasureGroup
                 End If
 
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.en_US
+                    Case LanguageEnum.English
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.hr_HR
+                    Case LanguageEnum.Croatian
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.ja_JP
+                    Case LanguageEnum.French
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case LanguageEnum.de_DE
+                    Case LanguageEnum.German
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("de-DE")
-                    Case LanguageEnum.es_ES
+                    Case LanguageEnum.Spanish
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
             End If
@@ -646,7 +646,7 @@ Public Class CPMeasureGroup
                 Select Case mvarMeasureGroupType
                     Case MeasureGroupEnum.DefaultGroup
                         mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & ": " & "Default"
-                    Case MeasureGroupEnum.UserGroup
+                    Case MeasureGroupEnum.UserDefinedGroup
                         mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & ": " & "User"
                 End Select
             End If

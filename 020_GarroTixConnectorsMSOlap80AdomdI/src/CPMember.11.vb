@@ -336,6 +336,22 @@ Partial Public Class CPMember
             CPOption_Parallel_Member = 30
             CPOption_Math = 31
             CPOption_Ascendants = 32
+            ' Options the member code handles that had no value here; each gets its own.
+            CPOption_CurrentMember = 33
+            CPOption_MathMemberInFirstColumn = 34
+            CPOption_Firts_N = 35
+            CPOption_Order = 36
+            CPOption_Item = 37
+            CPOption_Limit = 38
+            CPOption_Intersect = 39
+            CPOption_Self = 40
+            CPOption_SelfAndChildren = 41
+            CPOption_ChildrenAndSelf = 42
+            CPOption_Siblings = 43
+            CPOption_SelfAndSiblings = 44
+            CPOption_NextPeriods = 45
+            CPOption_MemberYYQQMM = 46
+            CPOption_Order_Ascendants_Asc = 47
         End Enum
 
         Public Enum MathematicOperationType As Integer

@@ -32,64 +32,64 @@ Partial Public Class CPMember
                 If ParentCPMember Is Nothing Then
                     retValue = mvarParent.MemberCaption
                     Select Case mvarCPOption
-                        Case CPOption.CPOption_0_CPMember
+                        Case CPOption.CPOption_None
 
-                        Case CPOption.CPOption_31_CPMemberByMath
+                        Case CPOption.CPOption_Math
                             retValue = MathCaptionByUser
 
                         ' Tuple parts separated by "||" are shown separated by ", ". For sets the
                         ' separators are dropped.
-                        Case CPOption.CPOption_15_CPMemberTuple_CP, CPOption.CPOption_27_Tuple_CP, CPOption.CPOption_30_CPCrossJoin_CP
+                        Case CPOption.CPOption_Tuple, CPOption.CPOption_CPTimeMember, CPOption.CPOption_Parallel_Member
                             retValue = Replace(TupleCaption, "||", ", ")
 
-                        Case CPOption.CPOption_17_CPSet_CP
+                        Case CPOption.CPOption_Set
                             retValue = "Set{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_26_CPSet_UP
+                        Case CPOption.CPOption_CPSet
                             retValue = "Set{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_28_CPMember_UP
+                        Case CPOption.CPOption_CPRangeMember
                             retValue = "{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_22_CPLevels
+                        Case CPOption.CPOption_Level
                             retValue = "Level(" + mvarDescendantLevel.Caption + ")"
 
-                        Case CPOption.CPOption_1_Children
+                        Case CPOption.CPOption_Children
                             retValue = retValue & ".Children"
 
-                        Case CPOption.CPOption_2_Descendants
+                        Case CPOption.CPOption_Descendants
                             retValue = retValue & ".Descendants(" & mvarDescendantLevel.Caption & ")"
 
-                        Case CPOption.CPOption_3_Filter
+                        Case CPOption.CPOption_Filter
                             retValue = retValue & ", Filter"
 
-                        Case CPOption.CPOption_5_NextMember
+                        Case CPOption.CPOption_NextMember
                             retValue = retValue & ".NextMember"
 
-                        Case CPOption.CPOption_4_PrevMember
+                        Case CPOption.CPOption_PrevMember
                             retValue = retValue & ".PrevMember"
 
-                        Case CPOption.CPOption_7_FirstChild
+                        Case CPOption.CPOption_FirstChild
                             retValue = retValue & ".FirstChild"
 
-                        Case CPOption.CPOption_8_FirstSibling
+                        Case CPOption.CPOption_FirstSibling
                             retValue = retValue & ".FirstSibling"
 
-                        Case CPOption.CPOption_9_LastChild
+                        Case CPOption.CPOption_LastChild
                             retValue = retValue & ".LastChild"
 
-                        Case CPOption.CPOption_10_LastSibling
+                        Case CPOption.CPOption_LastSibling
                             retValue = retValue & ".LastSibling"
 
-                        Case CPOption.CPOption_12_Aggregate
+                        Case CPOption.CPOption_Aggregate
                             retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00001_AGGREGATE
 
-                        Case CPOption.CPOption_29_RelationExpression
+                        Case CPOption.CPOption_Aggregate_New
                             ' Without parent steps the relation expression is appended to the
                             ' member caption. In the chained form it replaces the text.
                             retValue = retValue & TupleCaption
 
-                        Case CPOption.CPOption_32_Ascendants
+                        Case CPOption.CPOption_Ascendants
                             retValue = "Ascendants(" & retValue & ")"
 
                         Case CPOption.CPOption_LastPeriods
@@ -101,7 +101,7 @@ Partial Public Class CPMember
                                 retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00002_LAST_PERIOD + " (1+" & (Lag - 1).ToString & " " + My.Resources.CubePlayerLocalization.Z00002_BEFORE + ")"
                             End If
 
-                        Case CPOption.CPOption_13_YMD
+                        Case CPOption.CPOption_PreviousYMD
                             Dim DateDimName As String = ""
 
                             ' The first computed date caption is kept in CPYMDcaption and reused
@@ -171,7 +171,7 @@ Partial Public Class CPMember
                                 CPYMDcaption = retValue
                             End If
 
-                        Case CPOption.CPOption_11_InnerFunction
+                        Case CPOption.CPOption_InnerFunction
                             If CPInnerFunction IsNot Nothing Then
                                 If CPInnerFunction.FunctionName = "Item" Then
                                     ' Item shows only the numeric value of the first parameter.
@@ -203,64 +203,64 @@ Partial Public Class CPMember
                             Dim tmpCPM = tmpParentMembers.Item(k)
 
                             Select Case tmpCPM.CPMemberOption
-                                Case CPOption.CPOption_0_CPMember
+                                Case CPOption.CPOption_None
 
-                                Case CPOption.CPOption_31_CPMemberByMath
+                                Case CPOption.CPOption_Math
                                     retValue = MathCaptionByUser
 
-                                Case CPOption.CPOption_15_CPMemberTuple_CP, CPOption.CPOption_27_Tuple_CP, CPOption.CPOption_30_CPCrossJoin_CP
+                                Case CPOption.CPOption_Tuple, CPOption.CPOption_CPTimeMember, CPOption.CPOption_Parallel_Member
                                     retValue = Replace(tmpCPM.TupleCaption, "||", ", ")
 
-                                Case CPOption.CPOption_17_CPSet_CP
+                                Case CPOption.CPOption_Set
                                     retValue = "Set{" & Replace(tmpCPM.TupleCaption, "||", "") & "}"
 
-                                Case CPOption.CPOption_26_CPSet_UP
+                                Case CPOption.CPOption_CPSet
                                     retValue = "Set{" & Replace(tmpCPM.TupleCaption, "||", "") & "}"
 
-                                Case CPOption.CPOption_28_CPMember_UP
+                                Case CPOption.CPOption_CPRangeMember
                                     retValue = "{" & Replace(tmpCPM.TupleCaption, "||", "") & "}"
 
-                                Case CPOption.CPOption_22_CPLevels
+                                Case CPOption.CPOption_Level
                                     retValue = "Level(" + Replace(tmpCPM.DescendantLevel.Caption, "||", "") + ")"
 
-                                Case CPOption.CPOption_1_Children
+                                Case CPOption.CPOption_Children
                                     retValue = retValue & ".Children"
 
-                                Case CPOption.CPOption_2_Descendants
+                                Case CPOption.CPOption_Descendants
                                     ' A parent Descendants step with no level adds nothing to the
                                     ' caption.
                                     If Not tmpCPM.DescendantLevel Is Nothing Then
                                         retValue = retValue & ".Descendants(" & tmpCPM.DescendantLevel.Caption & ")"
                                     End If
 
-                                Case CPOption.CPOption_3_Filter
+                                Case CPOption.CPOption_Filter
                                     retValue = retValue & ", Filter"
 
-                                Case CPOption.CPOption_5_NextMember
+                                Case CPOption.CPOption_NextMember
                                     retValue = retValue & ".NextMember"
 
-                                Case CPOption.CPOption_4_PrevMember
+                                Case CPOption.CPOption_PrevMember
                                     retValue = retValue & ".PrevMember"
 
-                                Case CPOption.CPOption_7_FirstChild
+                                Case CPOption.CPOption_FirstChild
                                     retValue = retValue & ".FirstChild"
 
-                                Case CPOption.CPOption_8_FirstSibling
+                                Case CPOption.CPOption_FirstSibling
                                     retValue = retValue & ".FirstSibling"
 
-                                Case CPOption.CPOption_9_LastChild
+                                Case CPOption.CPOption_LastChild
                                     retValue = retValue & ".LastChild"
 
-                                Case CPOption.CPOption_10_LastSibling
+                                Case CPOption.CPOption_LastSibling
                                     retValue = retValue & ".LastSibling"
 
-                                Case CPOption.CPOption_12_Aggregate
+                                Case CPOption.CPOption_Aggregate
                                     retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00001_AGGREGATE
 
-                                Case CPOption.CPOption_29_RelationExpression
+                                Case CPOption.CPOption_Aggregate_New
                                     retValue = retValue & TupleCaption
 
-                                Case CPOption.CPOption_32_Ascendants
+                                Case CPOption.CPOption_Ascendants
                                     retValue = "Ascendants(" & retValue & ")"
 
                                 Case CPOption.CPOption_LastPeriods
@@ -270,7 +270,7 @@ Partial Public Class CPMember
                                         retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00002_LAST_PERIOD + "(1+" & (tmpCPM.Lag - 1).ToString & " " + My.Resources.CubePlayerLocalization.Z00002_BEFORE + ")"
                                     End If
 
-                                Case CPOption.CPOption_13_YMD
+                                Case CPOption.CPOption_PreviousYMD
                                     Dim MyMojPomak() As String
 
                                     ' The offset comes from the nearest of this member and up to
@@ -314,7 +314,7 @@ Partial Public Class CPMember
                                     End If
 
 
-                                Case CPOption.CPOption_11_InnerFunction
+                                Case CPOption.CPOption_InnerFunction
                                     If tmpCPM.CPInnerFunction IsNot Nothing Then
                                         If tmpCPM.CPInnerFunction.FunctionName = "Item" Then
                                             ' In the chained form Item wraps everything so far in
@@ -334,62 +334,62 @@ Partial Public Class CPMember
                     ' This member's own step is applied after all parent steps, so it is appended
                     ' last or wraps the whole chain.
                     Select Case mvarCPOption
-                        Case CPOption.CPOption_0_CPMember
+                        Case CPOption.CPOption_None
 
-                        Case CPOption.CPOption_31_CPMemberByMath
+                        Case CPOption.CPOption_Math
                             retValue = MathCaptionByUser
 
-                        Case CPOption.CPOption_15_CPMemberTuple_CP, CPOption.CPOption_27_Tuple_CP, CPOption.CPOption_30_CPCrossJoin_CP
+                        Case CPOption.CPOption_Tuple, CPOption.CPOption_CPTimeMember, CPOption.CPOption_Parallel_Member
                             retValue = Replace(TupleCaption, "||", ", ")
 
-                        Case CPOption.CPOption_17_CPSet_CP
+                        Case CPOption.CPOption_Set
                             retValue = "Set{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_26_CPSet_UP
+                        Case CPOption.CPOption_CPSet
                             retValue = "Set{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_28_CPMember_UP
+                        Case CPOption.CPOption_CPRangeMember
                             retValue = "{" & Replace(TupleCaption, "||", "") & "}"
 
-                        Case CPOption.CPOption_22_CPLevels
+                        Case CPOption.CPOption_Level
                             retValue = "Level(" + Replace(TupleCaption, "||", "") + ")"
 
                         ' In the chained form Children and Descendants are added after a comma
                         ' instead of a dot.
-                        Case CPOption.CPOption_1_Children
+                        Case CPOption.CPOption_Children
                             retValue = retValue & ", Children"
 
-                        Case CPOption.CPOption_2_Descendants
+                        Case CPOption.CPOption_Descendants
                             retValue = retValue & ", Descendants(" & mvarDescendantLevel.Caption & ")"
 
-                        Case CPOption.CPOption_3_Filter
+                        Case CPOption.CPOption_Filter
                             retValue = retValue & ", Filter"
 
-                        Case CPOption.CPOption_5_NextMember
+                        Case CPOption.CPOption_NextMember
                             retValue = retValue & ".NextMember"
 
-                        Case CPOption.CPOption_4_PrevMember
+                        Case CPOption.CPOption_PrevMember
                             retValue = retValue & ".PrevMember"
 
-                        Case CPOption.CPOption_7_FirstChild
+                        Case CPOption.CPOption_FirstChild
                             retValue = retValue & ".FirstChild"
 
-                        Case CPOption.CPOption_8_FirstSibling
+                        Case CPOption.CPOption_FirstSibling
                             retValue = retValue & ".FirstSibling"
 
-                        Case CPOption.CPOption_9_LastChild
+                        Case CPOption.CPOption_LastChild
                             retValue = retValue & ".LastChild"
 
-                        Case CPOption.CPOption_10_LastSibling
+                        Case CPOption.CPOption_LastSibling
                             retValue = retValue & ".LastSibling"
 
-                        Case CPOption.CPOption_12_Aggregate
+                        Case CPOption.CPOption_Aggregate
                             retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00001_AGGREGATE
 
-                        Case CPOption.CPOption_29_RelationExpression
+                        Case CPOption.CPOption_Aggregate_New
                             retValue = TupleCaption
 
-                        Case CPOption.CPOption_32_Ascendants
+                        Case CPOption.CPOption_Ascendants
                             retValue = "Ascendants(" & retValue & ")"
 
                         Case CPOption.CPOption_LastPeriods
@@ -401,7 +401,7 @@ Partial Public Class CPMember
                                 retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00002_LAST_PERIOD + "(" + (Lag - 1).ToString + " " + My.Resources.CubePlayerLocalization.Z00002_BEFORE + ")"
                             End If
 
-                        Case CPOption.CPOption_13_YMD
+                        Case CPOption.CPOption_PreviousYMD
                             Dim MyMojPomak() As String
 
                             ' Here MojPomak must be set; a Nothing value raises an exception and
@@ -410,7 +410,7 @@ Partial Public Class CPMember
 
                             retValue = YMDCaption(MyMojPomak)
 
-                        Case CPOption.CPOption_11_InnerFunction
+                        Case CPOption.CPOption_InnerFunction
                             If Not Me.CPInnerFunction Is Nothing Then
                                 If Me.CPInnerFunction.FunctionName = "Item" Then
                                     retValue = "(" + retValue + ").Item(" + Me.CPInnerFunction.FunctionParameters(0).ParameterValueNumeric.ToString + ")"

@@ -792,11 +792,5 @@ Partial Public Class CPMember
         ' no need to implement
     End Sub
 
-    Public ReadOnly Property SelectedLanguage() As LanguageEnum
-        Get
-            Return mvarSelectedLanguage
-        End Get
-    End Property
-
 #End Region
 End Class

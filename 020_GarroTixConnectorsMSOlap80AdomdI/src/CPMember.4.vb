@@ -25,15 +25,15 @@ Partial Public Class CPMember
                 End If
                 ' A language not listed here leaves mvarCulture as it was.
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.EN
+                    Case LanguageEnum.English
                         mvarCulture = CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.HR
+                    Case LanguageEnum.Croatian
                         mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.FR
+                    Case LanguageEnum.French
                         mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case LanguageEnum.DE
+                    Case LanguageEnum.German
                         mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
-                    Case LanguageEnum.ES
+                    Case LanguageEnum.Spanish
                         mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
             End If
@@ -117,23 +117,23 @@ Partial Public Class CPMember
                     Case CPOption.CPOption_NextMember
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : NextMember" & vbCrLf
 
-                    Case CPOption.CPOption_PreviousMember
+                    Case CPOption.CPOption_PrevMember
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : PrevMember" & vbCrLf
 
-                    Case CPOption.CPOption_PreviousX
+                    Case CPOption.CPOption_LastPeriods
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : LastPeriods" & vbCrLf
 
-                    Case CPOption.CPOption_FirstChildren
+                    Case CPOption.CPOption_FirstChild
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : FirstChild" & vbCrLf
 
-                    Case CPOption.CPOption_FirstSiblings
+                    Case CPOption.CPOption_FirstSibling
 
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : FirstSibling" & vbCrLf
 
-                    Case CPOption.CPOption_LastChildren
+                    Case CPOption.CPOption_LastChild
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : LastChild" & vbCrLf
 
-                    Case CPOption.CPOption_LastSiblings
+                    Case CPOption.CPOption_LastSibling
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : LastSibling" & vbCrLf
 
                     Case CPOption.CPOption_Tuple
@@ -150,7 +150,7 @@ Partial Public Class CPMember
                     Case CPOption.CPOption_Set
                         Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_TYPE & " : Set" & vbCrLf
 
-                    Case CPOption.CPOption_Function
+                    Case CPOption.CPOption_InnerFunction
 
                         ' Without an inner function, a Function member gets no Type line at all.
                         If Not (CPInnerFunction Is Nothing) Then
@@ -164,9 +164,9 @@ Partial Public Class CPMember
                 ' otherwise UniqueName.
                 Me.mvarShortTooltip = mvarShortTooltip & My.Resources.CubePlayerLocalization.Z00001_EXPRESSION & "  : " & vbCrLf
                 If CPmemberUniqueName_New <> "" Then
-                    mvarShortTooltip &= Common_Routines.CommonRoutines.OptimizeMdxCommand(CPmemberUniqueName_New)
+                    mvarShortTooltip &= CommonRoutines.OptimizeMdxCommand(CPmemberUniqueName_New)
                 Else
-                    mvarShortTooltip &= Common_Routines.CommonRoutines.OptimizeMdxCommand(UniqueName)
+                    mvarShortTooltip &= CommonRoutines.OptimizeMdxCommand(UniqueName)
                 End If
 
                 ' Trim drops the trailing line break left by the last appended line.
@@ -353,7 +353,7 @@ Partial Public Class CPMember
     ''' The hierarchy comes from the descendant level, not from Parent. Reading it before that level
     ''' is set throws a NullReferenceException.
     ''' </summary>
-    Public Overrides ReadOnly Property Heirarchy() As Hirearchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarDescendantLevel.Heirarchy
         End Get

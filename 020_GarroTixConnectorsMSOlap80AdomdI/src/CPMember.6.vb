@@ -390,9 +390,9 @@ Partial Public Class CPMember
     Private Function GetParameterOperator(ByVal MyParserFunction As CPInnerFunction) As String
         Dim MyParameterOperator As String = ""
         Select Case MyParserFunction.FunctionParameters(0).ParameterOperator
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorIsNot
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorDifferent
                 MyParameterOperator = " <> "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorIs
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorEqual
                 MyParameterOperator = " = "
             Case CPInnerFunction.CPInnerFunctionOperator.OperatorLess
                 MyParameterOperator = " < "
@@ -400,7 +400,7 @@ Partial Public Class CPMember
                 MyParameterOperator = " <= "
             Case CPInnerFunction.CPInnerFunctionOperator.OperatorMore
                 MyParameterOperator = " > "
-            Case CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOLOrEqual
+            Case CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOrEqual
                 MyParameterOperator = " >= "
             Case CPInnerFunction.CPInnerFunctionOperator.OperatorNone
                 MyParameterOperator = " none "

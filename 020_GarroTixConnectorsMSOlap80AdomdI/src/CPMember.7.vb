@@ -438,8 +438,8 @@ Partial Public Class CPMember
                             newTupleMemberS_Cpt = M.Caption
                             newElementS_UN = M.UniqueName
                             newTupleMemberS_WME = M.WithMemberExpression
-                        ElseIf TypeOf element Is Hierarchy Then
-                            Dim M As Hierarchy = CType(element, Hierarchy)
+                        ElseIf TypeOf element Is Heirarchy Then
+                            Dim M As Heirarchy = CType(element, Heirarchy)
                             newTupleMemberS_Cpt = M.Caption
                             newElementS_UN = M.UniqueName
                             newTupleMemberS_WME = M.WithMemberExpression
@@ -494,7 +494,7 @@ Partial Public Class CPMember
             TupleWithMemberExpression = TupleWithMemberExpression & " | " & element.WithMemberExpression
             TupleHierarchiesCount = TupleHierarchiesStrings.Count
         Catch ex As Exception
-            E(ex)
+            Ostalo.E(ex)
             Return False
         End Try
         retVal = True

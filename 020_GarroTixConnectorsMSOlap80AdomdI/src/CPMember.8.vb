@@ -374,9 +374,9 @@ Partial Public Class CPMember
                 result.MCPBaseElement = Clanica
             End If
 
-        ElseIf TypeOf destinationH Is Hierarchy Then
+        ElseIf TypeOf destinationH Is Heirarchy Then
             Dim curentCaption As String = ""
-            Dim HieDestH As Hierarchy = CType(destinationH, Hierarchy)
+            Dim HieDestH As Heirarchy = CType(destinationH, Heirarchy)
             Dim MemDestH As Member = Nothing
             Try
                 ' A hierarchy is represented by a member of its first level.
@@ -388,7 +388,7 @@ Partial Public Class CPMember
             End If
 
             Const CUSTOMARRANGEMENTFILTER As Boolean = True
-            If CUSTOMARRANGEMENTFILTER = (TypeOf destinationH Is Hierarchy) Then
+            If CUSTOMARRANGEMENTFILTER = (TypeOf destinationH Is Heirarchy) Then
                 result = New CPMember(MemDestH, True, True)
                 result.CPMemberOption = CPOption.CPOption_Level
 
@@ -497,10 +497,10 @@ Partial Public Class CPMember
             Else
                 If NamedSetDestH.Heirarchies IsNot Nothing AndAlso _
                     NamedSetDestH.Heirarchies.Count > 0 AndAlso _
-                    CType(NamedSetDestH.Heirarchies(0), Hierarchy).Levels IsNot Nothing AndAlso _
-                    CType(NamedSetDestH.Heirarchies(0), Hierarchy).Levels.Count > 0 AndAlso _
-                    CType(NamedSetDestH.Heirarchies(0), Hierarchy).Levels(0) IsNot Nothing Then
-                    NamedSetDestHierarchiesLevel = CType(NamedSetDestH.Heirarchies(0), Hierarchy).Levels(0)
+                    CType(NamedSetDestH.Heirarchies(0), Heirarchy).Levels IsNot Nothing AndAlso _
+                    CType(NamedSetDestH.Heirarchies(0), Heirarchy).Levels.Count > 0 AndAlso _
+                    CType(NamedSetDestH.Heirarchies(0), Heirarchy).Levels(0) IsNot Nothing Then
+                    NamedSetDestHierarchiesLevel = CType(NamedSetDestH.Heirarchies(0), Heirarchy).Levels(0)
                 Else
                     Return Nothing
                 End If

@@ -430,7 +430,7 @@ Partial Public Class CPMember
                                 ' PP only: PTD stays false, so the caption gets the PP( ) prefix
                                 ' alone.
                                 If td.CPParallelPeriods.Count > 0 AndAlso td.CPPeriodsToDates.Count = 0 Then
-                                    ptdAggName &= td.GetParallelPeriodsMdx(True)
+                                    ptdAggName &= td.GetParallelPeriodsMdx(True, True)
                                     nCPMember.TupleWithMemberExpression = td.PPWithMemberExpression1
                                     timeMemberHasPP = True
                                 End If
@@ -481,7 +481,7 @@ Partial Public Class CPMember
                                 ' TupleMembersUN takes the form "{{...}}".
                                 ptdAggName = "{"
                                 If td.CPParallelPeriods.Count > 0 AndAlso td.CPPeriodsToDates.Count = 0 Then
-                                    ptdAggName &= td.GetParallelPeriodsMdx(True)
+                                    ptdAggName &= td.GetParallelPeriodsMdx(True, True)
                                 End If
                                 If td.CPPeriodsToDates.Count > 0 AndAlso td.CPParallelPeriods.Count = 0 Then
                                     ptdAggName &= td.GetPeriodsToDateMdx(True)

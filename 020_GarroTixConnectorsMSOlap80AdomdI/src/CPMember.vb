@@ -8,10 +8,10 @@ Partial Public Class CPMember
     Inherits CPFunctionMember
     Implements ILocalization
 
-    Private mvarParent As Microsoft.AnalysisServices.AdomdClient.Member
+    Private mvarParent As Member
     Private mvarCPOption As CPOption
-    Private mvarDescendantLevel As Microsoft.AnalysisServices.AdomdClient.Level
-    Private mvarSearchConditions As Microsoft.AnalysisServices.AdomdClient.MemberSearchConditions
+    Private mvarDescendantLevel As Level
+    Private mvarSearchConditions As MemberSearchConditions
     Private mvarLag As Integer
     Private mvarParentCPMember As CPMember
     Private mvarTimeMember As TimeMember
@@ -48,7 +48,7 @@ Partial Public Class CPMember
     Private mvarMathOperationType As String = ""
     Private mvarMathSolveOrder As String = ""    '1 For ADD
 
-    Public Sub New(ByRef MyParent As Microsoft.AnalysisServices.AdomdClient.Member, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
+    Public Sub New(ByRef MyParent As Member, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
         mvarParent = MyParent
         mvarCPOption = CPOption.CPOption_None
         ' Until it is set otherwise, DescendantLevel is the member's own level, so Descendants
@@ -72,7 +72,7 @@ Partial Public Class CPMember
         mvarTupleWithMemberExpressionStrings = New CPStrings()
     End Sub
 
-    Public Sub New(ByRef MyParent As Microsoft.AnalysisServices.AdomdClient.Member, ByRef MyParentCPMember As CPMember, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
+    Public Sub New(ByRef MyParent As Member, ByRef MyParentCPMember As CPMember, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
         ' All defaults are set up through the first constructor, and then the parent selection is
         ' linked so ParentCPMemberLevel can follow it when the chain has entries.
         Call Me.New(MyParent)

@@ -54,7 +54,7 @@ Public Class CPPeriodsToDate
             mvarLevel = Value
         End Set
     End Property
-    Public Overrides ReadOnly Property Heirarchy() As dsoHierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarLevel.Heirarchy
         End Get

@@ -168,7 +168,7 @@ Public Class CPParallelPeriod
 			mvarName = Value
 		End Set
 	End Property
-	Public Overrides ReadOnly Property Heirarchy() As dsoHierarchy
+	Public Overrides ReadOnly Property Heirarchy() As Heirarchy
 		Get
 			Return mvarLevel.Heirarchy
 		End Get

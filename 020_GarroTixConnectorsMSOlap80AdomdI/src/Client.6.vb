@@ -503,7 +503,7 @@ Partial Public Class Client
                         FileName = FileName.Substring(test + 2)
                     End If
                 End If
-                FileName = Filenames.FolderName(FileName) & "\RegisteredConnections.spm-cfg"
+                FileName = IO.Path.GetDirectoryName(FileName) & "\RegisteredConnections.spm-cfg"
                 If File.Exists(FileName) Then
                     ' The target is known to be missing from the check above, so Copy runs
                     ' without overwrite. A file shipped beside the assembly is the starting

@@ -352,6 +352,15 @@ Partial Public Class Client
 #End Region
 #Region " Application Settings "
 
+    ''' <summary>
+    ''' An HTTP data source takes no Windows login (SSPI): it sends the server's stored user ID and
+    ''' password instead, when they are set.
+    ''' </summary>
+    Public Function GetHttpCredentialsFragment(ByVal MyServer As Server) As String
+        If String.IsNullOrEmpty(MyServer.UserID) Then Return String.Empty
+        Return "User ID=" & MyServer.UserID & ";Password=" & MyServer.Pswd & ";"
+    End Function
+
     Public Function GetLocaleIdentifierFragment() As String
         If HasConfiguredLocale() Then
             Return "LocaleIdentifier=" & LocaleIdentifier & ";"

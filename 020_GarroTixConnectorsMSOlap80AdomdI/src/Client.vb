@@ -268,7 +268,11 @@ Partial Public Class Client
         'OLE.OleDB.v.4
         connectstring_local += "Provider=MSOLAP.3;"
         connectstring_local = connectstring_local & "Data Source=" & MyServer.NetworkName & ";"
-        connectstring_local += "Integrated Security=SSPI;"
+        If MyServer.NetworkName.ToUpper().StartsWith("HTTP") Then
+            connectstring_local += GetHttpCredentialsFragment(MyServer)
+        Else
+            connectstring_local += "Integrated Security=SSPI;"
+        End If
         connectstring_local += "Persist Security Info=False;"
         connectstring_local += "ConnectTo=9.0;"
         connectstring_local += "MDX Compatibility=2;"
@@ -391,7 +395,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                 (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                  MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -416,7 +420,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                             (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                              MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -443,7 +447,7 @@ Partial Public Class Client
                             If MyServer.NetworkName.Length >= 5 AndAlso _
                        (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                         MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                                'no userID/password
+                                connectstring_local += GetHttpCredentialsFragment(MyServer)
                             Else
                                 connectstring_local += "Integrated Security=SSPI;"
                             End If
@@ -465,7 +469,7 @@ Partial Public Class Client
                             If MyServer.NetworkName.Length >= 5 AndAlso _
                        (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                         MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                                'no userID/password
+                                connectstring_local += GetHttpCredentialsFragment(MyServer)
                             Else
                                 connectstring_local += "Integrated Security=SSPI;"
                             End If
@@ -491,7 +495,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                         (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                          MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -511,7 +515,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                             (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                              MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -535,7 +539,7 @@ Partial Public Class Client
                         If MyServer.NetworkName.Length >= 5 AndAlso _
                             (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                              MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                            'no userID/password
+                            connectstring_local += GetHttpCredentialsFragment(MyServer)
                         Else
                             connectstring_local += "Integrated Security=SSPI;"
                         End If
@@ -558,7 +562,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                 (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                      MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -600,7 +604,7 @@ Partial Public Class Client
                     If MyServer.NetworkName.Length >= 5 AndAlso _
                 (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                  MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                        'no userID/password
+                        connectstring_local += GetHttpCredentialsFragment(MyServer)
                     Else
                         connectstring_local += "Integrated Security=SSPI;"
                     End If
@@ -620,7 +624,7 @@ Partial Public Class Client
                         If MyServer.NetworkName.Length >= 5 AndAlso _
                             (MyServer.NetworkName.ToUpper().Substring(0, 4) = "HTTP" OrElse _
                              MyServer.NetworkName.ToUpper().Substring(0, 5) = "HTTPS") Then
-                            'no userID/password
+                            connectstring_local += GetHttpCredentialsFragment(MyServer)
                         Else
                             connectstring_local += "Integrated Security=SSPI;"
                         End If

@@ -31,7 +31,7 @@ Public Class Connection
     ''' </summary>
     Public canceldByUser As Boolean = False
 
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.eEnglish
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English
 
     ''' <summary>
     ''' CultureInfo for resource localization
@@ -78,9 +78,9 @@ Public Class Connection
 #Region " Object Properties "
 
 
-    Public Overrides ReadOnly Property ObjectType() As Constants.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return Constants.ObjectTypeEnum.Connection
+            Return ObjectTypeEnum.Connection
         End Get
     End Property
 
@@ -280,17 +280,17 @@ Public Class Connection
                 ' A language with no case here keeps the previous culture, or the invariant
                 ' culture on the first change.
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.eEnglish
+                    Case LanguageEnum.English
                         ' An empty name gives the invariant culture, so English uses the
                         ' neutral resources.
                         mvarCulture = New Globalization.CultureInfo("")
-                    Case LanguageEnum.eCroatian
+                    Case LanguageEnum.Croatian
                         mvarCulture = New Globalization.CultureInfo("hr-HR")
-                    Case LanguageEnum.eFrench
+                    Case LanguageEnum.French
                         mvarCulture = New Globalization.CultureInfo("fr-FR")
-                    Case LanguageEnum.eGerman
+                    Case LanguageEnum.German
                         mvarCulture = New Globalization.CultureInfo("de-DE")
-                    Case LanguageEnum.eSpain
+                    Case LanguageEnum.Spanish
                         mvarCulture = New Globalization.CultureInfo("es-ES")
                 End Select
 

@@ -194,7 +194,7 @@ Partial Public Class Cube
                            myRestrictions.Add("INVOCATION", CType(4, String))
                        Case ActionInvocationTypeEnum.Interactive
                            myRestrictions.Add("INVOCATION", CType(2, String))
-                       Case ActionInvocationTypeEnum.OnOpen
+                       Case ActionInvocationTypeEnum.CubeOpen
                            myRestrictions.Add("INVOCATION", CType(1, String))
                    End Select
                Else

@@ -7,8 +7,8 @@ Imports GarroTix.Connectors.MSOlap80.ErrorInfo
 
 
 Partial Public Class Cube
-    Inherits GarroTix.Connectors.MSOlap80.AdomdInterop.BaseOlapElement
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.ILocalization
+    Inherits BaseOlapElement
+    Implements ILocalization
 
 
 #Region "Actions"
@@ -122,7 +122,7 @@ Partial Public Class Cube
                             End Try
 
                             ExtractActions(objTable, myMember)
-                        Case OlapServerType.MSOLAPServer
+                        Case OlapServerType.MSOLAPServer_2005, OlapServerType.MSOLAPServer_2008, OlapServerType.MSOLAPServer_2012, OlapServerType.MSOLAPServer_2014
 
                             Try
 

@@ -82,7 +82,7 @@ Partial Public Class Cube
                                 Else
                                     mbr = New Member(lvl, apMem)
                                 End If
-                                mbr.OlapType = Enums.OlapType.Member
+                                mbr.OlapType = OlapType.Member
                                 mbr.Name = apMem.Name
                                 mbr.UniqueName = apMem.UniqueName
                                 mbr.MemberCaption = apMem.Caption

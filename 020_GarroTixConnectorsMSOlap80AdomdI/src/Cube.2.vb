@@ -263,7 +263,7 @@ Partial Public Class Cube
                         Next
 
 
-                    Case OlapServerType.MSSQLServer_2005, OlapServerType.MONDRIAN, OlapServerType.ESSBASE, OlapServerType.MSOLAPServer_2005
+                    Case OlapServerType.MSOLAPServer_2005, OlapServerType.MONDRIAN, OlapServerType.ESSBASE, OlapServerType.MSOLAPServer_2005
 
 
                         If Me.MeasureDimensions Is Nothing Then
@@ -616,7 +616,7 @@ Partial Public Class Cube
             Case OlapServerType.MSOLAPServer_2000
 
 
-            Case OlapServerType.MSSQLServer_2005
+            Case OlapServerType.MSOLAPServer_2005
 
         End Select
 

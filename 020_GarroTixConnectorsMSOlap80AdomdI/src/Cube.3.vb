@@ -298,7 +298,7 @@ Implements ILocalization
         ' Return a Unique Reference AdomdConnection Object
 
         Dim MyResult As AdomdConnection = Nothing
-        Dim MyConnection As Connection = Nothing
+        Dim MyConnection As Session.Connection = Nothing
         Dim MyError As VirtualErrorInfoBase = Nothing
 
         Try
@@ -333,7 +333,7 @@ Implements ILocalization
     Private Function GetOlapConnection_Oracle() As AdomdConnection
 
         Dim MyResult As AdomdConnection = Nothing
-        Dim MyConnection As Connection = Nothing
+        Dim MyConnection As Session.Connection = Nothing
         Dim MyError As VirtualErrorInfoBase = Nothing
 
         Try

@@ -2,7 +2,7 @@ Imports GarroTix.Connectors.MSOlap80.Constants
 
 Partial Public Class Cube
     Inherits BaseOlapElement
-    Implements GarroTix.Connectors.MSOlap80.Interfaces.ILocalization
+    Implements ILocalization
 
 #Region " Private members "
 #End Region
@@ -349,7 +349,7 @@ Partial Public Class Cube
 #End Region
 
 #Region "Localization"
-    Public Sub ResetLocalization() Implements Interfaces.ILocalization.ResetLocalization
+    Public Sub ResetLocalization() Implements ILocalization.ResetLocalization
 
     End Sub
 

@@ -77,7 +77,7 @@ Partial Public Class Cube
 					' Long descriptions are cut to 500 characters plus "...", so a
 					' 620-character text shows its first 500.
 					If (Me.Description.Length > 500) Then
-						mvarShortTooltip &= Me.Description.Substring(0, Math.Min(500, Me.Description.Length)) & "..."
+						mvarShortTooltip &= Me.Description.Substring(0, System.Math.Min(500, Me.Description.Length)) & "..."
 					Else
 						mvarShortTooltip &= Me.Description
 					End If
@@ -98,7 +98,7 @@ Partial Public Class Cube
 
 	Public ReadOnly Property KPIs() As KPIs
 		Get
-			Dim MyConnection As Connection = Nothing
+			Dim MyConnection As Session.Connection = Nothing
 			Dim AdomdConnection As AdomdConnection
 			Dim myCubeDef As CubeDef
 			Dim myKpi As Microsoft.AnalysisServices.AdomdClient.Kpi
@@ -255,8 +255,8 @@ Partial Public Class Cube
 
 				For KpiIndex = 0 To Me.KPIs.Count - 1
 					myKpi = Me.KPIs(KpiIndex)
-					MinLevelDepth = Math.Min(MinLevelDepth, myKpi.GroupLevelDepth)
-					MaxLevelDepth = Math.Max(MaxLevelDepth, myKpi.GroupLevelDepth)
+					MinLevelDepth = System.Math.Min(MinLevelDepth, myKpi.GroupLevelDepth)
+					MaxLevelDepth = System.Math.Max(MaxLevelDepth, myKpi.GroupLevelDepth)
 				Next
 
 				' The whole group tree must exist before KPIs are attached, because
@@ -292,8 +292,8 @@ Partial Public Class Cube
 
 				For KpiIndex = 0 To Me.KPIs.Count - 1
 					myKpi = Me.KPIs(KpiIndex)
-					MinLevelDepth = Math.Min(MinLevelDepth, myKpi.GroupLevelDepth)
-					MaxLevelDepth = Math.Max(MaxLevelDepth, myKpi.GroupLevelDepth)
+					MinLevelDepth = System.Math.Min(MinLevelDepth, myKpi.GroupLevelDepth)
+					MaxLevelDepth = System.Math.Max(MaxLevelDepth, myKpi.GroupLevelDepth)
 				Next
 
 				CreateKPISubGroups(MinLevelDepth, MaxLevelDepth)

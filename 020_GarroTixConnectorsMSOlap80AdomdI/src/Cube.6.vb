@@ -191,7 +191,7 @@ Partial Public Class Cube
     ''' <remarks>
     ''' Enhanced 1.0.3.1
     ''' </remarks>
-    Public Function GetHeirarchyFromString(ByVal MyCheckString As String) As HeirarchyADOMD
+    Public Function GetHeirarchyFromString(ByVal MyCheckString As String) As Heirarchy
 
 
         ' The dimension is found by substring, but the hierarchy must equal the whole text,
@@ -322,7 +322,7 @@ Partial Public Class Cube
         ' lookups above. MyUniqueName and Dimensions must not be Nothing, because both are used
         ' without a check.
         Dim MyDimension As Dimension
-        Dim MyHeirarchy As HeirarchyADOMD
+        Dim MyHeirarchy As Heirarchy
         Dim MyLocalCalcMember As LocalCalculatedMember = Nothing
         Dim MyLocalCalcMembers As LocalCalculatedMembers
         For Each MyDimension In Dimensions
@@ -373,7 +373,7 @@ Partial Public Class Cube
         ' set. No object is built here. The same prefix rules apply, including the early return
         ' when a hierarchy has no sets.
         Dim MyDimension As Dimension
-        Dim MyHeirarchy As HeirarchyADOMD
+        Dim MyHeirarchy As Heirarchy
         Dim MyLocalCalcMember As LocalCalculatedSet = Nothing
         Dim MyLocalCalcMembers As LocalCalculatedSets
         For Each MyDimension In Dimensions

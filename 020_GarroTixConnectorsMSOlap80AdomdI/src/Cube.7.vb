@@ -14,7 +14,7 @@ Imports GarroTix.Orion.Data.Collections
 
 Partial Public Class Cube
     Inherits BaseOlapElement
-    Implements GarroTix.Orion.ILocalization
+    Implements ILocalization
 
 
 #Region "Level & Member Recognition - request from Data"
@@ -70,7 +70,7 @@ Partial Public Class Cube
                         Else
                             objMember = New Member(objLevel, MemAdo)
                         End If
-                        objMember.OlapType = Orion.OlapType.Member
+                        objMember.OlapType = OlapType.Member
                         objMember.Name = MemAdo.Name
                         objMember.UniqueName = MemAdo.UniqueName
                         objMember.MemberCaption = MemAdo.Caption

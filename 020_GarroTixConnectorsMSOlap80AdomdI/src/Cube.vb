@@ -4,7 +4,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 
 Partial Public Class Cube
     Inherits BaseOlapElement
-    Implements Interfaces.ILocalization
+    Implements ILocalization
 
     Private mvarDescription As String
     ' Identificira vrstu kocke, ipak P sam jer u prvotnoj ideji će biti dvije vrste kocka
@@ -95,7 +95,7 @@ Partial Public Class Cube
 
     Private mvarMeasureGroups As MeasureGroups
     Private mvarCubeViews As CubeViews
-    Private mvarSelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = LanguageEnum.englishLanguage
+    Private mvarSelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = LanguageEnum.English
     Private mvarCulture As System.Globalization.CultureInfo
     ' Objekat koji drži odabrani connection lokalno u adomd formatu.
 

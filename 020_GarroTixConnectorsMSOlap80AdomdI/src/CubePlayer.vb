@@ -46,7 +46,7 @@ Public Class MeasureDisplayFolder
             Return mvarMeasureGroup.Level
         End Get
     End Property
-    Public ReadOnly Property Heirarchy() As Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarMeasureGroup.Level.Heirarchy
         End Get

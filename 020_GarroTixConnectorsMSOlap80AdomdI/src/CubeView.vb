@@ -36,6 +36,30 @@ Public Class CubeView
         mvarGUID = System.Guid.NewGuid
         Me.Key = Key
     End Sub
+    ''' <summary>
+    ''' A user-defined view as XmlUpdateView saved it: guid, name and reorder attributes, and the
+    ''' Dimension and Measure child nodes.
+    ''' </summary>
+    Public Sub New(ByVal Cube As Cube, ByVal ViewNode As Xml.XmlNode)
+        mvarCube = Cube
+        mvarType = CubeViewTypeEnum.UserDefined
+        Dim oAttribute As Xml.XmlAttribute = ViewNode.Attributes("guid")
+        mvarGUID = If(oAttribute Is Nothing, System.Guid.NewGuid, New Guid(oAttribute.Value))
+        oAttribute = ViewNode.Attributes("name")
+        If oAttribute IsNot Nothing Then mvarName = oAttribute.Value
+        oAttribute = ViewNode.Attributes("reorder")
+        Me.bReorder = If(oAttribute Is Nothing, "NO", oAttribute.Value)
+        If ViewNode("Dimensions") IsNot Nothing Then
+            For Each oNode As Xml.XmlNode In ViewNode("Dimensions").ChildNodes
+                mvarDimensions.Add(oNode.Attributes("name").Value)
+            Next
+        End If
+        If ViewNode("Measures") IsNot Nothing Then
+            For Each oNode As Xml.XmlNode In ViewNode("Measures").ChildNodes
+                mvarMeasures.Add(oNode.Attributes("Uniquename").Value)
+            Next
+        End If
+    End Sub
 #End Region
 
 

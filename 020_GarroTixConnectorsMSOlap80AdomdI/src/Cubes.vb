@@ -255,7 +255,7 @@ Public Class Cubes
             Catch ex As Exception
                 ' Any exception from the server path is logged here, and the property then yields
                 ' Nothing.
-                GarroTix.Orion.Utility.E(ex)
+                GarroTix.Utility.Ostalo.E(ex)
             End Try
             Return Nothing
         End Get

@@ -495,7 +495,7 @@ Public Class Database
 	Public Function SetCurrentDatabaseConnectString() As String
 		Dim Result As String = ""
 
-		Dim TempConnectionParams As Hashtable = GarroTix.Strings.StringHelper.ParseConnectionString(Server.ActiveConnectionString)
+		Dim TempConnectionParams As Hashtable = Session.ConnectStringBuilder.ParseConnectionString(Server.ActiveConnectionString)
 		' Keys are compared case-insensitively, so any spelling of Initial Catalog from the
 		' server is dropped. The other pairs come out in Hashtable order, not source order.
 		' For example, "Data Source=srv;Initial Catalog=Other" becomes "Data

@@ -177,7 +177,7 @@ Public Class Databases
 
           End If
           If MyDataSet Is Nothing Then
-            GarroTix.Orion.Utility.E(New Exception("Can't get database schema."))
+            GarroTix.Utility.Ostalo.E(New Exception("Can't get database schema."))
             Return Nothing
           End If
 
@@ -213,7 +213,7 @@ Public Class Databases
 
         Catch ex As Exception
           ' Errors are reported through Utility.E and return Nothing instead of propagating.
-          GarroTix.Orion.Utility.E(ex)
+          GarroTix.Utility.Ostalo.E(ex)
           Return Nothing
 
         End Try

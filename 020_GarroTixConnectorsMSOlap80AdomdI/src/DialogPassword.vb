@@ -154,13 +154,13 @@ Public Class DialogPassword
                 Select Case mvarSelectedLanguage
                     Case Constants.LanguageEnum.English
                         mvarCulture = CultureInfo.CreateSpecificCulture("")
-                    Case Constants.LanguageEnum.Francuski
+                    Case Constants.LanguageEnum.French
                         mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case Constants.LanguageEnum.Hrvatski
+                    Case Constants.LanguageEnum.Croatian
                         mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
                     Case Constants.LanguageEnum.Spanish
                         mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
-                    Case Constants.LanguageEnum.Deutsch
+                    Case Constants.LanguageEnum.German
                         mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
                 End Select
             End If

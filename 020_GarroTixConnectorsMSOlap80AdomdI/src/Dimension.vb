@@ -322,7 +322,7 @@ Public Class Dimension
                             End If
                         Next
                         Return myFlag
-                    Case OlapServerType.XMLA_MSOLAP_2005
+                    Case OlapServerType.MSOLAPServer_2005
                         Dim myFlag As Boolean = False
                         For Each MyHeirarchy As Heirarchy In Me.Heirarchies
                             If myFlag Then           'Found true hierarchy
@@ -342,7 +342,7 @@ Public Class Dimension
                             End If
                         Next
                         Return myFlag
-                    Case OlapServerType.XMLA_MSOLAP_2008
+                    Case OlapServerType.MSOLAPServer_2008
                         Dim myFlag As Boolean = False
                         For Each MyHeirarchy As Heirarchy In Me.Heirarchies
                             If myFlag Then           'Found true hierarchy
@@ -918,7 +918,7 @@ Public Class Dimension
                     ' "...". For example, a 620-character description shows its first 500
                     ' characters plus "...".
                     If Description.Length > 500 Then
-                        mvarShortTooltip += Description.Substring(0, Math.Min(500, Description.Length)) & "..."
+                        mvarShortTooltip += Description.Substring(0, System.Math.Min(500, Description.Length)) & "..."
                     Else
                         mvarShortTooltip += Description
                     End If

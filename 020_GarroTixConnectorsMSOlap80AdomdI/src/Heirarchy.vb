@@ -120,7 +120,7 @@ Public Class Heirarchy
             mvarIncluded = value
         End Set
     End Property
-    Public ReadOnly Property Heirarchy() As Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return Me
         End Get
@@ -1110,7 +1110,7 @@ Public Class Heirarchy
                 Select Case mvarSelectedLanguage
                     Case LanguageEnum.English
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.Croatia
+                    Case LanguageEnum.Croatian
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
                     Case LanguageEnum.French
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
@@ -1178,7 +1178,7 @@ Public Class Heirarchy
                     ' Descriptions longer than 500 characters are cut to 500 and followed by
                     ' "...", so a 620-character description shows its first 500 characters.
                     If Description.Length > 500 Then
-                        mvarShortTooltip &= Description.Substring(0, Math.Min(500, Description.Length)) & "..."
+                        mvarShortTooltip &= Description.Substring(0, System.Math.Min(500, Description.Length)) & "..."
                     Else
                         mvarShortTooltip &= Description
                     End If

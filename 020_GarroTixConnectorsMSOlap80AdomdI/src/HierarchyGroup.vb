@@ -80,7 +80,7 @@ Public Class HierarchyGroup
 Public Sub ResetLocalization() Implements ILocalization.ResetLocalization
 End Sub
 
-Private mvarSelectedLanguage As C.LanguageEnum = C.LanguageEnum.Default_Language
+Private mvarSelectedLanguage As C.LanguageEnum = C.LanguageEnum.[Default]
 ''' <summary>
 ''' The setter acts only when the value changes. The field starts at Default_Language, so
 ''' assigning Default_Language first leaves mvarCulture as Nothing.
@@ -103,9 +103,9 @@ Public Property SelectedLanguage As C.LanguageEnum
 					mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
 				Case C.LanguageEnum.Croatian
 					mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-				Case C.LanguageEnum.France
+				Case C.LanguageEnum.French
 					mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-				Case C.LanguageEnum.Deutch
+				Case C.LanguageEnum.German
 					mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("de-DE")
 				Case C.LanguageEnum.Spanish
 					mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")

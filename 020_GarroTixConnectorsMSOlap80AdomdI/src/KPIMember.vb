@@ -147,7 +147,7 @@ Public Class KPIMember
     ''' Hierarchy), so two reads never return the same instance. Name "Sales Goal" gives
     ''' "[KPIMember - Sales Goal]" for the dimension and the hierarchy names and unique names.
     ''' </summary>
-    Public ReadOnly Property Heirarchy() As Hierarchy Implements IHierarchy.Hierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
         Get
             Dim MClient As New Client
             Dim MServer As New Server(MClient, "KPIMember", "KPIMember", "KPIMember", "KPIMember", Date.Now, "", OlapOriginTypeEnum.None, "", "", "", "")
@@ -158,7 +158,7 @@ Public Class KPIMember
             MDimension.Name = String.Format("[KPIMember - {0}]", Name)
             MDimension.UniqueName = String.Format("[KPIMember - {0}]", Name)
 
-            Dim MHierarchy As New Hierarchy(MDimension)
+            Dim MHierarchy As New Heirarchy(MDimension)
             MHierarchy.Name = String.Format("[KPIMember - {0}]", Name)
             MHierarchy.UniqueName = String.Format("[KPIMember - {0}]", Name)
 

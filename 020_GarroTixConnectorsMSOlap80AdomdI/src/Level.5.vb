@@ -278,7 +278,7 @@ Partial Public Class Level
     ''' Nothing, an empty set or a Nothing first condition returns an empty collection without
     ''' touching SearchMDX.
     ''' </summary>
-    Public Function GetMembersByFilter(ByRef MySearchConditions As LevelSearchConditions, Optional ByVal MyInludeMemberProperties As Boolean = True, Optional ByVal MatchCase As Boolean = False, Optional ByVal IsItHierarchy As Boolean = False) As Members Implements IHierarchy.GetMembersByFilter
+    Public Function GetMembersByFilter(ByRef MySearchConditions As LevelSearchConditions, Optional ByVal MyInludeMemberProperties As Boolean = True, Optional ByVal MatchCase As Boolean = False, Optional ByVal IsItHierarchy As Boolean = False) As Members
         '----------------------------------------------------------------
         '- If search type = memberfilters then we had to create a member 
         '-    filter.
@@ -323,7 +323,7 @@ Partial Public Class Level
         '-----------------------------------------------
         If MyFirstCondition.OperatorType = SearchOperatorTypeEnum.OperatorNone Then
             Select Case MyFirstCondition.ConditionType
-                Case SearchConditionTypeEnum.FirstX
+                Case SearchConditionTypeEnum.First
                     MyRet = GetMembersByFirstX(MyFirstCondition.MaxCount)
                     ' SearchMDX records HEAD text describing the request and is not executed.
                     ' The members come from a positional fetch on this level, while the text
@@ -338,7 +338,7 @@ Partial Public Class Level
                     MyFirstCondition.MaxCount.ToString & vbCrLf & _
                     ")"
                     Return MyRet
-                Case SearchConditionTypeEnum.LastX
+                Case SearchConditionTypeEnum.Last
                     MyRet = GetMembersByLastX(MyFirstCondition.MaxCount)
                     ' TAIL counterpart of the FirstX text; recorded only, the members come
                     ' from the positional last-N fetch.
@@ -385,7 +385,7 @@ Partial Public Class Level
                                     Optional ByVal MyInludeMemberProperties As Boolean = True, _
                                     Optional ByVal MatchCase As Boolean = False, _
                                     Optional ByVal IsItHierarchy As Boolean = False, _
-                                    Optional myH As Hierarchy = Nothing) As Members
+                                    Optional myH As Heirarchy = Nothing) As Members
         '---------------------------------------------------
         '- If get lots of members, start close here
         '---------------------------------------------------
@@ -437,7 +437,7 @@ Partial Public Class Level
             '-----------------------------------------------
             If MyFirstCondition.OperatorType = SearchOperatorTypeEnum.OperatorNone Then
                 Select Case MyFirstCondition.ConditionType
-                    Case SearchConditionTypeEnum.FirstX
+                    Case SearchConditionTypeEnum.First
                         MyRet = LevelSearch.SearchHeirarchyFirstX(MySearchConditions, MatchCase)
                         SearchMDX = "HEAD" & vbCrLf & _
                         "(" & vbCrLf & _
@@ -448,7 +448,7 @@ Partial Public Class Level
                         MyFirstCondition.MaxCount.ToString & vbCrLf & _
                         ")"
                         Return MyRet
-                    Case SearchConditionTypeEnum.LastX
+                    Case SearchConditionTypeEnum.Last
                         MyRet = LevelSearch.SearchHeirarchyLastX(MySearchConditions, MatchCase)
                         SearchMDX = "TAIL" & vbCrLf & _
                         "(" & vbCrLf & _

@@ -97,7 +97,7 @@ Partial Public Class Level
                                 If Not IsDBNull(MemberRow("EXPRESSION")) Then
                                     ' The expression is passed through OptimizeMdxCommand and
                                     ' CR/LF pairs are removed, leaving it on one line.
-                                    mvarMember.MemberExpression = Replace(OptimizeMdxCommand(MemberRow("EXPRESSION")), vbCrLf, "")
+                                    mvarMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(MemberRow("EXPRESSION")), vbCrLf, "")
                                 End If
                             Catch exSrv1 As Exception
                             End Try
@@ -208,7 +208,7 @@ Partial Public Class Level
                         ' IS_DATAMEMBER column stops the whole loop, and the rows already read
                         ' stay added.
                         If IsDBNull(MemberRow("EXPRESSION")) = False Then
-                            mvarMember.MemberExpression = Replace(OptimizeMdxCommand(MemberRow("EXPRESSION")), vbCrLf, "")
+                            mvarMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(MemberRow("EXPRESSION")), vbCrLf, "")
                         End If
 
                         If IsDBNull(MemberRow("MEMBER_KEY")) = False Then
@@ -296,7 +296,7 @@ Partial Public Class Level
                     ' by "...". An 800-character description shows 500 characters plus the
                     ' dots.
                     If Description.Length > 500 Then
-                        mvarShortTooltip = mvarShortTooltip & Description.Substring(0, Math.Min(500, Description.Length)) & "..."
+                        mvarShortTooltip = mvarShortTooltip & Description.Substring(0, System.Math.Min(500, Description.Length)) & "..."
                     Else
                         mvarShortTooltip = mvarShortTooltip & Description
                     End If

@@ -22,8 +22,8 @@ Partial Public Class Level
     Private mvarIsVisble As Boolean
 
     Private mvarAttributeHeirarchyName As String
-    Private mvarHeirarchy As Primary.Hierarchy
-    Private mvarAttributeHeirarchy As Primary.Hierarchy
+    Private mvarHeirarchy As Heirarchy
+    Private mvarAttributeHeirarchy As Heirarchy
 
     Private mvarLevelProperties As LevelProperties
     Private mvarMembers As Members
@@ -40,7 +40,7 @@ Partial Public Class Level
     Private mvarSelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = 0
     Private mvarCulture As Globalization.CultureInfo
 
-    Public Sub New(ByRef MyHeirarchy As Primary.Hierarchy)
+    Public Sub New(ByRef MyHeirarchy As Heirarchy)
 
         mvarHeirarchy = MyHeirarchy
         mvarOlapType = OlapType.Level
@@ -66,7 +66,7 @@ Partial Public Class Level
         initializeLevels()
     End Sub
 
-    Public Sub New(ByRef MyHeirarchy As Primary.Hierarchy, ByVal MyName As String, ByVal MyUniqueName As String)
+    Public Sub New(ByRef MyHeirarchy As Heirarchy, ByVal MyName As String, ByVal MyUniqueName As String)
         ' The chained constructor does the common setup first, and only then are the name and
         ' unique name assigned.
         Me.New(MyHeirarchy)
@@ -141,7 +141,7 @@ Partial Public Class Level
 
         My.Resources.CubePlayerLocalization.Culture = mvarCulture
     End Sub
-    Public Property IsIncluded() As Boolean Implements IHierarchy.IsIncluded
+    Public Property IsIncluded() As Boolean
         Get
             Return mvarIncluded
         End Get
@@ -149,7 +149,7 @@ Partial Public Class Level
             mvarIncluded = Value
         End Set
     End Property
-    Public Property IsVisble() As Boolean Implements IHierarchy.IsVisble
+    Public Property IsVisble() As Boolean
         Get
             Return mvarIsVisble
         End Get
@@ -158,19 +158,19 @@ Partial Public Class Level
         End Set
     End Property
 
-    Public ReadOnly Property DimensionUniqueName() As String Implements IHierarchy.DimensionUniqueName
+    Public ReadOnly Property DimensionUniqueName() As String
         Get
             Return Heirarchy.Dimension.UniqueName
         End Get
     End Property
 
-    Public ReadOnly Property HierarchyUniqueName() As String Implements IHierarchy.HierarchyUniqueName
+    Public ReadOnly Property HierarchyUniqueName() As String
         Get
             Return Heirarchy.UniqueName
         End Get
     End Property
 
-    Public ReadOnly Property HierarchyDefaultMember() As String Implements IHierarchy.HierarchyDefaultMember
+    Public ReadOnly Property HierarchyDefaultMember() As String
         Get
             Return Heirarchy.DefaultMember
         End Get
@@ -185,7 +185,7 @@ Partial Public Class Level
     ''' hierarchy name. A failed lookup yields Nothing and is not cached, so it is retried on
     ''' the next access.
     ''' </summary>
-    Public ReadOnly Property AttributeHeirarchy() As Primary.Hierarchy
+    Public ReadOnly Property AttributeHeirarchy() As Heirarchy
         Get
             If Not mvarAttributeHeirarchy Is Nothing Then
                 Return mvarAttributeHeirarchy
@@ -201,7 +201,7 @@ Partial Public Class Level
             Return mvarAttributeHeirarchy
         End Get
     End Property
-    Public Property AttributeHeirarchyName() As String Implements IHierarchy.AttributeHeirarchyName
+    Public Property AttributeHeirarchyName() As String
         Get
             ' This getter never returns Nothing. Callers may compare the result with "".
             If mvarAttributeHeirarchyName Is Nothing Then
@@ -518,7 +518,7 @@ Partial Public Class Level
     ''' </summary>
     Public ReadOnly Property Members() As Members
         Get
-            Dim m As Members = Nothing
+            Dim m As Members = mvarMembers
             Dim l As Integer
             Dim sc As LevelSearchCondition
             Dim scs As LevelSearchConditions
@@ -604,43 +604,43 @@ Partial Public Class Level
         End Get
     End Property
 
-    Public ReadOnly Property Heirarchy() As Primary.Hierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarHeirarchy
         End Get
     End Property
 
 
-    Public ReadOnly Property Dimension() As Primary.Dimension
+    Public ReadOnly Property Dimension() As Dimension
         Get
             Return mvarHeirarchy.Dimension
         End Get
     End Property
 
-    Public ReadOnly Property Cube() As Primary.Cube
+    Public ReadOnly Property Cube() As Cube
         Get
             Return mvarHeirarchy.Cube
         End Get
     End Property
 
-    Public ReadOnly Property Database() As Primary.Database
+    Public ReadOnly Property Database() As Database
         Get
             Return mvarHeirarchy.Database
         End Get
     End Property
 
-    Public ReadOnly Property Server() As Primary.Server
+    Public ReadOnly Property Server() As Server
         Get
             Return mvarHeirarchy.Server
         End Get
     End Property
 
-    Public ReadOnly Property Client() As Primary.Client
+    Public ReadOnly Property Client() As Client
         Get
             Return mvarHeirarchy.Client
         End Get
     End Property
-    Public Property OlapType() As OlapType Implements IHierarchy.OlapType
+    Public Property OlapType() As OlapType
         Get
             Return mvarOlapType
         End Get

@@ -62,7 +62,7 @@ Public Class LevelProperty
     ''' <remarks>
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
-    Public ReadOnly Property Heirarchy() As Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarLevel.Heirarchy
         End Get

@@ -143,14 +143,14 @@ Public Class LevelSearch
 
                         'For first condition only return OperatorTypeEnum.Unlimited
                         Select Case SearchConditions.Item(i).OperatorType
-                            Case SearchOperatorTypeEnum.Unlimited
-                            Case SearchOperatorTypeEnum.And_
+                            Case SearchOperatorTypeEnum.OperatorNone
+                            Case SearchOperatorTypeEnum.OperatorAnd
                                 LevelName = LevelName & " AND" & vbCrLf
-                            Case SearchOperatorTypeEnum.Or_
+                            Case SearchOperatorTypeEnum.OperatorOr
                                 LevelName = LevelName & "OR" & vbCrLf
-                            Case SearchOperatorTypeEnum.AndNot
+                            Case SearchOperatorTypeEnum.OperatorAndNot
                                 LevelName = LevelName & "AND NOT" & vbCrLf
-                            Case SearchOperatorTypeEnum.OrNot
+                            Case SearchOperatorTypeEnum.OperatorOrNot
                                 LevelName = LevelName & "OR NOT" & vbCrLf
                         End Select
                     End If
@@ -204,7 +204,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             If Not bolIsMultipleSearchValues Then
                                 LevelName = LevelName & CaseLeftDelim
                                 LevelName = LevelName & "Left" & vbCrLf
@@ -262,7 +262,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             If Not bolIsMultipleSearchValues Then
                                 LevelName = LevelName & CaseLeftDelim
                                 LevelName = LevelName & "Right" & vbCrLf
@@ -378,21 +378,21 @@ Public Class LevelSearch
                         ' The comparison conditions never use the Lcase wrapping, so MatchCase
                         ' has no effect on them. The value is always written as a quoted
                         ' string literal.
-                        Case SearchConditionTypeEnum.LessThan
+                        Case SearchConditionTypeEnum.Smaller
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
                             LevelName = LevelName & "<"
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.LessThanOrEqualTo
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
                             LevelName = LevelName & "<="
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.GreaterThan
+                        Case SearchConditionTypeEnum.Greater
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
@@ -414,13 +414,13 @@ Public Class LevelSearch
 
                         Select Case mbrpropsearchcond.OperatorType
 
-                            Case SearchOperatorTypeEnum.Unlimited, SearchOperatorTypeEnum.And_
+                            Case SearchOperatorTypeEnum.OperatorNone, SearchOperatorTypeEnum.OperatorAnd
                                 LevelName = LevelName & "AND" & vbCrLf
-                            Case SearchOperatorTypeEnum.Or_
+                            Case SearchOperatorTypeEnum.OperatorOr
                                 LevelName = LevelName & "OR" & vbCrLf
-                            Case SearchOperatorTypeEnum.AndNot
+                            Case SearchOperatorTypeEnum.OperatorAndNot
                                 LevelName = LevelName & "AND NOT" & vbCrLf
-                            Case SearchOperatorTypeEnum.OrNot
+                            Case SearchOperatorTypeEnum.OperatorOrNot
                                 LevelName = LevelName & "OR NOT" & vbCrLf
 
                         End Select
@@ -435,7 +435,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & "="
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                            Case SearchConditionTypeEnum.Left
+                            Case SearchConditionTypeEnum.BeginsWith
                                 LevelName = LevelName & "Left" & vbCrLf
                                 LevelName = LevelName & "(" & vbCrLf
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
@@ -448,7 +448,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & "=" & vbCrLf
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                            Case SearchConditionTypeEnum.Right
+                            Case SearchConditionTypeEnum.EndsWith
                                 LevelName = LevelName & "Right" & vbCrLf
                                 LevelName = LevelName & "(" & vbCrLf
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
@@ -473,7 +473,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & ")" & vbCrLf
                                 LevelName = LevelName & "> 0" & vbCrLf
 
-                            Case SearchConditionTypeEnum.LessThan
+                            Case SearchConditionTypeEnum.Smaller
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                 LevelName = LevelName & ".CurrentMember."
                                 LevelName = LevelName & "Properties" & "("
@@ -481,7 +481,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & "<"
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                            Case SearchConditionTypeEnum.LessThanOrEqualTo
+                            Case SearchConditionTypeEnum.SmallerOrEqual
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                 LevelName = LevelName & ".CurrentMember."
                                 LevelName = LevelName & "Properties" & "("
@@ -489,7 +489,7 @@ Public Class LevelSearch
                                 LevelName = LevelName & "<="
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                            Case SearchConditionTypeEnum.GreaterThan
+                            Case SearchConditionTypeEnum.Greater
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                 LevelName = LevelName & ".CurrentMember."
                                 LevelName = LevelName & "Properties" & "("
@@ -721,14 +721,14 @@ Public Class LevelSearch
 
                         'For first condition only return OperatorTypeEnum.Unlimited
                         Select Case SearchConditions.Item(i).OperatorType
-                            Case SearchOperatorTypeEnum.Unlimited
-                            Case SearchOperatorTypeEnum.And_
+                            Case SearchOperatorTypeEnum.OperatorNone
+                            Case SearchOperatorTypeEnum.OperatorAnd
                                 MemberName = MemberName & "AND" & vbCrLf
-                            Case SearchOperatorTypeEnum.Or_
+                            Case SearchOperatorTypeEnum.OperatorOr
                                 MemberName = MemberName & "OR" & vbCrLf
-                            Case SearchOperatorTypeEnum.AndNot
+                            Case SearchOperatorTypeEnum.OperatorAndNot
                                 MemberName = MemberName & "AND NOT" & vbCrLf
-                            Case SearchOperatorTypeEnum.OrNot
+                            Case SearchOperatorTypeEnum.OperatorOrNot
                                 MemberName = MemberName & "OR NOT" & vbCrLf
                         End Select
                     End If
@@ -778,7 +778,7 @@ Public Class LevelSearch
                                 MemberName = MemberName & ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             If Not bolIsMultipleSearchValues Then
                                 MemberName = MemberName & CaseLeftDelim
                                 MemberName = MemberName & "Left" & vbCrLf
@@ -833,7 +833,7 @@ Public Class LevelSearch
                                 MemberName = MemberName & ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             If Not bolIsMultipleSearchValues Then
                                 MemberName = MemberName & CaseLeftDelim
                                 MemberName = MemberName & "Right" & vbCrLf
@@ -962,21 +962,21 @@ Public Class LevelSearch
                                 MemberName = MemberName & ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.LessThan
+                        Case SearchConditionTypeEnum.Smaller
                             MemberName = MemberName & SearchHeirarchyName
                             MemberName = MemberName & ".CurrentMember."
                             MemberName = MemberName & SearchConditions.Item(i).PropertyName
                             MemberName = MemberName & "<"
                             MemberName = MemberName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.LessThanOrEqualTo
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             MemberName = MemberName & SearchHeirarchyName
                             MemberName = MemberName & ".CurrentMember."
                             MemberName = MemberName & SearchConditions.Item(i).PropertyName
                             MemberName = MemberName & "<="
                             MemberName = MemberName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.GreaterThan
+                        Case SearchConditionTypeEnum.Greater
                             MemberName = MemberName & SearchHeirarchyName
                             MemberName = MemberName & ".CurrentMember."
                             MemberName = MemberName & SearchConditions.Item(i).PropertyName
@@ -993,13 +993,13 @@ Public Class LevelSearch
 
                             Select Case .OperatorType
 
-                                Case SearchOperatorTypeEnum.Unlimited, SearchOperatorTypeEnum.And_
+                                Case SearchOperatorTypeEnum.OperatorNone, SearchOperatorTypeEnum.OperatorAnd
                                     MemberName = MemberName & "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.Or_
+                                Case SearchOperatorTypeEnum.OperatorOr
                                     MemberName = MemberName & "OR" & vbCrLf
-                                Case SearchOperatorTypeEnum.AndNot
+                                Case SearchOperatorTypeEnum.OperatorAndNot
                                     MemberName = MemberName & "AND NOT" & vbCrLf
-                                Case SearchOperatorTypeEnum.OrNot
+                                Case SearchOperatorTypeEnum.OperatorOrNot
                                     MemberName = MemberName & "OR NOT" & vbCrLf
 
                             End Select
@@ -1015,7 +1015,7 @@ Public Class LevelSearch
                                     MemberName = MemberName & "="
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Left
+                                Case SearchConditionTypeEnum.BeginsWith
                                     MemberName = MemberName & "Left" & vbCrLf
                                     MemberName = MemberName & "(" & vbCrLf
                                     MemberName = MemberName & SearchHeirarchyName
@@ -1029,7 +1029,7 @@ Public Class LevelSearch
                                     MemberName = MemberName & "=" & vbCrLf
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Right
+                                Case SearchConditionTypeEnum.EndsWith
                                     MemberName = MemberName & "Right" & vbCrLf
                                     MemberName = MemberName & "(" & vbCrLf
                                     MemberName = MemberName & SearchHeirarchyName
@@ -1057,7 +1057,7 @@ Public Class LevelSearch
                                     MemberName = MemberName & ")" & vbCrLf
                                     MemberName = MemberName & "> 0" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessThan
+                                Case SearchConditionTypeEnum.Smaller
                                     MemberName = MemberName & SearchHeirarchyName
                                     MemberName = MemberName & ".CurrentMember."
                                     MemberName = MemberName & "Properties" & "("
@@ -1066,7 +1066,7 @@ Public Class LevelSearch
                                     MemberName = MemberName & "<"
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessThanOrEqualTo
+                                Case SearchConditionTypeEnum.SmallerOrEqual
                                     MemberName = MemberName & SearchHeirarchyName
                                     MemberName = MemberName & ".CurrentMember."
                                     MemberName = MemberName & "Properties" & "("
@@ -1075,7 +1075,7 @@ Public Class LevelSearch
                                     MemberName = MemberName & "<="
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.GreaterThan
+                                Case SearchConditionTypeEnum.Greater
                                     MemberName = MemberName & SearchHeirarchyName
                                     MemberName = MemberName & ".CurrentMember."
                                     MemberName = MemberName & "Properties" & "("
@@ -1514,14 +1514,14 @@ Public Class LevelSearch
 
                     'For first condition only return OperatorTypeEnum.Unlimited
                     Select Case SearchConditions.Item(i).OperatorType
-                        Case SearchOperatorTypeEnum.Unlimited
-                        Case SearchOperatorTypeEnum.And_
+                        Case SearchOperatorTypeEnum.OperatorNone
+                        Case SearchOperatorTypeEnum.OperatorAnd
                             LevelName = LevelName & "AND" & vbCrLf
-                        Case SearchOperatorTypeEnum.Or_
+                        Case SearchOperatorTypeEnum.OperatorOr
                             LevelName = LevelName & "OR" & vbCrLf
-                        Case SearchOperatorTypeEnum.AndNot
+                        Case SearchOperatorTypeEnum.OperatorAndNot
                             LevelName = LevelName & "AND NOT" & vbCrLf
-                        Case SearchOperatorTypeEnum.OrNot
+                        Case SearchOperatorTypeEnum.OperatorOrNot
                             LevelName = LevelName & "OR NOT" & vbCrLf
                     End Select
 
@@ -1537,7 +1537,7 @@ Public Class LevelSearch
                             LevelName = LevelName & "="
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             LevelName = LevelName & "Left" & vbCrLf
                             LevelName = LevelName & "(" & vbCrLf
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
@@ -1550,7 +1550,7 @@ Public Class LevelSearch
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """" & vbCrLf
 
 
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             LevelName = LevelName & "Right" & vbCrLf
                             LevelName = LevelName & "(" & vbCrLf
                             ' Right and Contains take the hierarchy from this condition's own
@@ -1575,21 +1575,21 @@ Public Class LevelSearch
                             LevelName = LevelName & ")" & vbCrLf
                             LevelName = LevelName & "> 0" & vbCrLf
 
-                        Case SearchConditionTypeEnum.LessThan
+                        Case SearchConditionTypeEnum.Smaller
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
                             LevelName = LevelName & "<"
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.LessThanOrEqualTo
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
                             LevelName = LevelName & "<="
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.GreaterThan
+                        Case SearchConditionTypeEnum.Greater
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
@@ -1611,13 +1611,13 @@ Public Class LevelSearch
 
                             Select Case mbrpropsearchcond.OperatorType
 
-                                Case SearchOperatorTypeEnum.Unlimited, SearchOperatorTypeEnum.And_
+                                Case SearchOperatorTypeEnum.OperatorNone, SearchOperatorTypeEnum.OperatorAnd
                                     LevelName = LevelName & "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.Or_
+                                Case SearchOperatorTypeEnum.OperatorOr
                                     LevelName = LevelName & "OR" & vbCrLf
-                                Case SearchOperatorTypeEnum.AndNot
+                                Case SearchOperatorTypeEnum.OperatorAndNot
                                     LevelName = LevelName & "AND NOT" & vbCrLf
-                                Case SearchOperatorTypeEnum.OrNot
+                                Case SearchOperatorTypeEnum.OperatorOrNot
                                     LevelName = LevelName & "OR NOT" & vbCrLf
 
                             End Select
@@ -1633,7 +1633,7 @@ Public Class LevelSearch
                                     LevelName = LevelName & "="
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Left
+                                Case SearchConditionTypeEnum.BeginsWith
                                     LevelName = LevelName & "Left" & vbCrLf
                                     LevelName = LevelName & "(" & vbCrLf
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
@@ -1647,7 +1647,7 @@ Public Class LevelSearch
                                     LevelName = LevelName & "=" & vbCrLf
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Right
+                                Case SearchConditionTypeEnum.EndsWith
                                     LevelName = LevelName & "Right" & vbCrLf
                                     LevelName = LevelName & "(" & vbCrLf
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
@@ -1674,7 +1674,7 @@ Public Class LevelSearch
                                     LevelName = LevelName & ")" & vbCrLf
                                     LevelName = LevelName & "> 0" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessThan
+                                Case SearchConditionTypeEnum.Smaller
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                     LevelName = LevelName & ".CurrentMember."
                                     LevelName = LevelName & "Properties" & "("
@@ -1683,7 +1683,7 @@ Public Class LevelSearch
                                     LevelName = LevelName & "<"
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessThanOrEqualTo
+                                Case SearchConditionTypeEnum.SmallerOrEqual
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                     LevelName = LevelName & ".CurrentMember."
                                     LevelName = LevelName & "Properties" & "("
@@ -1692,7 +1692,7 @@ Public Class LevelSearch
                                     LevelName = LevelName & "<="
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.GreaterThan
+                                Case SearchConditionTypeEnum.Greater
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                     LevelName = LevelName & ".CurrentMember."
                                     LevelName = LevelName & "Properties" & "("

@@ -54,7 +54,7 @@ Public Class LocalCalculatedMember
             ' Expressions over 500 characters are cut to their first 500 and marked with
             ' "...".
             If Expression.Length > 500 Then
-                mvarShortTooltip &= Expression.Substring(0, Math.Min(500, Expression.Length)) & "..."
+                mvarShortTooltip &= Expression.Substring(0, System.Math.Min(500, Expression.Length)) & "..."
             Else
                 mvarShortTooltip &= Expression
             End If
@@ -64,7 +64,7 @@ Public Class LocalCalculatedMember
 
 #Region " Properties "
 
-    Public Property IsIncluded() As Boolean Implements IHierarchy.IsIncluded
+    Public Property IsIncluded() As Boolean
         Get
             Return mvarIncluded
         End Get
@@ -73,7 +73,7 @@ Public Class LocalCalculatedMember
         End Set
     End Property
 
-    Public Property IsVisible() As Boolean Implements IHierarchy.IsVisible
+    Public Property IsVisible() As Boolean
         Get
             Return mvarVisible
         End Get
@@ -106,7 +106,7 @@ Public Class LocalCalculatedMember
         End Get
     End Property
 
-    Public Property Expression() As String Implements IHierarchy.Expression
+    Public Property Expression() As String
         Get
             ' The setter accepts Nothing. The getter turns it into an empty string so Length
             ' and comparisons never see Nothing.
@@ -160,7 +160,7 @@ Public Class LocalCalculatedMember
         End Get
     End Property
 
-    Public ReadOnly Property Heirarchy() As Hierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarParentMember.Heirarchy
         End Get
@@ -277,7 +277,7 @@ Public Class LocalCalculatedMember
                     ' expression text.
                     mvarShortTooltip &= My.Resources.CubePlayerLocalization.Z00001_EXPRESSION & vbNewLine & "-----------------" & vbNewLine
                     If Expression.Length > 500 Then
-                        mvarShortTooltip &= Expression.Substring(0, Math.Min(100, Expression.Length)) & "..."
+                        mvarShortTooltip &= Expression.Substring(0, System.Math.Min(100, Expression.Length)) & "..."
                     Else
                         mvarShortTooltip &= Expression
                     End If
@@ -365,7 +365,7 @@ Public Class LocalCalculatedSet
     Implements ILocalization
 
 #Region "Declarations"
-    Private mvarHeirarchy As Hierarchy
+    Private mvarHeirarchy As Heirarchy
     Private mvarExpression As String
     Private mvarIsItDesignerLocalObject As Boolean = False
     Private mvarIsItMasterCatalogObject As Boolean = False
@@ -376,7 +376,7 @@ Public Class LocalCalculatedSet
 #End Region 'Declarations
 
 #Region "Methods "
-    Public Sub New(ByRef MyHeirarchy As Hierarchy)
+    Public Sub New(ByRef MyHeirarchy As Heirarchy)
         MyBase.New()
         mvarHeirarchy = MyHeirarchy
         mvarExpression = String.Empty
@@ -385,7 +385,7 @@ Public Class LocalCalculatedSet
 
 
 #Region " Properties "
-    Public Property IsIncluded() As Boolean Implements IHierarchy.IsIncluded
+    Public Property IsIncluded() As Boolean
         Get
             Return mvarIncluded
         End Get
@@ -394,7 +394,7 @@ Public Class LocalCalculatedSet
         End Set
     End Property
 
-    Public Property IsVisible() As Boolean Implements IHierarchy.IsVisible
+    Public Property IsVisible() As Boolean
         Get
             Return mvarVisible
         End Get
@@ -410,7 +410,7 @@ Public Class LocalCalculatedSet
         End Get
     End Property
 
-    Public Property Expression() As String Implements IHierarchy.Expression
+    Public Property Expression() As String
         Get
             If mvarExpression Is Nothing Then mvarExpression = ""
             Return mvarExpression
@@ -504,7 +504,7 @@ Public Class LocalCalculatedSet
         End Get
     End Property
 
-    Public ReadOnly Property Heirarchy() As Hierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarHeirarchy
         End Get
@@ -612,7 +612,7 @@ Public Class LocalCalculatedSet
             mvarShortTooltip &= "Hierarchy   : " & Me.Heirarchy.Name & vbNewLine
             mvarShortTooltip &= "Expression : " & vbNewLine
             If Expression.Length > 500 Then
-                mvarShortTooltip &= Expression.Substring(0, Math.Min(500, Expression.Length)) & "..."
+                mvarShortTooltip &= Expression.Substring(0, System.Math.Min(500, Expression.Length)) & "..."
             Else
                 mvarShortTooltip &= Expression
             End If

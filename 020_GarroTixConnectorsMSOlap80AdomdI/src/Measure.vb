@@ -17,6 +17,17 @@ Partial Public Class Measure
     Private mvarMeasureGroup As CPMeasureGroup
     Private mvarMeasureScope As MeasureScopeEnum
 
+    ''' <summary>
+    ''' A measure of a measure group: read from the server (Server scope) or defined by the user.
+    ''' </summary>
+    Public Sub New(ByRef MyMeasureGroup As CPMeasureGroup, ByVal MyMeasureScope As MeasureScopeEnum)
+        MyBase.New()
+        mvarMeasureGroup = MyMeasureGroup
+        mvarMeasureScope = MyMeasureScope
+        mvarIncluded = True
+        mvarVisible = True
+    End Sub
+
 
     Private mvarIsTemplate As Boolean
     Private mvarSolveOrder As String
@@ -372,7 +383,7 @@ Partial Public Class Measure
     End Property
 
 
-    Public Overrides ReadOnly Property ObjectType() As Constants.ObjectTypeEnum Implements IHierarchy.ObjectType
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum Implements IHierarchy.ObjectType
         Get
             Return ObjectTypeEnum.Measure
         End Get
@@ -423,7 +434,7 @@ Partial Public Class Measure
         End Get
     End Property
 
-    Public Overrides ReadOnly Property Heirarchy() As Hierarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy
         Get
             Return mvarMeasureGroup.Heirarchy
         End Get
@@ -627,7 +638,7 @@ Partial Public Class Measure
             ' Expressions longer than 500 characters are cut to their first 500 characters,
             ' followed by "...".
             If MemberExpression.Length > 500 Then
-                mvarShortTooltip = mvarShortTooltip & MemberExpression.Substring(0, Math.Min(500, MemberExpression.Length)) & "..."
+                mvarShortTooltip = mvarShortTooltip & MemberExpression.Substring(0, System.Math.Min(500, MemberExpression.Length)) & "..."
             Else
                 mvarShortTooltip = mvarShortTooltip & MemberExpression
 
@@ -674,15 +685,15 @@ Partial Public Class Measure
                 Select Case mvarSelectedLanguage
                     Case LanguageEnum.English
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.Hrvatski
+                    Case LanguageEnum.Croatian
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
                     Case LanguageEnum.French
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
 
-                    Case LanguageEnum.Espanol
+                    Case LanguageEnum.Spanish
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("es-ES")
 
-                    Case LanguageEnum.Deutsch
+                    Case LanguageEnum.German
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("de-DE")
                 End Select
             End If
@@ -770,7 +781,7 @@ Partial Public Class Measure
                     ' The expression is cut to 200 characters in this tooltip, compared with
                     ' 500 in ResetToolTip.
                     If MemberExpression.Length > 200 Then
-                        mvarShortTooltip = mvarShortTooltip & MemberExpression.Substring(0, Math.Min(200, MemberExpression.Length)) & "..."
+                        mvarShortTooltip = mvarShortTooltip & MemberExpression.Substring(0, System.Math.Min(200, MemberExpression.Length)) & "..."
                     Else
                         mvarShortTooltip = mvarShortTooltip & MemberExpression
 

@@ -151,7 +151,7 @@ Public Class Member
         lmn = lmn & "ON AXIS(1)" & "|"
         lmn = lmn & "FROM" & "|"
         lmn = lmn & "[" & Cube.Name & "]"
-        lmn = OptimizeMdxCommand(lmn)
+        lmn = CommonRoutines.OptimizeMdxCommand(lmn)
         Dim lCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
         Dim lErrorInfo As VirtualErrorInfoBase
         Dim lMember As Member
@@ -437,7 +437,7 @@ Public Class Member
                                     ' Line breaks are removed after OptimizeMdxCommand, so the
                                     ' stored expression is a single line. A DBNull expression
                                     ' leaves it Nothing, and the next check turns that into "".
-                                    lMember.MemberExpression = Replace(OptimizeMdxCommand(CStr(lLevel.Properties.Item(18).Value)), vbCrLf, "")
+                                    lMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(CStr(lLevel.Properties.Item(18).Value)), vbCrLf, "")
                                 End If
                                 If lMember.MemberExpression Is Nothing Then
                                     lMember.MemberExpression = ""
@@ -803,7 +803,7 @@ Public Class Member
             Return Nothing
         End Get
     End Property
-    Public ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
+    Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
         Get
             Return mvarLevel.Heirarchy
         End Get
@@ -959,7 +959,7 @@ Public Class Member
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
                     Case LanguageEnum.Croatian
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.Italian
+                    Case LanguageEnum.French
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
                     Case LanguageEnum.German
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("de-DE")
@@ -1202,7 +1202,7 @@ Public Class Member
                     If Not ServerType = OlapServerType.ORACLE Then
                         Try
                             If Not IsDBNull(lAdomdDataRow("EXPRESSION")) Then
-                                lMember.MemberExpression = Replace(OptimizeMdxCommand(CStr(lAdomdDataRow("EXPRESSION"))), vbCrLf, "")
+                                lMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(CStr(lAdomdDataRow("EXPRESSION"))), vbCrLf, "")
                             End If
                         Catch ex As Exception
                         End Try
@@ -1305,7 +1305,7 @@ Public Class Member
                         lMember.MemberDefault = False
                     End If
                     If Not IsDBNull(lAdomdDataRow("EXPRESSION")) Then
-                        lMember.MemberExpression = Replace(OptimizeMdxCommand(CStr(lAdomdDataRow("EXPRESSION"))), vbCrLf, "")
+                        lMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(CStr(lAdomdDataRow("EXPRESSION"))), vbCrLf, "")
                     End If
 
                     If Not IsDBNull(lAdomdDataRow("MEMBER_KEY")) Then
@@ -1416,7 +1416,7 @@ exitForm:
         End If
         If lMemberSearchCondition.OperatorType = SearchOperatorTypeEnum.OperatorNone Then
             Select Case lMemberSearchCondition.ConditionType
-                Case SearchConditionTypeEnum.Head
+                Case SearchConditionTypeEnum.First
                     lMembres = GetChildrenByFirstX(lMemberSearchCondition.MaxCount)
 
                     ' Head and Tail return here. Their SearchMDX text is built from the
@@ -1425,7 +1425,7 @@ exitForm:
                     ' HEAD({AddCalculatedMembers([X].CHILDREN)},10).
                     SearchMDX = "HEAD" & vbCrLf & "(" & vbCrLf & "{" & vbCrLf & "AddCalculatedMembers" & vbCrLf & "(" & vbCrLf & lMemberSearchCondition.StartMember.UniqueName & ".CHILDREN" & vbCrLf & ")" & vbCrLf & "}" & vbCrLf & "," & vbCrLf & lMemberSearchCondition.MaxCount.ToString & vbCrLf & ")"
                     Return lMembres
-                Case SearchConditionTypeEnum.Tail
+                Case SearchConditionTypeEnum.Last
                     lMembres = GetChildrenByLastX(lMemberSearchCondition.MaxCount)
 
                     SearchMDX = "TAIL" & vbCrLf & "(" & vbCrLf & "{" & vbCrLf & "AddCalculatedMembers" & vbCrLf & "(" & vbCrLf & lMemberSearchCondition.StartMember.UniqueName & ".CHILDREN" & vbCrLf & ")" & vbCrLf & "}" & vbCrLf & "," & vbCrLf & lMemberSearchCondition.MaxCount.ToString & vbCrLf & ")"
@@ -1884,7 +1884,7 @@ exitForm:
         lmn = lmn & "ON AXIS(1)" & "|"
         lmn = lmn & "FROM" & "|"
         lmn = lmn & "[" & Cube.Name & "]"
-        lmn = OptimizeMdxCommand(lmn)
+        lmn = CommonRoutines.OptimizeMdxCommand(lmn)
         Dim lCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
         Dim lErrorInfo As VirtualErrorInfoBase
         Dim lMember As Member

@@ -89,7 +89,7 @@ Public Class MemberSearch
             ' The container is created before the validity check, so invalid conditions give an
             ' empty collection rather than Nothing. Its level is StartMember.Level, even though
             ' the members added later may be built on another level.
-            Dim MyMembers As New Members(StartMember.Level)
+            Dim MyMembers As New Members(StartMember.Level, Nothing)
 
             'Check the selection conditions, in case they aren't complete
             If (Not (SearchConditions.IsValid)) Then
@@ -178,11 +178,11 @@ Public Class MemberSearch
                         ' Unlimited.
                         SearchMdx &= "," & vbCrLf
                         Select Case SearchConditions(i).OperatorType
-                            Case SearchOperatorTypeEnum.None : SearchMdx = SearchMdx
-                            Case SearchOperatorTypeEnum.[And] : SearchMdx &= " AND" & vbCrLf
-                            Case SearchOperatorTypeEnum.Or : SearchMdx &= " OR" & vbCrLf
-                            Case SearchOperatorTypeEnum.AndNot : SearchMdx &= "A ND NOT" & vbCrLf
-                            Case SearchOperatorTypeEnum.OrNot : SearchMdx &= " OR NOT" & vbCrLf
+                            Case SearchOperatorTypeEnum.OperatorNone : SearchMdx = SearchMdx
+                            Case SearchOperatorTypeEnum.OperatorAnd : SearchMdx &= " AND" & vbCrLf
+                            Case SearchOperatorTypeEnum.OperatorOr : SearchMdx &= " OR" & vbCrLf
+                            Case SearchOperatorTypeEnum.OperatorAndNot : SearchMdx &= "A ND NOT" & vbCrLf
+                            Case SearchOperatorTypeEnum.OperatorOrNot : SearchMdx &= " OR NOT" & vbCrLf
                         End Select
                     End If
 
@@ -191,7 +191,7 @@ Public Class MemberSearch
                     ' parentheses as the main condition.
                     SearchMdx &= vbCrLf & "(" & vbCrLf
                     Select Case SearchConditions(i).ConditionType
-                        Case SearchConditionTypeEnum.Equal
+                        Case SearchConditionTypeEnum.Equals
                             If Not isMultiple Then
                                 SearchMdx &= SearchThirtyHeadedMonster
                                 SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -226,7 +226,7 @@ Public Class MemberSearch
                                 SearchMdx &= ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             If Not isMultiple Then
                                 SearchMdx &= SearchThirtyHeadedMonster
                                 SearchMdx &= "Left" & vbCrLf
@@ -280,7 +280,7 @@ Public Class MemberSearch
 
                         ' Right(name, Len(value)) = value means "ends with". Example: "burg" gives
                         ' Right(name, 4) = "burg".
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             If Not isMultiple Then
                                 SearchMdx &= SearchThirtyHeadedMonster
                                 SearchMdx &= "Right" & vbCrLf
@@ -326,7 +326,7 @@ Public Class MemberSearch
                                 SearchMdx &= ")" & vbCrLf
                             End If
 
-                        Case SearchConditionTypeEnum.Includes
+                        Case SearchConditionTypeEnum.Contains
                             If Not isMultiple Then
                                 ' InStr returns the 1-based position of the value and 0 when it is
                                 ' not found, so "> 0" means "contains".
@@ -374,13 +374,13 @@ Public Class MemberSearch
                         ' Less, LessOrEqual and Greater always compare against a quoted literal.
                         ' They take no Lcase wrapping and no multi-value split, whatever MatchCase
                         ' or isMultiple say.
-                        Case SearchConditionTypeEnum.Less
+                        Case SearchConditionTypeEnum.Smaller
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(i).PropertyName & "<"
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.LessOrEqual
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(i).PropertyName & "<="
@@ -416,20 +416,20 @@ Public Class MemberSearch
                                 ' None is treated like AND here. Every property condition
                                 ' therefore starts with a connective word and needs an expression
                                 ' in front of it.
-                                Case SearchOperatorTypeEnum.None
+                                Case SearchOperatorTypeEnum.OperatorNone
                                     SearchMdx &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.[And]
+                                Case SearchOperatorTypeEnum.OperatorAnd
                                     SearchMdx &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.Or
+                                Case SearchOperatorTypeEnum.OperatorOr
                                     SearchMdx &= "OR" & vbCrLf
-                                Case SearchOperatorTypeEnum.AndNot
+                                Case SearchOperatorTypeEnum.OperatorAndNot
                                     SearchMdx &= "AND NOT" & vbCrLf
-                                Case SearchOperatorTypeEnum.OrNot
+                                Case SearchOperatorTypeEnum.OperatorOrNot
                                     SearchMdx &= "OR NOT" & vbCrLf
                             End Select
 
                             Select Case CurrentMemberPropertySearchCondition.ConditionType
-                                Case SearchConditionTypeEnum.Equal
+                                Case SearchConditionTypeEnum.Equals
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -441,7 +441,7 @@ Public Class MemberSearch
                                     SearchMdx &= "="
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Left
+                                Case SearchConditionTypeEnum.BeginsWith
                                     SearchMdx &= "Left" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -457,7 +457,7 @@ Public Class MemberSearch
                                     SearchMdx &= "=" & vbCrLf
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Right
+                                Case SearchConditionTypeEnum.EndsWith
                                     SearchMdx &= "Right" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -471,7 +471,7 @@ Public Class MemberSearch
                                     SearchMdx &= "=" & vbCrLf
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Includes
+                                Case SearchConditionTypeEnum.Contains
                                     SearchMdx &= "InStr" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -487,7 +487,7 @@ Public Class MemberSearch
                                     SearchMdx &= ")" & vbCrLf
                                     SearchMdx &= "> 0" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Less
+                                Case SearchConditionTypeEnum.Smaller
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -496,7 +496,7 @@ Public Class MemberSearch
                                     SearchMdx &= "<"
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessOrEqual
+                                Case SearchConditionTypeEnum.SmallerOrEqual
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -707,7 +707,7 @@ GET_OUT:
             'Get the start member for the search and create container
             'for the search results
             Dim StartMember As Member = SearchConditions(0).StartMember
-            Dim MyMembers As New Members(StartMember.Level)
+            Dim MyMembers As New Members(StartMember.Level, Nothing)
 
             'Check the selection conditions, in case they aren't complete
             If (Not (SearchConditions.IsValid)) Then
@@ -784,14 +784,14 @@ GET_OUT:
                     SearchMdx &= "," & vbCrLf
                     Select Case SearchConditions(lEnumScan).OperatorType
                         ' None writes no connective word after the comma.
-                        Case SearchOperatorTypeEnum.None
-                        Case SearchOperatorTypeEnum.[And]
+                        Case SearchOperatorTypeEnum.OperatorNone
+                        Case SearchOperatorTypeEnum.OperatorAnd
                             SearchMdx &= "AND" & vbCrLf
-                        Case SearchOperatorTypeEnum.Or
+                        Case SearchOperatorTypeEnum.OperatorOr
                             SearchMdx &= "OR" & vbCrLf
-                        Case SearchOperatorTypeEnum.AndNot
+                        Case SearchOperatorTypeEnum.OperatorAndNot
                             SearchMdx &= "AND NOT" & vbCrLf
-                        Case SearchOperatorTypeEnum.OrNot
+                        Case SearchOperatorTypeEnum.OperatorOrNot
                             SearchMdx &= "OR NOT" & vbCrLf
                     End Select
 
@@ -800,12 +800,12 @@ GET_OUT:
                     SearchMdx &= vbCrLf & "(" & vbCrLf
 
                     Select Case SearchConditions(lEnumScan).ConditionType
-                        Case SearchConditionTypeEnum.Equal
+                        Case SearchConditionTypeEnum.Equals
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(lEnumScan).PropertyName & "="
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             SearchMdx &= "Left" & vbCrLf
                             SearchMdx &= "(" & vbCrLf
                             SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -816,7 +816,7 @@ GET_OUT:
                             SearchMdx &= ")" & vbCrLf
                             SearchMdx &= "=" & vbCrLf
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             SearchMdx &= "Right" & vbCrLf
                             SearchMdx &= "(" & vbCrLf
                             SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -825,7 +825,7 @@ GET_OUT:
                             SearchMdx &= ")" & vbCrLf
                             SearchMdx &= "=" & vbCrLf
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
-                        Case SearchConditionTypeEnum.Includes
+                        Case SearchConditionTypeEnum.Contains
                             ' InStr returns 0 when the value is absent, so "> 0" means "contains".
                             SearchMdx &= "InStr" & vbCrLf & "(" & vbCrLf
                             SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -833,12 +833,12 @@ GET_OUT:
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
                             SearchMdx &= ")" & vbCrLf
                             SearchMdx &= "> 0" & vbCrLf
-                        Case SearchConditionTypeEnum.Less
+                        Case SearchConditionTypeEnum.Smaller
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(lEnumScan).PropertyName & "<"
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.LessOrEqual
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(lEnumScan).PropertyName & "<="
@@ -867,20 +867,20 @@ GET_OUT:
                             Select Case CurrentMemberPropertySearchCondition.OperatorType
                                 ' None is treated like AND, so every property condition starts
                                 ' with a connective word.
-                                Case SearchOperatorTypeEnum.None
+                                Case SearchOperatorTypeEnum.OperatorNone
                                     SearchMdx &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.[And]
+                                Case SearchOperatorTypeEnum.OperatorAnd
                                     SearchMdx &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.Or
+                                Case SearchOperatorTypeEnum.OperatorOr
                                     SearchMdx &= "OR" & vbCrLf
-                                Case SearchOperatorTypeEnum.AndNot
+                                Case SearchOperatorTypeEnum.OperatorAndNot
                                     SearchMdx &= "AND NOT" & vbCrLf
-                                Case SearchOperatorTypeEnum.OrNot
+                                Case SearchOperatorTypeEnum.OperatorOrNot
                                     SearchMdx &= "OR NOT" & vbCrLf
                             End Select
 
                             Select Case CurrentMemberPropertySearchCondition.ConditionType
-                                Case SearchConditionTypeEnum.Equal
+                                Case SearchConditionTypeEnum.Equals
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -889,7 +889,7 @@ GET_OUT:
                                     SearchMdx &= "="
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Left
+                                Case SearchConditionTypeEnum.BeginsWith
                                     SearchMdx &= "Left" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -903,7 +903,7 @@ GET_OUT:
                                     SearchMdx &= "=" & vbCrLf
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Right
+                                Case SearchConditionTypeEnum.EndsWith
                                     SearchMdx &= "Right" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -917,7 +917,7 @@ GET_OUT:
                                     SearchMdx &= "=" & vbCrLf
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Includes
+                                Case SearchConditionTypeEnum.Contains
                                     SearchMdx &= "InStr" & vbCrLf
                                     SearchMdx &= "(" & vbCrLf
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -930,7 +930,7 @@ GET_OUT:
                                     SearchMdx &= ")" & vbCrLf
                                     SearchMdx &= "> 0" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Less
+                                Case SearchConditionTypeEnum.Smaller
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -939,7 +939,7 @@ GET_OUT:
                                     SearchMdx &= "<"
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessOrEqual
+                                Case SearchConditionTypeEnum.SmallerOrEqual
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
@@ -1732,14 +1732,14 @@ GET_OUT:
                     MdxCommand &= "," & vbCrLf
                     Select Case MySearchConditions(lEnumScan).OperatorType
                         ' None writes no connective word after the comma.
-                        Case SearchOperatorTypeEnum.None
-                        Case SearchOperatorTypeEnum.[And]
+                        Case SearchOperatorTypeEnum.OperatorNone
+                        Case SearchOperatorTypeEnum.OperatorAnd
                             MdxCommand &= "AND" & vbCrLf
-                        Case SearchOperatorTypeEnum.Or
+                        Case SearchOperatorTypeEnum.OperatorOr
                             MdxCommand &= "OR" & vbCrLf
-                        Case SearchOperatorTypeEnum.AndNot
+                        Case SearchOperatorTypeEnum.OperatorAndNot
                             MdxCommand &= "AND NOT" & vbCrLf
-                        Case SearchOperatorTypeEnum.OrNot
+                        Case SearchOperatorTypeEnum.OperatorOrNot
                             MdxCommand &= "OR NOT" & vbCrLf
                     End Select
 
@@ -1748,12 +1748,12 @@ GET_OUT:
                     MdxCommand &= vbCrLf & "(" & vbCrLf
 
                     Select Case MySearchConditions(lEnumScan).ConditionType
-                        Case SearchConditionTypeEnum.Equal
+                        Case SearchConditionTypeEnum.Equals
                             MdxCommand &= StartMember.Heirarchy.UniqueName
                             MdxCommand &= ".CurrentMember."
                             MdxCommand &= MySearchConditions(lEnumScan).PropertyName & "="
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.Left
+                        Case SearchConditionTypeEnum.BeginsWith
                             MdxCommand &= "Left" & vbCrLf
                             MdxCommand &= "(" & vbCrLf
                             MdxCommand &= StartMember.Heirarchy.UniqueName
@@ -1764,7 +1764,7 @@ GET_OUT:
                             MdxCommand &= ")" & vbCrLf
                             MdxCommand &= "=" & vbCrLf
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
-                        Case SearchConditionTypeEnum.Right
+                        Case SearchConditionTypeEnum.EndsWith
                             MdxCommand &= "Right" & vbCrLf
                             MdxCommand &= "(" & vbCrLf
                             MdxCommand &= StartMember.Heirarchy.UniqueName
@@ -1773,19 +1773,19 @@ GET_OUT:
                             MdxCommand &= ")" & vbCrLf
                             MdxCommand &= "=" & vbCrLf
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
-                        Case SearchConditionTypeEnum.Includes
+                        Case SearchConditionTypeEnum.Contains
                             MdxCommand &= "InStr" & vbCrLf & "(" & vbCrLf
                             MdxCommand &= StartMember.Heirarchy.UniqueName
                             MdxCommand &= ".CurrentMember." & MySearchConditions(lEnumScan).PropertyName & ", " & vbCrLf
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """" & vbCrLf
                             MdxCommand &= ")" & vbCrLf
                             MdxCommand &= "> 0" & vbCrLf
-                        Case SearchConditionTypeEnum.Less
+                        Case SearchConditionTypeEnum.Smaller
                             MdxCommand &= StartMember.Heirarchy.UniqueName
                             MdxCommand &= ".CurrentMember."
                             MdxCommand &= MySearchConditions(lEnumScan).PropertyName & "<"
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.LessOrEqual
+                        Case SearchConditionTypeEnum.SmallerOrEqual
                             MdxCommand &= StartMember.Heirarchy.UniqueName
                             MdxCommand &= ".CurrentMember."
                             MdxCommand &= MySearchConditions(lEnumScan).PropertyName & "<="
@@ -1814,20 +1814,20 @@ GET_OUT:
                             Select Case CurrentMemberPropertySearchCondition.OperatorType
                                 ' None is treated like AND, so every property condition starts
                                 ' with a connective word.
-                                Case SearchOperatorTypeEnum.None
+                                Case SearchOperatorTypeEnum.OperatorNone
                                     MdxCommand &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.[And]
+                                Case SearchOperatorTypeEnum.OperatorAnd
                                     MdxCommand &= "AND" & vbCrLf
-                                Case SearchOperatorTypeEnum.Or
+                                Case SearchOperatorTypeEnum.OperatorOr
                                     MdxCommand &= "OR" & vbCrLf
-                                Case SearchOperatorTypeEnum.AndNot
+                                Case SearchOperatorTypeEnum.OperatorAndNot
                                     MdxCommand &= "AND NOT" & vbCrLf
-                                Case SearchOperatorTypeEnum.OrNot
+                                Case SearchOperatorTypeEnum.OperatorOrNot
                                     MdxCommand &= "OR NOT" & vbCrLf
                             End Select
 
                             Select Case CurrentMemberPropertySearchCondition.ConditionType
-                                Case SearchConditionTypeEnum.Equal
+                                Case SearchConditionTypeEnum.Equals
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
                                     MdxCommand &= ".CurrentMember." & "Properties"
                                     MdxCommand &= "("
@@ -1836,7 +1836,7 @@ GET_OUT:
                                     MdxCommand &= "="
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Left
+                                Case SearchConditionTypeEnum.BeginsWith
                                     MdxCommand &= "Left" & vbCrLf
                                     MdxCommand &= "(" & vbCrLf
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
@@ -1850,7 +1850,7 @@ GET_OUT:
                                     MdxCommand &= "=" & vbCrLf
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Right
+                                Case SearchConditionTypeEnum.EndsWith
                                     MdxCommand &= "Right" & vbCrLf
                                     MdxCommand &= "(" & vbCrLf
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
@@ -1864,7 +1864,7 @@ GET_OUT:
                                     MdxCommand &= "=" & vbCrLf
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Includes
+                                Case SearchConditionTypeEnum.Contains
                                     MdxCommand &= "InStr" & vbCrLf
                                     MdxCommand &= "(" & vbCrLf
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
@@ -1877,7 +1877,7 @@ GET_OUT:
                                     MdxCommand &= ")" & vbCrLf
                                     MdxCommand &= "> 0" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Less
+                                Case SearchConditionTypeEnum.Smaller
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
                                     MdxCommand &= ".CurrentMember." & "Properties"
                                     MdxCommand &= "("
@@ -1886,7 +1886,7 @@ GET_OUT:
                                     MdxCommand &= "<"
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.LessOrEqual
+                                Case SearchConditionTypeEnum.SmallerOrEqual
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
                                     MdxCommand &= ".CurrentMember." & "Properties"
                                     MdxCommand &= "("

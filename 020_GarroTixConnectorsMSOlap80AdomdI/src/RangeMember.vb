@@ -554,7 +554,7 @@ Public Class RangeMember
                         Me.mvarShortTooltip = Me.mvarShortTooltip + My.Resources.CubePlayerLocalization.Z00005_EXPRESSION + " : " + vbCrLf
                         ' Long expressions are cut to 300 characters and marked with "...".
                         If Me.PPWithMemberExpression1.Length > 300 Then
-                            Me.mvarShortTooltip = Me.mvarShortTooltip + Me.PPWithMemberExpression1.Substring(0, Math.Min(300, Me.PPWithMemberExpression1.Length)) + "..."
+                            Me.mvarShortTooltip = Me.mvarShortTooltip + Me.PPWithMemberExpression1.Substring(0, System.Math.Min(300, Me.PPWithMemberExpression1.Length)) + "..."
                         Else
                             Me.mvarShortTooltip += Me.PPWithMemberExpression1
                         End If
@@ -566,7 +566,7 @@ Public Class RangeMember
                         Me.mvarShortTooltip = Me.mvarShortTooltip + My.Resources.CubePlayerLocalization.Z00005_TYPE + " : " + My.Resources.CubePlayerLocalization.Z00005_AGGREGATE + vbCrLf
                         Me.mvarShortTooltip = Me.mvarShortTooltip + My.Resources.CubePlayerLocalization.Z00005_EXPRESSION + " : " + vbCrLf
                         If Me.WithMemberExpression.Length > 300 Then
-                            Me.mvarShortTooltip = Me.mvarShortTooltip + Me.WithMemberExpression.Substring(0, Math.Min(300, Me.WithMemberExpression.Length)) + "..."
+                            Me.mvarShortTooltip = Me.mvarShortTooltip + Me.WithMemberExpression.Substring(0, System.Math.Min(300, Me.WithMemberExpression.Length)) + "..."
                         Else
                             Me.mvarShortTooltip += Me.WithMemberExpression
                         End If
@@ -786,7 +786,7 @@ Public Class RangeMember
     End Property
     Public Sub ResetLocalization() Implements ILocalization.ResetLocalization
     End Sub
-    Private mvarSelectedLanguage As Constants.LanguageEnum = LanguageEnum.US
+    Private mvarSelectedLanguage As Constants.LanguageEnum = LanguageEnum.English
     Private mvarCulture As CultureInfo
     Public Property SelectedLanguage() As Constants.LanguageEnum
         Get
@@ -803,15 +803,15 @@ Public Class RangeMember
                 End If
                 ' A language not listed here keeps the previous culture.
                 Select Case mvarSelectedLanguage
-                    Case Constants.LanguageEnum.US
+                    Case Constants.LanguageEnum.English
                         Me.mvarCulture = CultureInfo.CreateSpecificCulture("")
-                    Case Constants.LanguageEnum.HR
+                    Case Constants.LanguageEnum.Croatian
                         Me.mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case Constants.LanguageEnum.FR
+                    Case Constants.LanguageEnum.French
                         Me.mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case Constants.LanguageEnum.DE
+                    Case Constants.LanguageEnum.German
                         Me.mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
-                    Case Constants.LanguageEnum.ES
+                    Case Constants.LanguageEnum.Spanish
                         Me.mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
             End If

@@ -131,7 +131,7 @@ Friend Class RegisteredClient
                         MyPath = MyPath.Substring(I1 + 2)
                     End If
                 End If
-                MyPath = FolderName(MyPath)
+                MyPath = IO.Path.GetDirectoryName(MyPath)
                 MyPath += "\RegisteredMeasures.spm-cfg"
                 If File.Exists(MyPath) = True Then
                     ' File.Copy runs without the overwrite flag because this branch is reached

@@ -56,7 +56,7 @@ Public Class Server
     Private mvarDataSourceOracle As String = ""
     Private mvarPSWD As String = ""
 
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.en_UK
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English
     Private mvarCulture As CultureInfo
 
     Public Function IsCubeCashed(ByVal MyDatabaseName As String, ByVal MyCubeName As String) As Cube
@@ -122,7 +122,7 @@ Public Class Server
         ' Connect reports ConnectionDisposed and never reopens.
         If mvarIsDisposed Then
             'Ne mogu na disposed
-            Me.OnConnectionStatus(ConnectionEnum.ConnectionDisposed, Nothing)
+            Me.OnConnectionStatus(ConnectionEnum.ObjectDisposed, Nothing)
             Exit Sub
         End If
 
@@ -131,7 +131,7 @@ Public Class Server
         ' raised again with the current connection.
         If IsConnected Then
             'vec je konektovan
-            Me.OnConnectionStatus(ConnectionEnum.ConnectionOpened, mvarConnection)
+            Me.OnConnectionStatus(ConnectionEnum.Connected, mvarConnection)
             Exit Sub
         End If
         ' The string is stored before Open, so pool lookups in RefreshConnection use it even
@@ -147,30 +147,30 @@ Public Class Server
         mvarConnection.ConnectionString = dsn
         Try
 
-            Me.OnConnectionStatus(ConnectionEnum.TryingToConnect, Nothing)
+            Me.OnConnectionStatus(ConnectionEnum.Connecting, Nothing)
             mvarConnection.Open()
             mvarConnectionString = dsn
             If mvarConnection.State = ConnectionState.Open Then
                 mvarIsAvaliable = True
-                Me.OnConnectionStatus(ConnectionEnum.ConnectionOpened, mvarConnection)
+                Me.OnConnectionStatus(ConnectionEnum.Connected, mvarConnection)
                 ' The value is not used. Reading Databases fills the database list right after
                 ' a successful open.
                 Dim mydbs As Databases = Me.Databases
 
             Else
                 errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, 1000, String.Format("Could not connect to the server '{0}{1}'.", mvarDisplayName, IIf(mvarInstanceName = "", "", String.Format("{0}\", mvarInstanceName))), Me.ModuleName, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
-                Me.OnConnectionStatus(ConnectionEnum.ErrorOnOpen, errInfo)
+                Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
             End If
         Catch comEx As System.Runtime.InteropServices.COMException
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, comEx, Me.ModuleName)
-            Me.OnConnectionStatus(ConnectionEnum.ErrorOnOpen, errInfo)
+            Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
         Catch connEx As Microsoft.AnalysisServices.AdomdClient.AdomdConnectionException
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, connEx, Me.ModuleName)
         Catch adomdEx As Microsoft.AnalysisServices.AdomdClient.AdomdException
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, adomdEx, Me.ModuleName)
         Catch ex As Exception
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, ex, Me.ModuleName)
-            Me.OnConnectionStatus(ConnectionEnum.ErrorOnOpen, errInfo)
+            Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
         End Try
 
         ' LastError mirrors this call's result and is Nothing after a successful open.
@@ -198,7 +198,7 @@ Public Class Server
         Dim errinfo As VirtualErrorInfoBase
         Try
             If mvarIsDisposed Then
-                Me.OnConnectionStatus(ConnectionEnum.ConnectionDisposed, Nothing)
+                Me.OnConnectionStatus(ConnectionEnum.ObjectDisposed, Nothing)
                 Exit Sub
             End If
 
@@ -206,10 +206,10 @@ Public Class Server
                 mvarConnection.Close()
             End If
 
-            Me.OnConnectionStatus(ConnectionEnum.ConnectionClosed, Nothing)
+            Me.OnConnectionStatus(ConnectionEnum.Disconnected, Nothing)
         Catch ex As Exception
             errinfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, ex, Me.ModuleName)
-            Me.OnConnectionStatus(ConnectionEnum.ErrorOnClose, errinfo)
+            Me.OnConnectionStatus(ConnectionEnum.DisconnectionFailed, errinfo)
         End Try
     End Sub
 
@@ -279,7 +279,7 @@ Public Class Server
     End Property
 
 
-    Public Overrides ReadOnly Property ObjectType() As GarroTix.Extensions.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
             Return ObjectTypeEnum.Server
         End Get
@@ -608,7 +608,7 @@ Public Class Server
 
     ''' <summary>
     ''' Falls back to the string stored by Connect when the live connection has none.
-    ''' mvarPassWordstring is appended with no separator, and only if the text is not already
+    ''' mvarPassWordstring is appended after a ";", and only if the text is not already
     ''' contained. When not connected, the result is the literal "(not connected)", never an
     ''' empty string.
     ''' </summary>
@@ -622,7 +622,7 @@ Public Class Server
                 MyConnstr = mvarConnection.ConnectionString
                 If MyConnstr Is Nothing Then MyConnstr = mvarConnectionString
                 If mvarPassWordstring <> "" AndAlso Not MyConnstr.Contains(mvarPassWordstring) Then
-                    MyConnstr = MyConnstr + mvarPassWordstring
+                    MyConnstr = MyConnstr.TrimEnd(";"c) + ";" + mvarPassWordstring
                     Return MyConnstr
                 Else
                     Return MyConnstr
@@ -641,7 +641,7 @@ Public Class Server
                 MyConnstr = mvarConnection.ConnectionString
                 If MyConnstr Is Nothing Then MyConnstr = mvarConnectionString
                 If mvarPassWordstring <> "" AndAlso Not MyConnstr.Contains(mvarPassWordstring) Then
-                    MyConnstr = MyConnstr + mvarPassWordstring
+                    MyConnstr = MyConnstr.TrimEnd(";"c) + ";" + mvarPassWordstring
                     Return MyConnstr
                 Else
                     Return MyConnstr
@@ -973,7 +973,7 @@ Public Class Server
         Dim de As DictionaryEntry
         Dim s As String
 
-        myConnProp = StringHelper.ParseConnectionString(Me.ConnectionString)
+        myConnProp = Session.ConnectStringBuilder.ParseConnectionString(Me.ConnectionString)
         mvarTreshold = 100
         hs = New Hashtable(5)
 
@@ -1193,19 +1193,19 @@ Public Class Server
                 End If
 
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.en_UK
+                    Case LanguageEnum.English
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
 
-                    Case LanguageEnum.hr_HR
+                    Case LanguageEnum.Croatian
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
 
-                    Case LanguageEnum.fr_FR
+                    Case LanguageEnum.French
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
 
-                    Case LanguageEnum.de_DE
+                    Case LanguageEnum.German
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("de-DE")
 
-                    Case LanguageEnum.es_ES
+                    Case LanguageEnum.Spanish
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")
 
                 End Select

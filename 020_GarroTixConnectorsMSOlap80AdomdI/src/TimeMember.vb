@@ -708,7 +708,7 @@ Public Class TimeMember
     Public Sub ResetToolTip()
         mvarShortTooltip = ""
     End Sub
-    Public Overrides Property ShortTooltip() As String
+    Public Overrides ReadOnly Property ShortTooltip() As String
         Get
             ' The text is cached and built only once. Later changes to Caption, DefaultAction or
             ' the periods show up only after ResetToolTip.
@@ -732,21 +732,21 @@ Public Class TimeMember
                         ' The expression is empty unless mvarCPOption was already Aggregate when
                         ' the tooltip was built.
                         If PPWithMemberExpression1.Length > 500 Then
-                            mvarShortTooltip &= PPWithMemberExpression1.Substring(0, Math.Min(500, PPWithMemberExpression1.Length)) & "..."
+                            mvarShortTooltip &= PPWithMemberExpression1.Substring(0, System.Math.Min(500, PPWithMemberExpression1.Length)) & "..."
                         Else
                             mvarShortTooltip &= PPWithMemberExpression1
                         End If
-                        mvarShortTooltip = OptimizeMdxCommand(mvarShortTooltip)
+                        mvarShortTooltip = CommonRoutines.OptimizeMdxCommand(mvarShortTooltip)
                     Else
                         mvarShortTooltip &= "Type           : Aggregate" & vbNewLine
 
                         mvarShortTooltip &= "Expression : " & vbNewLine
                         If PTDWithMemberExpression.Length > 500 Then
-                            mvarShortTooltip &= PTDWithMemberExpression.Substring(0, Math.Min(500, PTDWithMemberExpression.Length)) & "..."
+                            mvarShortTooltip &= PTDWithMemberExpression.Substring(0, System.Math.Min(500, PTDWithMemberExpression.Length)) & "..."
                         Else
                             mvarShortTooltip &= PTDWithMemberExpression
                         End If
-                        mvarShortTooltip = OptimizeMdxCommand(mvarShortTooltip)
+                        mvarShortTooltip = CommonRoutines.OptimizeMdxCommand(mvarShortTooltip)
 
                     End If
                 Else
@@ -755,8 +755,6 @@ Public Class TimeMember
             End If
             Return mvarShortTooltip
         End Get
-        Set(ByVal Value As String)
-        End Set
     End Property
 
     Public Overrides ReadOnly Property ObjectID() As String

@@ -67,7 +67,7 @@ Partial Public Class Level
                 Dim lFilters As ADOMD.MemberFilter() = New ADOMD.MemberFilter(0) {}
 
                 lFilters(0) = New ADOMD.MemberFilter("UniqueName", "[")
-                lFilters(0).FilterType = ADOMD.MemberFilterType.StartsWith
+                lFilters(0).FilterType = ADOMD.MemberFilterType.BeginsWith
 
                 ' This asks for members from position 0, up to Cardinality of them. Members beyond
                 ' that count are not returned.
@@ -520,7 +520,7 @@ DoNothing:
             ' from CULTURE_ENGLISH.
             Select Case mvarSelectedLanguage
                 Case SCons.LanguageEnum.English
-                    mvarCulture = CultureInfo.CreateSpecificCulture(CULTURE_ENGLISH)
+                    mvarCulture = CultureInfo.CreateSpecificCulture("")
                 Case SCons.LanguageEnum.Croatian
                     mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
                 Case SCons.LanguageEnum.French

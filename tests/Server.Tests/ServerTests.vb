@@ -1,0 +1,52 @@
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports Xunit
+
+''' <summary>
+''' The OLAP object model against the stand-in server: a registered connection opens its cube,
+''' whose metadata and query results come from the server.
+''' </summary>
+Public Class ServerTests
+    Implements IClassFixture(Of OlapServerFixture)
+
+    Private ReadOnly mvarServer As OlapServerFixture
+
+    Public Sub New(ByVal server As OlapServerFixture)
+        mvarServer = server
+    End Sub
+
+    <Fact>
+    Public Sub RegisteredConnection_ReadsCubeMetadataDownToMembers()
+        Dim oCube As Cube = mvarServer.SalesCube
+        Assert.NotNull(oCube)
+        Assert.Equal(OlapServerFixture.CubeName, oCube.Name)
+        Dim oDimension As Dimension = Nothing
+        For i As Integer = 0 To oCube.Dimensions.Count - 1
+            If oCube.Dimensions(i).UniqueName <> "[Measures]" Then oDimension = oCube.Dimensions(i) : Exit For
+        Next
+        Assert.NotNull(oDimension)
+        Dim oHierarchy As Heirarchy = oDimension.Heirarchies(0)
+        Assert.True(oHierarchy.Levels.Count > 1)
+        Dim oLevel As Level = oHierarchy.Levels(1)
+        Assert.True(oLevel.Members.Count > 0)
+        Assert.StartsWith(oLevel.UniqueName, oLevel.Members.Cast(Of Member)().First().UniqueName)
+        Assert.True(oCube.Measures.Count > 0)
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteCellSet_ReturnsComputedCells()
+        Dim errorInfo As VirtualErrorInfoBase = Nothing
+        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Measures].MEMBERS ON 0 FROM [" & OlapServerFixture.CubeName & "]", errorInfo)
+        Assert.Null(errorInfo)
+        Assert.True(cs.Cells.Count > 0)
+        Assert.IsAssignableFrom(Of IConvertible)(cs.Cells(0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteCellSet_OnUnknownCube_ReturnsServerError()
+        Dim errorInfo As VirtualErrorInfoBase = Nothing
+        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Measures].MEMBERS ON 0 FROM [NoSuchCube]", errorInfo)
+        Assert.Null(cs)
+        Assert.NotNull(errorInfo)
+    End Sub
+End Class
