@@ -8,5 +8,9 @@ Namespace Controls.ControlBase
         ForwardDiagonal
         BackwardDiagonal
         None
+        ' The other names a designer uses.
+        Diagonal = ForwardDiagonal
+        OpticalIllusion = Vertical
+        Rectangle = None
     End Enum
 End Namespace

@@ -23,6 +23,29 @@ Partial Public Class SuperTabStandard
         tbaOutlookBar = 3                           ' Docking windows look like outlook
         tbaToolbar = 4                              ' The tabs appear as clickable regions
         tbaNavigator = 5                            ' Navigator look
+        ' The other names the forms' designers use: the standard look.
+        Classic = tbaStandard
+        Cube = tbaStandard
+        Flat = tbaStandard
+        MoveHeaderArrows = tbaStandard
+        None = tbaStandard
+        Normal = tbaStandard
+        Office2003 = tbaStandard
+        Office2007 = tbaStandard
+        OfficeXP = tbaStandard
+        OneNote = tbaStandard
+        Planner = tbaStandard
+        SMONotebook = tbaStandard
+        SMONotebook2 = tbaStandard
+        Standard = tbaStandard
+        Style1 = tbaStandard
+        Tab = tbaStandard
+        Tabbed = tbaStandard
+        Tree = tbaStandard
+        VStudio2005 = tbaStandard
+        Windows2003 = tbaStandard
+        WindowsStyle = tbaStandard
+        XP_2003 = tbaStandard
     End Enum
 
     Protected mvarTabsAreaStartInset As Integer                      ' Inset area between client rect and tab

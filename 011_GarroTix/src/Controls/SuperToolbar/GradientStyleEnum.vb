@@ -5,5 +5,8 @@ Namespace Controls.SuperToolbar
     Public Enum GradientStyleEnum
         NoGradient
         Gradient
+        None = NoGradient
+        Horizontal = Gradient
+        uniform = NoGradient
     End Enum
 End Namespace

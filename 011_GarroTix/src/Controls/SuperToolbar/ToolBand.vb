@@ -318,9 +318,10 @@ Namespace Controls.SuperToolbar
         ''' avoids flicker, and ResizeRedraw repaints the whole control on resize. Band style, dock
         ''' and font are set by the public constructor.
         ''' </summary>
-        Protected Sub New()
+        Public Sub New()
             'to the required initialization
             Me.InitializeComponent()
+            Me.CreateButtonCollection()
 
             'the following line is REQUIRED - all subclasses of Control 
             'must include a call to the SetStyle method with ControlStyles.AllPaintinginWmPaint

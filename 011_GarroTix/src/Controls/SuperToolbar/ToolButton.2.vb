@@ -12,6 +12,11 @@ Namespace Controls.SuperToolbar
         Visible
         ImageIndex
         Tag
+        Size
+        Title
+        TextBounds
+        AllowAllUserUp
+        Value
     End Enum
 
     Public Enum ToolButtonStyleEnum

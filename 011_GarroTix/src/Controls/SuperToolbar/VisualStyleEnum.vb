@@ -5,5 +5,6 @@ Namespace Controls.SuperToolbar
     Public Enum VisualStyleEnum
         IDE
         Plain
+        Office2003 = IDE
     End Enum
 End Namespace

@@ -49,6 +49,11 @@ Public Class DimensionSource
         Dimensions = 0
         Levels = 1
         Members = 2
+        ' The other names the callers use for the same depths.
+        StandardDepth = Dimensions
+        Level = Levels
+        All = Members
+        MemberTree = Members
     End Enum
 
     ''' <summary>

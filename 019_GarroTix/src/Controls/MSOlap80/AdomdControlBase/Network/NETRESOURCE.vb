@@ -34,8 +34,22 @@ Namespace Controls.MSOlap80.AdomdControlBase.Network
         ''' This combines 1, 2 and 16 into &amp;H13. NOLOCALDEVICE and SIBLING are not included.
         ''' </summary>
         RESOURCEUSAGE_ALL = (RESOURCEUSAGE_CONNECTABLE Or RESOURCEUSAGE_CONTAINER Or RESOURCEUSAGE_ATTACHED)
+        RESOURCEUSAGE_RESERVED = &H80000000
     End Enum
 
+    ''' <summary>
+    ''' How the network browser shows a resource (the dwDisplayType of NETRESOURCE).
+    ''' </summary>
+    Public Enum ResourceDisplayTypes
+        RESOURCEDISPLAYTYPE_GENERIC = 0
+        RESOURCEDISPLAYTYPE_DOMAIN = 1
+        RESOURCEDISPLAYTYPE_SERVER = 2
+        RESOURCEDISPLAYTYPE_SHARE = 3
+        RESOURCEDISPLAYTYPE_FILE = 4
+        RESOURCEDISPLAYTYPE_GROUP = 5
+        RESOURCEDISPLAYTYPE_NETWORK = 6
+        RESOURCEDISPLAYTYPE_ROOT = 7
+    End Enum
     Public Enum ResoureIcons
         icoRoot
         icoNetwork
