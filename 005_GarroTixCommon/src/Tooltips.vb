@@ -437,7 +437,7 @@ Imports System.Drawing
                         ByVal ShowBaloonStyle As Boolean, Optional ByVal MaxWidth As Integer = MaxWidthTT, Optional ByVal bUsingNewLine As Boolean = True, Optional ByVal clrBackColor As Integer = 0, _
                          Optional ByVal clrTextColor As Integer = 0) As Integer
             Dim hWndToolTip As Integer, lClrNew As Integer
-            Dim InitComm As tagInitCommonControlsEx, ti As TOOLINFO, szClass As String, szTitle As String
+            Dim InitComm As tagInitCommonControlsEx, ti As TOOLINFO, szClass As String = "", szTitle As String = ""
             Dim rc As RECT
             rc.Left = 0
             rc.Top = 0
@@ -450,7 +450,7 @@ Imports System.Drawing
             ' CreateWindowEx asks for that class.
             InitCommonControlsEx(InitComm)
             If ShowBaloonStyle Then
-                ' szTitle and szClass are never assigned, so the window name is passed as null.
+                ' szTitle and szClass start empty, so the window gets no name.
                 ' The two branches differ only in TTS_BALLOON.
                 hWndToolTip = CreateWindowEx(WS_EX_TOPMOST, TOOLTIPS_CLASS, szTitle, WS_POPUP Or TTS_NOPREFIX Or TTS_BALLOON, CW_USEDEFAULT, _
                             CW_USEDEFAULT, CW_USEDEFAULT, CW_USEDEFAULT, hwnd, 0, GetWindowLong(hwnd, GWL_HINSTANCE), 0)

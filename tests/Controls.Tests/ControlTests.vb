@@ -100,5 +100,10 @@ Public Class ControlTests
             Application.DoEvents()
             popup.Close()
         End Using
+        ' The header trees make their tooltip window through 005's Win32 calls, which the shipped
+        ' dll.config maps on Mono.
+        Using tree As New GarroTix.Controls.MSOlap80.AdomdControlBase.BaseHeaderTree()
+            Assert.True(tree.Controls.Count > 0)
+        End Using
     End Sub
 End Class
