@@ -362,35 +362,35 @@ Public Class ParserMemberProperty
                     Select Case MyFilterCondition.FilterOperator
                         ' An operator value not listed here appends nothing, so the property
                         ' name is followed directly by the quoted value.
-                        Case ParserParameterOperator.LessThan : MyResult += " <"
-                        Case ParserParameterOperator.LessThanOrEqualTo : MyResult += " <="
-                        Case ParserParameterOperator.EqualTo : MyResult += " ="
-                        Case ParserParameterOperator.GreaterThanOrEqualTo : MyResult += " >="
-                        Case ParserParameterOperator.GreaterThan : MyResult += " >"
-                        Case ParserParameterOperator.NotEqualTo : MyResult += " <>"
+                        Case ParserParameterOperator.OperatorLess : MyResult += " <"
+                        Case ParserParameterOperator.OperatorLessOrEqual : MyResult += " <="
+                        Case ParserParameterOperator.OperatorEqual : MyResult += " ="
+                        Case ParserParameterOperator.OperatorMoreOrEqual : MyResult += " >="
+                        Case ParserParameterOperator.OperatorMore : MyResult += " >"
+                        Case ParserParameterOperator.OperatorDifferent : MyResult += " <>"
                     End Select
                     MyResult += " " + ControlChars.Quote + MyFilterCondition.FilterExpression + ControlChars.Quote
                 Else
                     'ParserParameterExpressionConnector
                     Select Case MyFilterCondition.FilterExpressionConnector
-                        'Empty,AND,OR,ANDNOT,ORNOT
-                        Case ParserParameterExpressionConnector.Empty : MyResult += ControlChars.NewLine + " " + ControlChars.NewLine
+                        'ExpressionNone, And, Or, AndNot, OrNot
+                        Case ParserParameterExpressionConnector.ExpressionNone : MyResult += ControlChars.NewLine + " " + ControlChars.NewLine
                         ' The Empty connector puts only a space between two line breaks, so
                         ' the two terms follow each other with no logical operator.
-                        Case ParserParameterExpressionConnector.AND_ : MyResult += ControlChars.NewLine + "AND" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.OR_ : MyResult += ControlChars.NewLine + "OR" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.ANDNOT : MyResult += ControlChars.NewLine + "AND NOT" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.ORNOT : MyResult += ControlChars.NewLine + "OR NOT" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionAnd : MyResult += ControlChars.NewLine + "AND" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionOr : MyResult += ControlChars.NewLine + "OR" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionAndNot : MyResult += ControlChars.NewLine + "AND NOT" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionOrNot : MyResult += ControlChars.NewLine + "OR NOT" + ControlChars.NewLine
                     End Select
                     MyResult += " " + PropertyUniqueName
                     'ParserParameterOperator
                     Select Case MyFilterCondition.FilterOperator
-                        Case ParserParameterOperator.LessThan : MyResult += " <"
-                        Case ParserParameterOperator.LessThanOrEqualTo : MyResult += " <="
-                        Case ParserParameterOperator.EqualTo : MyResult += " ="
-                        Case ParserParameterOperator.GreaterThanOrEqualTo : MyResult += " >="
-                        Case ParserParameterOperator.GreaterThan : MyResult += " >"
-                        Case ParserParameterOperator.NotEqualTo : MyResult += " <>"
+                        Case ParserParameterOperator.OperatorLess : MyResult += " <"
+                        Case ParserParameterOperator.OperatorLessOrEqual : MyResult += " <="
+                        Case ParserParameterOperator.OperatorEqual : MyResult += " ="
+                        Case ParserParameterOperator.OperatorMoreOrEqual : MyResult += " >="
+                        Case ParserParameterOperator.OperatorMore : MyResult += " >"
+                        Case ParserParameterOperator.OperatorDifferent : MyResult += " <>"
                     End Select
                     MyResult += " " + ControlChars.Quote + MyFilterCondition.FilterExpression + ControlChars.Quote
                 End If
@@ -480,7 +480,7 @@ Public Class ParserMemberProperty
             ' Both cases end in the Catch and get the empty-string fallback instead of NULL.
             Try
                 Dim MyLevelProperty As Server.LevelProperty = CType(Source, Server.LevelProperty)
-                If MyLevelProperty.Server.ServerType = Server.OlapServerType.Undefined Then
+                If MyLevelProperty.Server.ServerType = Server.OlapServerType.MSOLAPServer_2000 Then
                     MyResult += ",""""|"
                 Else
                     MyResult += ",NULL|"
@@ -512,7 +512,7 @@ Public Class ParserMemberProperty
 
         ' Only the first default measure group is used for the new measure.
         Dim MyMeasureGroup As Server.CPMeasureGroup = MyMeasuresLevel.DefaultMeasureGroups(0)
-        MyMeasure = New Server.Measure(MyMeasureGroup, Server.MeasureScopeEnum.CURRENT)
+        MyMeasure = New Server.Measure(MyMeasureGroup, Server.MeasureScopeEnum.UserDefined)
 
         MyMeasure.OlapType = CType(3, Server.OlapType)
         MyMeasure.Name = Name + " (MP)"
@@ -555,7 +555,7 @@ Public Class ParserMemberProperty
         If MyMeasuresLevel.DefaultMeasureGroups.Count <= 0 Then Return MyMeasure
 
         Dim MyMeasureGroup As Server.CPMeasureGroup = MyMeasuresLevel.DefaultMeasureGroups(0)
-        MyMeasure = New Server.Measure(MyMeasureGroup, Server.MeasureScopeEnum.CURRENT)
+        MyMeasure = New Server.Measure(MyMeasureGroup, Server.MeasureScopeEnum.UserDefined)
 
         MyMeasure.OlapType = CType(3, Server.OlapType)
         MyMeasure.Name = Name + " (MP)"
@@ -573,7 +573,7 @@ Public Class ParserMemberProperty
         ' branch does not depend on the source being a LevelProperty. Example result:
         ' IIf|(|[Geo].CurrentMember.Level.Name="City",|[Geo].CurrentMember.Properties("Size"),NULL|)|,
         ' with no MEMBER/AS wrapper or quotes.
-        If MyMeasuresLevel.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Undefined Then
+        If MyMeasuresLevel.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2000 Then
             MyResult += ",""""|"
         Else
             MyResult += ",NULL|"
@@ -714,33 +714,33 @@ Public Class ParserMemberProperty1
                     MyResult = Me.PropertyUniqueName
                     'ParserParameterOperator
                     Select Case MyFilterCondition.FilterOperator
-                        Case ParserParameterOperator.LessThan : MyResult += " <"
-                        Case ParserParameterOperator.LessThanOrEqualTo : MyResult += " <="
-                        Case ParserParameterOperator.EqualTo : MyResult += " ="
-                        Case ParserParameterOperator.GreaterThanOrEqualTo : MyResult += " >="
-                        Case ParserParameterOperator.GreaterThan : MyResult += " >"
-                        Case ParserParameterOperator.NotEqualTo : MyResult += " <>"
+                        Case ParserParameterOperator.OperatorLess : MyResult += " <"
+                        Case ParserParameterOperator.OperatorLessOrEqual : MyResult += " <="
+                        Case ParserParameterOperator.OperatorEqual : MyResult += " ="
+                        Case ParserParameterOperator.OperatorMoreOrEqual : MyResult += " >="
+                        Case ParserParameterOperator.OperatorMore : MyResult += " >"
+                        Case ParserParameterOperator.OperatorDifferent : MyResult += " <>"
                     End Select
                     MyResult += " " + ControlChars.Quote + MyFilterCondition.FilterExpression + ControlChars.Quote
                 Else
                     'ParserParameterExpressionConnector
                     Select Case MyFilterCondition.FilterExpressionConnector
-                        'Empty,AND,OR,ANDNOT,ORNOT
-                        Case ParserParameterExpressionConnector.Empty : MyResult += ControlChars.NewLine + " " + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.AND_ : MyResult += ControlChars.NewLine + "AND" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.OR_ : MyResult += ControlChars.NewLine + "OR" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.ANDNOT : MyResult += ControlChars.NewLine + "AND NOT" + ControlChars.NewLine
-                        Case ParserParameterExpressionConnector.ORNOT : MyResult += ControlChars.NewLine + "OR NOT" + ControlChars.NewLine
+                        'ExpressionNone, And, Or, AndNot, OrNot
+                        Case ParserParameterExpressionConnector.ExpressionNone : MyResult += ControlChars.NewLine + " " + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionAnd : MyResult += ControlChars.NewLine + "AND" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionOr : MyResult += ControlChars.NewLine + "OR" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionAndNot : MyResult += ControlChars.NewLine + "AND NOT" + ControlChars.NewLine
+                        Case ParserParameterExpressionConnector.ExpressionOrNot : MyResult += ControlChars.NewLine + "OR NOT" + ControlChars.NewLine
                     End Select
                     MyResult += " " + Me.PropertyUniqueName
                     'ParserParameterOperator
                     Select Case MyFilterCondition.FilterOperator
-                        Case ParserParameterOperator.LessThan : MyResult += " <"
-                        Case ParserParameterOperator.LessThanOrEqualTo : MyResult += " <="
-                        Case ParserParameterOperator.EqualTo : MyResult += " ="
-                        Case ParserParameterOperator.GreaterThanOrEqualTo : MyResult += " >="
-                        Case ParserParameterOperator.GreaterThan : MyResult += " >"
-                        Case ParserParameterOperator.NotEqualTo : MyResult += " <>"
+                        Case ParserParameterOperator.OperatorLess : MyResult += " <"
+                        Case ParserParameterOperator.OperatorLessOrEqual : MyResult += " <="
+                        Case ParserParameterOperator.OperatorEqual : MyResult += " ="
+                        Case ParserParameterOperator.OperatorMoreOrEqual : MyResult += " >="
+                        Case ParserParameterOperator.OperatorMore : MyResult += " >"
+                        Case ParserParameterOperator.OperatorDifferent : MyResult += " <>"
                     End Select
                     MyResult += " " + ControlChars.Quote + MyFilterCondition.FilterExpression + ControlChars.Quote
                 End If

@@ -25,7 +25,7 @@ Partial Public Class ParserDesigner
 
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
-            Case ParserAxisIndex.Axis00
+            Case ParserAxisIndex.AxisIndexColumns
                 ' Tokens throughout are separated with "|". Every fragment added must keep the
                 ' same separator.
                 vSelectClause = vSelectClause & "SELECT |"
@@ -47,7 +47,7 @@ Partial Public Class ParserDesigner
                         Next
                     End If
                 End If
-            Case ParserAxisIndex.Axis01
+            Case ParserAxisIndex.AxisIndexRows
                 vSelectClause = vSelectClause & ",|"
                 If IsNullableAxis = True Then vSelectClause = vSelectClause & "NON EMPTY|"
                 If mvarMemberPropertyFilterClause <> "" Then vSelectClause = vSelectClause & "Filter|(|"
@@ -65,9 +65,8 @@ Partial Public Class ParserDesigner
                         Next
                     End If
                 End If
-            Case ParserAxisIndex.Axis02
+            Case ParserAxisIndex.AxisIndexFilter
                 vSelectClause = vSelectClause & "WHERE |"
-            Case ParserAxisIndex.Axis03
         End Select
         '********************************************************************
         If mvarParserHeirarchies.Count > 0 Then
@@ -374,7 +373,7 @@ Partial Public Class ParserDesigner
         '********************************************************************
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
-            Case ParserAxisIndex.Axis00
+            Case ParserAxisIndex.AxisIndexColumns
                 If Not Me.ParserFunctions Is Nothing Then
                     vSelectClause = Me.GetSetFunctionsMDX(vSelectClause)
                 End If
@@ -389,7 +388,7 @@ Partial Public Class ParserDesigner
                     vSelectClause &= mvarMemberPropertyClause
                 End If
                 vSelectClause &= "ON AXIS(0) |"
-            Case ParserAxisIndex.Axis01
+            Case ParserAxisIndex.AxisIndexRows
                 If Not Me.ParserFunctions Is Nothing Then
                     vSelectClause = Me.GetSetFunctionsMDX(vSelectClause)
                 End If
@@ -403,8 +402,7 @@ Partial Public Class ParserDesigner
                 End If
                 vSelectClause &= "ON AXIS(1) |"
 
-            Case ParserAxisIndex.Axis02
-            Case ParserAxisIndex.Axis03
+            Case ParserAxisIndex.AxisIndexFilter
         End Select
         '********************************************************************
         mvarSelectClause = Me.OptimizeMdxCommand(vSelectClause)

@@ -213,7 +213,7 @@ Partial Public Class ParserDesigner
         ' For the server types listed here, several members of one hierarchy go into the clause as
         ' a braced set. For any other server they are folded into a calculated member, "[MM-...]",
         ' that aggregates them. A hierarchy with a single member is always used as is.
-        If Not (ServerType = OlapServerType.MySAP_BW Or ServerType = OlapServerType.MySSAS_2005 Or ServerType = OlapServerType.MySSAS_TCP_elemzes Or ServerType = OlapServerType.MySSAS_2008) Then
+        If Not (ServerType = OlapServerType.MSOLAPServer_2014 Or ServerType = OlapServerType.MSOLAPServer_2005 Or ServerType = OlapServerType.MSOLAPServer_2012 Or ServerType = OlapServerType.MSOLAPServer_2008) Then
             For Each PH As ParserHeirarchy In mvarParserHeirarchies
                 If Not PH.ParserMembers Is Nothing Then
                     If PH.ParserMembers.Count > 0 Then

@@ -36,7 +36,7 @@ Partial Public Class ParserDesigner
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AxisIndex_0
+            Case ParserAxisIndex.AxisIndexColumns
                 MdxCommand = MdxCommand & "SELECT " & vbCrLf
 
                 If Me.IsNullableAxis = True Then
@@ -60,7 +60,7 @@ Partial Public Class ParserDesigner
                     Next
                 End If
 
-            Case ParserAxisIndex.AxisIndex_1
+            Case ParserAxisIndex.AxisIndexRows
                 ' This leading comma only works if the axis 1 text is appended after the axis
                 ' 0 text.
                 MdxCommand = MdxCommand & "," & vbCrLf
@@ -87,7 +87,7 @@ Partial Public Class ParserDesigner
                         End If
                     Next
                 End If
-            Case ParserAxisIndex.AxisIndex_2
+            Case ParserAxisIndex.AxisIndexFilter
                 MdxCommand = MdxCommand & "WHERE " & vbCrLf
         End Select
 
@@ -287,7 +287,7 @@ Partial Public Class ParserDesigner
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AxisIndex_0
+            Case ParserAxisIndex.AxisIndexColumns
                 If Not Me.ParserFunctions Is Nothing Then
                     ' This runs before Distinct and Filter are closed, so the function
                     ' wrappers close innermost.
@@ -313,7 +313,7 @@ Partial Public Class ParserDesigner
 
                 MdxCommand = MdxCommand & "ON AXIS(0) " & vbCrLf
 
-            Case ParserAxisIndex.AxisIndex_1
+            Case ParserAxisIndex.AxisIndexRows
                 If Not Me.ParserFunctions Is Nothing Then
                     MdxCommand = Me.GetSetFunctionsMDX(MdxCommand)
                 End If
@@ -333,7 +333,7 @@ Partial Public Class ParserDesigner
 
                 MdxCommand = MdxCommand & "ON AXIS(1) " & vbCrLf
             ' The WHERE slicer gets no closing text or ON clause, only the set written above.
-            Case ParserAxisIndex.AxisIndex_2
+            Case ParserAxisIndex.AxisIndexFilter
 
         End Select
 

@@ -162,17 +162,17 @@ Partial Public Class ParserDesigner
                                     End If
                                     'operator... <comparison_op>
                                     Select Case Me.ParserFunctions(CountFunctions).FunctionParameters(0).ParameterOperator
-                                        Case ParserParameterOperator.OperatorNotEqual
+                                        Case ParserParameterOperator.OperatorDifferent
                                             retval = retval & " <> "
                                         Case ParserParameterOperator.OperatorEqual
                                             retval = retval & " = "
-                                        Case ParserParameterOperator.OperatorLessThan
+                                        Case ParserParameterOperator.OperatorLess
                                             retval = retval & " < "
-                                        Case ParserParameterOperator.OperatorLessThanOrEqual
+                                        Case ParserParameterOperator.OperatorLessOrEqual
                                             retval = retval & " <= "
-                                        Case ParserParameterOperator.OperatorGreaterThan
+                                        Case ParserParameterOperator.OperatorMore
                                             retval = retval & " > "
-                                        Case ParserParameterOperator.OperatorGreaterThanOrEqual
+                                        Case ParserParameterOperator.OperatorMoreOrEqual
                                             retval = retval & " >= "
                                         ' OperatorNone writes the literal word "none" between
                                         ' the tuple and the value.

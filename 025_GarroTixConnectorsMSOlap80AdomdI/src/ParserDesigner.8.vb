@@ -33,7 +33,7 @@ Partial Public Class ParserDesigner
         ' Select Case near the end appends the closers in reverse so each pair balances.
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
-            Case ParserAxisIndex.AxisIndexSELECT
+            Case ParserAxisIndex.AxisIndexColumns
                 SubTotalMdxCommand += "SELECT |"
                 If IsNullableAxis Then
                     SubTotalMdxCommand += "NON EMPTY|"
@@ -60,7 +60,7 @@ Partial Public Class ParserDesigner
                         Next
                     End If
                 End If
-            Case ParserAxisIndex.AxisIndexCOLUMNS
+            Case ParserAxisIndex.AxisIndexRows
                 ' The leading comma separates this axis from axis 0 text written before it.
                 SubTotalMdxCommand += ",|"
                 If IsNullableAxis Then
@@ -87,7 +87,7 @@ Partial Public Class ParserDesigner
                     End If
                 End If
             ' For WHERE only the keyword is emitted, and no slicer set follows it in this method.
-            Case ParserAxisIndex.AxisIndexWhere
+            Case ParserAxisIndex.AxisIndexFilter
                 SubTotalMdxCommand += "WHERE |"
         End Select
         ' Every piece is followed by "|" as a token delimiter. The delimited text goes through
@@ -299,7 +299,7 @@ Partial Public Class ParserDesigner
 
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
-            Case ParserAxisIndex.AxisIndexSELECT
+            Case ParserAxisIndex.AxisIndexColumns
                 ' The SELECT axis switches on AvailableCount, while the columns axis switches on
                 ' Count.
                 Select Case mvarParserHeirarchies.AvailableCount
@@ -487,7 +487,7 @@ Partial Public Class ParserDesigner
                             Next
                         End If
                 End Select
-            Case ParserAxisIndex.AxisIndexCOLUMNS
+            Case ParserAxisIndex.AxisIndexRows
                 Select Case mvarParserHeirarchies.Count
                     Case 1
                         ' With one hierarchy the axis is the [Dim 1] set followed by its [Sub
@@ -610,11 +610,11 @@ Partial Public Class ParserDesigner
                             Next
                         Next
                 End Select
-            Case ParserAxisIndex.AxisIndexWhere
+            Case ParserAxisIndex.AxisIndexFilter
         End Select
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
-            Case ParserAxisIndex.AxisIndexSELECT
+            Case ParserAxisIndex.AxisIndexColumns
                 If Not Me.ParserFunctions Is Nothing Then
                     SubTotalMdxCommand = GetSetFunctionsMDX(SubTotalMdxCommand)
                 End If
@@ -630,7 +630,7 @@ Partial Public Class ParserDesigner
                     SubTotalMdxCommand += mvarMemberPropertyClause
                 End If
                 SubTotalMdxCommand += "ON AXIS(0) |"
-            Case ParserAxisIndex.AxisIndexCOLUMNS
+            Case ParserAxisIndex.AxisIndexRows
                 If Not Me.ParserFunctions Is Nothing Then
                     SubTotalMdxCommand = GetSetFunctionsMDX(SubTotalMdxCommand)
                 End If
@@ -646,7 +646,7 @@ Partial Public Class ParserDesigner
                     SubTotalMdxCommand += mvarMemberPropertyClause
                 End If
                 SubTotalMdxCommand += "ON AXIS(1) |"
-            Case ParserAxisIndex.AxisIndexWhere
+            Case ParserAxisIndex.AxisIndexFilter
         End Select
 
         ' mvarSelectClause receives only the axis text. The separator and the WITH definitions are

@@ -35,7 +35,7 @@ Public Partial Class ParserDesigner
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AXes0
+            Case ParserAxisIndex.AxisIndexColumns
                 ' Wrappers are opened in this order: NON EMPTY, Filter(, Distinct(, then the
                 ' function names. The closing steps after the set text run in mirror order, so
                 ' both sequences must change together. Pieces are separated by "|", and the whole
@@ -63,7 +63,7 @@ Public Partial Class ParserDesigner
                     Next
                 End If
 
-            Case ParserAxisIndex.AXes1
+            Case ParserAxisIndex.AxisIndexRows
                 ' The axis 1 text begins with a comma because it follows the axis 0 text inside
                 ' the same SELECT.
                 ret += "," & "|"
@@ -88,7 +88,7 @@ Public Partial Class ParserDesigner
                     Next
                 End If
 
-            Case ParserAxisIndex.WHEREclause
+            Case ParserAxisIndex.AxisIndexFilter
                 ' For WHERE only this keyword is produced. The later steps add no set or axis text
                 ' for this case.
                 ret += "WHERE |"
@@ -146,7 +146,7 @@ Public Partial Class ParserDesigner
                 Dim i1 As Integer = 0
 
                 ' This step runs for every AxisIndex, including AxisIndexUndefined and
-                ' WHEREclause, which otherwise produce no set text.
+                ' AxisIndexFilter, which otherwise produce no set text.
                 For Each Parserhiera As ParserHeirarchy In mvarParserHeirarchies
                     Dim WithMemberClause = String.Empty
                     Dim WithSetClause = String.Empty
@@ -207,7 +207,7 @@ Public Partial Class ParserDesigner
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AXes0
+            Case ParserAxisIndex.AxisIndexColumns
                 ' AvailableCount chooses the shape of the set. One hierarchy gives a single set,
                 ' two give CrossJoin(A, B), and more give a left-nested chain.
                 Dim i As Integer = mvarParserHeirarchies.AvailableCount
@@ -402,7 +402,7 @@ Public Partial Class ParserDesigner
                     End If
                 End If
 
-            Case ParserAxisIndex.AXes1
+            Case ParserAxisIndex.AxisIndexRows
                 Dim i As Integer = mvarParserHeirarchies.AvailableCount
 
 
@@ -590,7 +590,7 @@ Public Partial Class ParserDesigner
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AXes0
+            Case ParserAxisIndex.AxisIndexColumns
                 If Not ParserFunctions Is Nothing Then
                     ' The result replaces ret. The function wrappers were opened inside Distinct
                     ' and Filter, so this step runs before their parentheses are closed.
@@ -612,7 +612,7 @@ Public Partial Class ParserDesigner
 
                 ret += "ON AXIS(0) |"
 
-            Case ParserAxisIndex.AXes1
+            Case ParserAxisIndex.AxisIndexRows
                 If Not ParserFunctions Is Nothing Then
                     ret = GetSetFunctionsMDX(ret)
                 End If
@@ -629,7 +629,7 @@ Public Partial Class ParserDesigner
 
                 ret += "ON AXIS(1) |"
 
-            Case ParserAxisIndex.WHEREclause
+            Case ParserAxisIndex.AxisIndexFilter
 
         End Select
 

@@ -97,7 +97,7 @@ Partial Public Class ParserDesigner
     ''' The axis stays undefined unless the pivot constructor finds a first object on axis 0 or 1.
     ''' </summary>
     Dim ParserAxisIndex As ParserAxisIndex = ParserAxisIndex.AxisIndexUndefined
-    Dim ServerType As OlapServerType = OlapServerType.Olap80
+    Dim ServerType As OlapServerType = OlapServerType.MSOLAPServer_2000
 
     Public Sub New(ByRef Pivot As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String))), ByRef MyParserObjects As ParserObjects, ByVal RowHstring As String, ByVal ColHstring As String, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True, Optional ByVal IsPivot As Boolean = False)
 
@@ -434,15 +434,15 @@ Partial Public Class ParserDesigner
                         Dim filterCondition As ParserFilterCondition
                         For Each filterCondition In serverMemberObjectProperty.FilterConditions
                             Select Case filterCondition.FilterExpressionConnector
-                                Case ParserParameterExpressionConnector.ParserNone
+                                Case ParserParameterExpressionConnector.ExpressionNone
                                     strMemberPropertyFilterClause &= ""
-                                Case ParserParameterExpressionConnector.ParserAnd
+                                Case ParserParameterExpressionConnector.ExpressionAnd
                                     strMemberPropertyFilterClause &= " AND "
-                                Case ParserParameterExpressionConnector.ParserOr
+                                Case ParserParameterExpressionConnector.ExpressionOr
                                     strMemberPropertyFilterClause &= " OR "
-                                Case ParserParameterExpressionConnector.ParserAndNot
+                                Case ParserParameterExpressionConnector.ExpressionAndNot
                                     strMemberPropertyFilterClause &= " AND NOT "
-                                Case ParserParameterExpressionConnector.ParserOrNot
+                                Case ParserParameterExpressionConnector.ExpressionOrNot
                                     strMemberPropertyFilterClause &= " OR NOT "
                             End Select
                             If serverMemberObjectProperty.DimensionUniqueName = serverMemberObjectProperty.HierarchyUniqueName Then
@@ -454,17 +454,17 @@ Partial Public Class ParserDesigner
                             End If
 
                             Select Case filterCondition.FilterOperator
-                                Case ParserParameterOperator.ParserLessThan
+                                Case ParserParameterOperator.OperatorLess
                                     strMemberPropertyFilterClause &= " < "
-                                Case ParserParameterOperator.ParserLessThanEqualsTo
+                                Case ParserParameterOperator.OperatorLessOrEqual
                                     strMemberPropertyFilterClause &= " <= "
-                                Case ParserParameterOperator.ParserEqualsTo
+                                Case ParserParameterOperator.OperatorEqual
                                     strMemberPropertyFilterClause &= " = "
-                                Case ParserParameterOperator.ParserGreaterThanEqualsTo
+                                Case ParserParameterOperator.OperatorMoreOrEqual
                                     strMemberPropertyFilterClause &= " >= "
-                                Case ParserParameterOperator.ParserGreaterThan
+                                Case ParserParameterOperator.OperatorMore
                                     strMemberPropertyFilterClause &= " > "
-                                Case ParserParameterOperator.ParserNotEqualsTo
+                                Case ParserParameterOperator.OperatorDifferent
                                     strMemberPropertyFilterClause &= " <> "
 
                             End Select

@@ -355,7 +355,7 @@ Public Class ParserFunction
         If (MyMeasureList(MyInnerMdxExpr) Is Nothing) Then Return
 
         'Need internal "With Member" only if the measure is a local calculated measure.
-        If MyMeasureList(MyInnerMdxExpr).MeasureScope <> MeasureScopeEnum.Local_Calculated_Measure Then Return
+        If MyMeasureList(MyInnerMdxExpr).MeasureScope <> MeasureScopeEnum.UserDefined Then Return
 
         mvarInternalMeasures = New InternalMeasures
         mvarInternalMeasures.Add(MyMeasureList(MyInnerMdxExpr))
@@ -542,15 +542,15 @@ Public Class ParserFunction
                                 MyBuilder.Append(" <> ")
                             Case ParserParameterOperator.OperatorEqual
                                 MyBuilder.Append(" = ")
-                            Case ParserParameterOperator.OperatorLessThen
+                            Case ParserParameterOperator.OperatorLess
                                 MyBuilder.Append(" < ")
-                            Case ParserParameterOperator.OperatorLessThenEqual
+                            Case ParserParameterOperator.OperatorLessOrEqual
                                 MyBuilder.Append(" <= ")
-                            Case ParserParameterOperator.OperatorMoreThen
+                            Case ParserParameterOperator.OperatorMore
                                 MyBuilder.Append(" > ")
-                            Case ParserParameterOperator.OperatorMoreThenEqual
+                            Case ParserParameterOperator.OperatorMoreOrEqual
                                 MyBuilder.Append(" >= ")
-                            Case ParserParameterOperator.None
+                            Case ParserParameterOperator.OperatorNone
                                 MyBuilder.Append(" none ")
                         End Select
 

@@ -835,13 +835,14 @@ Public Class ParserHeirarchy
                 If Not MyCPInnerFunction.FunctionParameters Is Nothing Then
                     If MyCPInnerFunction.FunctionParameters.Count > 0 Then
                         GetFunctionMdx = GetFunctionMdx + ", "
-                        ' For EndsWith, Bigin_With and Like, ParameterMembersExpression is the
-                        ' whole condition, and the call is closed here with no operator or value.
-                        If MyCPInnerFunction.FunctionParameters.Item(0).ParameterOperator = Server.CPInnerFunction.CPInnerFunctionOperator.EndsWith Or _
+                        ' For OperatorNot, OperatorNotIsEmpty and OperatorNotNull,
+                        ' ParameterMembersExpression is the whole condition, and the call is
+                        ' closed here with no operator or value.
+                        If MyCPInnerFunction.FunctionParameters.Item(0).ParameterOperator = Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNot Or _
                             MyCPInnerFunction.FunctionParameters.Item(0).ParameterOperator = _
-                            Server.CPInnerFunction.CPInnerFunctionOperator.Bigin_With Or _
+                            Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNotIsEmpty Or _
                             MyCPInnerFunction.FunctionParameters.Item(0).ParameterOperator = _
-                            Server.CPInnerFunction.CPInnerFunctionOperator.Like Then
+                            Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNotNull Then
                             GetFunctionMdx = GetFunctionMdx + MyCPInnerFunction.FunctionParameters.Item(0).ParameterMembersExpression
                             GetFunctionMdx = GetFunctionMdx + "|)|"
                             Exit Function
@@ -850,19 +851,19 @@ Public Class ParserHeirarchy
                             ' An operator not listed here writes nothing between the tuple and the
                             ' value.
                             Select Case MyCPInnerFunction.FunctionParameters.Item(0).ParameterOperator
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Not_Equal_To
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorDifferent
                                     GetFunctionMdx = GetFunctionMdx + " <> "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Equal_To
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorEqual
                                     GetFunctionMdx = GetFunctionMdx + " = "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Less_Than
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorLess
                                     GetFunctionMdx = GetFunctionMdx + " < "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Less_Than_Equal_To
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorLessOrEqual
                                     GetFunctionMdx = GetFunctionMdx + " <= "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Greater_Than
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorMore
                                     GetFunctionMdx = GetFunctionMdx + " > "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.Greater_Than_Equal_To
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOrEqual
                                     GetFunctionMdx = GetFunctionMdx + " >= "
-                                Case Server.CPInnerFunction.CPInnerFunctionOperator.NONE
+                                Case Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNone
                                     GetFunctionMdx = GetFunctionMdx + " none "
                             End Select
                             If MyCPInnerFunction.FunctionParameters.Item(0).ParameterValueExpression = "" Then

@@ -199,19 +199,19 @@ Public Class ParserNonEmptyCrossJoin
 
 
                         ' Conditions of one property are chained using each condition's own
-                        ' connector, so the first condition is expected to carry NULL. NOT_
-                        ' becomes AND NOT and ORNOT becomes OR NOT.
+                        ' connector, so the first condition is expected to carry ExpressionNone.
+                        ' ExpressionAndNot becomes AND NOT and ExpressionOrNot becomes OR NOT.
                         For Each MyPropertyFilter In MyProperty.FilterConditions
                             Select Case MyPropertyFilter.FilterExpressionConnector
-                                Case ParserParameterExpressionConnector.NULL
+                                Case ParserParameterExpressionConnector.ExpressionNone
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & ""
-                                Case ParserParameterExpressionConnector.AND
+                                Case ParserParameterExpressionConnector.ExpressionAnd
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " AND "
-                                Case ParserParameterExpressionConnector.OR
+                                Case ParserParameterExpressionConnector.ExpressionOr
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " OR "
-                                Case ParserParameterExpressionConnector.NOT_
+                                Case ParserParameterExpressionConnector.ExpressionAndNot
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " AND NOT "
-                                Case ParserParameterExpressionConnector.ORNOT
+                                Case ParserParameterExpressionConnector.ExpressionOrNot
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " OR NOT "
                             End Select
 
@@ -231,9 +231,9 @@ Public Class ParserNonEmptyCrossJoin
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " <= "
                                 Case ParserParameterOperator.OperatorEqual
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " = "
-                                Case ParserParameterOperator.OperatorGreaterOrEqual
+                                Case ParserParameterOperator.OperatorMoreOrEqual
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " >= "
-                                Case ParserParameterOperator.OperatorGreaterThen
+                                Case ParserParameterOperator.OperatorMore
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " > "
                                 Case ParserParameterOperator.OperatorNot
                                     MyPropertyFilterExpression = MyPropertyFilterExpression & " <> "
@@ -313,15 +313,15 @@ Public Class ParserNonEmptyCrossJoin
             ' never carries over to the next object.
             WithMemberExpression = ""
             Select Case MyParserObject.ObjectType
-                Case ParserObjectEnum.ParserHierarchiesObject
+                Case ParserObjectEnum.Hierarchy
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserMeasuresObject
+                Case ParserObjectEnum.Measure
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserNumericExpressionObject
+                Case ParserObjectEnum.RangeMember
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
@@ -335,11 +335,11 @@ Public Class ParserNonEmptyCrossJoin
                                 ' member's collection as it was before generation.
                                 MyClonedCPParallelPeriods = MyRangeMember.CPParallelPeriods.Clone
 
-                                MyMemberUniqueName = MyRangeMember.GetParallelPeriodsMdx(blnIncludeDimensionPrefix:=True, blnIncludeQualifiers:=True)
-                                ' At the cpPPHLevel option the axis refers to an aggregate
+                                MyMemberUniqueName = MyRangeMember.GetParallelPeriodsMdx(True, True)
+                                ' At the CPOption_Aggregate option the axis refers to an aggregate
                                 ' member by name. Its WITH expression is attached below so
                                 ' that the name resolves.
-                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.cpPPHLevel Then
+                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     MyMemberUniqueName = MyRangeMember.PPAggregateName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
@@ -347,21 +347,21 @@ Public Class ParserNonEmptyCrossJoin
                                     MyRangeMember.CPParallelPeriods = MyClonedCPParallelPeriods
                                 End If
 
-                            ElseIf MyParserObject.AxisIndexEnum = Server.AxisIndexEnum.AxisRows Then
+                            ElseIf MyParserObject.AxisIndexEnum = Server.AxisIndexEnum.AxisIndexRow Then
                                 ' On the rows axis only the aggregate name is used; no WITH
                                 ' expression is attached in this branch.
                                 If MyRangeMember.WithMemberExpression = "" = False Then
                                     MyMemberUniqueName = MyRangeMember.AggregateName
                                 End If
                             Else
-                                If MyRangeMember.DefaultAction = Server.CPParallelPeriod.CPOption.cpPPHLevel Then
+                                If MyRangeMember.DefaultAction = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     MyMemberUniqueName = MyRangeMember.AggregateName
                                     WithMemberExpression = MyRangeMember.WithMemberExpression
                                 End If
                             End If
                         End If
                     End If
-                Case ParserObjectEnum.ParserDateRangeObject
+                Case ParserObjectEnum.TimeMember
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
@@ -379,7 +379,7 @@ Public Class ParserNonEmptyCrossJoin
 
 
                                 MyMemberUniqueName = MyRangeMember.GetMdx(False, True)
-                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.cpPPHLevel Then
+                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     MyMemberUniqueName = MyRangeMember.PPAggregateUniqueName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
@@ -391,8 +391,8 @@ Public Class ParserNonEmptyCrossJoin
                                 Dim MyClonedCPParallelPeriods As Server.CPParallelPeriods
                                 MyClonedCPParallelPeriods = MyRangeMember.CPParallelPeriods.Clone
 
-                                MyMemberUniqueName = MyRangeMember.GetParallelPeriodsMdx(blnIncludeDimensionPrefix:=True, blnIncludeQualifiers:=True)
-                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.cpPPHLevel Then
+                                MyMemberUniqueName = MyRangeMember.GetParallelPeriodsMdx(True, True)
+                                If MyRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     MyMemberUniqueName = MyRangeMember.PPAggregateName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
@@ -408,15 +408,15 @@ Public Class ParserNonEmptyCrossJoin
                             End If
                         End If
                     End If
-                Case ParserObjectEnum.ParserAttributeObject
+                Case ParserObjectEnum.Member
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserAttributeTypeObject
+                Case ParserObjectEnum.Level
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserNamedSetsObject
+                Case ParserObjectEnum.NamedSet
                     If MyParserObject.ParserObjects Is Nothing = False Then
                         If MyParserObject.ParserObjects.Count > 0 Then
                             Dim MyParserMemberProperty As ParserObject
@@ -442,15 +442,15 @@ Public Class ParserNonEmptyCrossJoin
                             Next
                         End If
                     End If
-                Case ParserObjectEnum.ParserCalculatedMembersObject
+                Case ParserObjectEnum.LocalCalculatedMember
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserCalculatedSetsObject
+                Case ParserObjectEnum.LocalCalculatedSet
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
-                Case ParserObjectEnum.ParserNoneObject
+                Case ParserObjectEnum.Undefined
 
             End Select
 
@@ -488,7 +488,7 @@ Public Class ParserNonEmptyCrossJoin
             If MyParserObject.ServerObject Is Nothing = False Then
                 If MyParserObject.ServerObject.GetType Is GetType(Server.NamedSet) = True Then
                     ' Only named sets with global scope contribute a WITH SET definition.
-                    If CType(MyParserObject.ServerObject, Server.NamedSet).SetScope = Server.NamedSetScopeType.NamedSetGlobal Then
+                    If CType(MyParserObject.ServerObject, Server.NamedSet).SetScope = Server.NamedSetScopeType.Global Then
                         If CType(MyParserObject.ServerObject, Server.NamedSet).WithSetExpression = String.Empty = False Then
                             NewParserMember.WithSetExpression = CType(MyParserObject.ServerObject, Server.NamedSet).WithSetExpression
                         End If
@@ -744,7 +744,7 @@ Public Class ParserNonEmptyCrossJoin
             ' wrappers.
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AxisColumns
+            Case ParserAxisIndex.AxisIndexColumns
                 MyMdxCommand += "SELECT |"
                 If IsNullableAxis = True Then MyMdxCommand += "NON EMPTY|"
                 ' The Filter wrapper is opened whenever the property setter produced a
@@ -764,7 +764,7 @@ Public Class ParserNonEmptyCrossJoin
                         Next
                     End If
                 End If
-            Case ParserAxisIndex.AxisRows
+            Case ParserAxisIndex.AxisIndexRows
                 ' The rows axis starts with a comma, so this text is only valid when appended
                 ' after a columns SELECT clause.
                 MyMdxCommand += ",|"
@@ -782,7 +782,7 @@ Public Class ParserNonEmptyCrossJoin
                 End If
             ' The slicer gets no NON EMPTY, Filter, Distinct or set functions; only the WHERE
             ' keyword precedes the set.
-            Case ParserAxisIndex.AxisSlicer
+            Case ParserAxisIndex.AxisIndexFilter
                 MyMdxCommand += "WHERE |"
         End Select
         Select Case mvarHeirarchies.Count
@@ -828,7 +828,7 @@ Public Class ParserNonEmptyCrossJoin
         Select Case AxisIndex
             Case ParserAxisIndex.AxisIndexUndefined
 
-            Case ParserAxisIndex.AxisColumns
+            Case ParserAxisIndex.AxisIndexColumns
                 If Me.ParserFunctions Is Nothing = False Then
                     If Me.ParserFunctions.Count > 0 Then
                         MyMdxCommand = GetSetFunctionMDX(MyMdxCommand)
@@ -849,7 +849,7 @@ Public Class ParserNonEmptyCrossJoin
                 End If
 
                 MyMdxCommand += "ON AXIS(0) |"
-            Case ParserAxisIndex.AxisRows
+            Case ParserAxisIndex.AxisIndexRows
                 If Me.ParserFunctions Is Nothing = False Then
                     If Me.ParserFunctions.Count > 0 Then
                         MyMdxCommand = GetSetFunctionMDX(MyMdxCommand)
@@ -868,7 +868,7 @@ Public Class ParserNonEmptyCrossJoin
                 End If
 
                 MyMdxCommand += "ON AXIS(1) |"
-            Case ParserAxisIndex.AxisSlicer
+            Case ParserAxisIndex.AxisIndexFilter
         End Select
 
         mvarSelectClause = OptimizeMdxCommand(MyMdxCommand)
@@ -986,11 +986,11 @@ Public Class ParserNonEmptyCrossJoin
                                         MdxCommandPath += " < "
                                     Case ParserParameterOperator.OperatorLessOrEqual
                                         MdxCommandPath += " <= "
-                                    Case ParserParameterOperator.OperatorGreaterThen
+                                    Case ParserParameterOperator.OperatorMore
                                         MdxCommandPath += " > "
-                                    Case ParserParameterOperator.OperatorGreaterOrEqual
+                                    Case ParserParameterOperator.OperatorMoreOrEqual
                                         MdxCommandPath += " >= "
-                                    Case ParserParameterOperator.OperatorIsEmpty
+                                    Case ParserParameterOperator.OperatorNone
                                         MdxCommandPath += " none "
                                 End Select
                                 ' A comparison value is appended for every other operator. The

@@ -47,7 +47,7 @@ Public Class ParserObject
 
         ' Fallback group name. A measure keeps it when its server object has no MeasureGroup.
         mvarMeasureGroupUniqueName = "[Measures].[MeasuresLevel].[Default Group]"
-        mvarAxisIndexEnum = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.AxisIndexEnum.UndefinedAxis
+        mvarAxisIndexEnum = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.AxisIndexEnum.AxisIndexUndefined
         ' Every instance owns a child collection, but only the CPMeasureGroup extraction fills
         ' it.
         mvarParserObjects = New ParserObjects(True, True)
@@ -371,10 +371,10 @@ Public Class ParserObject
         mvarDisplayName = MyMember.Caption
         mvarUniqueName = MyMember.UniqueName
 
-        ' Only the CPMember_Item option marks the object as a tuple and records the tuple
+        ' Only the CPOption_Item option marks the object as a tuple and records the tuple
         ' hierarchy names. All other options leave IsItTuple False and
         ' TupleHierarchyUniqueName empty.
-        If MyMember.CPMemberOption = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.CPMember_Item Then
+        If MyMember.CPMemberOption = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.CPOption_Item Then
             mvarIsItTuple = True
 
             mvarTupleHierarchyUniqueName = MyMember.TupleHierarchiesUN
@@ -712,7 +712,7 @@ Public Class ParserObject
     End Property
 
     ''' <summary>
-    ''' Empty unless the object was built from a CPMember with the CPMember_Item option.
+    ''' Empty unless the object was built from a CPMember with the CPOption_Item option.
     ''' </summary>
     Public ReadOnly Property TupleHierarchyUniqueName() As String
         Get

@@ -97,17 +97,17 @@ Public Class ParserObjects
         ' to aggregate names.
         ServerType = CurrentServerType
         useWhithMemberExpression = True
-        If (ServerType = OlapServerType.ServerTypeSSAS2005) _
-                Or (ServerType = OlapServerType.ServerTypeSSAS2008) _
-                Or (ServerType = OlapServerType.ServerTypeSSAS2012) _
-                Or (ServerType = OlapServerType.ServerTypeSSAS2014) Then useWhithMemberExpression = False
+        If (ServerType = OlapServerType.MSOLAPServer_2005) _
+                Or (ServerType = OlapServerType.MSOLAPServer_2008) _
+                Or (ServerType = OlapServerType.MSOLAPServer_2012) _
+                Or (ServerType = OlapServerType.MSOLAPServer_2014) Then useWhithMemberExpression = False
 
         For Each parserObjectItem In Me
             ' Only the expression is reset per item. uniqueName, itemType and objectID carry over,
             ' so an UNDEFINED or unlisted type builds its member from the previous item's values.
             withMemberExpression = ""
             Select Case parserObjectItem.ObjectType
-                Case ParserObjectEnum.PARSEROBJECT_HIERARCHY
+                Case ParserObjectEnum.Hierarchy
                     If parserObjectItem.UniqueName Is Nothing Then
                         uniqueName = DirectCast(parserObjectItem.ServerObject, Server.Heirarchy).UniqueName
                     Else
@@ -115,17 +115,17 @@ Public Class ParserObjects
                     End If
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
-                Case ParserObjectEnum.PARSEROBJECT_KPI
+                Case ParserObjectEnum.KPI
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_DIMENSION
+                Case ParserObjectEnum.Dimension
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_CPMEMBER
+                Case ParserObjectEnum.CPMember
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
@@ -173,13 +173,13 @@ Public Class ParserObjects
                         ' The aggregate expression applies only when the member has no WITH
                         ' expression of its own, and it also replaces the unique name with the
                         ' aggregate name.
-                        If (withMemberExpression = "") AndAlso (DirectCast(parserObjectItem.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.CPOptionAggregate) Then
+                        If (withMemberExpression = "") AndAlso (DirectCast(parserObjectItem.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.CPOption_Aggregate) Then
                             withMemberExpression = DirectCast(parserObjectItem.ServerObject, Server.CPMember).AggregateMemberExpression
                             uniqueName = DirectCast(parserObjectItem.ServerObject, Server.CPMember).AggregateName
                         End If
                     End If
 
-                Case ParserObjectEnum.PARSEROBJECT_SUBMEMBER
+                Case ParserObjectEnum.CPLevel
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
@@ -187,17 +187,17 @@ Public Class ParserObjects
                         withMemberExpression = DirectCast(parserObjectItem.ServerObject, Server.CPLevel).WithMemberExpression
                     End If
 
-                Case ParserObjectEnum.PARSEROBJECT_LEVEL
+                Case ParserObjectEnum.Level
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_SET
+                Case ParserObjectEnum.NamedSet
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_RANGE
+                Case ParserObjectEnum.RangeMember
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
@@ -210,7 +210,7 @@ Public Class ParserObjects
                             ' This call runs even when the option check below overwrites its
                             ' result, which is kept only for options other than ParallelPeriod.
                             uniqueName = cpRangeMember.GetParallelPeriodsMdx(True, True)
-                            If cpRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOptionParallelPeriod Then
+                            If cpRangeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                 uniqueName = cpRangeMember.PPAggregateName1(True)
                                 withMemberExpression = cpRangeMember.PPWithMemberExpression1
                             End If
@@ -221,14 +221,14 @@ Public Class ParserObjects
                             If Not (cpRangeMember.WithMemberExpression = "") Then
                                 uniqueName = cpRangeMember.AggregateUniqueName
                             End If
-                        ElseIf cpRangeMember.DefaultAction = Server.CPParallelPeriod.CPOption.CPOptionParallelPeriod Then
+                        ElseIf cpRangeMember.DefaultAction = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                             uniqueName = cpRangeMember.AggregateUniqueName
                             withMemberExpression = cpRangeMember.WithMemberExpression
                         End If
 
                     End If
 
-                Case ParserObjectEnum.PARSEROBJECT_TIME
+                Case ParserObjectEnum.TimeMember
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
@@ -242,7 +242,7 @@ Public Class ParserObjects
                             If (cpTimeMember.CPParallelPeriods.Count > 0) AndAlso (cpTimeMember.CPPeriodsToDates.Count > 0) Then
                                 cpTimeParallelPeriods = cpTimeMember.CPParallelPeriods.Clone
                                 uniqueName = cpTimeMember.GetMdx(False, True)
-                                If cpTimeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOptionParallelPeriod Then
+                                If cpTimeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     uniqueName = cpTimeMember.PPAggregateUniqueName1(True)
                                     withMemberExpression = cpTimeMember.PPWithMemberExpression1
                                 End If
@@ -252,7 +252,7 @@ Public Class ParserObjects
                             ElseIf cpTimeMember.CPParallelPeriods.Count > 0 Then
                                 cpTimeParallelPeriods = cpTimeMember.CPParallelPeriods.Clone
                                 uniqueName = cpTimeMember.GetParallelPeriodsMdx(True, True)
-                                If cpTimeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOptionParallelPeriod Then
+                                If cpTimeMember.CPParallelPeriodOption = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     uniqueName = cpTimeMember.PPAggregateName1(True)
                                     withMemberExpression = cpTimeMember.PPWithMemberExpression1
                                 End If
@@ -260,7 +260,7 @@ Public Class ParserObjects
                                     cpTimeMember.CPParallelPeriods = cpTimeParallelPeriods
                                 End If
                             ElseIf cpTimeMember.CPPeriodsToDates.Count > 0 Then
-                                If cpTimeMember.DefaultAction = Server.CPParallelPeriod.CPOption.CPOptionParallelPeriod Then
+                                If cpTimeMember.DefaultAction = Server.CPParallelPeriod.CPOption.CPOption_Aggregate Then
                                     uniqueName = cpTimeMember.PTDAggregateName
                                     withMemberExpression = cpTimeMember.PTDWithMemberExpression
                                 Else
@@ -270,17 +270,17 @@ Public Class ParserObjects
                         End If
                     End If
 
-                Case ParserObjectEnum.PARSEROBJECT_PROPERTIES
+                Case ParserObjectEnum.MemberProperty
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_MEASURE
+                Case ParserObjectEnum.Measure
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_MEASUREGROUP
+                Case ParserObjectEnum.MeasureGroup
                     ' The group name is compared case-insensitively. "Default Group" expands to
                     ' all members of its dimension, and any other name becomes
                     ' MEASUREGROUPMEASURES('name'), e.g. MEASUREGROUPMEASURES('Sales').
@@ -302,12 +302,12 @@ Public Class ParserObjects
                     ' below, so a group's ServerObject never contributes a WITH expression.
                     Continue For
 
-                Case ParserObjectEnum.PARSEROBJECT_MEASUREGROUPMEASURE
+                Case ParserObjectEnum.Member, ParserObjectEnum.ChildMember, ParserObjectEnum.LocalCalculatedMember, ParserObjectEnum.KPIMember
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
 
-                Case ParserObjectEnum.PARSEROBJECT_SENSITIVITY
+                Case ParserObjectEnum.LocalCalculatedSet
                     uniqueName = parserObjectItem.UniqueName
                     itemType = parserObjectItem.ObjectType
                     objectID = parserObjectItem.ObjectID
@@ -319,7 +319,7 @@ Public Class ParserObjects
                             uniqueName = cpLocalMember.AggregateName
                         End If
                     End If
-                Case ParserObjectEnum.PARSEROBJECT_UNDEFINED
+                Case ParserObjectEnum.Undefined
                 Case Else
             End Select
 
@@ -373,7 +373,7 @@ Public Class ParserObjects
                         Else
                             newMember.WithExpression = DirectCast(parserObjectItem.ServerObject, Server.Measure).WithMemberExpression
                         End If
-                        If DirectCast(parserObjectItem.ServerObject, Server.Measure).MeasureScope = MeasureScopeEnum.MeasureScopeLocal Then
+                        If DirectCast(parserObjectItem.ServerObject, Server.Measure).MeasureScope = MeasureScopeEnum.UserDefined Then
                             tmp = ""
 
                             tmp = DirectCast(parserObjectItem.ServerObject, Server.Measure).ExtractRelatedWithExpression
@@ -399,7 +399,7 @@ Public Class ParserObjects
                     End If
                 ElseIf True = (parserObjectItem.ServerObject.GetType Is GetType(Server.NamedSet)) Then
                     ' Named sets contribute an expression only when locally scoped.
-                    If Not (DirectCast(parserObjectItem.ServerObject, Server.NamedSet).WithSetExpression = "") AndAlso (DirectCast(parserObjectItem.ServerObject, Server.NamedSet).SetScope = Server.NamedSetScopeType.NamedSetScopeLocal) Then
+                    If Not (DirectCast(parserObjectItem.ServerObject, Server.NamedSet).WithSetExpression = "") AndAlso (DirectCast(parserObjectItem.ServerObject, Server.NamedSet).SetScope = Server.NamedSetScopeType.Session) Then
                         newMember.WithSetExpression = DirectCast(parserObjectItem.ServerObject, Server.NamedSet).WithSetExpression
                     End If
                 ElseIf True = (parserObjectItem.ServerObject.GetType Is GetType(Server.CPMember)) Then

@@ -480,7 +480,7 @@ Public Class QueryMemberProperty
         ' Only the first default measure group is used to scope the generated measure.
         Dim MyMeasureGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup = MeasureLevel.DefaultMeasureGroups(0)
 
-        MyMeasure = New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(MyMeasureGroup, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.GroupScoped)
+        MyMeasure = New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(MyMeasureGroup, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.UserDefined)
 
         MyMeasure.OlapType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapType.Dimension
 
@@ -509,7 +509,7 @@ Public Class QueryMemberProperty
 
             ' SQL Server 2000 gets an empty string as the else branch. Other server types get
             ' NULL.
-            If MeasureLevel.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SqlServer2000 Then
+            If MeasureLevel.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2000 Then
                 MyString = MyString & ",""""|"
             Else
                 MyString = MyString & ",NULL|"

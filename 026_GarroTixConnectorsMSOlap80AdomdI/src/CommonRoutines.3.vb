@@ -355,7 +355,7 @@ Partial Public Class CommonRoutines
 
             MyClause = OptimizeMdxCommand(MyClause)
 
-            Result = CommandParserProc.SplitStringByTokens(MyClause, TokenArray)
+            Result = CommonRoutines.SplitStringByTokens(MyClause, TokenArray)
 
             If Not IsNothing(Result) Then
                 If Result.Length > 0 Then

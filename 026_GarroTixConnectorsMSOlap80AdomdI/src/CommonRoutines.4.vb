@@ -23,7 +23,7 @@ Partial Public Class CommonRoutines
         ' Only these two server types are handled. For any other type the collection stays
         ' empty.
         Select Case MyQueryResult.SelectedCube.ServerType
-            Case OlapServerType.Ole_DB_Provider_for_AS00
+            Case OlapServerType.MSOLAPServer_2000
                 Try
                     Dim MyLevel As Level
                     For Each MyPosition As ADOMDClient.Position In MyQueryResult.CellSet.FilterAxis.Positions
@@ -48,7 +48,7 @@ Partial Public Class CommonRoutines
                 Catch Ex As Exception
 
                 End Try
-            Case OlapServerType.Ole_DBProvider_for_AS2005
+            Case OlapServerType.MSOLAPServer_2005
                 ' An exception stops the scan. Filters added before it stay in the collection.
                 Try
                     Dim MyLevel As Level
@@ -192,7 +192,7 @@ Partial Public Class CommonRoutines
                 Next
                 If MyQueryMeasures.Count > 0 Then
                     ' Measures are in columns
-                    If MyQueryResult.QueryAxisObjects.Count > 0 Then MyQueryResult.QueryAxisObjects(AxisEnum.Columns).AxisWithMeasures = True
+                    If MyQueryResult.QueryAxisObjects.Count > 0 Then MyQueryResult.QueryAxisObjects(TableAxisIndexEnum.AxisIndexColumn).AxisWithMeasures = True
                     Return MyQueryMeasures
                 End If
             End If
@@ -219,7 +219,7 @@ Partial Public Class CommonRoutines
                 Next
                 If MyQueryMeasures.Count > 0 Then
                     ' Measures are in Rows
-                    If MyQueryResult.QueryAxisObjects.Count > 0 Then MyQueryResult.QueryAxisObjects(AxisEnum.Rows).AxisWithMeasures = True
+                    If MyQueryResult.QueryAxisObjects.Count > 0 Then MyQueryResult.QueryAxisObjects(TableAxisIndexEnum.AxisIndexRow).AxisWithMeasures = True
                     Return MyQueryMeasures
                 End If
 
@@ -251,7 +251,7 @@ Partial Public Class CommonRoutines
                     ' A measure on the filter axis still marks Columns as the measure axis and
                     ' sets both MeasureNotSpecified and MeasureInFilter.
                     If MyQueryResult.QueryAxisObjects.Count > 0 Then
-                        MyQueryResult.QueryAxisObjects(AxisEnum.Columns).AxisWithMeasures = True
+                        MyQueryResult.QueryAxisObjects(TableAxisIndexEnum.AxisIndexColumn).AxisWithMeasures = True
                         MyQueryResult.MeasureNotSpecified = True
                         MyQueryResult.MeasureInFilter = True
                     End If
@@ -264,7 +264,7 @@ Partial Public Class CommonRoutines
             If MyQueryMeasures.Count = 0 Then
                 MyQueryResult.MeasureNotSpecified = True
                 'flag measure axis as Columns
-                MyQueryResult.QueryAxisObjects(AxisEnum.Columns).AxisWithMeasures = True
+                MyQueryResult.QueryAxisObjects(TableAxisIndexEnum.AxisIndexColumn).AxisWithMeasures = True
                 ' Built once and cached on the result, so later calls reuse the same
                 ' QueryMeasure.
                 If MyQueryResult.DefaultQueryMeasure Is Nothing Then

@@ -23,7 +23,7 @@ Partial Public Class CommonRoutines
     ''' </summary>
     Public Shared Sub ExtractWithMembers(ByRef MyCube As CubeServer.Cube, ByRef MyWithMembers As QueryWithMembers, ByVal MyWithMdx As String)
 
-        If MyCube.ServerType = Server.OlapServerType.OlapServerType_AS2000 Or MyCube.ServerType = Server.OlapServerType.OlapServerType_XML_00 Then
+        If MyCube.ServerType = Server.OlapServerType.MSOLAPServer_2000 Or MyCube.ServerType = Server.OlapServerType.MSOLAPServer_2000 Then
 
             ExtractWithMembers2005(MyCube, MyWithMembers, MyWithMdx)
 

@@ -9,7 +9,7 @@ Partial Public Class CommonRoutines
 
     ''' <summary>
     ''' Fills the clause fields and axis objects of MyQueryResult from MyMdxCommand. It returns
-    ''' at once when no cube is selected, and non-Local servers are handed to
+    ''' at once when no cube is selected, and servers other than MSOLAPServer_2000 are handed to
     ''' ParseMdxCommand2005. Any exception ends parsing silently, and fields already assigned
     ''' keep their values.
     ''' </summary>
@@ -18,7 +18,7 @@ Partial Public Class CommonRoutines
             Exit Sub
         End If
 
-        If Not MyQueryResult.SelectedCube.ServerType = OlapServerType.Local Then
+        If Not MyQueryResult.SelectedCube.ServerType = OlapServerType.MSOLAPServer_2000 Then
             ParseMdxCommand2005(MyMdxCommand, MyQueryResult, MyIsInternalQuery)
             Exit Sub
         End If
@@ -46,7 +46,7 @@ Partial Public Class CommonRoutines
             Dim MyResultAxisDefinitions() As String = Nothing
             Dim MyTempSelectClause2 As String
             ' Only Local servers reach this point, so comments are always removed here.
-            If MyIsInternalQuery Or MyQueryResult.SelectedCube.ServerType = OlapServerType.Local Then
+            If MyIsInternalQuery Or MyQueryResult.SelectedCube.ServerType = OlapServerType.MSOLAPServer_2000 Then
                 MyMdxCommand = RemoveMDXComments(MyMdxCommand)
             End If
             ' Named axes are rewritten to AXIS(n), case-insensitively, so that the axis loop

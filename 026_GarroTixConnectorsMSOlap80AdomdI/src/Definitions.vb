@@ -7,6 +7,23 @@ Public Enum TableAxisIndexEnum
     AxisIndexColumn = 0
     AxisIndexRow = 1
     AxisIndexFilter = 2
+
+    ' Names the files of this part use for the same axes.
+    AxisIndexColumns = AxisIndexColumn
+    Column = AxisIndexColumn
+    Columns = AxisIndexColumn
+    Col = AxisIndexColumn
+    axColumnIndex = AxisIndexColumn
+    taiColumn = AxisIndexColumn
+    ColumnAxisIndex = AxisIndexColumn
+    AXIS_COLUMNS = AxisIndexColumn
+    AxisIndexRows = AxisIndexRow
+    Row = AxisIndexRow
+    Rows = AxisIndexRow
+    axRowIndex = AxisIndexRow
+    taiRow = AxisIndexRow
+    RowAxisIndex = AxisIndexRow
+    AXIS_ROWS = AxisIndexRow
 End Enum
 
 Public Enum TableDrillTypeEnum

@@ -50,4 +50,15 @@ Public Enum ObjectTypeEnum
     TableAxisCollection
 
     QueryTable
+
+    QueryResult
+    QueryMeasure
+    QueryMeasures
+    QueryMemberProperty
+    QueryMemberProperties
+    QueryTableCell
+    AxisObject
+    QueryAxisObjects
+    QueryDrillDown
+    QueryDrillUp
 End Enum

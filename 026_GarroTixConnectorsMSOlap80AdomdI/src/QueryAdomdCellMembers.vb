@@ -34,18 +34,18 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal MyIndex As Integer) As Member
+    Default Public ReadOnly Property Item(ByVal MyIndex As Integer) As Microsoft.AnalysisServices.AdomdClient.Member
         Get
-            Return CType(List.Item(MyIndex), Member)
+            Return CType(List.Item(MyIndex), Microsoft.AnalysisServices.AdomdClient.Member)
         End Get
     End Property
 
     ''' <summary>
     ''' Linear scan for an exact UniqueName match. Returns Nothing when no member matches.
     ''' </summary>
-    Default Public ReadOnly Property Item(ByVal MyItemName As String) As Member
+    Default Public ReadOnly Property Item(ByVal MyItemName As String) As Microsoft.AnalysisServices.AdomdClient.Member
         Get
-            Dim mvarMember As Member
+            Dim mvarMember As Microsoft.AnalysisServices.AdomdClient.Member
 
             For Each mvarMember In List
                 If mvarMember.UniqueName = MyItemName Then
@@ -76,7 +76,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     Public Overrides ReadOnly Property ShortTooltip() As String
         Get
             Dim mvarI As Integer
-            Dim mvarTempMember As Member
+            Dim mvarTempMember As Microsoft.AnalysisServices.AdomdClient.Member
             Dim mvarRows As String
             Dim mvarCols As String
 
@@ -129,7 +129,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     ''' object is returned instead. MyCategory must not be Nothing because its UniqueName is
     ''' read first.
     ''' </summary>
-    Public Function Add(ByVal MyCategory As Member) As Integer
+    Public Function Add(ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member) As Integer
 
         'Check Existing Item
         If Not CheckingExistingItem(MyCategory.UniqueName) Then
@@ -146,7 +146,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     ''' With MyCheck False no duplicate check is made, so the same UniqueName can be stored
     ''' twice.
     ''' </summary>
-    Public Function Add(ByVal MyCategory As Member, ByVal MyCheck As Boolean) As Integer
+    Public Function Add(ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member, ByVal MyCheck As Boolean) As Integer
 
         If MyCheck Then
             Return Add(MyCategory)
@@ -159,19 +159,19 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
 
     End Function
 
-    Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As Member)
+    Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member)
 
         List.Insert(MyIndex, MyCategory)
 
     End Sub
 
-    Public Sub Remove(ByVal MyCategory As Member)
+    Public Sub Remove(ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member)
 
         List.Remove(MyCategory)
 
     End Sub
 
-    Public Function Contains(ByVal MyCategory As Member) As Boolean
+    Public Function Contains(ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member) As Boolean
 
         Return List.Contains(MyCategory)
 
@@ -180,7 +180,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     Public Function CheckingExistingItem(ByVal Key As String) As Boolean
 
         Dim mvarI As Integer
-        Dim mvarTempMember As Member
+        Dim mvarTempMember As Microsoft.AnalysisServices.AdomdClient.Member
 
         If Count <= 0 Then
             Return False
@@ -206,7 +206,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     ''' </summary>
     Public Function GetHeirarchyCommand() As String
 
-        Dim mvarMember As Member
+        Dim mvarMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim mvarHerarchyCommand As String = String.Empty
 
         If Count <= 0 Then Return mvarHerarchyCommand

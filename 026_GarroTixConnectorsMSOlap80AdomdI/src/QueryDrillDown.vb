@@ -1893,10 +1893,10 @@ Public Class QueryDrillDown
     ''' by the clicked cell's tuple. The drilled-level rows themselves are removed afterwards.
     ''' </summary>
     Public Function GetDrillDownLevelBestMDX(ByVal MyTableMember As ITableMember, ByVal MyCount As Integer, ByRef MyTableCell As ITableCell) As String
-        ' Servers reported as Olap2005 take a separate path that builds a ranked descendant set
+        ' Servers reported as MSOLAPServer_2005 take a separate path that builds a ranked descendant set
         ' and inserts it through QueryResult.GetInsertDimensionMdx. Everything below only runs for
         ' other server types.
-        If Me.QueryResult.SelectedCube.ServerType = OlapServerType.Olap2005 Then
+        If Me.QueryResult.SelectedCube.ServerType = OlapServerType.MSOLAPServer_2005 Then
             Return GetDrillDownLevelBestMDX2005(MyTableMember, MyCount, MyTableCell)
         End If
 
@@ -2103,7 +2103,7 @@ Public Class QueryDrillDown
 
     End Function
     ''' <summary>
-    ''' Olap2005 path for ranked level drill. It finds the level below the clicked member and asks
+    ''' MSOLAPServer_2005 path for ranked level drill. It finds the level below the clicked member and asks
     ''' the axis object for a ranked descendant string of that level. That string is then placed
     ''' into the axis through GetInsertDimensionMdx. An empty string comes back when there is no
     ''' measure, no level, no children or no next level.
@@ -2256,10 +2256,10 @@ Public Class QueryDrillDown
 
     ''' <summary>
     ''' Mirror of GetDrillDownLevelBestMDX that keeps the MyCount smallest children per parent.
-    ''' Olap2005 servers again take their own path.
+    ''' MSOLAPServer_2005 servers again take their own path.
     ''' </summary>
     Public Function GetDrillDownLevelWorstMDX(ByVal MyTableMember As ITableMember, ByVal MyCount As Integer, ByRef MyTableCell As ITableCell) As String
-        If Me.QueryResult.SelectedCube.ServerType = OlapServerType.Olap2005 Then
+        If Me.QueryResult.SelectedCube.ServerType = OlapServerType.MSOLAPServer_2005 Then
             Return GetDrillDownLevelWorstMDX2005(MyTableMember, MyCount, MyTableCell)
         End If
 
@@ -2456,7 +2456,7 @@ Public Class QueryDrillDown
 
     End Function
     ''' <summary>
-    ''' Olap2005 path for the bottom-ranked level drill. It follows the same guards and tuple rules
+    ''' MSOLAPServer_2005 path for the bottom-ranked level drill. It follows the same guards and tuple rules
     ''' as GetDrillDownLevelBestMDX2005 but calls GetDescendantLevelWorstString.
     ''' </summary>
     Private Function GetDrillDownLevelWorstMDX2005(ByVal MyTableMember As ITableMember, ByVal MyCount As Integer, ByRef MyTableCell As ITableCell) As String

@@ -82,7 +82,7 @@ Public Class QueryMeasure
     Private mvarIsNumericDrillThrough As Boolean = False
 
 
-    Private mvarKPI As KPI
+    Private mvarKPI As Server.KPI
 
     Public Property UniqueNameDrillThrough() As String
         Get
@@ -982,7 +982,7 @@ Public Class QueryMeasure
     End Function
 
 
-    Public ReadOnly Property KPI() As KPI
+    Public ReadOnly Property KPI() As Server.KPI
         Get
             Return mvarKPI
         End Get
@@ -1002,7 +1002,7 @@ Public Class QueryMeasure
                 Exit Sub
             End If
             ' These server types are skipped and the measure keeps no KPI.
-            If MyCube.ServerType = OlapServerType.MicrosoftAnalysisServices8 Or MyCube.ServerType = OlapServerType.DataFeedProvider Or MyCube.ServerType = OlapServerType.DataFeedOnlineAnalyticalProcessing Then
+            If MyCube.ServerType = OlapServerType.MSOLAPServer_2000 Or MyCube.ServerType = OlapServerType.MSOLAPServer_2000 Or MyCube.ServerType = OlapServerType.MSOLAPServer_2000 Then
                 Exit Sub
             End If
             If MyCube.KPIs Is Nothing Then
@@ -1019,14 +1019,14 @@ Public Class QueryMeasure
             ' The search order is trend expression, trend measure name, status expression,
             ' then status measure name. The first match wins, so a measure that matches both a
             ' trend and a status is marked as trend only.
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.TrendExpression.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPITrend = True
                     Exit Sub
                 End If
             Next
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.KPIMeasureNameTrend.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPITrend = True
@@ -1035,14 +1035,14 @@ Public Class QueryMeasure
             Next
 
 
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.StatusExpression.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPIStatus = True
                     Exit Sub
                 End If
             Next
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.KPIMeasureNameStatus.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPIStatus = True
@@ -1066,7 +1066,7 @@ Public Class QueryMeasure
             If MyCube Is Nothing Then
                 Exit Sub
             End If
-            If MyCube.ServerType = OlapServerType.MicrosoftAnalysisServices8 Then
+            If MyCube.ServerType = OlapServerType.MSOLAPServer_2000 Then
                 Exit Sub
             End If
             If MyCube.KPIs_Later Is Nothing Then
@@ -1078,14 +1078,14 @@ Public Class QueryMeasure
             If MeasureName = "" Then
                 Exit Sub
             End If
-            For Each MyKPI As KPI In MyCube.KPIs_Later
+            For Each MyKPI As Server.KPI In MyCube.KPIs_Later
                 If MyKPI.TrendExpression.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPITrend = True
                     Exit Sub
                 End If
             Next
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.KPIMeasureNameTrend.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPITrend = True
@@ -1094,14 +1094,14 @@ Public Class QueryMeasure
             Next
 
 
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.StatusExpression.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPIStatus = True
                     Exit Sub
                 End If
             Next
-            For Each MyKPI As KPI In MyCube.KPIs
+            For Each MyKPI As Server.KPI In MyCube.KPIs
                 If MyKPI.KPIMeasureNameStatus.ToUpper.Equals(MeasureName.ToUpper) Then
                     mvarKPI = MyKPI
                     mvarIsKPIStatus = True

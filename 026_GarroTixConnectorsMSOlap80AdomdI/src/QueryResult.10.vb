@@ -358,7 +358,7 @@ Partial Public Class QueryResult
                                 ' A member is added once for each position it appears in, so the
                                 ' same member can be added more than once.
                                 For Each position As Position In mvarRowAxis.Positions
-                                    For Each member As Member In position.Members
+                                    For Each member As Microsoft.AnalysisServices.AdomdClient.Member In position.Members
                                         ' Each member is matched to its hierarchy through
                                         ' mvarSelectedCube, so the cube must be set whenever the
                                         ' axis has positions.
@@ -386,7 +386,7 @@ Partial Public Class QueryResult
                             For Each Heirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPColumnQueryHierarchies
                                 Dim pathMembers As New QueryAdomdCellMembers
                                 For Each position As Position In mvarColumnAxis.Positions
-                                    For Each member As Member In position.Members
+                                    For Each member As Microsoft.AnalysisServices.AdomdClient.Member In position.Members
                                         If mvarSelectedCube.GetParentHeirarchyUniqueName(member).Equals(Heirarchy.UniqueName) Then
                                             If MyIncludeMeasure Then
                                                 pathMembers.Add(member)

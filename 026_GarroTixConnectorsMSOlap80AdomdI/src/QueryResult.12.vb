@@ -21,7 +21,7 @@ Partial Public Class QueryResult
             Call Me.ResetErrors()
 
             'Raise PropertyChanged
-            Me.OnPropertyChanged(PropertyEnum.dmPreparing)
+            Me.OnPropertyChanged(PropertyEnum.dmPreparing, Nothing)
 
             'Check CellSet Object
             If mvarCellSet Is Nothing Then
@@ -95,7 +95,7 @@ Partial Public Class QueryResult
             End If
 
             'Raise PropertyChanged
-            Me.OnPropertyChanged(PropertyEnum.dmCompleted)
+            Me.OnPropertyChanged(PropertyEnum.dmCompleted, Nothing)
 
             Exit Sub
 
@@ -124,7 +124,7 @@ Partial Public Class QueryResult
             Call Me.ResetErrors()
 
             'Raise PropertyChanged
-            Me.OnPropertyChanged(PropertyEnum.dmPreparing)
+            Me.OnPropertyChanged(PropertyEnum.dmPreparing, Nothing)
 
             'Check CellSet Object
             If mvarCellSet Is Nothing Then
@@ -207,7 +207,7 @@ Partial Public Class QueryResult
             End If
 
             'Raise PropertyChanged
-            Me.OnPropertyChanged(PropertyEnum.dmCompleted)
+            Me.OnPropertyChanged(PropertyEnum.dmCompleted, Nothing)
 
         Catch ex As Exception
             mvarLastError = New ErrorInfo.ApplicationError(ErrorTypeEnum.dmApplicationError, ErrorSeverityEnum.dmUnexpectedError, ex, DECLARED_MODULE_NAME)

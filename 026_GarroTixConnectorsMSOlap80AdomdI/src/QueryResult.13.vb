@@ -250,6 +250,14 @@ Partial Public Class QueryResult
         DataArrayStopped
         DataArrayCompleted
         DataArrayFailed
+
+        ' Names the grid builders raise for the same steps.
+        Reset = PrepareStarted
+        dmPreparing = PrepareStarted
+        Run = PrepareCompleted
+        dmCompleted = PrepareCompleted
+        LastError = PrepareFailed
+        dmError = PrepareFailed
     End Enum
 
 

@@ -270,7 +270,7 @@ Partial Public Class QueryResult
                             ' Only these four server types get a format and description in
                             ' this branch. Any other type takes the branch below and ends with
                             ' an empty format.
-                            If mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SSAS2005 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SSAS2008 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SSAS2012 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SSAS2014 Then
+                            If mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2005 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2008 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2012 Or mvarSelectedCube.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2014 Then
                                 measureString = ""
                                 formatParts = Nothing
                                 formatFound = False
@@ -314,7 +314,7 @@ Partial Public Class QueryResult
                                     myQueryMeasure.Description = ""
                                 End Try
                             Else
-                                If mvarSelectedCube.ServerType <> GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SSAS2005 Then
+                                If mvarSelectedCube.ServerType <> GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2005 Then
                                     myQueryMeasure.FormatString = ""
                                     For Each serverMeasure In mvarSelectedCube.Measures
                                         measureKey = ""

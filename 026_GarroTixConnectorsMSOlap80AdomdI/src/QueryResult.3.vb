@@ -295,9 +295,9 @@ Partial Public Class QueryResult
     Public Overridable Function GetDimensionMembers(ByRef MyQueryString As QueryString) As CPStrings
 
         Dim MyResult As New CPStrings
-        Dim MyColumnMember As Member
+        Dim MyColumnMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim MyColumnPosition As Position
-        Dim MyRowMember As Member
+        Dim MyRowMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim MyRowPosition As Position
         Dim MyColumnParserHeirarchy As QueryTableParserHeirarchy
         Dim MyRowParserHeirarchy As QueryTableParserHeirarchy
@@ -376,7 +376,7 @@ Partial Public Class QueryResult
 
         Dim i As Integer
         Dim j As Integer
-        Dim MyMember As Member
+        Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim MyPosition As Position
         Dim MyRowParserHeirarchy As QueryTableParserHeirarchy
         Dim MyRowParserMember As QueryTableParserMember
@@ -480,7 +480,7 @@ Partial Public Class QueryResult
     Public Overridable Sub ExtractColumnLevels(ByRef MyHierarchyUniqueName As String, ByRef MyLevels As Strings.CPStrings, Optional ByVal MyIncludeMeasureHirarchy As Boolean = False, Optional ByVal MyArrangeLevels As Boolean = False)
         Dim i As Integer
         Dim j As Integer
-        Dim MyMember As Member
+        Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim MyPosition As Position
         Dim MyColumnParserHeirarchy As QueryTableParserHeirarchy
         Dim MyColumnParserMember As QueryTableParserMember

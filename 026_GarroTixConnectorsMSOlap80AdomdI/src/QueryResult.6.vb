@@ -599,7 +599,7 @@ Partial Public Class QueryResult
         If String.IsNullOrEmpty(MyWithMdx) Then
             '** then we have nothing to do or we're out of here
         Else
-            GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CommonRoutines.ExtractWithMembers(mvarSelectedCube, QueryWithMembers, MyWithMdx)
+            CommonRoutines.ExtractWithMembers(mvarSelectedCube, QueryWithMembers, MyWithMdx)
         End If
     End Sub
 

@@ -603,7 +603,7 @@ Partial Public Class QueryResult : Inherits BaseObject : Implements IDisposable,
         End Set
     End Property
 
-    Public Overrides ReadOnly Property ObjectType() As Globals.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
             Return ObjectTypeEnum.QueryResult
         End Get

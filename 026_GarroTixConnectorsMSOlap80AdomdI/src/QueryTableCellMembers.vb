@@ -70,9 +70,9 @@ Public Class QueryTableCellMembers
                         ' "Rows : A", then B on a line indented by twelve spaces, then "Cols :
                         ' C".
                         Select Case MyMember.TableAxisIndex
-                            Case Server.TableAxisIndexEnum.AI_ROW_INDEX
+                            Case TableAxisIndexEnum.AxisIndexRow
                                 MyRowsToolTip &= MyMember.Caption & "|"
-                            Case Server.TableAxisIndexEnum.AI_COL_INDEX
+                            Case TableAxisIndexEnum.AxisIndexColumn
                                 MyColsToolTip &= MyMember.Caption & "|"
                         End Select
                     Next

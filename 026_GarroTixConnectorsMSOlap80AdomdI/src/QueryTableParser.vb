@@ -124,7 +124,7 @@ Public Class QueryTableParser
 							' connection when one is available. Ragged ones build it from caption
 							' and unique name.
 							If Not vParserLevel.Level.Heirarchy.IsMeasureHierarchy Then
-								If vParserLevel.Level.Heirarchy.HierarchyStructure = HierarchyStructureEnum.NonRagged Then
+								If vParserLevel.Level.Heirarchy.HierarchyStructure = HierarchyStructureEnum.FullyBalanced Then
 									'User MSOlap 2005 Member Properties FullName
 									If Not mvarCPAsynQuery Is Nothing Then
 										vParserMember.FullName = vParserLevel.Level.ExtractFullNameFromAdomdMember(vAxisMember, mvarCPAsynQuery.Connection)

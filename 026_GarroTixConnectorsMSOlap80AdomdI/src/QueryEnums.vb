@@ -1,0 +1,58 @@
+''' <summary>
+''' The kind of a WITH definition of a query. QWT_UNKNOWN is the value of a definition not yet
+''' classified.
+''' </summary>
+Public Enum QueryWithTypeEnum
+    QWT_UNKNOWN
+    QWT_MEASURE
+    QWT_MEMBER
+    QWT_SET
+    QWT_CACHE
+    QWT_CELL_CALCULATION
+End Enum
+
+Public Enum SortModeEnum
+    Undefined
+    Ascending
+    Descending
+End Enum
+
+''' <summary>
+''' How a query result lays out its grid: read from the cell set axes (fast, full), through the
+''' table parsers (table), or as a pivot.
+''' </summary>
+Public Enum DisplayModeEnum
+    Undefined = -1
+    dmFastMode
+    dmFullMode
+    dmTableMode
+    dmPivot_AxisSet
+    dmPivot_AxisAttributeSet
+    dmPivot_manual
+    dmPivot_ResultSet
+
+    ' Names the files of this part use for the same modes: the first two kinds read the cell
+    ' set axes, the last the table parsers.
+    SimpleGrid = dmFastMode
+    SimpleData = dmFastMode
+    OptimizedSimpleData = dmFastMode
+    DisplayOptimalData = dmFastMode
+    DisplayFilteredData = dmFastMode
+    DisplayModeStandard = dmFastMode
+    CubeBrowser = dmFastMode
+    MiniGraph = dmFastMode
+    Preview = dmFastMode
+    FullGrid = dmFullMode
+    Full = dmFullMode
+    FullCellSet = dmFullMode
+    DisplayFullData = dmFullMode
+    DisplayModePivotTable = dmFullMode
+    GridBrowser = dmFullMode
+    PreviewAll = dmFullMode
+    PartialGrid = dmTableMode
+    ComplexData = dmTableMode
+    DisplayModeTable = dmTableMode
+    QueryTable = dmTableMode
+    TableFlat = dmTableMode
+    Rendering = dmTableMode
+End Enum
