@@ -208,6 +208,8 @@ Public Enum MeasureScopeEnum
     Undefined
     Server
     UserDefined
+    ' A measure whose related WITH expression must come before the others (ABC analysis MDX).
+    IncompatibleMeasureWith
 End Enum
 
 Public Enum MeasureGroupEnum

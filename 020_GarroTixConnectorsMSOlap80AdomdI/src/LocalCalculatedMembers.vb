@@ -24,6 +24,13 @@ Public Class LocalCalculatedMembers
             Return CType(List(Index), LocalCalculatedMember)
         End Get
     End Property
+
+    ''' <summary>The hierarchy the definitions belong to.</summary>
+    Public ReadOnly Property Heirarchy() As Heirarchy
+        Get
+            Return mvarHeirarchy
+        End Get
+    End Property
 End Class
 
 ''' <summary>
@@ -49,6 +56,13 @@ Public Class LocalCalculatedSets
     Default Public ReadOnly Property Item(ByVal Index As Integer) As LocalCalculatedSet
         Get
             Return CType(List(Index), LocalCalculatedSet)
+        End Get
+    End Property
+
+    ''' <summary>The hierarchy the definitions belong to.</summary>
+    Public ReadOnly Property Heirarchy() As Heirarchy
+        Get
+            Return mvarHeirarchy
         End Get
     End Property
 End Class

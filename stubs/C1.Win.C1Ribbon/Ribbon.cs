@@ -16,6 +16,8 @@ namespace C1.Win.C1Ribbon
     {
         public VisualStyle VisualStyle { get; set; } = VisualStyle.Office2007Blue;
         public VisualStyle VisualStyleHolder { get => VisualStyle; set => VisualStyle = value; }
+        /// <summary>The form's background colour (the form's BackColor).</summary>
+        public System.Drawing.Color BackgroundColor { get => BackColor; set => BackColor = value; }
     }
 
     public class RibbonTabCollection : RibbonCollectionBase<RibbonTab>

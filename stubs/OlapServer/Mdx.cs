@@ -747,6 +747,12 @@ namespace OlapServer
                         var k = Cube.Kpis.FirstOrDefault(x => Cube.Same(x.Name, (string)A(0))) ?? throw new MdxException("The KPI '" + A(0) + "' was not found.");
                         return Eval(new Parser(n.S == "KPIVALUE" ? k.Value : n.S == "KPIGOAL" ? k.Goal : n.S == "KPISTATUS" ? k.Status : k.Trend).Expression(), c);
                     }
+                case "KPIWEIGHT":
+                    {
+                        // The sample KPI defines no weight expression, so its weight is empty.
+                        if (!Cube.Kpis.Any(x => Cube.Same(x.Name, (string)A(0)))) throw new MdxException("The KPI '" + A(0) + "' was not found.");
+                        return null;
+                    }
                 // values
                 case "NAME": case "CAPTION": case "MEMBER_CAPTION": case "UNIQUENAME": case "UNIQUE_NAME":
                     {

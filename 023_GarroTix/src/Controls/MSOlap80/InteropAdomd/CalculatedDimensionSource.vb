@@ -375,7 +375,7 @@ Public Class CalculatedDimensionSource
                             Dim MyMeasureGroup As CPMeasureGroup = mvarSelectedNode.Tag
                             ' Refresh is offered only for OLAP measure groups, matching
                             ' OnMenuRefresh, which reloads only those.
-                            If MyMeasureGroup.MeasureGroupType = MeasureGroupEnum.OLAP Then menuRefresh.Enabled = True
+                            If MyMeasureGroup.MeasureGroupType = MeasureGroupEnum.DefaultGroup Then menuRefresh.Enabled = True
                             If menuProperties IsNot Nothing Then menuProperties.Enabled = False
 
 
@@ -424,7 +424,7 @@ Public Class CalculatedDimensionSource
                         Case Index = (MyTagData.GetType Is GetType(Measure))
                             Try
                                 Dim MyMeasure As Measure = MyTagData
-                                If MyMeasure.MeasureScope = MeasureScopeEnum.Local Then
+                                If MyMeasure.MeasureScope = MeasureScopeEnum.UserDefined Then
 
                                     menuDelete.Enabled = True
 
@@ -698,7 +698,7 @@ Public Class CalculatedDimensionSource
             Case MyTagData = (mvarSelectedNode.Tag.GetType Is GetType(CPMeasureGroup))
 
                 MyMeasureGroup = mvarSelectedNode.Tag
-                If MyMeasureGroup.MeasureGroupType = MeasureGroupEnum.OLAP Then
+                If MyMeasureGroup.MeasureGroupType = MeasureGroupEnum.DefaultGroup Then
                     If mvarSelectedNode.Nodes.Count > 0 Then
                         mvarSelectedNode.Nodes.Clear()
                     End If
@@ -773,12 +773,12 @@ Public Class CalculatedDimensionSource
                     ' dimension on any other server type is left empty.
                     If mvarSelectedNode.GetNodeCount(False) > 0 Then mvarSelectedNode.Nodes.Clear()
                     Select Case MyDimension.ServerType
-                        Case OlapServerType.Sql2000AsOlap
+                        Case OlapServerType.MSOLAPServer_2000
                             If MyDimension.Heirarchies.Count > 0 Then
                                 AddHierarchies(mvarSelectedNode)
                             End If
 
-                        Case OlapServerType.Sql2005AsOlap
+                        Case OlapServerType.MSOLAPServer_2005
                             If MyDimension.Heirarchies.Count > 0 Then
                                 AddMeasureGroups(mvarSelectedNode)
                             End If
@@ -808,12 +808,12 @@ Public Class CalculatedDimensionSource
 
                     If mvarSelectedNode.GetNodeCount(False) > 0 Then mvarSelectedNode.Nodes.Clear()
                     Select Case MyDimension.ServerType
-                        Case OlapServerType.Sql2000AsOlap
+                        Case OlapServerType.MSOLAPServer_2000
                             If MyDimension.Heirarchies.Count > 0 Then
                                 AddHierarchies(mvarSelectedNode)
                             End If
 
-                        Case OlapServerType.Sql2005AsOlap
+                        Case OlapServerType.MSOLAPServer_2005
                             If MyDimension.Heirarchies.Count > 0 Then
                                 AddMeasureGroups(mvarSelectedNode)
                             End If
@@ -1133,7 +1133,7 @@ Public Class CalculatedDimensionSource
 
                 End If
 
-            Case DisplayModeEnum.Dimensions, DisplayModeEnum.Hierarchy
+            Case DisplayModeEnum.All, DisplayModeEnum.Standard
                 Dim MyTagData As Boolean = True
 
                 Select Case True

@@ -16,7 +16,7 @@ Partial Public Class DimensionAllSource
         If myDim.HasTrueHierarchies Then
             For Each MyHierarchy In myDim.Heirarchies
 
-                Dim MyHierarchyNode As New System.Windows.Forms.TreeNode(MyHierarchy.Name, OlapIcons16.imgHierarchy, OlapIcons16.imgHierarchy)
+                Dim MyHierarchyNode As New System.Windows.Forms.TreeNode(MyHierarchy.Name, OlapIcons16.Hierarchy, OlapIcons16.Hierarchy)
                 ' A caption replaces the name only when it is non-empty and different. In Visual
                 ' Basic a Nothing caption compares equal to "", so the name is kept.
                 If MyHierarchy.Caption = "" OrElse MyHierarchy.Caption.Equals(MyHierarchy.Name) Then
@@ -27,7 +27,7 @@ Partial Public Class DimensionAllSource
                 DimensionNode.Nodes.Add(MyHierarchyNode)
                 Me.AddLevels(MyHierarchyNode)
                 If mvarIncludeHierarchyCache Then
-                    Dim MyCachedMembersNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_CACHED_MEMBERS, OlapIcons16.imgCachedMembers, OlapIcons16.imgCachedMembers)
+                    Dim MyCachedMembersNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_CACHED_MEMBERS, OlapIcons16.MemberCache, OlapIcons16.MemberCache)
                     ' The cached members node carries the same hierarchy Tag as its parent
                     ' hierarchy node, so this Name is the only field that tells the two apart.
                     MyCachedMembersNode.Name = "Cached|Members"
@@ -35,7 +35,7 @@ Partial Public Class DimensionAllSource
                     MyHierarchyNode.Nodes.Add(MyCachedMembersNode)
                 End If
                 If mvarIncludeHierarchyMemberDefinitions Then
-                    Dim MemberDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, OlapIcons16.imgMemberDefinitions, OlapIcons16.imgMemberDefinitions)
+                    Dim MemberDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, OlapIcons16.MemberDefinitionFolder, OlapIcons16.MemberDefinitionFolder)
                     ' The Tag is set to the collection even when it is not available. Child nodes
                     ' are only added when IsLocalCalculatedMembersAvailable is true.
                     MemberDefinitionsNode.Tag = MyHierarchy.LocalCalculatedMembers
@@ -45,7 +45,7 @@ Partial Public Class DimensionAllSource
                     MyHierarchyNode.Nodes.Add(MemberDefinitionsNode)
                 End If
                 If mvarIncludeHierarchySetDefinitions Then
-                    Dim MySetDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_SET_DEFINITIONS, OlapIcons16.imgSetDefinitions, OlapIcons16.imgSetDefinitions)
+                    Dim MySetDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_SET_DEFINITIONS, OlapIcons16.SetDefinitionFolder, OlapIcons16.SetDefinitionFolder)
                     MySetDefinitionsNode.Tag = MyHierarchy.LocalCalculatedSets
                     If MyHierarchy.IsLocalCalculatedSetsAvailable Then
                         Me.AddLocalCalculatedSets(MySetDefinitionsNode)
@@ -61,13 +61,13 @@ Partial Public Class DimensionAllSource
             Else
                 Me.AddLevels(DimensionNode)
                 If mvarIncludeHierarchyCache Then
-                    Dim MyCachedMembersNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_CACHED_MEMBERS, OlapIcons16.imgCachedMembers, OlapIcons16.imgCachedMembers)
+                    Dim MyCachedMembersNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_CACHED_MEMBERS, OlapIcons16.MemberCache, OlapIcons16.MemberCache)
                     MyCachedMembersNode.Name = "Cached|Members"
                     MyCachedMembersNode.Tag = myDim.Heirarchies.Item(0)
                     DimensionNode.Nodes.Add(MyCachedMembersNode)
                 End If
                 If mvarIncludeHierarchyMemberDefinitions Then
-                    Dim MemberDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, OlapIcons16.imgMemberDefinitions, OlapIcons16.imgMemberDefinitions)
+                    Dim MemberDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, OlapIcons16.MemberDefinitionFolder, OlapIcons16.MemberDefinitionFolder)
                     MemberDefinitionsNode.Tag = myDim.Heirarchies.Item(0).LocalCalculatedMembers
                     If myDim.Heirarchies.Item(0).IsLocalCalculatedMembersAvailable Then
                         Me.AddLocalCalculatedMembers(MemberDefinitionsNode)
@@ -75,7 +75,7 @@ Partial Public Class DimensionAllSource
                     DimensionNode.Nodes.Add(MemberDefinitionsNode)
                 End If
                 If mvarIncludeHierarchySetDefinitions Then
-                    Dim MySetDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_SET_DEFINITIONS, OlapIcons16.imgSetDefinitions, OlapIcons16.imgSetDefinitions)
+                    Dim MySetDefinitionsNode As New System.Windows.Forms.TreeNode(My.Resources.CubePlayerLocalization.Z00002_SET_DEFINITIONS, OlapIcons16.SetDefinitionFolder, OlapIcons16.SetDefinitionFolder)
                     MySetDefinitionsNode.Tag = myDim.Heirarchies.Item(0).LocalCalculatedSets
                     If myDim.Heirarchies.Item(0).IsLocalCalculatedSetsAvailable Then
                         Me.AddLocalCalculatedSets(MySetDefinitionsNode)
@@ -114,39 +114,39 @@ Partial Public Class DimensionAllSource
             ' Deeper levels get the blank icon.
             Select Case MyLevel.Depth
                 Case Is = 0
-                    MyIcon = OlapIcons16.imgLevel0
+                    MyIcon = OlapIcons16.Level0
                 Case Is = 1
-                    MyIcon = OlapIcons16.imgLevel1
+                    MyIcon = OlapIcons16.Level1
                 Case Is = 2
-                    MyIcon = OlapIcons16.imgLevel2
+                    MyIcon = OlapIcons16.Level2
                 Case Is = 3
-                    MyIcon = OlapIcons16.imgLevel3
+                    MyIcon = OlapIcons16.Level3
                 Case Is = 4
-                    MyIcon = OlapIcons16.imgLevel4
+                    MyIcon = OlapIcons16.Level4
                 Case Is = 5
-                    MyIcon = OlapIcons16.imgLevel5
+                    MyIcon = OlapIcons16.Level5
                 Case Is = 6
-                    MyIcon = OlapIcons16.imgLevel6
+                    MyIcon = OlapIcons16.Level6
                 Case Is = 7
-                    MyIcon = OlapIcons16.imgLevel7
+                    MyIcon = OlapIcons16.Level7
                 Case Is = 8
-                    MyIcon = OlapIcons16.imgLevel8
+                    MyIcon = OlapIcons16.Level8
                 Case Is = 9
-                    MyIcon = OlapIcons16.imgLevel9
+                    MyIcon = OlapIcons16.Level9
                 Case Is = 10
-                    MyIcon = OlapIcons16.imgLevelA
+                    MyIcon = OlapIcons16.Level10
                 Case Is = 11
-                    MyIcon = OlapIcons16.imgLevelB
+                    MyIcon = OlapIcons16.Level11
                 Case Is = 12
-                    MyIcon = OlapIcons16.imgLevelC
+                    MyIcon = OlapIcons16.Level12
                 Case Is = 13
-                    MyIcon = OlapIcons16.imgLevelD
+                    MyIcon = OlapIcons16.Level13
                 Case Is = 14
-                    MyIcon = OlapIcons16.imgLevelE
+                    MyIcon = OlapIcons16.Level14
                 Case Is = 15
-                    MyIcon = OlapIcons16.imgLevelF
+                    MyIcon = OlapIcons16.Level15
                 Case Else
-                    MyIcon = OlapIcons16.imgLevelBlank
+                    MyIcon = OlapIcons16.Level16
             End Select
             Dim MyLevelNode As System.Windows.Forms.TreeNode
             If MyLevel.Caption Is Nothing OrElse MyLevel.Caption = "" Then
@@ -192,9 +192,9 @@ Partial Public Class DimensionAllSource
                         ' A non-empty MemberExpression marks a calculated member. A Nothing
                         ' expression compares equal to "" and counts as a plain member.
                         If MyMember.MemberExpression = "" Then
-                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.imgMember, OlapIcons16.imgMember)
+                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.MemberStandard, OlapIcons16.MemberStandard)
                         Else
-                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.imgCalculatedMember, OlapIcons16.imgCalculatedMember)
+                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.MemberCalculated, OlapIcons16.MemberCalculated)
                         End If
                         MyNode.Tag = MyMember
                         ParentNode.Nodes.Add(MyNode)
@@ -236,9 +236,9 @@ Partial Public Class DimensionAllSource
                             Me.AddCascadeMembers(Member, ParentNode)
                         Else
                             If Member.MemberExpression = "" Then
-                                MyNode = New System.Windows.Forms.TreeNode(Member.MemberCaption, OlapIcons16.imgMember, OlapIcons16.imgMember)
+                                MyNode = New System.Windows.Forms.TreeNode(Member.MemberCaption, OlapIcons16.MemberStandard, OlapIcons16.MemberStandard)
                             Else
-                                MyNode = New System.Windows.Forms.TreeNode(Member.MemberCaption, OlapIcons16.imgCalculatedMember, OlapIcons16.imgCalculatedMember)
+                                MyNode = New System.Windows.Forms.TreeNode(Member.MemberCaption, OlapIcons16.MemberCalculated, OlapIcons16.MemberCalculated)
                             End If
                             MyNode.Tag = Member
                             ParentNode.Nodes.Add(MyNode)
@@ -305,9 +305,9 @@ Partial Public Class DimensionAllSource
                     Else
                         Dim MyNode As System.Windows.Forms.TreeNode
                         If MyMember.MemberExpression = "" Then
-                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.imgMember, OlapIcons16.imgMember)
+                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.MemberStandard, OlapIcons16.MemberStandard)
                         Else
-                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.imgCalculatedMember, OlapIcons16.imgCalculatedMember)
+                            MyNode = New System.Windows.Forms.TreeNode(MyMember.MemberCaption, OlapIcons16.MemberCalculated, OlapIcons16.MemberCalculated)
                         End If
                         MyNode.Tag = MyMember
                         MyParentNode.Nodes.Add(MyNode)

@@ -92,13 +92,13 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 				'Dimension adding according to selected Display Mode
 				Select Case mvarDisplayMode
-					Case DimensionSource.DisplayModeEnum.Normal
+					Case DimensionSource.DisplayModeEnum.Standard
 						' In this mode nodes keep the order of DimensionCollection. The Measures
 						' mode sets Sorted to True.
 						Me.TreeViewControl.Sorted = False
 						' For a KPI cube view, the order follows the names in the view's list, not
 						' the order of the collection.
-						If mvarSelectedCubeView.Type <> CubeView.CubeViewTypeEnum.KPI Then
+						If mvarSelectedCubeView.Type <> CubeView.CubeViewTypeEnum.UserDefined Then
 							For Each MyDimension In DimensionCollection
 								Try
 									If MyDimension.IsStandardDimension Then
@@ -123,28 +123,28 @@ Namespace Controls.MSOlap80.InteropAdomd
 										' children.
 										MyCubeNode.AddNode(MyNode)
 
-										' Palo2x dimensions get hierarchy groups instead of
+										' ESSBASE dimensions get hierarchy groups instead of
 										' hierarchies. Server types not listed here get no child
 										' nodes. Hierarchies are only loaded when the count is
 										' above zero.
 										Select Case MyDimension.ServerType
-											Case OlapServerType.eAnalysisService
+											Case OlapServerType.MSOLAPServer_2005
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eDim2000
+											Case OlapServerType.MSOLAPServer_2000
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eMondrian
+											Case OlapServerType.MONDRIAN
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eOracle
+											Case OlapServerType.ORACLE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.ePalo2x
+											Case OlapServerType.ESSBASE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchyGroups(MyNode)
 												End If
@@ -183,23 +183,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 												MyCubeNode.AddNode(MyNode)
 
 												Select Case MyDimension.ServerType
-													Case OlapServerType.eAnalysisService
+													Case OlapServerType.MSOLAPServer_2005
 														If MyDimension.Heirarchies.Count > 0 Then
 															AddHierarchies(MyNode)
 														End If
-													Case OlapServerType.eDim2000
+													Case OlapServerType.MSOLAPServer_2000
 														If MyDimension.Heirarchies.Count > 0 Then
 															AddHierarchies(MyNode)
 														End If
-													Case OlapServerType.eMondrian
+													Case OlapServerType.MONDRIAN
 														If MyDimension.Heirarchies.Count > 0 Then
 															AddHierarchies(MyNode)
 														End If
-													Case OlapServerType.eOracle
+													Case OlapServerType.ORACLE
 														If MyDimension.Heirarchies.Count > 0 Then
 															AddHierarchies(MyNode)
 														End If
-													Case OlapServerType.ePalo2x
+													Case OlapServerType.ESSBASE
 														If MyDimension.Heirarchies.Count > 0 Then
 															AddHierarchyGroups(MyNode)
 														End If
@@ -219,9 +219,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 						End If
 					' Only time dimensions are listed in this mode, whether or not the cube view
 					' is a KPI view.
-					Case DimensionSource.DisplayModeEnum.FactDimensions
+					Case DimensionSource.DisplayModeEnum.Time
 						Me.TreeViewControl.Sorted = False
-						If mvarSelectedCubeView.Type <> CubeView.CubeViewTypeEnum.KPI Then
+						If mvarSelectedCubeView.Type <> CubeView.CubeViewTypeEnum.UserDefined Then
 
 							'Fills Time Dimension Node
 							For Each MyDimension In DimensionCollection
@@ -235,23 +235,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 										MyCubeNode.AddNode(MyNode)
 
 										Select Case MyDimension.ServerType
-											Case OlapServerType.eAnalysisService
+											Case OlapServerType.MSOLAPServer_2005
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eDim2000
+											Case OlapServerType.MSOLAPServer_2000
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eMondrian
+											Case OlapServerType.MONDRIAN
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eOracle
+											Case OlapServerType.ORACLE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.ePalo2x
+											Case OlapServerType.ESSBASE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchyGroups(MyNode)
 												End If
@@ -273,23 +273,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 										MyCubeNode.AddNode(MyNode)
 
 										Select Case MyDimension.ServerType
-											Case OlapServerType.eAnalysisService
+											Case OlapServerType.MSOLAPServer_2005
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eDim2000
+											Case OlapServerType.MSOLAPServer_2000
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eMondrian
+											Case OlapServerType.MONDRIAN
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.eOracle
+											Case OlapServerType.ORACLE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchies(MyNode)
 												End If
-											Case OlapServerType.ePalo2x
+											Case OlapServerType.ESSBASE
 												If MyDimension.Heirarchies.Count > 0 Then
 													AddHierarchyGroups(MyNode)
 												End If
@@ -317,25 +317,25 @@ Namespace Controls.MSOlap80.InteropAdomd
 									MyNode.Tag = MyDimension
 									MyCubeNode.AddNode(MyNode)
 									Select Case MyDimension.ServerType
-										Case OlapServerType.eAnalysisService
+										Case OlapServerType.MSOLAPServer_2005
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eDim2000
+										Case OlapServerType.MSOLAPServer_2000
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eMondrian
+										Case OlapServerType.MONDRIAN
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eOracle
+										Case OlapServerType.ORACLE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.ePalo2x
+										Case OlapServerType.ESSBASE
 											If MyDimension.Heirarchies.Count > 0 Then
-												' Palo2x measure dimensions get measure groups, not
+												' ESSBASE measure dimensions get measure groups, not
 												' hierarchies.
 												AddMeasureGroups(MyNode)
 											End If
@@ -348,12 +348,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 					Case DimensionSource.DisplayModeEnum.KPIs
 						Try
-							' KPIs are added only when the server is none of eAnalysisService,
-							' eDim2000 or eMondrian. For those three, this mode leaves the cube
+							' KPIs are added only when the server is none of MSOLAPServer_2005,
+							' MSOLAPServer_2000 or MONDRIAN. For those three, this mode leaves the cube
 							' node empty.
-							If mvarCube.ServerType <> OlapServerType.eAnalysisService AndAlso
-							   mvarCube.ServerType <> OlapServerType.eDim2000 AndAlso
-							   mvarCube.ServerType <> OlapServerType.eMondrian Then
+							If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2005 AndAlso
+							   mvarCube.ServerType <> OlapServerType.MSOLAPServer_2000 AndAlso
+							   mvarCube.ServerType <> OlapServerType.MONDRIAN Then
 								AddKPIs(MyCubeNode)
 							End If
 
@@ -372,8 +372,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 							MyCubeNode.AddNode(NamedSetTag)
 							AddNamedSetGroups(NamedSetTag)
 							' The inner-queries node is added for every server type except
-							' eAnalysisService. It is given no Tag.
-							If mvarCube.ServerType <> OlapServerType.eAnalysisService Then
+							' MSOLAPServer_2005. It is given no Tag.
+							If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2005 Then
 								Dim TreeNodeInnerQuery As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_INNER_QUERIES)
 
 								MyCubeNode.AddNode(TreeNodeInnerQuery)
@@ -424,23 +424,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 									StandardNode.Nodes.Add(MyNode)
 
 									Select Case MyDimension.ServerType
-										Case OlapServerType.eDim2000
+										Case OlapServerType.MSOLAPServer_2000
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eMondrian
+										Case OlapServerType.MONDRIAN
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eOracle
+										Case OlapServerType.ORACLE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eAnalysisService
+										Case OlapServerType.MSOLAPServer_2005
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.ePalo2x
+										Case OlapServerType.ESSBASE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchyGroups(MyNode)
 											End If
@@ -452,23 +452,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 									TimeNode.Nodes.Add(MyNode)
 
 									Select Case MyDimension.ServerType
-										Case OlapServerType.eDim2000
+										Case OlapServerType.MSOLAPServer_2000
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eMondrian
+										Case OlapServerType.MONDRIAN
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eOracle
+										Case OlapServerType.ORACLE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eAnalysisService
+										Case OlapServerType.MSOLAPServer_2005
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.ePalo2x
+										Case OlapServerType.ESSBASE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchyGroups(MyNode)
 											End If
@@ -480,23 +480,23 @@ Namespace Controls.MSOlap80.InteropAdomd
 									MyNode.Tag = MyDimension
 									measureNode.Nodes.Add(MyNode)
 									Select Case MyDimension.ServerType
-										Case OlapServerType.eDim2000
+										Case OlapServerType.MSOLAPServer_2000
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eMondrian
+										Case OlapServerType.MONDRIAN
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eOracle
+										Case OlapServerType.ORACLE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.eAnalysisService
+										Case OlapServerType.MSOLAPServer_2005
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddHierarchies(MyNode)
 											End If
-										Case OlapServerType.ePalo2x
+										Case OlapServerType.ESSBASE
 											If MyDimension.Heirarchies.Count > 0 Then
 												AddMeasureGroups(MyNode)
 											End If

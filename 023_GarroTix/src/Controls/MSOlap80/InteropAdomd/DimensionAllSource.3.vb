@@ -160,7 +160,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If (MyHeirarchy.DisplayFolder.Equals(MyHeirarchyGroup.Name)) Then
                   ' Origins other than these three get no node at all.
                   Select Case MyHeirarchy.HierarchyOrigin
-                    Case Server.HierarchyOriginEnum.tdHierarchyOriginMeasure
+                    Case Server.HierarchyOriginEnum.Attribute
                       Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 48, 48)
                       ' Caption replaces Name only when it is non-empty and different. In Visual
                       ' Basic a Caption of Nothing equals "", so it is skipped before Equals is
@@ -211,7 +211,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         MyHeirarchyNode.Nodes.Add(mvarSetDefinitionNode)
                       End If
 
-                    Case Server.HierarchyOriginEnum.tdHierarchyOriginReport
+                    Case Server.HierarchyOriginEnum.ParentChild
                       Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 47, 47)
                       If Not MyHeirarchy.Caption = "" AndAlso Not MyHeirarchy.Caption.Equals(MyHeirarchy.Name) Then
                         MyHeirarchyNode.Text = MyHeirarchy.Caption
@@ -248,7 +248,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         MyHeirarchyNode.Nodes.Add(mvarSetDefinitionNode)
                       End If
 
-                    Case Server.HierarchyOriginEnum.tdHierarchyOriginRegular
+                    Case Server.HierarchyOriginEnum.User
                       Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 46, 46)
                       If Not MyHeirarchy.Caption = "" AndAlso Not MyHeirarchy.Caption.Equals(MyHeirarchy.Name) Then
                         MyHeirarchyNode.Text = MyHeirarchy.Caption
@@ -297,7 +297,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         For Each MyHeirarchy In MyDimension.Heirarchies
           If (MyHeirarchy.HierarchyGroup Is Nothing) Then
             Select Case MyHeirarchy.HierarchyOrigin
-              Case Server.HierarchyOriginEnum.tdHierarchyOriginMeasure
+              Case Server.HierarchyOriginEnum.Attribute
                 Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 48, 48)
                 If Not MyHeirarchy.Caption = "" AndAlso Not MyHeirarchy.Caption.Equals(MyHeirarchy.Name) Then
                   MyHeirarchyNode.Text = MyHeirarchy.Caption
@@ -334,7 +334,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                   MyHeirarchyNode.Nodes.Add(mvarSetDefinitionNode)
                 End If
 
-              Case Server.HierarchyOriginEnum.tdHierarchyOriginReport
+              Case Server.HierarchyOriginEnum.ParentChild
                 Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 47, 47)
                 If Not MyHeirarchy.Caption = "" AndAlso Not MyHeirarchy.Caption.Equals(MyHeirarchy.Name) Then
                   MyHeirarchyNode.Text = MyHeirarchy.Caption
@@ -371,7 +371,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                   MyHeirarchyNode.Nodes.Add(mvarSetDefinitionNode)
                 End If
 
-              Case Server.HierarchyOriginEnum.tdHierarchyOriginRegular
+              Case Server.HierarchyOriginEnum.User
                 Dim MyHeirarchyNode As New TreeNode(MyHeirarchy.Name, 46, 46)
                 If Not MyHeirarchy.Caption = "" AndAlso Not MyHeirarchy.Caption.Equals(MyHeirarchy.Name) Then
                   MyHeirarchyNode.Text = MyHeirarchy.Caption

@@ -48,7 +48,7 @@ Partial Public Class DimensionAllSource
 
                             ' A chart view shows only "Default Group" plus the group named after
                             ' the view, not every default group.
-                            If mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.ChartView Then
+                            If mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.MeasureGroup Then
                                 tmpMeasureGroup = tmpMeasureGroups("Default Group")
 
                                 tmpNode = New AdomdControlBase.VisibilitySupportedNode(tmpMeasureGroup.Name, 11, 11)
@@ -81,10 +81,10 @@ Partial Public Class DimensionAllSource
                                 ' Any error while filling the view's group is reported as a
                                 ' missing group, naming the view rather than the exception.
                                 Try
-                                    ' On non-XMLA servers the folders are built first. AddMeasures
+                                    ' On non-MONDRIAN servers the folders are built first. AddMeasures
                                     ' then adds only the measures without a folder, so each
                                     ' measure appears once.
-                                    If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.XMLA Then
+                                    If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.MONDRIAN Then
                                         'folders
                                         If tmpMeasureGroups(mvarSelectedCubeView.Name) IsNot Nothing AndAlso tmpMeasureGroups(mvarSelectedCubeView.Name).MeasureDisplayFolders IsNot Nothing AndAlso tmpMeasureGroups(mvarSelectedCubeView.Name).MeasureDisplayFolders.Count > 0 Then
                                             AddMeasureDisplayFolders(tmpNode)
@@ -98,7 +98,7 @@ Partial Public Class DimensionAllSource
                                 Catch ex
                                     MessageBox.Show("Measure group is missing:" + vbNewLine + vbNewLine + mvarSelectedCubeView.Name, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 End Try
-                            ElseIf mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.CrossTabView Then
+                            ElseIf mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.UserDefined Then
                                 ' For a crosstab view, a group node is created only when one of
                                 ' its measures is listed in the view. Groups with no selected
                                 ' measure get no node.
@@ -173,7 +173,7 @@ Partial Public Class DimensionAllSource
                                     Else
                                         ParentNode.AddNode(tmpNode)
 
-                                        If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.XMLA Then
+                                        If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.MONDRIAN Then
                                             'folders
                                             If tmpMeasureGroup.MeasureDisplayFolders IsNot Nothing AndAlso tmpMeasureGroup.MeasureDisplayFolders.Count > 0 Then
                                                 AddMeasureDisplayFolders(tmpNode)
@@ -211,7 +211,7 @@ Partial Public Class DimensionAllSource
 
                 ' "And" evaluates both sides, so mvarCube.Server is read even when no default
                 ' group was found.
-                If Not (defaultMeasureGroup Is Nothing) And mvarCube.Server.ServerType <> AdomdInterop.Server.OlapServerType.XMLA Then
+                If Not (defaultMeasureGroup Is Nothing) And mvarCube.Server.ServerType <> AdomdInterop.Server.OlapServerType.MONDRIAN Then
                     For Each currentMeasureGroupMeasure In defaultMeasureGroup.Measures
                         ' Measures with no group name are shown directly under the dimension node.
                         If CType(currentMeasureGroupMeasure, AdomdInterop.Server.BaseMember).MeasureGroupName = "" Then
@@ -334,10 +334,10 @@ Partial Public Class DimensionAllSource
             If Not currentMeasureGroup.Cube Is Nothing AndAlso Not currentMeasureGroup.Cube.DefaultMeasure Is Nothing Then tmpDefaultMeasureUniqueName = CType(currentMeasureGroup.Cube.DefaultMeasure, AdomdInterop.Server.BaseObject).UniqueName
 
             If Not currentMeasureGroup.Measures Is Nothing AndAlso currentMeasureGroup.Measures.Count > 0 Then
-                ' When a non-XMLA group has folders, only measures without a folder are added
+                ' When a non-MONDRIAN group has folders, only measures without a folder are added
                 ' here. Folder measures are placed by AddMeasureDisplayFolders, which the callers
                 ' run first.
-                If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.XMLA Then
+                If mvarCube.ServerType <> AdomdInterop.Server.OlapServerType.MONDRIAN Then
                     If Not currentMeasureGroup.MeasureDisplayFolders Is Nothing AndAlso currentMeasureGroup.MeasureDisplayFolders.Count > 0 Then
                         tmpMeasures = currentMeasureGroup.MeasuresNoDisplayFolder
                     Else

@@ -175,7 +175,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         Protected Overridable Function CreateNewMeasureGroup() As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup
             ' Exit Function returns Nothing. Callers get Nothing unless the display mode is
             ' MeasureGroup and a measure level is set.
-            If Not (mvarDisplayMode = AdomdControlBase.DimensionSource.DisplayModeEnum.MeasureGroup) Then Exit Function
+            If Not (mvarDisplayMode = AdomdControlBase.DimensionSource.DisplayModeEnum.Measures) Then Exit Function
             If mvarMeasureLevel Is Nothing Then Exit Function
             Dim MyMeasureGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup = Nothing
 
@@ -200,7 +200,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         Protected Overridable Function CreateNewNamedSetGroup() As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSetGroup
             ' Returns Nothing unless the display mode is NamedSetGroup and a cube is set.
-            If Not (mvarDisplayMode = AdomdControlBase.DimensionSource.DisplayModeEnum.NamedSetGroup) Then Exit Function
+            If Not (mvarDisplayMode = AdomdControlBase.DimensionSource.DisplayModeEnum.NamedSets) Then Exit Function
 
             If mvarCube Is Nothing Then Exit Function
             Dim MyNamedSetGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSetGroup = Nothing

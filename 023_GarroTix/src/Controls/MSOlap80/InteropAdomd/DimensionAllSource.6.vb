@@ -7,7 +7,7 @@ Imports System.Globalization
 Namespace Controls.MSOlap80.InteropAdomd
 Partial Public Class DimensionAllSource
     Inherits DimensionSource
-Implements ILocalization
+Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
 #Region " Variables "
 
@@ -311,8 +311,8 @@ Implements ILocalization
                     'KPIs------------------------------
                 Case MyNode.Tag.GetType Is GetType(KPIs)
                     ToolTipText = CType(MyNode.Tag, KPIs).ShortTooltip
-                Case MyNode.Tag.GetType Is GetType(KPI)
-                    ToolTipText = CType(MyNode.Tag, KPI).ShortTooltip
+                Case MyNode.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPI)
+                    ToolTipText = CType(MyNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPI).ShortTooltip
                 Case MyNode.Tag.GetType Is GetType(KPIGroup)
                     ToolTipText = CType(MyNode.Tag, KPIGroup).ShortTooltip
 
@@ -442,7 +442,7 @@ Implements ILocalization
 
 #Region " Localization "
 
-    Public Overridable Sub ResetLocalization()
+    Public Overridable Sub ResetLocalization() Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization.ResetLocalization
         If mvarCulture Is Nothing Then
             mvarCulture = CultureInfo.CurrentCulture
             ' CreateSpecificCulture("") returns the invariant culture, so resources fall back to
@@ -455,7 +455,7 @@ Implements ILocalization
 
     End Sub
 
-    Public Overridable Property SelectedLanguage() As LanguageEnum Implements ILocalization.SelectedLanguage
+    Public Overridable Property SelectedLanguage() As LanguageEnum Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization.SelectedLanguage
         Get
             Return mvarSelectedLanguage
         End Get
@@ -473,15 +473,15 @@ Implements ILocalization
             Select Case mvarSelectedLanguage
                 ' English maps to the invariant culture, so it uses the default resources. A value
                 ' not listed keeps the previous culture.
-                Case LanguageEnum.eng_US
+                Case LanguageEnum.English
                     mvarCulture = CultureInfo.CreateSpecificCulture("")
-                Case LanguageEnum.hr_HR
+                Case LanguageEnum.Croatian
                     mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
-                Case LanguageEnum.fr_FR
+                Case LanguageEnum.French
                     mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                Case LanguageEnum.de_DE
+                Case LanguageEnum.German
                     mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
-                Case LanguageEnum.es_ES
+                Case LanguageEnum.Spanish
                     mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
             End Select
 
@@ -508,21 +508,21 @@ Implements ILocalization
             Case MyNode.Tag.GetType Is GetType(Cube)
 
                 MyNode.Nodes.Clear()
-                ' Every display mode lists dimensions. KPIs are added only in EditorMode, and only
-                ' when the server type is not MicrosoftServer.
+                ' Every display mode lists dimensions. KPIs are added only in KPIs mode, and only
+                ' when the server type is not MSOLAPServer_2005.
                 Select Case mvarDisplayMode
-                    Case DisplayModeEnum.DatabaseOnly
+                    Case DisplayModeEnum.All
                         AddDimensions(MyNode)
-                    Case DisplayModeEnum.EditorMode
+                    Case DisplayModeEnum.KPIs
                         AddDimensions(MyNode)
-                        If mvarCube.ServerType <> OlapServerType.MicrosoftServer Then
+                        If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2005 Then
                             AddKPIs(MyNode)
                         End If
-                    Case DisplayModeEnum.GroupDesignMode
+                    Case DisplayModeEnum.Standard
                         AddDimensions(MyNode)
-                    Case DisplayModeEnum.MeasureGroupDesigner
+                    Case DisplayModeEnum.Measures
                         AddDimensions(MyNode)
-                    Case DisplayModeEnum.VisibilityMode
+                    Case DisplayModeEnum.NamedSets
                         AddDimensions(MyNode)
 
                 End Select
@@ -532,37 +532,37 @@ Implements ILocalization
                 MyDimension = MyNode.Tag
                 If MyDimension Is Nothing Then Exit Sub
                 MyNode.Nodes.Clear()
-                ' Children depend on the dimension kind and server type. SsasTabular uses
+                ' Children depend on the dimension kind and server type. ESSBASE uses
                 ' hierarchy groups, or measure groups for the measure dimension. A dimension with
                 ' no hierarchies, or a server type not listed, stays empty after the clear.
                 If MyDimension.IsStandardDimension Then
                     Select Case MyDimension.ServerType
-                        Case OlapServerType.MicrosoftServer
+                        Case OlapServerType.MSOLAPServer_2005
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.SapServer
+                        Case OlapServerType.MSOLAPServer_2000
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.TeradataServer
+                        Case OlapServerType.MONDRIAN
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.XmlaServer
+                        Case OlapServerType.ORACLE
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.SsasTabular
+                        Case OlapServerType.ESSBASE
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchyGroups(MyNode)
 
                     End Select
                     Exit Sub
                 ElseIf MyDimension.IsTimeDimension Then
                     Select Case MyDimension.ServerType
-                        Case OlapServerType.MicrosoftServer
+                        Case OlapServerType.MSOLAPServer_2005
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.SsasTabular
+                        Case OlapServerType.ESSBASE
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchyGroups(MyNode)
                     End Select
                     Exit Sub
                 ElseIf MyDimension.IsMeasureDimension Then
                     Select Case MyDimension.ServerType
-                        Case OlapServerType.MicrosoftServer
+                        Case OlapServerType.MSOLAPServer_2005
                             If MyDimension.Heirarchies.Count > 0 Then AddHierarchies(MyNode)
-                        Case OlapServerType.SsasTabular
+                        Case OlapServerType.ESSBASE
                             If MyDimension.Heirarchies.Count > 0 Then AddMeasureGroups(MyNode)
                     End Select
 
@@ -586,7 +586,7 @@ Implements ILocalization
             Case MyNode.Tag.GetType Is GetType(CPMeasureGroup)
             Case MyNode.Tag.GetType Is GetType(KPIs)
             Case MyNode.Tag.GetType Is GetType(KPIGroup)
-            Case MyNode.Tag.GetType Is GetType(KPI)
+            Case MyNode.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPI)
         End Select
 
     End Sub

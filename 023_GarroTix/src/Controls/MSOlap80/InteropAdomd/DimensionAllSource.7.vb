@@ -120,7 +120,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 #Region " Events "
 
-    Public Delegate Sub OnCubeViewChangedHandler(ByVal e As CubeViewChangedEventArgs)
+    ' OnCubeViewChangedHandler is declared once, in DimensionAllSource.vb.
 
 #End Region
 
@@ -191,8 +191,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           cpgx = DirectCast(treenodeX.Tag, CPMeasureGroup)
           cpgy = DirectCast(treenodeY.Tag, CPMeasureGroup)
 
-          If (cpgx.MeasureGroupType = MeasureGroupEnum.Other AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.Other) Or _
-             (cpgx.MeasureGroupType = MeasureGroupEnum.Unknown AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.Unknown) Then
+          If (cpgx.MeasureGroupType = MeasureGroupEnum.UserDefinedGroup AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.UserDefinedGroup) Or _
+             (cpgx.MeasureGroupType = MeasureGroupEnum.DefaultGroup AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.DefaultGroup) Then
 
             ' Within one group type, nodes with children sort before leaf nodes, and ties are
             ' ordered by Text.
@@ -214,10 +214,10 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           Else
 
-            ' Unknown measure groups sort ahead of Other measure groups.
-            If cpgx.MeasureGroupType = MeasureGroupEnum.Unknown AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.Other Then
+            ' Default measure groups sort ahead of user-defined measure groups.
+            If cpgx.MeasureGroupType = MeasureGroupEnum.DefaultGroup AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.UserDefinedGroup Then
               int = -1
-            ElseIf cpgx.MeasureGroupType = MeasureGroupEnum.Other AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.Unknown Then
+            ElseIf cpgx.MeasureGroupType = MeasureGroupEnum.UserDefinedGroup AndAlso cpgy.MeasureGroupType = MeasureGroupEnum.DefaultGroup Then
               int = 1
             Else
               int = -1

@@ -68,8 +68,8 @@ Partial Public Class DimensionAllSource
 
         'Add any initialization after the InitializeComponent() call
 
-        mvarDisplayMode = DisplayModeEnum.List
-        mvarDisplayDepth = DimensionSource.DisplayDepthEnum.TopLevelDescendants
+        mvarDisplayMode = DisplayModeEnum.All
+        mvarDisplayDepth = DimensionSource.DisplayDepthEnum.Dimensions
         mvarCube = Nothing
         mvarMeasureLevel = Nothing
         ' Reading TreeViewControl.Handle creates the tree view's window handle if it does not
@@ -82,8 +82,8 @@ Partial Public Class DimensionAllSource
     End Sub
     Public Sub New _
         (ByRef MyCube As AdomdInterop.Server.Cube, _
-        Optional ByVal MyDisplayMode As DisplayModeEnum = DisplayModeEnum.List, _
-        Optional ByVal MyDisplayDepth As DisplayDepthEnum = DisplayDepthEnum.TopLevelDescendants, _
+        Optional ByVal MyDisplayMode As DisplayModeEnum = DisplayModeEnum.All, _
+        Optional ByVal MyDisplayDepth As DisplayDepthEnum = DisplayDepthEnum.Dimensions, _
         Optional ByVal MyShowHeaders As Boolean = True, _
         Optional ByVal MyShowMenu As Boolean = True, _
         Optional ByVal MyShowTooltip As Boolean = True, _
@@ -431,10 +431,10 @@ Partial Public Class DimensionAllSource
         Dim tmpNode As New Controls.MSOlap80.AdomdControlBase.VisibilitySupportedNode(mvarSelectedCubeView.Name)
 
         ' Root image 5 for a cube view, 29 for a virtual cube, 32 for any other type.
-        If mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.cvtCubeView Then
+        If mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.Cube Then
             tmpNode.ImageIndex = 5
             tmpNode.SelectedImageIndex = 5
-        ElseIf mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.cvtVirtualCube Then
+        ElseIf mvarSelectedCubeView.Type = AdomdInterop.Server.CubeView.CubeViewTypeEnum.MeasureGroup Then
             tmpNode.ImageIndex = 29
             tmpNode.SelectedImageIndex = 29
         Else

@@ -783,14 +783,14 @@ Public Class DialogSelectMembersWarning
                 Dim language As String = My.Resources.CubePlayerLocalization.Culture.Name.ToString
                 Select Case True
                     Case language = "hr-HR"
-                        Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.DIALOGSELECTMEMBERS, Connectors.MSOlap80.Constants.LanguageEnum.Croatian)
+                        Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.HELP_ADD_MEMBERS_HELP_BUTTON, Connectors.MSOlap80.Constants.LanguageEnum.Croatian)
                         Return
                     Case language = ""
-                        Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.DIALOGSELECTMEMBERS, Connectors.MSOlap80.Constants.LanguageEnum.English)
+                        Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.HELP_ADD_MEMBERS_HELP_BUTTON, Connectors.MSOlap80.Constants.LanguageEnum.English)
                         Return
                 End Select
             End If
-            Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.DIALOGSELECTMEMBERS, Connectors.MSOlap80.Constants.LanguageEnum.English)
+            Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Connectors.MSOlap80.Constants.HTMLHelp.Mappings.HELP_ADD_MEMBERS_HELP_BUTTON, Connectors.MSOlap80.Constants.LanguageEnum.English)
         Catch ex As Exception
         End Try
     End Sub
@@ -887,7 +887,7 @@ Public Class DialogSelectMembersWarning
             ' set the userinterface and run the query
             lscc = New LevelSearchConditions
             ' First and Last carry no comparison text; a single space is passed as the value.
-            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, condition, " ")
+            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, condition, " ")
             lsc.MaxCount = MaxReturnedMembers
             lscc.Add(lsc)
 
@@ -899,7 +899,7 @@ Public Class DialogSelectMembersWarning
         ElseIf mvarStartHeirarchy IsNot Nothing Then
             ' set the userinterface and run the query
             lscc = New LevelSearchConditions
-            lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, condition, " ")
+            lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, condition, " ")
             lsc.MaxCount = MaxReturnedMembers
             lscc.Add(lsc)
 
@@ -913,7 +913,7 @@ Public Class DialogSelectMembersWarning
         Else
             ' set the userinterface and run the query
             mscc = New MemberSearchConditions
-            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, condition, " ")
+            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, condition, " ")
             msc.MaxCount = MaxReturnedMembers
             mscc.Add(msc)
 
@@ -992,28 +992,28 @@ Public Class DialogSelectMembersWarning
                 ' The search radio buttons share one group, so one of these assignments applies.
                 ' The checks are independent, so a later one would win if more were checked.
                 If RadioButtonSearchEquals.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsEqualTo
+                    ct = SearchConditionTypeEnum.Equals
                 End If
                 If RadioButtonSearchContains.Checked = True Then
-                    ct = SearchConditionTypeEnum.Like
+                    ct = SearchConditionTypeEnum.Contains
                 End If
                 If RadioButtonSearchBegins.Checked = True Then
-                    ct = SearchConditionTypeEnum.StartsWith
+                    ct = SearchConditionTypeEnum.BeginsWith
                 End If
                 If RadioButtonSearchEnds.Checked = True Then
                     ct = SearchConditionTypeEnum.EndsWith
                 End If
                 If RadioButtonSearchSmallerThen.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsLessThan
+                    ct = SearchConditionTypeEnum.Smaller
                 End If
                 If RadioButtonSearchSmallerOrEqualTo.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsLessOrEqualThan
+                    ct = SearchConditionTypeEnum.SmallerOrEqual
                 End If
                 If RadioButtonSearchGreaterThen.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsGreaterThan
+                    ct = SearchConditionTypeEnum.Greater
                 End If
                 If RadioButtonSearchGreaterOrEqualTo.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsGreaterThan
+                    ct = SearchConditionTypeEnum.GreaterOrEqual
                 End If
 
                 ' set the userinterface and run the query
@@ -1034,17 +1034,17 @@ Public Class DialogSelectMembersWarning
                             .isMulitple = True
                         }
                         If Not (tbStartsWith.Text = "") Then
-                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.StartsWith, tbStartsWith.Text)
+                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, tbStartsWith.Text)
                             lsc.MaxCount = MaxReturnedMembers
                             lscc.Add(lsc)
                         End If
                         If Not (tbContains.Text = "") Then
-                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.Like, tbContains.Text)
+                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, tbContains.Text)
                             lsc.MaxCount = MaxReturnedMembers
                             lscc.Add(lsc)
                         End If
                         If Not (tbEndsWith.Text = "") Then
-                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
+                            lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
                             lsc.MaxCount = MaxReturnedMembers
                             lscc.Add(lsc)
                         End If
@@ -1057,7 +1057,7 @@ Public Class DialogSelectMembersWarning
                     Else
 
                         lscc = New LevelSearchConditions
-                        lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                        lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                         lsc.MaxCount = MaxReturnedMembers
                         lscc.Add(lsc)
 
@@ -1079,17 +1079,17 @@ Public Class DialogSelectMembersWarning
                                 .isMulitple = True
                             }
                             If Not (tbStartsWith.Text = "") Then
-                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.StartsWith, tbStartsWith.Text)
+                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, tbStartsWith.Text)
                                 lsc.MaxCount = MaxReturnedMembers
                                 lscc.Add(lsc)
                             End If
                             If Not (tbContains.Text = "") Then
-                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.Like, tbContains.Text)
+                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, tbContains.Text)
                                 lsc.MaxCount = MaxReturnedMembers
                                 lscc.Add(lsc)
                             End If
                             If Not (tbEndsWith.Text = "") Then
-                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
+                                lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
                                 lsc.MaxCount = MaxReturnedMembers
                                 lscc.Add(lsc)
                             End If
@@ -1103,7 +1103,7 @@ Public Class DialogSelectMembersWarning
                         Else
 
                             lscc = New LevelSearchConditions
-                            lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                            lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                             lsc.MaxCount = MaxReturnedMembers
                             lscc.Add(lsc)
 
@@ -1125,17 +1125,17 @@ Public Class DialogSelectMembersWarning
                             .isMulitple = True
                         }
                         If Not (tbStartsWith.Text = "") Then
-                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.StartsWith, tbStartsWith.Text)
+                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, tbStartsWith.Text)
                             msc.MaxCount = MaxReturnedMembers
                             mscc.Add(msc)
                         End If
                         If Not (tbContains.Text = "") Then
-                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.Like, tbContains.Text)
+                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, tbContains.Text)
                             msc.MaxCount = MaxReturnedMembers
                             mscc.Add(msc)
                         End If
                         If Not (tbEndsWith.Text = "") Then
-                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
+                            msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.EndsWith, tbEndsWith.Text)
                             msc.MaxCount = MaxReturnedMembers
                             mscc.Add(msc)
                         End If
@@ -1147,7 +1147,7 @@ Public Class DialogSelectMembersWarning
                         Me.Cursor = Cursors.Default 'return cursor to normal
                     Else
                         mscc = New MemberSearchConditions
-                        msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                        msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                         msc.MaxCount = MaxReturnedMembers
                         mscc.Add(msc)
 
@@ -1285,34 +1285,34 @@ Public Class DialogSelectMembersWarning
                 Dim ct As SearchConditionTypeEnum
 
                 If RadioButtonSearchEquals.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsEqualTo
+                    ct = SearchConditionTypeEnum.Equals
                 End If
                 If RadioButtonSearchContains.Checked = True Then
-                    ct = SearchConditionTypeEnum.Like
+                    ct = SearchConditionTypeEnum.Contains
                 End If
                 If RadioButtonSearchBegins.Checked = True Then
-                    ct = SearchConditionTypeEnum.StartsWith
+                    ct = SearchConditionTypeEnum.BeginsWith
                 End If
                 If RadioButtonSearchEnds.Checked = True Then
                     ct = SearchConditionTypeEnum.EndsWith
                 End If
                 If RadioButtonSearchSmallerThen.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsLessThan
+                    ct = SearchConditionTypeEnum.Smaller
                 End If
                 If RadioButtonSearchSmallerOrEqualTo.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsLessOrEqualThan
+                    ct = SearchConditionTypeEnum.SmallerOrEqual
                 End If
                 If RadioButtonSearchGreaterThen.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsGreaterThan
+                    ct = SearchConditionTypeEnum.Greater
                 End If
                 If RadioButtonSearchGreaterOrEqualTo.Checked = True Then
-                    ct = SearchConditionTypeEnum.IsGreaterThan
+                    ct = SearchConditionTypeEnum.GreaterOrEqual
                 End If
 
                 ' set the userinterface and run the query
                 If mvarStartLevel IsNot Nothing Then
                     lscc = New LevelSearchConditions
-                    lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                    lsc = New LevelSearchCondition(mvarStartLevel, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                     lsc.MaxCount = MaxReturnedMembers
                     lscc.Add(lsc)
 
@@ -1324,7 +1324,7 @@ Public Class DialogSelectMembersWarning
                 ElseIf mvarStartHeirarchy IsNot Nothing Then
                     Try
                         lscc = New LevelSearchConditions
-                        lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                        lsc = New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                         lsc.MaxCount = MaxReturnedMembers
                         lscc.Add(lsc)
 
@@ -1338,7 +1338,7 @@ Public Class DialogSelectMembersWarning
                     End Try
                 Else
                     mscc = New MemberSearchConditions
-                    msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.None, ct, SimpleMembersCommand)
+                    msc = New MemberSearchCondition(mvarStartMember, SearchOperatorTypeEnum.OperatorNone, ct, SimpleMembersCommand)
                     msc.MaxCount = MaxReturnedMembers
                     mscc.Add(msc)
 

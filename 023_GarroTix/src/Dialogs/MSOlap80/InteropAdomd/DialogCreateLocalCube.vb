@@ -328,14 +328,14 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 					' An empty culture name is the invariant culture. Any culture other than hr-HR
 					' gets English help.
 					If cultureName = "hr-HR" Then
-						HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.IDH_CREATE_LCUBE, LanguageEnum.Croatian)
+						HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.HELP_BUTTON_LOCAL_CUBE, LanguageEnum.Croatian)
 						Exit Sub
 					ElseIf cultureName = "" Then
-						HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.IDH_CREATE_LCUBE, LanguageEnum.English)
+						HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.HELP_BUTTON_LOCAL_CUBE, LanguageEnum.English)
 						Exit Sub
 					End If
 				End If
-				HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.IDH_CREATE_LCUBE, LanguageEnum.English)
+				HTMLHelp.ShowHelpTopic(Me.Handle, Mappings.HELP_BUTTON_LOCAL_CUBE, LanguageEnum.English)
 			Catch ex As Exception
 				'do nothing
 			End Try

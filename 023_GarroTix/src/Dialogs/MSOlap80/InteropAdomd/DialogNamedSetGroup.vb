@@ -83,14 +83,14 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 If My.Resources.CubePlayerLocalization.Culture Is Nothing = False Then
                     Select Case My.Resources.CubePlayerLocalization.Culture.Name.ToString
                         Case "hr-HR"
-                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.HRV)
+                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.Croatian)
                         Case ""
-                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.ENU)
+                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.English)
                         Case Else
-                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.ENU)
+                            Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.English)
                     End Select
                 Else
-                    Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.ENU)
+                    Call GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, 530001, Connectors.MSOlap80.Constants.LanguageEnum.English)
                 End If
             Catch ex As Exception
             End Try

@@ -107,9 +107,9 @@ Public Class DialogPopupCubeDimensions
 
                 ' Server types other than AS80 and Yukon get a dimension node with no children.
                 Select Case myDimension.ServerType
-                    Case OlapServerType.AS80
+                    Case OlapServerType.MSOLAPServer_2000
                         If myDimension.Heirarchies.Count > 0 Then AddHierarchies(myDimensionNode)
-                    Case OlapServerType.Yukon
+                    Case OlapServerType.MSOLAPServer_2005
                         If myDimension.Heirarchies.Count > 0 Then AddHierarchyGroups(myDimensionNode)
                 End Select
             End If
@@ -120,9 +120,9 @@ Public Class DialogPopupCubeDimensions
                 MyCubeNode.Nodes.Add(myDimensionNode)
 
                 Select Case myDimension.ServerType
-                    Case OlapServerType.AS80
+                    Case OlapServerType.MSOLAPServer_2000
                         If myDimension.Heirarchies.Count > 0 Then AddHierarchies(myDimensionNode)
-                    Case OlapServerType.Yukon
+                    Case OlapServerType.MSOLAPServer_2005
                         If myDimension.Heirarchies.Count > 0 Then AddHierarchyGroups(myDimensionNode)
                 End Select
             End If
@@ -183,15 +183,15 @@ Public Class DialogPopupCubeDimensions
                             myOK = myHierarchy.DisplayFolder.Equals(myHierarchyGroup.Name)
                             If myOK Then
                                 Select Case myHierarchy.HierarchyOrigin
-                                    Case HierarchyOriginEnum.olHPOnly
+                                    Case HierarchyOriginEnum.Attribute
                                         myHierarchyNode = New TreeNode(myHierarchy.Name, 48, 48)
                                         myHierarchyNode.Tag = myHierarchy
                                         myHierarchyGroupNode.Nodes.Add(myHierarchyNode)
-                                    Case HierarchyOriginEnum.olHPAndUH
+                                    Case HierarchyOriginEnum.ParentChild
                                         myHierarchyNode = New TreeNode(myHierarchy.Name, 47, 47)
                                         myHierarchyNode.Tag = myHierarchy
                                         myHierarchyGroupNode.Nodes.Add(myHierarchyNode)
-                                    Case HierarchyOriginEnum.olUserNavigation
+                                    Case HierarchyOriginEnum.User
                                         myHierarchyNode = New TreeNode(myHierarchy.Name, 46, 46)
                                         myHierarchyNode.Tag = myHierarchy
                                         myHierarchyGroupNode.Nodes.Add(myHierarchyNode)
@@ -207,17 +207,17 @@ Public Class DialogPopupCubeDimensions
                 ' none is listed twice. Origins other than these three get no node.
                 If myHierarchy.HierarchyGroup Is Nothing Then
                     Select Case myHierarchy.HierarchyOrigin
-                        Case HierarchyOriginEnum.olHPOnly
+                        Case HierarchyOriginEnum.Attribute
                             Dim myHierarchyNode As TreeNode
                             myHierarchyNode = New TreeNode(myHierarchy.Name, 48, 48)
                             myHierarchyNode.Tag = myHierarchy
                             DimensionNode.Nodes.Add(myHierarchyNode)
-                        Case HierarchyOriginEnum.olHPAndUH
+                        Case HierarchyOriginEnum.ParentChild
                             Dim myHierarchyNode As TreeNode
                             myHierarchyNode = New TreeNode(myHierarchy.Name, 47, 47)
                             myHierarchyNode.Tag = myHierarchy
                             DimensionNode.Nodes.Add(myHierarchyNode)
-                        Case HierarchyOriginEnum.olUserNavigation
+                        Case HierarchyOriginEnum.User
                             Dim myHierarchyNode As TreeNode
                             myHierarchyNode = New TreeNode(myHierarchy.Name, 46, 46)
                             myHierarchyNode.Tag = myHierarchy

@@ -93,9 +93,9 @@ Public Class DialogPopupSelectCubeDimensions
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
-            ButtonHelp.Image = ImageList16.Images(ImageIndex16.Help)
-            ButtonOk.Image = ImageList16.Images(ImageIndex16.Accept)
-            ButtonCancel.Image = ImageList16.Images(ImageIndex16.Cancel)
+            ButtonHelp.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonHelp)
+            ButtonOk.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonOK)
+            ButtonCancel.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonCancel)
 
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()
             Me.Text = My.Resources.CubePlayerLocalization.DIALOG_POPUP_CUBE_DIMENSIONS_CAPTION
@@ -140,11 +140,11 @@ Public Class DialogPopupSelectCubeDimensions
                 ' Only the two known server types get child nodes. Any other server type leaves
                 ' the dimension node without children.
                 Select Case MyDimension.ServerType
-                    Case OlapServerType.EnumServer2000
+                    Case OlapServerType.MSOLAPServer_2000
                         If MyDimension.Heirarchies.Count > 0 Then
                             AddHierarchies(MyNode)
                         End If
-                    Case OlapServerType.EnumServer2005
+                    Case OlapServerType.MSOLAPServer_2005
                         If MyDimension.Heirarchies.Count > 0 Then
                             AddHierarchyGroups(MyNode)
                         End If
@@ -159,11 +159,11 @@ Public Class DialogPopupSelectCubeDimensions
                 MyCubeNode.Nodes.Add(MyNode)
 
                 Select Case MyDimension.ServerType
-                    Case OlapServerType.EnumServer2000
+                    Case OlapServerType.MSOLAPServer_2000
                         If MyDimension.Heirarchies.Count > 0 Then
                             AddHierarchies(MyNode)
                         End If
-                    Case OlapServerType.EnumServer2005
+                    Case OlapServerType.MSOLAPServer_2005
                         If MyDimension.Heirarchies.Count > 0 Then
                             AddHierarchyGroups(MyNode)
                         End If
@@ -236,15 +236,15 @@ Public Class DialogPopupSelectCubeDimensions
                                 If MyHierarchy.DisplayFolder.Equals(MyH_Group.Name) Then
                                     ' Origins other than these three are not shown.
                                     Select Case MyHierarchy.HierarchyOrigin
-                                        Case HierarchyOriginEnum.UserDefined
+                                        Case HierarchyOriginEnum.User
                                             MyNode = New TreeNode(MyHierarchy.Name, 48, 48)
                                             MyNode.Tag = MyHierarchy
                                             MyGroupNode.Nodes.Add(MyNode)
-                                        Case HierarchyOriginEnum.FromAttributeHierarchy
+                                        Case HierarchyOriginEnum.Attribute
                                             MyNode = New TreeNode(MyHierarchy.Name, 47, 47)
                                             MyNode.Tag = MyHierarchy
                                             MyGroupNode.Nodes.Add(MyNode)
-                                        Case HierarchyOriginEnum.FromMeasuresOrCalculatedMember
+                                        Case HierarchyOriginEnum.ParentChild
                                             MyNode = New TreeNode(MyHierarchy.Name, 46, 46)
                                             MyNode.Tag = MyHierarchy
                                             MyGroupNode.Nodes.Add(MyNode)
@@ -262,15 +262,15 @@ Public Class DialogPopupSelectCubeDimensions
             For Each MyHierarchy In MyDimension.Heirarchies
                 If MyHierarchy.HierarchyGroup Is Nothing Then
                     Select Case MyHierarchy.HierarchyOrigin
-                        Case HierarchyOriginEnum.UserDefined
+                        Case HierarchyOriginEnum.User
                             MyNode = New TreeNode(MyHierarchy.Name, 48, 48)
                             MyNode.Tag = MyHierarchy
                             DimensionNode.Nodes.Add(MyNode)
-                        Case HierarchyOriginEnum.FromAttributeHierarchy
+                        Case HierarchyOriginEnum.Attribute
                             MyNode = New TreeNode(MyHierarchy.Name, 47, 47)
                             MyNode.Tag = MyHierarchy
                             DimensionNode.Nodes.Add(MyNode)
-                        Case HierarchyOriginEnum.FromMeasuresOrCalculatedMember
+                        Case HierarchyOriginEnum.ParentChild
                             MyNode = New TreeNode(MyHierarchy.Name, 46, 46)
                             MyNode.Tag = MyHierarchy
                             DimensionNode.Nodes.Add(MyNode)
@@ -445,11 +445,11 @@ Public Class DialogPopupSelectCubeDimensions
                     End If
                 End While
 
-                If Strings.Left(MyTest, vbCrLf.Length) = vbCrLf Then
+                If Microsoft.VisualBasic.Left(MyTest, vbCrLf.Length) = vbCrLf Then
                     MyTest = Mid(MyTest, vbCrLf.Length + 1)
                 End If
 
-                If Strings.Right(MyTest, vbCrLf.Length) = vbCrLf Then
+                If Microsoft.VisualBasic.Right(MyTest, vbCrLf.Length) = vbCrLf Then
                     MyTest = Mid(MyTest, 1, MyTest.Length - vbCrLf.Length)
                 End If
 

@@ -110,7 +110,7 @@ Public Class DialogPopupSelectHeirarchyMembers
             ' before each remaining separator. For example, "[A]|[B]|" becomes "[A],|[B]", then
             ' "{|[A],|[B]|}", and OptimizeMdxCommand turns each "|" into a line break: "{",
             ' "[A],", "[B]", "}".
-            If Strings.Right(mvarMdxCommand, 1).Equals("|") Then
+            If Microsoft.VisualBasic.Right(mvarMdxCommand, 1).Equals("|") Then
                 mvarMdxCommand = Mid(mvarMdxCommand, 1, mvarMdxCommand.Length - 1)
                 mvarMdxCommand = Replace(mvarMdxCommand, "|", ",|")
             End If
@@ -311,11 +311,11 @@ Public Class DialogPopupSelectHeirarchyMembers
                     MyOutputString = MyOutputString.Trim
                 End While
 
-                If Strings.Left(MyOutputString, vbCrLf.Length) = vbCrLf Then
+                If Microsoft.VisualBasic.Left(MyOutputString, vbCrLf.Length) = vbCrLf Then
                     MyOutputString = Mid(MyOutputString, vbCrLf.Length + 1)
                 End If
 
-                If Strings.Right(MyOutputString, vbCrLf.Length) = vbCrLf Then
+                If Microsoft.VisualBasic.Right(MyOutputString, vbCrLf.Length) = vbCrLf Then
                     MyOutputString = Mid(MyOutputString, 1, MyOutputString.Length - vbCrLf.Length)
                 End If
 

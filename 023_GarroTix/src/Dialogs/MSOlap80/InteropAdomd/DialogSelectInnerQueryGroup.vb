@@ -111,7 +111,7 @@ Public Class DialogSelectInnerQueryGroup
 
             For Each innerQueryGroup In mvarCube.CPInnerQueryGroups
                 ctr = ListViewControl.Items.Add(innerQueryGroup.Name)
-                ctr.ImageIndex = IMAGEINDEX.IconLevelPackage
+                ctr.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.SetDefinitionFolder
                 ctr.Tag = innerQueryGroup
             Next
 
@@ -121,11 +121,11 @@ Public Class DialogSelectInnerQueryGroup
 
     Public Sub SetButtonIcons()
         Try
-            ButtonHelp.Image = ImageList16.Images(IMAGEINDEX.ImageButtonHelp)
-            ButtonOk.Image = ImageList16.Images(IMAGEINDEX.ImageButtonOk)
-            ButtonCancel.Image = ImageList16.Images(IMAGEINDEX.ImageButtonCancel)
+            ButtonHelp.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonHelp)
+            ButtonOk.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonOK)
+            ButtonCancel.Image = ImageList16.Images(GarroTix.Controls.MSOlap80.AdomdControlBase.GeneralIcons16.icoButtonCancel)
 
-            Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
+            Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
 
         Catch ex As Exception
         End Try

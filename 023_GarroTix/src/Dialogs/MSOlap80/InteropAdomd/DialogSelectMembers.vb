@@ -557,32 +557,32 @@ Public Class DialogSelectMembers
         Dim tmptype As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.SearchConditionTypeEnum
         ' Only the last checked option counts. The radio buttons share a group box, so at most one
         ' is checked, and Begins starts checked from the designer.
-        If MemberSearchEquals.Checked Then tmptype = Server.SearchConditionTypeEnum.EqualTo
+        If MemberSearchEquals.Checked Then tmptype = Server.SearchConditionTypeEnum.Equals
         If MemberSearchContains.Checked Then tmptype = Server.SearchConditionTypeEnum.Contains
-        If MemberSearchBegins.Checked Then tmptype = Server.SearchConditionTypeEnum.Begins
-        If MemberSearchEnds.Checked Then tmptype = Server.SearchConditionTypeEnum.Ends
-        If MemberSearchSmallerThen.Checked Then tmptype = Server.SearchConditionTypeEnum.SmallerThen
-        If MemberSearchSmallerOrEqualTo.Checked Then tmptype = Server.SearchConditionTypeEnum.SmallerOrEqualToThen
-        If MemberSearchGreaterThen.Checked Then tmptype = Server.SearchConditionTypeEnum.GreaterThen
-        If MemberSearchGreaterOrEqualTo.Checked Then tmptype = Server.SearchConditionTypeEnum.GreaterThen
+        If MemberSearchBegins.Checked Then tmptype = Server.SearchConditionTypeEnum.BeginsWith
+        If MemberSearchEnds.Checked Then tmptype = Server.SearchConditionTypeEnum.EndsWith
+        If MemberSearchSmallerThen.Checked Then tmptype = Server.SearchConditionTypeEnum.Smaller
+        If MemberSearchSmallerOrEqualTo.Checked Then tmptype = Server.SearchConditionTypeEnum.SmallerOrEqual
+        If MemberSearchGreaterThen.Checked Then tmptype = Server.SearchConditionTypeEnum.Greater
+        If MemberSearchGreaterOrEqualTo.Checked Then tmptype = Server.SearchConditionTypeEnum.GreaterOrEqual
         Dim mpsps As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberPropertySearchConditions
         Dim tmptypeProperty As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.SearchConditionTypeEnum
-        If MemberPropertySearchEquals.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.EqualTo
+        If MemberPropertySearchEquals.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Equals
         If MemberPropertySearchContains.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Contains
-        If MemberPropertySearchBegins.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Begins
-        If MemberPropertySearchEnds.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Ends
-        If MemberPropertySearchSmallerThen.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.SmallerThen
-        If MemberPropertySearchSmallerOrEqualTo.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.SmallerOrEqualToThen
-        If MemberPropertySearchGreaterThen.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.GreaterThen
-        If MemberPropertySearchGreaterOrEqualTo.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.GreaterThen
+        If MemberPropertySearchBegins.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.BeginsWith
+        If MemberPropertySearchEnds.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.EndsWith
+        If MemberPropertySearchSmallerThen.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Smaller
+        If MemberPropertySearchSmallerOrEqualTo.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.SmallerOrEqual
+        If MemberPropertySearchGreaterThen.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.Greater
+        If MemberPropertySearchGreaterOrEqualTo.Checked Then tmptypeProperty = Server.SearchConditionTypeEnum.GreaterOrEqual
         ' A single property condition, joined with And. It is passed into the level or member
         ' condition below.
-        Dim mpsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberPropertySearchCondition(Server.SearchOperatorTypeEnum.And, tmp_propertyName, tmptypeProperty, tmp_searchValueProperty)
+        Dim mpsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberPropertySearchCondition(Server.SearchOperatorTypeEnum.OperatorAnd, tmp_propertyName, tmptypeProperty, tmp_searchValueProperty)
         mpsps.Add(mpsp)
         ' Level path when built from a level, member path when built from a member.
         If Not mvarStartLevel Is Nothing Then
             Dim lses As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchConditions
-            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchCondition(mvarStartLevel, Server.SearchOperatorTypeEnum.And, tmptype, tmp_search_string, tmp_maxCount, mpsps)
+            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchCondition(mvarStartLevel, Server.SearchOperatorTypeEnum.OperatorAnd, tmptype, tmp_search_string, tmp_maxCount, mpsps)
             lsp.MaxCount = tmp_maxCount
             lses.Add(lsp)
             Dim memberPropertySearch As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearch
@@ -596,7 +596,7 @@ Public Class DialogSelectMembers
             Me.Cursor = Cursors.Default
         Else
             Dim lses As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchConditions
-            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchCondition(mvarStartMember, Server.SearchOperatorTypeEnum.And, tmptype, tmp_search_string, tmp_maxCount, mpsps)
+            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchCondition(mvarStartMember, Server.SearchOperatorTypeEnum.OperatorAnd, tmptype, tmp_search_string, tmp_maxCount, mpsps)
             lsp.MaxCount = tmp_maxCount
             lses.Add(lsp)
             Dim memberPropertySearch As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearch

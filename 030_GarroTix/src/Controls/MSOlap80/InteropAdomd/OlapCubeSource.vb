@@ -111,9 +111,9 @@ Public Class OlapCubeSource
             ' Analysis Services 90 databases hold every cube in one Cubes collection. Any other or
             ' unknown server type uses the separate standard, virtual and memory collections.
             Select Case thisDatabase.ServerType
-                Case OlapServerType.OlapServerTypeAnalysisServices
+                Case OlapServerType.MSOLAPServer_2000
                     AddCubes(thisDatabase, DatabaseNode)
-                Case OlapServerType.OlapServerTypeAnalysisServices90
+                Case OlapServerType.MSOLAPServer_2005
                     AddCubes90(thisDatabase, DatabaseNode)
                 Case Else
                     AddCubes(thisDatabase, DatabaseNode)
@@ -305,7 +305,7 @@ Public Class OlapCubeSource
         ClickedNode = NodeHitTest(MyEventArgs.X, MyEventArgs.Y)
 
         'Default response as no selection
-        RaiseEvent PropertyEvent(Me, [Property].None, Nothing)
+        RaiseEvent PropertyEvent(Me, [Property].NoSelection, Nothing)
         ' PropertyEvent has already been raised with None. A click on empty space or on a node
         ' with no Tag leaves listeners with that, and a tagged node raises a second event naming
         ' its object.
@@ -325,38 +325,38 @@ Public Class OlapCubeSource
                 SHServer.Text = "(not selected)"
                 SHDatabase.Text = "(not selected)"
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].Servers, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].ServersSelected, ActiveObject)
             Case "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Server"
                 SHServer.Text = CType(ClickedNode.Tag, Server).DisplayName
                 SHDatabase.Text = "(not selected)"
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].Server, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].ServerSelected, ActiveObject)
             Case "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Databases"
                 SHServer.Text = CType(ClickedNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Databases).Server.DisplayName
                 SHDatabase.Text = "(not selected)"
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].Databases, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].DatabasesSelected, ActiveObject)
             Case "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database"
                 SHServer.Text = CType(ClickedNode.Tag, Database).Server.DisplayName
                 SHDatabase.Text = CType(ClickedNode.Tag, Database).Name
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].Database, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].DatabaseSelected, ActiveObject)
             Case "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cubes"
                 SHServer.Text = CType(ClickedNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cubes).Server.DisplayName
                 ' Cubes.Database is converted to Database to read its Name.
                 SHDatabase.Text = CType(CType(ClickedNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cubes).Database, Database).Name
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].Cubes, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].CubesSelected, ActiveObject)
             Case "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube"
                 SHServer.Text = CType(ClickedNode.Tag, Cube).Server.DisplayName
                 SHDatabase.Text = CType(CType(ClickedNode.Tag, Cube).Database, Database).Name
                 SHCube.Text = CType(ClickedNode.Tag, Cube).Name
-                RaiseEvent PropertyEvent(Me, [Property].Cube, ActiveObject)
+                RaiseEvent PropertyEvent(Me, [Property].CubeSelected, ActiveObject)
             Case Else
                 SHServer.Text = "(not selected)"
                 SHDatabase.Text = "(not selected)"
                 SHCube.Text = "(not selected)"
-                RaiseEvent PropertyEvent(Me, [Property].None, Nothing)
+                RaiseEvent PropertyEvent(Me, [Property].NoSelection, Nothing)
         End Select
         Return
 

@@ -42,15 +42,15 @@ Public Class DialogPopupSelectCube
                 myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("")
                 'get from object
                 Select Case MyILocalization.SelectedLanguage
-                    Case Constants.LanguageEnum.en
+                    Case Constants.LanguageEnum.English
                         myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case Constants.LanguageEnum.hr
+                    Case Constants.LanguageEnum.Croatian
                         myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case Constants.LanguageEnum.fr
+                    Case Constants.LanguageEnum.French
                         myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case Constants.LanguageEnum.de
+                    Case Constants.LanguageEnum.German
                         myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("de-DE")
-                    Case Constants.LanguageEnum.es
+                    Case Constants.LanguageEnum.Spanish
                         myCultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                     Case Else
                         'en - default
@@ -232,9 +232,9 @@ Public Class DialogPopupSelectCube
             myTreeNode.Tag = myDatabase
             'add cubes
             Select Case myDatabase.ServerType
-                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2000
+                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2000
                     AddCubes(myDatabase, myTreeNode)
-                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2005
+                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2005
                     AddCubes90(myDatabase, myTreeNode)
                 Case Else
                     AddCubes(myDatabase, myTreeNode)
@@ -457,10 +457,10 @@ Public Class DialogPopupSelectCube
                 myDatabases.Tag = myDatabase
 
                 Select Case myDatabase.ServerType
-                    Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2000
+                    Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2000
                         Me.Cursor = Cursors.WaitCursor
                         AddCubes(myDatabase, mvarSelectedNode)
-                    Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2005
+                    Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2005
                         Me.Cursor = Cursors.WaitCursor
                         AddCubes90(myDatabase, mvarSelectedNode)
                     Case Else
@@ -556,10 +556,10 @@ Public Class DialogPopupSelectCube
             Me.Cursor = Cursors.WaitCursor
 
             Select Case myDatabase.ServerType
-                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2000
+                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2000
                     Me.Cursor = Cursors.WaitCursor
                     AddCubes(myDatabase, mvarSelectedNode)
-                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.ADOMD_INTEROP_SERVER_TYPE_2005
+                Case Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MSOLAPServer_2005
                     Me.Cursor = Cursors.WaitCursor
                     AddCubes90(myDatabase, mvarSelectedNode)
                 Case Else

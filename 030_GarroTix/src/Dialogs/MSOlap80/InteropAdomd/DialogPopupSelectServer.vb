@@ -145,7 +145,7 @@ Public Class DialogPopupSelectServer
     'Standard
     Private Sub EnumerateResources()
         'Enumerate network.
-        Dim MyDelegateCall1 As New Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
+        Dim MyDelegateCall1 As New GarroTix.Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
         'Invoke the adding of a node from this thread into the calling thread 
         'deals with Cross-thread operation not valid
         'fix the cross-threading call just add delegate of NetworkResource class 
@@ -169,14 +169,14 @@ Public Class DialogPopupSelectServer
         Dim MyRemoteReturnCode As Integer, i As Integer, PreviousNode As Object
         Dim hEnum As IntPtr = IntPtr.Zero
         Dim MyCount As Integer, MyBufferSize As Integer
-        Dim MyNetResource As Controls.MSOlap80.AdomdControlBase.Network.NETRESOURCE
+        Dim MyNetResource As GarroTix.Controls.MSOlap80.AdomdControlBase.Network.NETRESOURCE
         Try
-            MyRemoteReturnCode = Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetOpenEnum( _
-            Controls.MSOlap80.AdomdControlBase.Network.ResourceScopes.RESOURCE_GLOBALNET, _
-            Controls.MSOlap80.AdomdControlBase.Network.ResourceTypes.RESOURCETYPE_ANY, _
-            Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ALL, _
+            MyRemoteReturnCode = GarroTix.Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetOpenEnum( _
+            GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceScopes.RESOURCE_GLOBALNET, _
+            GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceTypes.RESOURCETYPE_ANY, _
+            GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ALL, _
             myObject, hEnum)
-            If MyRemoteReturnCode <> Controls.MSOlap80.AdomdControlBase.Network.Errors.NO_ERROR Then
+            If MyRemoteReturnCode <> GarroTix.Controls.MSOlap80.AdomdControlBase.Network.Errors.NO_ERROR Then
                 Exit Sub
             End If
             MyBufferSize = 16384
@@ -186,27 +186,27 @@ Public Class DialogPopupSelectServer
                 MyBufferSize = 16384
                 ' The buffer size is reset on every pass because WNetEnumResource writes back into
                 ' it. MyCount = -1 asks for as many entries as fit into the 16384 bytes.
-                MyRemoteReturnCode = Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetEnumResource(hEnum, MyCount, MyStructPtr, MyBufferSize)
+                MyRemoteReturnCode = GarroTix.Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetEnumResource(hEnum, MyCount, MyStructPtr, MyBufferSize)
                 ' The loop stops on any return code other than NO_ERROR, which includes the end of
                 ' the list, and also stops when no entries come back.
-                If MyRemoteReturnCode <> Controls.MSOlap80.AdomdControlBase.Network.Errors.NO_ERROR Or MyCount < 1 Then Exit While
+                If MyRemoteReturnCode <> GarroTix.Controls.MSOlap80.AdomdControlBase.Network.Errors.NO_ERROR Or MyCount < 1 Then Exit While
                 Dim iptr As Integer = MyStructPtr.ToInt32
                 For i = 0 To MyCount - 1
                     ' The NETRESOURCE entries sit back to back from the start of the buffer, so
                     ' entry i starts at i * SizeOf(NETRESOURCE). The strings they point to lie
                     ' further on in the same buffer.
                     Dim pResourceEntry As New System.IntPtr(iptr)
-                    MyNetResource = Runtime.InteropServices.Marshal.PtrToStructure(pResourceEntry, GetType(Controls.MSOlap80.AdomdControlBase.Network.NETRESOURCE))
+                    MyNetResource = Runtime.InteropServices.Marshal.PtrToStructure(pResourceEntry, GetType(GarroTix.Controls.MSOlap80.AdomdControlBase.Network.NETRESOURCE))
                     ' Select Case compares the whole dwUsage value, so a combination of usage
                     ' flags falls through to Case Else and is added like a container. The empty
                     ' cases skip their entries entirely.
                     Select Case MyNetResource.dwUsage
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ALL
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ATTACHED
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_CONNECTABLE
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_CONTAINER
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ALL
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_ATTACHED
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_CONNECTABLE
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_CONTAINER
                             'Add new node
-                            Dim MyDelegateCall1 As New Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
+                            Dim MyDelegateCall1 As New GarroTix.Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
                             ' Invoke runs AddTreeNode on the UI thread and waits for it. The node
                             ' it returns becomes the parent for the recursive call below.
                             PreviousNode = Me.Invoke(MyDelegateCall1, New Object() {Node, MyNetResource.dwDisplayType.ToString, MyNetResource.lpRemoteName})
@@ -214,16 +214,16 @@ Public Class DialogPopupSelectServer
                             ' 100 resources take at least 6 seconds.
                             Threading.Thread.Sleep(60)
                             ' Servers are kept as leaves, so nothing below a computer is listed.
-                            If MyNetResource.dwDisplayType <> Controls.MSOlap80.AdomdControlBase.Network.ResourceDisplayTypes.RESOURCEDISPLAYTYPE_SERVER Then
+                            If MyNetResource.dwDisplayType <> GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceDisplayTypes.RESOURCEDISPLAYTYPE_SERVER Then
                                 EnumResources(MyNetResource, PreviousNode)
                             End If
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_NOLOCALDEVICE
-                        Case Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_SIBLING
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_NOLOCALDEVICE
+                        Case GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceUsages.RESOURCEUSAGE_SIBLING
                         Case Else
-                            Dim MyDelegateCall1 As New Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
+                            Dim MyDelegateCall1 As New GarroTix.Controls.MSOlap80.AdomdControlBase.Network.UpdateTreeNode(AddressOf AddTreeNode)
                             PreviousNode = Me.Invoke(MyDelegateCall1, New Object() {Node, MyNetResource.dwDisplayType.ToString, MyNetResource.lpRemoteName})
                             Threading.Thread.Sleep(60)
-                            If MyNetResource.dwDisplayType <> Controls.MSOlap80.AdomdControlBase.Network.ResourceDisplayTypes.RESOURCEDISPLAYTYPE_SERVER Then
+                            If MyNetResource.dwDisplayType <> GarroTix.Controls.MSOlap80.AdomdControlBase.Network.ResourceDisplayTypes.RESOURCEDISPLAYTYPE_SERVER Then
                                 EnumResources(MyNetResource, PreviousNode)
                             End If
                     End Select
@@ -233,7 +233,7 @@ Public Class DialogPopupSelectServer
             End While
             System.Runtime.InteropServices.Marshal.FreeHGlobal(MyStructPtr)
             'Close buffer
-            MyRemoteReturnCode = Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetCloseEnum(hEnum)
+            MyRemoteReturnCode = GarroTix.Controls.MSOlap80.AdomdControlBase.Network.Mprdll.WNetCloseEnum(hEnum)
         Catch Ex As Exception
 
         End Try

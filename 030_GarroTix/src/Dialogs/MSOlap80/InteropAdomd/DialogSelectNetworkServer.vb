@@ -21,10 +21,10 @@ Public Class DialogSelectNetworkServer
 
 #End Region
 
-    Dim mvarSelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_ENG
+    Dim mvarSelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.English
     Dim mvarCulture As System.Globalization.CultureInfo
 
-    Public Sub New(Optional ByVal MySelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_ENG)
+    Public Sub New(Optional ByVal MySelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum = GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.English)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
@@ -123,7 +123,7 @@ Public Class DialogSelectNetworkServer
     Private Sub EnumResources(ByVal myObject As Object, ByVal Node As Object)
         Dim hEnum As IntPtr = IntPtr.Zero
         Try
-            Dim res As Int32 = Mprdll.WNetOpenEnum(ResourceScopes.RESOURCE_GLOBALNET, ResourceTypes.RESOURCETYPE_ANY, ResourceUsages.ALL, myObject, hEnum)
+            Dim res As Int32 = Mprdll.WNetOpenEnum(ResourceScopes.RESOURCE_GLOBALNET, ResourceTypes.RESOURCETYPE_ANY, ResourceUsages.RESOURCEUSAGE_ALL, myObject, hEnum)
             ' If the open fails, no buffer has been allocated yet and no handle needs closing.
             If Not res = 0 Then Exit Sub
 
@@ -158,7 +158,7 @@ Public Class DialogSelectNetworkServer
                     ' nothing, so only CONTAINER and values equal to none of the listed members
                     ' produce nodes.
                     Select Case NETRESOURCE.dwUsage
-                        Case ResourceUsages.ALL
+                        Case ResourceUsages.RESOURCEUSAGE_ALL
                         Case ResourceUsages.RESOURCEUSAGE_ATTACHED
                         Case ResourceUsages.RESOURCEUSAGE_CONNECTABLE
                         Case ResourceUsages.RESOURCEUSAGE_CONTAINER
@@ -457,19 +457,19 @@ Public Class DialogSelectNetworkServer
                 End If
 
                 Select Case mvarSelectedLanguage
-                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_ENG
+                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.English
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
 
-                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_HRV
+                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.Croatian
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
 
-                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_FRA
+                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.French
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
 
-                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_DEU
+                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.German
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("de-DE")
 
-                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.SPC_LANG_ESP
+                    Case GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.Spanish
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                     ' Any other language keeps the previous culture.
                     Case Else

@@ -15,11 +15,11 @@ Public Class DialogSelectOlapCube
     Private mvarSelectedServer As AdomdInterop.Server.Server
     Private mvarSelectedCube As AdomdInterop.Server.Cube
 
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.ORIGINAL
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.Default
 
     Private mvarCulture As System.Globalization.CultureInfo
 
-    Public Sub New(ByRef MyServer As AdomdInterop.Server.Server, Optional ByVal MySelectedLanguage As LanguageEnum = LanguageEnum.ORIGINAL)
+    Public Sub New(ByRef MyServer As AdomdInterop.Server.Server, Optional ByVal MySelectedLanguage As LanguageEnum = LanguageEnum.Default)
         MyBase.New()
 
         InitializeComponent()
@@ -59,7 +59,7 @@ Public Class DialogSelectOlapCube
     '
     ' Property change event handlers 
     '
-    Private Sub OnCubeSourcePropertyChanged(ByRef MySender As Controls.MSOlap80.AdomdControlBase.CubeSource, ByVal MyProperty As Controls.MSOlap80.AdomdControlBase.CubeSource.Property, ByRef MyData As Object)
+    Private Sub OnCubeSourcePropertyChanged(ByRef MySender As GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource, ByVal MyProperty As GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property, ByRef MyData As Object)
         ' assume that no cube is selected
         mvarSelectedCube = Nothing
         ' Every property event clears the selection first, so a database or server change drops a
@@ -76,13 +76,13 @@ Public Class DialogSelectOlapCube
 
             ' VB Case branches never fall through, so these empty cases leave no cube selected and
             ' OK disabled until a cube itself is reported.
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectedInstance
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectedServer
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectedDatabase
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectionCube
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectionFilled
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectedConnection
-            Case Controls.MSOlap80.AdomdControlBase.CubeSource.Property.SelectedCube
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.NoSelection
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.ServerSelected
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.DatabaseSelected
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.CubesSelected
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.ServersSelected
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.DatabasesSelected
+            Case GarroTix.Controls.MSOlap80.AdomdControlBase.CubeSource.Property.CubeSelected
 
                 ' Only a Cube object enables OK. Any other payload leaves the selection cleared
                 ' and OK disabled, as set at the top of this handler.
@@ -225,11 +225,11 @@ Public Class DialogSelectOlapCube
                 End If
 
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.ORIGINAL
-                        ' ORIGINAL maps to the invariant culture, so lookups use the neutral
+                    Case LanguageEnum.Default
+                        ' Default maps to the invariant culture, so lookups use the neutral
                         ' resource strings.
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.HRVATSKI
+                    Case LanguageEnum.Croatian
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
                     Case LanguageEnum.FRENCH
                         mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("fr-FR")

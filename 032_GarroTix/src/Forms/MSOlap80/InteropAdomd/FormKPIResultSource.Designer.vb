@@ -88,7 +88,7 @@ Partial Class FormKPIResultSource
         Me.ResumeLayout(False)
 
     End Sub
-    Public Sub ResetLocalization()
+    Public Sub ResetLocalization() Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization.ResetLocalization
     End Sub
 
     Protected Friend WithEvents MainPanelViewer As Controls.SmartPanel.SmartPanelViewer
