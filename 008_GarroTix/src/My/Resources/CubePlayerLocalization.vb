@@ -1166,5 +1166,23 @@ Partial Friend Class CubePlayerLocalization
             Return ResourceManager.GetString("Z00136_INSERT_VBCRLF", resourceCulture)
         End Get
     End Property
+
+    Friend Shared ReadOnly Property STATUS_FINISHED() As String
+        Get
+            Return ResourceManager.GetString("STATUS_FINISHED", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property STATUS_CREATING_ERROR_INFO() As String
+        Get
+            Return ResourceManager.GetString("STATUS_CREATING_ERROR_INFO", resourceCulture)
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property Z00082_EXPORT_TO_EXCEL() As String
+        Get
+            Return ResourceManager.GetString("Z00082_EXPORT_TO_EXCEL", resourceCulture)
+        End Get
+    End Property
 End Class
 End Namespace

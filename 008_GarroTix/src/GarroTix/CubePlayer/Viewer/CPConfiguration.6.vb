@@ -46,6 +46,23 @@ Partial Public Class CPConfiguration
 
 
 #Region " Result Table Options "
+    ''' <summary>
+    ''' How the workspace (WS), registered objects (RS) and project (PS) panels are arranged when
+    ''' no saved layout exists. The first member is the default.
+    ''' </summary>
+    Public Enum DWOptionsEnum
+        WSAboveRS
+        RSAboveWS
+        WSBeforeRS
+        RSBeforeWS
+        WSBelowRS
+        PSAboveWS
+        PSBelowWS
+        WorkspaceOnly
+        ProjectOnly
+        None
+    End Enum
+
     Public Property DWOptions() As GarroTix.CubePlayer.Viewer.CPConfiguration.DWOptionsEnum
 
         Get

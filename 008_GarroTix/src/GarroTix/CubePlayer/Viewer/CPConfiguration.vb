@@ -55,6 +55,19 @@ Namespace GarroTix.CubePlayer.Viewer
         Public Designer As DesignerConfiguration
 #End Region
 
+#Region "Class Constructor"
+        ''' <summary>
+        ''' Reads the current Windows user's block of CPConfiguration.spm-cfg under Documents,
+        ''' writing a default file first when there is none.
+        ''' </summary>
+        Public Sub New()
+            mvarUserName = System.Environment.UserName
+            mvarAccountName = System.Environment.UserDomainName & "\" & System.Environment.UserName
+            Designer = New DesignerConfiguration()
+            ReadConfigurationFile()
+        End Sub
+#End Region
+
 #Region "Class Functions (Private)"
         Private Function CheckFolderAndCreate(ByVal fullPath As String, type As String) As DirectoryInfo
             ' The dialog label defaults to the local repository text; only the exact lower-case
@@ -473,35 +486,35 @@ Namespace GarroTix.CubePlayer.Viewer
                 Dim MyReturn As String = String.Empty
 
                 ' A missing Localization element, an empty one, or text that matches no language
-                ' name all read back as LANGUAGE_DEFAULT.
-                If mvarLocalization Is Nothing Then Return LanguageEnum.LANGUAGE_DEFAULT
-                If mvarLocalization.ChildNodes Is Nothing Then Return LanguageEnum.LANGUAGE_DEFAULT
-                If mvarLocalization.ChildNodes.Count <= 0 Then Return LanguageEnum.LANGUAGE_DEFAULT
+                ' name all read back as Default.
+                If mvarLocalization Is Nothing Then Return LanguageEnum.[Default]
+                If mvarLocalization.ChildNodes Is Nothing Then Return LanguageEnum.[Default]
+                If mvarLocalization.ChildNodes.Count <= 0 Then Return LanguageEnum.[Default]
 
                 If mvarLocalization.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
                     Dim MyCdata As XmlCDataSection = mvarLocalization.ChildNodes(0)
                     MyReturn = MyCdata.Value
                 End If
 
-                If MyReturn.Equals(String.Empty) Then Return LanguageEnum.LANGUAGE_DEFAULT
+                If MyReturn.Equals(String.Empty) Then Return LanguageEnum.[Default]
                 ' Stored text is compared case-insensitively with the enum names, which is what
                 ' the setter writes via ToString, so a stored value reads back as the same
                 ' language.
                 Dim MyString As String = MyReturn.ToUpper()
-                If MyString = LanguageEnum.LANGUAGE_DEFAULT.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_DEFAULT
-                ElseIf MyString = LanguageEnum.LANGUAGE_EN.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_EN
-                ElseIf MyString = LanguageEnum.LANGUAGE_DEFAULT.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_DEFAULT
-                ElseIf MyString = LanguageEnum.LANGUAGE_DE.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_DE
-                ElseIf MyString = LanguageEnum.LANGUAGE_FR.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_FR
-                ElseIf MyString = LanguageEnum.LANGUAGE_ES.ToString().ToUpper() Then
-                    Return LanguageEnum.LANGUAGE_ES
+                If MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                    Return LanguageEnum.[Default]
+                ElseIf MyString = LanguageEnum.English.ToString().ToUpper() Then
+                    Return LanguageEnum.English
+                ElseIf MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                    Return LanguageEnum.[Default]
+                ElseIf MyString = LanguageEnum.German.ToString().ToUpper() Then
+                    Return LanguageEnum.German
+                ElseIf MyString = LanguageEnum.French.ToString().ToUpper() Then
+                    Return LanguageEnum.French
+                ElseIf MyString = LanguageEnum.Spanish.ToString().ToUpper() Then
+                    Return LanguageEnum.Spanish
                 Else
-                    Return LanguageEnum.LANGUAGE_DEFAULT
+                    Return LanguageEnum.[Default]
                 End If
             End Get
             Set(ByVal Value As LanguageEnum)
@@ -536,12 +549,12 @@ Namespace GarroTix.CubePlayer.Viewer
         Public ReadOnly Property IsLocalized() As Boolean
             Get
                 ' The first read asks for the language in a modal dialog and stores the choice, or
-                ' LANGUAGE_DEFAULT if the dialog is cancelled; later reads on this instance return
+                ' Default if the dialog is cancelled; later reads on this instance return
                 ' True without asking.
                 If mvarIsLocalized = False Then
                     'Ask for language
                     Dim MyDialogRef As New DialogLocalization
-                    Dim Ls As LanguageEnum = LanguageEnum.LANGUAGE_DEFAULT
+                    Dim Ls As LanguageEnum = LanguageEnum.[Default]
                     MyDialogRef.ShowDialog()
                     If MyDialogRef.DialogOk = True Then
                         Ls = MyDialogRef.SelectedLanguae

@@ -323,6 +323,13 @@ Partial Public Class FormMain
         DCFindReplace.IsHidden = True
 
     End Sub
+    ''' <summary>
+    ''' Which panels were hidden when HideAllDockingContents_1 took its snapshot.
+    ''' </summary>
+    Private OldWorkSpaceHidden, OldRegObjectsHidden, OldDCCubeExplorerHidden, OldDCFunctionsExplorerHidden, OldDCCommentExplorerHidden, OldDCFilterExplorerHidden As Boolean
+    Private OldDCDesignerDataSourceHidden, OldDCDesignerMeasureSourceHidden, OldDCMemberPropertyExplorerHidden, OldDCQueryEditorExplorerHidden, OldDCQuerySettingsTableExplorerHidden, OldDCQuerySettingsGraph2DExplorerHidden As Boolean
+    Private OldDCABCDesignerDataHidden, OldDCABCGraph2DSegmentsHidden, OldDCFormAnalysisExplorerHidden, OldDCABCGraph2DParetoHidden, WasItRegObjectsHidden, WasItWorkSpaceHidden As Boolean
+
     Private Sub HideAllDockingContents_1()
         ' The Old* flags capture visibility before anything is hidden, so this must run before the
         ' IsHidden assignments below. Calling this twice without ShowAllDockingContents_1 in

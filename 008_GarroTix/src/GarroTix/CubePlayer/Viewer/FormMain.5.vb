@@ -195,6 +195,37 @@ Partial Public Class FormMain
 
     End Sub
 
+    ''' <summary>
+    ''' Shows that a connection to the cube is being made; StatusBarSetPanelStatusOFF ends it.
+    ''' </summary>
+    Friend Sub StatusbarSetPanelStatusActive(ByVal MyServerName As String, ByVal MyDatabaseName As String, ByVal MyCubeName As String)
+      Me.Cursor = Cursors.WaitCursor
+      SetPanelStatus(String.Format(My.Resources.CubePlayerLocalization.STATUS_CONNECTION_TO_CUBE, MyCubeName, MyServerName, MyDatabaseName))
+    End Sub
+
+    Friend Sub StatusBarSetPanelStatusOFF()
+      SetPanelStatus("")
+      Me.Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' Shows the value of the cell under the mouse.
+    ''' </summary>
+    Friend Sub StatusbarSetCellValues(ByVal MyValue As String, ByVal MyRow As String, ByVal MyColumn As String)
+      SBPanelValue.Text = MyValue
+    End Sub
+
+    Friend Sub ErrorCanNotConnect(ByVal MyServerName As String, ByVal MyDatabaseName As String, ByVal MyCubeName As String)
+      MessageBox.Show(String.Format(My.Resources.CubePlayerLocalization.MESSAGE_CUBE_NOT_CONNECTED, MyCubeName, MyServerName, MyDatabaseName), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+    End Sub
+
+    ''' <summary>
+    ''' Tells the user that this edition does not offer the named feature.
+    ''' </summary>
+    Friend Sub EditionRestrictionMessasge(ByVal MyFeature As String)
+      MessageBox.Show(My.Resources.CubePlayerLocalization.Z00060_LICENCE_RESTRICTION & " (" & MyFeature & ")", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+    End Sub
+
     Friend Sub InitialiseGeneralToolbar()
     End Sub
 

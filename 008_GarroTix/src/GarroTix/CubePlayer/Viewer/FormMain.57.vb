@@ -51,29 +51,6 @@ Partial Public Class FormMain
     Inherits GarroTix.Forms.MSOlap80.AdomdControlBase.MainFormBase
 
 
-#Region "Global VARS:"
-
-    Friend Shared MainForm As FormMain
-
-#End Region
-
-
-#Region "Controls"
-
-    Friend WithEvents MenuFileExportToExcel As C1.Win.C1Ribbon.RibbonButton
-    Friend WithEvents MenuFileExportToReportServer As C1.Win.C1Ribbon.RibbonButton
-
-#End Region
-
-    Public WithEvents DockingManager As GarroTix.DockingManager.DockPanel
-
-    Friend WithEvents MenuFileSaveAsStaticReport As C1.Win.C1Ribbon.RibbonButton
-
-    Friend WithEvents MenuFileSaveAsExcel As C1.Win.C1Ribbon.RibbonButton
-
-    Friend WithEvents MenuFileSaveAsRDL As C1.Win.C1Ribbon.RibbonButton
-    Friend WithEvents MenuFileSaveAsMDX As C1.Win.C1Ribbon.RibbonButton
-    Friend WithEvents DCWorkspaceExplorer As DockContentWorkspaceExplorer
 
     Private Sub OnMenuSaveAs(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles MenuFileSaveAsStaticReport.Click, MenuFileSaveAsMDX.Click, _
@@ -125,14 +102,12 @@ Partial Public Class FormMain
 
 #Region "Command handling"
 
-    Public WithEvents cmdDispatcher As CommandDispatcher
 
     Private Sub commandDispatcher_ExecutionRequested(ByVal cmd As GarroTix.Utility.Management.IApplicationCommand) _
         Handles cmdDispatcher.ExecutionRequested
         ' Commands run synchronously on the thread that raised the request.
         cmd.Execute()
     End Sub
-    Public WithEvents docManager As GarroTix.Utility.Management.DocumentManager
     Public Sub Save(ByVal doc As GarroTix.Utility.Documents.ISavableDocument, ByVal type As DocumentType)
         Try
             ' Save errors are logged, not rethrown, so callers cannot detect a failed save.

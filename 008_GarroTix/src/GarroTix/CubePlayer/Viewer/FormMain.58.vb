@@ -115,7 +115,7 @@ Partial Public Class FormMain
     ''' f must be a DockContent, otherwise the cast throws InvalidCastException. The window can dock
     ''' only in the document area, opens there and can be closed by the user.
     ''' </summary>
-    Public Sub ShowWindow(ByVal f As Form)
+    Public Sub ShowWindow(ByVal f As Form) Implements GarroTix.Orion.Applications.IApplication.ShowWindow
         With CType(f, DockContent)
             .DockAreas = DockAreas.Document
             .DockPadding.All = 0

@@ -637,7 +637,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' Edition limits run after the per-document logic so they override any Enabled =
                 ' True set above. Reader and Designer lose the same File commands, and Designer
                 ' also loses the local cube buttons. Other editions are not changed here.
-                If MainForm.ProductEdition = License.ProductLevelEnum.Reader Then
+                If MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Reader Then
                     Me.MenuFileNewConnection.Enabled = False
                     Me.MenuFileNewDesignerItem.Enabled = False
                     Me.MenuFileNewEditorItem.Enabled = False
@@ -645,7 +645,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     Me.MenuFileOpenWorkspace.Enabled = False
                     Me.MenuFileOpenDesigner.Enabled = False
                     Me.MenuFileOpenEditor.Enabled = False
-                ElseIf MainForm.ProductEdition = License.ProductLevelEnum.Designer Then
+                ElseIf MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Designer Then
                     Me.MenuFileNewConnection.Enabled = False
                     Me.MenuFileNewDesignerItem.Enabled = False
                     Me.MenuFileNewEditorItem.Enabled = False

@@ -402,6 +402,22 @@ Namespace GarroTix.CubePlayer.Viewer
 
 #End Region
 
+        Friend PrEdition As String = ""
+
+        ''' <summary>
+        ''' The type of the form in the active document window; Nothing when no document is open.
+        ''' </summary>
+        Private ReadOnly Property ActiveDocumentType() As Type
+            Get
+                If DockingManager.ActiveDocument Is Nothing Then Return Nothing
+                Return DockingManager.ActiveDocument.DockHandler.Form.GetType()
+            End Get
+        End Property
+
+        Private Function IsActiveDocumentType(ByVal MyType As Type) As Boolean
+            Return ActiveDocumentType Is MyType
+        End Function
+
         ''' <summary>
         ''' The edition is reported as "PE" or "SE" from the user-selected mode only when the
         ''' registration is at ProductEdition level. In any other case the stored PrEdition is

@@ -30,6 +30,17 @@ Partial Public Class FormMain
     Inherits GarroTix.Forms.MSOlap80.AdomdControlBase.MainFormBase
     Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization, GarroTix.Orion.Applications.IApplication, GarroTix.Orion.Core.IParticle
 
+    ''' <summary>
+    ''' Builds the window's controls and the document manager and command dispatcher that
+    ''' StartUpSequence and the save commands use.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        docManager = New GarroTix.Utility.Management.DocumentManager()
+        cmdDispatcher = New GarroTix.Utility.Management.CommandDispatcher()
+    End Sub
+
 #Region "Menus and toolbars"
 
 #Region "Menu declaration"

@@ -194,7 +194,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If MyDataObject.GetType Is GetType(RepositoryFile) = False Then Exit Sub
             Dim MyRF As RepositoryFile = CType(MyDataObject, RepositoryFile)
             Select Case MyRF.FileType
-                Case FileType.Dashboard
+                Case FileType.FileCydalioDashboard
                     Dim MyDashboardName As String = ""
                     Dim MyQueryDashboardItem As QueryDashBoard = Nothing
                     MyQueryDashboardItem = FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.GetDashboardFromRFR(MyRF)
@@ -221,7 +221,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     ' Document and Solution cases below pass on any selected object.
                     Me.DropItemOnSmartPanel(MySelectedObject, False)
 
-                Case FileType.Document
+                Case FileType.FileCydalioDocument
                     Dim MySolutionName As String = ""
                     Dim MySolution As Solution = Nothing
                     MySolution = FormMain.MainForm.DCProjectExplorer.DynamicDocumentExplorerControl.GetSolutionFromRFR(MyRF)
@@ -257,7 +257,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MySelectedObject Is Nothing Then Exit Sub
                     Me.DropItemOnSmartPanel(MySelectedObject, False)
 
-                Case FileType.StaticReport
+                Case FileType.FileCydalioStaticReport
                     Dim MySRName As String = ""
                     Dim MySR As StaticReport = Nothing
                     MySR = FormMain.MainForm.DCProjectExplorer.StaticReportExplorerControl.GetStaticReportFromRFR(MyRF)
@@ -286,7 +286,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MySelectedObject.GetType Is GetType(QueryStaticReportPanel) = False Then Exit Sub
                     Me.DropItemOnSmartPanel(CType(MySelectedObject, QueryStaticReportPanel), UseParentName)
 
-                Case FileType.CommandFile
+                Case FileType.FileCydalioOlapQuery
                     ' Command files are dropped directly without a selection dialog.
                     Dim MyQueryEditor As QueryEditor = FormMain.MainForm.DCProjectExplorer.tvRFRepository.GetQueryEditor(MyRF)
                     If MyQueryEditor Is Nothing Then Exit Sub

@@ -12,37 +12,8 @@ Partial Public Class LocalFilesRepostioryExplorer
 
 #Region " >>> Variables "
 
-    ''' <summary>
-    ''' Each valid folder node gets one child with this caption, so the tree shows an expand button
-    ''' on the folder before its contents are listed.
-    ''' </summary>
-    Private Const DUMMY_NODE_CAPTION As String = "_Dummy_node_"
 
-    ''' <summary>
-    ''' This is the language the folder captions were last built for. ResetLocalization compares it
-    ''' with the selected language.
-    ''' </summary>
-    Private mvarLocalisation As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum
 
-    Protected Friend WithEvents PopupMenu As System.Windows.Forms.ContextMenuStrip
-    Private WithEvents MenuNewFolder As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuDefault As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuExecute As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuDelete As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuRefresh As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuExport As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuImport As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuRegister As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuRename As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuCut As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuCopy As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuPaste As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuExportToMaster As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuEdit As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuOpenWith As System.Windows.Forms.ToolStripMenuItem
-    Private MenuOpenWith_Sep As System.Windows.Forms.ToolStripSeparator
-    Private WithEvents MenuBrowse As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents MenuFileContent As System.Windows.Forms.ToolStripMenuItem
 
 #End Region
 

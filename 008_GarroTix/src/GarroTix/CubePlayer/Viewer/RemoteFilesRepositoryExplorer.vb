@@ -258,15 +258,15 @@ Public Partial Class RemoteFilesRepositoryExplorer
                         Dim myAddIt As Boolean = False
 
                         Select Case myRepositoryFolder.FolderType
-                            Case FolderType.CubePlayerDashBoard
+                            Case FolderType.FolderCydalioDashboard
                                 myAddIt = True
-                            Case FolderType.CubePlayerDocument
+                            Case FolderType.FolderCydalioDocuments
                                 myAddIt = True
                             Case FolderType.CubePlayerDocumentDashBoard
                                 myAddIt = True
-                            Case FolderType.CubePlayerStaticReport
+                            Case FolderType.FolderCydalioStaticReports
                                 myAddIt = True
-                            Case FolderType.Manager4Query
+                            Case FolderType.FolderCydalioOlapQueries
                                 myAddIt = True
                             Case Else
                                 myAddIt = False
@@ -499,15 +499,15 @@ Public Partial Class RemoteFilesRepositoryExplorer
                         Dim myAddIt As Boolean = False
 
                         Select Case myRepositoryFolder.FolderType
-                            Case FolderType.CubePlayerDashBoard
+                            Case FolderType.FolderCydalioDashboard
                                 myAddIt = True
-                            Case FolderType.CubePlayerDocument
+                            Case FolderType.FolderCydalioDocuments
                                 myAddIt = True
                             Case FolderType.CubePlayerDocumentDashBoard
                                 myAddIt = True
-                            Case FolderType.CubePlayerStaticReport
+                            Case FolderType.FolderCydalioStaticReports
                                 myAddIt = True
-                            Case FolderType.Manager4Query
+                            Case FolderType.FolderCydalioOlapQueries
                                 myAddIt = True
                             Case Else
                                 myAddIt = False
@@ -573,15 +573,15 @@ Public Partial Class RemoteFilesRepositoryExplorer
                     Dim myAddIt As Boolean = False
 
                     Select Case myRepositoryFolder.FolderType
-                        Case FolderType.CubePlayerDashBoard
+                        Case FolderType.FolderCydalioDashboard
                             myAddIt = True
-                        Case FolderType.CubePlayerDocument
+                        Case FolderType.FolderCydalioDocuments
                             myAddIt = True
                         Case FolderType.CubePlayerDocumentDashBoard
                             myAddIt = True
-                        Case FolderType.CubePlayerStaticReport
+                        Case FolderType.FolderCydalioStaticReports
                             myAddIt = True
-                        Case FolderType.Manager4Query
+                        Case FolderType.FolderCydalioOlapQueries
                             myAddIt = True
                         Case Else
                             myAddIt = False
@@ -634,15 +634,15 @@ Public Partial Class RemoteFilesRepositoryExplorer
                 Dim myAddIt As Boolean = False
 
                 Select Case myRepositoryFolder.FolderType
-                    Case FolderType.CubePlayerDashBoard
+                    Case FolderType.FolderCydalioDashboard
                         myAddIt = True
-                    Case FolderType.CubePlayerDocument
+                    Case FolderType.FolderCydalioDocuments
                         myAddIt = True
                     Case FolderType.CubePlayerDocumentDashBoard
                         myAddIt = True
-                    Case FolderType.CubePlayerStaticReport
+                    Case FolderType.FolderCydalioStaticReports
                         myAddIt = True
-                    Case FolderType.Manager4Query
+                    Case FolderType.FolderCydalioOlapQueries
                         myAddIt = True
                     Case Else
                         myAddIt = False
@@ -786,11 +786,11 @@ Public Partial Class RemoteFilesRepositoryExplorer
         For Each myRepositoryFile In myRepositoryFolder.RepositoryFiles
 
             Select Case myRepositoryFile.FileType
-                Case FileType.CubePlayerDashBoard
+                Case FileType.FileCydalioDashboard
                     myAdditionalInfo = "CubePlayer dashboard"
-                Case FileType.CubePlayerDocument
+                Case FileType.FileCydalioDocument
                     myAdditionalInfo = "CubePlayer document"
-                Case FileType.CubePlayerStaticReport
+                Case FileType.FileCydalioStaticReport
                     myAdditionalInfo = "CubePlayer static report"
                 Case FileType.Manager4Analysis
                     myAdditionalInfo = "Olap query"
@@ -2017,13 +2017,13 @@ Public Partial Class RemoteFilesRepositoryExplorer
         If MyRepositoryFile Is Nothing = True Then Exit Sub
 
         Select Case MyRepositoryFile.FileType
-            Case FileType.CubePlayerDashBoard
+            Case FileType.FileCydalioDashboard
                 FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.AddRepositoryDashBoard(MyRepositoryFile, True, False)
-            Case FileType.CubePlayerDocument
+            Case FileType.FileCydalioDocument
                 FormMain.MainForm.DCProjectExplorer.DynamicDocumentExplorerControl.AddRepositoryDynamicDocument(MyRepositoryFile, True, False)
-            Case FileType.CubePlayerStaticReport
+            Case FileType.FileCydalioStaticReport
                 FormMain.MainForm.DCProjectExplorer.StaticReportExplorerControl.AddRepositoryStaticReport(MyRepositoryFile)
-            Case FileType.Manager4Query
+            Case FileType.FileCydalioOlapQuery
                 Dim myRemoteQueryEditor As QueryEditor = GetQueryEditor(MyRepositoryFile)
 
                 If myRemoteQueryEditor Is Nothing Then
@@ -2196,7 +2196,7 @@ Public Partial Class RemoteFilesRepositoryExplorer
             MenuRefresh.Tag = myRepositoryFolder
 
             Select Case myRepositoryFolder.FolderType
-                Case FolderType.Manager4Query, FolderType.CubePlayerDashBoard, FolderType.CubePlayerDocument, FolderType.CubePlayerDocumentDashBoard, FolderType.CubePlayerStaticReport
+                Case FolderType.FolderCydalioOlapQueries, FolderType.FolderCydalioDashboard, FolderType.FolderCydalioDocuments, FolderType.CubePlayerDocumentDashBoard, FolderType.FolderCydalioStaticReports
                     ' Pressing on a folder of these types also lists its files, so any click
                     ' rebuilds that folder's file nodes.
                     ListFiles(Me.mvarSelectedNode)
@@ -2476,7 +2476,7 @@ Public Partial Class RemoteFilesRepositoryExplorer
                 ' nodes when the folder has files.
                 EnumerateSubfolders(Me.mvarSelectedNode, True)
                 Select Case myRepositoryFolder.FolderType
-                    Case FolderType.Manager4Query, FolderType.CubePlayerDashBoard, FolderType.CubePlayerDocument, FolderType.CubePlayerDocumentDashBoard, FolderType.CubePlayerStaticReport
+                    Case FolderType.FolderCydalioOlapQueries, FolderType.FolderCydalioDashboard, FolderType.FolderCydalioDocuments, FolderType.CubePlayerDocumentDashBoard, FolderType.FolderCydalioStaticReports
                         ListFiles(Me.mvarSelectedNode)
                     Case Else
                         Exit Sub

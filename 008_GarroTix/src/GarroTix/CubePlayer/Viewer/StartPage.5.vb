@@ -12,27 +12,9 @@ Partial Public Class StartPage
 
 #Region " Declaration Part "
 
-    ''' <summary>
-    ''' The header and body strings go both into the XML CDATA sections and to PanelTop and
-    ''' MainPanel. In every theme the two copies must be the same text, so the stored look matches
-    ''' the one shown.
-    ''' </summary>
-    Friend Const CP_HEADER_STYLE As String = "FontFamily:Trebuchet MS;FontSize:14;FontStyle:Bold;GraphicsUnit:Point;BackColor1:8738874;BackColor2:16777215;ForeColor:16446705;GradientMode:None;"
-    Friend Const CP_BODY_STYLE As String = "BackColor1:16777215;BackColor2:16777215;GradientMode:Vertical;SuperNodeSize:NodeSizeMedium;"
 
-    ''' <summary>
-    ''' Each group style and its item style swap BackColor1 and BackColor2, e.g. 11367243 then
-    ''' 12949368 for connection groups and 12949368 then 11367243 for connections. The gradient
-    ''' colours are therefore reversed between a group and its items.
-    ''' </summary>
-    Friend Const CP_CONNECTION_GROUP_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:11367243;BackColor2:12949368;ForeColor:16777215;BorderColor:16777215;GradientMode:Vertical;"
-    Friend Const CP_CONNECTION_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:12949368;BackColor2:11367243;ForeColor:16777215;BorderColor:16777215;GradientMode:Vertical;"
 
-    Friend Const CP_WORKSPACE_GROUP_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:16767948;BackColor2:16777215;ForeColor:10485760;BorderColor:16777215;GradientMode:Vertical;"
-    Friend Const CP_WORKSPACE_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:16777215;BackColor2:16767948;ForeColor:10485760;BorderColor:16777215;GradientMode:Vertical;"
 
-    Friend Const CP_REPORT_GROUP_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:16766660;BackColor2:16771293;ForeColor:8738874;BorderColor:16777215;GradientMode:Vertical;"
-    Friend Const CP_REPORT_STYLE As String = "FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:16771293;BackColor2:16766660;ForeColor:8738874;BorderColor:16777215;GradientMode:Vertical;"
 
     ''' <summary>
     ''' Display name of the current configuration file. It is the user's login name for the

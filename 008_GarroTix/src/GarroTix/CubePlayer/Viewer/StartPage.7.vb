@@ -8,74 +8,11 @@ Partial Public Class StartPage
 
 #Region "Constants"
 
-    ''' <summary>
-    ''' Style strings for the blue skin entries, as semicolon-separated Key:Value pairs read by
-    ''' SuperNode.ParseString. Each group style and its entry style use the same two back colours in
-    ''' swapped order, so a group and its entries shade in opposite directions. For example, the
-    ''' connection group runs from 11367243 to 12949368, and a connection runs from 12949368 to
-    ''' 11367243. When changing one colour, change its partner too and keep the swap. In this file
-    ''' only SetAsBlueSkin reads these constants. They are Friend, so check the rest of the assembly
-    ''' before changing them.
-    ''' </summary>
-    Friend Const CP_CONNECTION_GROUP_STYLE As String = "FontFamily:Tahoma;" & _
-                                          "FontSize:8;" & _
-                                          "FontStyle:Bold;" & _
-                                          "GraphicsUnit:Point;" & _
-                                          "BackColor1:11367243;" & _
-                                          "BackColor2:12949368;" & _
-                                          "ForeColor:16777215;" & _
-                                          "BorderColor:16777215;" & _
-                                          "GradientMode:Vertical;"
 
-    Friend Const CP_CONNECTION_STYLE As String = "FontFamily:Tahoma;" & _
-                                           "FontSize:8;" & _
-                                           "FontStyle:Bold;" & _
-                                           "GraphicsUnit:Point;" & _
-                                           "BackColor1:12949368;" & _
-                                           "BackColor2:11367243;" & _
-                                           "ForeColor:16777215;" & _
-                                           "BorderColor:16777215;" & _
-                                           "GradientMode:Vertical;"
 
-    Friend Const CP_WORKSPACE_GROUP_STYLE As String = "FontFamily:Tahoma;" & _
-                                        "FontSize:8;" & _
-                                        "FontStyle:Bold;" & _
-                                        "GraphicsUnit:Point;" & _
-                                        "BackColor1:16767948;" & _
-                                        "BackColor2:16777215;" & _
-                                        "ForeColor:10485760;" & _
-                                        "BorderColor:16777215;" & _
-                                        "GradientMode:Vertical;"
 
-    Friend Const CP_WORKSPACE_STYLE As String = "FontFamily:Tahoma;" & _
-                                         "FontSize:8;" & _
-                                         "FontStyle:Bold;" & _
-                                         "GraphicsUnit:Point;" & _
-                                         "BackColor1:16777215;" & _
-                                         "BackColor2:16767948;" & _
-                                         "ForeColor:10485760;" & _
-                                         "BorderColor:16777215;" & _
-                                         "GradientMode:Vertical;"
 
-    Friend Const CP_REPORT_GROUP_STYLE As String = "FontFamily:Tahoma;" & _
-                                       "FontSize:8;" & _
-                                       "FontStyle:Bold;" & _
-                                       "GraphicsUnit:Point;" & _
-                                       "BackColor1:16766660;" & _
-                                       "BackColor2:16771293;" & _
-                                       "ForeColor:8738874;" & _
-                                       "BorderColor:16777215;" & _
-                                       "GradientMode:Vertical;"
 
-    Friend Const CP_REPORT_STYLE As String = "FontFamily:Tahoma;" & _
-                                        "FontSize:8;" & _
-                                        "FontStyle:Bold;" & _
-                                        "GraphicsUnit:Point;" & _
-                                        "BackColor1:16771293;" & _
-                                        "BackColor2:16766660;" & _
-                                        "ForeColor:8738874;" & _
-                                        "BorderColor:16777215;" & _
-                                        "GradientMode:Vertical;"
 #End Region
 
 #Region "Themes"

@@ -16,6 +16,21 @@ Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class WorkspaceExplorer
     Inherits ObjectExplorer
 
+    Private mvarProject As Project
+
+    ''' <summary>
+    ''' The workspace project this explorer shows; the workspace panel hands it in.
+    ''' </summary>
+    Friend Overrides Sub InitailiseControlState(ByRef MyProject As Project)
+        mvarProject = MyProject
+    End Sub
+
+    Friend ReadOnly Property Project() As Project
+        Get
+            Return mvarProject
+        End Get
+    End Property
+
 #Region "Load documents in Workspace"
 
     Friend Function GetDesignerfromLRF(ByVal MyFileName As String) As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner
