@@ -673,11 +673,11 @@ Friend Class SuperNodeIconEditor
 
         ' Borrows the stock Image editor so that an integer icon index can be previewed as a
         ' picture in the property grid.
-        imageEditor = CType(ComponentModel.TypeDescriptor.GetEditor(GetType(Image), GetType(UITypeEditor)), UITypeEditor)
+        imageEditor = CType(System.ComponentModel.TypeDescriptor.GetEditor(GetType(Image), GetType(UITypeEditor)), UITypeEditor)
 
     End Sub
 
-    Public Overrides Function GetPaintValueSupported(context As ComponentModel.ITypeDescriptorContext) As Boolean
+    Public Overrides Function GetPaintValueSupported(context As System.ComponentModel.ITypeDescriptorContext) As Boolean
 
         Return imageEditor.GetPaintValueSupported(context)
 

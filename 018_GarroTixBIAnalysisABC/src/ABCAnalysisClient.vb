@@ -382,10 +382,10 @@ Public Class ABCAnalysisClient
             Dim ctlParentABCAnalysisGroup As ABCAnalysisGroup = Nothing
             Dim ctlABCAnalysisGroup As ABCAnalysisGroup = Nothing
 
-            If MyABCAnalysisGroup._ABCAnalysisGroup Is Nothing Then
+            If MyABCAnalysisGroup.ABCAnalysisGroup Is Nothing Then
                 ctlABCAnalysisGroup = Me.ABCAnalysisGroups.Item(MyABCAnalysisGroup.Name)
             Else
-                ctlParentABCAnalysisGroup = MyABCAnalysisGroup._ABCAnalysisGroup
+                ctlParentABCAnalysisGroup = MyABCAnalysisGroup.ABCAnalysisGroup
                 ctlABCAnalysisGroup = ctlParentABCAnalysisGroup.ABCAnalysisGroups.Item(MyABCAnalysisGroup.Name)
             End If
             If ctlABCAnalysisGroup Is Nothing Then Return False
@@ -447,10 +447,10 @@ Public Class ABCAnalysisClient
             Dim ctlParentABCAnalysisGroup As ABCAnalysisGroup = Nothing
             Dim ctlABCAnalysisGroup As ABCAnalysisGroup = Nothing
 
-            If MyABCAnalysisGroup._ABCAnalysisGroup Is Nothing Then
+            If MyABCAnalysisGroup.ABCAnalysisGroup Is Nothing Then
                 ctlABCAnalysisGroup = Me.ABCAnalysisGroups.Item(MyABCAnalysisGroup.Name)
             Else
-                ctlParentABCAnalysisGroup = MyABCAnalysisGroup._ABCAnalysisGroup
+                ctlParentABCAnalysisGroup = MyABCAnalysisGroup.ABCAnalysisGroup
                 ctlABCAnalysisGroup = ctlParentABCAnalysisGroup.ABCAnalysisGroups.Item(MyABCAnalysisGroup.Name)
             End If
             If ctlABCAnalysisGroup Is Nothing Then Return False

@@ -696,6 +696,72 @@ Partial Public Class ABCAnalysisControl
     Private mvarSelectedNode As ABCAnalysisNode
     Private mvarLastMousePoint As Point
 
+    ''' <summary>
+    ''' Paints the container: the background in BackColor1 and BackColor2, then the nodes of the
+    ''' levels in view. The drawing is shifted by CustomScrollPosition, so the DrawBounds set here
+    ''' are layout coordinates, which the hit tests use as they are when unscrolled.
+    ''' mvarStartLevel to mvarEndLevel are the levels in view (an empty range when none).
+    ''' </summary>
+    Protected Overridable Sub OnSuperTreeContainerPaint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        Dim myPosition As Point = Me.CustomScrollPosition
+        Dim myClient As Rectangle = AbcAnalysisContainerControl.ClientRectangle
+        If mvarGradientMode <> LinearGradientMode.None AndAlso myClient.Width > 0 AndAlso myClient.Height > 0 Then
+            Using myBrush As New LinearGradientBrush(myClient, mvarBackColour1, mvarBackColour2, CType(mvarGradientMode, System.Drawing.Drawing2D.LinearGradientMode))
+                e.Graphics.FillRectangle(myBrush, myClient)
+            End Using
+        End If
+        If mvarSuperLevels Is Nothing OrElse mvarSuperLevels.Count <= 0 Then Exit Sub
+
+        mvarAbsoluteDrawRect = New Rectangle(-myPosition.X, -myPosition.Y, myClient.Width, myClient.Height)
+        GetLevelRangeFromAbsoluteRectangle(mvarAbsoluteDrawRect, mvarStartLevel, mvarEndLevel)
+        ' An edge in the gap between two levels, or past the last one, gives -1: the range then
+        ' starts at the first level below the top edge and ends at the last one above the bottom.
+        If mvarStartLevel = -1 Then
+            mvarStartLevel = mvarSuperLevels.Count
+            For myIndex As Integer = mvarSuperLevels.Count - 1 To 0 Step -1
+                If mvarSuperLevels(myIndex).Bounds.Bottom > mvarAbsoluteDrawRect.Y Then mvarStartLevel = myIndex
+            Next
+        End If
+        If mvarEndLevel = -1 Then
+            For myIndex As Integer = 0 To mvarSuperLevels.Count - 1
+                If mvarSuperLevels(myIndex).Bounds.Y <= mvarAbsoluteDrawRect.Bottom Then mvarEndLevel = myIndex
+            Next
+        End If
+
+        Dim myState As GraphicsState = e.Graphics.Save()
+        e.Graphics.TranslateTransform(myPosition.X, myPosition.Y)
+        For myIndex As Integer = mvarStartLevel To mvarEndLevel
+            Dim mySuperLevel As ABCAnalysisLevel = mvarSuperLevels(myIndex)
+            mySuperLevel.DrawBounds = mySuperLevel.Bounds
+            DrawSuperNodes(mySuperLevel, mySuperLevel.Bounds, e)
+        Next
+        e.Graphics.Restore(myState)
+    End Sub
+
+    ''' <summary>
+    ''' Selects the node under the mouse, the one the mouse-up then reports, and raises
+    ''' SuperNodeMouseDown for it, or SuperLevelMouseDown when the press is on a level but no node.
+    ''' </summary>
+    Protected Overridable Sub OnSuperTreeContainerMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        mvarSelectedNode = Nothing
+        If mvarSuperLevels Is Nothing OrElse mvarSuperLevels.Count <= 0 Then Exit Sub
+
+        Dim myPoint As Point = Me.CustomScrollPosition
+        Dim myContentPoint As New Point(e.X - myPoint.X, e.Y - myPoint.Y)
+        For Each mySuperLevel As ABCAnalysisLevel In mvarSuperLevels
+            If Not mySuperLevel.Bounds.Contains(myContentPoint) Then Continue For
+            For Each mySuperNode As ABCAnalysisNode In mySuperLevel.ABCAnalysisNodes
+                If mySuperNode.Bounds.Contains(myContentPoint) Then
+                    mvarSelectedNode = mySuperNode
+                    RaiseEvent SuperNodeMouseDown(Me, New SuperNodeMouseEventArgs(e, mySuperNode, mySuperNode.DrawBounds, New Point(e.X, e.Y)))
+                    Exit Sub
+                End If
+            Next
+            RaiseEvent SuperLevelMouseDown(Me, New SuperLevelMouseEventArgs(e, mySuperLevel, mySuperLevel.Bounds, New Point(e.X, e.Y)))
+            Exit Sub
+        Next
+    End Sub
+
     Protected Overridable Sub OnSuperTreeContainerMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles AbcAnalysisContainerControl.MouseUp
 
         ' Separators, untyped nodes and summary nodes raise no SuperNodeMouseUp. The event reports

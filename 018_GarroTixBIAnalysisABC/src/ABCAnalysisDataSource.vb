@@ -17,6 +17,16 @@ Public Class ABCAnalysisDataSource
         Properties = 4
         StatusInfo = 5
         ItemClearAll = 6
+        ' The names the result source listens for: the same add, delete and clear, and the
+        ' settings changes it is told of.
+        OnAdd = ItemAdded
+        OnRemove = ItemDeleted
+        OnClear = ItemClearAll
+        MinimumCoverageChange = 7
+        ShowLabelChange = 8
+        AddSegmentsChange = 9
+        DisplayWhenChange = 10
+        AutoCaptureChange = 11
     End Enum
 
     ''' <summary>

@@ -29,6 +29,17 @@ Public Class ABCAnalysisDimensionControl
         OlapClearMeasure = 6
         OlapClearFilter = 7
         OlapClearAll = 8
+        ' The names the result source listens for: the same selection and additions, and the
+        ' drag-drop and display changes.
+        SelectedItemChanged = ItemSelected
+        AddedMember = OlapAddToMember
+        AddedMeasure = OlapAddToMeasure
+        AddedFilter = OlapAddToFilter
+        IsAllowDragDropMember = 9
+        IsAllowDragDropMeasure = 10
+        IsAllowDragDropFilter = 11
+        DisplayModeChange = 12
+        DepthModeChange = 13
     End Enum
 
     'EVENTS
@@ -49,6 +60,23 @@ Public Class ABCAnalysisDimensionControl
 
 
     'OTHER MEMBERS
+    ''' <summary>
+    ''' A browser of the parameter's cube, shown as the base's cube constructor shows it.
+    ''' </summary>
+    Public Sub New(ByRef MyABCAnalysisParameter As ABCAnalysisParameter, _
+        ByVal MyDisplayMode As DisplayModeEnum, _
+        ByVal MyDisplayDepth As DisplayDepthEnum, _
+        ByVal MyShowHeaders As Boolean, _
+        ByVal MyShowMenu As Boolean, _
+        ByVal MyShowTooltip As Boolean, _
+        ByVal MyIncludeHierarchyCache As Boolean, _
+        ByVal MyIncludeHierarchyMemberDefinitions As Boolean, _
+        ByVal MyIncludeHierarchySetDefinitions As Boolean)
+        MyBase.New(MyABCAnalysisParameter.Cube, MyDisplayMode, MyDisplayDepth, MyShowHeaders, MyShowMenu, MyShowTooltip, _
+            MyIncludeHierarchyCache, MyIncludeHierarchyMemberDefinitions, MyIncludeHierarchySetDefinitions)
+        InitializeComponent()
+    End Sub
+
     Sub New()
         ' This call is required by the Windows Form Designer.
         InitializeComponent()

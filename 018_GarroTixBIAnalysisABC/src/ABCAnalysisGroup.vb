@@ -31,7 +31,7 @@ Partial Public Class ABCAnalysisGroup
     Public Sub New(ByRef MyClient As ABCAnalysisClient, ByVal MyItemRoot As System.Xml.XmlElement)
         MyBase.New()
 
-        mvarObjectType = BIAnalysis.ObjectTypeEnum.ABCAnalysis_Group
+        mvarObjectType = ObjectTypeEnum.ABCAnalysis_Group
         mvarABCAnalysisClient = MyClient
         mvarABCAnalysisGroup = Nothing
         mvarABCAnalysisParameters = New ABCAnalysisParameters(Me)
@@ -243,7 +243,7 @@ Partial Public Class ABCAnalysisGroups
     Public Sub New(ByRef MyABCAnalysisClient As ABCAnalysisClient)
         MyBase.New()
         mvarABCAnalysisClient = MyABCAnalysisClient
-        mvarObjectType = BIAnalysis.ObjectTypeEnum.ABCAnalysis_Groups
+        mvarObjectType = ObjectTypeEnum.ABCAnalysis_Groups
         mvarABCAnalysisGroup = Nothing
     End Sub
 

@@ -17,7 +17,7 @@ Public Class ABCAnalysisMeasure
     Public Sub New(ByRef MyABCAnalysisParameter As ABCAnalysisParameter)
         MyBase.New()
 
-        mvarObjectType = BIAnalysis.ObjectTypeEnum.ABCAnalysis_Measure
+        mvarObjectType = ObjectTypeEnum.ABCAnalysis_Measure
         mvarABCAnalysisParameter = MyABCAnalysisParameter
     End Sub
 

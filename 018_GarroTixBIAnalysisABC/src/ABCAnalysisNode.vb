@@ -99,6 +99,27 @@ Partial Public Class ABCAnalysisNode
 #Region " Construction code "
 
     ''' <summary>
+    ''' A node of no control yet, with the plain style that ParseString falls back to: Tahoma 8,
+    ''' window colours, no gradient and no image. Caption, the formatted texts and Font are never
+    ''' Nothing, as the drawing and the setters require.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        mvarCaption = ""
+        mvarFormattedValue = ""
+        mvarFormattedPercentage = ""
+        mvarShortToolTip = ""
+        mvarLongToolTip = ""
+        mvarFont = New Font("Tahoma", 8)
+        mvarBackColour1 = SystemColors.Window
+        mvarBackColour2 = SystemColors.Window
+        mvarGradientMode = LinearGradientMode.None
+        mvarImageIndex = -1
+    End Sub
+
+
+    ''' <summary>
     ''' Both references are stored as given and neither is checked for Nothing. The node starts with
     ''' no type, sub-type or parent.
     ''' </summary>
@@ -565,6 +586,33 @@ Partial Public Class ABCAnalysisNode
         Return (False)
     End Function
 
+    ''' <summary>
+    ''' Splits the node's face as its border draws it: the upper half holds the image, at the side
+    ''' ImagePosition names, and the caption after the indent; the lower half holds the value in its
+    ''' left 65% and the percentage in the rest.
+    ''' </summary>
+    Friend Sub CalculateNodeBounds(ByVal MyNodeBound As Rectangle)
+        Dim myHalf As Integer = MyNodeBound.Height \ 2
+        Dim myTop As New Rectangle(MyNodeBound.X + mvarIndent, MyNodeBound.Y, System.Math.Max(0, MyNodeBound.Width - mvarIndent), myHalf)
+        Dim myValueWidth As Integer = CInt(MyNodeBound.Width * 0.65)
+        mvarValueBounds = New Rectangle(MyNodeBound.X, MyNodeBound.Y + myHalf, myValueWidth, MyNodeBound.Height - myHalf)
+        mvarPercentageBounds = New Rectangle(MyNodeBound.X + myValueWidth, MyNodeBound.Y + myHalf, MyNodeBound.Width - myValueWidth, MyNodeBound.Height - myHalf)
+        mvarImageBounds = Rectangle.Empty
+        mvarTextBounds = myTop
+        If Not HasImage() Then Exit Sub
+
+        Dim myImageWidth As Integer = ImageList.ImageSize.Width
+        If Not Image Is Nothing Then myImageWidth = Image.Width
+        myImageWidth = System.Math.Min(myImageWidth, System.Math.Max(0, myTop.Width - 4))
+        If mvarImagePosition = ImagePosition.Right Then
+            mvarImageBounds = New Rectangle(myTop.Right - myImageWidth - 2, myTop.Y, myImageWidth, myTop.Height)
+            mvarTextBounds = New Rectangle(myTop.X, myTop.Y, myTop.Width - myImageWidth - 4, myTop.Height)
+        Else
+            mvarImageBounds = New Rectangle(myTop.X + 2, myTop.Y, myImageWidth, myTop.Height)
+            mvarTextBounds = New Rectangle(myTop.X + myImageWidth + 4, myTop.Y, myTop.Width - myImageWidth - 4, myTop.Height)
+        End If
+    End Sub
+
 #End Region
 
 #Region " Methods "
@@ -796,6 +844,13 @@ Partial Public Class ABCAnalysisNode
         FormattedValue = 17
         FormattedPercentage = 18
         NodeType = 19
+        ' The other changes the control redraws for.
+        ImageKey = 20
+        HorizontalTextAlign = 21
+        VerticalTextAlign = 22
+        NodeSubType = 23
+        Tooltip = 24
+        ValueFormat = 25
     End Enum
 
 #End Region

@@ -474,7 +474,7 @@ Public Class ABCAnalysisParameter
         End If
 
         For Each d As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension In c.Dimensions
-            If d.DimensionType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.Measure_Dimension Then
+            If d.DimensionType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.Measure Then
                 measuresHUn = d.UniqueName
                 Return d.UniqueName
             End If
@@ -1664,7 +1664,7 @@ Public Class ABCAnalysisParameter
         Dim exQueryTableFilters As New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableFilters
 
         Select Case Me.Cube.ServerType
-            Case OlapServerType.Microsoft_AnalysisService_2000_Cube
+            Case OlapServerType.MSOLAPServer_2000
 
                 Try
 
@@ -1702,7 +1702,7 @@ Public Class ABCAnalysisParameter
 
                 End Try
 
-            Case OlapServerType.Microsoft_AnalysisService_2005_Cube
+            Case OlapServerType.MSOLAPServer_2005
 
                 Try
 
@@ -2191,16 +2191,16 @@ Public Class ABCAnalysisParameter
             exValueXML &= "C:" & MyABCAnalysisSimulation.SegmentNumber_C.ToString & ";"
 
             Select Case MyABCAnalysisSimulation.Simulation
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCD
+                Case SimulationType.Simulation_ABCD
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentNumber_D.ToString & ";"
 
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCDE
+                Case SimulationType.Simulation_ABCDE
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentNumber_D.ToString & ";"
                     exValueXML &= "E:" & MyABCAnalysisSimulation.SegmentNumber_E.ToString & ";"
 
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCDEF
+                Case SimulationType.Simulation_ABCDEF
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentNumber_D.ToString & ";"
                     exValueXML &= "E:" & MyABCAnalysisSimulation.SegmentNumber_E.ToString & ";"
@@ -2219,16 +2219,16 @@ Public Class ABCAnalysisParameter
             exValueXML &= "C:" & MyABCAnalysisSimulation.SegmentContribution_C.ToString & ";"
 
             Select Case MyABCAnalysisSimulation.Simulation
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCD
+                Case SimulationType.Simulation_ABCD
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentContribution_D.ToString & ";"
 
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCDE
+                Case SimulationType.Simulation_ABCDE
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentContribution_D.ToString & ";"
                     exValueXML &= "E:" & MyABCAnalysisSimulation.SegmentContribution_E.ToString & ";"
 
-                Case Global.GarroTix.BIAnalysis.SimulationType.Simulation_ABCDEF
+                Case SimulationType.Simulation_ABCDEF
 
                     exValueXML &= "D:" & MyABCAnalysisSimulation.SegmentContribution_D.ToString & ";"
                     exValueXML &= "E:" & MyABCAnalysisSimulation.SegmentContribution_E.ToString & ";"

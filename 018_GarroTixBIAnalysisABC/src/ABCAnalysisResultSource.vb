@@ -235,7 +235,7 @@ Partial Public Class ABCAnalysisResultSource
 
         ABCControlPanel.Controls.Add(mvarABCAnalysisTree)
 
-        mvarStandardDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.StandardDimensions, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
+        mvarStandardDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.Standard, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
         mvarStandardDimensionSource.ImageList16 = ImageList16
         mvarStandardDimensionSource.ImageList16Olap = ImageList16Olap
         mvarStandardDimensionSource.InitialiseControlState()
@@ -245,7 +245,7 @@ Partial Public Class ABCAnalysisResultSource
         mvarStandardDimensionSource.SelectedLanguage = SelectedLanguage
         mvarStandardDimensionSource.ResetLocalization()
 
-        mvarTimeDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.TimeDimensions, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
+        mvarTimeDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.Time, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
         mvarTimeDimensionSource.ImageList16 = ImageList16
         mvarTimeDimensionSource.ImageList16Olap = ImageList16Olap
         mvarTimeDimensionSource.InitialiseControlState()
@@ -253,7 +253,7 @@ Partial Public Class ABCAnalysisResultSource
         mvarTimeDimensionSource.SelectedLanguage = SelectedLanguage
         mvarTimeDimensionSource.ResetLocalization()
 
-        mvarMeasureDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.Measure, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
+        mvarMeasureDimensionSource = New ABCAnalysisDimensionControl(mvarABCAnalysisParameter, DimensionSource.DisplayModeEnum.Measures, DimensionSource.DisplayDepthEnum.StandardDepth, True, True, True, False, False, False)
         mvarMeasureDimensionSource.ImageList16 = ImageList16
         mvarMeasureDimensionSource.ImageList16Olap = ImageList16Olap
         mvarMeasureDimensionSource.InitialiseControlState()
@@ -956,7 +956,7 @@ Partial Public Class ABCAnalysisResultSource
     ''' empty level name is passed here, while the menu path passes the picked level's unique
     ''' name.
     ''' </summary>
-    Private Sub mvarABCAnalysisTree_SuperNodeMouseDown(ByVal MySender As Object, ByVal e As GarroTix.Controls.ControlBase.SuperNodeMouseEventArgs) Handles mvarABCAnalysisTree.SuperNodeMouseDown
+    Private Sub mvarABCAnalysisTree_SuperNodeMouseDown(ByVal MySender As Object, ByVal e As SuperNodeMouseEventArgs) Handles mvarABCAnalysisTree.SuperNodeMouseDown
         If e.SuperNode Is Nothing Then Exit Sub
 
         If e.SuperNode.ABCAnalysisLevel Is Nothing Then Exit Sub
@@ -975,7 +975,7 @@ Partial Public Class ABCAnalysisResultSource
     ''' mouse-up and set again only when a menu is actually shown. A menu click therefore always
     ''' refers to the node that opened that menu.
     ''' </summary>
-    Private Sub mvarABCAnalysisTree_SuperNodeMouseUp(ByVal MySender As Object, ByVal e As GarroTix.Controls.ControlBase.SuperNodeMouseEventArgs) Handles mvarABCAnalysisTree.SuperNodeMouseUp
+    Private Sub mvarABCAnalysisTree_SuperNodeMouseUp(ByVal MySender As Object, ByVal e As SuperNodeMouseEventArgs) Handles mvarABCAnalysisTree.SuperNodeMouseUp
         mvarMouseNode = Nothing
 
         If e.SuperNode Is Nothing Then Exit Sub

@@ -29,6 +29,47 @@ Public Enum ABCAnalysisProperty
     ConnectABCExpectedAsDashboard
     ConnectABCFoundAsDashboard
 
+    ' The steps, switches and commands the control and the result window report.
+    ReloadingDataCollection
+    DoneReloadingDataCollection
+    PreparingExecution
+    DoneExecutingPreparation
+    ErrorPreparingExecution
+    ExecutingAbcAnalysis
+    DoneExecutingAbcAnalysis
+    ErrorExecuteAbcAnalysis
+    SwitchToResultTableWindow
+    SwitchToParetoChart
+    SwitchToSegmentsChart
+    SwitchToPrint
+    SwitchToABCAnalysisControl
+    SwitchToABCExpectedControl
+    SwitchToABCFoundControl
+    SwitchToABCAnalysisDashboard
+    SwitchToABCExpectedDashboard
+    SwitchToABCFoundDashboard
+    OnAttachCube
+    OnImportCube
+    OnChangeChartFont
+    OnToggleChartFont
+    OnMoveChart
+    OnMoveDown
+    OnMoveLeft
+    OnSliceColumns
+    OnSliceReset
+    OnSliceRows
+    OnViewBarChart
+    OnViewLineChart
+    ' The names the result window handles the control's switches under.
+    OnViewAsTable = SwitchToResultTableWindow
+    OnPrint = SwitchToPrint
+    OnConnecteABC = SwitchToABCAnalysisControl
+    OnConnecteABCExpected = SwitchToABCExpectedControl
+    OnConnecteABCFound = SwitchToABCFoundControl
+    OnConnectABCAsDashboard = SwitchToABCAnalysisDashboard
+    OnConnectABCExpectedAsDashboard = SwitchToABCExpectedDashboard
+    OnConnectABCFoundAsDashboard = SwitchToABCFoundDashboard
+
 End Enum
 
 ''' <summary>
@@ -55,6 +96,12 @@ Public Enum DataTypeEnum
     MemberData = 0
     MeasureData = 1
     FilterData = 2
+    ' The names the data source tests for the same lists; BIAStatic marks a list that takes no
+    ' drops.
+    Dimension = MemberData
+    Measure = MeasureData
+    Filter = FilterData
+    BIAStatic = 3
 End Enum
 
 Public Enum NodeTypeEnum
@@ -65,6 +112,15 @@ Public Enum NodeTypeEnum
     Parent
     Data
     Summary
+    ' The other node kinds the control and the node styles test.
+    Separator
+    Member
+    Heirarchy
+    DrilldownLevel
+    InterLevelMember
+    IntraLevelMember
+    GrandTotalMember
+    TotalMember
 End Enum
 
 Public Enum NodeSizeEnum
@@ -108,6 +164,8 @@ Public Enum ImagePosition
     Top
     Right
     Bottom
+    Up = Top
+    Down = Bottom
 End Enum
 
 Public Enum LevelTypeEnum
@@ -141,6 +199,11 @@ Public Enum SimulationType
     Simulation_ABCD
     Simulation_ABCDE
     Simulation_ABCDEF
+    ' The short names the tables test.
+    ABC = Simulation_ABC
+    ABCD = Simulation_ABCD
+    ABCDE = Simulation_ABCDE
+    ABCDEF = Simulation_ABCDEF
 End Enum
 
 #End Region
@@ -159,3 +222,15 @@ Public Delegate Sub NodeCollectionClear()
 Public Delegate Sub ScrollPositionChangedEventHandler(ByVal sender As Object, ByVal e As ScrollPositionChangedEventArgs)
 
 #End Region
+
+''' <summary>
+''' The columns of the ABC result tables: the subtotal column first, then segment, caption,
+''' value and percentage at 1 to 4.
+''' </summary>
+Public Enum ABCSubtotalTypeEnum
+    ABCSubTotal
+    ABCSegment
+    ABCCaption
+    ABCValue
+    ABCPercentage
+End Enum

@@ -66,6 +66,8 @@ Public Class DimensionSource
         Measures = 3
         NamedSets = 4
         KPIs = 5
+        ' The mode in which the ABC analysis browser's double-click adds the item (018).
+        OlapDatasource = 6
     End Enum
 
 #Region "Sub routines"
