@@ -394,7 +394,7 @@ Namespace Connectors.MSOlap80.AdomdInterop
 								.Redraw = False
 								AllowMerge(MyGridControl)
 
-								Me.MeasuresInCOLSsetFixedCols(MyGridControl, TableExtraRowHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+								Me.MeasuresInCOLSsetFixedCols(MyGridControl, TableExtraRowHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
 								Me.MeasuresInCOLSsetFixedRows(MyGridControl, TableExtraColumnHeaderStyle)
 
 								' The right column, the bottom row and the corner are filled as
@@ -420,7 +420,7 @@ Namespace Connectors.MSOlap80.AdomdInterop
 								.Redraw = False
 								AllowMerge(MyGridControl)
 
-								Me.MeasuresInROWSsetFixedRows(MyGridControl, TableExtraColumnHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+								Me.MeasuresInROWSsetFixedRows(MyGridControl, TableExtraColumnHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
 								Me.MeasuresInROWSsetFIXEDCols(MyGridControl, TableExtraRowHeaderStyle)
 
 								Me.MeasuresInROWSdataBottom(MyGridControl, BASICSumsBottomStyle, "This_Avg_Right_Bottom_", "AVG")

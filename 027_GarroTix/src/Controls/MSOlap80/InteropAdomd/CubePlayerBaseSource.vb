@@ -78,6 +78,85 @@ Partial Public Class CubePlayerBaseSource
         InternalQuery2
         DrillThrough
         HeaderDoubleClick
+        ' Names the files of this part use that were not declared.
+        RelationalColumns
+        ExecuteBegin
+        ExecuteEnd
+        ExecuteSuccess
+        ExecuteError
+        ExecuteCancel
+        CBPClear
+        CBPRefresh
+        Rebind
+        CBPStartGetData
+        CBPEndGetData
+        Notes
+        Caption
+        Grid_ItemChanged
+        Grid_SortGrid
+        Grid_LoadLayout
+        Grid_SaveLayout
+        GraphStyle
+        GraphQueryExecuting
+        GraphQueryExecuted
+        All
+        Graph2D
+        CP_PROP_IS_NORMALPLUSSUBTOTAL_VIEW
+        CP_PROP_QUERY_RESULTS_MODE
+        GraphType
+        ObavestiStatusniBar
+        BeforeCancelQuery
+        ExecuteQueryCancel
+        ExecuteQuery
+        QueryChanged
+        ErrorInformation
+        QueryStopped
+        ecpQueryHistory
+        ChangeAxe
+        QueryStatisticsNewResults
+        QueryStatisticsError
+        QueryStatisticsNoResults
+        OpenActionAction
+        ADMS_EVENT_SORT_START
+        ADMS_EVENT_SORT_END
+        Designer_Exceptions
+        Designer
+        CheckedCellset
+        BeginUpdate
+        Exception
+        EndUpdate_Intermediate
+        Clear_GridPainting_Status
+        AddToQueryHistory
+        ResetAndHideCompareTo
+        ExecuteQueryScalar
+        SaveGridLayout
+        ExecuteQueryHistory
+        MenuPasteMember
+        VPGridClear
+        QueryTableResult
+        PrepareMeasureStyle
+        Repaint
+        CurrentDisplayMode
+        PrepareDataComboZoom
+        VPGridResize
+        ReleasedQueryMode
+        IsolateMax
+        IsolateMiddle
+        IsolateMin
+        IsolateAll
+        Copy
+        QueryTableResultsMode
+        NormalPlusSubTotalChange
+        ExceptionMdx
+        IsolateMinExceptionCommand
+        IsolateMiddleExceptionCommand
+        ExceptionColor
+        None
+        GoBackExec
+        InternalQuerySelect
+        GoBackAdd
+        PropertyMiniGraphCalculatingValues
+        ProgressStatusMessage
     End Enum
 
     ''' <summary>
@@ -93,18 +172,18 @@ Partial Public Class CubePlayerBaseSource
     Protected mvarShowTooltip As Boolean
     Protected mvarShowMenu As Boolean
 
-    Protected mvarQueryInternalBase As Solutions.QueryHistory
+    Protected mvarQueryInternalBase As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory
     Protected mvarMdxCommand As String
-    Protected mvarCurrentCube As Server.Cube
+    Protected mvarCurrentCube As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
     Protected mvarDefaultQueryMeasure As QueryContext.QueryMeasure
     Protected mvarCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
     Protected mvarDisplayMode As QueryContext.DisplayModeEnum
     Protected mvarQueryExecutionTime As Double
 
-    Protected mvarIQueryStatistics As Solutions.IQueryStatistics
-    Protected mvarIQueryDisplayMode As Solutions.IQueryDisplayMode
-    Protected mvarQueryHistories As Solutions.QueryHistories
-    Protected mvarServerParameters As Server.Parameters
+    Protected mvarIQueryStatistics As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryStatistics
+    Protected mvarIQueryDisplayMode As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryDisplayMode
+    Protected mvarQueryHistories As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistories
+    Protected mvarServerParameters As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Parameters
     Protected mvarTooltip As GarroTix.Common.Tooltips
     Protected Friend WithEvents menuInternalDrillDownMember As System.Windows.Forms.ToolStripMenuItem
     Protected Friend WithEvents menuInternalDrillDownLevel As System.Windows.Forms.ToolStripMenuItem
@@ -730,7 +809,7 @@ Partial Public Class CubePlayerBaseSource
 
 
     End Sub
-    Overridable Sub OnMenuOrganizeMembers(ByRef MyHeirarchy As Server.Heirarchy)
+    Overridable Sub OnMenuOrganizeMembers(ByRef MyHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy)
 
     End Sub
     Overridable Sub OnMenuAllowDistinctMembers(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuAllowDistinctMembers.Click

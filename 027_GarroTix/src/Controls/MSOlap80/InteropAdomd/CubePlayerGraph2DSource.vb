@@ -116,7 +116,7 @@ Public Class CubePlayerGraph2DSource
     ''' Runs the parameterless constructor first, so the defaults are in place before the style
     ''' overrides them.
     ''' </summary>
-    Public Sub New(ByRef MyIQueryGraphStyle As Solutions.IQueryGraphStyle)
+    Public Sub New(ByRef MyIQueryGraphStyle As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryGraphStyle)
         Me.New()
         mvarIQueryGraphStyle = MyIQueryGraphStyle
         Me.InitialiseGraphStyle()
@@ -131,7 +131,7 @@ Public Class CubePlayerGraph2DSource
     ''' The mvar fields mirror the chart and the saved style. Their setters write all three, and
     ''' CheckGraphProperties refreshes them from the chart.
     ''' </summary>
-    Protected mvarIQueryGraphStyle As Solutions.IQueryGraphStyle
+    Protected mvarIQueryGraphStyle As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryGraphStyle
     Protected mvarGraphType As C1.Win.C1Chart.Chart2DTypeEnum
     Protected mvarShowLegend As Boolean
     Protected mvarShowLabels As Boolean
@@ -162,9 +162,9 @@ Public Class CubePlayerGraph2DSource
     Protected mvarClusterWidth As Integer
 
     Protected mvarLastMeasure As String
-    Protected mvarQueryGraphColorSchema As Solutions.QueryGraphColorSchema
+    Protected mvarQueryGraphColorSchema As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema
 
-    Protected mvarCPGraph2DSetting As Solutions.CPGraph2DSetting
+    Protected mvarCPGraph2DSetting As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting
     Protected mvarShowPointValues As Boolean
 
 #End Region
@@ -275,9 +275,9 @@ Public Class CubePlayerGraph2DSource
     ''' The dictionary must contain keys 1 to 50, 190 and 200. A missing key throws
     ''' KeyNotFoundException and no schema is returned.
     ''' </summary>
-    Private Function GraphSchemaToCollection(ByVal dd As System.Collections.Generic.Dictionary(Of Integer, Color)) As Solutions.QueryGraphColorSchema
-        Dim ReturnValue As Solutions.QueryGraphColorSchema = Nothing
-        ReturnValue = New Solutions.QueryGraphColorSchema
+    Private Function GraphSchemaToCollection(ByVal dd As System.Collections.Generic.Dictionary(Of Integer, Color)) As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema
+        Dim ReturnValue As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema = Nothing
+        ReturnValue = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema
         If ReturnValue Is Nothing Then Return Nothing
         ReturnValue.DataPoint1Color = dd(1)
         ReturnValue.DataPoint2Color = dd(2)
@@ -349,7 +349,7 @@ Public Class CubePlayerGraph2DSource
 #End Region
 #Region " Public Variables & Classes "
 
-    Public Property Grid() As C1.Win.C1FlexGrid.C1FlexGrid
+    Public Property Grid() As C1.Win.C1FlexGrid.C1FlexGrid Implements QueryContext.IQueryGraph2DStyle.Grid
         Get
             Return mvarGrid
         End Get
@@ -381,11 +381,11 @@ Public Class CubePlayerGraph2DSource
             Return menuGraphType
         End Get
     End Property
-    Public Overridable Property IQueryGraphStyle() As Solutions.IQueryGraphStyle
+    Public Overridable Property IQueryGraphStyle() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryGraphStyle
         Get
             Return mvarIQueryGraphStyle
         End Get
-        Set(ByVal Value As Solutions.IQueryGraphStyle)
+        Set(ByVal Value As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryGraphStyle)
             mvarIQueryGraphStyle = Value
             InitialiseGraphStyle()
         End Set
@@ -569,7 +569,7 @@ Public Class CubePlayerGraph2DSource
     ''' check, so a member with no data is still selected and leaves an empty chart. A style is
     ''' attached only when the member has none.
     ''' </summary>
-    Public Overridable Sub OnMenuStandardGraph(ByRef MyMdxGraph2DAllMember As QueryContext.QueryGraph2DAllMember)
+    Public Overridable Sub OnMenuStandardGraph(ByRef MyMdxGraph2DAllMember As QueryContext.QueryGraph2DAllMember) Implements QueryContext.IQueryGraph2DStyle.OnMenuStandardGraph
 
         '------------------
         If (MyMdxGraph2DAllMember.IQueryGraph2DStyle Is Nothing) Then MyMdxGraph2DAllMember.IQueryGraph2DStyle = Me
@@ -669,7 +669,7 @@ Public Class CubePlayerGraph2DSource
             If ((Show3D) AndAlso (Not mvarIQueryGraphStyle Is Nothing)) Then
                 mvarShow3DDepth = 10
                 mvarShow3DElevation = 10
-                If mvarIQueryGraphStyle.QueryGraph2DType = Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
+                If mvarIQueryGraphStyle.QueryGraph2DType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
                 mvarShow3DRotation = 10
                 mvarIQueryGraphStyle.Show3DDepth = mvarShow3DDepth
                 mvarIQueryGraphStyle.Show3DElevation = mvarShow3DElevation
@@ -705,7 +705,7 @@ Public Class CubePlayerGraph2DSource
             If ((Show3D) AndAlso (Not mvarIQueryGraphStyle Is Nothing)) Then
                 mvarShow3DDepth = 10
                 mvarShow3DElevation = 10
-                If mvarIQueryGraphStyle.QueryGraph2DType = Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
+                If mvarIQueryGraphStyle.QueryGraph2DType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
                 mvarShow3DRotation = 10
                 mvarIQueryGraphStyle.Show3DDepth = mvarShow3DDepth
                 mvarIQueryGraphStyle.Show3DElevation = mvarShow3DElevation
@@ -852,7 +852,7 @@ Public Class CubePlayerGraph2DSource
                 If ((Show3D) AndAlso (Not mvarIQueryGraphStyle Is Nothing)) Then
                     mvarShow3DDepth = 10
                     mvarShow3DElevation = 10
-                    If mvarIQueryGraphStyle.QueryGraph2DType = Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
+                    If mvarIQueryGraphStyle.QueryGraph2DType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraph2DEnum.Pie Then mvarShow3DElevation = 75
                     mvarShow3DRotation = 10
                     mvarIQueryGraphStyle.Show3DDepth = mvarShow3DDepth
                     mvarIQueryGraphStyle.Show3DElevation = mvarShow3DElevation
@@ -936,7 +936,7 @@ Public Class CubePlayerGraph2DSource
 
 #Region "ICPGraph2DSetting"
 
-    Public ReadOnly Property CPGraph2DSetting() As Solutions.CPGraph2DSetting Implements QueryContext.IQueryGraph2DStyle.CPGraph2DSetting
+    Public ReadOnly Property CPGraph2DSetting() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting Implements QueryContext.IQueryGraph2DStyle.CPGraph2DSetting
         Get
             Return mvarCPGraph2DSetting
         End Get
@@ -1365,7 +1365,7 @@ Public Class CubePlayerGraph2DSource
                 If (QueryGraph2DAllMember.IsPairMeasure) Then QueryGraph2DAllMember.SetGraphProperties_PairMeasure() Else QueryGraph2DAllMember.SetGraphProperties()
                 If (mvarShowPointValues) Then
                     Try
-                        Dim MyCPGraph2DLabelProperty As Solutions.CPGraph2DLabelProperty = mvarIQueryGraphStyle.CPGraph2DSetting.CPGraph2DChartLabel.CPGraph2DLabelProperty
+                        Dim MyCPGraph2DLabelProperty As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DLabelProperty = mvarIQueryGraphStyle.CPGraph2DSetting.CPGraph2DChartLabel.CPGraph2DLabelProperty
                         ' Labels are left as SetGraphProperties placed them only when the style
                         ' has Compass 10, Connected set and Offset 10. Any other combination falls
                         ' through to the per-label adjustments below.
@@ -1495,11 +1495,11 @@ Public Class CubePlayerGraph2DSource
         End Set
     End Property
     '--------------------------------------------------------------------
-    Property QueryGraphColorSchema() As Solutions.QueryGraphColorSchema Implements QueryContext.IQueryGraph2DStyle.QueryGraphColorSchema
+    Property QueryGraphColorSchema() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema Implements QueryContext.IQueryGraph2DStyle.QueryGraphColorSchema
         Get
             Return mvarQueryGraphColorSchema
         End Get
-        Set(ByVal Value As Solutions.QueryGraphColorSchema)
+        Set(ByVal Value As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryGraphColorSchema)
 
             mvarQueryGraphColorSchema = Value
         End Set

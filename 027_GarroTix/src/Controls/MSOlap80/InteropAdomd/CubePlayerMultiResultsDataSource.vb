@@ -29,6 +29,13 @@ Namespace Controls.MSOlap80.InteropAdomd
             QueryHeaderClick
             QueryPanelChanged
             QueryHeaderDoubleClick
+            ' Names the files of this part use that were not declared.
+            Panel
+            Header
+            QueryExecuted
+            RESULT_VIEW
+            ListPropertyChanged
+            Activated
         End Enum
         Public Delegate Sub PropertyChangeHandler(ByRef MySender As Object, ByVal MyProperty As PropertyEnum, ByVal MyChildProperty As Integer, ByRef MyData As Object)
 

@@ -45,7 +45,6 @@ Partial Public Class CubePlayerResultsGraph2DSource
 #Region " Global Variables "
     Public Event PropertyChanged As PropertyChangeHandler
 
-    Private QueryTableSource As CubePlayerResultsTableSource
     ''' <summary>
     ''' -1 means no position has been recorded yet.
     ''' </summary>
@@ -54,7 +53,6 @@ Partial Public Class CubePlayerResultsGraph2DSource
     ''' -1 means no position has been recorded yet.
     ''' </summary>
     Private LastSplitter3DPositionPercent As Integer = -1
-    Private mvarChart3DTooltips As GarroTix.Common.Tooltips
     Private mvarGraph3DMouseRow As Integer
     Private mvarGraph3DMouseColumn As Integer
     Private mvarIQueryGraph2DStyle As IQueryGraph2DStyle

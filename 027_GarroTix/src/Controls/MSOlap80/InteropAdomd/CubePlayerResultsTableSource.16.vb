@@ -77,14 +77,14 @@ Partial Public Class CubePlayerResultsTableSource
                     pParentHeirarchy = selMember.Level.Heirarchy
                     pTableAxisIndex = selMember.TableAxisIndex
 
-                Case mnuItem.Tag.GetType Is GetType(Member)
-                    Dim selMember As Member = CType(mnuItem.Tag, Member)
+                Case mnuItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Dim selMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(mnuItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
 
                     If selMember Is Nothing Then
                         Exit Sub
                     End If
 
-                    Dim pLevel As Level = Nothing
+                    Dim pLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     ' A plain Member carries only its level name. The level has to be resolved
                     ' through the selected cube to find out whether it is a measure level and
                     ' which hierarchy it belongs to.

@@ -73,7 +73,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Case GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                         Dim adomdmember As Microsoft.AnalysisServices.AdomdClient.Member = CType(menu.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                         If adomdmember Is Nothing Then Exit Sub
-                        Dim adomdlevel As Server.Level = Nothing
+                        Dim adomdlevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                         ' The level is resolved through the selected cube from the member's
                         ' LevelName. A member whose level cannot be found is ignored.
                         adomdlevel = QueryTableResult.SelectedCube.LevelFromUniqueName(adomdmember.LevelName)

@@ -924,7 +924,7 @@ Partial Public Class CubePlayerResultsTableSource
             If mvarQueryInternalBase IsNot Nothing Then
                 mvarQueryInternalBase = Nothing
             End If
-            mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.px_Calculation)
+            mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.px_Calculation)
             ' "[Measures]" has to be removed before the dots and brackets, or "Measures" would be
             ' left in the name. For example, "[Measures].[Sales Amount]" becomes "Sales Amount",
             ' and the friendly name becomes the localized label followed by "(Sales Amount)".

@@ -48,7 +48,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Case Itm.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                     Dim Mem As Microsoft.AnalysisServices.AdomdClient.Member = TryCast(Itm.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If Mem Is Nothing Then Exit Sub
-                    Dim Lvl As Server.Level = Nothing
+                    Dim Lvl As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     ' An ADOMD member is accepted only if its level name resolves to a level of
                     ' the selected cube. Otherwise nothing happens.
                     Lvl = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(Mem.LevelName)
@@ -202,7 +202,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Case Itm.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                     Dim Mem As Microsoft.AnalysisServices.AdomdClient.Member = TryCast(Itm.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If Mem Is Nothing Then Exit Sub
-                    Dim Lvl As Server.Level = Nothing
+                    Dim Lvl As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     Lvl = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(Mem.LevelName)
                     If Lvl Is Nothing Then Exit Sub
                     If (Lvl.IsMeasureLevel = False) Then Exit Sub
@@ -321,7 +321,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Case Itm.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                     Dim Mem As Microsoft.AnalysisServices.AdomdClient.Member = TryCast(Itm.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If Mem Is Nothing Then Exit Sub
-                    Dim Lvl As Server.Level = Nothing
+                    Dim Lvl As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     Lvl = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(Mem.LevelName)
                     If Lvl Is Nothing Then Exit Sub
                     If (Lvl.IsMeasureLevel = False) Then Exit Sub

@@ -39,7 +39,7 @@ Partial Public Class CubePlayerResultsTableSource
             Exit Sub
         End If
 
-        Dim levelHierarchy As Server.Heirarchy = Nothing
+        Dim levelHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
         If sender Is Nothing Then Exit Sub
         ' Matches the exact type, so a class derived from ToolStripMenuItem is rejected. The menu
         ' item's Tag must carry the member the average is for.
@@ -81,7 +81,7 @@ Partial Public Class CubePlayerResultsTableSource
                     Dim mems As Microsoft.AnalysisServices.AdomdClient.Member = DirectCast(tsmi.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If mems Is Nothing Then Exit Sub
 
-                    Dim lev As Server.Level = Nothing
+                    Dim lev As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     ' An ADOMD.NET member has no level object of its own, so the level is looked
                     ' up in the selected cube by its unique name.
                     lev = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(mems.LevelName)
@@ -189,7 +189,7 @@ Partial Public Class CubePlayerResultsTableSource
     ''' </summary>
     Protected NotOverridable Overrides Sub OnAverageBottom(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim levelHierarchy As Server.Heirarchy = Nothing
+        Dim levelHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
         If sender Is Nothing Then Exit Sub
         If sender.GetType IsNot GetType(ToolStripMenuItem) Then Exit Sub
 
@@ -226,7 +226,7 @@ Partial Public Class CubePlayerResultsTableSource
                     Dim mems As Microsoft.AnalysisServices.AdomdClient.Member = DirectCast(tsmi.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If mems Is Nothing Then Exit Sub
 
-                    Dim lev As Server.Level = Nothing
+                    Dim lev As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     lev = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(mems.LevelName)
                     If lev Is Nothing Then Exit Sub
                     If Not lev.IsMeasureLevel Then Exit Sub
@@ -315,7 +315,7 @@ Partial Public Class CubePlayerResultsTableSource
     ''' Records both a bottom and a right average for the same measure, then runs the query once.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnAverageAll(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim levelHierarchy As Server.Heirarchy = Nothing
+        Dim levelHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
         If sender Is Nothing Then Exit Sub
         If sender.GetType IsNot GetType(ToolStripMenuItem) Then Exit Sub
 
@@ -352,7 +352,7 @@ Partial Public Class CubePlayerResultsTableSource
                     Dim mems As Microsoft.AnalysisServices.AdomdClient.Member = DirectCast(tsmi.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If mems Is Nothing Then Exit Sub
 
-                    Dim lev As Server.Level = Nothing
+                    Dim lev As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                     lev = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(mems.LevelName)
                     If lev Is Nothing Then Exit Sub
                     If Not lev.IsMeasureLevel Then Exit Sub
@@ -465,9 +465,9 @@ Partial Public Class CubePlayerResultsTableSource
     ''' property, and is returned here. If the cube has no measure dimension, it returns "" and
     ''' caches nothing.
     ''' </summary>
-    Private Function FindMeasureHierarchyUniqueName(ByVal c As Server.Cube) As String
-        For Each d As Server.Dimension In c.Dimensions
-            If d.DimensionType = Server.DimensionTypeEnum.MeasureDimension Then
+    Private Function FindMeasureHierarchyUniqueName(ByVal c As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube) As String
+        For Each d As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension In c.Dimensions
+            If d.DimensionType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.MeasureDimension Then
                 ' Goes through the property setter, which fills mvarMeasuresHUn. The getter
                 ' depends on that, because it ignores this function's return value.
                 measuresHUn = d.UniqueName

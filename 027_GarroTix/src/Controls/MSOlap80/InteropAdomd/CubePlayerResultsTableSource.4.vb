@@ -88,7 +88,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     If QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(DirectCast(Me, IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")) Then
 
                         'execute this as normal
-                        Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
+                        Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
                         oTrendQueryTableResult = New QueryTableResult(QueryTableResult.SelectedCube, TableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
                         oTrendQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
                         ' The operations list is carried over so the sum and average step below
@@ -156,7 +156,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     'added on 11.06.2007
                     If Me.TestingMod_SumAndAverage = True AndAlso oTrendQueryTableResult.TableOperationsList.Count > 0 Then
 
-                        DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).SetValue("TableOperationsBaseMDX", bestworstString)
+                        DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).SetValue("TableOperationsBaseMDX", bestworstString)
                         TableOperationsBaseMDX = bestworstString
                         ' If this call throws, the exception is ignored and the plain MDX already
                         ' in bestworstString still runs below.
@@ -255,7 +255,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                         If QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(DirectCast(Me, IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")) Then
 
                                                             'execute this as normal
-                                                            Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
+                                                            Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
                                                             oQueryTableResult = New QueryTableResult(QueryTableResult.SelectedCube, TableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
                                                             oQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
                                                             oQueryTableResult.TableOperationsList = QueryTableResult.TableOperationsList
@@ -329,7 +329,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                         If Me.TestingMod_SumAndAverage = True Then
                                                             If oQueryTableResult.TableOperationsList.Count > 0 Then
 
-                                                                DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).SetValue("TableOperationsBaseMDX", MDXResult)
+                                                                DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).SetValue("TableOperationsBaseMDX", MDXResult)
                                                                 TableOperationsBaseMDX = MDXResult
                                                                 ' If this call throws, the plain MDX already in
                                                                 ' MDXResult still runs below.
@@ -436,7 +436,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                             If QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(DirectCast(Me, IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")) Then
 
                                                                 'execute this as normal
-                                                                Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
+                                                                Dim TableOperationsBaseMDX As String = DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).GetValue(Of String)("TableOperationsBaseMDX")
                                                                 oQueryTableResult = New QueryTableResult(QueryTableResult.SelectedCube, TableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
                                                                 oQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
                                                                 oQueryTableResult.TableOperationsList = QueryTableResult.TableOperationsList
@@ -495,7 +495,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                             'added on 11.06.2007
                                                             If Me.TestingMod_SumAndAverage = True AndAlso oQueryTableResult.TableOperationsList.Count > 0 Then
 
-                                                                DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryTableStyle).SetValue("TableOperationsBaseMDX", MDXResult)
+                                                                DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).SetValue("TableOperationsBaseMDX", MDXResult)
                                                                 TableOperationsBaseMDX = MDXResult
                                                                 MDXResult = Me.AdditionalRowsAndColumnsCalculation(Nothing, Nothing, oQueryTableResult, MDXResult)
 

@@ -22,7 +22,7 @@ Partial Public Class CubePlayerResultsTableSource
     ''' found for the cell, so callers must treat an empty result as nothing to run. Every token
     ''' ends in "|", the same separator the query builders below use.
     ''' </summary>
-    Private Function GetDescendantMemberBestString(ByRef MyAxis As QueryAxisObject, MyCellMember As Member, _
+    Private Function GetDescendantMemberBestString(ByRef MyAxis As QueryAxisObject, MyCellMember As Microsoft.AnalysisServices.AdomdClient.Member, _
                                                    ByVal MyLevel As String, MyCount As Integer) As String
         Dim ReturnValue As String = ""
 
@@ -73,7 +73,7 @@ Partial Public Class CubePlayerResultsTableSource
             Case TableAxisIndexEnum.tiColumnIndex
                 Dim mvarMembers As QueryAdomdCellMembers = QueryTableResult.GetFastDrillDownColumnElements(GridQueryControl, mvarMouseCol)
                 If Not mvarMembers Is Nothing AndAlso mvarMembers.Count > 0 Then
-                    For Each mvarMember As Member In mvarMembers
+                    For Each mvarMember As Microsoft.AnalysisServices.AdomdClient.Member In mvarMembers
                         If mvarMemberSQLString <> "" Then mvarMemberSQLString &= ","
                         mvarMemberSQLString &= mvarMember.UniqueName
                     Next
@@ -82,7 +82,7 @@ Partial Public Class CubePlayerResultsTableSource
             Case TableAxisIndexEnum.tiRowIndex
                 Dim mvarMembers As QueryAdomdCellMembers = QueryTableResult.GetFastDrillDownRowElements(GridQueryControl, mvarMouseRow)
                 If Not mvarMembers Is Nothing AndAlso mvarMembers.Count > 0 Then
-                    For Each mvarMember As Member In mvarMembers
+                    For Each mvarMember As Microsoft.AnalysisServices.AdomdClient.Member In mvarMembers
                         If mvarMemberSQLString <> "" Then mvarMemberSQLString &= ","
                         mvarMemberSQLString &= mvarMember.UniqueName
                     Next
@@ -201,7 +201,7 @@ Partial Public Class CubePlayerResultsTableSource
     ''' Mirror of GetDescendantMemberBestString with BottomCount; keep the two in step when changing
     ''' the query shape.
     ''' </summary>
-    Private Function GetDescendantMemberWorstString(ByRef MyAxis As QueryAxisObject, ByVal MyCellMember As Member, _
+    Private Function GetDescendantMemberWorstString(ByRef MyAxis As QueryAxisObject, ByVal MyCellMember As Microsoft.AnalysisServices.AdomdClient.Member, _
                                                     ByVal MyLevel As String, MyCount As Integer) As String
 
         Dim ReturnValue As String = ""
@@ -242,7 +242,7 @@ Partial Public Class CubePlayerResultsTableSource
             Case TableAxisIndexEnum.tiColumnIndex
                 Dim mvarMembers As QueryAdomdCellMembers = QueryTableResult.GetFastDrillDownColumnElements(GridQueryControl, mvarMouseCol)
                 If Not mvarMembers Is Nothing AndAlso mvarMembers.Count > 0 Then
-                    For Each mvarMember As Member In mvarMembers
+                    For Each mvarMember As Microsoft.AnalysisServices.AdomdClient.Member In mvarMembers
                         If mvarMemberSQLString <> "" Then mvarMemberSQLString &= ","
                         mvarMemberSQLString &= mvarMember.UniqueName
                     Next
@@ -250,7 +250,7 @@ Partial Public Class CubePlayerResultsTableSource
             Case TableAxisIndexEnum.tiRowIndex
                 Dim mvarMembers As QueryAdomdCellMembers = QueryTableResult.GetFastDrillDownRowElements(GridQueryControl, mvarMouseRow)
                 If Not mvarMembers Is Nothing AndAlso mvarMembers.Count > 0 Then
-                    For Each mvarMember As Member In mvarMembers
+                    For Each mvarMember As Microsoft.AnalysisServices.AdomdClient.Member In mvarMembers
                         If mvarMemberSQLString <> "" Then mvarMemberSQLString &= ","
                         mvarMemberSQLString &= mvarMember.UniqueName
                     Next

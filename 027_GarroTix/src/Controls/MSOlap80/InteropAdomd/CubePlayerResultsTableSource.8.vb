@@ -335,7 +335,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             ' String.Equals here is ordinal and case-sensitive, so
                                             ' the hierarchy name must match the list entry
                                             ' exactly.
-                                            If oRowsExpressionList.Item(nIndex).Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                            If oRowsExpressionList.Item(nIndex).Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                 Exit For
                                             End If
                                         Next
@@ -361,7 +361,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         Dim nIndex As Integer
 
                                         For nIndex = 0 To oRowsExpressionList.Count - 1
-                                            If oRowsExpressionList.Item(nIndex).Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                            If oRowsExpressionList.Item(nIndex).Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                 Exit For
                                             End If
                                         Next
@@ -437,7 +437,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     For i As Integer = 2 To oRowsExpressionList.Count - 1
                                                         sSetExpression = oRowsExpressionList.Item(i)
                                                         sColsMdx += ",|"
-                                                        If sSetExpression.Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                                        If sSetExpression.Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                             sColsMdx += "{|"
                                                             sColsMdx += sMeasureExicerpt & "|"
                                                             sColsMdx += "}|"
@@ -510,7 +510,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         Dim nIndex As Integer
 
                                         For nIndex = 0 To oColsExpressionList1.Count - 1
-                                            If oColsExpressionList1.Item(nIndex).Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                            If oColsExpressionList1.Item(nIndex).Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                 Exit For
                                             End If
                                         Next
@@ -536,7 +536,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         Dim nIndex As Integer
 
                                         For nIndex = 0 To oColsExpressionList1.Count - 1
-                                            If oColsExpressionList1.Item(nIndex).Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                            If oColsExpressionList1.Item(nIndex).Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                 Exit For
                                             End If
                                         Next
@@ -607,7 +607,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     For i As Integer = 2 To oColsExpressionList1.Count - 1
                                                         sSetExpression = oColsExpressionList1.Item(i)
                                                         sRowsMdx += ",|"
-                                                        If sSetExpression.Equals(DirectCast(oHeirarchy, Server.BaseObject).UniqueName) Then
+                                                        If sSetExpression.Equals(DirectCast(oHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then
                                                             sRowsMdx += "{|"
                                                             sRowsMdx += sMeasureExicerpt & "|"
                                                             sRowsMdx += "}|"
@@ -698,7 +698,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' MeasureDifferenceCalculations.
                 If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
 
-                mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.MeasureDifferenceCalculations)
+                mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.MeasureDifferenceCalculations)
 
                 ' This strips the measures prefix, dots and brackets, e.g. "[Measures].[Sales]"
                 ' gives "Sales". Dots and brackets inside the name go too: "[Measures].[Avg.

@@ -36,7 +36,7 @@ Partial Public Class CubePlayerResultsTableSource
         If MyToolStripMenu.OwnerItem.OwnerItem Is Nothing Then Exit Sub
         If MyToolStripMenu.OwnerItem.OwnerItem.Tag Is Nothing Then Exit Sub
 
-        If MyToolStripMenu.OwnerItem.OwnerItem.Tag.[GetType]() IsNot GetType(Member) Then Exit Sub
+        If MyToolStripMenu.OwnerItem.OwnerItem.Tag.[GetType]() IsNot GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then Exit Sub
 
         ' True asks for a best count. A return of 0 is treated as cancel, and the handler leaves
         ' before any history entry is replaced.
@@ -50,9 +50,9 @@ Partial Public Class CubePlayerResultsTableSource
             If Me.mvarQueryInternalBase IsNot Nothing Then Me.mvarQueryInternalBase = Nothing
             ' Every run replaces the pending history entry, so only the last isolate is described
             ' by ShortName, ItemUniqueName and FriendlyName.
-            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Isolate)
+            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Isolate)
 
-            Dim MyMember As Member = CType(MyToolStripMenu.OwnerItem.OwnerItem.Tag, Member)
+            Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(MyToolStripMenu.OwnerItem.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
             'Here I must get the member;
             Dim MyTable1 As QueryTableResult
             ' After a Sum or Avg table operation the grid shows extra generated rows. The
@@ -96,7 +96,7 @@ Partial Public Class CubePlayerResultsTableSource
             ' With no measure under the cursor, MyFinalMDX stays empty and no query is executed.
             If MyFinalQueryMeasure Is Nothing Then Exit Try
             Dim MyAxis As TableAxisIndexEnum = Me.GetTableAxisIndex(MyMember)
-            Dim MyDDLevel As Server.Level = MyTable1.SelectedCube.GetParentLevel(MyMember)
+            Dim MyDDLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = MyTable1.SelectedCube.GetParentLevel(MyMember)
             Dim MyCowColMember As New TableMember(MyMember, MyDDLevel, MyAxis)
             Dim MyItemList As New List(Of ITableMember)
             Dim MyCurrentMemberCount As Integer = 2
@@ -104,10 +104,10 @@ Partial Public Class CubePlayerResultsTableSource
             ' The context members come from the row or the column under the cursor, whichever axis
             ' holds the member. Any other axis leaves the list empty.
             Select Case MyAxis
-                Case Solutions.CubeTableAxisIndexEnum.Row
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Row
                     MyItemList = MyTable1.GetFastDDRowElements(Me.GridQueryControl, Me.mvarMouseRow)
                     MyCurrentMemberCount = MyTable1.CPColumnQueryHierarchies.Count
-                Case Solutions.CubeTableAxisIndexEnum.Col
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Col
                     MyItemList = MyTable1.GetFastDDColumnElements(Me.GridQueryControl, Me.mvarMouseCol)
                     MyCurrentMemberCount = MyTable1.CPRowQueryHierarchies.Count
             End Select
@@ -168,7 +168,7 @@ Partial Public Class CubePlayerResultsTableSource
 
         Try
             If Me.mvarQueryInternalBase IsNot Nothing Then Me.mvarQueryInternalBase = Nothing
-            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Exclude)
+            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Exclude)
             'The drill down needs to consider when the table has been the result of a previous Table Operations action;
             Dim MyTable1 As QueryTableResult
             If Me.QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(Me.[IQueryTableStyle].GetValue(Of String)("TableOperationsBaseMDX")) Then
@@ -247,7 +247,7 @@ Partial Public Class CubePlayerResultsTableSource
         If MyToolStripMenu.OwnerItem.OwnerItem Is Nothing Then Exit Sub
         If MyToolStripMenu.OwnerItem.OwnerItem.Tag Is Nothing Then Exit Sub
 
-        If MyToolStripMenu.OwnerItem.OwnerItem.Tag.[GetType]() IsNot GetType(Member) Then Exit Sub
+        If MyToolStripMenu.OwnerItem.OwnerItem.Tag.[GetType]() IsNot GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then Exit Sub
 
         MyCount = Me.ReturnMemberCountFromDialog(MyToolStripMenu.Text, False)
 
@@ -257,7 +257,7 @@ Partial Public Class CubePlayerResultsTableSource
 
         Try
             If Me.mvarQueryInternalBase IsNot Nothing Then Me.mvarQueryInternalBase = Nothing
-            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Isolate)
+            Me.mvarQueryInternalBase = New QueryHistory(Me.mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Isolate)
 
             Dim MyTable1 As QueryTableResult
             If Me.QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(Me.[IQueryTableStyle].GetValue(Of String)("TableOperationsBaseMDX")) Then
@@ -287,20 +287,20 @@ Partial Public Class CubePlayerResultsTableSource
             End If
 
             'Do not use order by;
-            Dim MyMember As Member = CType(MyToolStripMenu.OwnerItem.OwnerItem.Tag, Member)
+            Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(MyToolStripMenu.OwnerItem.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
             Dim MyFinalQueryMeasure As QueryMeasure = Nothing
             MyFinalQueryMeasure = MyTable1.GetFastQueryMeasure(Me.GridQueryControl, Me.mvarMouseRow, Me.mvarMouseCol)
             ' Leaving here skips the history captions and the query, because MyFinalMDX is still
             ' String.Empty.
             If MyFinalQueryMeasure Is Nothing Then Exit Try
             Dim MyAxis As TableAxisIndexEnum = Me.GetTableAxisIndex(MyMember)
-            Dim MyDDLevel As Server.Level = MyTable1.SelectedCube.GetParentLevel(MyMember)
+            Dim MyDDLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = MyTable1.SelectedCube.GetParentLevel(MyMember)
             Dim MyCowColMember As New TableMember(MyMember, MyDDLevel, MyAxis)
             Dim MyItemList As New List(Of ITableMember)
             Select Case MyAxis
-                Case Solutions.CubeTableAxisIndexEnum.Row
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Row
                     MyItemList = MyTable1.GetFastDDRowElements(Me.GridQueryControl, Me.mvarMouseRow)
-                Case Solutions.CubeTableAxisIndexEnum.Col
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Col
                     MyItemList = MyTable1.GetFastDDColumnElements(Me.GridQueryControl, Me.mvarMouseCol)
             End Select
             'Here I have to take care about which dimensions should be taken in consideration to define the best members;
@@ -383,14 +383,14 @@ Partial Public Class CubePlayerResultsTableSource
         ' Only cell members on the same axis as MyCellMember go into the tuple. Members on the
         ' other axis are left out. An axis value other than row or column leaves only the measure.
         Select Case MyCellMember.TableAxisIndex
-            Case Solutions.LevelTableAxisIndexEnum.Row
+            Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.LevelTableAxisIndexEnum.Row
                 ' CellMembers must be exactly QueryTableParserMembers, because GetType Is does not
                 ' accept subclasses. Any other object adds no members.
                 If MyMember1 IsNot Nothing AndAlso MyMember1.[GetType]() Is GetType(QueryTableParserMembers) Then
                     Dim MyMembers As QueryTableParserMembers = CType(MyMember1, QueryTableParserMembers)
                     If MyMembers.Count > 0 Then
                         For Each _mMember As QueryTableParserMember In MyMembers
-                            If _mMember.TableAxisIndex = Solutions.CubeTableAxisIndexEnum.Row Then
+                            If _mMember.TableAxisIndex = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Row Then
                                 If Not MyNonEmptyMeasures = "" Then MyNonEmptyMeasures += ","
                                 MyNonEmptyMeasures += _mMember.UniqueName
                             End If
@@ -398,12 +398,12 @@ Partial Public Class CubePlayerResultsTableSource
                     End If
                 End If
                 Exit Select
-            Case Solutions.LevelTableAxisIndexEnum.Col
+            Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.LevelTableAxisIndexEnum.Col
                 If MyMember1 IsNot Nothing AndAlso MyMember1.[GetType]() Is GetType(QueryTableParserMembers) Then
                     Dim MyMembers As QueryTableParserMembers = CType(MyMember1, QueryTableParserMembers)
                     If MyMembers.Count > 0 Then
                         For Each _mMember As QueryTableParserMember In MyMembers
-                            If _mMember.TableAxisIndex = Solutions.CubeTableAxisIndexEnum.Col Then
+                            If _mMember.TableAxisIndex = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CubeTableAxisIndexEnum.Col Then
                                 If Not MyNonEmptyMeasures = "" Then MyNonEmptyMeasures += ","
                                 MyNonEmptyMeasures += _mMember.UniqueName
                             End If

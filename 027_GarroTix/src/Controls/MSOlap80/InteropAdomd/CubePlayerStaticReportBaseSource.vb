@@ -18,6 +18,14 @@ Partial Public Class CubePlayerStaticReportBaseSource
     Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryStaticResult
     Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
+    ''' <summary>
+    ''' The values of QueryStaticResult.MeasureAxisPosition: the axis that holds the measures.
+    ''' </summary>
+    Public Enum MEasureAxisEnum
+        OneMeasureOnCol = 0
+        OneMeasureOnRow = 1
+    End Enum
+
 #Region " Interface Events "
     ''' <summary>
     ''' Notification kinds passed to OnPropertyChanged. HeaderClick and HeaderDoubleClick are raised
@@ -44,6 +52,27 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
         HeaderClick
         HeaderDoubleClick
+        ' Names the files of this part use that were not declared.
+        QueryErrors
+        GridMode1
+        ParseCellSet
+        ResultsMode
+        StaticResultsModeTable
+        QueryGraph2DAllMember
+        CubesGridRefreshed
+        Graph2DDataChanged
+        MiniGraphDependency
+        DisplayMode
+        GridResultsMode
+        GridControl
+        ZoomActual
+        DisplayNuance
+        PC_Error
+        PC_Cursor
+        PC_DefaultCursor
+        StatusInformation
+        WaitForm
+        ConnectionChanged
     End Enum
     Public Delegate Sub PropertyChangeHandler(ByRef MySender As CubePlayerStaticReportBaseSource, ByVal MyProperty As PropertyEnum, ByRef MyData As Object)
 #End Region

@@ -543,6 +543,14 @@ Namespace Controls.MSOlap80.InteropAdomd
 #Region "IQueryGraph2DStyle Interface Methods."
 
         ''' <summary>
+        ''' Shows the localized information message for a cell set with more axes than the chart can
+        ''' use.
+        ''' </summary>
+        Public Sub ErrorMsgEmpty() Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGraph2DStyle.ErrorMsgEmpty
+            MessageBox.Show(My.Resources.CubePlayerLocalization.Z0004_CELLSET_MORE_AXIS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Sub
+
+        ''' <summary>
         ''' A plain field-backed property; the redraws in this class pass it to InitialiseChart2d.
         ''' </summary>
         Public Property Grid() As C1FlexGrid Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGraph2DStyle.Grid
@@ -595,7 +603,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' This overload has no Handles clause, so it runs only where it is attached as a handler.
         ''' The menu item's Tag must hold the QueryGraph2DAllMember to draw.
         ''' </summary>
-        Public Overridable Sub OnMenuStandardGraph(ByVal sender As Object, ByVal e As EventArgs)
+        Public Overridable Sub OnMenuStandardGraph(ByVal sender As Object, ByVal e As EventArgs) Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGraph2DStyle.OnMenuStandardGraph
 
 
             If sender Is Nothing Then Exit Sub

@@ -220,7 +220,7 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
     ''' <summary>
     ''' Returns Nothing when there is no saved style or it has no 2D setting.
     ''' </summary>
-    Public ReadOnly Property CPGraph2DSetting() As Solutions.CPGraph2DSetting Implements QueryContext.IQueryGraph2DStyle.CPGraph2DSetting
+    Public ReadOnly Property CPGraph2DSetting() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting Implements QueryContext.IQueryGraph2DStyle.CPGraph2DSetting
         Get
             If Not mvarIQueryGraphStyle Is Nothing Then
                 If Not mvarIQueryGraphStyle.CPGraph2DSetting Is Nothing Then

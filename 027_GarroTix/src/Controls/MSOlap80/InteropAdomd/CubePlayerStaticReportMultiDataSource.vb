@@ -29,6 +29,11 @@ Public Class CubePlayerStaticReportMultiDataSource
         QueryGraphSource
         QueryHeaderClick
         QueryHeaderDoubleClick
+        ' Names the files of this part use that were not declared.
+        QUERY_RESULTS_GRAPH2D
+        QUERY_SELECTED
+        QUERY_OPEN
+        QUERY_RESULTS_TABLE
     End Enum
 #End Region
 
@@ -370,7 +375,7 @@ Public Class CubePlayerStaticReportMultiDataSource
 #End Region
 
 #Region " Localisation Routines "
-    Public Overridable Sub ResetLocalization()
+    Public Overridable Sub ResetLocalization() Implements ILocalization.ResetLocalization
         If QueryTableSource IsNot Nothing Then
             QueryTableSource.SelectedLanguage = Me.SelectedLanguage
         End If

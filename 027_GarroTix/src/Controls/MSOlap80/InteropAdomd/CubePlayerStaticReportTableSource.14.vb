@@ -135,7 +135,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
         Try
             Dim MyConfig As Object
-            MyConfig = Poly.ObjectFromBase64(Me.QueryStaticResult.QueryStaticReportPanel.ExtendedConfigurationElement.InnerText)
+            MyConfig = GarroTix.Orion.Poly.ObjectFromBase64(Me.QueryStaticResult.QueryStaticReportPanel.ExtendedConfigurationElement.InnerText)
             Dim MyGenericConfig As Configuration.IGenericConfiguration = MyConfig
             Dim ColIndex As Integer = 1
 

@@ -233,7 +233,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 item.Display = Nothing
             Next
 
-            For Each item As Solutions.QueryMeasureStyle In IQueryTableStyle.QueryMeasureStyles
+            For Each item As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryMeasureStyle In IQueryTableStyle.QueryMeasureStyles
                 item.Display = Nothing
             Next
 
@@ -248,10 +248,10 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 Dim measure_name As String = conf.GetValue(Of String)("measure")
                 Dim quey_measure As QueryContext.QueryMeasure = QueryStaticResult.QueryMeasures(measure_name)
-                Dim style_measure As Solutions.QueryMeasureStyle = IQueryTableStyle.QueryMeasureStyles(measure_name)
+                Dim style_measure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryMeasureStyle = IQueryTableStyle.QueryMeasureStyles(measure_name)
                 quey_measure.Display = conf
                 If style_measure Is Nothing Then
-                    style_measure = New Solutions.QueryMeasureStyle()
+                    style_measure = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryMeasureStyle()
                     style_measure.Caption = quey_measure.MeasureCaption
                     style_measure.UniqueName = quey_measure.MeasureName
                     style_measure.Display = conf
@@ -636,7 +636,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 For oszlopind = 0 To QueryStaticResult.FixedColumnCount - 1
                     If Not GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount, oszlopind) Is Nothing Then
-                        If CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), Object).GetType Is GetType(Solutions.QueryStaticReportHierarchy) Then
+                        If CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), Object).GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHierarchy) Then
 
                             szovegcsere = CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), QueryStaticReportHierarchy).HierarchyUniqueName
                         ElseIf CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), Object).GetType Is GetType(String) Then

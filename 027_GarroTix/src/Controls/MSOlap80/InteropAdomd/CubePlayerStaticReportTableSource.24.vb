@@ -107,7 +107,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                 ' e.g. 120 px * 30 / 120 = 30 px. A zero maximum makes the result non-finite, the
                 ' conversion to Integer throws, and the empty catch leaves the cell to default
                 ' drawing.
-                r.Width = Math.Floor(GridQueryControl.Cols(e.Col).WidthDisplay * val / maxV)
+                r.Width = System.Math.Floor(GridQueryControl.Cols(e.Col).WidthDisplay * val / maxV)
 
 
                 ' Background and border first, then the bar, then the content, so the text stays

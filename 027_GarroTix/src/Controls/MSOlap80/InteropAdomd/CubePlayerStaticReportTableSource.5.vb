@@ -201,8 +201,8 @@ Partial Public Class CubePlayerStaticReportTableSource
                         For Index = 0 To GridQueryControl.Rows.Fixed
                             ValueTag = GridQueryControl.GetUserData(Index, GridQueryControl.Cols.Count - 1 - QueryStaticResult.SumColumnCount)
                             uniquename = Nothing
-                            If TypeOf ValueTag Is Member Then
-                                uniquename = DirectCast(ValueTag, Member).UniqueName
+                            If TypeOf ValueTag Is Microsoft.AnalysisServices.AdomdClient.Member Then
+                                uniquename = DirectCast(ValueTag, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName
                             ElseIf TypeOf ValueTag Is QueryTableParserLevel Then
                                 uniquename = DirectCast(ValueTag, QueryTableParserLevel).UniqueName
                             ElseIf TypeOf ValueTag Is QueryTableParserMember Then
@@ -249,7 +249,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                             Dim MyQueryMeasure As QueryMeasure = CellResult.QueryMeasure
                             MeasureName = MyQueryMeasure.MeasureName
                             If Not MeasureMap.ContainsKey(MeasureName) Then MeasureMap.Add(MeasureName, New List(Of String))
-                            DirectCast(GridQueryControl.Rows(rIndex), RowCol).UserData = MeasureName
+                            DirectCast(GridQueryControl.Rows(rIndex), C1.Win.C1FlexGrid.RowCol).UserData = MeasureName
                             MeasureMap(MeasureName).Add(rIndex.ToString)
                         End If
                     Next
@@ -263,7 +263,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
                         MeasureName = MyQueryMeasure.MeasureName
                         If Not MeasureMap.ContainsKey(MeasureName) Then MeasureMap.Add(MeasureName, New List(Of String))
-                        DirectCast(GridQueryControl.Rows(rIndex), RowCol).UserData = MeasureName
+                        DirectCast(GridQueryControl.Rows(rIndex), C1.Win.C1FlexGrid.RowCol).UserData = MeasureName
                         MeasureMap(MeasureName).Add(rIndex.ToString)
                     Next
                 End If

@@ -46,7 +46,7 @@ Partial Public Class CubePlayerTableSource
         Dim isH As Boolean = False
         Dim tableAxis As String
         Dim uniqueNameMember As String
-        Dim deepLevel As Server.Level
+        Dim deepLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
         Dim strIn As String = ""
         Dim dimensionProperty As String = ""
 
@@ -96,7 +96,7 @@ Partial Public Class CubePlayerTableSource
         toolStripMenuItem = sender
         If toolStripMenuItem Is Nothing Then Return
         If toolStripMenuItem.Tag Is Nothing Then Return
-        If toolStripMenuItem.Tag.GetType IsNot GetType(Server.Level) Then Return
+        If toolStripMenuItem.Tag.GetType IsNot GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) Then Return
         If toolStripMenuItem.OwnerItem Is Nothing Then Return
         If toolStripMenuItem.OwnerItem.Tag Is Nothing Then Return
         deepLevel = toolStripMenuItem.Tag
@@ -127,8 +127,8 @@ Partial Public Class CubePlayerTableSource
                     Case QueryContext.TableAxisIndexEnum.TableColumnOlapDimension
                         tableAxis = "Col"
                 End Select
-            Case toolStripMenuItem.OwnerItem.Tag.GetType Is GetType(Member)
-                Dim objTableMember As Member = toolStripMenuItem.OwnerItem.Tag
+            Case toolStripMenuItem.OwnerItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                Dim objTableMember As Microsoft.AnalysisServices.AdomdClient.Member = toolStripMenuItem.OwnerItem.Tag
                 uniqueNameMember = objTableMember.UniqueName
                 Select Case GetTableAxisIndex(objTableMember)
                     Case QueryContext.TableAxisIndexEnum.TableRowOlapDimension
@@ -146,8 +146,8 @@ Partial Public Class CubePlayerTableSource
                         tableAxis = "Col"
                 End Select
 
-            Case (toolStripMenuItem.OwnerItem.OwnerItem IsNot Nothing) AndAlso (toolStripMenuItem.OwnerItem.OwnerItem.Tag.GetType Is GetType(Member))
-                Dim objTableMember As Member = toolStripMenuItem.OwnerItem.OwnerItem.Tag
+            Case (toolStripMenuItem.OwnerItem.OwnerItem IsNot Nothing) AndAlso (toolStripMenuItem.OwnerItem.OwnerItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member))
+                Dim objTableMember As Microsoft.AnalysisServices.AdomdClient.Member = toolStripMenuItem.OwnerItem.OwnerItem.Tag
                 uniqueNameMember = objTableMember.UniqueName
                 Select Case GetTableAxisIndex(objTableMember)
                     Case QueryContext.TableAxisIndexEnum.TableRowOlapDimension
@@ -183,7 +183,7 @@ Partial Public Class CubePlayerTableSource
                 ' FriendlyName is "DD " plus the localized member word plus "(Bikes,
                 ' Subcategory)".
                 If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DDMember)
+                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.DDMember)
                 mvarQueryInternalBase.ShortName = objTableMember.Caption + ", " + deepLevel.Caption
                 mvarQueryInternalBase.ItemUniqueName = deepLevel.UniqueName
                 mvarQueryInternalBase.FriendlyName = "DD " + My.Resources.CubePlayerLocalization.Z0007_MEMBER + "(" + mvarQueryInternalBase.ShortName + ")"
@@ -202,10 +202,10 @@ Partial Public Class CubePlayerTableSource
                         strIn = QT.QueryAxisObjects(QueryContext.TableAxisIndexEnum.TableColumnOlapDimension).GetDescendantMemberString(objTableMember.HierarchyUniqueName, deepLevel.UniqueName, objTableMember.UniqueName, QT.CPColumnQueryHierarchies.Count, isExpand, isH)
                         dimensionProperty = QT.GetInsertDimensionMdx(objTableMember.Level.Heirarchy, sX, strIn, "", QueryContext.TableAxisIndexEnum.TableColumnOlapDimension, True, True)
                 End Select
-            Case toolStripMenuItem.OwnerItem.Tag.GetType Is GetType(Member)
-                Dim objTableMember As Member = toolStripMenuItem.OwnerItem.Tag
+            Case toolStripMenuItem.OwnerItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                Dim objTableMember As Microsoft.AnalysisServices.AdomdClient.Member = toolStripMenuItem.OwnerItem.Tag
                 If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DDMember)
+                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.DDMember)
                 mvarQueryInternalBase.ShortName = objTableMember.Caption + ", " + deepLevel.Caption
                 mvarQueryInternalBase.ItemUniqueName = deepLevel.UniqueName
                 mvarQueryInternalBase.FriendlyName = "DD " + My.Resources.CubePlayerLocalization.Z0007_MEMBER + "(" + mvarQueryInternalBase.ShortName + ")"
@@ -217,7 +217,7 @@ Partial Public Class CubePlayerTableSource
                         If QT.CPRowQueryHierarchies Is Nothing Then Exit Select
                         If QT.CPRowQueryHierarchies.Count <= 0 Then Exit Select
                         Dim hierarchies As CPStrings = New CPStrings
-                        For Each heirarchy As Server.Heirarchy In QueryTableResult.CPRowQueryHierarchies
+                        For Each heirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QueryTableResult.CPRowQueryHierarchies
                             hierarchies.Add(heirarchy.UniqueName)
                         Next
                         strIn = QT.QueryAxisObjects(QueryContext.TableAxisIndexEnum.TableRowOlapDimension).GetDescendantMemberString(mvarCurrentCube.GetParentHeirarchyUniqueName(objTableMember), deepLevel.UniqueName, objTableMember.UniqueName, QT.CPRowQueryHierarchies.Count, isExpand, isH)
@@ -230,7 +230,7 @@ Partial Public Class CubePlayerTableSource
                         If QT.CPColumnQueryHierarchies Is Nothing Then Exit Select
                         If QT.CPColumnQueryHierarchies.Count <= 0 Then Exit Select
                         Dim hierarchies As CPStrings = New CPStrings
-                        For Each heirarchy As Server.Heirarchy In QT.CPColumnQueryHierarchies
+                        For Each heirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QT.CPColumnQueryHierarchies
                             hierarchies.Add(heirarchy.UniqueName)
                         Next
                         strIn = QT.QueryAxisObjects(QueryContext.TableAxisIndexEnum.TableColumnOlapDimension).GetDescendantMemberString(mvarCurrentCube.GetParentHeirarchyUniqueName(objTableMember), deepLevel.UniqueName, objTableMember.UniqueName, QT.CPColumnQueryHierarchies.Count, isExpand, isH)
@@ -240,7 +240,7 @@ Partial Public Class CubePlayerTableSource
             Case (toolStripMenuItem.OwnerItem.OwnerItem IsNot Nothing) AndAlso (toolStripMenuItem.OwnerItem.OwnerItem.Tag.GetType Is GetType(QueryTableParserMember))
                 Dim objTableMember As QueryTableParserMember = toolStripMenuItem.OwnerItem.OwnerItem.Tag
                 If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DDMember)
+                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.DDMember)
                 mvarQueryInternalBase.ShortName = objTableMember.Caption + ", " + deepLevel.Caption
                 mvarQueryInternalBase.ItemUniqueName = deepLevel.UniqueName
                 mvarQueryInternalBase.FriendlyName = "DD " + My.Resources.CubePlayerLocalization.Z0007_MEMBER + "(" + mvarQueryInternalBase.ShortName + ")"
@@ -257,10 +257,10 @@ Partial Public Class CubePlayerTableSource
                         dimensionProperty = QT.GetInsertDimensionMdx(objTableMember.Level.Heirarchy, sX, strIn, "", QueryContext.TableAxisIndexEnum.TableColumnOlapDimension, True, True)
                 End Select
 
-            Case (toolStripMenuItem.OwnerItem.OwnerItem IsNot Nothing) AndAlso (toolStripMenuItem.OwnerItem.OwnerItem.Tag.GetType Is GetType(Member))
-                Dim objTableMember As Member = toolStripMenuItem.OwnerItem.OwnerItem.Tag
+            Case (toolStripMenuItem.OwnerItem.OwnerItem IsNot Nothing) AndAlso (toolStripMenuItem.OwnerItem.OwnerItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member))
+                Dim objTableMember As Microsoft.AnalysisServices.AdomdClient.Member = toolStripMenuItem.OwnerItem.OwnerItem.Tag
                 If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DDMember)
+                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.DDMember)
                 mvarQueryInternalBase.ShortName = objTableMember.Caption + ", " + deepLevel.Caption
                 mvarQueryInternalBase.ItemUniqueName = deepLevel.UniqueName
                 mvarQueryInternalBase.FriendlyName = "DD " + My.Resources.CubePlayerLocalization.Z0007_MEMBER + "(" + mvarQueryInternalBase.ShortName + ")"
@@ -269,7 +269,7 @@ Partial Public Class CubePlayerTableSource
                         If QT.CPRowQueryHierarchies Is Nothing Then Exit Select
                         If QT.CPRowQueryHierarchies.Count <= 0 Then Exit Select
                         Dim hierarchies As CPStrings = New CPStrings
-                        For Each heirarchy As Server.Heirarchy In QT.CPRowQueryHierarchies
+                        For Each heirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QT.CPRowQueryHierarchies
                             hierarchies.Add(heirarchy.UniqueName)
                         Next
                         strIn = QT.QueryAxisObjects(QueryContext.TableAxisIndexEnum.TableRowOlapDimension).GetDescendantMemberString(mvarCurrentCube.GetParentHeirarchyUniqueName(objTableMember), deepLevel.UniqueName, objTableMember.UniqueName, QT.CPRowQueryHierarchies.Count, isExpand, isH)
@@ -278,7 +278,7 @@ Partial Public Class CubePlayerTableSource
                         If QT.CPColumnQueryHierarchies Is Nothing Then Exit Select
                         If QT.CPColumnQueryHierarchies.Count <= 0 Then Exit Select
                         Dim hierarchies As CPStrings = New CPStrings
-                        For Each heirarchy As Server.Heirarchy In QT.CPColumnQueryHierarchies
+                        For Each heirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QT.CPColumnQueryHierarchies
                             hierarchies.Add(heirarchy.UniqueName)
                         Next
 

@@ -53,7 +53,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' Builds a merge and unmerge submenu for row hierarchies. Both entries are tagged with
         ''' menuHierarchy.
         ''' </summary>
-        Private Function menuRowHIerarhiesMerge(ByVal myMdxTableCellMember As Member) As ToolStripMenuItem
+        Private Function menuRowHIerarhiesMerge(ByVal myMdxTableCellMember As Microsoft.AnalysisServices.AdomdClient.Member) As ToolStripMenuItem
             Dim result As ToolStripMenuItem
             Dim tempmenu As ToolStripMenuItem
             result = New ToolStripMenuItem("Merge hierarchies")
@@ -80,7 +80,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' Colour submenu for a plain Member. Unlike the QueryTableParserMember overload, the
         ''' parent item has no click handler, so only its child opens the colour dialog.
         ''' </summary>
-        Private Function menuColorsMenuItem(ByVal myMdxTableCellMember As Member, Optional showFrozen As Boolean = True, Optional showWidth As Boolean = True, Optional showHide As Boolean = True) As ToolStripMenuItem
+        Private Function menuColorsMenuItem(ByVal myMdxTableCellMember As Microsoft.AnalysisServices.AdomdClient.Member, Optional showFrozen As Boolean = True, Optional showWidth As Boolean = True, Optional showHide As Boolean = True) As ToolStripMenuItem
             Dim myDoNotGroupMeasures As String = CubePlayerLocalization.Z0046_MG_DO_NOT_GROUP_MEASURES
             Dim result, mi As ToolStripMenuItem
             mi = New ToolStripMenuItem(CubePlayerLocalization.Z0041_COLORS)

@@ -14,8 +14,6 @@ Namespace Controls.MSOlap80.InteropAdomd
 Partial Public Class CubePlayerTableSource
     Inherits CubePlayerBaseSource
     Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
-    Public CPEdition1 As String
-    Public IsItDesigner As Boolean
     ''' <summary>
     ''' Design mode turns off add-dimension, filter, organize-members and add/remove-members, then
     ''' disables or hides menu items that are already created. SetTableMDXRestrictions later
@@ -334,7 +332,6 @@ Partial Public Class CubePlayerTableSource
         End If
         OnPropertyChanged(PropertyEnum.OpenActionAction, tempItem.Tag)
     End Sub
-    Protected WithEvents MenuExceptions As System.Windows.Forms.ToolStripMenuItem
     ''' <summary>
     ''' Same checks as OnRunAction, but raises DrillThrough with the Action taken from the Tag.
     ''' </summary>
@@ -395,17 +392,6 @@ Partial Public Class CubePlayerTableSource
         OnPropertyChanged(PropertyEnum.DrillThrough, CObj(Act))
     End Sub
 
-    Protected WithEvents MenuPasteMember As System.Windows.Forms.ToolStripMenuItem
-    Protected WithEvents MenuReplaceDimension As System.Windows.Forms.ToolStripMenuItem
-    Protected WithEvents MenuReplaceDimensionOnly As System.Windows.Forms.ToolStripMenuItem
-    Protected WithEvents MenuPushDimensionToFilter As System.Windows.Forms.ToolStripMenuItem
-    Protected WithEvents MenuMoveToAnotherAxis As System.Windows.Forms.ToolStripMenuItem
-    Private Menu_Before_DrillDown_separator As ToolStripSeparator
-    Private Menu_Before_DrillUp_separator As ToolStripSeparator
-    Private Menu_Before_DrillExtended_separator As ToolStripSeparator
-    Private Menu_Before_DrillThrough_separator As ToolStripSeparator
-    Private Menu_Before_Filter_separator As ToolStripSeparator
-    Public bRestrictionsFirstPass As Boolean
 
 End Class
 End Namespace

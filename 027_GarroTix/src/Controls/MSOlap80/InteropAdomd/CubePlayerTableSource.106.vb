@@ -72,7 +72,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' command at the check below.
                     intOrderNumber = 0 ' intOrderNumber(0) implies that user cancelled this dialog return through Cancel button.
 
-                    Dim dlgSelectLag As New GarroTix.Controls.MSOlap80.DialogSelectLag
+                    Dim dlgSelectLag As New GarroTix.Controls.MSOlap80.InteropAdomd.DialogSelectLag
 
                     With dlgSelectLag
 

@@ -13,13 +13,6 @@ Partial Public Class CubePlayerTableSource
     Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 
 
-    ''' <summary>
-    ''' These give the grid position of the right-clicked cell. The measure and the column members
-    ''' come from this position, but the compared value comes from the cell in the menu item's Tag,
-    ''' so both must refer to the same cell.
-    ''' </summary>
-    Public Property mvarMouseCol As Integer
-    Public Property mvarMouseRow As Integer
 
 #Region "Drill Operations Fast"
     ''' <summary>

@@ -152,15 +152,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Try
 
 
-                            Dim member As Server.Member
+                            Dim member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                             ' When level.ServerType is 5, the member is built from the level alone
                             ' and only the unique name is carried over. Other server types pass
                             ' the source member to the constructor.
                             If level.ServerType = 5 Then
-                                member = New Server.Member(level)
+                                member = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member(level)
                                 member.UniqueName = CPPAMber.Member.UniqueName
                             Else
-                                member = New Server.Member(level, CPPAMber.Member)
+                                member = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member(level, CPPAMber.Member)
 
                             End If
                             member.Caption = CPPAMber.Caption
@@ -186,13 +186,13 @@ Namespace Controls.MSOlap80.InteropAdomd
                             lstClipBoard = New System.Windows.Forms.ListViewItem(CPPAMber.Caption)
                             If member.Heirarchy.IsMeasureHierarchy Then
                                 Dim extractedWITHEXPRESSION As String
-                                Dim measure As Server.Measure
+                                Dim measure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
                                 ' Any non-empty expression, including one made only of the related
                                 ' part, makes the measure calculated rather than regular.
                                 If Not String.IsNullOrEmpty(member.MemberExpression) Then
-                                    measure = New Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Server.MeasureScopeEnum.CalcMeasure)
+                                    measure = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.CalcMeasure)
                                 Else
-                                    measure = New Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Server.MeasureScopeEnum.RegularMeasure)
+                                    measure = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.RegularMeasure)
                                 End If
                                 measure.Caption = CPPAMber.Caption
                                 measure.UniqueName = CPPAMber.UniqueName
@@ -225,7 +225,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     ' replaces the measure as the item's Tag. The pasted item is
                                     ' then the template marked as a simple calculation, not the
                                     ' measure itself.
-                                    Dim mt As Server.Measure = measure.MeasureTemplate("999", "", "", "", "", "", "", extractedWITHEXPRESSION)
+                                    Dim mt As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = measure.MeasureTemplate("999", "", "", "", "", "", "", extractedWITHEXPRESSION)
                                     mt.IsSimpleCalculation = "YES"
                                     lstClipBoard.Tag = mt
                                 End If
@@ -235,8 +235,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 If String.IsNullOrEmpty(member.MemberExpression) Then
                                     lstClipBoard.Tag = member
                                 Else
-                                    Dim m As Server.CPMember = New Server.CPMember(member, True, True)
-                                    m.CPMemberOption = Server.CPMember.CPOption.TuplePureWithExpression
+                                    Dim m As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember(member, True, True)
+                                    m.CPMemberOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.TuplePureWithExpression
 
                                     m.MathCaptionByUser = CPPAMber.Caption
                                     Dim extractedWITHEXPRESSION As String = ExtractWithMemberExpression_Expression(member.UniqueName)
@@ -286,12 +286,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         If Not QueryTableResult.WithClause = "" Then cpMember.WithMembers = Me.QueryTableResult.GetQueryWithMembers
 
-                        Dim m As Server.Member
+                        Dim m As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                         If level.ServerType = 5 Then
-                            m = New Server.Member(level)
+                            m = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member(level)
                             m.UniqueName = member.UniqueName
                         Else
-                            m = New Server.Member(level, member)
+                            m = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member(level, member)
 
                         End If
                         m.Caption = member.Caption
@@ -311,11 +311,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                         lstClipBoard = New System.Windows.Forms.ListViewItem(member.Caption)
                         If m.Heirarchy.IsMeasureHierarchy Then
                             Dim extractedWITHEXPRESSION As String
-                            Dim me1 As Server.Measure
+                            Dim me1 As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
                             If Not String.IsNullOrEmpty(m.MemberExpression) Then
-                                me1 = New Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Server.MeasureScopeEnum.CalcMeasure)
+                                me1 = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.CalcMeasure)
                             Else
-                                me1 = New Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Server.MeasureScopeEnum.RegularMeasure)
+                                me1 = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(mvarCurrentCube.Measures.CPMeasureGroup, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MeasureScopeEnum.RegularMeasure)
                             End If
                             me1.Caption = member.Caption
                             me1.UniqueName = member.UniqueName
@@ -342,7 +342,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     me1.IsItTuple = True
                                 End If
                                 me1.TemplateWithMeasureBase = extractedWITHEXPRESSION
-                                Dim mt As Server.Measure = me1.MeasureTemplate("999", "", "", "", "", "", "", extractedWITHEXPRESSION)
+                                Dim mt As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = me1.MeasureTemplate("999", "", "", "", "", "", "", extractedWITHEXPRESSION)
                                 mt.IsSimpleCalculation = "YES"
                                 lstClipBoard.Tag = mt
                             End If
@@ -350,8 +350,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If String.IsNullOrEmpty(m.MemberExpression) Then
                                 lstClipBoard.Tag = m
                             Else
-                                Dim m1 As Server.CPMember = New Server.CPMember(m, True, True)
-                                m1.CPMemberOption = Server.CPMember.CPOption.TuplePureWithExpression
+                                Dim m1 As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember(m, True, True)
+                                m1.CPMemberOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.TuplePureWithExpression
 
                                 m1.MathCaptionByUser = member.Caption
                                 Dim extractedWITHEXPRESSION As String = ExtractWithMemberExpression_Expression(m.UniqueName)

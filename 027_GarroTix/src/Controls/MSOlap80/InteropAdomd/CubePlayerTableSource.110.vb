@@ -12,7 +12,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Session
 Namespace Controls.MSOlap80.InteropAdomd
 Partial Public Class CubePlayerTableSource
     Inherits CubePlayerBaseSource
-    Implements CP3.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
+    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 
 #Region "Member Variables"
 
@@ -57,15 +57,15 @@ Partial Public Class CubePlayerTableSource
         End If
         ' A new history entry replaces the old one before the MDX is built. If the handler returns
         ' at the axis check below, the previous entry is already gone.
-        Me.mvarQueryInternalBase = New CP3.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, CP3.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedNextHistory)
-        Dim oQueryTableResultToUse As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
+        Me.mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedNextHistory)
+        Dim oQueryTableResultToUse As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
         ' When sum and average rows are active and a base query was stored, the drill starts from
         ' that stored query. It holds the MDX from before AdditionalRowsAndColumnsCalculation, so
         ' the added rows are not drilled again.
         If (Me.QueryTableResult.TableOperationsList.Count > 0) AndAlso (Not String.IsNullOrEmpty(Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX"))) Then
             Dim tableOperationsBaseMDX As String
             tableOperationsBaseMDX = Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
-            oQueryTableResultToUse = New CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
+            oQueryTableResultToUse = New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
             oQueryTableResultToUse.DisplayMode = Me.QueryTableResult.DisplayMode
             oQueryTableResultToUse.TableOperationsList = Me.QueryTableResult.TableOperationsList
 
@@ -73,7 +73,7 @@ Partial Public Class CubePlayerTableSource
             ' caption. An exception here, such as a null caption or a null marker string, is
             ' swallowed. Measures copied before it stay, and the rest are dropped.
             Try
-                For Each qMeasures As CP3.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
+                For Each qMeasures As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
                     If Not (qMeasures.MeasureCaption.Contains(SUMA_STRING) OrElse qMeasures.MeasureCaption.Contains(AVG_STRING)) Then
                         oQueryTableResultToUse.QueryMeasures.Add(qMeasures)
                     End If
@@ -85,10 +85,10 @@ Partial Public Class CubePlayerTableSource
         End If
         ' A Tag of any other type matches no case and leaves sMDX empty.
         Select Case True
-            Case MenuItem_.Tag.GetType Is GetType(CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
-                Dim tmpMember_ As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
+            Case MenuItem_.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
+                Dim tmpMember_ As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
                 tmpMember_ = MenuItem_.Tag
-                sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownMemberExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
+                sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownMemberExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
                 Me.mvarQueryInternalBase.ShortName = tmpMember_.Caption
                 Me.mvarQueryInternalBase.ItemUniqueName = tmpMember_.UniqueName
                 Me.mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z00002_MENU_DD_MEMBER_PLUS & "(" & tmpMember_.Caption & ")"
@@ -98,7 +98,7 @@ Partial Public Class CubePlayerTableSource
                 ' Members on the columns and measures axis are not drilled. The method returns
                 ' without running a query.
                 If Me.GetTableAxisIndex(tmpMember_) = TableAxisIndexEnum.ColumnsAndMeasures Then Return
-                sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownMemberExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
+                sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownMemberExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
                 Me.mvarQueryInternalBase.ShortName = tmpMember_.Caption
                 Me.mvarQueryInternalBase.ItemUniqueName = tmpMember_.UniqueName
                 Me.mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z00002_MENU_DD_MEMBER_PLUS & "(" & tmpMember_.Caption & ")"
@@ -143,18 +143,18 @@ Partial Public Class CubePlayerTableSource
         End If
         ' Level drills record a LevelExtendedPrecedingHistory entry. Member drills record
         ' LevelExtendedNextHistory.
-        Me.mvarQueryInternalBase = New CP3.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, CP3.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedPrecedingHistory)
-        Dim oQueryTableResultToUse As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
+        Me.mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedPrecedingHistory)
+        Dim oQueryTableResultToUse As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
         If (Me.QueryTableResult.TableOperationsList.Count > 0) AndAlso (Not String.IsNullOrEmpty(Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX"))) Then
             Dim tableOperationsBaseMDX As String
             tableOperationsBaseMDX = Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
-            oQueryTableResultToUse = New CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
+            oQueryTableResultToUse = New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
             oQueryTableResultToUse.TableOperationsList = Me.QueryTableResult.TableOperationsList
             oQueryTableResultToUse.DisplayMode = Me.QueryTableResult.DisplayMode
             Try
                 Dim sOldMeasureSuffixes As String = Me.IQueryTableStyle.GetValue(Of String)("TableOperationsQueryMeasures")
 
-                For Each qMeasures As CP3.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
+                For Each qMeasures As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
                     If Not (qMeasures.MeasureCaption.Contains(SUMA_STRING) OrElse qMeasures.MeasureCaption.Contains(AVG_STRING)) Then
                         oQueryTableResultToUse.QueryMeasures.Add(qMeasures)
                     End If
@@ -166,14 +166,14 @@ Partial Public Class CubePlayerTableSource
             oQueryTableResultToUse = Me.QueryTableResult
         End If
         Select Case True
-            Case MenuItem.Tag.GetType Is GetType(CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
-                Dim tmpMember_ As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
+            Case MenuItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
+                Dim tmpMember_ As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
                 tmpMember_ = MenuItem.Tag
                 ' An empty string from PrepareDrillDownLevelExtendedMDX means use the query
                 ' result's own drill-down MDX instead.
                 sMDX = PrepareDrillDownLevelExtendedMDX(tmpMember_, oQueryTableResultToUse)
                 If sMDX = "" Then
-                    sMDX = Me.mvarQueryTableResult.QueryDrillDown.GetDrillDownLevelExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
+                    sMDX = Me.mvarQueryTableResult.QueryDrillDown.GetDrillDownLevelExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
                 End If
                 Me.mvarQueryInternalBase.ShortName = tmpMember_.LevelCaption
                 Me.mvarQueryInternalBase.ItemUniqueName = tmpMember_.LevelUniqueName
@@ -186,7 +186,7 @@ Partial Public Class CubePlayerTableSource
                 ' The AdomdClient member path passes no query result to the preparer.
                 sMDX = PrepareDrillDownLevelExtendedMDX(tmpMember_, Nothing)
                 If sMDX = "" Then
-                    sMDX = Me.mvarQueryTableResult.QueryDrillDown.GetDrillDownLevelExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
+                    sMDX = Me.mvarQueryTableResult.QueryDrillDown.GetDrillDownLevelExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
                 End If
 
                 ' ShortName comes from the parent level caption, and FriendlyName reuses it.
@@ -223,18 +223,18 @@ Partial Public Class CubePlayerTableSource
             If Not Me.mvarQueryInternalBase Is Nothing Then
                 Me.mvarQueryInternalBase = Nothing
             End If
-            Me.mvarQueryInternalBase = New CP3.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, CP3.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedPrecedingHistory)
-            Dim oQueryTableResultToUse As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
+            Me.mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.LevelExtendedPrecedingHistory)
+            Dim oQueryTableResultToUse As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
             If (Me.QueryTableResult.TableOperationsList.Count > 0) AndAlso (Not String.IsNullOrEmpty(Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX"))) Then
                 Dim tableOperationsBaseMDX As String
                 tableOperationsBaseMDX = Me.IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
-                oQueryTableResultToUse = New CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
+                oQueryTableResultToUse = New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(Me.QueryTableResult.SelectedCube, tableOperationsBaseMDX, Me.QueryTableResult.CPRowQueryHierarchies, Me.QueryTableResult.CPColumnQueryHierarchies, False)
                 oQueryTableResultToUse.TableOperationsList = Me.QueryTableResult.TableOperationsList
                 oQueryTableResultToUse.DisplayMode = Me.QueryTableResult.DisplayMode
                 Try
                     Dim sOldMeasureSuffixes As String = Me.IQueryTableStyle.GetValue(Of String)("TableOperationsQueryMeasures")
 
-                    For Each qMeasures As CP3.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
+                    For Each qMeasures As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.QueryTableResult.QueryMeasures
                         If Not (qMeasures.MeasureCaption.Contains(SUMA_STRING) OrElse qMeasures.MeasureCaption.Contains(AVG_STRING)) Then
                             oQueryTableResultToUse.QueryMeasures.Add(qMeasures)
                         End If
@@ -246,12 +246,12 @@ Partial Public Class CubePlayerTableSource
                 oQueryTableResultToUse = Me.QueryTableResult
             End If
             Select Case True
-                Case MenuItem.Tag.GetType Is GetType(CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
-                    Dim tmpMember_ As CP3.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
+                Case MenuItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember)
+                    Dim tmpMember_ As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserMember
                     tmpMember_ = MenuItem.Tag
                     sMDX = PrepareDrillDownLevelExtendedMDX(tmpMember_, oQueryTableResultToUse)
                     If sMDX = "" Then
-                        sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownLevelExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
+                        sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownLevelExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_))
                     End If
                     Me.mvarQueryInternalBase.ShortName = tmpMember_.LevelCaption
                     Me.mvarQueryInternalBase.ItemUniqueName = tmpMember_.LevelUniqueName
@@ -264,7 +264,7 @@ Partial Public Class CubePlayerTableSource
                     ' Unlike the parser-member case, this uses the new-engine preparer.
                     sMDX = PrepareDrillDownLevelExtendedMDX_NewMDXengine(tmpMember_, oQueryTableResultToUse)
                     If sMDX = "" Then
-                        sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownLevelExtendedMDX(New CP3.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
+                        sMDX = oQueryTableResultToUse.QueryDrillDown.GetDrillDownLevelExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(tmpMember_, Me.mvarCurrentCube.GetParentLevel(tmpMember_), Me.GetTableAxisIndex(tmpMember_)))
                     End If
                     Me.mvarQueryInternalBase.ShortName = Me.mvarCurrentCube.GetParentLevelCaption(tmpMember_)
                     Me.mvarQueryInternalBase.ItemUniqueName = tmpMember_.LevelName
@@ -350,7 +350,7 @@ Partial Public Class CubePlayerTableSource
         ' Any exception stops the remaining measures and skips MG_Check_If_Defaults_Set_On_1. It
         ' is swallowed, so the caller sees no error.
         Try
-            For Each MeasureItem As CP3.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.mvarQueryTableResult.QueryMeasures
+            For Each MeasureItem As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.mvarQueryTableResult.QueryMeasures
                 ' The first pass makes sure every measure has a style, seeding new ones from
                 ' DataStyle when that style exists.
                 If Me.GridQueryControl.Styles(MeasureItem.MeasureCaption & "_MeasureStyle") Is Nothing Then
@@ -373,7 +373,7 @@ Partial Public Class CubePlayerTableSource
             Dim newMeasureStyle_ As C1.Win.C1FlexGrid.CellStyle
             ' The second pass applies each non-empty style string. When parsing fails, the style
             ' is reset from DataStyle. An empty string leaves the style as it is.
-            For Each MeasureItem As CP3.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.mvarQueryTableResult.QueryMeasures
+            For Each MeasureItem As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In Me.mvarQueryTableResult.QueryMeasures
                 newMeasureStyle_ = Nothing
                 If Me.GridQueryControl.Styles(MeasureItem.MeasureCaption & "_MeasureStyle") Is Nothing Then
                     newMeasureStyle_ = Me.GridQueryResults.Styles.Add(MeasureItem.MeasureCaption & "_MeasureStyle")

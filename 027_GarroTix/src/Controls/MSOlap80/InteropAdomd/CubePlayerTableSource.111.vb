@@ -163,7 +163,7 @@ Partial Public Class CubePlayerTableSource
 
             ' The history entry is replaced before ExecuteInternalQuery runs, so this entry is the
             ' one in place during execution.
-            mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Enumerate)
+            mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Enumerate)
             mvarQueryInternalBase.ShortName = "Enumerate"
             mvarQueryInternalBase.ItemUniqueName = "Enumerate"
             ' The friendly name is the localized label followed by "()".
@@ -302,7 +302,7 @@ Partial Public Class CubePlayerTableSource
 
             End If
 
-            mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Enumerate)
+            mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Enumerate)
             mvarQueryInternalBase.ShortName = "Enumerate"
             mvarQueryInternalBase.ItemUniqueName = "Enumerate"
             mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0032_MENU_ENUMERATE_COL & "()"
@@ -438,7 +438,7 @@ Partial Public Class CubePlayerTableSource
 
             End If
 
-            mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Enumerate)
+            mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Enumerate)
             mvarQueryInternalBase.ShortName = "Enumerate"
             mvarQueryInternalBase.ItemUniqueName = "Enumerate"
             ' Both labels are joined by " & ", giving "<row label> & <column label>" with no
@@ -663,7 +663,7 @@ Partial Public Class CubePlayerTableSource
 
         End If
 
-        mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.ClearSumAndAverage)
+        mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.ClearSumAndAverage)
         ' The fixed text contains none of "[Measures]", ".", "[" or "]", so these replacements
         ' leave it unchanged. ShortName ends as "Clear Sum and Avg", and FriendlyName reads
         ' "<label>(Clear Sum and Avg)".

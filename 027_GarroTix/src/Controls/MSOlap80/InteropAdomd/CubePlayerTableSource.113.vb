@@ -23,18 +23,11 @@ Partial Public Class CubePlayerTableSource
 
 #Region "Public IQueryTableStyle Implementation"
 
-    Private WithEvents mvarCPAsynQuery As CPAsynQuery
-    Protected mvarIQueryTableStyle As IQueryTableStyle
 
 #End Region
 
 #Region "Merenje vremena"
 
-    Private bFirstPassAutoSizeGrid As Boolean
-    ''' <summary>
-    ''' When True, rows are not auto-sized in mini graph mode.
-    ''' </summary>
-    Private bAutosizeRowForceSkip As Boolean 'iskopiran ishod od remotepart (fieldchooser)
 
 #End Region
 
@@ -42,14 +35,8 @@ Partial Public Class CubePlayerTableSource
 
 #Region "Private variables"
 
-    Private bIsNonFormatedValue As Boolean
-    Private bIsFormatShortNoZeros As Boolean ' ovie dva se setiraat vo setsource, toa mora se setira prvo , na templatot
-    Private bIsFormatShort As Boolean
-    Private bIsCPNonFormatedValue As Boolean ' ova go setirav jaz vo fieldchuserozer 
 
-    Private mvarIsDisplayAvailable As Boolean 'Defines wheter the cellset contains the data and it is displayable.
 
-    Private bIsMemberPropertyInToolTipAlways As Boolean
     
 #End Region
 
@@ -126,15 +113,15 @@ Partial Public Class CubePlayerTableSource
             'Here Try to load Cellset from IQueryMdxResults
             If Not mvarIQueryTableStyle.QueryDocument Is Nothing Then
                 Try
-                    Dim ResultsNode As Xml.XmlNode = mvarIQueryTableStyle.QueryDocument.SelectSingleNode("//CPR/Result")
+                    Dim ResultsNode As System.Xml.XmlNode = mvarIQueryTableStyle.QueryDocument.SelectSingleNode("//CPR/Result")
                     If Not (ResultsNode Is Nothing) Then
                         Dim MyStream As New IO.MemoryStream(System.Convert.FromBase64String(CStr(ResultsNode.ChildNodes(0).Value)))
-                        Dim xmlDoc As New Xml.XmlDocument
+                        Dim xmlDoc As New System.Xml.XmlDocument
                         ' With no resolver, external entities and DTDs named in the saved XML are
                         ' not fetched.
                         xmlDoc.XmlResolver = Nothing
                         xmlDoc.Load(MyStream)
-                        Dim xmlRd As New Xml.XmlNodeReader(xmlDoc)
+                        Dim xmlRd As New System.Xml.XmlNodeReader(xmlDoc)
                         CPAsynQuery.Cellset = Microsoft.AnalysisServices.AdomdClient.CellSet.LoadXml(CType(xmlRd, System.Xml.XmlReader))
                     End If
                 Catch ExLoadFromStream As Exception
@@ -263,10 +250,6 @@ Partial Public Class CubePlayerTableSource
         End Get
     End Property
 
-    ''' <summary>
-    ''' Set from the owning editor or dashboard panel after each displayed result.
-    ''' </summary>
-    Public Ak As String
 
     Public Property IsAk() As String
         Get
@@ -277,7 +260,6 @@ Partial Public Class CubePlayerTableSource
         End Set
     End Property
 
-    Private bIsSubTotalsAtTop As Boolean
     Public Property IsSubTotalsAtTop() As Boolean
         Get
             Return bIsSubTotalsAtTop
@@ -524,7 +506,6 @@ Partial Public Class CubePlayerTableSource
 
 #Region "Public IQueryTableStyle Implementation"
 
-    Private bDoIHaveSubTGrouping As Boolean
     Private Property DoIHaveSubTGrouping() As Boolean
         Get
             Return bDoIHaveSubTGrouping
@@ -534,7 +515,6 @@ Partial Public Class CubePlayerTableSource
         End Set
     End Property
 
-    Private iSubTGroupingColumn As Integer
     Private Property SubTGroupingColumn() As Integer
         Get
             Return iSubTGroupingColumn
@@ -544,7 +524,6 @@ Partial Public Class CubePlayerTableSource
         End Set
     End Property
 
-    Private bDoIHaveSubTColumnsType As Boolean
     Private Property DoIHaveSubtotalsColumnsType() As Boolean
         Get
             Return bDoIHaveSubTColumnsType
@@ -554,7 +533,6 @@ Partial Public Class CubePlayerTableSource
         End Set
     End Property
 
-    Private iSubTColumnsTypeNumber As Integer
     Private Property SubTColumnsTypeNumber() As Integer
         Get
             Return iSubTColumnsTypeNumber

@@ -23,7 +23,6 @@ Partial Public Class CubePlayerTableSource
 
 #Region " Variables for internal Use "
 
-    Public WithEvents CPAsynQuery As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPAsynQuery
 
 #End Region
 

@@ -35,7 +35,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             If ObjectMenu.Tag Is Nothing Then Return
             Dim Heirarchy As Heirarchy = Nothing
             Dim QueryTableParserMember As QueryTableParserMember = Nothing
-            Dim Member As Member = Nothing
+            Dim Member As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
             Dim TypeMember As Boolean = True
             ' Select Case True runs the first branch whose test holds. The type tests are exact,
             ' so a subclass of either tag type matches neither, Heirarchy stays Nothing and the
@@ -45,8 +45,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     QueryTableParserMember = CType(ObjectMenu.Tag, QueryTableParserMember)
                     Dim myLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = QueryTableParserMember.Level
                     Heirarchy = myLevel.Heirarchy
-                Case ObjectMenu.Tag.GetType Is GetType(Member)
-                    Member = CType(ObjectMenu.Tag, Member)
+                Case ObjectMenu.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Member = CType(ObjectMenu.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     ' A member whose level the cube cannot find gives no hierarchy to replace.
                     Dim myLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = mvarCurrentCube.GetParentLevel(Member)
                     If myLevel Is Nothing Then Return
@@ -74,7 +74,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Try
                     If Not QueryTableResult.CellSet.FilterAxis Is Nothing Then
                         For Each Position As Position In QueryTableResult.CellSet.FilterAxis.Positions
-                            For Each SlicerMember As Member In Position.Members
+                            For Each SlicerMember As Microsoft.AnalysisServices.AdomdClient.Member In Position.Members
                                 Level = Nothing
                                 Level = mvarCurrentCube.LevelFromUniqueName(SlicerMember.LevelName)
                                 If Not Level Is Nothing Then

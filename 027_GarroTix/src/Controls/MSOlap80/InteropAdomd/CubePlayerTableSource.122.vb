@@ -174,7 +174,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' Floor(120 * 30 / 90) = 40 pixels. A zero maximum makes the quotient
                     ' non-finite, the Integer conversion throws, and the empty Catch leaves the
                     ' cell undrawn.
-                    rcMyRect.Width = Math.Floor(GridQueryControl.Cols(e.Col).WidthDisplay * dValue / ddMaxValue)
+                    rcMyRect.Width = System.Math.Floor(GridQueryControl.Cols(e.Col).WidthDisplay * dValue / ddMaxValue)
 
                     ' Drawing happens in three layers: background and border first, then the bar,
                     ' then the content at the end. This keeps the text on top of the bar.

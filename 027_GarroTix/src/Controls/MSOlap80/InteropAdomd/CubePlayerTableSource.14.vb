@@ -370,7 +370,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' Strings.Left with the dot's index keeps exactly the characters before the dot.
                 ' In "[Product].[All]" the dot is at index 9, which gives the 9 characters of
                 ' "[Product]".
-                mvarResult = Strings.Left(mvarResult, mvarPosition)
+                mvarResult = Microsoft.VisualBasic.Strings.Left(mvarResult, mvarPosition)
             Else
                 mvarResult = MyUniqueName
             End If

@@ -244,7 +244,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim vGridQueryControl As C1.Win.C1FlexGrid.C1FlexGrid = Nothing
             Dim vEntered As Integer = 0
 
-            Dim vHeirarchy As Server.Heirarchy
+            Dim vHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
             Dim vColumnName As String = ""
 
             If vColumn >= QueryTableResult.FixedColumnCount Then
@@ -310,7 +310,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim vGridQueryControl As C1.Win.C1FlexGrid.C1FlexGrid = Nothing
             Dim vEntered As Integer = 0
 
-            Dim vHeirarchy As Server.Heirarchy
+            Dim vHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
             Dim vColumnName As String = ""
 
             ' With mini-graphs active, resizing a row in the fixed area sets one height for all
@@ -485,16 +485,16 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Exit Sub
             End If
 
-            Dim vHeirarchy As Server.Heirarchy = Nothing
-            Dim vDimension As Server.Dimension
+            Dim vHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
+            Dim vDimension As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension
 
             Select Case True
                 ' Matches the exact runtime type with Is. A Dimension uses its first hierarchy,
                 ' and any other Tag type adds no levels.
-                Case ParentNode.Tag.GetType Is GetType(Server.Dimension)
+                Case ParentNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)
                     vDimension = ParentNode.Tag
                     vHeirarchy = vDimension.Heirarchies(0)
-                Case ParentNode.Tag.GetType Is GetType(Server.Heirarchy)
+                Case ParentNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy)
                     vHeirarchy = ParentNode.Tag
             End Select
 
@@ -506,7 +506,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Exit Sub
             End If
 
-            For Each vUserLevel As Server.Level In vHeirarchy.Levels
+            For Each vUserLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level In vHeirarchy.Levels
 
                 Dim vIcon As OlapIcons16
 

@@ -22,6 +22,10 @@ Partial Public Class CubePlayerTableSource
     Private bIsItDAmode As Boolean = False
     Private bIsItDashboard As Boolean = False
     
+    ''' <summary>
+    ''' Caption substrings that mark the sum and average measures. Measures whose caption contains
+    ''' either one are left out when the query is rebuilt from the stored base MDX.
+    ''' </summary>
     Public SUMA_STRING As String = "Σ(x)"
     Public AVG_STRING As String = "Avg(x)"
 
@@ -263,6 +267,9 @@ NEXT_ITEM:
     Private withMemberCollection As New GarroTix.Strings.CPStrings
     Private MDX_Document As New GarroTix.CP3.Expressions.MDXDocumentExpression
     Private bFirstPassAutoSizeGrid As Boolean = False
+    ''' <summary>
+    ''' When True, rows are not auto-sized in mini graph mode.
+    ''' </summary>
     Private bAutosizeRowForceSkip As Boolean = False
     Private bAutosizeColForceSkip As Boolean = False
     Private iAutoSizeColTreshold As Integer = 150
@@ -272,6 +279,10 @@ NEXT_ITEM:
     Private isDesignerPivot As Boolean = False
     Private isDesignerMixed As Boolean = False
     Private TableOperation_Separator As String = "||\\€€\\||"
+    ''' <summary>
+    ''' Only when this is True are the extra sum and average rows added back to the new query and
+    ''' the base MDX stored again.
+    ''' </summary>
     Public TestingMod_SumAndAverage As Boolean = True
 
 #Region "Merge Rows Filling"
@@ -473,6 +484,9 @@ NEXT_ITEM:
 
     Private bIsCPNonFormatedValue As Boolean = False
     Private bIsMemberPropertyInToolTipAlways As Boolean = False
+    ''' <summary>
+    ''' Set from the owning editor or dashboard panel after each displayed result.
+    ''' </summary>
     Public Ak As String = ""
 #End Region
 

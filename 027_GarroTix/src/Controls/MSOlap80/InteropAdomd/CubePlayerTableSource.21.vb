@@ -292,7 +292,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Next
                     If myLine <> "" Then
                         ' Drops the trailing "|" so no empty line follows the last caption.
-                        myLine = Strings.Left(myLine, myLine.Length - 1)
+                        myLine = Microsoft.VisualBasic.Strings.Left(myLine, myLine.Length - 1)
                         myLine = My.Resources.CubePlayerLocalization.Z00003_ROWS & ":" & "|" & myLine
                         ' Each caption goes on its own line, indented by 12 spaces under the
                         ' localized header. Row captions A and B give the header, then A, then B,
@@ -301,7 +301,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         MyTooltip = MyTooltip & myLine & vbNewLine
                     End If
                     If actualMember <> "" Then
-                        actualMember = Strings.Left(actualMember, actualMember.Length - 1)
+                        actualMember = Microsoft.VisualBasic.Strings.Left(actualMember, actualMember.Length - 1)
                         actualMember = My.Resources.CubePlayerLocalization.Z00003_COLUMNS & ":" & "|" & actualMember
                         actualMember = Replace(actualMember, "|", vbNewLine & "            ")
                         MyTooltip = MyTooltip & actualMember & vbNewLine

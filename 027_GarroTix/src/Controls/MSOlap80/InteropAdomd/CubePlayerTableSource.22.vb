@@ -52,7 +52,7 @@ Partial Public Class CubePlayerTableSource
                     ' Descriptions over 500 characters are cut to the first 500 followed by "...".
                     ' Hierarchy descriptions below follow the same rule.
                     If MyLevel.Description.Length > 500 Then
-                        mStr = mStr & MyLevel.Description.Substring(0, Math.Min(500, MyLevel.Description.Length)) & "..."
+                        mStr = mStr & MyLevel.Description.Substring(0, System.Math.Min(500, MyLevel.Description.Length)) & "..."
                     Else
                         mStr = mStr & MyLevel.Description
                     End If
@@ -187,7 +187,7 @@ Partial Public Class CubePlayerTableSource
                     If MyLevel.Heirarchy.Description <> "" Then
                         mStr = mStr & "-----------------" & vbCrLf
                         If MyLevel.Heirarchy.Description.Length > 500 Then
-                            mStr = mStr & MyLevel.Heirarchy.Description.Substring(0, Math.Min(500, MyLevel.Heirarchy.Description.Length)) & "..."
+                            mStr = mStr & MyLevel.Heirarchy.Description.Substring(0, System.Math.Min(500, MyLevel.Heirarchy.Description.Length)) & "..."
                         Else
                             mStr = mStr & MyLevel.Heirarchy.Description
                         End If
@@ -200,7 +200,7 @@ Partial Public Class CubePlayerTableSource
                         mStr = mStr & vbCrLf
                         mStr = mStr & "-----------------" & vbCrLf
                         If MyLevel.Heirarchy.Description.Length > 500 Then
-                            mStr = mStr & MyLevel.Heirarchy.Description.Substring(0, Math.Min(500, MyLevel.Heirarchy.Description.Length)) & "..."
+                            mStr = mStr & MyLevel.Heirarchy.Description.Substring(0, System.Math.Min(500, MyLevel.Heirarchy.Description.Length)) & "..."
                         Else
                             mStr = mStr & MyLevel.Heirarchy.Description
                         End If

@@ -13,23 +13,6 @@ Namespace Controls.MSOlap80.InteropAdomd
         Inherits CubePlayerBaseSource
         Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 
-        Public MiniGraph As GarroTix.MiniGraph.MiniGraphEngine
-        ''' <summary>
-        ''' Per-cell chart configs keyed "Row;ColName", each value being the config string returned
-        ''' by the dialog.
-        ''' </summary>
-        Public RenderAdditionalCfg As Dictionary(Of String, String)
-        ''' <summary>
-        ''' Maps the header-less "Row;ColName" key to the matching RenderAdditionalCfg key. It is
-        ''' written in step with that dictionary.
-        ''' </summary>
-        Public RenderAdditionalCfgCompensation As Dictionary(Of String, String)
-        ''' <summary>
-        ''' Together with mvarMouseRow, this is the cell the handlers below treat as the one the
-        ''' menu was opened on.
-        ''' </summary>
-        Public mvarMouseCol As Integer
-        Public mvarMouseRow As Integer
 
         ''' <summary>
         ''' Serializes the renderer's options as "name=value;" pairs, for example

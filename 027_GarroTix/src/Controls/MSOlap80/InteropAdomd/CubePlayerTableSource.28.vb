@@ -63,7 +63,7 @@ Partial Public Class CubePlayerTableSource
                 ' The stored clause is trimmed and compared case-insensitively, so "  non empty
                 ' {...}" also matches. In a mixed table axis 0 is the stored clause as it is, so
                 ' NON EMPTY is not added again.
-                If Strings.Left(Strings.Trim(QueryTableResult.QueryAxisObjects(0).AxisClause), Strings.Len("NON EMPTY")).ToUpper.Equals("NON EMPTY") = True Then
+                If Microsoft.VisualBasic.Strings.Left(Microsoft.VisualBasic.Strings.Trim(QueryTableResult.QueryAxisObjects(0).AxisClause), Microsoft.VisualBasic.Strings.Len("NON EMPTY")).ToUpper.Equals("NON EMPTY") = True Then
                     ' 03 - MDX OPTIMIZATION
                     QueryMdxCommand &= "NON EMPTY|"
                 Else
@@ -81,7 +81,7 @@ Partial Public Class CubePlayerTableSource
                 QueryMdxCommand &= ",|"
                 ' 03 - MDX OPTIMIZATION
                 If QueryTableResult.QueryAxisObjects.Count > 1 Then
-                    If Strings.Left(Strings.Trim(QueryTableResult.QueryAxisObjects(1).AxisClause), Strings.Len("NON EMPTY")).ToUpper.Equals("NON EMPTY") = True Then
+                    If Microsoft.VisualBasic.Strings.Left(Microsoft.VisualBasic.Strings.Trim(QueryTableResult.QueryAxisObjects(1).AxisClause), Microsoft.VisualBasic.Strings.Len("NON EMPTY")).ToUpper.Equals("NON EMPTY") = True Then
                         ' 03 - MDX OPTIMIZATION
                         QueryMdxCommand &= "NON EMPTY|"
                     Else

@@ -100,8 +100,8 @@ Partial Public Class CubePlayerTableSource
                         For i = 0 To Me.GridQueryControl.Rows.Fixed
                             obj = Me.GridQueryControl.GetUserData(i, Me.GridQueryControl.Cols.Count - 1 - Me.QueryTableResult.SumColumnCount)
                             Dim sUniqueName As String = Nothing
-                            If TypeOf obj Is Member Then
-                                sUniqueName = CType(obj, Member).UniqueName
+                            If TypeOf obj Is Microsoft.AnalysisServices.AdomdClient.Member Then
+                                sUniqueName = CType(obj, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName
                             ElseIf TypeOf obj Is QueryTableParserLevel Then
                                 sUniqueName = CType(obj, QueryTableParserLevel).UniqueName
                             ElseIf TypeOf obj Is QueryTableParserMember Then
@@ -117,9 +117,9 @@ Partial Public Class CubePlayerTableSource
 
                                     For jj As Integer = Me.FixedColumnCount To lastDataCol
                                         obj = Me.GridQueryControl.GetUserData(Me.MeasuresRow, jj)
-                                        If TypeOf obj Is Member Then
-                                            If CType(obj, Member).UniqueName.ToLower.StartsWith(Me.measuresHUn.ToLower & ".[") Then
-                                                CurrntIterationMeasureUn = CType(obj, Member).UniqueName
+                                        If TypeOf obj Is Microsoft.AnalysisServices.AdomdClient.Member Then
+                                            If CType(obj, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName.ToLower.StartsWith(Me.measuresHUn.ToLower & ".[") Then
+                                                CurrntIterationMeasureUn = CType(obj, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName
                                                 Dim CurrntIterationMeasureColumn As String = Me.GridQueryControl.Cols(jj).Name
                                                 If Not Me.MeasureMap.ContainsKey(CurrntIterationMeasureUn) Then
                                                     Me.MeasureMap.Add(CurrntIterationMeasureUn, New Generic.List(Of String))
@@ -157,7 +157,7 @@ Partial Public Class CubePlayerTableSource
                                     Me.MeasureMap.Add(CurrntIterationMeasureUn, New Generic.List(Of String))
                                 End If
 
-                                CType(Me.GridQueryControl.Rows(jj), RowCol).UserData = CurrntIterationMeasureUn
+                                CType(Me.GridQueryControl.Rows(jj), C1.Win.C1FlexGrid.RowCol).UserData = CurrntIterationMeasureUn
                                 Me.MeasureMap(CurrntIterationMeasureUn).Add(jj.ToString)
                             End If
                         Next
@@ -180,7 +180,7 @@ Partial Public Class CubePlayerTableSource
                                     Me.MeasureMap.Add(CurrntIterationMeasureUn, New Generic.List(Of String))
                                 End If
 
-                                CType(Me.GridQueryControl.Rows(ii), RowCol).UserData = CurrntIterationMeasureUn
+                                CType(Me.GridQueryControl.Rows(ii), C1.Win.C1FlexGrid.RowCol).UserData = CurrntIterationMeasureUn
                                 Me.MeasureMap(CurrntIterationMeasureUn).Add(ii.ToString)
                             End If
                         Next
@@ -419,8 +419,8 @@ Partial Public Class CubePlayerTableSource
     Private Function MiniGraph_SafeGetUserData_MemberUniqueName(ByVal row As Integer, ByVal col As Integer) As String
         Dim o As Object = GridQueryControl.GetUserData(row, col)
         Dim un As String = String.Empty
-        If TypeOf o Is Member Then
-            un = CType(o, Member).UniqueName
+        If TypeOf o Is Microsoft.AnalysisServices.AdomdClient.Member Then
+            un = CType(o, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName
         End If
         Return un
     End Function

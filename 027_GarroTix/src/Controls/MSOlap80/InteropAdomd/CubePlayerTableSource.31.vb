@@ -358,9 +358,9 @@ AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOper
 
                     ' Axes other than Rows and Cols leave sAxis empty.
                     Select Case tpM.TableAxisIndex
-                        Case Server.Axis.Rows
+                        Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Rows
                             sAxis = "Row"
-                        Case Server.Axis.Cols
+                        Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Cols
                             sAxis = "Col"
 
                     End Select
@@ -389,9 +389,9 @@ AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOper
                             tpM = CType(menuX.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                             sUniqueName = tpM.UniqueName
                             Select Case Me.GetTableAxisIndex(tpM)
-                                Case Server.Axis.Rows
+                                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Rows
                                     sAxis = "Row"
-                                Case Server.Axis.Cols
+                                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Cols
                                     sAxis = "Col"
 
                             End Select
@@ -424,9 +424,9 @@ AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOper
                         sUniqueName = tpM.UniqueName
 
                         Select Case tpM.TableAxisIndex
-                            Case Server.Axis.Rows
+                            Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Rows
                                 sAxis = "Row"
-                            Case Server.Axis.Cols
+                            Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Cols
                                 sAxis = "Col"
 
                         End Select
@@ -452,9 +452,9 @@ AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOper
                                 tpM = CType(menuX.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                                 sUniqueName = tpM.UniqueName
                                 Select Case Me.GetTableAxisIndex(tpM)
-                                    Case Server.Axis.Rows
+                                    Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Rows
                                         sAxis = "Row"
-                                    Case Server.Axis.Cols
+                                    Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Axis.Cols
                                         sAxis = "Col"
 
                                 End Select

@@ -18,9 +18,7 @@ Partial Public Class CubePlayerTableSource
 
 #Region " PROPERTIES "
 
-    Public Property TableOperationsBaseMDX As String
 
-    Public Property TableOperationsList As List(Of String)
 #End Region ' PROPERTIES
 
     Protected Overloads Overrides Sub DrillDownLevelMoreOptions(ByVal sender As Object, ByVal e As System.EventArgs)

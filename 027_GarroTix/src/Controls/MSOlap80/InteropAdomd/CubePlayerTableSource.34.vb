@@ -178,7 +178,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mDrillMember.ImageList16Olap = ImageList16Olap
                     mDrillMember.SetButtonIcons()
 
-                    For Each mTPM As Member In mTPMs
+                    For Each mTPM As Microsoft.AnalysisServices.AdomdClient.Member In mTPMs
                         If mTPM.ChildCount > 0 Then
                             mListViewItem = New ListViewItem
                             mListViewItem.Text = mTPM.Caption
@@ -194,7 +194,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Dim mQR As QueryTableResult = Nothing
                         For Each mListViewItem In mDrillMember.ListViewControl.Items
                             If mListViewItem.Checked Then
-                                Dim mTPMBR As Member = mListViewItem.Tag
+                                Dim mTPMBR As Microsoft.AnalysisServices.AdomdClient.Member = mListViewItem.Tag
                                 If mQR Is Nothing Then
                                     mMDX = mQueryTable.QueryDrillDown.GetDrillDownMemberMDX(New TableMember(mTPMBR, _
                                         mvarCurrentCube.GetParentLevel(mTPMBR), GetTableAxisIndex(mTPMBR)))
@@ -336,7 +336,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Dim mTPMs As QueryAdomdCellMembers = mTSM1.Tag
                     ' ADOMD members need their parent level and table axis index looked up to
                     ' build a TableMember.
-                    For Each mTPM As [Member] In mTPMs
+                    For Each mTPM As Microsoft.AnalysisServices.AdomdClient.Member In mTPMs
                         If mTPM.ChildCount > 0 Then
                             If mQR Is Nothing Then
                                 mMDX = _

@@ -119,8 +119,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           ' "(Europe)". The Member branch adds a space before ")".
           mvarQueryInternalBase.FriendlyName = "DD " & strTextSET & My.Resources.CubePlayerLocalization.Z0007_SET & "(" & qtpm.Caption & ")"
 
-        ElseIf blnIsMember = (mnuThisOne.Tag.GetType Is GetType(Member)) Then
-          Dim mem As Member = DirectCast(mnuThisOne.Tag, Member)
+        ElseIf blnIsMember = (mnuThisOne.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)) Then
+          Dim mem As Microsoft.AnalysisServices.AdomdClient.Member = DirectCast(mnuThisOne.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
           ' Members on no known axis end the call, but the history entry has already been replaced
           ' by then.
           If GetTableAxisIndex(mem) = TableAxisIndexEnum.Unknown Then
@@ -223,8 +223,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         mvarQueryInternalBase.ShortName = qtpm.Caption
         mvarQueryInternalBase.ItemUniqueName = qtpm.UniqueName
         mvarQueryInternalBase.FriendlyName = "DD (+) " & My.Resources.CubePlayerLocalization.Z0007_SET & " " & My.Resources.CubePlayerLocalization.EXTENDED & "(" & qtpm.Caption & " )"
-      ElseIf blnIsMember = (mnuThisOne.Tag.GetType Is GetType(Member)) Then
-        Dim mem As Member = DirectCast(mnuThisOne.Tag, Member)
+      ElseIf blnIsMember = (mnuThisOne.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)) Then
+        Dim mem As Microsoft.AnalysisServices.AdomdClient.Member = DirectCast(mnuThisOne.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
         ' An unknown axis ends the call after a new history entry was already created.
         If GetTableAxisIndex(mem) = TableAxisIndexEnum.Unknown Then
           Exit Sub

@@ -76,9 +76,9 @@ Partial Public Class CubePlayerTableSource
 
                     ' A plain Member carries no axis or level object. The axis comes from
                     ' GetTableAxisIndex and the level is resolved through the current cube.
-                    Case tmi.Tag.GetType Is GetType(Member)
+                    Case tmi.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
 
-                        Dim mbr As Member = tmi.Tag
+                        Dim mbr As Microsoft.AnalysisServices.AdomdClient.Member = tmi.Tag
                         previousName = mbr.UniqueName
                         If Not Me.mvarQueryInternalBase Is Nothing Then Me.mvarQueryInternalBase = Nothing
                         currentLevel = Nothing
@@ -171,8 +171,8 @@ Partial Public Class CubePlayerTableSource
                                 querygraphcommand = "Col"
                         End Select
 
-                    Case tmi.Tag.GetType Is GetType(Member)
-                        Dim mbr As Member = tmi.Tag
+                    Case tmi.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                        Dim mbr As Microsoft.AnalysisServices.AdomdClient.Member = tmi.Tag
                         previousName = mbr.UniqueName
                         If Not Me.mvarQueryInternalBase Is Nothing Then Me.mvarQueryInternalBase = Nothing
                         ' The history entry is created before the level lookup. If the lookup

@@ -8,7 +8,7 @@ Imports GarroTix.Connectors.MSOlap.AdomdInterop
 
 Namespace Controls.MSOlap80.InteropAdomd
 Partial Public Class CubePlayerTableSource
-    Inherits GarroTix.Connectors.MSOlap80.AdomdInterop.CubePlayerBaseSource
+    Inherits GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerBaseSource
     Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 
 #Region "Average Operation"

@@ -438,7 +438,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' A tai of -1 means no axis could be determined for the clicked member.
             If tai = CType(-1, TableAxisIndexEnum) Then Exit Sub
 
-            Dim currHeirarchy As Server.Heirarchy = mvarCurrentCube.HeirarchyFromUniqueName(memberHeirarchy)
+            Dim currHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = mvarCurrentCube.HeirarchyFromUniqueName(memberHeirarchy)
             If currHeirarchy Is Nothing Then Exit Sub
 
             Dim frm As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogIsolateDimensionMembers(currHeirarchy, False)

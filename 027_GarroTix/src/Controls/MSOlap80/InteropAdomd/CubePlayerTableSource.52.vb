@@ -44,8 +44,8 @@ Namespace Controls.MSOlap80.InteropAdomd
       Dim lcIntHowMany As Integer = 0
       Dim lcDblHowMany2 As Double = 0
 
-      Dim lcExpressionOperator As Server.CPIsolateAnalysisMember.ExpressionOperatorEnum = Server.CPIsolateAnalysisMember.ExpressionOperatorEnum.GreaterOrEqualThan
-      Dim lcExpressionOperator2 As Server.CPIsolateAnalysisMember.ExpressionOperatorEnum = Server.CPIsolateAnalysisMember.ExpressionOperatorEnum.GreaterOrEqualThan
+      Dim lcExpressionOperator As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum.GreaterOrEqualThan
+      Dim lcExpressionOperator2 As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum.GreaterOrEqualThan
 
       Dim lcIsSummaryOnly As Boolean = False
       Dim lcIsCheckNonNullsOnly As Boolean = True

@@ -368,7 +368,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 			Dim PositionEnumerator As PositionCollection.Enumerator
 			Dim MembersEnumerator As MemberCollection.Enumerator
 			Dim tempPosition As Position
-			Dim tempMember As Member
+			Dim tempMember As Microsoft.AnalysisServices.AdomdClient.Member
 			Dim tempLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
 			Dim tempDefaultMember As String
 			Dim assigned As Boolean

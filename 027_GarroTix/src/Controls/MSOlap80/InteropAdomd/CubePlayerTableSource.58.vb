@@ -179,7 +179,7 @@ Partial Public Class CubePlayerTableSource
                                             ' column axis, MDX stays empty and the generic filter
                                             ' is used.
                                             If Not QueryTableResult.CPColumnQueryHierarchies.Item(mvarCurrentCube.GetParentHeirarchyUniqueName(MyMember)) Is Nothing Then
-                                                For Each EachHeirarchy As Server.Heirarchy In QueryTableResult.CPColumnQueryHierarchies
+                                                For Each EachHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QueryTableResult.CPColumnQueryHierarchies
                                                     If EachHeirarchy.UniqueName.Equals(mvarCurrentCube.GetParentHeirarchyUniqueName(MyMember)) = False Then
                                                         MyColumnHeirarchies.Add(EachHeirarchy.UniqueName)
                                                     End If
@@ -194,7 +194,7 @@ Partial Public Class CubePlayerTableSource
                                     If Not QueryTableResult.CPRowQueryHierarchies Is Nothing Then
                                         If QueryTableResult.CPRowQueryHierarchies.Count > 0 Then
                                             Dim MyRowHeirarchies As New CPStrings
-                                            For Each EachHeirarchy As Server.Heirarchy In QueryTableResult.CPRowQueryHierarchies
+                                            For Each EachHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QueryTableResult.CPRowQueryHierarchies
                                                 MyRowHeirarchies.Add(EachHeirarchy.UniqueName)
                                             Next
 
@@ -299,7 +299,7 @@ Partial Public Class CubePlayerTableSource
     ''' This opens the dimension dialog with MyLevel preselected. It then either hands the filter to
     ''' the designer or builds and runs the MDX itself.
     ''' </summary>
-    Private Sub OnAddFilter_CLipboardExternal(ByRef MyLevel As Server.Level, ByRef mm As Server.Member)
+    Private Sub OnAddFilter_CLipboardExternal(ByRef MyLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level, ByRef mm As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
         Dim MyTableAxisIndex As TableAxisIndexEnum
         Dim MDX As String = ""
         Dim DialogMdx As String = ""
@@ -314,7 +314,7 @@ Partial Public Class CubePlayerTableSource
         Dim ColumnDimensions As QueryStrings = Nothing
         Dim RowDimensions As QueryStrings = Nothing
         Dim FilterObjects As ParserObjects = Nothing
-        Dim SelectedHeirarchy As Server.Heirarchy = Nothing
+        Dim SelectedHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
         ' Both lists are filled through their arguments so the dialog can show the current axes.
         QueryTableResult.GetDimensions(ColumnDimensions, RowDimensions)
 

@@ -17,7 +17,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         Inherits CubePlayerBaseSource
         Implements QueryContext.IQueryGridSyle
 
-        Public Sub OnAddFilter(ByRef MyLevel As Server.Level)
+        Public Sub OnAddFilter(ByRef MyLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
 
             ' Returns without any message when there is no result, no current cube or no cell set,
             ' so the dialog is never shown and nothing is queried.
@@ -270,8 +270,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' Returns False when the hierarchy is already on the rows and True otherwise. A Nothing
         ''' QDS means this view's own result is checked. Matching is by UniqueName.
         ''' </summary>
-        Private Function CheckPanelHierarchiesRows(ByVal QDS As CubePlayerDashboardDataSource, ByVal InputH As Server.Heirarchy) As Boolean
-            Dim h As Server.Heirarchy
+        Private Function CheckPanelHierarchiesRows(ByVal QDS As CubePlayerDashboardDataSource, ByVal InputH As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) As Boolean
+            Dim h As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
             If QDS Is Nothing Then
 
                 For Each h In Me.QueryTableResult.CPRowQueryHierarchies
@@ -294,8 +294,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' Returns False when the hierarchy is already on the columns and True otherwise. A Nothing
         ''' QDS means this view's own result is checked. Matching is by UniqueName.
         ''' </summary>
-        Private Function CheckPanelHierarchiesCols(ByVal QDS As CubePlayerDashboardDataSource, ByVal InputH As Server.Heirarchy) As Boolean
-            Dim h As Server.Heirarchy
+        Private Function CheckPanelHierarchiesCols(ByVal QDS As CubePlayerDashboardDataSource, ByVal InputH As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) As Boolean
+            Dim h As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
             If QDS Is Nothing Then
 
                 For Each h In Me.QueryTableResult.CPColumnQueryHierarchies

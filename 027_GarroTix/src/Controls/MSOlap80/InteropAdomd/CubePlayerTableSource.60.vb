@@ -441,7 +441,7 @@ Partial Public Class CubePlayerTableSource
     ''' Removes the filter on MyLevel and reruns the query. A history entry is recorded under
     ''' MyMemberUniqueName.
     ''' </summary>
-    Public Sub OnRemoveFilter(ByRef MyLevel As Server.Level, ByRef MyMemberUniqueName As String)
+    Public Sub OnRemoveFilter(ByRef MyLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level, ByRef MyMemberUniqueName As String)
 
 
 #Region " Non dinamic calculations "

@@ -51,7 +51,7 @@ Partial Public Class CubePlayerTableSource
                 If Not QueryTableResult.CellSet.FilterAxis Is Nothing Then
                     For Each oMemberPos As Microsoft.AnalysisServices.AdomdClient.Position In QueryTableResult.CellSet.FilterAxis.Positions
                         For Each oMember As Microsoft.AnalysisServices.AdomdClient.Member In oMemberPos.Members
-                            Dim iLev As Level = Nothing
+                            Dim iLev As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                             ' Members whose level is not found in the cube are skipped.
                             iLev = mvarCurrentCube.LevelFromUniqueName(oMember.LevelName)
                             If Not iLev Is Nothing Then
@@ -78,7 +78,7 @@ Partial Public Class CubePlayerTableSource
 
             End Try
         End If
-        For Each oDim As Dimension In mvarCurrentCube.Dimensions
+        For Each oDim As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension In mvarCurrentCube.Dimensions
             If oDim.ServerType = OlapServerType.Xmla Then
                 If Not oDim.HierarchyGroups Is Nothing Then
                 End If

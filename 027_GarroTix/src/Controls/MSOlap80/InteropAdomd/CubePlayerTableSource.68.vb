@@ -63,9 +63,9 @@ Partial Public Class CubePlayerTableSource
                     ' With no user data at the clicked cell, no designer command is sent.
                     If .GetUserData(mvarMouseRow, mvarMouseCol) Is Nothing Then Exit Try
                     Select Case True
-                        Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Server.Dimension)
-                            strCubeUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Server.Dimension)).UniqueName
-                            strCubeName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Server.Dimension)).Name
+                        Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)
+                            strCubeUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)).UniqueName
+                            strCubeName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)).Name
                         Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Heirarchy)
                             strCubeUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).UniqueName
                             If (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).Dimension.UniqueName <> (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).UniqueName Then
@@ -98,7 +98,7 @@ Partial Public Class CubePlayerTableSource
             mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.FreeType)
             Dim strMDX As String = ""
             Dim NewQueryTable As QueryTableResult = Nothing
-            Dim m_SelectedCube2 As Server.Cube = Nothing
+            Dim m_SelectedCube2 As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = Nothing
             ' The rebuild only starts from the stored base MDX, which excludes the table
             ' operations part, when operations exist and that MDX is set. Otherwise the current
             ' QueryTableResult is reused as is, so later changes to NewQueryTable also change it.
@@ -135,9 +135,9 @@ Partial Public Class CubePlayerTableSource
                     ' still rebuilt, with strMeasureHierarchyName left empty.
                     If .GetUserData(mvarMouseRow, mvarMouseCol) Is Nothing Then Exit Try
                     Select Case True
-                        Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Server.Dimension)
-                            strMeasureUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Server.Dimension)).UniqueName
-                            strMeasureName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Server.Dimension)).Name
+                        Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)
+                            strMeasureUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)).UniqueName
+                            strMeasureName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension)).Name
                         Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Heirarchy)
                             strMeasureUniqueName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).UniqueName
                             If (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).Dimension.UniqueName <> (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).UniqueName Then
@@ -146,7 +146,7 @@ Partial Public Class CubePlayerTableSource
                                 strMeasureName = (CType(.GetUserData(mvarMouseRow, mvarMouseCol), Heirarchy)).Dimension.Name
                             End If
                         Case .GetUserData(mvarMouseRow, mvarMouseCol).GetType() Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
-                            Dim Level As Server.Level = Nothing
+                            Dim Level As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                             ' A member cell is resolved through its level. If the level or its
                             ' hierarchy cannot be found, naming is skipped.
                             Level = mvarCurrentCube.LevelFromUniqueName((CType(.GetUserData(mvarMouseRow, mvarMouseCol), Microsoft.AnalysisServices.AdomdClient.Member)).LevelName)

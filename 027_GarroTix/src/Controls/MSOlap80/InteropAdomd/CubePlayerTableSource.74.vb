@@ -60,8 +60,8 @@ Partial Public Class CubePlayerTableSource
         Select Case True
             Case MnuHandler.Tag.GetType Is GetType(QueryTableParserMember)
                 mvarQM = QueryTableResult.QueryMeasures(DirectCast(MnuHandler.Tag, QueryTableParserMember).UniqueName)
-            Case MnuHandler.Tag.GetType Is GetType(Member)
-                mvarQM = QueryTableResult.QueryMeasures(DirectCast(MnuHandler.Tag, Member).UniqueName)
+            Case MnuHandler.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                mvarQM = QueryTableResult.QueryMeasures(DirectCast(MnuHandler.Tag, Microsoft.AnalysisServices.AdomdClient.Member).UniqueName)
         End Select
 
 
@@ -196,7 +196,7 @@ Partial Public Class CubePlayerTableSource
             Dim mtmpqueryTableParserMembers As QueryTableParserMembers = Nothing
             Dim mtmpqueryTableParserMember As QueryTableParserMember = Nothing
             Dim ptmpqueryAdomdMembers As QueryAdomdCellMembers = Nothing
-            Dim mtmpMember As Member = Nothing
+            Dim mtmpMember As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
 
             ' mValidParent is never changed, so the template type is always "299" (200 + 99) and
             ' the formula branch below is always taken.
@@ -366,7 +366,7 @@ Partial Public Class CubePlayerTableSource
                         Next
                     End If
 
-                Case MnuHandler.Tag.GetType Is GetType(Member)
+                Case MnuHandler.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                     'The member is coming from rows/columns.
                     mtmpMember = MnuHandler.Tag
                     'We need to add all the members from this parent

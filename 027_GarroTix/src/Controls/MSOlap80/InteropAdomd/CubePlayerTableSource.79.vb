@@ -186,7 +186,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             Dim y As XmlNode = x.ChildNodes(0)
 
                             If (String.IsNullOrEmpty(y.Value)) Then Continue For
-                            Dim iMGC As IMiniGraphConfiguration = Poly.ObjectFromBase64(Of IMiniGraphConfiguration)(y.Value)
+                            Dim iMGC As IMiniGraphConfiguration = GarroTix.Orion.Poly.ObjectFromBase64(Of IMiniGraphConfiguration)(y.Value)
 
                             If iMGC IsNot Nothing Then
                                 If iMGC.MiniGraphType = MiniGraphType.NONE AndAlso iMGC.GetValue(Of Integer)("version") < 1 Then
@@ -260,7 +260,6 @@ Namespace Controls.MSOlap80.InteropAdomd
             GridQueryControl.Refresh()
         End Sub
 
-        Public Property MiniGraph As MiniGraphEngine
 
         Private Sub SetDisplayTime(ByVal DisplayTime As Double)
             Try

@@ -8,8 +8,6 @@ Partial Public Class CubePlayerTableSource
 	Inherits GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerBaseSource
 	Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 
-    Public WithEvents GridQueryResults As C1.Win.C1FlexGrid.C1FlexGrid
-    Public WithEvents mvarQueryTableResult As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
 
     Public Property MiniGraph As GarroTix.MiniGraph.MiniGraphEngine
         Get

@@ -38,7 +38,7 @@ Partial Public Class CubePlayerTableSource
             Dim HierarchyUN As String = ""
             Dim myColumnWidth As Integer = 0
             Dim myLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
-            Dim myProperty As MemberProperty
+            Dim myProperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty
             If DisplayMode = 3 Then
                 If QueryTableResult.ColumnHierarchyWidthCollection.Count > 0 Then
                     For mycc = 0 To FixedColumnCount - 1
@@ -55,8 +55,8 @@ Partial Public Class CubePlayerTableSource
                                     If TypeOf (GridQueryControl.GetUserData(mycr + 1, mycc)) Is QueryTableParserLevel Then
                                         myLevel = CType(GridQueryControl.GetUserData(mycr + 1, mycc), GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel).Level
                                         HierarchyUN = HierarchyUN & "||" & myLevel.UniqueName
-                                    ElseIf TypeOf (GridQueryControl.GetUserData(mycr + 1, mycc)) Is MemberProperty Then
-                                        myProperty = CType(GridQueryControl.GetUserData(mycr + 1, mycc), MemberProperty)
+                                    ElseIf TypeOf (GridQueryControl.GetUserData(mycr + 1, mycc)) Is Microsoft.AnalysisServices.AdomdClient.MemberProperty Then
+                                        myProperty = CType(GridQueryControl.GetUserData(mycr + 1, mycc), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
                                         HierarchyUN = HierarchyUN & "||" & myProperty.UniqueName
                                     Else
                                         Continue For
@@ -86,8 +86,8 @@ Partial Public Class CubePlayerTableSource
                             ElseIf myColumnWidth > 0 Then
                                 GridQueryControl.Cols(mycc).Width = myColumnWidth
                             End If
-                        ElseIf TypeOf (GridQueryControl.GetUserData(GridQueryControl.Rows.Fixed - 1, mycc)) Is MemberProperty Then
-                            myProperty = CType(GridQueryControl.GetUserData(GridQueryControl.Rows.Fixed - 1, mycc), MemberProperty)
+                        ElseIf TypeOf (GridQueryControl.GetUserData(GridQueryControl.Rows.Fixed - 1, mycc)) Is Microsoft.AnalysisServices.AdomdClient.MemberProperty Then
+                            myProperty = CType(GridQueryControl.GetUserData(GridQueryControl.Rows.Fixed - 1, mycc), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
                             myColumnWidth = IQueryTableStyle.GetValue(Of Integer)("colum_width_" & myProperty.UniqueName)
                             If myColumnWidth = -1 Then
                                 GridQueryControl.Cols(mycc).Width = 0
@@ -127,7 +127,7 @@ Partial Public Class CubePlayerTableSource
                 If Type = "FIX" Then
                     Dim myHierarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
                     Dim myLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
-                    Dim myProperty As MemberProperty
+                    Dim myProperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty
                     For mycr = 0 To QueryTableResult.FixedRowCount - 1
                         ' The first fixed row holding a hierarchy decides the key. The loop exits
                         ' after it.
@@ -137,8 +137,8 @@ Partial Public Class CubePlayerTableSource
                             If GridQueryControl.GetUserData(mycr + 1, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr + 1, ColumnIndex).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel) Then
                                 myLevel = CType(GridQueryControl.GetUserData(mycr + 1, ColumnIndex), GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel).Level
                                 HierarchyUN = HierarchyUN & "||" & myLevel.UniqueName
-                            ElseIf GridQueryControl.GetUserData(mycr + 1, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr + 1, ColumnIndex).GetType Is GetType(MemberProperty) Then
-                                myProperty = CType(GridQueryControl.GetUserData(mycr + 1, ColumnIndex), MemberProperty)
+                            ElseIf GridQueryControl.GetUserData(mycr + 1, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr + 1, ColumnIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.MemberProperty) Then
+                                myProperty = CType(GridQueryControl.GetUserData(mycr + 1, ColumnIndex), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
                                 HierarchyUN = HierarchyUN & "||" & myProperty.UniqueName
                             End If
                             Exit For
@@ -185,9 +185,9 @@ Partial Public Class CubePlayerTableSource
                         If GridQueryControl.GetUserData(mycr, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr, ColumnIndex).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) Then
                             myHierarchy = CType(GridQueryControl.GetUserData(mycr, ColumnIndex), Heirarchy)
                             HierarchyUN = myHierarchy.UniqueName
-                        ElseIf GridQueryControl.GetUserData(mycr, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr, ColumnIndex).GetType Is GetType(MemberProperty) Then
-                            Dim myProperty As MemberProperty
-                            myProperty = CType(GridQueryControl.GetUserData(mycr, ColumnIndex), MemberProperty)
+                        ElseIf GridQueryControl.GetUserData(mycr, ColumnIndex) IsNot Nothing AndAlso GridQueryControl.GetUserData(mycr, ColumnIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.MemberProperty) Then
+                            Dim myProperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty
+                            myProperty = CType(GridQueryControl.GetUserData(mycr, ColumnIndex), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
                             HierarchyUN = myProperty.UniqueName
                         End If
                     Next
@@ -236,8 +236,8 @@ Partial Public Class CubePlayerTableSource
             Dim MyCellStyle As CellStyle = Nothing
             For mycr = GridQueryControl.Rows.Fixed To GridQueryControl.Rows.Count - 1
                 If IsNothing(GridQueryControl.GetUserData(mycr, 0)) = False Then
-                    If TypeOf (GridQueryControl.GetUserData(mycr, 0)) Is Member Then
-                        If CType(GridQueryControl.GetUserData(mycr, 0), Member).UniqueName = "[Customer].[hCountry].[Country].&[Canada]" Then
+                    If TypeOf (GridQueryControl.GetUserData(mycr, 0)) Is Microsoft.AnalysisServices.AdomdClient.Member Then
+                        If CType(GridQueryControl.GetUserData(mycr, 0), Microsoft.AnalysisServices.AdomdClient.Member).UniqueName = "[Customer].[hCountry].[Country].&[Canada]" Then
                             MyWorkstring = ""
                             For mycc = FixedColumnCount To GridQueryControl.Cols.Count - 1
                                 MyCellStyle = GridQueryControl.GetCellStyle(mycr, mycc)

@@ -193,9 +193,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' MeasureFormatFromUniqueName_CellSetStart. Every other server type reads entry 20
                 ' of the Properties of the object returned by
                 ' MeasureAboutFromUniqueName_CellSetStart.
-                If Not (CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
-                 CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
-                 CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
+                If Not (CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
+                 CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
+                 CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
                   CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2005_Analysis_Services_DM) Then
 
                     ' CStr converts the property value, so a Nothing value becomes an empty format
@@ -324,9 +324,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 CType(mvarQueryTableResult, QueryContext.QueryTableResult).DefaultQueryMeasure = mvarDefaultQueryMeasure
 
-                If Not (MyMdxItem.Parent.Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
-                MyMdxItem.Parent.Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
-                MyMdxItem.Parent.Server.ServerType = Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
+                If Not (MyMdxItem.Parent.Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
+                MyMdxItem.Parent.Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
+                MyMdxItem.Parent.Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
                  MyMdxItem.Parent.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2005_Analysis_Services_DM) Then
 
                     mvarQueryTableResult.DefaultQueryMeasure.FormatString = CStr(MyMdxItem.Parent.Cube.MeasureAboutFromUniqueName_CellSetStart(MyMdxItem.Parent.DefaultMeasure.UniqueName, "").Properties.Item(20).Value)
@@ -377,9 +377,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 CType(mvarQueryTableResult, QueryContext.QueryTableResult).DefaultQueryMeasure = mvarDefaultQueryMeasure
 
-                If Not (CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
-                    CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
-                     CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
+                If Not (CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
+                    CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
+                     CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
                       CType(MyMdxItem, Connectors.MSOlap80.AdomdInterop.Solutions.QueryBase).Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2005_Analysis_Services_DM) Then
 
                     mvarQueryTableResult.DefaultQueryMeasure.FormatString = CStr(MyMdxItem.Cube.MeasureAboutFromUniqueName_CellSetStart(MyMdxItem.DefaultMeasure.UniqueName, "").Properties.Item(20).Value)
@@ -459,9 +459,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 ' This is the same server-type split as in the other overloads. Any type not
                 ' listed reads entry 20 of the measure's Properties.
-                If Not (CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
-                    CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
-                     CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
+                If Not (CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
+                    CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
+                     CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
                       CType(mymdxitem, QueryBase).Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2005_Analysis_Services_DM) Then
 
                     mvarQueryTableResult.DefaultQueryMeasure.FormatString = CStr(mymdxitem.Cube.MeasureAboutFromUniqueName_CellSetStart(mymdxitem.DefaultMeasure.UniqueName, "").Properties.Item(20).Value)
@@ -552,9 +552,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 CType(mvarQueryTableResult, QueryContext.QueryTableResult).DefaultQueryMeasure = mvarDefaultQueryMeasure
 
-                If Not (CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
-                    CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
-                     CType(mymdxitem, QueryBase).Server.ServerType = Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
+                If Not (CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services OrElse _
+                    CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2000_Analysis_Services_DM OrElse _
+                     CType(mymdxitem, QueryBase).Server.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MS_SQL_Server_2000_Proclarity_For_XML OrElse _
                       CType(mymdxitem, QueryBase).Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Microsoft_SQL_Server_2005_Analysis_Services_DM) Then
 
                     mvarQueryTableResult.DefaultQueryMeasure.FormatString = CStr(mymdxitem.Cube.MeasureAboutFromUniqueName_CellSetStart(mymdxitem.DefaultMeasure.UniqueName, "").Properties.Item(20).Value)

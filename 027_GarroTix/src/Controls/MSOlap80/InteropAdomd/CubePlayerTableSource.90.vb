@@ -118,8 +118,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Case TableAxisIndexEnum.Column
                             sTableAxis = "Col"
                     End Select
-                Case aTmi.OwnerItem.Tag.GetType = GetType(Member)
-                    Dim aOwnerMember As Member = CType(aTmi.OwnerItem.Tag, Member)
+                Case aTmi.OwnerItem.Tag.GetType = GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Dim aOwnerMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(aTmi.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     sDimIndex = aOwnerMember.UniqueName
                     Select Case GetTableAxisIndex(aOwnerMember)
                         Case TableAxisIndexEnum.Row
@@ -141,8 +141,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Case TableAxisIndexEnum.Column
                             sTableAxis = "Col"
                     End Select
-                Case aTmi.OwnerItem.OwnerItem.Tag.GetType = GetType(Member)
-                    Dim aOwnerMember As Member = CType(aTmi.OwnerItem.OwnerItem.Tag, Member)
+                Case aTmi.OwnerItem.OwnerItem.Tag.GetType = GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Dim aOwnerMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(aTmi.OwnerItem.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     sDimIndex = aOwnerMember.UniqueName
                     Select Case GetTableAxisIndex(aOwnerMember)
                         Case TableAxisIndexEnum.Row
@@ -222,8 +222,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Case Else
                     End Select
 
-                Case aTmi.OwnerItem.Tag.GetType = GetType(Member)
-                    Dim aOwnerMember As Member = CType(aTmi.OwnerItem.Tag, Member)
+                Case aTmi.OwnerItem.Tag.GetType = GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Dim aOwnerMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(aTmi.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                     If Not mvarQueryInternalBase Is Nothing Then
                         mvarQueryInternalBase = Nothing
                     End If
@@ -320,8 +320,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     End Select
 
-                Case aTmi.OwnerItem.OwnerItem.Tag.GetType = GetType(Member)
-                    Dim aOwnerMember As Member = CType(aTmi.OwnerItem.OwnerItem.Tag, Member)
+                Case aTmi.OwnerItem.OwnerItem.Tag.GetType = GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    Dim aOwnerMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(aTmi.OwnerItem.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
 
                     If Not mvarQueryInternalBase Is Nothing Then
                         mvarQueryInternalBase = Nothing

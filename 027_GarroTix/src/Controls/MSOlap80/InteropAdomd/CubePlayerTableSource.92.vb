@@ -61,7 +61,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             If item.Tag Is Nothing Then Exit Sub
 
             'SO: Ok, now the code will pipe a MDX string, for further processin.
-            Dim NextLevel As Level = Nothing
+            Dim NextLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
             Dim calculatededMeasureMDX As String
             Dim _CloneQTR As QueryTableResult
             ' A separate QueryTableResult is built from the stored base MDX only when table
@@ -248,7 +248,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             If item.Tag Is Nothing Then Exit Sub
 
             'SO: Ok, now the code will pipe a MDX string, for further processin.
-            Dim NextLevel As Level = Nothing
+            Dim NextLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
             Dim calculatededMeasureMDX As String
             Dim _CloneQTR As QueryTableResult
             ' The working copy is built the same way as in DrillDownLevelDblClick, from the base

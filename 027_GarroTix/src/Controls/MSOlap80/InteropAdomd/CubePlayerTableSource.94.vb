@@ -72,7 +72,7 @@ Partial Public Class CubePlayerTableSource
 						ElseIf MeasureHIerarchyCount = 2 Then
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							DefaultMembers = "CrossJoin(" & vbCrLf
-							Dim thisHierarchy As Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(0)
+							Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(0)
 							' With two hierarchies, the new measure set takes the measure
 							' hierarchy's slot and the other hierarchy contributes its default
 							' member, so tuple order matches the axis.
@@ -86,7 +86,7 @@ Partial Public Class CubePlayerTableSource
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							For ii As Integer = 0 To MeasureHIerarchyCount - 2
 								DefaultMembers += "CrossJoin(" & vbCrLf
-								Dim thisHierarchy As Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(ii)
+								Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(ii)
 								If thisHierarchy.IsMeasureHierarchy Then
 									DefaultMembers += myMeasureUniqueNames & vbCrLf & ","
 								Else
@@ -141,7 +141,7 @@ Partial Public Class CubePlayerTableSource
 						ElseIf MeasureHIerarchyCount = 2 Then
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							DefaultMembers = "CrossJoin(" & vbCrLf
-							Dim thisHierarchy As Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(0)
+							Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(0)
 							If thisHierarchy.IsMeasureHierarchy Then
 								DefaultMembers += myMeasureUniqueNames & vbCrLf & "," & QueryTableResult.CPColumnQueryHierarchies(1).DefaultMember
 							Else
@@ -152,7 +152,7 @@ Partial Public Class CubePlayerTableSource
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							For ii As Integer = 0 To MeasureHIerarchyCount - 2
 								DefaultMembers += "CrossJoin(" & vbCrLf
-								Dim thisHierarchy As Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(ii)
+								Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(ii)
 								If thisHierarchy.IsMeasureHierarchy Then
 									DefaultMembers += myMeasureUniqueNames & vbCrLf & ","
 								Else
@@ -180,13 +180,13 @@ Partial Public Class CubePlayerTableSource
 			For Each MyMeasure4MemberProperty In MyArrayList
 				' Exact type match: only items whose runtime type is Server.Measure itself
 				' contribute a name and WITH expression.
-				If MyMeasure4MemberProperty.GetType() Is GetType(Server.Measure) Then
+				If MyMeasure4MemberProperty.GetType() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
 					' Names are joined with ",|" and WITH expressions with "|"; the MDX builders
 					' receive these delimited strings.
 					If Not String.IsNullOrEmpty(MeasureNames) Then MeasureNames = MeasureNames & ",|"
-					MeasureNames = MeasureNames & CType(MyMeasure4MemberProperty, Server.Measure).UniqueName
+					MeasureNames = MeasureNames & CType(MyMeasure4MemberProperty, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName
 					If Not String.IsNullOrEmpty(WithClause) Then WithClause = WithClause & "|"
-					WithClause = WithClause & CType(MyMeasure4MemberProperty, Server.Measure).WithMemberExpression
+					WithClause = WithClause & CType(MyMeasure4MemberProperty, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).WithMemberExpression
 				End If
 			Next
 
@@ -210,11 +210,11 @@ Partial Public Class CubePlayerTableSource
 
 			Dim MyMeasure As Object
 			For Each MyMeasure In MyArrayList
-				If MyMeasure.GetType() Is GetType(Server.Measure) Then
+				If MyMeasure.GetType() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
 					If Not String.IsNullOrEmpty(MeasureNames) Then MeasureNames = MeasureNames & ",|"
-					MeasureNames = MeasureNames & CType(MyMeasure, Server.Measure).UniqueName
+					MeasureNames = MeasureNames & CType(MyMeasure, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName
 					If Not String.IsNullOrEmpty(WithClause) Then WithClause = WithClause & "|"
-					WithClause = WithClause & CType(MyMeasure, Server.Measure).WithMemberExpression
+					WithClause = WithClause & CType(MyMeasure, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).WithMemberExpression
 				End If
 			Next
 
@@ -227,7 +227,7 @@ Partial Public Class CubePlayerTableSource
 		mdxToReturn = QueryContext.CommonRoutines.OptimizeMdxCommand(mdxToReturn)
 		' The history step is created only after a non-empty MDX exists, and it is assigned before
 		' the query runs.
-		mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Element_Property)
+		mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Element_Property)
 		mvarQueryInternalBase.ShortName = "Member Properties"
 		mvarQueryInternalBase.ItemUniqueName = "[Member Properties]"
 		mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0006_MEMBER_PROPERTIES
@@ -350,7 +350,7 @@ Partial Public Class CubePlayerTableSource
 		Else
 
 			mdxToReturn = QueryContext.CommonRoutines.OptimizeMdxCommand(mdxToReturn)
-			mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.Element_Property)
+			mvarQueryInternalBase = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.Element_Property)
 			mvarQueryInternalBase.ShortName = "Member Properties"
 			mvarQueryInternalBase.ItemUniqueName = "[Member Properties]"
 			mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0006_MEMBER_PROPERTIES

@@ -171,6 +171,11 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 #End Region
 
 #Region "Auto-Generated: MyProperties"
+    ''' <summary>
+    ''' These give the grid position of the right-clicked cell. The measure and the column members
+    ''' come from this position, but the compared value comes from the cell in the menu item's Tag,
+    ''' so both must refer to the same cell.
+    ''' </summary>
     Public Property mvarMouseCol() As Integer
         Get
             Return mvarmvarMouseCol

@@ -23,7 +23,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
             Dim strExecuteMDX = ""
-            Dim filterMember As Member = Nothing
+            Dim filterMember As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
             ' A Nothing sender does nothing. Only a ToolStripMenuItem whose Tag is exactly a
             ' Member goes on, because the type check is an exact match and rejects subclasses.
             If sender Is Nothing Then
@@ -33,9 +33,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Dim MenuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
                 If MenuItem Is Nothing Then Exit Sub
                 If MenuItem.Tag Is Nothing Then Exit Sub
-                If MenuItem.Tag.GetType Is GetType(Member) = False Then Exit Sub
+                If MenuItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) = False Then Exit Sub
 
-                filterMember = CType(MenuItem.Tag, Member)
+                filterMember = CType(MenuItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                 Dim filterMemberAxisType = GetTableAxisIndex(filterMember)
 
                 If filterMemberAxisType = TableAxisIndexEnum.Undefined Then

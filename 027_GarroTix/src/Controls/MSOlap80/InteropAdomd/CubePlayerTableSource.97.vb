@@ -64,7 +64,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             Dim tmpHeirarchy As Server.Heirarchy
 
-            Dim theMember As Member
+            Dim theMember As Microsoft.AnalysisServices.AdomdClient.Member
             Dim tmpLevel As Server.Level
 
             Dim tmpAdomdCellMembers As QueryAdomdCellMembers
@@ -1074,7 +1074,7 @@ stopYourself:
                                         Dim myColumnDimensionUName As String = ""
                                         Dim myDimensionCaption As String = ""
                                         Dim myColIndex As Integer
-                                        Dim tmpColumnMember As Member
+                                        Dim tmpColumnMember As Microsoft.AnalysisServices.AdomdClient.Member
 
                                         myColumnDimensionUName = tmpLevel.Heirarchy.UniqueName
                                         ' The caption is "Dimension.Hierarchy" when the hierarchy
@@ -1558,7 +1558,7 @@ stopYourself:
                                         Dim myColumnDimensionUName As String = ""
                                         Dim myDimensionCaption As String = ""
                                         Dim myColIndex As Integer
-                                        Dim tmpColumnMember As Member
+                                        Dim tmpColumnMember As Microsoft.AnalysisServices.AdomdClient.Member
 
                                         myColumnDimensionUName = tmpLevel.Heirarchy.UniqueName
                                         If Not tmpLevel.Heirarchy.UniqueName = tmpLevel.Dimension.UniqueName Then

@@ -38,8 +38,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             Select Case menuItem.Tag.GetType
                 Case GetType(QueryTableParserMember)
                     tagMember = DirectCast(menuItem.Tag, QueryTableParserMember).Member
-                Case GetType(Member)
-                    tagMember = DirectCast(menuItem.Tag, Member)
+                Case GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                    tagMember = DirectCast(menuItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
             End Select
 
             If tagMember Is Nothing Then Return
@@ -237,8 +237,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Select Case menuItem.Tag.GetType
                     Case GetType(QueryTableParserMember)
                         tagMember = DirectCast(menuItem.Tag, QueryTableParserMember).Member
-                    Case GetType(Member)
-                        tagMember = DirectCast(menuItem.Tag, Member)
+                    Case GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+                        tagMember = DirectCast(menuItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                 End Select
 
                 If tagMember Is Nothing Then Return

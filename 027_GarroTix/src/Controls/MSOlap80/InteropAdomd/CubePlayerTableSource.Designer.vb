@@ -212,8 +212,6 @@ Partial Class CubePlayerTableSource
     Public Event OnTableDrop As GarroTix.WinForms.DropZoneDrop
     Private mDel As GarroTix.WinForms.DropZoneDrop
     Private _tip As ToolTip
-    Private selectionLenght As Integer
-    Private selectedText As String
 
 #End Region
 

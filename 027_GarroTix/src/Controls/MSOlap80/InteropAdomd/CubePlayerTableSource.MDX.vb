@@ -13,7 +13,6 @@ Namespace Controls.MSOlap80.InteropAdomd
     Partial Public Class CubePlayerTableSource
         Inherits CubePlayerBaseSource
 
-        Public Property mvarQueryTableResult As QueryTableResult
 
 #Region "MDX Methods"
         ''' <summary>

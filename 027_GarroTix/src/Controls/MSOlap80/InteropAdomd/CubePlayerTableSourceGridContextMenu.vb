@@ -40,7 +40,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 			Dim members_fast As QueryAdomdCellMembers = Nothing
 
 			Dim currParserMember As QueryTableParserMember = Nothing
-			Dim cmElement As Member = Nothing
+			Dim cmElement As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
 
 			Dim HeirUniname As String = ""
 			Dim preDefMDX As String = ""
@@ -62,8 +62,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 					members = QueryTableResult.GetDimensionMembers(currParserMember, True)
 					currTableAxisIndex = currParserMember.TableAxisIndex
 
-				Case currentItem.Tag.GetType Is GetType(Member)
-					cmElement = CType(currentItem.Tag, Member)
+				Case currentItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
+					cmElement = CType(currentItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
 					HeirUniname = mvarCurrentCube.GetParentHeirarchyUniqueName(cmElement)
 					members_fast = QueryTableResult.GetDimensionMembers_FastMethod(cmElement, Me.GetTableAxisIndex(cmElement))
 					currTableAxisIndex = Me.GetTableAxisIndex(cmElement)

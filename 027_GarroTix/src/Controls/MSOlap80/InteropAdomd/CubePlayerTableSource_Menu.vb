@@ -18,19 +18,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 Partial Public Class CubePlayerTableSource
     Inherits CubePlayerBaseSource
 
-    ''' <summary>
-    ''' Caption substrings that mark the sum and average measures. Measures whose caption contains
-    ''' either one are left out when the query is rebuilt from the stored base MDX.
-    ''' </summary>
-    Public SUMA_STRING As String
-    Public AVG_STRING As String
-    ''' <summary>
-    ''' Only when this is True are the extra sum and average rows added back to the new query and
-    ''' the base MDX stored again.
-    ''' </summary>
-    Public TestingMod_SumAndAverage As Boolean
 
-    Public IsItDesigner As Boolean
 
     Protected Overrides Sub DrillUpMemberMenuClicked(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -127,10 +115,10 @@ Partial Public Class CubePlayerTableSource
                         strExecuteQuery = executingTable.GetInsertDimensionMdx(parserMember.Level.Heirarchy, columnDimensions, strDrillUpMember, "", TableAxisIndexEnum.Columns, True, True)
                 End Select
 
-            Case DrillDown.Tag.GetType Is GetType(Member)
+            Case DrillDown.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
 
-                Dim cellMember As Member
-                cellMember = CType(DrillDown.Tag, Member)
+                Dim cellMember As Microsoft.AnalysisServices.AdomdClient.Member
+                cellMember = CType(DrillDown.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
 
                 If (mvarQueryInternalBase IsNot Nothing) Then mvarQueryInternalBase = Nothing
                 mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.DrillUpMember)
@@ -330,7 +318,7 @@ Partial Public Class CubePlayerTableSource
                 l.SetButtonIcons()
 
                 Dim n As ListViewItem
-                Dim t As Member
+                Dim t As Microsoft.AnalysisServices.AdomdClient.Member
                 For Each t In drillMembers
                     If t.ChildCount > 0 Then
                         n = New ListViewItem
@@ -350,7 +338,7 @@ Partial Public Class CubePlayerTableSource
                     For Each n In l.ListViewControl.Items
                         If (n.Checked = True) Then
 
-                            t = CType(n.Tag, Member)
+                            t = CType(n.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                             If (executingTable2 Is Nothing) Then
                                 ' =====================================
                                 strExecuteQuery = executingTable.QueryDrillDown.GetDrillDownSetMDX(New TableMember(t, mvarCurrentCube.GetParentLevel(t), GetTableAxisIndex(t)), False)

@@ -50,7 +50,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 xErrorInfo = Nothing
                 ' Resetting to Nothing means the check below only sees error info filled in by
                 ' this call.
-                xCellSet = mvarCurrentCube.ExecuteCellSet(MyBase.QueryTableResult.SourceMdx, xErrorInfo)
+                xCellSet = mvarCurrentCube.ExecuteCellSet(Me.QueryTableResult.SourceMdx, xErrorInfo)
 
                 If xCellSet Is Nothing Then
 
@@ -193,9 +193,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ' A Nothing result after parsing clears the grid and raises an error event that
             ' carries no error info.
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -218,7 +218,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             mvarIQueryDisplayMode = MyMdxItem.Parent
 
             ParseQuery(MyMdxItem)
-            If MyBase.QueryTableResult IsNot Nothing Then
+            If Me.QueryTableResult IsNot Nothing Then
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -240,9 +240,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ParseTableStyle()
             ParseQuery(MyMdxItem, MyMdxcommand)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -265,9 +265,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ParseTableStyle()
             ParseQuery(MyMdxItem, MyCellSet)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ' Nothing must be cast so that overload resolution picks the CPAsynQuery overload.
                 ' Bare Nothing would match the Parameters overload just as well and could not be
                 ' resolved.
@@ -295,11 +295,11 @@ Namespace Controls.MSOlap80.InteropAdomd
             ParseTableStyle()
             ParseQuery(MyMdxItem, MyCellSet)
             If QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ' Stored on the result before execution, so the run below sees the same async
                 ' query object that was passed in.
-                MyBase.QueryTableResult.CPAsynQuery = MyCPAsynQuery
+                Me.QueryTableResult.CPAsynQuery = MyCPAsynQuery
                 ExecuteQuery(MyCellSet, MyCPAsynQuery)
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -323,9 +323,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ParseTableStyle()
             ParseQuery(MyMdxItem, MyCellSet, MyServerParameters)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ' The server parameters are passed twice: to ParseQuery, and again to the cellset
                 ' run.
                 ExecuteQuery(MyCellSet, MyServerParameters)
@@ -349,8 +349,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             ParseQuery(qEditor)
 
             If QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -375,9 +375,9 @@ Namespace Controls.MSOlap80.InteropAdomd
             ParseTableStyle()
             ParseQuery(MyMdxItem)
 
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -400,9 +400,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ParseTableStyle()
             ParseQuery(MyMdxItem, MyMdxcommand)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -425,9 +425,9 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' No Palette Table but Row/Col Header as per Dashboard (DES v0.10)
             ParseTableStyle()
             ParseQuery(MyMdxItem)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
@@ -452,9 +452,9 @@ Namespace Controls.MSOlap80.InteropAdomd
             ParseTableStyle()
 
             ParseQuery(qdp, MyMdxcommand)
-            If MyBase.QueryTableResult IsNot Nothing Then
-                MyBase.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
-                MyBase.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
+            If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)

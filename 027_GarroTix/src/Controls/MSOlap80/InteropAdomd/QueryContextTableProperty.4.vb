@@ -156,7 +156,7 @@ Partial Class QueryContextTableProperty
         End Try
     End Sub
 
-    Public Overridable Property SelectedLanguage() As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum
+    Public Overridable Property SelectedLanguage() As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization.SelectedLanguage
         Get
             Return mvarSelectedLanguage
         End Get

@@ -114,10 +114,10 @@ Partial Public Class QueryContextTableProperty
     ''' </summary>
     Public Event PropertyChanged As PropertyChangeHandler
 
-    Private mvarIQueryGridSyle As QueryContext.IGridSyle
+    Private mvarIQueryGridSyle As QueryContext.IQueryGridSyle
     Private mvarFirstPass As Boolean
     Private newPropertyValue As Integer
-    Private gridSyle As QueryContext.IGridSyle
+    Private gridSyle As QueryContext.IQueryGridSyle
 
 #End Region
 

@@ -21,7 +21,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                           ByVal mdx As String) As String
             Dim myUniq As String = ""
             Dim myColObject As String = ""
-            Dim myHierachy As Server.Heirarchy = Nothing
+            Dim myHierachy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
             Dim myAxisNumber As TableAxisIndexEnum = -1
             Dim queryLine As String
 
@@ -380,7 +380,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             ' AnalysisService2008 server type and only when the
                                             ' measure has a format. It follows the closing quote
                                             ' of the expression.
-                                            If qtr.SelectedCube.ServerType = Server.OlapServerType.AnalysisService2008 Then
+                                            If qtr.SelectedCube.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.AnalysisService2008 Then
                                                 If Not CurMeasure.FormatString = "" Then
                                                     mdxWithMemberPart = mdxWithMemberPart & ",FORMAT_STRING= '" & CurMeasure.FormatString & "'"
                                                 End If

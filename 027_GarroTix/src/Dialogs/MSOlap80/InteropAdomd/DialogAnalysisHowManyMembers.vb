@@ -182,7 +182,7 @@ Public Class DialogAnalysisHowManyMembers
     ''' The first checked button wins. With none checked it returns GreaterEqual, the same default
     ''' OnMeActivated selects.
     ''' </summary>
-    Public ReadOnly Property ExpressionOperator() As Server.CPIsolateAnalysisMember.ExpressionOperatorEnum
+    Public ReadOnly Property ExpressionOperator() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum
         Get
             Select Case True
                 Case RBEqual.Checked = True
@@ -209,7 +209,7 @@ Public Class DialogAnalysisHowManyMembers
 
         End Get
     End Property
-    Public ReadOnly Property ExpressionOperator2() As Server.CPIsolateAnalysisMember.ExpressionOperatorEnum
+    Public ReadOnly Property ExpressionOperator2() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionOperatorEnum
         Get
             Select Case True
                 Case RBEqual2.Checked = True

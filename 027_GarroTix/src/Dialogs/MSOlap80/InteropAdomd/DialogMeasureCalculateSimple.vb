@@ -573,7 +573,7 @@ Public Class DialogMeasureCalculateSimple
 	Private mvarWithMemberExpression As String
 	Private DesignerMeasureData As New ListView
 	Private DesignerMemberData As New ListView
-	Public CalculatedMember As Server.Member
+	Public CalculatedMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
 	Public Sub InitColors()
 		Try
 			Dim Mookie As Boolean = True
@@ -652,15 +652,15 @@ Public Class DialogMeasureCalculateSimple
 	Public ReadOnly Property WithMemberExpression() As String
 		Get
 			mvarInternalMeasures = New InternalMeasures
-			Dim MyInternalMeasure As Server.Measure
+			Dim MyInternalMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 			Try
 				Select Case CboOperator.SelectedIndex
 					Case 0, 1, 2, 3, 4, 5
-						If mvarM1.GetType Is GetType(Server.Measure) Then
-							mvarInternalMeasures.Add(DirectCast(mvarM1, Server.Measure))
+						If mvarM1.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+							mvarInternalMeasures.Add(DirectCast(mvarM1, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
 						End If
-						If mvarM2.GetType Is GetType(Server.Measure) Then
-							mvarInternalMeasures.Add(DirectCast(mvarM2, Server.Measure))
+						If mvarM2.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+							mvarInternalMeasures.Add(DirectCast(mvarM2, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
 						End If
 				End Select
 			Catch ex As Exception
@@ -692,7 +692,7 @@ Public Class DialogMeasureCalculateSimple
 		End Get
 	End Property
 	Private mvarInternalMeasures As InternalMeasures
-	Private Sub ExtractAdditionMeasures(ByRef MyStrings As CPStrings, ByRef MyMeasure As Server.Measure)
+	Private Sub ExtractAdditionMeasures(ByRef MyStrings As CPStrings, ByRef MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 		Try
 			If MyStrings Is Nothing Then
 				MyStrings = New CPStrings
@@ -706,9 +706,9 @@ Public Class DialogMeasureCalculateSimple
 			If MyMeasure.Level.UserMeasureGroups.Count <= 0 Then
 				Exit Sub
 			End If
-			For Each MyMeasureGroup As Server.CPMeasureGroup In MyMeasure.Level.UserMeasureGroups
+			For Each MyMeasureGroup As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup In MyMeasure.Level.UserMeasureGroups
 				If MyMeasureGroup.Measures.Count > 0 Then
-					For Each Measure As Server.Measure In MyMeasureGroup.Measures
+					For Each Measure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure In MyMeasureGroup.Measures
 						If Not Measure.UniqueName.Equals(MyMeasure.UniqueName) Then
 							' A measure counts as a dependency when its unique name appears,
 							' case-insensitively, anywhere in this measure's WITH expression. Only
@@ -729,7 +729,7 @@ Public Class DialogMeasureCalculateSimple
 			If QueryTableResult.SelectedCube.MeasureLevel Is Nothing Then
 				Exit Sub
 			End If
-			Dim MyLevel As Server.Level
+			Dim MyLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
 			MyLevel = QueryTableResult.SelectedCube.MeasureLevel
 			If MyLevel.UserMeasureGroups Is Nothing Then
 				Exit Sub
@@ -737,9 +737,9 @@ Public Class DialogMeasureCalculateSimple
 			If MyLevel.UserMeasureGroups.Count <= 0 Then
 				Exit Sub
 			End If
-			For Each MyMeasureGroup As Server.CPMeasureGroup In MyLevel.UserMeasureGroups
+			For Each MyMeasureGroup As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup In MyLevel.UserMeasureGroups
 				If MyMeasureGroup.Measures.Count > 0 Then
-					For Each Measure As Server.Measure In MyMeasureGroup.Measures
+					For Each Measure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure In MyMeasureGroup.Measures
 						' The unique name must match exactly, including case. Measures with an
 						' empty WITH expression are skipped, and InternalMeasures.Add drops
 						' repeats.
@@ -762,27 +762,27 @@ Public Class DialogMeasureCalculateSimple
 		''' An item whose UniqueName is already present, compared case-sensitively, is not inserted
 		''' again.
 		''' </summary>
-		Public Function Add(ByVal [MyCategory] As Server.Measure) As Integer
+		Public Function Add(ByVal [MyCategory] As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) As Integer
 			If Not CheckingExistingItem([MyCategory].UniqueName) Then
 				Insert(List.Count, [MyCategory])
 				Return List.Count - 1
 			End If
 			Return Me.IndexOf(MyCategory)
 		End Function
-		Public Sub Insert(ByVal MyIndex As Integer, ByVal [MyCategory] As Server.Measure)
+		Public Sub Insert(ByVal MyIndex As Integer, ByVal [MyCategory] As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 			List.Insert(MyIndex, [MyCategory])
 		End Sub
 
-		Default ReadOnly Property Item(ByVal Index As Integer) As Server.Measure
+		Default ReadOnly Property Item(ByVal Index As Integer) As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 			Get
-				Return CType(List.Item(Index), Server.Measure)
+				Return CType(List.Item(Index), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 			End Get
 		End Property
 
 		''' <summary>
 		''' Linear search with case-sensitive comparison; returns Nothing when the key is absent.
 		''' </summary>
-		Default ReadOnly Property Item(ByVal Mykey As String) As Server.Measure
+		Default ReadOnly Property Item(ByVal Mykey As String) As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 			Get
 				If Count <= 0 Then Return Nothing
 
@@ -796,13 +796,13 @@ Public Class DialogMeasureCalculateSimple
 			End Get
 		End Property
 
-		Public Sub Remove(ByVal [Category] As Server.Measure)
+		Public Sub Remove(ByVal [Category] As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 			List.Remove([Category])
 		End Sub
-		Public Function Contains(ByVal [Category] As Server.Measure) As Boolean
+		Public Function Contains(ByVal [Category] As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) As Boolean
 			Return List.Contains([Category])
 		End Function
-		Public Function IndexOf(ByVal [Category] As Server.Measure) As Integer
+		Public Function IndexOf(ByVal [Category] As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) As Integer
 			Return List.IndexOf([Category])
 		End Function
 		Private Function CheckingExistingItem(ByVal Key As String) As Boolean
@@ -853,8 +853,8 @@ Public Class DialogMeasureCalculateSimple
 		If SelectMeasure.DialogOk Then
 			If SelectMeasure.Measure IsNot Nothing Then
 				Select Case SelectMeasure.Measure.GetType()
-					Case GetType(Server.Measure)
-						TextBoxM1.Text = DirectCast(SelectMeasure.Measure, Server.Measure).MemberCaption
+					Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
+						TextBoxM1.Text = DirectCast(SelectMeasure.Measure, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MemberCaption
 					Case GetType(QueryMeasure)
 						TextBoxM1.Text = DirectCast(SelectMeasure.Measure, QueryMeasure).MeasureCaption
 					Case GetType(ListViewItem)
@@ -895,8 +895,8 @@ Public Class DialogMeasureCalculateSimple
 		If SelectMeasure.DialogOk Then
 			If SelectMeasure.Measure IsNot Nothing Then
 				Select Case SelectMeasure.Measure.GetType()
-					Case GetType(Server.Measure)
-						TextBoxM2.Text = DirectCast(SelectMeasure.Measure, Server.Measure).MemberCaption
+					Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
+						TextBoxM2.Text = DirectCast(SelectMeasure.Measure, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MemberCaption
 					Case GetType(QueryMeasure)
 						TextBoxM2.Text = DirectCast(SelectMeasure.Measure, QueryMeasure).MeasureCaption
 					Case GetType(ListViewItem)
@@ -1011,14 +1011,14 @@ Public Class DialogMeasureCalculateSimple
 
 			Dim MyWithMemberQueries As Integer
 			MyWithMemberQueries = QueryTableResult.QueryWithMembers.Count
-			Dim MyMeasure As Server.Measure
+			Dim MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 			' Names are compared case-insensitively. Every item Tag must be a Server.Measure, or
 			' DirectCast throws and the outer Catch leaves the dialog open. Constructors that
 			' never assign DesignerMeasureData leave it as an empty ListView, so this loop does
 			' nothing for them.
 			If DesignerMeasureData IsNot Nothing Then
 				For Each MyItem As ListViewItem In DesignerMeasureData.Items
-					MyMeasure = DirectCast(MyItem.Tag, Server.Measure)
+					MyMeasure = DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 					If MyMeasure.Name.ToLower = TextBoxName.Text.ToLower Then
 						MessageBox.Show(CubePlayerLocalization.Z0078_ALREADY_EXISTS_MEASURE + " " + MyMeasure.Name + " " + CubePlayerLocalization.Z0078_ALREADY_EXISTS_MEASURE_1 + ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 						Exit Sub
@@ -1028,16 +1028,16 @@ Public Class DialogMeasureCalculateSimple
 
 			' If mvarM1 is Nothing, GetType throws. The outer Catch swallows it, and the dialog
 			' stays open with DialogOk unchanged.
-			If mvarM1.GetType Is GetType(Server.Measure) Then
-				formula1 = DirectCast(mvarM1, Server.Measure).UniqueName
+			If mvarM1.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+				formula1 = DirectCast(mvarM1, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName
 			ElseIf mvarM1.GetType Is GetType(QueryMeasure) Then
 				formula1 = DirectCast(mvarM1, QueryMeasure).MeasureName
 				If DesignerMeasureData IsNot Nothing Then
 					For Each MyItem As ListViewItem In DesignerMeasureData.Items
 						' The QueryMeasure name is compared with the designer measure unique
 						' names. A tuple measure contributes its tuple WITH expression.
-						If DirectCast(MyItem.Tag, Server.Measure).UniqueName = formula1 Then
-							MyMeasure = DirectCast(MyItem.Tag, Server.Measure)
+						If DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName = formula1 Then
+							MyMeasure = DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 							If MyMeasure.IsItTuple = True Then
 								TupleMemberExpression1 = MyMeasure.TupleWithMemberExpressionMDX
 							End If
@@ -1066,14 +1066,14 @@ Public Class DialogMeasureCalculateSimple
 			' Only the binary arithmetic operators 0 to 5 resolve M2. The threshold filters and
 			' math expressions work on M1 alone here.
 			If Not (CboOperator.SelectedIndex > 5 Or IsMath = True) Then
-				If mvarM2.GetType Is GetType(Server.Measure) Then
-					formula2 = DirectCast(mvarM2, Server.Measure).UniqueName
+				If mvarM2.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+					formula2 = DirectCast(mvarM2, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName
 				ElseIf mvarM2.GetType Is GetType(QueryMeasure) Then
 					formula2 = DirectCast(mvarM2, QueryMeasure).MeasureName
 					If DesignerMeasureData IsNot Nothing Then
 						For Each MyItem As ListViewItem In DesignerMeasureData.Items
-							If DirectCast(MyItem.Tag, Server.Measure).UniqueName = formula2 Then
-								MyMeasure = DirectCast(MyItem.Tag, Server.Measure)
+							If DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName = formula2 Then
+								MyMeasure = DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 								If MyMeasure.IsItTuple = True Then
 									TupleMemberExpression2 = MyMeasure.TupleWithMemberExpressionMDX
 								End If
@@ -1310,9 +1310,9 @@ Public Class DialogMeasureCalculateSimple
 			' In edit mode the name starts as the selected item's own text. The duplicate check
 			' would therefore always match the measure being edited.
 			If Not DesignerMemberData Is Nothing AndAlso Not IsEdit Then
-				Dim MyMeasure As Server.Measure
+				Dim MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 				For Each MyItem As ListViewItem In DesignerMemberData.Items
-					MyMeasure = DirectCast(MyItem.Tag, Server.Measure)
+					MyMeasure = DirectCast(MyItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 					If MyMeasure.Name.ToLower = TextBoxName.Text.ToLower Then
 						MessageBox.Show(CubePlayerLocalization.Z0078_ALREADY_EXISTS_MEASURE + " " + MyMeasure.Name + " " + CubePlayerLocalization.Z0078_ALREADY_EXISTS_MEASURE_1 + ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 						TextBoxName.Select()
@@ -1520,7 +1520,7 @@ Public Class DialogMeasureCalculateSimple
 		End If
 	End Sub
 	' This for Common Measures [Measures].[Measure]
-	Public Sub InitialiseControlState(ByRef MyMeasure As Server.Measure)
+	Public Sub InitialiseControlState(ByRef MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 		If Not MyMeasure Is Nothing Then
 			TextBoxM1.Text = MyMeasure.Caption
 			mvarM1 = MyMeasure
@@ -1531,7 +1531,7 @@ Public Class DialogMeasureCalculateSimple
 	''' This must be called before OK for the designer path to run. In relative mode, a new measure
 	''' gets a placeholder name containing "?", which OK rejects.
 	''' </summary>
-	Public Sub InitialiseControlStateDesigner(ByRef MyMeasure As Server.Measure)
+	Public Sub InitialiseControlStateDesigner(ByRef MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 		IsItDesigner = True
 		If Not MyMeasure Is Nothing Then
 			TextBoxM1.Text = MyMeasure.Caption
@@ -1542,16 +1542,16 @@ Public Class DialogMeasureCalculateSimple
 			End If
 		End If
 	End Sub
-	Public Sub InitialiseControlStateDesignerEditMeasure(ByRef MyMeasure As Server.Measure)
+	Public Sub InitialiseControlStateDesignerEditMeasure(ByRef MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 		IsItDesigner = True
 	End Sub
-	Dim mvarCube As Server.Cube
+	Dim mvarCube As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
 	Private IsItDesigner As Boolean = False
-	Public Property Cube() As Server.Cube
+	Public Property Cube() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
 		Get
 			Return mvarCube
 		End Get
-		Set(ByVal value As Server.Cube)
+		Set(ByVal value As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube)
 			mvarCube = value
 		End Set
 	End Property
@@ -1692,15 +1692,15 @@ Public Class DialogMeasureCalculateSimple
 				EnableSecondCalculations(False)
 				' The B-A relative operations copy M1's own format. M1 must already hold a
 				' Server.Measure, or the cast or the property read throws from the handler.
-				cboFormatString.Text = DirectCast(M1, Server.Measure).FormatString
+				cboFormatString.Text = DirectCast(M1, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).FormatString
 			ElseIf intx = 8 Then
 				FormulaString = CubePlayerLocalization.Z0078_DIFF_AS_VALUE + ControlChars.NewLine + CubePlayerLocalization.Z0078_DIFF_PERCENT_1
 				EnableSecondCalculations(False)
-				cboFormatString.Text = DirectCast(M1, Server.Measure).FormatString
+				cboFormatString.Text = DirectCast(M1, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).FormatString
 			ElseIf intx = 11 Then
 				FormulaString = CubePlayerLocalization.Z0089_Difference_Pair + " (A-B)"
 				EnableSecondCalculations(False)
-				cboFormatString.Text = DirectCast(M1, Server.Measure).FormatString
+				cboFormatString.Text = DirectCast(M1, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).FormatString
 			ElseIf intx = 3 Then
 				FormulaString = CubePlayerLocalization.Z0078_RANK
 				EnableSecondCalculations(False)

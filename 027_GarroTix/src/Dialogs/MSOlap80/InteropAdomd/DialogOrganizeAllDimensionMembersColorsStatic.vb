@@ -492,8 +492,8 @@ Public Class DialogOrganizeAllDimensionMembersColorsStatic
                 Dim myRootNode As New TreeNode("Row Members", 0, 0)
                 Do Until D.MoveNext = False
 
-                    If GetType(Solutions.QueryStaticReportMembers) Is D.Current.GetType Then
-                        Dim myMembers As Solutions.QueryStaticReportMembers = D.Current
+                    If GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMembers) Is D.Current.GetType Then
+                        Dim myMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMembers = D.Current
 
                         If myMembers.Count > 0 Then
                             ' The hierarchy node is taken from the first member, on the assumption
@@ -530,8 +530,8 @@ Public Class DialogOrganizeAllDimensionMembersColorsStatic
                 Dim myRootNode As New TreeNode("Column Members", 0, 0)
                 Do Until D.MoveNext = False
 
-                    If GetType(Solutions.QueryStaticReportMembers) Is D.Current.GetType Then
-                        Dim myMembers As Solutions.QueryStaticReportMembers = D.Current
+                    If GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMembers) Is D.Current.GetType Then
+                        Dim myMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMembers = D.Current
 
                         If myMembers.Count > 0 Then
                             Dim myHeirarchy As QueryStaticReportHierarchy = myMembers(0).QueryStaticReportHierarchy

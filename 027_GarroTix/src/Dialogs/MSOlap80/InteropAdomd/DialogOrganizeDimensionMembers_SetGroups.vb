@@ -593,7 +593,7 @@ Public Class DialogOrganizeDimensionMembers_SetGroups
             MemberUniqueName = CommonRoutines.OptimizeMdxCommand(MemberUniqueName)
 
             Dim MyDialog As DialogCalculatedSetEditor
-            Dim MyLocalCalculatedSet As Server.LocalCalculatedSet = Nothing
+            Dim MyLocalCalculatedSet As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet = Nothing
 
             ' The editor shares this dialog's image lists, which must be assigned before
             ' InitialiseControlState.

@@ -8,21 +8,21 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
 #Region "Module level variables"
 
-        Private mvarHeirarchy As Server.Heirarchy       'Owner heirachy
+        Private mvarHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy       'Owner heirachy
         Private mvarSelectedListItem As ListViewItem    'Item currently selected in grid
         Private mvarDialogOk As Boolean                 'True if user selected OK button
         Private mvarMdxCommand As String                'Compiled MDX command
         Private mvarFirstPass As Boolean                'Boolean
         Private mvarWithMemberExpression As String      'Caller can specify resulting Set UniqueName
         Private mvarArrayList As New ArrayList          'List of members that the user selected
-        Private mvarMembers As Server.Members           'List of members introduced by the caller
+        Private mvarMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members           'List of members introduced by the caller
         Private mvarPrepare As Boolean                  'Flag used to signal defered initialisation
         Private mvarSelectedItemsArrayList As New ArrayList 'Collection of selected members
         Private mvarMDXSearchCommand As String = ""
         Private mvarShouldIuseMDX As Boolean = False
         Private mvarEnableUseMDXCheckBox As Boolean = False
         Private mvarIsItDesigner As Boolean = False
-        Private mvarMembersList As List(Of Server.IBaseOlapElement) 'MemberList
+        Private mvarMembersList As List(Of Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement) 'MemberList
         Private mvarMemberParams As IList ' Lista member-a koje zadam za Selected Members
 
         Private IsitRAG As Boolean = True
@@ -37,8 +37,8 @@ Namespace Dialogs.MSOlap80.InteropAdomd
         ' constructor
         '
         Public Sub New( _
-            ByRef MyHeirarchy As Server.Heirarchy, _
-            ByRef MyMembers As Server.Members, _
+            ByRef MyHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy, _
+            ByRef MyMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members, _
             Optional ByVal IsRAG As Boolean = False)
             ' This call is required by the Windows Form Designer.
             MyBase.New()
@@ -116,7 +116,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
 
         Public Sub New( _
-          ByRef MyHeirarchy As Server.Heirarchy, _
+          ByRef MyHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy, _
           ByRef MyMembers As IList, _
           Optional ByVal IsRAG As Boolean = False)
             ' This call is required by the Windows Form Designer.
@@ -150,8 +150,8 @@ Namespace Dialogs.MSOlap80.InteropAdomd
         End Sub
 
         Public Sub New( _
-         ByRef MyHeirarchy As Server.Heirarchy, _
-         ByRef MyMembers As List(Of Server.IBaseOlapElement), _
+         ByRef MyHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy, _
+         ByRef MyMembers As List(Of Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement), _
          Optional ByVal IsRAG As Boolean = False)
             ' This call is required by the Windows Form Designer.
             MyBase.New()
@@ -296,7 +296,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
             End If
 
             Me.Cursor = Cursors.WaitCursor
-            Dim Member As Server.Member
+            Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
             Dim LVitem As ListViewItem
             mvarFirstPass = True
 
@@ -313,7 +313,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 ' For measures, an item keeps index 30 only when it is found in Cube.Measures with
                 ' an empty MemberExpression. A non-empty expression, or no match, gives index 31.
                 If Heirarchy.IsMeasureHierarchy Then
-                    Dim m As Server.Measures
+                    Dim m As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measures
                     m = Cube.Measures
 
                     For Each Member In mvarMembers
@@ -322,7 +322,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else
@@ -361,8 +361,8 @@ Cleanup:
 
         Private Sub InitialiseControlState_1()
             Me.Cursor = Cursors.WaitCursor
-            Dim obj As Server.IBaseOlapElement
-            Dim Member As Server.Member
+            Dim obj As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement
+            Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
             Dim LVitem As ListViewItem
             mvarFirstPass = True
 
@@ -376,17 +376,17 @@ Cleanup:
                 ListViewControl.SmallImageList = Me.ImageList16Olap
 
                 If Heirarchy.IsMeasureHierarchy Then
-                    Dim m As Server.Measures
+                    Dim m As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measures
                     m = Cube.Measures
 
                     For Each obj In mvarMembersList
-                        Member = CType(obj, Server.Member)
+                        Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                         LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                         LVitem.ImageIndex = 30
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else
@@ -400,14 +400,14 @@ Cleanup:
                     ListViewControl.BeginUpdate()
                     If mvarMembersList.Count > 25 Then
                         For Each obj In mvarMembersList
-                            Member = CType(obj, Server.Member)
+                            Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                             LVitem.ImageIndex = 33
                             LVitem.Tag = Member
                         Next
                     Else
                         For Each obj In mvarMembersList
-                            Member = CType(obj, Server.Member)
+                            Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                             LVitem.ImageIndex = 33
                             LVitem.Tag = Member
@@ -433,8 +433,8 @@ done:
             End If
 
             Me.Cursor = Cursors.WaitCursor
-            Dim obj As Server.IBaseOlapElement
-            Dim Member As Server.Member
+            Dim obj As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement
+            Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
             Dim LVitem As ListViewItem
             mvarFirstPass = True
 
@@ -446,17 +446,17 @@ done:
                 ListViewControl.SmallImageList = Me.ImageList16Olap
 
                 If Heirarchy.IsMeasureHierarchy Then
-                    Dim m As Server.Measures
+                    Dim m As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measures
                     m = Cube.Measures
 
                     For Each obj In mvarMemberParams
-                        Member = CType(obj, Server.Member)
+                        Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                         LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                         LVitem.ImageIndex = 30
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else
@@ -470,14 +470,14 @@ done:
                     ListViewControl.BeginUpdate()
                     If mvarMemberParams.Count > 25 Then
                         For Each obj In mvarMemberParams
-                            Member = CType(obj, Server.Member)
+                            Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                             LVitem.ImageIndex = 33
                             LVitem.Tag = Member
                         Next
                     Else
                         For Each obj In mvarMemberParams
-                            Member = CType(obj, Server.Member)
+                            Member = CType(obj, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             LVitem = ListViewControl.Items.Add(Member.MemberCaption)
                             LVitem.ImageIndex = 33
                             LVitem.Tag = Member
@@ -648,7 +648,7 @@ done:
         ''
         '' parent heirarchy
         ''
-        Public ReadOnly Property Heirarchy() As Server.Heirarchy
+        Public ReadOnly Property Heirarchy() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
             Get
                 Return mvarHeirarchy
             End Get
@@ -657,7 +657,7 @@ done:
         ''
         '' parent cube
         ''
-        Public ReadOnly Property Cube() As Server.Cube
+        Public ReadOnly Property Cube() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
             Get
                 ' This needs a hierarchy. With Nothing passed to the IList overload it throws.
                 Return mvarHeirarchy.Cube
@@ -680,15 +680,15 @@ done:
                     If mvarArrayList.Count <= 0 Then Return mvarMdxCommand
 
                     Dim item As Object
-                    Dim Member As Server.Member
+                    Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                     ' Joins checked entries with commas, for example "[D].[A],[D].[B]". Member
                     ' entries give their UniqueName and parameter entries give
                     ' MdxSubstitutionKeyName. Other types are skipped, and so are subclasses,
                     ' because the check compares exact types.
                     For Each item In mvarArrayList
                         'ako je Member
-                        If item.GetType Is GetType(Server.Member) Then
-                            Member = CType(item, Server.Member)
+                        If item.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Then
+                            Member = CType(item, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             If mvarMdxCommand <> "" Then
                                 mvarMdxCommand &= ","
                             End If
@@ -968,7 +968,7 @@ done:
                             If ArraySelectedMembers <> "" Then
                                 ArraySelectedMembers &= ",|"
                             End If
-                            ArraySelectedMembers &= CType(mvarSelectedItemsArrayList(i), Server.Member).UniqueName
+                            ArraySelectedMembers &= CType(mvarSelectedItemsArrayList(i), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).UniqueName
                         Next
 
                         If ArraySelectedMembers = "" Then
@@ -983,7 +983,7 @@ done:
                 End If
 
                 ArraySelectedMembers = QueryContext.CommonRoutines.OptimizeMdxCommand(ArraySelectedMembers)
-                Dim ls As Server.LocalCalculatedSet = Nothing
+                Dim ls As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet = Nothing
 
                 ' The editor receives the optimized set text. Its result is read only when the
                 ' editor reports DialogOk.
@@ -1113,7 +1113,7 @@ done:
                 If LVitem.Checked <> True Then
                     If tmp Then
                         s2 &= "OR " & Me.Heirarchy.UniqueName & ".CurrentMember IS "
-                        s2 &= CType(LVitem.Tag, Server.Member).UniqueName & Chr(13) & Chr(10)
+                        s2 &= CType(LVitem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).UniqueName & Chr(13) & Chr(10)
                     Else
                         ' Example: for hierarchy [D] with [D].[B] and [D].[C] unchecked, the
                         ' result is Filter({ {X} }, NOT([D].CurrentMember IS [D].[B] OR
@@ -1121,7 +1121,7 @@ done:
                         s2 = "Filter" & Chr(13) & Chr(10) & "(" & Chr(13) & Chr(10) & "{" & Chr(13) & Chr(10) & s2 & Chr(13) & Chr(10) & "}," & Chr(13) & Chr(10)
                         s2 &= Chr(13) & Chr(10) & "NOT" & Chr(13) & Chr(10) & "(" & Chr(13) & Chr(10)
                         s2 &= Me.Heirarchy.UniqueName & ".CurrentMember IS "
-                        s2 &= CType(LVitem.Tag, Server.Member).UniqueName & Chr(13) & Chr(10)
+                        s2 &= CType(LVitem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).UniqueName & Chr(13) & Chr(10)
                         tmp = True
                     End If
                 End If
@@ -1149,7 +1149,7 @@ done:
 
                 For Each LVitem In ListViewControl.Items
                     If LVitem.Checked Then
-                        If Not LVitem.Tag Is Nothing AndAlso LVitem.Tag.GetType Is GetType(Server.Member) Then
+                        If Not LVitem.Tag Is Nothing AndAlso LVitem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Then
                             mvarArrayList.Add(LVitem.Tag)
                         ElseIf Not LVitem.Tag Is Nothing AndAlso LVitem.Tag.GetType Is GetType(Solutions.QueryParameterSubstitutionItem) Then
                             mvarArrayList.Add(LVitem.Tag)

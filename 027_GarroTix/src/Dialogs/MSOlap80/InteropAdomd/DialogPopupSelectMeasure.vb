@@ -211,9 +211,9 @@ Public Class DialogPopupSelectMeasure
 
         Me.TreeViewControl.BeginUpdate()
 
-        Dim cpHierarchy As Server.IHierarchy
+        Dim cpHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IHierarchy
         If lv.SelectedItems.Count > 0 Then
-            cpHierarchy = CType(lv.SelectedItems(0).Tag, Server.IHierarchy)
+            cpHierarchy = CType(lv.SelectedItems(0).Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IHierarchy)
         End If
 
         ' InitialiseControlState sets Sorted back to True and installs TreeViewNodeSorter, so the
@@ -229,7 +229,7 @@ Public Class DialogPopupSelectMeasure
                 ' Only list items from the same hierarchy as the first selected item are added,
                 ' compared by UniqueName. The nodes carry the ListViewItem as Tag, so OK accepts
                 ' them only while QueryTableResult is Nothing.
-                If CType(cpListViewItem.Tag, Server.IHierarchy).Heirarchy.UniqueName = cpHierarchy.Heirarchy.UniqueName Then
+                If CType(cpListViewItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IHierarchy).Heirarchy.UniqueName = cpHierarchy.Heirarchy.UniqueName Then
                     cpNode = New TreeNode(cpListViewItem.Text, 30, 30)
                     cpNode.Tag = cpListViewItem
                     Me.TreeViewControl.Nodes.Add(cpNode)
@@ -249,7 +249,7 @@ Public Class DialogPopupSelectMeasure
         ' The header text is cleared for this list of time hierarchies.
         Me.PanelTop.PanelText = ""
 
-        Dim cpHierarchy As Server.IHierarchy
+        Dim cpHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IHierarchy
         Dim cpListViewItem As ListViewItem
         Dim cpNode As TreeNode
 
@@ -275,8 +275,8 @@ Public Class DialogPopupSelectMeasure
         ' least one hierarchy.
         Dim cpFirstLevelList As Levels = cpDimension.Heirarchies(0).Levels
         If Not cpFirstLevelList Is Nothing AndAlso cpFirstLevelList.Count > 0 Then
-            Dim cpLevel As Server.Level
-            Dim cpMeasureGroup As Server.CPMeasureGroup
+            Dim cpLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
+            Dim cpMeasureGroup As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup
             Dim cpMeasureNode As TreeNode
 
             For Each cpLevel In cpFirstLevelList
@@ -430,7 +430,7 @@ Public Class DialogPopupSelectMeasure
                 ' On BSP servers, measures that belong to a display folder were already listed
                 ' under their folder nodes by AddMeasureDisplayFolders, so only
                 ' MeasuresNoDisplayFolder is taken here; without this they would appear twice.
-                If mvarCube.ServerType = Server.OlapServerType.Bsp Then
+                If mvarCube.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.Bsp Then
                     ' BSP server 
                     If Not cpMeasureGroup.MeasureDisplayFolders Is Nothing Then
                         If cpMeasureGroup.MeasureDisplayFolders.Count > 0 Then
@@ -546,7 +546,7 @@ Public Class DialogPopupSelectMeasure
             Me.mvarSelectedNode = cpFoundNode
 
             Select Case True
-                Case Me.mvarSelectedNode.Tag.GetType Is GetType(Server.Measure)
+                Case Me.mvarSelectedNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
                     Me.ButtonOk.Enabled = True
                 Case Me.mvarSelectedNode.Tag.GetType Is GetType(QueryMeasure)
                     Me.ButtonOk.Enabled = True
@@ -618,8 +618,8 @@ Public Class DialogPopupSelectMeasure
 
                         If Not Me.mvarMeasure Is Nothing AndAlso Me.mvarMeasure.GetType Is GetType(ListViewItem) Then
                             Dim cpListViewItem As ListViewItem = CType(Me.mvarMeasure, ListViewItem)
-                            If Not cpListViewItem.Tag Is Nothing AndAlso cpListViewItem.Tag.GetType Is GetType(Server.Measure) Then
-                                Dim cpMeasure As Server.Measure = CType(cpListViewItem.Tag, Server.Measure)
+                            If Not cpListViewItem.Tag Is Nothing AndAlso cpListViewItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+                                Dim cpMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = CType(cpListViewItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
                             Else
                             End If
                         End If

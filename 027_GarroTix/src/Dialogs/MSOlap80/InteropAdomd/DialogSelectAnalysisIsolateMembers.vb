@@ -398,7 +398,7 @@ ExitRoutine:
         ' A new collection is created before any check, so the property never returns the result
         ' of an earlier OK. An empty list exits here without closing and leaves mvarDialogOk
         ' unchanged.
-        Me.mvarCPIsolateMembers = New Server.CPIsolateAnalysisMembers
+        Me.mvarCPIsolateMembers = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMembers
 
         If Me.ListViewControl.Items Is Nothing Then Exit Sub
         If Me.ListViewControl.Items.Count <= 0 Then Exit Sub
@@ -411,16 +411,16 @@ ExitRoutine:
                     Case mvarListItem.Tag.GetType Is GetType(QueryTableParserMember)
                         If CType(mvarListItem.Tag, QueryTableParserMember).Member Is Nothing = False Then
                             mvarMember = CType(mvarListItem.Tag, QueryTableParserMember).Member
-                            mvarCPIsolateAnalysisMember = New Server.CPIsolateAnalysisMember(mvarMember, mvarMeasure)
+                            mvarCPIsolateAnalysisMember = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember(mvarMember, mvarMeasure)
                         End If
                     Case mvarListItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                         mvarMember = CType(mvarListItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
-                        mvarCPIsolateAnalysisMember = New Server.CPIsolateAnalysisMember(mvarMember, mvarMeasure)
+                        mvarCPIsolateAnalysisMember = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember(mvarMember, mvarMeasure)
                 End Select
 
                 If Not mvarCPIsolateAnalysisMember Is Nothing Then
                     ' Checked members are always joined with AND.
-                    mvarCPIsolateAnalysisMember.ExpressionConnector = Server.CPIsolateAnalysisMember.ExpressionConnectorEnum.cpIsolateMemberAND
+                    mvarCPIsolateAnalysisMember.ExpressionConnector = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPIsolateAnalysisMember.ExpressionConnectorEnum.cpIsolateMemberAND
                     Me.mvarCPIsolateMembers.Add(mvarCPIsolateAnalysisMember, True)
                 End If
             End If

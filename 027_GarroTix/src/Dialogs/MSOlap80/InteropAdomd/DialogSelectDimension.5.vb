@@ -15,9 +15,9 @@ Partial Public Class DialogSelectDimension
     ''' </summary>
     Private Sub AddHierarchies(ByVal DimensionNode As TreeNode)
         Dim MyDimension As Dimension
-        Dim MyHierarchy As Server.Heirarchy
+        Dim MyHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
         Dim MyNewNode As TreeNode
-        Dim MyGroup As Server.HierarchyGroup
+        Dim MyGroup As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup
         Dim MyGroupExists As Boolean
         Dim MyGroupNode As TreeNode
 
@@ -76,8 +76,8 @@ Partial Public Class DialogSelectDimension
                                         ' hierarchies of the same folder are added to it.
                                         For Each MyGroupNode In DimensionNode.Nodes
                                             If Not MyGroupNode.Tag Is Nothing Then
-                                                If MyGroupNode.Tag.GetType Is GetType(Server.HierarchyGroup) Then
-                                                    If CType(MyGroupNode.Tag, Server.HierarchyGroup).Name.Equals(MyHierarchy.DisplayFolder) Then
+                                                If MyGroupNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup) Then
+                                                    If CType(MyGroupNode.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup).Name.Equals(MyHierarchy.DisplayFolder) Then
                                                         MyGroupExists = True
                                                         Exit For
                                                     End If
@@ -169,8 +169,8 @@ Partial Public Class DialogSelectDimension
     ''' </summary>
     Private Sub CheckNodeSelected(ByVal MyNodes As System.Windows.Forms.TreeNodeCollection)
         Dim MyNode As TreeNode
-        Dim MyMeasure As Server.Measure
-        Dim MyMember As Server.Member
+        Dim MyMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
+        Dim MyMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim MyResult As Boolean
         For Each MyNode In MyNodes
             If MyNode.Checked Then
@@ -180,11 +180,11 @@ Partial Public Class DialogSelectDimension
                     ' type test is an exact match, so subclasses of Member or Measure are not
                     ' matched.
                     Select Case MyResult
-                        Case (MyNode.Tag.GetType Is GetType(Server.Member))
-                            MyMember = CType(MyNode.Tag, Server.Member)
+                        Case (MyNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member))
+                            MyMember = CType(MyNode.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                             mvarMdxCommand = mvarMdxCommand & MyMember.UniqueName & "|"
-                        Case (MyNode.Tag.GetType Is GetType(Server.Measure))
-                            MyMeasure = CType(MyNode.Tag, Server.Measure)
+                        Case (MyNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
+                            MyMeasure = CType(MyNode.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
                             mvarMdxCommand = mvarMdxCommand & MyMeasure.UniqueName & "|"
 
                             If MyMeasure.WithMemberExpression <> String.Empty Then
@@ -219,12 +219,12 @@ Partial Public Class DialogSelectDimension
                 If Not MyNode.Tag Is Nothing Then
                     MyResult = True
                     Select Case MyResult
-                        Case (MyNode.Tag.GetType Is GetType(Server.Member))
+                        Case (MyNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member))
                             MyParserObject = New Parser.ParserObject(MyNode.Tag)
                             If MyParserObject.IsValidObject Then
                                 mvarFilterParserObjects.Add(MyParserObject)
                             End If
-                        Case (MyNode.Tag.GetType Is GetType(Server.Measure))
+                        Case (MyNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
                             MyParserObject = New Parser.ParserObject(MyNode.Tag)
                             If MyParserObject.IsValidObject Then
                                 mvarFilterParserObjects.Add(MyParserObject)
@@ -303,16 +303,16 @@ Partial Public Class DialogSelectDimension
     ''' gets a placeholder so it can be expanded later.
     ''' </summary>
     Private Sub AddMembers(ByVal ParentNode As TreeNode)
-        Dim MyLevel As Server.Level
-        Dim MyMember As Server.Member
+        Dim MyLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
+        Dim MyMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim MyNewNode As TreeNode
-        Dim MyMembers As Server.Members
+        Dim MyMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members
         Dim MyDummyNode As TreeNode
-        Dim MyParentMember As Server.Member
+        Dim MyParentMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim MyParentNode As TreeNode
-        Dim MyChildren As Server.Members
+        Dim MyChildren As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members
         Dim MyChildNode As TreeNode
-        Dim MyChildMember As Server.Member
+        Dim MyChildMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim MyType As String
 
         If ParentNode Is Nothing Then
@@ -325,7 +325,7 @@ Partial Public Class DialogSelectDimension
         ' member loading.
         MyType = ParentNode.Tag.GetType.FullName
         If MyType = "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level" Then
-            MyLevel = CType(ParentNode.Tag, Server.Level)
+            MyLevel = CType(ParentNode.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
             ' Large levels (cardinality at or above the server threshold) go through
             ' SelectLevelMembers instead of loading every member.
             If MyLevel.Cardinality >= MyLevel.Server.LargeLevelTreshold Then
@@ -353,7 +353,7 @@ Partial Public Class DialogSelectDimension
             End If
             TreeViewControl.EndUpdate()
         ElseIf MyType = "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member" Then
-            MyParentMember = CType(ParentNode.Tag, Server.Member)
+            MyParentMember = CType(ParentNode.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
             ' For a member, both the children cardinality and the true child count must exceed the
             ' threshold (strictly greater) before SelectChildMembers is used. Otherwise all
             ' children are loaded.
@@ -412,7 +412,7 @@ Partial Public Class DialogSelectDimension
                         If MyRootNode.Tag Is Nothing Then
                             Return True
                         Else
-                            If Not MyRootNode.Tag.GetType Is GetType(Server.Heirarchy) Then
+                            If Not MyRootNode.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) Then
                                 Return True
                             End If
                         End If

@@ -185,7 +185,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 End Select
                 ' The trailing "|" is dropped, then each separator gets a comma in front of it.
                 ' For example, "[A]|[B]|" becomes "[A]|[B]" and then "[A],|[B]".
-                If Strings.Right(mvarMdxCommand, 1).Equals("|") Then
+                If Microsoft.VisualBasic.Strings.Right(mvarMdxCommand, 1).Equals("|") Then
                     mvarMdxCommand = Mid(mvarMdxCommand, 1, mvarMdxCommand.Length - 1)
                     mvarMdxCommand = Replace(mvarMdxCommand, "|", ",|")
                 End If
@@ -296,7 +296,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                             End If
                         Next
                 End Select
-                If Strings.Right(mvarMdxCommand, 1).Equals("|") Then
+                If Microsoft.VisualBasic.Strings.Right(mvarMdxCommand, 1).Equals("|") Then
                     mvarMdxCommand = Mid(mvarMdxCommand, 1, mvarMdxCommand.Length - 1)
                     mvarMdxCommand = Replace(mvarMdxCommand, "|", ",|")
                 End If

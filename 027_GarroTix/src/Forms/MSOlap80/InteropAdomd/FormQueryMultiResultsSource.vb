@@ -262,7 +262,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 ' Tab titles are limited to 35 characters plus "...". For example, a 40-character
                 ' name becomes its first 35 characters followed by "...", 38 characters in all.
                 If MyNameForTab.Length > 35 Then
-                    myselectedform.Text = MyNameForTab.Substring(0, Math.Min(35, MyNameForTab.Length)) & "..."
+                    myselectedform.Text = MyNameForTab.Substring(0, System.Math.Min(35, MyNameForTab.Length)) & "..."
                 Else : myselectedform.Text = MyNameForTab
                 End If
 
@@ -588,7 +588,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 End If
 
                 If MyNameForTab.Length > 35 Then
-                    MyForm.Text = MyNameForTab.Substring(0, Math.Min(35, MyNameForTab.Length)) & "..."
+                    MyForm.Text = MyNameForTab.Substring(0, System.Math.Min(35, MyNameForTab.Length)) & "..."
                 Else : MyForm.Text = MyNameForTab
                 End If
 

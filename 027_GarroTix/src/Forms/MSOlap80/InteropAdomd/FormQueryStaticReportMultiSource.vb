@@ -543,7 +543,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 ' Names longer than 15 characters are shortened for the tab. For example, a
                 ' 20-character name shows its first 15 characters followed by "...".
                 If (myReportName.Length > 15) Then
-                    qcPrint.Text = myReportName.Substring(0, Math.Min(15, myReportName.Length)) & "..."
+                    qcPrint.Text = myReportName.Substring(0, System.Math.Min(15, myReportName.Length)) & "..."
                 Else
                     qcPrint.Text = myReportName
                 End If
@@ -995,7 +995,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                     myReportName = CType(Me.Tag, BaseObject).ItemName
                 End If
                 If myReportName.Length > 35 Then
-                    qcPrint.Text = myReportName.Substring(0, Math.Min(15, myReportName.Length)) & "..."
+                    qcPrint.Text = myReportName.Substring(0, System.Math.Min(15, myReportName.Length)) & "..."
                 Else
                     qcPrint.Text = myReportName
                 End If

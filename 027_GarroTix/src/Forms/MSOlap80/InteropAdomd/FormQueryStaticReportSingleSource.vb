@@ -469,7 +469,7 @@ Public Class FormQueryStaticReportSingleSource
             ' Titles longer than 15 characters are cut to 15 and get "..." appended. A
             ' 20-character name becomes 18 characters.
             If MyTitle.Length > 15 Then
-                MyForm.Text = MyTitle.Substring(0, Math.Min(15, MyTitle.Length)) & "..."
+                MyForm.Text = MyTitle.Substring(0, System.Math.Min(15, MyTitle.Length)) & "..."
             Else
                 MyForm.Text = MyTitle
             End If
@@ -1197,7 +1197,7 @@ Public Class FormQueryStaticReportSingleSource
                 MyTitle = CType(Me.Tag, BaseObject).ItemName
             End If
             If MyTitle.Length > 15 Then
-                MyForm.Text = MyTitle.Substring(0, Math.Min(15, MyTitle.Length)) & "..."
+                MyForm.Text = MyTitle.Substring(0, System.Math.Min(15, MyTitle.Length)) & "..."
             Else
                 MyForm.Text = MyTitle
             End If

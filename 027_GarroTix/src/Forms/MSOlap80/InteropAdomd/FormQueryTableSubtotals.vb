@@ -125,7 +125,7 @@ Partial Public Class FormQueryTableSubtotals
             ' Tab text is capped at 15 characters plus an ellipsis. For example,
             ' "PP_SalesByRegion2" (17 chars) becomes "PP_SalesByRegio...".
             If ShortTabText.Length > 15 Then
-                Subtotals.Text = ShortTabText.Substring(0, Math.Min(15, ShortTabText.Length)) + "..."
+                Subtotals.Text = ShortTabText.Substring(0, System.Math.Min(15, ShortTabText.Length)) + "..."
             Else
                 Subtotals.Text = ShortTabText
             End If

@@ -109,7 +109,7 @@ Public Class GraphLabel
                                 With CType(mvarTag, GroupSetter)
                                     ' A group setter gives a single line naming its measure
                                     ' caption.
-                                    mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & .MeasureCaption
+                                    mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & .MeasureCaption
                                     mvarCaption = .MeasureCaption
                                 End With
                             Case Else
@@ -127,7 +127,7 @@ Public Class GraphLabel
                                             If Not mvarShortToolTip = "" Then
                                                 mvarShortToolTip = mvarShortToolTip & vbCrLf & "-----------------------------------------" & vbCrLf
                                             End If
-                                            mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & MyMember.Caption & ControlChars.NewLine
+                                            mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & MyMember.Caption & ControlChars.NewLine
                                             If Not mvarCaption = "" Then mvarCaption = mvarCaption & ", "
                                             mvarCaption = mvarCaption & MyMember.Caption
                                             ' Dimension, hierarchy and level lines are added only
@@ -138,9 +138,9 @@ Public Class GraphLabel
                                                 Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
                                                 MyLevel = MyCube.LevelFromUniqueName(MyMember.LevelName)
                                                 If MyLevel IsNot Nothing Then
-                                                    mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.ELEMENT_DIMENSION & ": " & MyLevel.Dimension.Name & ControlChars.NewLine
-                                                    mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.Z0037_DBAmode & ": " & MyLevel.Heirarchy.Name & ControlChars.NewLine
-                                                    mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.MENU_LEVEL & ": " & MyLevel.Caption
+                                                    mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.ELEMENT_DIMENSION & ": " & MyLevel.Dimension.Name & ControlChars.NewLine
+                                                    mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.Z0037_DBAmode & ": " & MyLevel.Heirarchy.Name & ControlChars.NewLine
+                                                    mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_LEVEL & ": " & MyLevel.Caption
 
                                                 End If
                                             End If
@@ -158,10 +158,10 @@ Public Class GraphLabel
                                                         If Not mvarShortToolTip = "" Then
                                                             mvarShortToolTip = mvarShortToolTip & vbCrLf & "-----------------------------------------" & vbCrLf
                                                         End If
-                                                        mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & MyMember.Caption & ControlChars.NewLine
-                                                        mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.ELEMENT_DIMENSION & ": " & MyMember.Level.Dimension.Name & ControlChars.NewLine
-                                                        mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.Z0037_DBAmode & ": " & MyMember.Level.Heirarchy.Name & ControlChars.NewLine
-                                                        mvarShortToolTip = mvarShortToolTip & My.Resources.CubePlayerLocalization.MENU_LEVEL & ": " & MyMember.LevelCaption
+                                                        mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.Z0041_CAPTION & ": " & MyMember.Caption & ControlChars.NewLine
+                                                        mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.ELEMENT_DIMENSION & ": " & MyMember.Level.Dimension.Name & ControlChars.NewLine
+                                                        mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.Z0037_DBAmode & ": " & MyMember.Level.Heirarchy.Name & ControlChars.NewLine
+                                                        mvarShortToolTip = mvarShortToolTip & Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_LEVEL & ": " & MyMember.LevelCaption
                                                         If Not mvarCaption = "" Then mvarCaption = mvarCaption & ", "
                                                         mvarCaption = mvarCaption & MyMember.Caption
                                                     End If

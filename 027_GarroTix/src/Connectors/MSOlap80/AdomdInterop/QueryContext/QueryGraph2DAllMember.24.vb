@@ -143,16 +143,16 @@ Partial Public Class QueryGraph2DAllMember
 					' 3 negative trend, 4 end. Other positions keep their existing label. The
 					' Label is localized, while the Tag is a fixed English string.
 					If i = 0 Then
-						cds.Label = My.Resources.CubePlayerLocalization.Z0075_START_VALUE
+						cds.Label = Global.GarroTix.My.Resources.CubePlayerLocalization.Z0075_START_VALUE
 						cds.Tag = "Start value"
 					ElseIf i = 2 Then
-						cds.Label = My.Resources.CubePlayerLocalization.Z0075_POSITIVE_TREND
+						cds.Label = Global.GarroTix.My.Resources.CubePlayerLocalization.Z0075_POSITIVE_TREND
 						cds.Tag = "Positive trend"
 					ElseIf i = 3 Then
-						cds.Label = My.Resources.CubePlayerLocalization.Z0075_NEGATIVE_TREND
+						cds.Label = Global.GarroTix.My.Resources.CubePlayerLocalization.Z0075_NEGATIVE_TREND
 						cds.Tag = "Negative trend"
 					ElseIf i = 4 Then
-						cds.Label = My.Resources.CubePlayerLocalization.Z0075_END_VALUE
+						cds.Label = Global.GarroTix.My.Resources.CubePlayerLocalization.Z0075_END_VALUE
 						cds.Tag = "End value"
 					End If
 

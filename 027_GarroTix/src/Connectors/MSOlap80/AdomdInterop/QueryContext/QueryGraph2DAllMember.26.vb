@@ -33,7 +33,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' X axis with one evenly spaced category slot per data point, labelled from DataLabels.
     ''' </summary>
     Friend Sub SetAxisXForGraph_ColumnsAsOneAxis()
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         Dim ValLabel As ValueLabel
         Dim i As Integer
 
@@ -110,7 +110,7 @@ Partial Public Class QueryGraph2DAllMember
         ElseIf IsMeasureAsLabel Then
             SetAxisXForGraph_MeasureAsLabel()
         Else
-            Dim A As Axis
+            Dim A As C1.Win.C1Chart.Axis
             Dim ValLabel As ValueLabel
             Dim i As Integer
 
@@ -173,7 +173,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' values.
     ''' </summary>
     Private Sub SetAxisXForGraph_MeasureAsLabel()
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         Dim ValLabel As ValueLabel
         Dim i As Integer
 
@@ -260,7 +260,7 @@ Partial Public Class QueryGraph2DAllMember
             mvarMaxX = MeasureMaxValue * 1.1
         End If
 
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         Dim ValLabel As ValueLabel
         'measure only
         A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisX
@@ -335,7 +335,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' </summary>
     Private Sub SetAxisYForGraph_MeasureAsLabel1()
         Dim IsStacked As Boolean = False
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY
 
         A.AnnoMethod = AnnotationMethodEnum.Values
@@ -399,7 +399,7 @@ Partial Public Class QueryGraph2DAllMember
 
         ' The right-hand axis carries the second measure. It has its own range from the Series1
         ' fields and its own format from Measure2Format.
-        Dim A2 As Axis
+        Dim A2 As C1.Win.C1Chart.Axis
         A2 = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY2
 
         A2.AnnoMethod = AnnotationMethodEnum.Values
@@ -455,7 +455,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' </summary>
     Friend Sub SetAxisYForGraph1()
         Dim Stacked As Boolean
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         ' Reads the first chart group, so the chart must have at least one group before this is
         ' called.
         Stacked = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).Stacked
@@ -526,7 +526,7 @@ Partial Public Class QueryGraph2DAllMember
                 SetAxisYForGraph_PairMeasure_Unstacked()
             Else
                 Dim IsStacked As Boolean = False
-                Dim A As Axis
+                Dim A As C1.Win.C1Chart.Axis
                 A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY
 
                 A.AnnoMethod = AnnotationMethodEnum.Values
@@ -583,7 +583,7 @@ Partial Public Class QueryGraph2DAllMember
 
                 A = Nothing
 
-                Dim A2 As Axis
+                Dim A2 As C1.Win.C1Chart.Axis
                 A2 = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY2
 
                 A2.AnnoMethod = AnnotationMethodEnum.Values
@@ -642,7 +642,7 @@ Partial Public Class QueryGraph2DAllMember
     Private Sub SetAxisYForGraph_PairMeasure_Unstacked()
         Dim IsStacked As Boolean = True
 
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY
 
         A.AnnoMethod = AnnotationMethodEnum.Values
@@ -701,7 +701,7 @@ Partial Public Class QueryGraph2DAllMember
         A = Nothing
 
         IsStacked = False
-        Dim A2 As Axis
+        Dim A2 As C1.Win.C1Chart.Axis
         A2 = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY2
 
         A2.AnnoMethod = AnnotationMethodEnum.Values
@@ -750,7 +750,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' Picks the annotation format from A.Max, so callers set Max before calling. Mformat must not
     ''' be Nothing, since Contains is called on it directly.
     ''' </summary>
-    Private Sub SetAxisFormats(ByRef A As Axis, ByVal Mformat As String)
+    Private Sub SetAxisFormats(ByRef A As C1.Win.C1Chart.Axis, ByVal Mformat As String)
         ' Percent formats are applied unchanged, whatever the range.
         If Mformat.Contains("%") Then
             A.AnnoFormatString = Mformat
@@ -789,7 +789,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' </summary>
     Private Sub SetAxisYForGraph_Scatter()
         Dim IsStacked As Boolean = False
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY
 
         A.AnnoMethod = AnnotationMethodEnum.Values
@@ -856,7 +856,7 @@ Partial Public Class QueryGraph2DAllMember
     ''' </summary>
     Private Sub SetAxisYForGraph_Pareto()
         Dim IsStacked As Boolean = False
-        Dim A As Axis
+        Dim A As C1.Win.C1Chart.Axis
         A = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY
 
         A.AnnoMethod = AnnotationMethodEnum.Values
@@ -914,7 +914,7 @@ Partial Public Class QueryGraph2DAllMember
 
         A = Nothing
 
-        Dim A2 As Axis
+        Dim A2 As C1.Win.C1Chart.Axis
         A2 = mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY2
 
         A2.AnnoMethod = AnnotationMethodEnum.Values

@@ -612,7 +612,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                ByVal MyGridFixedColumnCount As Integer)
 
             Dim MemberCaption As String
-            Dim MemberCellMembers As Member
+            Dim MemberCellMembers As Microsoft.AnalysisServices.AdomdClient.Member
             Dim CaptionDataArray As String
             Dim CaptionChartLegd As String
             Dim MyAdomdCellMembers As New QueryAdomdCellMembers(MyCube)
@@ -628,7 +628,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' Only user data whose runtime type is exactly Member is used. Empty
                             ' cells, other objects and types derived from Member are all skipped.
                             If .GetUserData(fcr, MyGridColumn) Is Nothing OrElse _
-                               Not .GetUserData(fcr, MyGridColumn).GetType() Is GetType(Member) Then Continue For
+                               Not .GetUserData(fcr, MyGridColumn).GetType() Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then Continue For
                             MemberCellMembers = .GetUserData(fcr, MyGridColumn)
                             ' ovdje treba samo da bude Ako nije Measure Then Adokud GridCellMembers
                             If MemberCellMembers.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
@@ -645,7 +645,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     If MyGridFixedColumnCount > 0 Then
                         For fcc As Integer = 0 To MyGridFixedColumnCount - 1
                             If .GetUserData(MyGridRow, fcc) Is Nothing OrElse _
-                                Not .GetUserData(MyGridRow, fcc).GetType() Is GetType(Member) Then Continue For
+                                Not .GetUserData(MyGridRow, fcc).GetType() Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then Continue For
                             MemberCellMembers = .GetUserData(MyGridRow, fcc)
                             If MemberCellMembers.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
                                 MyAdomdCellMembers.Add(MemberCellMembers)

@@ -13,7 +13,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     Partial Public Class QueryTableResult
         Inherits QueryResult
-        Implements GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Table.ITableResult
+        Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult
 
         ''' <summary>
         ''' Returns the header members that identify one grid row (ROWS_INDEX) or column
@@ -419,7 +419,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' This reapplies the stored format strings to row hierarchies first and then to column
         ''' hierarchies. Hierarchies with no entry are not touched.
         ''' </summary>
-        Public Sub SetHierarchyStyles(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid)
+        Public Sub SetHierarchyStyles(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid) Implements ITableResult.SetHierarchyStyles
             Dim bDoNotSaveStyles As Boolean = False
             For Each hh As Heirarchy In CPRowQueryHierarchies
                 If HierarchyStyleCollection.ContainsKey(hh.UniqueName) Then
@@ -433,7 +433,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Next
         End Sub
 
-        Public Sub SetHierarchyStyle(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal IsRow As Boolean, ByVal hh As Heirarchy, ByVal hierarchyFormatString As String)
+        Public Sub SetHierarchyStyle(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal IsRow As Boolean, ByVal hh As Heirarchy, ByVal hierarchyFormatString As String) Implements ITableResult.SetHierarchyStyle
             Dim bDoNotSaveStyles As Boolean = False
             DisplayTextAngle(MyGridControl, hh, IsRow, hierarchyFormatString, True)
         End Sub

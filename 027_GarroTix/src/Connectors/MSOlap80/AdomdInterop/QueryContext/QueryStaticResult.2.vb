@@ -136,7 +136,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End Set
         End Property
 
-        Public Property LockFilter As Boolean
+        Public Property LockFilter As Boolean Implements ITableResult.LockFilter
             Get
                 Return mvarLockFilter
             End Get

@@ -103,7 +103,7 @@ Partial Public Class QueryStaticResult
 
                         AllowMerge(MyGridControl)
 
-                        MeasuresInCOLSsetFixedCols(MyGridControl, MyInnerFixedRowStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, MyInnerFixedRowStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
 
                         MeasuresInCOLSsetFixedRows(MyGridControl, MyInnerFixedStyle)
                         CalculateNewSums(MyGridControl)
@@ -321,7 +321,7 @@ Loop_2:
 
                         AllowMerge(MyGridControl)
 
-                        MeasuresInROWSsetFixedRows(MyGridControl, MyInnerFixedStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
+                        MeasuresInROWSsetFixedRows(MyGridControl, MyInnerFixedStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
                         MeasuresInROWSsetFIXEDCols(MyGridControl, MyInnerFixedRowStyle)
 
                         ' Rows layout, first pass: each measure gets its own bottom total row at

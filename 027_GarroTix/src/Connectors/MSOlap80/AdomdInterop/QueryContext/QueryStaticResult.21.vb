@@ -71,7 +71,7 @@ Partial Public Class QueryStaticResult
                             ' after the Select.
                             .Redraw = False
                             AllowMerge(MyGridControl)
-                            MeasuresInCOLSsetFixedCols(MyGridControl, extraRowStyle, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                            MeasuresInCOLSsetFixedCols(MyGridControl, extraRowStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                             MeasuresInCOLSsetFixedRows(MyGridControl, extraColumnStyle)
                             CalculateNewSums(MyGridControl)
 
@@ -215,7 +215,7 @@ Partial Public Class QueryStaticResult
                         With MyGridControl
                             .Redraw = False
                             AllowMerge(MyGridControl)
-                            MeasuresInROWSsetFixedRows(MyGridControl, extraColumnStyle, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                            MeasuresInROWSsetFixedRows(MyGridControl, extraColumnStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                             MeasuresInROWSsetFIXEDCols(MyGridControl, extraRowStyle)
                             ' Errors raised while filling values and totals are caught here and
                             ' not shown to the user. SetFiltersOnGridOff still runs afterwards.

@@ -78,7 +78,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 .Redraw = False
 
                                 AllowMerge(MyGridControl)
-                                MeasuresInCOLSsetFixedCols(MyGridControl, myCellStyleROWFIXED_extra, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                                MeasuresInCOLSsetFixedCols(MyGridControl, myCellStyleROWFIXED_extra, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
                                 MeasuresInCOLSsetFixedRows(MyGridControl, myCellStyleCOLFIXED_extra)
                                 ' This runs while the data cells still hold their raw values,
                                 ' before the loop below overwrites them with fractions.
@@ -180,7 +180,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                 .Redraw = False
                                 AllowMerge(MyGridControl)
-                                MeasuresInROWSsetFixedRows(MyGridControl, myCellStyleCOLFIXED_extra, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                                MeasuresInROWSsetFixedRows(MyGridControl, myCellStyleCOLFIXED_extra, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
                                 MeasuresInROWSsetFIXEDCols(MyGridControl, myCellStyleROWFIXED_extra)
                                 Dim j As Integer
                                 Dim r As Integer
@@ -299,7 +299,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         End Sub
 
 
-        Private Sub SetFiltersOnGridOff(ByRef ThisgridControl As C1.Win.C1FlexGrid.C1FlexGrid)
+        Private Sub SetFiltersOnGridOff(ByRef ThisgridControl As C1.Win.C1FlexGrid.C1FlexGrid) Implements ITableResult.SetFiltersOnGridOff
             ThisgridControl.AllowFiltering = False
         End Sub
 
@@ -307,7 +307,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' AllowFiltering is switched on only after the percentages are written, so filters work on
         ''' the converted values.
         ''' </summary>
-        Private Sub SetFiltersOnGridOn(ByRef ThisgridControl As C1.Win.C1FlexGrid.C1FlexGrid)
+        Private Sub SetFiltersOnGridOn(ByRef ThisgridControl As C1.Win.C1FlexGrid.C1FlexGrid) Implements ITableResult.SetFiltersOnGridOn
             ThisgridControl.AllowFiltering = True
         End Sub
 

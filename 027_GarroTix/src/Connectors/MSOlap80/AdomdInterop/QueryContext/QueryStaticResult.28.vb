@@ -82,7 +82,7 @@ Partial Public Class QueryStaticResult
 
                     'Merge for Fast view table
                     AllowMerge(MyGridControl)
-                    Me.MeasuresInCOLSsetFixedCols(MyGridControl, mCol7, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                    Me.MeasuresInCOLSsetFixedCols(MyGridControl, mCol7, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
 
                     For mIndexOfMeasure As Integer = 0 To Me.QueryMeasures.Count - 1
 
@@ -440,7 +440,7 @@ Partial Public Class QueryStaticResult
                     MyGridControl.Redraw = False
                     AllowMerge(MyGridControl)
 
-                    MeasuresInROWSsetFixedRows(MyGridControl, mCol6, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                    MeasuresInROWSsetFixedRows(MyGridControl, mCol6, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
                     For mIndexOfMeasure As Integer = 0 To Me.QueryMeasures.Count - 1
 
                         RowIndex = mvarFixedRowCount

@@ -511,7 +511,7 @@ Partial Public Class QueryStaticResult
     ''' The data array is indexed with the same coordinates as the grid, fixed area included. Only
     ''' null cells are rewritten; cells with values are left as they are.
     ''' </summary>
-    Public Sub DisplayZerosInsteadNULLs(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False)
+    Public Sub DisplayZerosInsteadNULLs(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False) Implements ITableResult.DisplayZerosInsteadNULLs
 
         With MyGridControl
             ' Redraw is left off here; the grid is not repainted until a caller sets it back to

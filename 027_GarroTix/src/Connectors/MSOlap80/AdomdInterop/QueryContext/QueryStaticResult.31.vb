@@ -62,7 +62,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' appended; with a limit of 10, a 14-character caption becomes 13
                             ' characters. A limit of 0 or less turns shortening off.
                             If MyString.Length > TableColumnHeaderLength AndAlso TableColumnHeaderLength > 0 Then
-                                MyString = MyString.Substring(0, Math.Min(TableColumnHeaderLength, MyString.Length)) + "..."
+                                MyString = MyString.Substring(0, System.Math.Min(TableColumnHeaderLength, MyString.Length)) + "..."
                             End If
                             .Item(j, i) = MyString
                         End If
@@ -124,7 +124,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' appended; with a limit of 10, a 14-character caption becomes 13
                             ' characters. A limit of 0 or less turns shortening off.
                             If MyString.Length > TableRowHeaderLength AndAlso TableRowHeaderLength > 0 Then
-                                MyString = MyString.Substring(0, Math.Min(TableRowHeaderLength, MyString.Length)) + "..."
+                                MyString = MyString.Substring(0, System.Math.Min(TableRowHeaderLength, MyString.Length)) + "..."
                             End If
                             .Item(j, i) = MyString
                         End If

@@ -121,7 +121,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' characters plus "...". Example: with length 5,
                                             ' "Quarter 1" becomes "Quart...".
                                             If myQSRM.MemberCaption.Length > TableRowHeaderLength Then
-                                                .Item(j, i) = myQSRM.MemberCaption.Substring(0, Math.Min(TableRowHeaderLength, myQSRM.MemberCaption.Length)) & "..."
+                                                .Item(j, i) = myQSRM.MemberCaption.Substring(0, System.Math.Min(TableRowHeaderLength, myQSRM.MemberCaption.Length)) & "..."
                                             Else
                                                 .Item(j, i) = myQSRM.MemberCaption
                                             End If
@@ -203,13 +203,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' match. It is cut to TableColumnHeaderLength characters
                                         ' plus "..." when longer.
                                         If (myQSRH.DimensionName & "." & myQSRH.HierarchyName).Length > TableColumnHeaderLength Then
-                                            .Item(r, rdc) = (myQSRH.DimensionName & "." & myQSRH.HierarchyName).Substring(0, Math.Min(TableColumnHeaderLength, (myQSRH.DimensionName & "." & myQSRH.HierarchyName).Length)) & "..."
+                                            .Item(r, rdc) = (myQSRH.DimensionName & "." & myQSRH.HierarchyName).Substring(0, System.Math.Min(TableColumnHeaderLength, (myQSRH.DimensionName & "." & myQSRH.HierarchyName).Length)) & "..."
                                         Else
                                             .Item(r, rdc) = myQSRH.DimensionName & "." & myQSRH.HierarchyName
                                         End If
                                     Else
                                         If myQSRH.HierarchyName.Length > TableColumnHeaderLength Then
-                                            .Item(r, rdc) = myQSRH.HierarchyName.Substring(0, Math.Min(TableColumnHeaderLength, myQSRH.HierarchyName.Length)) & "..."
+                                            .Item(r, rdc) = myQSRH.HierarchyName.Substring(0, System.Math.Min(TableColumnHeaderLength, myQSRH.HierarchyName.Length)) & "..."
                                         Else
                                             .Item(r, rdc) = myQSRH.HierarchyName
                                         End If
@@ -245,7 +245,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             End If
 
                                             If myQSRM.MemberCaption.Length > TableColumnHeaderLength Then
-                                                .Item(j, i) = myQSRM.MemberCaption.Substring(0, Math.Min(TableColumnHeaderLength, myQSRM.MemberCaption.Length)) & "..."
+                                                .Item(j, i) = myQSRM.MemberCaption.Substring(0, System.Math.Min(TableColumnHeaderLength, myQSRM.MemberCaption.Length)) & "..."
                                             Else
                                                 .Item(j, i) = myQSRM.MemberCaption
                                             End If

@@ -245,7 +245,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' Counts the SimpleGrid mode column in place of the user-groups column. Any exception is
         ''' swallowed and the count reached so far is returned.
         ''' </summary>
-        Public ReadOnly Property GridFixedColumnNumberCorrection() As Integer
+        Public ReadOnly Property GridFixedColumnNumberCorrection() As Integer Implements ITableResult.GridFixedColumnNumberCorrection
             Get
                 Dim iFixedColumCorectionNumber As Integer = 0
                 Try
@@ -264,7 +264,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End Get
         End Property
 
-        Public ReadOnly Property GridColumnNumberCorrection() As Integer
+        Public ReadOnly Property GridColumnNumberCorrection() As Integer Implements ITableResult.GridColumnNumberCorrection
             Get
                 Dim iFixedColumCorectionNumber As Integer = 0
                 If (DoIHaveUserGroups) Then iFixedColumCorectionNumber += 1
@@ -276,7 +276,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         End Property
 
 
-        Public ReadOnly Property GridRowNumberCorrection() As Integer
+        Public ReadOnly Property GridRowNumberCorrection() As Integer Implements ITableResult.GridRowNumberCorrection
             Get
                 Dim iFixedColumCorectionNumber As Integer = 0
                 If (DoIHaveColNumbers) Then iFixedColumCorectionNumber += 1

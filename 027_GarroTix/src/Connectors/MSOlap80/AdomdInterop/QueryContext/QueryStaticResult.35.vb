@@ -123,7 +123,7 @@ Partial Public Class QueryStaticResult
                                         If sRowHeaderText.Length > TableRowHeaderLength Then
                                             MyGridControl.Item(myRowIndex, myColIndex) =
                                                 sRowHeaderText.Substring(0,
-                                                        Math.Min(TableRowHeaderLength, sRowHeaderText.Length)
+                                                        System.Math.Min(TableRowHeaderLength, sRowHeaderText.Length)
                                                 ) & "..."
                                         Else
                                             MyGridControl.Item(myRowIndex, myColIndex) =
@@ -316,7 +316,7 @@ Partial Public Class QueryStaticResult
                                         > TableColumnHeaderLength Then
                                         MyGridControl.Item(myRow, myCol) =
                                             (.DimensionName & "." & .HierarchyName).Substring(0, _
-                                                Math.Min(TableColumnHeaderLength, _
+                                                System.Math.Min(TableColumnHeaderLength, _
                                                    (.DimensionName & "." & .HierarchyName).Length)) _
                                                    & "..."
                                     Else
@@ -337,7 +337,7 @@ Partial Public Class QueryStaticResult
                                     If .HierarchyName.Length > TableColumnHeaderLength Then
                                         MyGridControl.Item(myRow, myCol) =
                                             (.HierarchyName).Substring(0, _
-                                                Math.Min(TableColumnHeaderLength, _
+                                                System.Math.Min(TableColumnHeaderLength, _
                                                    .HierarchyName.Length)) & "..."
                                     Else
                                         If bIsShortHierarchyName Then
@@ -414,7 +414,7 @@ Partial Public Class QueryStaticResult
                                         If sRowHeaderText.Length > TableColumnHeaderLength Then
                                             MyGridControl.Item(myRowIndex, myColIndex) =
                                                 sRowHeaderText.Substring(0,
-                                                    Math.Min(TableColumnHeaderLength _
+                                                    System.Math.Min(TableColumnHeaderLength _
                                                         , sRowHeaderText.Length)) & "..."
                                         Else
                                             MyGridControl.Item(myRowIndex, myColIndex) =

@@ -49,7 +49,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' its format and cell style. Summary counts are forced to 0, so the grid is sized with no
         ''' summary rows or columns.
         ''' </summary>
-        Public Sub ShowMiniGraphNumericNoMergeFast(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing, Optional ByVal ControlQueryMeasureUN As String = "")
+        Public Sub ShowMiniGraphNumericNoMergeFast(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing, Optional ByVal ControlQueryMeasureUN As String = "") Implements ITableResult.ShowMiniGraphNumericNoMergeFast
             Dim Row As Integer
             Dim Sum As Double
             Dim FoundMeasure As QueryMeasure = Nothing
@@ -291,7 +291,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' <summary>
         ''' Only Fast and FastOnDemand are handled. Any other display mode returns Nothing.
         ''' </summary>
-        Public Function GetMeasureData(ByRef MyMeasure As QueryMeasure, ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid) As Array
+        Public Function GetMeasureData(ByRef MyMeasure As QueryMeasure, ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid) As Array Implements ITableResult.GetMeasureData
 
             Select Case Me.DisplayMode
 

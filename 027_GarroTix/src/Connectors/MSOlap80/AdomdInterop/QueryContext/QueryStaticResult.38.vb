@@ -58,7 +58,7 @@ Implements ITableResult
                                     ' Captions longer than the limit are cut to exactly that many
                                     ' characters plus "...". Example: a limit of 10 turns
                                     ' "Customer.Geography" into "Customer.G...".
-                                    MyGrid(MyRow, MyCol) = (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Substring(0, Math.Min(TableRowHeaderLength, (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Length)) & "..."
+                                    MyGrid(MyRow, MyCol) = (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Substring(0, System.Math.Min(TableRowHeaderLength, (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Length)) & "..."
                                 Else
                                     MyGrid(MyRow, MyCol) = MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName
                                 End If
@@ -67,7 +67,7 @@ Implements ITableResult
                                 End If
                             Else
                                 If MyHeirarchy.HierarchyName.Length > TableRowHeaderLength Then
-                                    MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName.Substring(0, Math.Min(TableRowHeaderLength, MyHeirarchy.HierarchyName.Length)) & "..."
+                                    MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName.Substring(0, System.Math.Min(TableRowHeaderLength, MyHeirarchy.HierarchyName.Length)) & "..."
                                 Else
                                     MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName
                                 End If
@@ -91,7 +91,7 @@ Implements ITableResult
                                 ' so only captioned member cells carry the member object.
                                 If MyMember.MemberCaption <> "" Then
                                     If MyMember.MemberCaption.Length > TableRowHeaderLength Then
-                                        MyGrid(MyRow, MyCol) = MyMember.MemberCaption.Substring(0, Math.Min(TableRowHeaderLength, MyMember.MemberCaption.Length)) & "..."
+                                        MyGrid(MyRow, MyCol) = MyMember.MemberCaption.Substring(0, System.Math.Min(TableRowHeaderLength, MyMember.MemberCaption.Length)) & "..."
                                     Else
                                         MyGrid(MyRow, MyCol) = MyMember.MemberCaption
                                     End If
@@ -192,7 +192,7 @@ Implements ITableResult
                         For m As Integer = 1 To MyHeirarchy.QueryStaticReportLevels.Count
                             If MyHeirarchy.DimensionName <> MyHeirarchy.HierarchyName Then
                                 If (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Length > TableColumnHeaderLength Then
-                                    MyGrid(MyRow, MyCol) = (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Substring(0, Math.Min(TableColumnHeaderLength, (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Length)) & "..."
+                                    MyGrid(MyRow, MyCol) = (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Substring(0, System.Math.Min(TableColumnHeaderLength, (MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName).Length)) & "..."
                                 Else
                                     MyGrid(MyRow, MyCol) = MyHeirarchy.DimensionName & "." & MyHeirarchy.HierarchyName
                                 End If
@@ -201,7 +201,7 @@ Implements ITableResult
                                 End If
                             Else
                                 If MyHeirarchy.HierarchyName.Length > TableColumnHeaderLength Then
-                                    MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName.Substring(0, Math.Min(TableColumnHeaderLength, MyHeirarchy.HierarchyName.Length)) & "..."
+                                    MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName.Substring(0, System.Math.Min(TableColumnHeaderLength, MyHeirarchy.HierarchyName.Length)) & "..."
                                 Else
                                     MyGrid(MyRow, MyCol) = MyHeirarchy.HierarchyName
                                 End If
@@ -220,7 +220,7 @@ Implements ITableResult
                         MyCol = c
                         For Each MyLevel As QueryStaticReportLevel In MyHeirarchy.QueryStaticReportLevels
                             If MyLevel.LevelCaption.Length > TableColumnHeaderLength Then
-                                MyGrid(MyRow, MyCol) = MyLevel.LevelCaption.Substring(0, Math.Min(TableColumnHeaderLength, MyLevel.LevelCaption.Length)) & "..."
+                                MyGrid(MyRow, MyCol) = MyLevel.LevelCaption.Substring(0, System.Math.Min(TableColumnHeaderLength, MyLevel.LevelCaption.Length)) & "..."
                             Else
                                 MyGrid(MyRow, MyCol) = MyLevel.LevelCaption
                             End If
@@ -233,7 +233,7 @@ Implements ITableResult
                                     MyRow = MyRow + 1
                                     If MyMember.MemberCaption <> "" Then
                                         If MyMember.MemberCaption.Length > TableColumnHeaderLength Then
-                                            MyGrid(MyRow, MyCol) = MyMember.MemberCaption.Substring(0, Math.Min(TableColumnHeaderLength, MyMember.MemberCaption.Length)) & "..."
+                                            MyGrid(MyRow, MyCol) = MyMember.MemberCaption.Substring(0, System.Math.Min(TableColumnHeaderLength, MyMember.MemberCaption.Length)) & "..."
                                         Else
                                             MyGrid(MyRow, MyCol) = MyMember.MemberCaption
                                         End If

@@ -288,7 +288,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             With MyGridControl
                                 .BeginUpdate()
                                 AllowMerge(MyGridControl)
-                                MeasuresInROWSsetFixedRows(MyGridControl, cStyleFixed1, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                                MeasuresInROWSsetFixedRows(MyGridControl, cStyleFixed1, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                                 MeasuresInROWSdataRight(MyGridControl, cStyleRight, "This_SumRight_Right_Column_Style_", "SUM")
                             End With
 
@@ -377,7 +377,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             With MyGridControl
                                 .BeginUpdate()
                                 AllowMerge(MyGridControl)
-                                MeasuresInCOLSsetFixedCols(MyGridControl, cStyleFixed, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                                MeasuresInCOLSsetFixedCols(MyGridControl, cStyleFixed, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                                 MeasuresInCOLSdataBottom(MyGridControl, cStyleBottom, "This_Sum_Bottom_Row_Style_", "SUM")
                             End With
 
@@ -481,7 +481,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         With MyGridControl
                             .BeginUpdate()
                             AllowMerge(MyGridControl)
-                            MeasuresInCOLSsetFixedCols(MyGridControl, cStyleFixed, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                            MeasuresInCOLSsetFixedCols(MyGridControl, cStyleFixed, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                             MeasuresInCOLSsetFixedRows(MyGridControl, cStyleFixed1)
                             MeasuresInCOLSdataRight(MyGridControl, cStyleRight, "This_Sum_Right_Column_Style_", "SUM")
                             MeasuresInCOLSdataBottom(MyGridControl, cStyleBottom, "This_Sum_Bottom_Row_Style_", "SUM")
@@ -499,7 +499,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         With MyGridControl
                             .BeginUpdate()
                             AllowMerge(MyGridControl)
-                            MeasuresInROWSsetFixedRows(MyGridControl, cStyleFixed1, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                            MeasuresInROWSsetFixedRows(MyGridControl, cStyleFixed1, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                             MeasuresInROWSsetFIXEDCols(MyGridControl, cStyleFixed)
                             MeasuresInROWSdataBottom(MyGridControl, cStyleBottom, "This_Sum_Right_Bottom_", "SUM")
                             MeasuresInROWSdataRight(MyGridControl, cStyleRight, "This_Sum_Right_Column_Style_", "SUM")

@@ -15,7 +15,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Controls.TreeControl
 
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 Partial Public Class QueryStaticResult
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.ITableResult
+    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult
 
 
 #Region "   Declarations   "
@@ -377,7 +377,7 @@ Partial Public Class QueryStaticResult
     ''' <summary>
     ''' Public entry point for limit colouring; all the work is done in DisplayFastExceptions.
     ''' </summary>
-    Public Sub DisplayExceptions(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False)
+    Public Sub DisplayExceptions(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False) Implements ITableResult.DisplayExceptions
 
 		DisplayFastExceptions(MyGridControl, MyIncludeData)
 

@@ -622,7 +622,7 @@ Partial Public Class QueryStaticResult
 
     End Sub
 
-    Public Property DoIHaveSubtotalsGrouping() As Boolean
+    Public Property DoIHaveSubtotalsGrouping() As Boolean Implements ITableResult.DoIHaveSubtotalsGrouping
         Get
             DoIHaveSubtotalsGrouping = bDoIHaveSubtotalsGrouping
         End Get
@@ -631,7 +631,7 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Property SubtotalsGroupingColumn() As Integer
+    Public Property SubtotalsGroupingColumn() As Integer Implements ITableResult.SubtotalsGroupingColumn
         Get
             SubtotalsGroupingColumn = iSubtotalsGroupingColumn
         End Get
@@ -640,7 +640,7 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Property SubtotalsGroupingColumnString() As String
+    Public Property SubtotalsGroupingColumnString() As String Implements ITableResult.SubtotalsGroupingColumnString
         Get
             SubtotalsGroupingColumnString = sSubtotalsGroupingColumn
         End Get
@@ -649,7 +649,7 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Property DoIHaveSubtotalsColumnsType() As Boolean
+    Public Property DoIHaveSubtotalsColumnsType() As Boolean Implements ITableResult.DoIHaveSubtotalsColumnsType
         Get
             DoIHaveSubtotalsColumnsType = bDoIHaveSubtotalsColumnsType
         End Get
@@ -658,7 +658,7 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Property SubtotalsColumnsTypeNumber() As Integer
+    Public Property SubtotalsColumnsTypeNumber() As Integer Implements ITableResult.SubtotalsColumnsTypeNumber
         Get
             SubtotalsColumnsTypeNumber = iSubtotalsColumnsTypeNumber
         End Get
@@ -667,15 +667,15 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Sub SubTotalsColTypesAdd(ByVal Kkey As String, ByVal Vvalue As String)
+    Public Sub SubTotalsColTypesAdd(ByVal Kkey As String, ByVal Vvalue As String) Implements ITableResult.SubTotalsColTypesAdd
         Dim xx As String = ""
     End Sub
 
-    Public Sub SubTotalsColTypesRemove(ByVal Kkey As String, ByVal Vvalue As String)
+    Public Sub SubTotalsColTypesRemove(ByVal Kkey As String, ByVal Vvalue As String) Implements ITableResult.SubTotalsColTypesRemove
         Dim xx As String = ""
     End Sub
 
-    Public Sub SubTotalsColTypesClear(ByVal Kkey As String, ByVal Vvalue As String)
+    Public Sub SubTotalsColTypesClear(ByVal Kkey As String, ByVal Vvalue As String) Implements ITableResult.SubTotalsColTypesClear
         Dim xx As String = ""
     End Sub
 

@@ -324,7 +324,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         End Sub
 
-        Public Function GetFastMembersSubTotals(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyRow As Integer, ByVal MyColumn As Integer, Optional ByRef MyMeasureElements As QueryAdomdCellMembers = Nothing) As String
+        Public Function GetFastMembersSubTotals(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyRow As Integer, ByVal MyColumn As Integer, Optional ByRef MyMeasureElements As QueryAdomdCellMembers = Nothing) As String Implements ITableResult.GetFastMembersSubTotals
             GetFastMembersSubTotals = ""
 
 
@@ -359,7 +359,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         End Function
 
 
-        Public Function GetFastQueryMeasure(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyRow As Integer, ByVal MyColumn As Integer) As QueryMeasure
+        Public Function GetFastQueryMeasure(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyRow As Integer, ByVal MyColumn As Integer) As QueryMeasure Implements ITableResult.GetFastQueryMeasure
             GetFastQueryMeasure = Nothing
 
             Dim strTemp As String = ""

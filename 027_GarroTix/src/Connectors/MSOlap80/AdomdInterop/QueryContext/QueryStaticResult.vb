@@ -8,7 +8,6 @@ Partial Public Class QueryStaticResult
     Private Const EMPTY_SPACE As String = " "
 
     Private Const TOKEN_MEASURES_LEVEL_CAPTION As String = "MeasuresLevel"
-    Private Const TOKEN_MEASURES_LEVEL_UNIQUE_NAME As String = "[Measures].[MeasuresLevel]"
 
     ''' <summary>
     ''' The clone shares this panel reference with the source object.
@@ -420,7 +419,7 @@ Partial Public Class QueryStaticResult
     ''' Unlike most dictionary properties here, neither accessor guards against Nothing. A caller
     ''' that stores Nothing gets Nothing back and must check before reading or adding.
     ''' </summary>
-    Public Property GraphColorSchema() As Dictionary(Of Integer, Color)
+    Public Property GraphColorSchema() As Dictionary(Of Integer, Color) Implements ITableResult.GraphColorSchema
         Get
             Return mvarGraphColorSchema
         End Get
@@ -438,7 +437,7 @@ Partial Public Class QueryStaticResult
         End Set
     End Property
 
-    Public Property GraphColorSchemaName() As String
+    Public Property GraphColorSchemaName() As String Implements ITableResult.GraphColorSchemaName
         Get
             Return sGraphColorSchemaName
         End Get

@@ -159,7 +159,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ' appends "...". With a limit of 5, "Beverages" becomes
                                 ' "Bever...", which is 8 characters in all.
                                 If (CellValueTextToDisplay.Length > TableRowHeaderLength) Then
-                                    MyGridControl(Row, Column) = CellValueTextToDisplay.Substring(0, Math.Min(TableRowHeaderLength, CellValueTextToDisplay.Length)) & "..."
+                                    MyGridControl(Row, Column) = CellValueTextToDisplay.Substring(0, System.Math.Min(TableRowHeaderLength, CellValueTextToDisplay.Length)) & "..."
                                 Else
                                     MyGridControl(Row, Column) = CellValueTextToDisplay
                                 End If
@@ -312,7 +312,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ' A limit of zero or less takes the other branch, where captions
                                 ' are never truncated.
                                 If (CellValueTextToDisplay.Length > TableColumnHeaderLength) Then
-                                    MyGridControl(Row, Column) = CellValueTextToDisplay.Substring(0, Math.Min(TableColumnHeaderLength, CellValueTextToDisplay.Length)) & "..."
+                                    MyGridControl(Row, Column) = CellValueTextToDisplay.Substring(0, System.Math.Min(TableColumnHeaderLength, CellValueTextToDisplay.Length)) & "..."
                                 Else
                                     MyGridControl(Row, Column) = CellValueTextToDisplay
                                 End If
@@ -426,7 +426,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' their limit. With a limit of 8, "Customer.Geography"
                                             ' becomes "Customer...".
                                             If (DimensionNameToDisplay.Length > TableColumnHeaderLength) Then
-                                                DimensionNameToDisplay = DimensionNameToDisplay.Substring(0, Math.Min(TableColumnHeaderLength, DimensionNameToDisplay.Length)) & "..."
+                                                DimensionNameToDisplay = DimensionNameToDisplay.Substring(0, System.Math.Min(TableColumnHeaderLength, DimensionNameToDisplay.Length)) & "..."
                                             End If
                                         End If
 

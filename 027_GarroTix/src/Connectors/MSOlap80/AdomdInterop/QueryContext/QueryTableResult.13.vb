@@ -62,8 +62,8 @@ Partial Public Class QueryTableResult
         Dim myCurrentCell As Cell
         Dim myErrString As String = ""
         Dim mystring As String
-        Dim mycurrentmember As Member
-        Dim mycurrentmemberproperty As MemberProperty
+        Dim mycurrentmember As Microsoft.AnalysisServices.AdomdClient.Member
+        Dim mycurrentmemberproperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty
         Dim mycurrentposition As Position
         Dim ContainsCalculatedMembers As Boolean = False
         Dim ContainsCalculatedMeasures As Boolean = False
@@ -218,7 +218,7 @@ Partial Public Class QueryTableResult
                                 ' is three characters longer than the limit. With a limit of 10,
                                 ' "North America Region" becomes "North Amer...".
                                 If mystring.Length > TableRowHeaderLength Then
-                                    .Item(myrowCounter, mycolumnCounter) = mystring.Substring(0, Math.Min(TableRowHeaderLength, mystring.Length)) & "..."
+                                    .Item(myrowCounter, mycolumnCounter) = mystring.Substring(0, System.Math.Min(TableRowHeaderLength, mystring.Length)) & "..."
                                 Else
                                     .Item(myrowCounter, mycolumnCounter) = mystring
                                 End If
@@ -419,7 +419,7 @@ Partial Public Class QueryTableResult
                                     End If
                                 End If
                                 If strdescription.Length > TableColumnHeaderLength Then
-                                    .Item(myrowCounter, mycolumnCounter) = strdescription.Substring(0, Math.Min(TableColumnHeaderLength, strdescription.Length)) & "..."
+                                    .Item(myrowCounter, mycolumnCounter) = strdescription.Substring(0, System.Math.Min(TableColumnHeaderLength, strdescription.Length)) & "..."
                                 Else
                                     .Item(myrowCounter, mycolumnCounter) = strdescription
                                 End If
@@ -591,7 +591,7 @@ Partial Public Class QueryTableResult
                                 ' The type test compares exact runtime types, so only objects
                                 ' whose type is exactly Member or MemberProperty match.
                                 If Not .GetUserData(.Rows.Fixed, mycolumnCounter) Is Nothing AndAlso _
-                               .GetUserData(.Rows.Fixed, mycolumnCounter).GetType Is GetType(Member) Then
+                               .GetUserData(.Rows.Fixed, mycolumnCounter).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
 
                                     mycurrentmember = .GetUserData(.Rows.Fixed, mycolumnCounter)
                                     Dim myHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
@@ -609,7 +609,7 @@ Partial Public Class QueryTableResult
 
                                         If TableColumnHeaderLength > 0 Then
                                             If hierarchyName.Length > TableColumnHeaderLength Then
-                                                hierarchyName = hierarchyName.Substring(0, Math.Min(TableColumnHeaderLength, hierarchyName.Length)) & "..."
+                                                hierarchyName = hierarchyName.Substring(0, System.Math.Min(TableColumnHeaderLength, hierarchyName.Length)) & "..."
                                             End If
                                         End If
 
@@ -658,7 +658,7 @@ Partial Public Class QueryTableResult
                                 Else
                                     'We handle the member properties here
                                     If Not .GetUserData(.Rows.Fixed, mycolumnCounter) Is Nothing AndAlso _
-                                            .GetUserData(.Rows.Fixed, mycolumnCounter).GetType Is GetType(MemberProperty) Then
+                                            .GetUserData(.Rows.Fixed, mycolumnCounter).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.MemberProperty) Then
                                         mycurrentmemberproperty = .GetUserData(.Rows.Fixed, mycolumnCounter)
                                         ' Property columns are labeled with the property name plus
                                         ' " (MP)", cut to TableColumnHeaderLength in the same way
@@ -666,7 +666,7 @@ Partial Public Class QueryTableResult
                                         hierarchyName = mycurrentmemberproperty.Name & " (MP)"
                                         If TableColumnHeaderLength > 0 Then
                                             If hierarchyName.Length > TableColumnHeaderLength Then
-                                                hierarchyName = hierarchyName.Substring(0, Math.Min(TableColumnHeaderLength, hierarchyName.Length)) & "..."
+                                                hierarchyName = hierarchyName.Substring(0, System.Math.Min(TableColumnHeaderLength, hierarchyName.Length)) & "..."
                                             End If
                                         End If
                                         .Item(.Rows.Fixed - 1, mycolumnCounter) = hierarchyName

@@ -103,7 +103,7 @@ Partial Public Class QueryTableResult
                             ' members stack downward from GridRowNumberCorrection, each followed
                             ' by its property rows.
                             Dim c As Integer = mvarFixedColumnCount
-                            Dim k As Member
+                            Dim k As Microsoft.AnalysisServices.AdomdClient.Member
                             Dim myMember As String = ""
                             Dim p As Position
 
@@ -167,7 +167,7 @@ Partial Public Class QueryTableResult
                                     ' many characters plus "...". With a limit of 10, a
                                     ' 15-character caption shows as 13 characters.
                                     If myMember.Length > TableRowHeaderLength Then
-                                        .Item(r, c) = myMember.Substring(0, Math.Min(TableRowHeaderLength, myMember.Length)) & "..."
+                                        .Item(r, c) = myMember.Substring(0, System.Math.Min(TableRowHeaderLength, myMember.Length)) & "..."
                                     Else
                                         .Item(r, c) = myMember
                                     End If
@@ -219,7 +219,7 @@ Partial Public Class QueryTableResult
                                 Dim K As Integer = 0
                                 Dim MyLevel As Integer = 0
                                 Dim RealMyCount As Integer = 0
-                                Dim myMember As Member
+                                Dim myMember As Microsoft.AnalysisServices.AdomdClient.Member
                                 Dim p As Position
 
                                 For Each p In mvarColumnAxis.Positions
@@ -433,18 +433,18 @@ Partial Public Class QueryTableResult
                                                 ' FixedColumnCount + 1, so column FixedColumnCount
                                                 ' is only ever a left neighbour.
                                                 For myCollapseMemberCounter As Integer = FixedColumnCount + ColumnCount - 2 To FixedColumnCount + 1 Step -1
-                                                    Dim MyMemberElementProperty As Member
+                                                    Dim MyMemberElementProperty As Microsoft.AnalysisServices.AdomdClient.Member
                                                     ' Both the cell and its left neighbour must hold a
                                                     ' Member. Property rows and empty cells are passed
                                                     ' over.
                                                     If Not MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter) Is Nothing AndAlso _
-                                                       MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter).GetType Is GetType(Member) Then
+                                                       MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
 
-                                                        MyMemberElementProperty = CType(MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter), Member)
+                                                        MyMemberElementProperty = CType(MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter), Microsoft.AnalysisServices.AdomdClient.Member)
                                                         If Not MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter - 1) Is Nothing AndAlso _
-                                                           MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter - 1).GetType Is GetType(Member) Then
+                                                           MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter - 1).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
 
-                                                            Dim MyMemberParentNeighbour As Member
+                                                            Dim MyMemberParentNeighbour As Microsoft.AnalysisServices.AdomdClient.Member
                                                             MyMemberParentNeighbour = CType(MyGridControl.GetUserData(MyPositionCounter, myCollapseMemberCounter - 1), _
                                                                                                     Microsoft.AnalysisServices.AdomdClient.Member)
 
@@ -624,7 +624,7 @@ Partial Public Class QueryTableResult
                         Dim myp As Position
                         For Each myp In mvarRowAxis.Positions
                             c = myFirstColumn
-                            For Each mymembr As Member In myp.Members
+                            For Each mymembr As Microsoft.AnalysisServices.AdomdClient.Member In myp.Members
                                 MyMember = mymembr.Caption
 
                                 If th Is Nothing Then
@@ -672,7 +672,7 @@ Partial Public Class QueryTableResult
                                 ' Row captions are cut with TableColumnHeaderLength, the same way
                                 ' column captions are cut with TableRowHeaderLength.
                                 If MyMember.Length > TableColumnHeaderLength Then
-                                    .Item(r, c) = MyMember.Substring(0, Math.Min(TableColumnHeaderLength, MyMember.Length)) & "..."
+                                    .Item(r, c) = MyMember.Substring(0, System.Math.Min(TableColumnHeaderLength, MyMember.Length)) & "..."
                                 Else
                                     .Item(r, c) = MyMember
                                 End If
@@ -733,7 +733,7 @@ Partial Public Class QueryTableResult
                             Dim currentTupleConcatedHasMeasureHierarchy As Boolean = False
                             Dim myRowHeaderPropertiesTotalCount As Integer = 0
                             Dim selectedCellStyle As CellStyle
-                            Dim myMember_holder As Member
+                            Dim myMember_holder As Microsoft.AnalysisServices.AdomdClient.Member
                             Dim myp As Position
                             Dim r As Integer
 
@@ -1850,8 +1850,8 @@ NextMemberRow:
                                 ' first scrollable row (.Rows.Fixed). It is written into the last
                                 ' fixed row above it. GetType Is compares exact types, so only
                                 ' Member and MemberProperty user data are recognised.
-                                If Not .GetUserData(.Rows.Fixed, myColumn) Is Nothing AndAlso .GetUserData(.Rows.Fixed, myColumn).GetType Is GetType(Member) Then
-                                    Dim fr As Member = CType(.GetUserData(.Rows.Fixed, myColumn), Member)
+                                If Not .GetUserData(.Rows.Fixed, myColumn) Is Nothing AndAlso .GetUserData(.Rows.Fixed, myColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                    Dim fr As Microsoft.AnalysisServices.AdomdClient.Member = CType(.GetUserData(.Rows.Fixed, myColumn), Microsoft.AnalysisServices.AdomdClient.Member)
                                     Dim th0 As Server.Heirarchy = mvarSelectedCube.GetParentHeirarchy(fr)
                                     lastFixedColumn = ""
                                     If Not th0 Is Nothing Then
@@ -1866,7 +1866,7 @@ NextMemberRow:
                                         lastFixedColumn = lastFixedColumn.Substring(1, lastFixedColumn.Length - 2)
                                         If TableColumnHeaderLength > 0 Then
                                             If lastFixedColumn.Length > TableColumnHeaderLength Then
-                                                lastFixedColumn = lastFixedColumn.Substring(0, Math.Min(TableColumnHeaderLength, lastFixedColumn.Length)) & "..."
+                                                lastFixedColumn = lastFixedColumn.Substring(0, System.Math.Min(TableColumnHeaderLength, lastFixedColumn.Length)) & "..."
                                             End If
                                         End If
                                         .Item(.Rows.Fixed - 1, myColumn) = lastFixedColumn
@@ -1911,15 +1911,15 @@ NextMemberRow:
                                             End If
                                         End If
                                     End If
-                                ElseIf Not .GetUserData(.Rows.Fixed, myColumn) Is Nothing AndAlso .GetUserData(.Rows.Fixed, myColumn).GetType Is GetType(MemberProperty) Then
-                                    Dim myProperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty = CType(.GetUserData(.Rows.Fixed, myColumn), MemberProperty)
+                                ElseIf Not .GetUserData(.Rows.Fixed, myColumn) Is Nothing AndAlso .GetUserData(.Rows.Fixed, myColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.MemberProperty) Then
+                                    Dim myProperty As Microsoft.AnalysisServices.AdomdClient.MemberProperty = CType(.GetUserData(.Rows.Fixed, myColumn), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
                                     ' Property columns are captioned with the property name plus "
                                     ' (MP)", and cut to TableColumnHeaderLength like hierarchy
                                     ' captions.
                                     lastFixedColumn = myProperty.Name & " (MP)"
                                     If TableColumnHeaderLength > 0 Then
                                         If lastFixedColumn.Length > TableColumnHeaderLength Then
-                                            lastFixedColumn = lastFixedColumn.Substring(0, Math.Min(TableColumnHeaderLength, lastFixedColumn.Length)) & "..."
+                                            lastFixedColumn = lastFixedColumn.Substring(0, System.Math.Min(TableColumnHeaderLength, lastFixedColumn.Length)) & "..."
                                         End If
                                     End If
                                     .Item(.Rows.Fixed - 1, myColumn) = lastFixedColumn

@@ -125,7 +125,7 @@ Partial Public Class QueryTableResult
 
 
 
-    Public Property ResultModePrevious() As GridResultsModeEnum Implements Interfaces.ITableResult.ResultModePrevious
+    Public Property ResultModePrevious() As GridResultsModeEnum Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult.ResultModePrevious
         Get
             Return mvarResultModePrevious
         End Get
@@ -134,7 +134,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property LockFilter() As Boolean Implements Interfaces.ITableResult.LockFilter
+    Public Property LockFilter() As Boolean Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult.LockFilter
         Get
             Return mvarLockFilter
         End Get
@@ -143,7 +143,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property SkipNormalView() As Boolean Implements Interfaces.ITableResult.SkipNormalView
+    Public Property SkipNormalView() As Boolean Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult.SkipNormalView
         Get
             Return bSkipNormalView
         End Get

@@ -349,8 +349,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         For iR = 0 To .Rows.Fixed - 1
                             ' Only cells whose user data is exactly of type Member are used. Other
                             ' values and subclasses are ignored.
-                            If .GetUserData(iR, MyColumn) IsNot Nothing AndAlso .GetUserData(iR, MyColumn).GetType Is GetType(Member) Then
-                                MyMember = CType(.GetUserData(iR, MyColumn), Member)
+                            If .GetUserData(iR, MyColumn) IsNot Nothing AndAlso .GetUserData(iR, MyColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                MyMember = CType(.GetUserData(iR, MyColumn), Microsoft.AnalysisServices.AdomdClient.Member)
                                 ' Measure members are identified by level name, ignoring case, and
                                 ' go to MyMeasureElements instead of the result.
                                 If MyMember.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
@@ -372,8 +372,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
                         Dim iR As Integer
                         For iR = 0 To FixedColumnCount - 1
-                            If .GetUserData(MyRow, iR) IsNot Nothing AndAlso .GetUserData(MyRow, iR).GetType Is GetType(Member) Then
-                                MyMember = CType(.GetUserData(MyRow, iR), Member)
+                            If .GetUserData(MyRow, iR) IsNot Nothing AndAlso .GetUserData(MyRow, iR).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                MyMember = CType(.GetUserData(MyRow, iR), Microsoft.AnalysisServices.AdomdClient.Member)
                                 If MyMember.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
                                     retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
                                 ElseIf MyMeasureElements Is Nothing Then
@@ -406,8 +406,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
                         Dim iR As Integer
                         For iR = 0 To FixedColumnCount - 1
-                            If .GetUserData(MyRow, iR) IsNot Nothing AndAlso .GetUserData(MyRow, iR).GetType Is GetType(Member) Then
-                                MyMember = CType(.GetUserData(MyRow, iR), Member)
+                            If .GetUserData(MyRow, iR) IsNot Nothing AndAlso .GetUserData(MyRow, iR).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                MyMember = CType(.GetUserData(MyRow, iR), Microsoft.AnalysisServices.AdomdClient.Member)
                                 If MyMember.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
                                     retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
                                 End If

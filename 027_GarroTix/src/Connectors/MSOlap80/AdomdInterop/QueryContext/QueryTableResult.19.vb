@@ -23,9 +23,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
           If .Rows.Fixed > 0 Then
             For IRow As Integer = 0 To .Rows.Fixed - 1
               If Not .GetUserData(IRow, MyColumn) Is Nothing AndAlso _
-                .GetUserData(IRow, MyColumn).GetType = GetType(Member) Then
+                .GetUserData(IRow, MyColumn).GetType = GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
 
-                Dim MyMember As Member = CType(.GetUserData(IRow, MyColumn), Member)
+                Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member = CType(.GetUserData(IRow, MyColumn), Microsoft.AnalysisServices.AdomdClient.Member)
 
                 If Not MyMember.LevelName.ToUpper = "[Measures].[MeasuresLevel]".ToUpper Then
                   MyList.Add(New TableMember(MyMember, _

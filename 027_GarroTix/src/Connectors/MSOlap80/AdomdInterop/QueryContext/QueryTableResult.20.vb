@@ -52,7 +52,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim MyColumnIndex As Integer
                 Dim CellObject As Cell
                 Dim MyAxisFixedCol As Integer
-                Dim MyRowHeaderMember As Member
+                Dim MyRowHeaderMember As Microsoft.AnalysisServices.AdomdClient.Member
                 Dim MyAxisPosition As Position
                 Dim cellRg As C1.Win.C1FlexGrid.CellRange
                 Dim MyQueryMesaure As QueryMeasure
@@ -105,7 +105,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     ' becomes "Quarterly ...". Captions at or under the limit are
                                     ' shown whole.
                                     If MyRowHeaderMember.Caption.Length > TableRowHeaderLength Then
-                                        .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption.Substring(0, Math.Min(TableRowHeaderLength, MyRowHeaderMember.Caption.Length)) & "..."
+                                        .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption.Substring(0, System.Math.Min(TableRowHeaderLength, MyRowHeaderMember.Caption.Length)) & "..."
                                     Else
                                         .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption
                                     End If
@@ -220,7 +220,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 For Each MyRowHeaderMember In MyAxisPosition.Members
 
                                     If MyRowHeaderMember.Caption.Length > TableColumnHeaderLength Then
-                                        .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption.Substring(0, Math.Min(TableColumnHeaderLength, MyRowHeaderMember.Caption.Length)) & "..."
+                                        .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption.Substring(0, System.Math.Min(TableColumnHeaderLength, MyRowHeaderMember.Caption.Length)) & "..."
                                     Else
                                         .Item(RowIndex, ColumnIndex) = MyRowHeaderMember.Caption
                                     End If
@@ -310,8 +310,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             Dim MyMemberUniqueName As String = ""
                             If Not .Rows Is Nothing AndAlso .Rows.Fixed >= 1 AndAlso Not .Cols Is Nothing AndAlso .Cols.Fixed > 0 Then
                                 For RowColumnIndex = 0 To .Cols.Fixed - 1
-                                    If Not .GetUserData(.Rows.Fixed, RowColumnIndex) Is Nothing AndAlso .GetUserData(.Rows.Fixed, RowColumnIndex).GetType Is GetType(Member) Then
-                                        Dim MyMember As Member = .GetUserData(.Rows.Fixed, RowColumnIndex)
+                                    If Not .GetUserData(.Rows.Fixed, RowColumnIndex) Is Nothing AndAlso .GetUserData(.Rows.Fixed, RowColumnIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                        Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member = .GetUserData(.Rows.Fixed, RowColumnIndex)
                                         MyMemberUniqueName = mvarSelectedCube.GetParentHeirarchyUniqueName(MyMember)
                                         ' The brackets are stripped only for display, so
                                         ' "[Time].[Year]" shows as "Time.Year". The user data set
@@ -324,7 +324,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' use the column header length limit, not the row limit.
                                         If TableColumnHeaderLength > 0 Then
                                             If MyMemberUniqueName.Length > TableColumnHeaderLength Then
-                                                MyMemberUniqueName = MyMemberUniqueName.Substring(0, Math.Min(TableColumnHeaderLength, MyMemberUniqueName.Length)) & "..."
+                                                MyMemberUniqueName = MyMemberUniqueName.Substring(0, System.Math.Min(TableColumnHeaderLength, MyMemberUniqueName.Length)) & "..."
                                             End If
                                         End If
                                         ' The label goes into the last fixed row. Its user data is

@@ -23,7 +23,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 		''' per-measure styles and KPI icons. Header rows and columns are then set up for merging.
 		''' The KPI image lists are optional, and without them no icons are drawn.
 		''' </summary>
-		Private Sub DisplaySimpleCellset_Excel(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyResultsModeEnum As GarroTix.Connectors.MSOlap80.GridResultsModeEnum = GridResultsModeEnum.ResultsPerMeasure, Optional ByRef MyImageList16KPI As System.Windows.Forms.ImageList = Nothing, Optional ByRef MyImageList32KPI As System.Windows.Forms.ImageList = Nothing)
+		Private Sub DisplaySimpleCellset_Excel(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal MyResultsModeEnum As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridResultsModeEnum = GridResultsModeEnum.ResultsPerMeasure, Optional ByRef MyImageList16KPI As System.Windows.Forms.ImageList = Nothing, Optional ByRef MyImageList32KPI As System.Windows.Forms.ImageList = Nothing)
 
 			mvarQueryDisplayTime = Now.Ticks
 
@@ -72,12 +72,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 								' properties take the rows just below it. A member with two
 								' properties at row 1 puts them in rows 2 and 3, and the next
 								' member starts at row 4.
-								For Each oMember As Member In oPosition.Members
+								For Each oMember As Microsoft.AnalysisServices.AdomdClient.Member In oPosition.Members
 									' Captions longer than the limit are cut and given an
 									' ellipsis. With a limit of 10, "North America Sales" becomes
 									' "North Amer...".
 									If oMember.Caption.Length > Me.TableRowHeaderLength Then
-										.Item(iRowIndex, iColIndex) = String.Concat(oMember.Caption.Substring(0, Math.Min(Me.TableRowHeaderLength, oMember.Caption.Length)), "...")
+										.Item(iRowIndex, iColIndex) = String.Concat(oMember.Caption.Substring(0, System.Math.Min(Me.TableRowHeaderLength, oMember.Caption.Length)), "...")
 									Else
 										.Item(iRowIndex, iColIndex) = oMember.Caption
 									End If
@@ -130,7 +130,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 							For Each oPosition As Position In Me.mvarColumnAxis.Positions
 
 								iRowIndex = 0 + GridRowNumberCorrection
-								For Each oMember As Member In oPosition.Members
+								For Each oMember As Microsoft.AnalysisServices.AdomdClient.Member In oPosition.Members
 									.Item(iRowIndex, iColIndex) = oMember.Caption
 									.SetCellStyle(iRowIndex, iColIndex, TableRowHeaderStyle)
 									.SetUserData(iRowIndex, iColIndex, oMember)
@@ -179,9 +179,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 								' Row-axis members run left to right from iFirstColIndex, and each
 								' member's properties take the columns just to its right. Property
 								' values here are stored as they are, without a suffix.
-								For Each oMember As Member In oPosition.Members
+								For Each oMember As Microsoft.AnalysisServices.AdomdClient.Member In oPosition.Members
 									If oMember.Caption.Length > Me.TableColumnHeaderLength Then
-										.Item(iRowIndex, iColIndex) = String.Concat(oMember.Caption.Substring(0, Math.Min(Me.TableColumnHeaderLength, oMember.Caption.Length)), "...")
+										.Item(iRowIndex, iColIndex) = String.Concat(oMember.Caption.Substring(0, System.Math.Min(Me.TableColumnHeaderLength, oMember.Caption.Length)), "...")
 									Else
 										.Item(iRowIndex, iColIndex) = oMember.Caption
 									End If
@@ -224,7 +224,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 							For Each oPosition As Position In Me.mvarRowAxis.Positions
 
 								iColIndex = iFirstColIndex
-								For Each oMember As Member In oPosition.Members
+								For Each oMember As Microsoft.AnalysisServices.AdomdClient.Member In oPosition.Members
 									.Item(iRowIndex, iColIndex) = oMember.Caption
 									.SetCellStyle(iRowIndex, iColIndex, TableColumnHeaderStyle)
 									.SetUserData(iRowIndex, iColIndex, oMember)
@@ -275,8 +275,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 								For i As Integer = 0 To Me.FixedColumnCount - 1
 									' The exact type is compared, so an object of a derived type
 									' matches neither branch and its title cell stays empty.
-									If Not .GetUserData(.Rows.Fixed, i) Is Nothing AndAlso .GetUserData(.Rows.Fixed, i).GetType Is GetType(Member) Then
-										Dim sMemberX As Member = CType(.GetUserData(.Rows.Fixed, i), Member)
+									If Not .GetUserData(.Rows.Fixed, i) Is Nothing AndAlso .GetUserData(.Rows.Fixed, i).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+										Dim sMemberX As Microsoft.AnalysisServices.AdomdClient.Member = CType(.GetUserData(.Rows.Fixed, i), Microsoft.AnalysisServices.AdomdClient.Member)
 										MyParentHeirarchyUniqueName = mvarSelectedCube.GetParentHeirarchyUniqueName(sMemberX)
 
 										' Brackets are removed for display only, so
@@ -287,17 +287,17 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 										MyParentHeirarchyUniqueName = Replace(MyParentHeirarchyUniqueName, "]", "")
 										If Me.TableColumnHeaderLength > 0 Then
 											If MyParentHeirarchyUniqueName.Length > Me.TableColumnHeaderLength Then
-												MyParentHeirarchyUniqueName = String.Concat(MyParentHeirarchyUniqueName.Substring(0, Math.Min(Me.TableColumnHeaderLength, MyParentHeirarchyUniqueName.Length)), "...")
+												MyParentHeirarchyUniqueName = String.Concat(MyParentHeirarchyUniqueName.Substring(0, System.Math.Min(Me.TableColumnHeaderLength, MyParentHeirarchyUniqueName.Length)), "...")
 											End If
 										End If
 										.Item(.Rows.Fixed - 1, i) = MyParentHeirarchyUniqueName
 										.SetUserData(.Rows.Fixed - 1, i, mvarSelectedCube.HeirarchyFromUniqueName(mvarSelectedCube.GetParentHeirarchyUniqueName(sMemberX)))
-									ElseIf Not .GetUserData(.Rows.Fixed, i) Is Nothing AndAlso .GetUserData(.Rows.Fixed, i).GetType Is GetType(MemberProperty) Then
-										Dim sMemberPropertyX As MemberProperty = CType(.GetUserData(.Rows.Fixed, i), MemberProperty)
+									ElseIf Not .GetUserData(.Rows.Fixed, i) Is Nothing AndAlso .GetUserData(.Rows.Fixed, i).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.MemberProperty) Then
+										Dim sMemberPropertyX As Microsoft.AnalysisServices.AdomdClient.MemberProperty = CType(.GetUserData(.Rows.Fixed, i), Microsoft.AnalysisServices.AdomdClient.MemberProperty)
 										MyParentHeirarchyUniqueName = String.Concat(sMemberPropertyX.Name, " (MP)")
 										If Me.TableColumnHeaderLength > 0 Then
 											If MyParentHeirarchyUniqueName.Length > Me.TableColumnHeaderLength Then
-												MyParentHeirarchyUniqueName = String.Concat(MyParentHeirarchyUniqueName.Substring(0, Math.Min(Me.TableColumnHeaderLength, MyParentHeirarchyUniqueName.Length)), "...")
+												MyParentHeirarchyUniqueName = String.Concat(MyParentHeirarchyUniqueName.Substring(0, System.Math.Min(Me.TableColumnHeaderLength, MyParentHeirarchyUniqueName.Length)), "...")
 											End If
 										End If
 										.Item(.Rows.Fixed - 1, i) = MyParentHeirarchyUniqueName

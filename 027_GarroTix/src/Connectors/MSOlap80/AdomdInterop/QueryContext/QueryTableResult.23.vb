@@ -389,9 +389,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     ' prompt.
                     If sClause.ToUpper.Contains(Myhierarchy.UniqueName.ToUpper) Then
                         Dim sMessageString As String = ""
-                        sMessageString = My.Resources.CubePlayerLocalization.Z0040_FILTER_AXIS_PROBLEM + vbNewLine + vbNewLine + _
-                                         "                    " + Myhierarchy.UniqueName + vbNewLine + vbNewLine + My.Resources.CubePlayerLocalization.Z0040_FILTER_AXIS_PROBLEM_1 + "." + vbNewLine + _
-                                         My.Resources.CubePlayerLocalization.Z0035_DB_DROP_QUERY111 + "?"
+                        sMessageString = Global.GarroTix.My.Resources.CubePlayerLocalization.Z0040_FILTER_AXIS_PROBLEM + vbNewLine + vbNewLine + _
+                                         "                    " + Myhierarchy.UniqueName + vbNewLine + vbNewLine + Global.GarroTix.My.Resources.CubePlayerLocalization.Z0040_FILTER_AXIS_PROBLEM_1 + "." + vbNewLine + _
+                                         Global.GarroTix.My.Resources.CubePlayerLocalization.Z0035_DB_DROP_QUERY111 + "?"
                         ' Only a No answer returns False. Yes, or no match at all, falls through
                         ' to True. The message box is modal, so this must run on the UI thread.
                         If MessageBox.Show(sMessageString, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then

@@ -13,6 +13,11 @@ Partial Public Class QueryTableResult
 
 #Region "Exceptions"
     ''' <summary>
+    ''' Separator placed between the tokens of the exception MDX built below.
+    ''' </summary>
+    Private Const gsCounterClause As String = " "
+
+    ''' <summary>
     ''' Builds one MDX SELECT that keeps only the cells of MyUniqueName falling in the exceptionType
     ''' band, with the WITH clause prefixed. Returns "" when ExtractDimensions fills neither list,
     ''' or when building fails before any text is produced.

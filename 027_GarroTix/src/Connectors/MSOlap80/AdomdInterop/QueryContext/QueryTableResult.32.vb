@@ -67,7 +67,7 @@ Partial Public Class QueryTableResult
     Public Sub DisplayFastColumnPlaceHolders(ByRef MyGridControl As C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False)
         If mvarColumnAxis Is Nothing Then Exit Sub
 
-        Dim l_Member As Member = Nothing
+        Dim l_Member As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
         Dim l_Caption As String = ""
         Dim l_Measure As QueryMeasure
         Dim l_Cell As Cell
@@ -80,7 +80,7 @@ Partial Public Class QueryTableResult
                 For col_cnt As Integer = 0 To MyGridControl.Cols.Count - 1
                     l_Cell = Nothing
                     l_Measure = Nothing
-                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Member) Then
+                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
                         Try
                             l_Caption = .GetData(row_cnt, col_cnt)
                             l_Caption = ReplacePlaceHolders(l_Caption)
@@ -106,7 +106,7 @@ Partial Public Class QueryTableResult
     '     This method makes auto merge in grid(Runs faster)
     Private Sub DisplayMergdRowsFast(ByRef MyGridControl As C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False)
         If mvarColumnAxis Is Nothing Then Exit Sub
-        Dim l_Member As Member = Nothing
+        Dim l_Member As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
         Dim l_Caption As String = ""
         Dim l_Measure As QueryMeasure
         Dim l_Cell As Cell
@@ -122,7 +122,7 @@ Partial Public Class QueryTableResult
                 l_Cell = Nothing
                 l_Measure = Nothing
                 For col_cnt As Integer = GridFixedColumnNumberCorrection To mvarFixedColumnCount - 1
-                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Member) Then
+                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
                         Try
                             l_Member = .GetUserData(row_cnt, col_cnt)
                             ' Members at depth zero leave the row unchanged, and the scan moves on
@@ -282,7 +282,7 @@ Partial Public Class QueryTableResult
     Private Sub DisplayUnMergdRowsFast(ByRef MyGridControl As C1FlexGrid, Optional ByVal MyIncludeData As Boolean = False)
         If mvarColumnAxis Is Nothing Then Exit Sub
 
-        Dim l_Member As Member = Nothing
+        Dim l_Member As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
         Dim l_Caption As String = ""
         Dim l_Measure As QueryMeasure
         Dim l_Cell As Cell
@@ -294,7 +294,7 @@ Partial Public Class QueryTableResult
                 l_Cell = Nothing
                 l_Measure = Nothing
                 For col_cnt As Integer = GridFixedColumnNumberCorrection To mvarFixedColumnCount - 1
-                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Member) Then
+                    If .GetUserData(row_cnt, col_cnt) IsNot Nothing AndAlso .GetUserData(row_cnt, col_cnt).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
                         Try
                             l_Member = .GetUserData(row_cnt, col_cnt)
                             If l_Member.LevelDepth > 0 Then

@@ -12,7 +12,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     Partial Public Class QueryTableResult
         Inherits QueryResult
-        Implements GarroTix.Controls.ControlBase.ITableResult
+        Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult
 
 #Region "Variables, Constants and Enumerations"
 

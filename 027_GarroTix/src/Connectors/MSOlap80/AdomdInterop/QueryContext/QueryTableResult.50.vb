@@ -4,7 +4,7 @@ Imports Microsoft.AnalysisServices.AdomdClient
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 Partial Public Class QueryTableResult
     Inherits GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryInterfaces.ITableResult
+    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ITableResult
 
 
 

@@ -10,13 +10,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 #Region " Properties "
 
-        ''' <summary>
-        ''' IsGridFiltered
-        ''' </summary>
-        ''' <value>New value</value>
-        ''' <returns>Return value</returns>
-        ''' <remarks></remarks>
-        Public Property IsGridFiltered() As Boolean
 #End Region
 
 #Region " Functions and Methods "
@@ -128,7 +121,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         AllowMerge(MyGridControl)
                                         'Step 1.1. Set fixed cells in the FIXED COLS
                                         'Always need to set the critical part of the FIXED COLS, with some functions of this module
-                                        MeasuresInCOLSsetFixedCols(MyGridControl, mystyleFixedROW_Global, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
+                                        MeasuresInCOLSsetFixedCols(MyGridControl, mystyleFixedROW_Global, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
                                         MeasuresInCOLSsetFixedRows(MyGridControl, mystyletop) '###THis fucntion is internally protected considering the grid type
 
                                         ' Must run before the loops. When the grid is filtered it
@@ -402,7 +395,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         'Step 1.1. Set fixed cells in the FIXED COLS
                                         'Always need to set the critical part of the FIXED COLS, with some functions of this module
                                         'Step 1.1.1.2: The last thing to do, in order to complete the FIXED COLSLEFT and adjust the file to be called for multiple aggregations. 
-                                        MeasuresInROWSsetFixedRows(MyGridControl, mystyletop, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET) '###THis fucntion is internally protected considering the grid type
+                                        MeasuresInROWSsetFixedRows(MyGridControl, mystyletop, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET) '###THis fucntion is internally protected considering the grid type
                                         MeasuresInROWSsetFIXEDCols(MyGridControl, mystyleFixedROW_Global)
 
 

@@ -120,7 +120,7 @@ Partial Public Class QueryTableResult
 
                         SetPartialViewFilterFormatedView(MyGridControl, "%")
 
-                        MeasuresInCOLSsetFixedCols(MyGridControl, FixExtraRowCellStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, FixExtraRowCellStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
                         MeasuresInCOLSsetFixedRows(MyGridControl, FixExtraColCellStyle)
 
                         CalculateNewSums(MyGridControl)
@@ -320,7 +320,7 @@ Partial Public Class QueryTableResult
 
                         AllowMerge(MyGridControl)
 
-                        MeasuresInROWSsetFixedRows(MyGridControl, FixExtraColCellStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
+                        MeasuresInROWSsetFixedRows(MyGridControl, FixExtraColCellStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SET)
                         MeasuresInROWSsetFIXEDCols(MyGridControl, FixExtraRowCellStyle)
 
                         For MeasureFix = 0 To QueryMeasures.Count - 1

@@ -67,7 +67,7 @@ Partial Public Class QueryTableResult
                     With MyGridControl
                         .Redraw = False
                         AllowMerge(MyGridControl)
-                        MeasuresInCOLSsetFixedCols(MyGridControl, DisStyleFix, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, DisStyleFix, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                         MeasuresInCOLSsetFixedRows(MyGridControl, DisLastStyle)
 
                         'No it/bit.../\/\/\...
@@ -208,7 +208,7 @@ Partial Public Class QueryTableResult
                     With MyGridControl
                         .Redraw = False
                         AllowMerge(MyGridControl)
-                        MeasuresInROWSsetFixedRows(MyGridControl, DisLastStyle, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                        MeasuresInROWSsetFixedRows(MyGridControl, DisLastStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                         MeasuresInROWSsetFIXEDCols(MyGridControl, DisStyleFix)
 
                         'No it/bit.../\/\/\...

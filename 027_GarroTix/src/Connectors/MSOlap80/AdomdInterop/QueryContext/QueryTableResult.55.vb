@@ -78,7 +78,7 @@ Partial Public Class QueryTableResult
                         'Filter Informations
                         SetPartialViewFilterFormatedView(MyGridControl, "")
                         'Measures in  Colms Corner
-                        MeasuresInCOLSsetFixedCols(MyGridControl, bOnoma, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, bOnoma, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                         'Measures in  Colms Colms
                         MeasuresInCOLSsetFixedRows(MyGridControl, bMySum)
                         'From pivot column we get new sums
@@ -306,7 +306,7 @@ NotValidHuge:
 
                         'Measures in  Rows Colms Corner 
                         ' And also set Fixed cols
-                        MeasuresInROWSsetFixedRows(MyGridControl, bMySum, My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
+                        MeasuresInROWSsetFixedRows(MyGridControl, bMySum, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
 
                         'Measures in  Rows Colms 
                         'And also set Fixed Rows

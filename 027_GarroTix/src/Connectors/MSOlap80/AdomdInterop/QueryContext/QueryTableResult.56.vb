@@ -127,7 +127,7 @@ Partial Public Class QueryTableResult
 
                                     Me.AllowMerge(MyGridControl)
 
-                                    Me.MeasuresInCOLSsetFixedCols(MyGridControl, StyleFixedForExtraRow, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                                    Me.MeasuresInCOLSsetFixedCols(MyGridControl, StyleFixedForExtraRow, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
 
                                     Me.MeasuresInCOLSsetFixedRows(MyGridControl, StyleFixedForExtraColumn)
 
@@ -386,7 +386,7 @@ Partial Public Class QueryTableResult
                                     .Redraw = False
 
                                     Me.AllowMerge(MyGridControl)
-                                    Me.MeasuresInROWSsetFixedRows(MyGridControl, StyleFixedForExtraColumn, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                                    Me.MeasuresInROWSsetFixedRows(MyGridControl, StyleFixedForExtraColumn, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
                                     Me.MeasuresInROWSsetFIXEDCols(MyGridControl, StyleFixedForExtraRow)
 
                                     ' Measures on rows: each row is scaled by its own total over

@@ -300,7 +300,7 @@ ApplyStyleAxis1:
                         .Redraw = False
                         AllowMerge(MyGridControl)
                         SetPartialViewFilterFormatedView(MyGridControl, "%")
-                        MeasuresInCOLSsetFixedCols(MyGridControl, MyStyleFixedExtraRow, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, MyStyleFixedExtraRow, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
                         MeasuresInCOLSsetFixedRows(MyGridControl, MyStyleFixedExtraCol)
 
                         CalculateNewSums(MyGridControl)
@@ -416,7 +416,7 @@ ZeroValueAxis0:
                     With MyGridControl
                         .Redraw = False
                         AllowMerge(MyGridControl)
-                        MeasuresInROWSsetFixedRows(MyGridControl, MyStyleFixedExtraCol, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
+                        MeasuresInROWSsetFixedRows(MyGridControl, MyStyleFixedExtraCol, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_PERCENT_SERIES)
                         MeasuresInROWSsetFIXEDCols(MyGridControl, MyStyleFixedExtraRow)
                         Try
                             ' In this layout i walks data rows and r walks data columns, so each

@@ -94,7 +94,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 .Redraw = False
                                 AllowMerge(MyGridControl)
 
-                                MeasuresInCOLSsetFixedCols(MyGridControl, cstyleFMV, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                                MeasuresInCOLSsetFixedCols(MyGridControl, cstyleFMV, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
 
                                 ' measures one by one
                                 For msCounter = 0 To Me.QueryMeasures.Count - 1
@@ -487,7 +487,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 .Redraw = False
                                 AllowMerge(MyGridControl)
 
-                                MeasuresInROWSsetFixedRows(MyGridControl, cstyleFMH, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                                MeasuresInROWSsetFixedRows(MyGridControl, cstyleFMH, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
 
                                 For msCounter = 0 To Me.QueryMeasures.Count - 1
 

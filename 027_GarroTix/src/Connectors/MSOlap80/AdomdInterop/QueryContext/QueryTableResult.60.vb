@@ -124,7 +124,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             AllowMerge(MyGridControl)
 
                             SetPartialViewFilterFormatedView(MyGridControl, "D")
-                            MeasuresInCOLSsetFixedCols(MyGridControl, CellStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                            MeasuresInCOLSsetFixedCols(MyGridControl, CellStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
 
                             ' First pass, run for each measure in turn: walk each data row and
                             ' collect that measure's cells from left to right, then rewrite them
@@ -657,7 +657,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' each column, and totals go in the extra column at the right.
                             AllowMerge(MyGridControl)
 
-                            MeasuresInROWSsetFixedRows(MyGridControl, ExtraColumnStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
+                            MeasuresInROWSsetFixedRows(MyGridControl, ExtraColumnStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_DIFFERENCE)
 
                             ' For each measure and each data column, collect that measure's cells
                             ' from top to bottom. The list is reset for each column.

@@ -75,7 +75,7 @@ Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing)
                             .Redraw = False
                             AllowMerge(MyGridControl)
 
-                            MeasuresInCOLSsetFixedCols(MyGridControl, myStyleMeasureExtraRow, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+                            MeasuresInCOLSsetFixedCols(MyGridControl, myStyleMeasureExtraRow, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
                             MeasuresInCOLSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn)
 
                             MeasuresInCOLUMNS_DataRight_FullView(MyGridControl, myStyleMeasureTotalRow, "This_Avg_data_Bit_Right_", "AVG")
@@ -101,7 +101,7 @@ Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing)
                             .Redraw = False
                             AllowMerge(MyGridControl)
 
-                            MeasuresInROWSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+                            MeasuresInROWSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
                             MeasuresInROWSsetFIXEDCols(MyGridControl, myStyleMeasureExtraRow)
                             MeasuresInROWS_DataBottom_FullView(MyGridControl, myStyleMeasureTotalColumn, "This_Avg_data_Bit_Axis1_bottom_", "AVG")
 
@@ -172,7 +172,7 @@ Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing)
                         ' afterwards.
                         SetPartialViewFilterFormatedView(MyGridControl, "")
 
-                        MeasuresInCOLSsetFixedCols(MyGridControl, myStyleMeasureExtraRow, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+                        MeasuresInCOLSsetFixedCols(MyGridControl, myStyleMeasureExtraRow, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
                         MeasuresInCOLSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn)
                         MeasuresInCOLSdataRight(MyGridControl, myStyleMeasureTotalRow, "This_Avg_Style_Right_", "AVG")
                         MeasuresInCOLSdataBottom(MyGridControl, myStyleMeasureTotalColumn, "This_Avg_Bottom_Row_Style_", "AVG")
@@ -193,7 +193,7 @@ Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing)
                     With MyGridControl
                         .Redraw = False
                         AllowMerge(MyGridControl)
-                        MeasuresInROWSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
+                        MeasuresInROWSsetFixedRows(MyGridControl, myStyleMeasureExtraColumn, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_AVERAGE)
                         MeasuresInROWSsetFIXEDCols(MyGridControl, myStyleMeasureExtraRow)
                         MeasuresInROWSdataBottom(MyGridControl, myStyleMeasureTotalColumn, "This_Avg_Right_Bottom_", "AVG")
                         MeasuresInROWSdataRight(MyGridControl, myStyleMeasureTotalRow, "This_Avg_Right_Column_", "AVG")

@@ -96,7 +96,7 @@ Partial Public Class QueryTableResult
                             ' Only texts longer than the limit reach here, and a limit of zero or
                             ' less turns cutting off. For example, a limit of 10 on a 14-character
                             ' caption keeps 10 characters plus "...", 13 in all.
-                            cad = cad.Substring(0, Math.Min(TableRowHeaderLength, cad.Length)) + "..."
+                            cad = cad.Substring(0, System.Math.Min(TableRowHeaderLength, cad.Length)) + "..."
                         End If
                         ' A cell is written only when the text is non-empty, so blank cells with
                         ' no user data are left untouched.
@@ -197,7 +197,7 @@ ExitSub:
                         If cad.Length > TableColumnHeaderLength AndAlso TableColumnHeaderLength > 0 Then
                             ' Only texts longer than the limit reach here, and a limit of zero or
                             ' less turns cutting off.
-                            cad = cad.Substring(0, Math.Min(TableColumnHeaderLength, cad.Length)) + "..."
+                            cad = cad.Substring(0, System.Math.Min(TableColumnHeaderLength, cad.Length)) + "..."
                         End If
                         .Item(fil, col) = cad
                     End If

@@ -212,7 +212,7 @@ Partial Public Class QueryTableResult
 					With MyGridControl
 						.BeginUpdate()
 						AllowMerge(MyGridControl)
-						MeasuresInROWSsetFixedRows(MyGridControl, MyColHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+						MeasuresInROWSsetFixedRows(MyGridControl, MyColHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
 						MeasuresInROWSdataRight(MyGridControl, This_Sum_Right_Column_Style, _
 						"This_SumRight_Right_Column_Style_", "SUM")
 					End With
@@ -284,7 +284,7 @@ Partial Public Class QueryTableResult
 						SetPartialViewFilterFormatedView(MyGridControl, "")
 
 						'First, set the fixed part of the "Sums" cells..
-						MeasuresInCOLSsetFixedCols(MyGridControl, MyRowHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+						MeasuresInCOLSsetFixedCols(MyGridControl, MyRowHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
 						MeasuresInCOLSdataBottom(MyGridControl, This_Sum_Bottom_Row_Style, _
 						"This_Sum_Bottom_Row_Style_", "SUM")
 					End With
@@ -373,7 +373,7 @@ Partial Public Class QueryTableResult
 					SetPartialViewFilterFormatedView(MyGridControl, "")
 
 					'First, set the fixed part of the "Sums" cells..
-					MeasuresInCOLSsetFixedCols(MyGridControl, MyRowHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+					MeasuresInCOLSsetFixedCols(MyGridControl, MyRowHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
 					' The captions of the fixed part are written before the data cells of the
 					' right, bottom and corner sums.
 					MeasuresInCOLSsetFixedRows(MyGridControl, MyColHeaderStyle)
@@ -394,7 +394,7 @@ Partial Public Class QueryTableResult
 					.Redraw = False
 					AllowMerge(MyGridControl)
 
-					MeasuresInROWSsetFixedRows(MyGridControl, MyColHeaderStyle, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+					MeasuresInROWSsetFixedRows(MyGridControl, MyColHeaderStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
 					' Writes captions from row mvarFixedRowCount + mvarRowCount onwards. These
 					' rows exist only because Rows.Count was enlarged above.
 					MeasuresInROWSsetFIXEDCols(MyGridControl, MyRowHeaderStyle)

@@ -434,7 +434,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' the same object also sees it empty. The Nothing checks let the method run again without
         ''' failing. The base cleanup runs last, after this class's own fields are released.
         ''' </summary>
-        Public Overrides Sub CleanupALL()
+        Public Overrides Sub CleanupALL() Implements ITableResult.CleanupALL
             If Not mvarQueryGraph2DAllMembers Is Nothing Then
                 mvarQueryGraph2DAllMembers.Clear()
                 mvarQueryGraph2DAllMembers = Nothing

@@ -242,7 +242,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         With MyGridControl
                             .Redraw = False
                             .AllowMerging = AllowMergingEnum.Free
-                            MeasuresInROWSsetFixedRows(MyGridControl, myStyleFCols, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                            MeasuresInROWSsetFixedRows(MyGridControl, myStyleFCols, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                             MeasuresInROWS_DataRight_FullView(MyGridControl, myStyleRight, "This_SumRight_data_Bit_Right_", "SUM")
 
                         End With
@@ -327,7 +327,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         With MyGridControl
                             .Redraw = False
                             .AllowMerging = AllowMergingEnum.Free
-                            MeasuresInCOLSsetFixedCols(MyGridControl, myStyleFRows, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                            MeasuresInCOLSsetFixedCols(MyGridControl, myStyleFRows, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                             MeasuresInCOLUMNS_DataBottom_FullView(MyGridControl, myStyleBottom, "This_SumBottom_data_Bit_Bottom_", "SUM")
 
 

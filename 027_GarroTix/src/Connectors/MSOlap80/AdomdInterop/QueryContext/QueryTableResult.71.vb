@@ -435,7 +435,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     With MyGridControl
                         .Redraw = False
                         .AllowMerging = AllowMergingEnum.Free
-                        Call MeasuresInCOLSsetFixedCols(MyGridControl, MyStyleFixedExtraRow, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                        Call MeasuresInCOLSsetFixedCols(MyGridControl, MyStyleFixedExtraRow, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                         Call MeasuresInCOLSsetFixedRows(MyGridControl, MyStyleFixedExtraCol)
                         Call MeasuresInCOLUMNS_DataRight_FullView(MyGridControl, MyStyleRight, "This_SumBoth_data_Bit_Right_", "SUM")
                         Call MeasuresInCOLUMNS_DataBottom_FullView(MyGridControl, MyStyleBottom, "This_SumBoth_data_Bit_Bottom_", "SUM")
@@ -454,7 +454,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     With MyGridControl
                         .Redraw = False
                         .AllowMerging = AllowMergingEnum.Free
-                        Call MeasuresInROWSsetFixedRows(MyGridControl, MyStyleFixedExtraCol, My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
+                        Call MeasuresInROWSsetFixedRows(MyGridControl, MyStyleFixedExtraCol, Global.GarroTix.My.Resources.CubePlayerLocalization.MENU_TABLE_RESULTS_DISPLAY_SUMS)
                         Call MeasuresInROWSsetFIXEDCols(MyGridControl, MyStyleFixedExtraRow)
                         Call MeasuresInROWS_DataBottom_FullView(MyGridControl, MyStyleBottom, "This_SumBoth_data_Bit_Bottom_", "SUM")
                         Call MeasuresInROWS_DataRight_FullView(MyGridControl, MyStyleRight, "This_SumBoth_data_Bit_Right_", "SUM")

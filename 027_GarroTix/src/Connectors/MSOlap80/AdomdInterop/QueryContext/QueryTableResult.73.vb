@@ -27,7 +27,7 @@ Partial Public Class QueryTableResult
         mvarSortMode = MySortMode
         mvarLastSortedCol = MyColumn
         Try
-            Dim oQueryMeasure As Server.QueryMeasure
+            Dim oQueryMeasure As QueryMeasure
             oQueryMeasure = GetFullQueryMeasure(MyGridControl, MyColumn, mvarFixedRowCount)
             ' Extra right-hand columns have no query measure of their own, so their measure is
             ' resolved separately.

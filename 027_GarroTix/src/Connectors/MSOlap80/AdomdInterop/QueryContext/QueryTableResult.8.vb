@@ -832,7 +832,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property IsNormalPlusSubTotalView_PreviousView() As Boolean
+    Public Property IsNormalPlusSubTotalView_PreviousView() As Boolean Implements ITableResult.IsNormalPlusSubTotalView_PreviousView
         Get
             Return bNormalPlusSubTotalView_PreviousView
         End Get
@@ -841,7 +841,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property IsNormalPlusSubTotalView() As Boolean
+    Public Property IsNormalPlusSubTotalView() As Boolean Implements ITableResult.IsNormalPlusSubTotalView
         Get
             Return bNormalPlusSubTotalView
         End Get
@@ -850,7 +850,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property IsNonFormatedValue() As Boolean
+    Public Property IsNonFormatedValue() As Boolean Implements ITableResult.IsNonFormatedValue
         Get
             Return bIsNonFormatedValue
         End Get
@@ -859,7 +859,7 @@ Partial Public Class QueryTableResult
         End Set
     End Property
 
-    Public Property IsFormatShortNoZeros() As Boolean
+    Public Property IsFormatShortNoZeros() As Boolean Implements ITableResult.IsFormatShortNoZeros
         Get
             Return bIsFormatShortNoZeros
         End Get
@@ -869,7 +869,7 @@ Partial Public Class QueryTableResult
     End Property
 
 
-    Public Property IsFormatShort() As Boolean
+    Public Property IsFormatShort() As Boolean Implements ITableResult.IsFormatShort
         Get
             Return bIsFormatShort
         End Get
@@ -879,7 +879,7 @@ Partial Public Class QueryTableResult
     End Property
 
 
-    Public Property IsCPNonFormatedValue() As Boolean
+    Public Property IsCPNonFormatedValue() As Boolean Implements ITableResult.IsCPNonFormatedValue
         Get
             Return bIsCPNonFormatedValue
         End Get
@@ -1095,7 +1095,7 @@ Partial Public Class QueryTableResult
     ''' The setter bypasses the matching done in SetLastMeasure and stores the value exactly as
     ''' given.
     ''' </summary>
-    Public Property LastMeasureName() As String
+    Public Property LastMeasureName() As String Implements ITableResult.LastMeasureName
         Get
             Return mvarLastMeasureName
         End Get
@@ -1105,7 +1105,7 @@ Partial Public Class QueryTableResult
     End Property
 
 
-    Public ReadOnly Property ResultsMode() As GridResultsModeEnum
+    Public ReadOnly Property ResultsMode() As GridResultsModeEnum Implements ITableResult.ResultsMode
         Get
             Return mvarResultsMode
         End Get
@@ -1308,7 +1308,7 @@ getColumnsMember:
         ' IsCheckRowLength reports False for it.
         If TableRowHeaderLength > 0 Then
             If strRez.Length > TableRowHeaderLength Then
-                strRez = strRez.Substring(0, Math.Min(TableRowHeaderLength, strRez.Length)) + "..."
+                strRez = strRez.Substring(0, System.Math.Min(TableRowHeaderLength, strRez.Length)) + "..."
             End If
 
         End If
@@ -1322,7 +1322,7 @@ getColumnsMember:
         Dim strRez As String = MyCaption
         If TableColumnHeaderLength > 0 Then
             If strRez.Length > TableColumnHeaderLength Then
-                strRez = strRez.Substring(0, Math.Min(TableColumnHeaderLength, strRez.Length)) + "..."
+                strRez = strRez.Substring(0, System.Math.Min(TableColumnHeaderLength, strRez.Length)) + "..."
             End If
 
         End If

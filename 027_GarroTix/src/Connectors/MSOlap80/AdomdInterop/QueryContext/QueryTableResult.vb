@@ -40,9 +40,6 @@ Partial Public Class QueryTableResult
 #End Region 'Graph2DAllType
 
 
-    Private mvarResultsMode As GridResultsModeEnum
-    Private mvarSumRowCount As Integer
-    Private mvarSumColumnCount As Integer
     Private mvarLastMeasureName As String
     Private mvarIsRankCalculated As Boolean
     Private mvarIsKPIdefined As Boolean
@@ -103,9 +100,6 @@ Partial Public Class QueryTableResult
     Public bShowMe_QTR As Boolean
     Public bHowMany_QTR As Boolean
 
-    Public bIsBlanksRow As Boolean
-    Public bIsBlanksColumns As Boolean
-    Public bIsShortHierarchyName As Boolean
     Public bDoWeHaveBars As Boolean
     Public bColorizeRowsColsFirst As Boolean
     Public bIsSubtotalAtTableTop As Boolean
@@ -258,7 +252,6 @@ Partial Public Class QueryTableResult
 
     Private mvarDataRowsInserted As Integer
     Private mvarDataColsInserted As Integer
-    Private mvarLastSortedCol As Integer
 
     Public bAutosizeRowForceSkip As Boolean
     Public bAutosizeColForceSkip As Boolean
@@ -343,7 +336,29 @@ Partial Public Class QueryTableResult
 
 #Region " Properties "
 
-    Public Property IsGridFiltered() As Boolean
+    ''' <summary>
+    ''' The pivot levels of the column and row hierarchies, keyed by the hierarchy's upper-case
+    ''' unique name; the table view hands them over before the pivot table is laid out.
+    ''' </summary>
+    Public Property PivotHcolumns() As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
+        Get
+            Return mvarPivotHcolumns
+        End Get
+        Set(ByVal value As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String))))
+            mvarPivotHcolumns = value
+        End Set
+    End Property
+
+    Public Property PivotHrows() As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
+        Get
+            Return mvarPivotHrows
+        End Get
+        Set(ByVal value As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String))))
+            mvarPivotHrows = value
+        End Set
+    End Property
+
+    Public Property IsGridFiltered() As Boolean Implements ITableResult.IsGridFiltered
         Get
             Return mvarIsGridFiltered
         End Get
