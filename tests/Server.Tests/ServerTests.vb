@@ -19,7 +19,7 @@ Public Class ServerTests
     Public Sub RegisteredConnection_ReadsCubeMetadataDownToMembers()
         Dim oCube As Cube = mvarServer.SalesCube
         Assert.NotNull(oCube)
-        Assert.Equal(OlapServerFixture.CubeName, oCube.Name)
+        Assert.Equal("Sales", oCube.Name)
         Dim oDimension As Dimension = Nothing
         For i As Integer = 0 To oCube.Dimensions.Count - 1
             If oCube.Dimensions(i).UniqueName <> "[Measures]" Then oDimension = oCube.Dimensions(i) : Exit For
@@ -36,7 +36,7 @@ Public Class ServerTests
     <Fact>
     Public Sub ExecuteCellSet_ReturnsComputedCells()
         Dim errorInfo As VirtualErrorInfoBase = Nothing
-        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Measures].MEMBERS ON 0 FROM [" & OlapServerFixture.CubeName & "]", errorInfo)
+        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Measures].MEMBERS ON 0 FROM [Sales]", errorInfo)
         Assert.Null(errorInfo)
         Assert.True(cs.Cells.Count > 0)
         Assert.IsAssignableFrom(Of IConvertible)(cs.Cells(0).Value)
