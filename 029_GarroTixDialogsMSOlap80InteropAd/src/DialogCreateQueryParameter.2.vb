@@ -310,6 +310,33 @@ Partial Public Class DialogCreateQueryParameter
         ButtonOk.Enabled = GetStatus()
     End Sub 'cmdListItemAdd_Click
 
+    Private Sub btnImportList_Click(ByVal MySender As Object, ByVal e As System.EventArgs) Handles btnImportList.Click
+        Using MyImport As New FrmImportIntoList
+            If MyImport.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then AddListItems(MyImport.Grid)
+        End Using
+    End Sub 'btnImportList_Click
+
+    ''' <summary>
+    ''' Appends each row of an imported sheet to the substitution list, numbered as
+    ''' cmdListItemAdd numbers them: its first column is the displayed value and its second, or
+    ''' the first again when the sheet has one column, the substitution value.
+    ''' </summary>
+    Friend Sub AddListItems(ByVal MySheet As C1.Win.C1FlexGrid.C1FlexGrid)
+        Dim MyValueCol As Integer = System.Math.Min(MySheet.Cols.Fixed + 1, MySheet.Cols.Count - 1)
+        With C1FlexSubstitutionList
+            .Redraw = False
+            For MyRow As Integer = MySheet.Rows.Fixed To MySheet.Rows.Count - 1
+                .Rows.Count = .Rows.Count + 1
+                .Item(.Rows.Count - 1, 0) = .Rows.Count - 1
+                .Item(.Rows.Count - 1, 1) = MySheet.Item(MyRow, MySheet.Cols.Fixed)
+                .Item(.Rows.Count - 1, 2) = MySheet.Item(MyRow, MyValueCol)
+            Next
+            .Refresh()
+            .Redraw = True
+        End With
+        ButtonOk.Enabled = GetStatus()
+    End Sub 'AddListItems
+
     Private Sub cmdListItemDelete_Click(ByVal MySender As Object, ByVal e As System.EventArgs) Handles cmdListItemDelete.Click
         With C1FlexSubstitutionList
             ' Row 0 is the header, and a row below 1 means nothing is selected, so neither is

@@ -15,7 +15,7 @@ Imports GarroTix.Utility
 
 Partial Public Class DialogCreateQueryParameter
     Inherits DialogPopupBaseNoTab
-    Implements ILocalization
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
 #Region " Private constants "
 
@@ -171,9 +171,9 @@ Partial Public Class DialogCreateQueryParameter
         ' The suffix checks come first and ignore case. "[Measures].Members" ends in MEMBERS,
         ' so it becomes LEVEL_MEMBERS, not MEASURES_HIERARCHY. Text without '[' and without
         ' either suffix leaves the type unchanged.
-        If UCase(Strings.Right(sel, Len("MEMBERS"))) = "MEMBERS" Then
+        If UCase(Microsoft.VisualBasic.Strings.Right(sel, Len("MEMBERS"))) = "MEMBERS" Then
             Me.cmbItemType.SelectedIndex = Constants.ParamType.LEVEL_MEMBERS
-        ElseIf UCase(Strings.Right(sel, Len("CHILDREN"))) = "CHILDREN" Then
+        ElseIf UCase(Microsoft.VisualBasic.Strings.Right(sel, Len("CHILDREN"))) = "CHILDREN" Then
             Me.cmbItemType.SelectedIndex = Constants.ParamType.CHILDREN
         ElseIf sel.Contains("[") AndAlso sel.ToUpper().Contains("MEASURES") = False Then
             Me.cmbItemType.SelectedIndex = Constants.ParamType.CHILDREN

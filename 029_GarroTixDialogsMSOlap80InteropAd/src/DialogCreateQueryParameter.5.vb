@@ -279,12 +279,12 @@ Partial Public Class DialogCreateQueryParameter
                 Exit Sub
             End If
 
-            If UCase(Strings.Right(MySelection, Len("MEMBERS"))) = "MEMBERS" Then
-                MySelection = Strings.Left(MySelection, (Len(MySelection) - Len("MEMBERS") - 1))
+            If UCase(Microsoft.VisualBasic.Strings.Right(MySelection, Len("MEMBERS"))) = "MEMBERS" Then
+                MySelection = Microsoft.VisualBasic.Strings.Left(MySelection, (Len(MySelection) - Len("MEMBERS") - 1))
             End If
 
-            If UCase(Strings.Right(MySelection, Len("CHILDREN"))) = "CHILDREN" Then
-                MySelection = Strings.Left(MySelection, (Len(MySelection) - Len("CHILDREN") - 1))
+            If UCase(Microsoft.VisualBasic.Strings.Right(MySelection, Len("CHILDREN"))) = "CHILDREN" Then
+                MySelection = Microsoft.VisualBasic.Strings.Left(MySelection, (Len(MySelection) - Len("CHILDREN") - 1))
             End If
 
             ButtonOk.Enabled = GetStatus()

@@ -269,7 +269,7 @@ Partial Public Class DialogCreateQueryParameter
                     ' leading or trailing space fails it. An empty value fails because Left
                     ' returns "". A lone double quote passes, since it is both the first and the
                     ' last character.
-                    If Not (Strings.Left(selectedMdxFragmend, 1) = """" AndAlso Strings.Right(selectedMdxFragmend, 1) = """") Then
+                    If Not (Microsoft.VisualBasic.Strings.Left(selectedMdxFragmend, 1) = """" AndAlso Microsoft.VisualBasic.Strings.Right(selectedMdxFragmend, 1) = """") Then
                         strError = My.Resources.CubePlayerLocalization.Z00001_ERROR_INVALID & ControlChars.CrLf
                         strError = strError & "The selected default value for the member property value '" & selectedMdxFragmend & "' must be enclosed in double quotes." & ControlChars.CrLf
                         strError = strError & My.Resources.CubePlayerLocalization.Z00001_ERROR_PLEASE_REVIEW & ControlChars.CrLf

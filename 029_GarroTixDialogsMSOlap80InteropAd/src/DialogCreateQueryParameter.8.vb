@@ -139,6 +139,12 @@ Partial Public Class DialogCreateQueryParameter
 
     End Sub
 
+    Private Sub txtParameterSubstitutionMDX_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+        ' Without an effect the text area refuses the drop, and txtParameterSubstitutionMDX_DragDrop,
+        ' which inserts what it recognises and ignores the rest, would never run.
+        e.Effect = DragDropEffects.Copy
+    End Sub
+
     Private Sub OnFormKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         Select Case e.KeyCode

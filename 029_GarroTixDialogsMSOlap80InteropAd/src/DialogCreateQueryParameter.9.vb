@@ -7,7 +7,7 @@ Imports System.Xml
 
 Partial Public Class DialogCreateQueryParameter
     Inherits GarroTix.Forms.FormBase.DialogPopupBaseNoTab
-    Implements ILocalization
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
 #Region "Localization & Server Strings E.G. error messages from the server. Server errors not in the localization class."
     Private Partial Class ServerStrings
@@ -371,6 +371,12 @@ Partial Public Class DialogCreateQueryParameter
 
     Private Sub TimeSelector1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimeSelector1.Load
 
+    End Sub
+
+    Private Sub CheckBoxTimeFunction_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxTimeFunction.CheckedChanged
+        ' The offsets from today are picked only for a time function; CreateParameter then
+        ' appends them to the date format after TIME_SEPARATOR.
+        TimeSelector1.Visible = CheckBoxTimeFunction.Checked
     End Sub
 
     Private Sub GroupBox1_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox1.Enter

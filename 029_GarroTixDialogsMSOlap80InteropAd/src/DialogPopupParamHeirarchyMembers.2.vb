@@ -140,11 +140,11 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         ' there is no "].[", so "Time.Year" also gives "Time".
         intPosition = InStr(1, mvarQueryParameter.MdxParameterDefaultValue, "].[")
         If (intPosition > 0) Then
-            strHeirarchyName = Trim(Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPosition - 1))
+            strHeirarchyName = Trim(Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPosition - 1))
         Else
             intPosition = InStr(1, mvarQueryParameter.MdxParameterDefaultValue, ".")
             If (intPosition > 0) Then
-                strHeirarchyName = Trim(Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPosition - 1))
+                strHeirarchyName = Trim(Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPosition - 1))
             End If
         End If
         strHeirarchyName = Replace(strHeirarchyName, "[", "")
@@ -270,8 +270,8 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         ' comparison "[Time].[Year].Members" keeps its suffix. "[Time].[Year].MEMBERS" becomes
         ' "[Time].[Year]". The stripped name goes only to the two ParameterCommonRoutines calls;
         ' the cube fallbacks below still get the full default value.
-        If (Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS")) Then
-            levelName = Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
+        If (Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS")) Then
+            levelName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
         Else
             levelName = mvarQueryParameter.MdxParameterDefaultValue
         End If
@@ -283,7 +283,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         ' gives "[Time]".
         intPosition = InStr(1, strDimensionName, "].[")
         If (intPosition > 0) Then
-            strDimensionName = Strings.Left(strDimensionName, intPosition)
+            strDimensionName = Microsoft.VisualBasic.Strings.Left(strDimensionName, intPosition)
         End If
         ' An empty helper result falls back to the cube's parser on the full default value. A
         ' still-empty name stops with a message before any lookup.

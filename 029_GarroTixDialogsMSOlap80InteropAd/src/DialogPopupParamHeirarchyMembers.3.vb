@@ -53,8 +53,8 @@ Partial Public Class DialogPopupParamHeirarchyMembers
 
            ' Under the default binary comparison only a suffix written exactly as ".MEMBERS"
            ' takes this branch. Any other casing falls through to the uppercased search below.
-           If Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
-               mbrName = Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
+           If Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
+               mbrName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
            Else
                mbrName = mvarQueryParameter.MdxParameterDefaultValue
                ' The search runs on an uppercased copy, so a ".members" written in any case and
@@ -63,7 +63,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
                ' "[Product].[Category]". A match at index 0 is not treated as found.
                rpos = mbrName.ToUpper.IndexOf(".MEMBERS")
                If rpos > 0 Then
-                   mbrName = Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, rpos)
+                   mbrName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, rpos)
                End If
            End If
 
@@ -76,7 +76,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
            ' "[Product]", the form that Dimension.UniqueName is compared against below.
            rpos = InStr(1, dimName, "].[")
            If rpos > 0 Then
-               dimName = Strings.Left(dimName, rpos)
+               dimName = Microsoft.VisualBasic.Strings.Left(dimName, rpos)
            End If
 
            If dimName = "" Then
@@ -311,8 +311,8 @@ Partial Public Class DialogPopupParamHeirarchyMembers
 
            ' Only a trailing ".MEMBERS" is removed here. Unlike GetAvailableMemberNames, there is
            ' no search for it elsewhere in the string.
-           If Strings.Right(mvarQueryParameter.MdxParameterMemberPropertyLevelName, Len(".MEMBERS")) = UCase(".MEMBERS") Then
-               lvlString = Strings.Left(mvarQueryParameter.MdxParameterMemberPropertyLevelName, Len(mvarQueryParameter.MdxParameterMemberPropertyLevelName) - Len(".MEMBERS"))
+           If Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterMemberPropertyLevelName, Len(".MEMBERS")) = UCase(".MEMBERS") Then
+               lvlString = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterMemberPropertyLevelName, Len(mvarQueryParameter.MdxParameterMemberPropertyLevelName) - Len(".MEMBERS"))
            Else
                lvlString = mvarQueryParameter.MdxParameterMemberPropertyLevelName
            End If
@@ -321,7 +321,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
 
            rpos = InStr(1, dimName, "].[")
            If rpos > 0 Then
-               dimName = Strings.Left(dimName, rpos)
+               dimName = Microsoft.VisualBasic.Strings.Left(dimName, rpos)
            End If
 
            If dimName = "" Then

@@ -50,8 +50,8 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         ' Only an upper-case ".MEMBERS" suffix is stripped, since the comparison is against the
         ' upper-cased literal. For "[Time].[Year].MEMBERS" membersName becomes "[Time].[Year]";
         ' any other value is used as it stands.
-        If Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
-            membersName = Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
+        If Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
+            membersName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
         Else
             membersName = mvarQueryParameter.MdxParameterDefaultValue
         End If
@@ -63,7 +63,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         ' result is "[Time]". A name without "].[" is kept whole.
         dimensionNumber = InStr(1, DimensionUniqueName, "].[")
         If dimensionNumber > 0 Then
-            DimensionUniqueName = Left(DimensionUniqueName, dimensionNumber)
+            DimensionUniqueName = Microsoft.VisualBasic.Strings.Left(DimensionUniqueName, dimensionNumber)
         End If
 
 

@@ -35,10 +35,10 @@ Partial Public Class DialogPopupParamHeirarchyMembers
                     Dim IncludeMembers As Boolean = False
                     ' The level result keeps the member-set form only when the default value ends
                     ' in ".MEMBERS", in any case.
-                    If UCase(Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))) = UCase(".MEMBERS") Then
+                    If UCase(Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))) = UCase(".MEMBERS") Then
                         IncludeMembers = True
                     End If
-                    If UCase(Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))) = UCase(".MEMBERS") Then mvarMdxCommand = mvarMdxCommand & Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))
+                    If UCase(Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))) = UCase(".MEMBERS") Then mvarMdxCommand = mvarMdxCommand & Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS"))
                     ' Opens a further dialog. It returns an empty string when the user cancels or
                     ' no command comes out of it.
                     mvarMdxCommand = GetLevelMdxCommand(CType(mvarSelectedItem.Tag, Level), IncludeMembers)
@@ -58,7 +58,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
                         ' A default value wrapped in double quotes makes the result quoted too.
                         ' With a default of "x" and a picked tag of abc, the result is "abc" with
                         ' quotes.
-                        If UCase(Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, 1)) = UCase("""") AndAlso UCase(Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, 1)) = UCase("""") Then
+                        If UCase(Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, 1)) = UCase("""") AndAlso UCase(Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, 1)) = UCase("""") Then
                             mvarMdxCommand = """" & CStr(mvarSelectedItem.Tag) & """"
                         Else
                             mvarMdxCommand = CStr(mvarSelectedItem.Tag)
@@ -116,8 +116,8 @@ Partial Public Class DialogPopupParamHeirarchyMembers
                 ' Drops the trailing separator and then turns each "|" into ",|". For example
                 ' "[A].[x]|[A].[y]|" becomes "[A].[x],|[A].[y]", and a single "[A].[x]|" becomes
                 ' "[A].[x]".
-                If Strings.Right(mvarMdxCommand, 1).Equals("|") Then
-                    mvarMdxCommand = Strings.Mid(mvarMdxCommand, 1, mvarMdxCommand.Length - 1)
+                If Microsoft.VisualBasic.Strings.Right(mvarMdxCommand, 1).Equals("|") Then
+                    mvarMdxCommand = Microsoft.VisualBasic.Strings.Mid(mvarMdxCommand, 1, mvarMdxCommand.Length - 1)
                     mvarMdxCommand = Replace(mvarMdxCommand, "|", ",|")
                 End If
         End Select

@@ -247,7 +247,7 @@ Public Class DialogPopupParamListView
             ' leaves "<". Items without "(", such as "AND NOT", are taken whole.
             myPos = InStr(1, cmbLogicalOperatorValue.Text, "(")
             If myPos > 0 Then
-                myOperator = Trim(Strings.Left(cmbLogicalOperatorValue.Text, myPos - 1))
+                myOperator = Trim(Microsoft.VisualBasic.Strings.Left(cmbLogicalOperatorValue.Text, myPos - 1))
             Else
                 myOperator = Trim(cmbLogicalOperatorValue.Text)
             End If

@@ -539,7 +539,7 @@ Public Class DialogSelectLinkedParameters
         Me.Hide()
     End Sub
 
-    Public Sub ResetLocalization()
+    Public Sub ResetLocalization() Implements Connectors.MSOlap80.Constants.ILocalization.ResetLocalization
         Try
             Me.Text = My.Resources.CubePlayerLocalization.DIALOG_SELECT_LINKED_PARAMETERS_CAPTION
 

@@ -329,7 +329,7 @@ Public Class DialogSelectQueryParameter
         Select Case mvarQueryParameter.MdxParameterSubstitutionMode
             Case QueryParameterSubstitutionModeEnumeration.qpsmSingleAll
                 strTempMdx = ""
-                strTempMdx = strTempMdx & Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
+                strTempMdx = strTempMdx & Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
                 strTempMdx = strTempMdx & mvarQueryParameter.MdxParameterCurrentValue
                 strTempMdx = strTempMdx & Mid(mvarQueryParameter.Parent.MdxCommand, intIndexValue + intRealLength)
                 Me.CurrentMdx = strTempMdx
@@ -342,14 +342,14 @@ Public Class DialogSelectQueryParameter
                 mvarQueryParameter.MdxCurrent = Me.CurrentMdx
             Case QueryParameterSubstitutionModeEnumeration.qpsmList
                 strTempMdx = ""
-                strTempMdx = strTempMdx & Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
+                strTempMdx = strTempMdx & Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
                 strTempMdx = strTempMdx & mvarQueryParameter.MdxParameterCurrentValue
                 strTempMdx = strTempMdx & Mid(mvarQueryParameter.Parent.MdxCommand, intIndexValue + intRealLength)
                 Me.CurrentMdx = strTempMdx
                 mvarQueryParameter.MdxCurrent = Me.CurrentMdx
             Case QueryParameterSubstitutionModeEnumeration.qpsmMdx
                 strTempMdx = ""
-                strTempMdx = strTempMdx & Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
+                strTempMdx = strTempMdx & Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.Parent.MdxCommand, intIndexValue - 1)
                 strTempMdx = strTempMdx & mvarQueryParameter.MdxParameterCurrentValue
                 strTempMdx = strTempMdx & Mid(mvarQueryParameter.Parent.MdxCommand, intIndexValue + intRealLength)
                 Me.CurrentMdx = strTempMdx
@@ -793,13 +793,13 @@ Public Class DialogSelectQueryParameter
         ' suffix test fails, the branch below upper-cases the text and cuts at the first
         ' ".MEMBERS" found after position 0. Example: "[Time].[Year].Members" is found at 13,
         ' giving "[Time].[Year]".
-        If Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
-            strReducedMemberName = Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
+        If Microsoft.VisualBasic.Strings.Right(mvarQueryParameter.MdxParameterDefaultValue, Len(".MEMBERS")) = UCase(".MEMBERS") Then
+            strReducedMemberName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, Len(mvarQueryParameter.MdxParameterDefaultValue) - Len(".MEMBERS"))
         Else
             strReducedMemberName = mvarQueryParameter.MdxParameterDefaultValue
             Dim intPos As Integer = strReducedMemberName.ToUpper.IndexOf(".MEMBERS")
             If intPos > 0 Then
-                strReducedMemberName = Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPos)
+                strReducedMemberName = Microsoft.VisualBasic.Strings.Left(mvarQueryParameter.MdxParameterDefaultValue, intPos)
             End If
         End If
 
@@ -809,7 +809,7 @@ Public Class DialogSelectQueryParameter
         ' "[Time].[Calendar]" has it at 6, so Left keeps "[Time]".
         Dim index As Int32 = InStr(1, strDimensionName, "].[")
         If index > 0 Then
-            strDimensionName = Strings.Left(strDimensionName, index)
+            strDimensionName = Microsoft.VisualBasic.Strings.Left(strDimensionName, index)
         End If
 
         If strDimensionName = "" Then

@@ -11,12 +11,6 @@ Partial Public Class DialogSelectQueryParameters1
     Inherits GarroTix.Forms.FormBase.DialogPopupBaseNoTab
     Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
-    Private lastSelectedLevel As String
-    Public WithEvents ImageList16 As System.Windows.Forms.ImageList
-    Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
-    Friend WithEvents binder As System.Windows.Forms.BindingSource
-    Public WithEvents elementFinder As WinForms.ElementFinder
-
     ''' <summary>
     ''' Funzione utilizzata per la ricerca in base a diverse funzioni di raggruppamento.
     ''' Restituisce la lista di Levels, Mesures,Dimensions,NamedSets del Cubo corrente.

@@ -13,12 +13,6 @@ Partial Public Class DialogSelectQueryParameters1
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Must stay identical to the caption text stored when the caption cannot be fetched,
-    ''' because Init compares against it.
-    ''' </summary>
-    Private Const ErrorMessage_NoConnectionForGetCaption As String = "Error during connection. Can not obtain Caption."
-
-    ''' <summary>
     ''' Returns the whole family the given MDX function belongs to, matched without regard to
     ''' case, in fixed order and spelling. For example, "lag" gives {"Lead", "Lag"}.
     ''' </summary>

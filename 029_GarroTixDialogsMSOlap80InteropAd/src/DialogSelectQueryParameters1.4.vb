@@ -16,12 +16,6 @@ Partial Public Class DialogSelectQueryParameters1
 
 #Region " Private member variables "
 
-    ''' <summary>
-    ''' GetStringCaption's result is compared to this text to decide that no caption could be
-    ''' obtained. Changing the wording changes what counts as that failure.
-    ''' </summary>
-    Private Const ErrorMessage_NoConnectionForGetCaption As String = "Error during connection. Can not obtain Caption."
-
     ' used to initialise the Query Parameters MDX if not already set
 
     ' To indicate if we are in the RAG execution mode

@@ -548,8 +548,6 @@ Partial Public Class DialogSelectQueryParameters1
         End If
     End Sub
 
-    Private Const ErrorMessage_NoConnectionForGetCaption As String = "Error during connection. Can not obtain Caption."
-
     Public Function GetStringCaption(ByVal qp As QueryParameter) As String
         Dim captionValue As Object = GetCaptions(qp)
         ' Nothing means the captions could not be read, and the fixed error text is returned

@@ -52,10 +52,10 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits DialogPopupBaseNoTa
         Dim mdxString As String = MyQueryParameter.MdxParameterCurrentValue
         ' A trailing .AllMembers or .Members suffix is removed before prefix matching. The
         ' match ignores case and surrounding spaces.
-        If Strings.Right(mdxString.ToUpper.Trim, Len(".ALLMEMBERS")) = UCase(".ALLMEMBERS") Then
-            nonLevelMdxString = Strings.Left(mdxString, Len(mdxString.Trim) - Len(".ALLMEMBERS"))
-        ElseIf Strings.Right(mdxString.ToUpper.Trim, Len(".MEMBERS")) = UCase(".MEMBERS") Then
-            nonLevelMdxString = Strings.Left(mdxString, Len(mdxString.Trim) - Len(".MEMBERS"))
+        If Microsoft.VisualBasic.Strings.Right(mdxString.ToUpper.Trim, Len(".ALLMEMBERS")) = UCase(".ALLMEMBERS") Then
+            nonLevelMdxString = Microsoft.VisualBasic.Strings.Left(mdxString, Len(mdxString.Trim) - Len(".ALLMEMBERS"))
+        ElseIf Microsoft.VisualBasic.Strings.Right(mdxString.ToUpper.Trim, Len(".MEMBERS")) = UCase(".MEMBERS") Then
+            nonLevelMdxString = Microsoft.VisualBasic.Strings.Left(mdxString, Len(mdxString.Trim) - Len(".MEMBERS"))
         Else
 
 
@@ -142,7 +142,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits DialogPopupBaseNoTa
         ' InStr 6 and becomes "[Date]".
         iDim = InStr(1, dimensionName, "].[")
         If iDim > 0 Then
-            dimensionName = Strings.Left(dimensionName, iDim)
+            dimensionName = Microsoft.VisualBasic.Strings.Left(dimensionName, iDim)
         End If
 
         If dimensionName = "" Then

@@ -174,7 +174,7 @@ Partial Public Class DialogSelectQueryParameters2
     ''' Resets localization
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub ResetLocalization()
+    Public Sub ResetLocalization() Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization.ResetLocalization
         Dim qps As QueryParameters
 
         qps = Me.mvarQueryParameters

@@ -23,7 +23,7 @@ Partial Public Class DialogSelectQueryParameters2
         Try
             c = qp.Parent.Cube
         Catch ex As Exception
-            E(ex)
+            GarroTix.Utility.Ostalo.E(ex)
         End Try
         Dim parameterCurrentValue As String = qp.MdxParameterCurrentValue
         Dim result As Object = parameterCurrentValue
@@ -85,7 +85,7 @@ Partial Public Class DialogSelectQueryParameters2
                                         If ex.ErrorCode = &HC10A0006 Then
                                             Return parameterCurrentValue
                                         Else
-                                            E(ex)
+                                            GarroTix.Utility.Ostalo.E(ex)
                                         End If
                                     End Try
                                     cs = Nothing
@@ -95,7 +95,7 @@ Partial Public Class DialogSelectQueryParameters2
                     End If
                 End If
             Catch ex As Exception
-                E(ex)
+                GarroTix.Utility.Ostalo.E(ex)
             End Try
             ' A dimension match is only provisional. A hierarchy match below replaces it.
             Dim dim_object = c.GetDimensionFromString(parameterCurrentValue)
@@ -174,7 +174,7 @@ Partial Public Class DialogSelectQueryParameters2
                             End If
                         End If
                     Catch ex As Exception
-                        E(ex)
+                        GarroTix.Utility.Ostalo.E(ex)
                     End Try
                 End If
             End If
@@ -254,7 +254,7 @@ LBL_Skip_member:
             End If
         Catch ex As Exception
             ' A failing query is reported through E, and the caller still receives "".
-            E(ex)
+            GarroTix.Utility.Ostalo.E(ex)
 
         End Try
         Return result
@@ -319,7 +319,7 @@ LBL_Skip_member:
                 If aux.Length = 2 Then
                     Dim str2 As String = aux(1)
                     If String.IsNullOrEmpty(str2) Then
-                        s = Strings.Left(s_Level, ind)
+                        s = Microsoft.VisualBasic.Strings.Left(s_Level, ind)
                     Else
                         s = s_Level
                     End If

@@ -9,7 +9,7 @@ Imports GarroTix.WinForms
 
 Partial Public Class DialogSelectQueryParameters2
     Inherits GarroTix.Forms.FormBase.DialogPopupBaseNoTab
-    Implements ILocalization
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
 #Region "Private Members Declarations"
 

@@ -11,7 +11,7 @@ Imports GarroTix.WinForms
 
 Partial Public Class DialogSelectQueryParameters2
     Inherits Global.GarroTix.Forms.FormBase.DialogPopupBaseNoTab
-    Implements ILocalization
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
     ''' <summary>
     ''' Fills the element finder with candidates for the parameter's item type and returns them. The

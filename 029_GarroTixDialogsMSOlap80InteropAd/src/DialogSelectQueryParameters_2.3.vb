@@ -9,7 +9,7 @@ Imports GarroTix.Utility
 
 Partial Public Class DialogSelectQueryParameters_2
 	Inherits GarroTix.Forms.FormBase.DialogPopupBaseNoTab
-	Implements ILocalization
+	Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
 #Region "Variables"
 	''' <summary>
@@ -42,9 +42,9 @@ Partial Public Class DialogSelectQueryParameters_2
 		ElseIf qp.MdxParameterItemType = MdxMemberPropertyExpression Then
 			'Namesto uniquenamea za property vzeto drugo ime, da se ne pomejsa kaj 
 
-			Dim lvl As Level = c.GetLevelFromString(qp.MdxParameterMemberPropertyLevelName)
-			Dim lp As LevelProperty = Nothing
-			For Each l As LevelProperty In lvl.LevelProperties
+			Dim lvl As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = c.GetLevelFromString(qp.MdxParameterMemberPropertyLevelName)
+			Dim lp As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelProperty = Nothing
+			For Each l As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelProperty In lvl.LevelProperties
 				If l.UniqueName = qp.MdxParameterDefaultValue Then
 					lp = l : Exit For
 				End If

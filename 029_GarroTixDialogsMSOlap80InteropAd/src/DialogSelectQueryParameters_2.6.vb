@@ -197,7 +197,7 @@ Partial Public Class DialogSelectQueryParameters_2
                                         ' Keys are level unique names. Dictionary.Add throws
                                         ' if two distinct hierarchies yield the same level
                                         ' unique name.
-                                        dictHierarchyLevels.Add((CType(currentLevel, BaseObject)).UniqueName, CType(currentLevel, IHierarchy))
+                                        dictHierarchyLevels.Add((CType(currentLevel, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject)).UniqueName, CType(currentLevel, IHierarchy))
 
                                     Next
 
@@ -407,7 +407,7 @@ Partial Public Class DialogSelectQueryParameters_2
                                     processedHierarchies.Add(currentHierarchy.Heirarchy.UniqueName)
                                     For Each currentLevel As Level In currentHierarchy.Heirarchy.Levels
 
-                                        dictHierarchyLevels.Add((CType(currentLevel, BaseObject)).UniqueName, CType(currentLevel, IHierarchy))
+                                        dictHierarchyLevels.Add((CType(currentLevel, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject)).UniqueName, CType(currentLevel, IHierarchy))
 
                                     Next
 

@@ -695,7 +695,7 @@ Partial Public Class FormOlapFunctionSelector
                     Dim mvarSecString As String
 
 
-                    Dim mvarLevelDimension As Server.Level
+                    Dim mvarLevelDimension As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
                     Dim mvarUniqueLevel As String
 
                     mvarFirstString = ""
@@ -787,7 +787,7 @@ Partial Public Class FormOlapFunctionSelector
                     Dim mvarSecString As String
 
 
-                    Dim mvarLevelDimension As Server.Level
+                    Dim mvarLevelDimension As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
                     Dim mvarUniqueLevel As String
 
                     mvarFirstString = ""

@@ -196,7 +196,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 For tempI = 0 To arraySelectedItems.Length - 1
                                     If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
                                         'get the current member hierarchy
-                                        Dim tempOlapObject As Server.Member
+                                        Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                         tempOlapObject = mvarCube.MemberFromUniqueName(arraySelectedItems(tempI))
 
                                         ' A name the cube cannot resolve still produces a term.
@@ -248,7 +248,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 tempArraySelectedItems = Me.ParameterMembersExpression
                                 arraySelectedItems = tempArraySelectedItems.Split(CChar("|"))
-                                Dim tempOlapObject As Server.Member
+                                Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                 ' ParameterExpression must resolve to a member, because its
                                 ' caption leads the caption list. If the lookup fails or returns
                                 ' Nothing, reading Caption throws and no filter parameter is
@@ -302,7 +302,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 tempArraySelectedItems = Me.ParameterMembersExpression
                                 arraySelectedItems = tempArraySelectedItems.Split(CChar("|"))
-                                Dim tempOlapObject As Server.Member
+                                Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                 tempOlapObject = mvarCube.MemberFromUniqueName(Me.ParameterExpression)
                                 tempParameterMembers &= vbCrLf & "NOT ((" & " " & Me.ParameterExpression
                                 tempCaptions &= tempOlapObject.Caption & "|"
@@ -447,7 +447,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     For tempI = 1 To arraySelectedItems.Length - 1 Step 2
                                         If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
                                             'get the current member hierarchy
-                                            Dim tempOlapObject As Server.Member
+                                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                             tempOlapObject = mvarCube.MemberFromUniqueName(arraySelectedItems(tempI))
 
                                             If tempOlapObject Is Nothing Then
@@ -467,7 +467,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     For tempI = 0 To arraySelectedItems.Length - 1
                                         If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
                                             'get the current member hierarchy
-                                            Dim tempOlapObject As Server.Member
+                                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                             ' A throwing lookup is caught here, so one bad name
                                             ' does not drop the whole parameter. In case 13 the
                                             ' same error ends in the outer catch and adds nothing.
@@ -545,7 +545,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     For tempI = 1 To arraySelectedItems.Length - 1 Step 2
                                         If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
                                             'get the current member hierarchy
-                                            Dim tempOlapObject As Server.Member
+                                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                             tempOlapObject = mvarCube.MemberFromUniqueName(arraySelectedItems(tempI))
 
                                             If tempOlapObject Is Nothing Then
@@ -565,7 +565,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     For tempI = 0 To arraySelectedItems.Length - 1
                                         If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
                                             'get the current member hierarchy
-                                            Dim tempOlapObject As Server.Member
+                                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
                                             tempOlapObject = mvarCube.MemberFromUniqueName(arraySelectedItems(tempI))
 
                                             If tempOlapObject Is Nothing Then
@@ -633,7 +633,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             ' root and the level passed to Descendants. If reading it throws, the
                             ' catch keeps the expressions assigned before the Try, and the
                             ' parameter is still added.
-                            Dim tempOlapObject As Server.Level = Me.FunctionDDLevel
+                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.FunctionDDLevel
 
                             tempParameterMembers = tempOlapObject.HierarchyUniqueName
                             If Not tempOlapObject Is Nothing Then
@@ -695,7 +695,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             tempArraySelectedItems = Me.ParameterMembersExpression
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".AllMembers", "", , , CompareMethod.Binary)
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".Members", "", , , CompareMethod.Binary)
-                            Dim tempOlapObject As Server.Level = Me.FunctionDDLevel
+                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.FunctionDDLevel
 
                             tempParameterMembers = tempOlapObject.HierarchyUniqueName
                             If Not tempParameterMembers Is Nothing Then
@@ -786,7 +786,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             tempArraySelectedItems = Me.ParameterMembersExpression
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".AllMembers", "", , , CompareMethod.Binary)
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".Members", "", , , CompareMethod.Binary)
-                            Dim tempOlapObject As Server.Level = Me.FunctionDDLevel
+                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.FunctionDDLevel
 
                             tempParameterMembers = tempOlapObject.HierarchyUniqueName
                             If Not tempParameterMembers Is Nothing Then
@@ -851,7 +851,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             tempArraySelectedItems = Me.ParameterMembersExpression
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".AllMembers", "", , , CompareMethod.Binary)
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".Members", "", , , CompareMethod.Binary)
-                            Dim tempOlapObject As Server.Level = Me.FunctionDDLevel
+                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.FunctionDDLevel
 
                             tempParameterMembers = tempOlapObject.HierarchyUniqueName
                             If Not tempParameterMembers Is Nothing Then
@@ -915,7 +915,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             tempArraySelectedItems = Me.ParameterMembersExpression
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".AllMembers", "", , , CompareMethod.Binary)
                             tempArraySelectedItems = Replace(tempArraySelectedItems, ".Members", "", , , CompareMethod.Binary)
-                            Dim tempOlapObject As Server.Level = Me.FunctionDDLevel
+                            Dim tempOlapObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.FunctionDDLevel
 
                             tempParameterMembers = tempOlapObject.HierarchyUniqueName
                             ' Case 18 picks the Descendants flag from FunctionType: "10" gives

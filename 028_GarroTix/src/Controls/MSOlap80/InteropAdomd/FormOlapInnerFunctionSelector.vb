@@ -43,28 +43,28 @@ Partial Public Class FormOlapInnerFunctionSelector
     Private Const TOKEN_OPENING_BRACKET As String = "["
     Private Const TOKEN_CLOSING_BRACKET As String = "]"
 
-    Private mvarParserFunction As Server.CPInnerFunction
+    Private mvarParserFunction As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPInnerFunction
     Private mvarFirstPass As Boolean
-    Private mvarQueryMeasures As Server.CPMeasures
-    Private mvarCube As Server.Cube
+    Private mvarQueryMeasures As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasures
+    Private mvarCube As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
     Private mvarQueryTableResult As QueryContext.QueryTableResult
 
     Private mvarWithExpression As String
     Private mvarHierarchy As String
     Private bIsCallFromDesigner As Boolean
-    Public MojMeasure As Server.Measure
+    Public MojMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
     Public IsFirstRun As Boolean
     Public IsTimeHierarchy As Boolean
     Public IsItOK As Boolean
     Private DoWeHaveTuple As Boolean
     Private DesignerClipbordListView As ListView
     Private JaEditiram As Boolean
-    Public FunctionMembers As Server.Members
-    Public FunctionMymember As Server.Member
-    Public FunctionHierarchy As Server.HierarchyGroup
+    Public FunctionMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members
+    Public FunctionMymember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
+    Public FunctionHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup
     Public FunctionHierarchyDrillIndex As Integer
     Public FunctionName As String
-    Public FunctionDDLevel As Server.Level
+    Public FunctionDDLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
     Private mvarFunctionHelperString As String
 
 #End Region ' variables

@@ -27,7 +27,7 @@ Public Class FormOrganizeDimensions
     ''' MSource "R" gives left/right captions and icons with a row title. Any other value, including
     ''' the default "C", gives up/down with a column title.
     ''' </summary>
-    Public Sub New(ByRef MyCube As Server.Cube, Optional ByVal MSource As String = "C")
+    Public Sub New(ByRef MyCube As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube, Optional ByVal MSource As String = "C")
         MyBase.New()
 
         InitializeComponent()
@@ -126,7 +126,7 @@ Public Class FormOrganizeDimensions
     ''' </summary>
     Public Sub InitailiseControlState(ByVal MyHeirarchies As CPStrings)
         Dim MyDimCount As Integer
-        Dim MyHier As Server.Heirarchy
+        Dim MyHier As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
         Dim MyLSI As ListViewItem
         Try
             ButtonOk.Enabled = False
@@ -150,7 +150,7 @@ Public Class FormOrganizeDimensions
                     ' Names differ means a hierarchy inside a dimension. Its icon then depends on
                     ' origin, for XMLA servers only. Equal names use the dimension's kind instead.
                     If Not MyHier.Dimension.UniqueName = MyHier.UniqueName Then
-                        If MyHier.ServerType = Server.OlapServerType.adXmla Then
+                        If MyHier.ServerType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.adXmla Then
                             Select Case MyHier.HierarchyOrigin
                                 Case GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyOriginEnum.adhiOriginAttribute
                                     MyLSI = ListViewControl.Items.Add(MyHier.Dimension.Name & "." & MyHier.Name, 48)
@@ -264,7 +264,7 @@ Public Class FormOrganizeDimensions
     End Property
     ''' <summary>
     ''' Reads the list in its current on-screen order. Only tags whose exact type is
-    ''' Server.Heirarchy count.
+    ''' Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy count.
     ''' </summary>
     Protected Overrides Sub OnButtonOkClick(ByVal MySender As Object, ByVal e As EventArgs)
         If ListViewControl.Items.Count <= 0 Then Exit Sub
@@ -274,8 +274,8 @@ Public Class FormOrganizeDimensions
         Dim MyLSI As ListViewItem
         For Each MyLSI In ListViewControl.Items
             If MyLSI.Tag IsNot Nothing Then
-                If MyLSI.Tag.GetType Is GetType(Server.Heirarchy) Then
-                    Heirarchies.Add(DirectCast(MyLSI.Tag, Server.Heirarchy).UniqueName)
+                If MyLSI.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) Then
+                    Heirarchies.Add(DirectCast(MyLSI.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).UniqueName)
                 End If
             End If
         Next
@@ -306,7 +306,7 @@ Public Class FormOrganizeDimensions
         MoveUpDown(False)
     End Sub
     Private Sub MoveUpDown(ByVal MoveUp As Boolean)
-        Call ListItemMoveUpDown(ListViewControl, MoveUp)
+        Call Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryDesigner.Tools.ListItemMoveUpDown(ListViewControl, MoveUp)
     End Sub
     Private Sub OnListViewControlResize(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewControl.Resize
         Try
@@ -337,7 +337,7 @@ Public Class FormOrganizeDimensions
                 Exit Sub
             End If
 
-            If Not mvarSelectedListItem.Tag.GetType Is GetType(Server.Heirarchy) Then
+            If Not mvarSelectedListItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) Then
                 Exit Sub
             End If
         End If

@@ -207,7 +207,7 @@ Public Class FormSelectMemberPropertyFilter
                 ' The list becomes the ComboList of the value column, whose entries are separated
                 ' by "|". For example, items a, b and c give "a|b|c".
                 mvarMemberPropertyList = Join(ArrayPrepearationValue, "|")
-                mvarMemberPropertyList = Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
+                mvarMemberPropertyList = Microsoft.VisualBasic.Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
             End If
         End Set
     End Property
@@ -228,7 +228,7 @@ Public Class FormSelectMemberPropertyFilter
                     ArrayPrepearationValue(Ctr) = value(Ctr)
                 Next
                 mvarMemberPropertyList = Join(ArrayPrepearationValue, "|")
-                mvarMemberPropertyList = Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
+                mvarMemberPropertyList = Microsoft.VisualBasic.Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
             End If
         End Set
     End Property
@@ -682,7 +682,7 @@ Public Class FormSelectMemberPropertyFilter
         ' From here on, a later load asks before clearing.
         firstPass = False
         Try
-            Dim frmLoad As New FrmLoadFromExcel
+            Dim frmLoad As New Global.CubesPlayer.FrmLoadFromFileExcel
 
             frmLoad.StartPosition = FormStartPosition.CenterParent
 
@@ -746,7 +746,7 @@ Public Class FormSelectMemberPropertyFilter
                     ' through BeforeEdit. ComboList splits on "|", so a value containing "|" shows
                     ' up as two choices.
                     mvarMemberPropertyList = Join(arrExcelValues, "|")
-                    mvarMemberPropertyList = Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
+                    mvarMemberPropertyList = Microsoft.VisualBasic.Strings.Left(mvarMemberPropertyList, Len(mvarMemberPropertyList))
                 Catch ex As Exception
 
                 End Try

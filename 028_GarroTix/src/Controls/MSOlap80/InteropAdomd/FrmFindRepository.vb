@@ -34,7 +34,7 @@ Partial Public Class FrmFindRepository
             InitColors()
             Me.lstResult.View = View.Details
         Catch ex As Exception
-            Utility.E(ex)
+            Orion.Utility.E(ex)
         End Try
     End Sub
     ''' <summary>
@@ -401,7 +401,7 @@ Partial Public Class FrmFindRepository
             End If
             Me.lstResult.EndUpdate()
         Catch ex As Exception
-            Utility.E(ex)
+            Orion.Utility.E(ex)
         End Try
         ' This runs even after an error, so a unique-name filter applies to one search only.
         CheckUniqueName = False
@@ -481,7 +481,7 @@ Partial Public Class FrmFindRepository
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Hide()
         Catch ex As Exception
-            Utility.E(ex)
+            Orion.Utility.E(ex)
         End Try
     End Sub
 

@@ -23,7 +23,7 @@ Partial Public Class QueryDesignerDataSource
     ''' local object. Each object is then cloned and added with an icon chosen by its exact type.
     ''' MyFireEvent = False adds the item without raising PropertyChanged or selecting it.
     ''' </summary>
-    Public Sub DropItemOnListView(ByVal MyDataObject As Object, Optional ByVal MyFireEvent As Boolean = True)
+    Public Overloads Sub DropItemOnListView(ByVal MyDataObject As Object, Optional ByVal MyFireEvent As Boolean = True)
 
         Dim MyDataType As Type = MyDataObject.GetType
         Dim MyRowDataSource As QueryDesignerDataSource

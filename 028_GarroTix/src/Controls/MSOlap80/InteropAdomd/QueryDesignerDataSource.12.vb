@@ -288,7 +288,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' returning.
             BlocCheckedChange = True
 
-            If ListItemMoveUpDown(ListViewControl, MoveUp) Then
+            If Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryDesigner.Tools.ListItemMoveUpDown(ListViewControl, MoveUp) Then
 
                 RaiseEvent PropertyChanged(Me, PropertyEnum.PropertyTag, Nothing)
 

@@ -114,9 +114,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         ooMember.MCPBaseElement = oCPMember
                                         ' The guard above ensures the count is above zero here, so
                                         ' the item ends on the On icon.
-                                        oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_Off
+                                        oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member
                                         If ooMember.CPParallelPeriods.Count > 0 Then
-                                            oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_On
+                                            oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Member
                                         End If
                                         oListViewItem.Tag = ooMember
                                         Exit For
@@ -173,9 +173,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         ' Kept so that clearing the periods later can restore the
                                         ' calculated member as the item's Tag.
                                         ooMember.MCPBaseElement = oCPMember
-                                        oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_Off
+                                        oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member
                                         If ooMember.CPParallelPeriods.Count > 0 Then
-                                            oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_On
+                                            oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Member
                                         End If
                                         oListViewItem.Tag = ooMember
                                         Exit For
@@ -232,9 +232,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     ' No MCPBaseElement is set, so clearing the periods later
                                     ' reverts the Tag to the plain Member.
                                     ooMember.CPParallelPeriods = oAxisCPParallelPeriods
-                                    oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_Off
+                                    oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member
                                     If ooMember.CPParallelPeriods.Count > 0 Then
-                                        oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_On
+                                        oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Member
                                     End If
                                     oListViewItem.Tag = ooMember
                                     Exit For
@@ -296,9 +296,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             ' icon.
                                             uTimeMember.CPParallelPeriods = oAxisCPParallelPeriods
                                             If uTimeMember.CPPeriodsToDates.Count > 0 Then
-                                                oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriodToDate_On
+                                                oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_PTD_Member
                                             Else
-                                                oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriod_On
+                                                oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Member
                                             End If
                                             oListViewItem.Tag = uTimeMember
                                             oListViewItem.Text = uTimeMember.Caption
@@ -310,7 +310,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             ' Member case.
                                             uTimeMember.CPParallelPeriods.Clear()
                                             If uTimeMember.CPPeriodsToDates.Count = 0 Then
-                                                oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_None_Off
+                                                oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member
                                                 If Not (uTimeMember.MCPBaseElement Is Nothing) Then
                                                     Try
                                                         oListViewItem.Tag = uTimeMember.MCPBaseElement
@@ -321,7 +321,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     oListViewItem.Text = uTimeMember.Caption
                                                 End If
                                             Else
-                                                oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPPeriodToDate_On
+                                                oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PTD_Member
                                                 oListViewItem.Tag = uTimeMember
                                                 oListViewItem.Text = uTimeMember.Caption
                                             End If
@@ -332,11 +332,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         ' Member and uses the TimeMember_Off icon.
                                         uTimeMember.CPParallelPeriods.Clear()
                                         If uTimeMember.CPPeriodsToDates.Count = 0 Then
-                                            oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.TimeMember_Off
+                                            oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member
                                             oListViewItem.Tag = uTimeMember.Member
                                             oListViewItem.Text = uTimeMember.Caption
                                         Else
-                                            oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPPeriodToDate_On
+                                            oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PTD_Member
                                             oListViewItem.Tag = uTimeMember
                                             oListViewItem.Text = uTimeMember.Caption
                                         End If
@@ -402,7 +402,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 Dim oListViewItem2 As System.Windows.Forms.ListViewItem = CloneListViewItem(oListViewItem)
                                                 Dim uMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember = CType(oListViewItem2.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)
                                                 uMember.CPParallelPeriods = oAxisCPParallelPeriods
-                                                oListViewItem2.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriodRange_On
+                                                oListViewItem2.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Range
                                                 oListViewItem2.Tag = uMember
                                                 ' BeginUpdate pairs with EndUpdate below and
                                                 ' brackets the uncheck, the add and the event.
@@ -418,7 +418,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 ' reselection below target the newly added item. The
                                                 ' Exit For below ends the enumeration right after
                                                 ' the list is changed.
-                                                oListViewItem = AddListItem(uMember.Caption, uMember, ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriodRange_On)
+                                                oListViewItem = AddListItem(uMember.Caption, uMember, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Range)
 
                                                 ' This event fires in addition to the ItemAdded
                                                 ' event raised after the loop, so listeners see two
@@ -427,9 +427,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 Me.ListViewControl.EndUpdate()
                                             Else
                                                 uRangeMember.CPParallelPeriods.Clear()
-                                                oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_Range
+                                                oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member_FromTo
                                                 If uRangeMember.Dimension.IsTimeDimension Then
-                                                    oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_CPParallelPeriodToDateRange_On
+                                                    oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.PP_Range
                                                 End If
                                                 oListViewItem.Tag = uRangeMember
                                             End If
@@ -438,7 +438,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             ' periods and restores the plain range icon on the
                                             ' original item.
                                             uRangeMember.CPParallelPeriods.Clear()
-                                            oListViewItem.ImageIndex = ImageList_GarroTixMSCube16_List.MainMenuTIPoravnavanja_Range
+                                            oListViewItem.ImageIndex = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Time_Member_FromTo
                                             oListViewItem.Tag = uRangeMember
                                         End If
                                     End If

@@ -110,7 +110,7 @@ Partial Public Class QueryDesignerDataSource
             AddHandler SHTitle.Click, AddressOf KlikNaLabel
             AddHandler ListViewControl.Resize, AddressOf ListViewControl_Resize
         Catch ex As Exception
-            E(ex)
+            Orion.Utility.E(ex)
         End Try
     End Sub
 

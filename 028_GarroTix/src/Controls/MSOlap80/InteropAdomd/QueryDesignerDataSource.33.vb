@@ -224,7 +224,7 @@ Partial Public Class QueryDesignerDataSource
                         ' after a single space.
                         MyMDXx = MyMDXx & oMeasure.TupleMDX & " " & aFormat
                     Else
-                        MyMDXx = MyMDXx & CType(oMeasure, BaseObject).UniqueName & " " & aFormat
+                        MyMDXx = MyMDXx & CType(oMeasure, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName & " " & aFormat
                     End If
 
 
@@ -655,9 +655,9 @@ Partial Public Class QueryDesignerDataSource
                 If oCalculatedMember Is Nothing Then Exit Sub
 
                 oCalculatedMember.CPMemberOption = CPMember.CPOption.CP_Set
-                oCalculatedMember.Name = CType(OlapElement, BaseObject).Name
-                oCalculatedMember.TupleCaption = CType(OlapElement, BaseObject).Name
-                oCalculatedMember.TupleMembersUN = CType(OlapElement, BaseObject).UniqueName
+                oCalculatedMember.Name = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+                oCalculatedMember.TupleCaption = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+                oCalculatedMember.TupleMembersUN = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName
                 oCalculatedMember.TupleWithMemberExpression = OlapElement.WithMemberExpression
             Catch ex As Exception
             End Try
@@ -721,9 +721,9 @@ Partial Public Class QueryDesignerDataSource
                 If oCalculatedMember Is Nothing Then Exit Sub
 
                 oCalculatedMember.CPMemberOption = CPMember.CPOption.CP_Set
-                oCalculatedMember.Name = CType(OlapElement, BaseObject).Name
-                oCalculatedMember.TupleCaption = CType(OlapElement, BaseObject).Name
-                oCalculatedMember.TupleMembersUN = CType(OlapElement, BaseObject).UniqueName
+                oCalculatedMember.Name = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+                oCalculatedMember.TupleCaption = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+                oCalculatedMember.TupleMembersUN = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName
                 oCalculatedMember.TupleWithMemberExpression = OlapElement.WithMemberExpression
             Catch ex As Exception
             End Try
@@ -733,9 +733,9 @@ Partial Public Class QueryDesignerDataSource
         ' unique name from the dialog result, and the option is set to CP_Simple.
         If Not oCalculatedMember Is Nothing Then
             oCalculatedMember.CPMemberOption = CPMember.CPOption.CP_Simple
-            oCalculatedMember.Name = CType(OlapElement, BaseObject).Name
-            oCalculatedMember.TupleCaption = CType(OlapElement, BaseObject).Name
-            oCalculatedMember.TupleMembersUN = CType(OlapElement, BaseObject).UniqueName
+            oCalculatedMember.Name = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+            oCalculatedMember.TupleCaption = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).Name
+            oCalculatedMember.TupleMembersUN = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName
             oCalculatedMember.TupleWithMemberExpression = OlapElement.WithMemberExpression
 
             ' Extra WITH expressions gathered from the selection are appended after the dialog's

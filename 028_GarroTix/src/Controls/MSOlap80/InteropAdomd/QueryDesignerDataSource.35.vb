@@ -18,23 +18,23 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' <summary>
         ''' Joins every selected item except the first into MyMDXx with myOperator, and adds any
         ''' helper definitions it needs to WithMDXx. Returns the CPMember made for the last
-        ''' Server.Member item, or Nothing when no such item was handled.
+        ''' Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member item, or Nothing when no such item was handled.
         ''' </summary>
-        Private Function ReturnCPmember(ByRef myCPmember As Server.CPMember, ByVal myfunctionStart As String, ByVal myFunctionEnd As String, ByVal myOperator As String) As Server.CPMember
-            Dim myReturnCPmember As Server.CPMember = Nothing
-            Dim myNewCPmember As Server.CPMember = Nothing
+        Private Function ReturnCPmember(ByRef myCPmember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember, ByVal myfunctionStart As String, ByVal myFunctionEnd As String, ByVal myOperator As String) As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember
+            Dim myReturnCPmember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = Nothing
+            Dim myNewCPmember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = Nothing
             Dim myMemberStringHierarchy As String = ".Members"
             If IsAllMember Then
                 myMemberStringHierarchy = ".AllMembers"
             End If
 
-            Dim myOption As Server.CPMember.CPOption
+            Dim myOption As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption
             ' Only these exact operator strings set myOption. Any other operator leaves it at the
             ' enum's default value.
             If myOperator = vbCrLf & "+ |" Then
-                myOption = Server.CPMember.CPOption.rsDimensionsTreeOperatorPlus
+                myOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.rsDimensionsTreeOperatorPlus
             ElseIf myOperator = vbCrLf & "- |" Then
-                myOption = Server.CPMember.CPOption.rsDimensionsTreeOperatorMinus
+                myOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.rsDimensionsTreeOperatorMinus
             End If
             ' The Catch is empty, so an exception leaves MyMDXx and WithMDXx partly built and
             ' still returns myNewCPmember as it stands.
@@ -51,9 +51,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                         Continue For
                     End If
                     Select Case True
-                        Case GetType(Server.Member) Is myItem.Tag.GetType
-                            MyMDXx += (CType(myItem.Tag, Server.Member)).UniqueName & myOperator
-                            myNewCPmember = New Server.CPMember(myCPmember.Parent, myCPmember, myCPmember.IsAllMember, myCPmember.IsShortName)
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Is myItem.Tag.GetType
+                            MyMDXx += (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)).UniqueName & myOperator
+                            myNewCPmember = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember(myCPmember.Parent, myCPmember, myCPmember.IsAllMember, myCPmember.IsShortName)
                             myNewCPmember.CPMemberOption = myOption
                             Me.ReturnNameFormatScope()
                             myNewCPmember.MathCaptionByUser = MathCaption
@@ -61,44 +61,44 @@ Namespace Controls.MSOlap80.InteropAdomd
                             myNewCPmember.MathBaseMemberCaption = myCPmember.Caption
                             myNewCPmember.MathBaseMemberUniqueName = myCPmember.UniqueName
                             myNewCPmember.MathBaseMemberWithExpression = myCPmember.WithMemberExpression
-                            myNewCPmember.MathAddedMemberCaption = (CType(myItem.Tag, Server.Member)).Caption
-                            myNewCPmember.MathAddedMemberUniqueName = (CType(myItem.Tag, Server.Member)).UniqueName
-                            myNewCPmember.MathAddedMemberWithExpression = (CType(myItem.Tag, Server.Member)).WithMemberExpression
+                            myNewCPmember.MathAddedMemberCaption = (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)).Caption
+                            myNewCPmember.MathAddedMemberUniqueName = (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)).UniqueName
+                            myNewCPmember.MathAddedMemberWithExpression = (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)).WithMemberExpression
                             ' Because myCPmember is ByRef, the caller gets the newest member. The
                             ' next Member item also uses this one as its base, so the members form
                             ' a chain.
                             myCPmember = myNewCPmember
-                        Case GetType(Server.Level) Is myItem.Tag.GetType
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) Is myItem.Tag.GetType
                             Dim newName As String = Me.CheckAndReturnWithName("")
                             ' The level is wrapped in a helper MEMBER that aggregates the level
                             ' under a name from CheckAndReturnWithName. The main expression then
                             ' refers to that name in brackets.
-                            Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Server.Level).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & CType(myItem.Tag, Server.Level).UniqueName & vbCrLf & ")'| |"
+                            Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level).UniqueName & vbCrLf & ")'| |"
                             WithMDXx += newString & " |"
                             MyMDXx += "[" & newName & "]" & myOperator
 
-                        Case GetType(Server.CPLevel) Is myItem.Tag.GetType
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel) Is myItem.Tag.GetType
                             Dim newName As String = Me.CheckAndReturnWithName("")
-                            Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Server.CPLevel).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & (CType(myItem.Tag, Server.CPLevel)).UniqueName & vbCrLf & ")'| |"
+                            Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel)).UniqueName & vbCrLf & ")'| |"
                             WithMDXx += newString & " |"
                             MyMDXx += "[" & newName & "]" & myOperator
                             ' The level's own helper definition is added after the wrapping
                             ' MEMBER.
-                            If CType(myItem.Tag, Server.CPLevel).WithMemberExpression <> "" Then
-                                WithMDXx += CType(myItem.Tag, Server.CPLevel).WithMemberExpression & " |"
+                            If CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel).WithMemberExpression <> "" Then
+                                WithMDXx += CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel).WithMemberExpression & " |"
                             End If
-                        Case GetType(Server.RangeMember) Is myItem.Tag.GetType
-                            myReturnCPmember = Server.CPMember.CreateCPRangeMember(CType(myItem.Tag, Server.RangeMember))
-                            If (CType(myItem.Tag, Server.RangeMember)).DefaultAction = Server.CPParallelPeriod.CPOption.rsParalellPeriod Then
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember) Is myItem.Tag.GetType
+                            myReturnCPmember = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CreateCPRangeMember(CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember))
+                            If (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)).DefaultAction = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPParallelPeriod.CPOption.rsParalellPeriod Then
                                 ' Both branches add AggregateUniqueName. The range's WITH
                                 ' expression is added only when a plus or minus operator is used.
                                 If myOperator.Contains("+ |") Or myOperator.Contains("- |") Then
                                     Dim newName As String = Me.CheckAndReturnWithName("")
 
-                                    WithMDXx += (CType(myItem.Tag, Server.RangeMember)).WithMemberExpression & " |"
-                                    MyMDXx += (CType(myItem.Tag, Server.RangeMember)).AggregateUniqueName & myOperator
+                                    WithMDXx += (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)).WithMemberExpression & " |"
+                                    MyMDXx += (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)).AggregateUniqueName & myOperator
                                 Else
-                                    MyMDXx += (CType(myItem.Tag, Server.RangeMember)).AggregateUniqueName & myOperator
+                                    MyMDXx += (CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)).AggregateUniqueName & myOperator
                                 End If
 
                             Else
@@ -106,7 +106,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 ' member. Otherwise its tuple is used directly.
                                 If myOperator.Contains("+ |") Or myOperator.Contains("- |") Then
                                     Dim newName As String = Me.CheckAndReturnWithName("")
-                                    Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Server.RangeMember).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & CType(myItem.Tag, Server.RangeMember).UniqueName & vbCrLf & ")'| |"
+                                    Dim newString As String = "| MEMBER | " & CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember).Heirarchy.UniqueName & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember).UniqueName & vbCrLf & ")'| |"
                                     WithMDXx += newString & " |"
                                     MyMDXx += "[" & newName & "]" & myOperator
                                 Else
@@ -117,14 +117,14 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     WithMDXx += myReturnCPmember.TupleWithMemberExpression & " |"
                                 End If
                             End If
-                        Case GetType(Server.TimeMember) Is myItem.Tag.GetType
-                            myReturnCPmember = Server.CPMember.CreateCPTimeMember(CType(myItem.Tag, Server.TimeMember))
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember) Is myItem.Tag.GetType
+                            myReturnCPmember = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CreateCPTimeMember(CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember))
                             MyMDXx += myReturnCPmember.TupleMembersUN & myOperator
                             If myReturnCPmember.WithMemberExpression <> "" Then
                                 WithMDXx += myReturnCPmember.TupleWithMemberExpression & " |"
                             End If
-                        Case GetType(Server.CPMember) Is myItem.Tag.GetType
-                            myReturnCPmember = CType(myItem.Tag, Server.CPMember)
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember) Is myItem.Tag.GetType
+                            myReturnCPmember = CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember)
                             ' For these CPMemberOption codes the member is wrapped in an Aggregate
                             ' helper. Any other code uses its UniqueName as it is.
                             If (myReturnCPmember.CPMemberOption = 1 Or myReturnCPmember.CPMemberOption = 1 Or _
@@ -145,15 +145,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If myReturnCPmember.WithMemberExpression <> "" Then
                                 WithMDXx += myReturnCPmember.WithMemberExpression & " |"
                             End If
-                        Case GetType(Server.LocalCalculatedMember) Is myItem.Tag.GetType
-                            myReturnCPmember = Server.CPMember.CreateCPMemberLCM(CType(myItem.Tag, Server.LocalCalculatedMember))
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember) Is myItem.Tag.GetType
+                            myReturnCPmember = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CreateCPMemberLCM(CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember))
                             MyMDXx += myReturnCPmember.TupleMembersUN & myOperator
                             If myReturnCPmember.WithMemberExpression <> "" Then
                                 WithMDXx += myReturnCPmember.TupleWithMemberExpression & " |"
                             End If
 
-                        Case GetType(Server.LocalCalculatedSet) Is myItem.Tag.GetType
-                            myReturnCPmember = Server.CPMember.CreateCPSet(CType(myItem.Tag, Server.LocalCalculatedSet), Me.IsAllMember, Nothing)
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet) Is myItem.Tag.GetType
+                            myReturnCPmember = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CreateCPSet(CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet), Me.IsAllMember, Nothing)
                             Dim newName As String = Me.CheckAndReturnWithName("")
                             ' The set's TupleMembersUN is used both as the prefix of the helper
                             ' member name and as the argument to Aggregate.
@@ -163,8 +163,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If myReturnCPmember.WithMemberExpression <> "" Then
                                 WithMDXx += myReturnCPmember.TupleWithMemberExpression & " |"
                             End If
-                        Case GetType(Server.NamedSet) Is myItem.Tag.GetType
-                            myReturnCPmember = Server.CPMember.CreateCPSet(CType(myItem.Tag, Server.NamedSet), Me.IsAllMember, Nothing)
+                        Case GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet) Is myItem.Tag.GetType
+                            myReturnCPmember = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CreateCPSet(CType(myItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet), Me.IsAllMember, Nothing)
                             Dim newName As String = Me.CheckAndReturnWithName("")
                             Dim newString As String = "| MEMBER | " & myReturnCPmember.TupleMembersUN & ".[" & newName & "]| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & myReturnCPmember.TupleMembersUN & vbCrLf & ")'| |"
                             WithMDXx += newString & " |"

@@ -56,7 +56,7 @@ Namespace Controls.MSOlap80.InteropAdomd
       Dim CloneNewCPMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = Nothing
       Dim CloneMirrorCPMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = Nothing
 
-      Dim DialogCalculatedSet As DialogCalculatedSetDesigner
+      Dim DialogCalculatedSet As DialogCalculatedSetEditor
       Dim ObjLocalCalcSet As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet
       ' The header is "{" plus CR LF, 3 characters, which the trim after ReturnMDXset relies on;
       ' the footer closes the brace.
@@ -168,7 +168,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & "NewSet"
           ' The user may edit the name and the expression in the designer; only the
           ' LocalCalculatedSet the dialog returns is used below.
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -257,7 +257,7 @@ Namespace Controls.MSOlap80.InteropAdomd
               ' Member sets get the ".Aggregate" suffix here. Below, they also get the
               ' cpPBAggFunction flag in addition to cpPBWithMemberSet.
               SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & ".Aggregate"
-              DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+              DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
               With DialogCalculatedSet
                 .ImageList16 = Me.ImageList16
@@ -351,7 +351,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           Else
             SetName = "(" & Replace(TestRangeMember.Caption, "||", "") & ")" & "NewSet"
           End If
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -433,7 +433,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           Else
             SetName = "(" & Replace(TestTimeMember.Caption, "||", "") & ")" & "NewSet"
           End If
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -508,7 +508,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           ObjLocalCalcSet = Nothing
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & "NewSet"
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -582,7 +582,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           ObjLocalCalcSet = Nothing
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & "NewSet"
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -661,7 +661,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           ObjLocalCalcSet = Nothing
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & "NewSet"
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -739,7 +739,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           ObjLocalCalcSet = Nothing
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement).Caption, "||", "") & ")" & "NewSet"
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16
@@ -822,7 +822,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           ' Calculated sets are named from Name instead of Caption, with ".NewSet" after a dot.
           ' Example: name "S" gives "(S).NewSet".
           SetName = "(" & Replace(CType(MirrorHeirarchy, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseObject).Name, "||", "") & ")" & ".NewSet"
-          DialogCalculatedSet = New DialogCalculatedSetDesigner(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
+          DialogCalculatedSet = New DialogCalculatedSetEditor(MirrorHeirarchy.Heirarchy, SetName, MyMDXx)
 
           With DialogCalculatedSet
             .ImageList16 = Me.ImageList16

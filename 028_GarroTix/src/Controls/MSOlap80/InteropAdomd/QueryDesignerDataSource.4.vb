@@ -321,7 +321,6 @@ Namespace Controls.MSOlap80.InteropAdomd
             End Get
         End Property
 
-        Private mvarCPHeirarchies As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPHeirarchies
         Public ReadOnly Property CPHeirarchies() As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPHeirarchies
             Get
                 If mvarCPHeirarchies Is Nothing Then mvarCPHeirarchies = New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPHeirarchies

@@ -123,7 +123,7 @@ Partial Public Class QueryDesignerDataSource
                             End If
                         End If
                     Case locLvi.Tag.GetType Is GetType(LocalCalculatedSet)
-                        If DirectCast(DirectCast(locLvi.Tag, LocalCalculatedSet).Heirarchy, BaseObject).UniqueName.Equals(MyHierarchy.UniqueName) Then
+                        If DirectCast(DirectCast(locLvi.Tag, LocalCalculatedSet).Heirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName.Equals(MyHierarchy.UniqueName) Then
                             Dim locLcs As LocalCalculatedSet = DirectCast(locLvi.Tag, LocalCalculatedSet)
                             If Not locLcs.Expression = "" Then
                                 MyArrayList.Add(locLcs.Expression)

@@ -131,8 +131,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             flagText = "fn"
                         End If
 
-                        If TypeOf i.Tag Is IBaseObject Then
-                            Dim b As IBaseObject = i.Tag
+                        If TypeOf i.Tag Is Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseObject Then
+                            Dim b As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseObject = i.Tag
 
                             If (Not b.DisplayType Is Nothing) AndAlso b.DisplayType <> MiniGraphType.None.ToString Then
                                 If Not TypeOf b Is Measure Then
@@ -172,8 +172,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             flagText = "fn"
                         End If
 
-                        If TypeOf i.Tag Is IBaseObject Then
-                            Dim b As IBaseObject = i.Tag
+                        If TypeOf i.Tag Is Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseObject Then
+                            Dim b As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseObject = i.Tag
 
                             If b.DisplayType <> MiniGraphType.None.ToString AndAlso Not b.DisplayType Is Nothing Then
 
@@ -357,7 +357,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
 
                         Case i.Tag.GetType() Is GetType(LocalCalculatedSet)
-                            If CType(CType(i.Tag, LocalCalculatedSet).Heirarchy, BaseObject).UniqueName.Equals(MyHierarchy.UniqueName) Then
+                            If CType(CType(i.Tag, LocalCalculatedSet).Heirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName.Equals(MyHierarchy.UniqueName) Then
 
                                 Dim calcset As LocalCalculatedSet = CType(i.Tag, LocalCalculatedSet)
 

@@ -21,7 +21,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' period, children, ascendants, descendant levels) for MyMember. Any exception is
         ''' swallowed, so the menu keeps whatever entries were added before the failure.
         ''' </summary>
-        Private Sub PrepareExtendedPropertiesMenu(ByRef MyMember As Member, ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
+        Private Sub PrepareExtendedPropertiesMenu(ByRef MyMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member, ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
 
             Try
 
@@ -94,7 +94,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     MyMenu.DropDownItems.Add(New ToolStripSeparator)
 
-                    Dim InternalLevel As Level
+                    Dim InternalLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
                     InternalLevel = MyMember.Level.NextLevel
 
                     NewMenu = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0075_Children + " - CHILDREN", ImageList16Olap.Images(33), AddressOf ChildrenMenuClicked)
@@ -141,7 +141,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' Appends the children entry and one entry per descendant level to MyMenu without clearing
         ''' it first. Leaf and bottom-level members add nothing.
         ''' </summary>
-        Private Sub PrepareInternalDescendantLevels(ByRef MyMember As Member, ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
+        Private Sub PrepareInternalDescendantLevels(ByRef MyMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member, ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
             Try
                 If MyMember.Level Is Nothing Then
                     Return
@@ -152,7 +152,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If MyMember.Level.NextLevel Is Nothing Then
                     Return
                 End If
-                Dim InternalLevel As Level
+                Dim InternalLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
                 InternalLevel = MyMember.Level.NextLevel
                 Dim NewMenu As ToolStripMenuItem
                 NewMenu = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0075_Children + " - CHILDREN", ImageList16Olap.Images(33), AddressOf ChildrenMenuClicked)
@@ -193,15 +193,15 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' nothing is added.
             Select Case True
 
-                Case fCMenu.Tag.GetType() Is GetType(Member)
+                Case fCMenu.Tag.GetType() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
 
                     Try
 
                         ' Two wraps of the same member: CMember is marked Excluded and becomes the
                         ' base element of the derived entry, which gets the All_Hierachy_Loop
                         ' option.
-                        Dim CPParallelPeriod As New CPMember(CType(fCMenu.Tag, Member), True, True)
-                        Dim CMember As New CPMember(CType(fCMenu.Tag, Member), True, True)
+                        Dim CPParallelPeriod As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
+                        Dim CMember As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
 
                         CMember.CPMemberOption = CPMember.CPOption.Excluded
                         CPParallelPeriod.CPMemberOption = CPMember.CPOption.All_Hierachy_Loop
@@ -216,8 +216,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         ' whether the member is in the list.
                         For Each ItemRemoved In ListViewControl.Items
                             If Not ItemRemoved.Tag Is Nothing AndAlso _
-                                    ItemRemoved.Tag.GetType Is GetType(Member) Then
-                                If (CType(ItemRemoved.Tag, Member).ObjectID.Equals(CType(fCMenu.Tag, Member).ObjectID)) Then
+                                    ItemRemoved.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Then
+                                If (CType(ItemRemoved.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).ObjectID.Equals(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).ObjectID)) Then
                                     IsExistInQuery = True
                                     Exit For
                                 End If
@@ -229,7 +229,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If IsExistInQuery AndAlso Not ItemRemoved Is Nothing Then
                             BlocCheckedChange = True
                             ItemRemoved.Checked = False
-                            CType(fCMenu.Tag, Member).IsIncluded = False
+                            CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).IsIncluded = False
                             BlocCheckedChange = False
                         End If
                         ' The derived entry keeps a reference to the excluded wrap as its base
@@ -237,7 +237,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         CPParallelPeriod.MCPBaseElement = CMember
 
                         'On doit ajouter le ParallelPeriodMember
-                        If CPParallelPeriod.Heirarchy.DimensionType = DimensionTypeEnum.TimeDimension Then
+                        If CPParallelPeriod.Heirarchy.DimensionType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.TimeDimension Then
                             ' Time-dimension entries get a different image index from other
                             ' dimensions. ItemRemoved now holds the newly added item, so that item
                             ' is what gets selected below.
@@ -266,7 +266,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Try
 
                         Dim CMPMember As CPMember = CType(fCMenu.Tag, CPMember)
-                        Dim Member As Member = CMPMember.Parent
+                        Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member = CMPMember.Parent
 
 
                         Dim CPParallelPeriod As CPMember = New CPMember(Member, CMPMember, True, True)
@@ -297,7 +297,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End If
 
                         CPParallelPeriod.MCPBaseElement = CMPMember
-                        If CPParallelPeriod.Heirarchy.DimensionType = DimensionTypeEnum.TimeDimension Then
+                        If CPParallelPeriod.Heirarchy.DimensionType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.TimeDimension Then
                             ItemRemoved = AddListItem( _
                                 CPParallelPeriod.Caption, _
                                 CPParallelPeriod, _
@@ -342,10 +342,10 @@ Namespace Controls.MSOlap80.InteropAdomd
             If fCMenu Is Nothing Then Return
             If fCMenu.Tag Is Nothing Then Return
             Select Case True
-                Case fCMenu.Tag.GetType Is GetType(Member)
+                Case fCMenu.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                     Try
-                        Dim CPParallelPeriod As New CPMember(CType(fCMenu.Tag, Member), True, True)
-                        Dim CMember As New CPMember(CType(fCMenu.Tag, Member), True, True)
+                        Dim CPParallelPeriod As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
+                        Dim CMember As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
                         CMember.CPMemberOption = CPMember.CPOption.Excluded
                         CPParallelPeriod.CPMemberOption = CPMember.CPOption.Next_Member
                         ' The base element is set before the search, which has no effect on the
@@ -354,8 +354,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         ListViewControl.BeginUpdate()
                         For Each ItemRemoved In ListViewControl.Items
                             If Not ItemRemoved.Tag Is Nothing AndAlso _
-                                    ItemRemoved.Tag.GetType Is GetType(Member) Then
-                                If (CType(ItemRemoved.Tag, Member).ObjectID.Equals(CType(fCMenu.Tag, Member).ObjectID)) Then
+                                    ItemRemoved.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Then
+                                If (CType(ItemRemoved.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).ObjectID.Equals(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).ObjectID)) Then
                                     IsExistInQuery = True
                                     Exit For
                                 End If
@@ -364,10 +364,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If IsExistInQuery AndAlso Not ItemRemoved Is Nothing Then
                             BlocCheckedChange = True
                             ItemRemoved.Checked = False
-                            CType(fCMenu.Tag, Member).IsIncluded = False
+                            CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).IsIncluded = False
                             BlocCheckedChange = False
                         End If
-                        If CPParallelPeriod.Heirarchy.DimensionType = DimensionTypeEnum.TimeDimension Then
+                        If CPParallelPeriod.Heirarchy.DimensionType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.TimeDimension Then
                             ItemRemoved = AddListItem( _
                                 CPParallelPeriod.Caption, _
                                 CPParallelPeriod, _
@@ -384,7 +384,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Case fCMenu.Tag.GetType Is GetType(CPMember)
                     Try
                         Dim CPM As CPMember = CType(fCMenu.Tag, CPMember)
-                        Dim Member As Member = CPM.Parent
+                        Dim Member As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member = CPM.Parent
                         Dim CPParallelPeriod As CPMember = New CPMember(Member, CPM, True, True)
                         CPParallelPeriod.CPMemberOption = CPMember.CPOption.Next_Member
                         ' These resets matter because this branch does not rely on the values
@@ -410,7 +410,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         ' In this branch the update begins after the search and uncheck, so only
                         ' the insertion is batched.
                         ListViewControl.BeginUpdate()
-                        If CPParallelPeriod.Heirarchy.DimensionType = DimensionTypeEnum.TimeDimension Then
+                        If CPParallelPeriod.Heirarchy.DimensionType = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.TimeDimension Then
                             ItemRemoved = AddListItem( _
                                 CPParallelPeriod.Caption, _
                                 CPParallelPeriod, _

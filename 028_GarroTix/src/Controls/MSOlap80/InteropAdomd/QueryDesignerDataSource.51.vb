@@ -83,9 +83,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                             ' Members of a measure dimension get the cube_measure icon, and all
                             ' others get the member icon.
                             If cpm.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.cube_measure)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                             Else
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.member)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                             End If
 
                             ' This is raised only after AddListItem returns. A failure anywhere in
@@ -131,9 +131,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End If
 
                                 If mcpSource.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                    i = AddListItem(mcpSource.Caption, mcpSource, ImageLoader.EnumOIMG.cube_measure)
+                                    i = AddListItem(mcpSource.Caption, mcpSource, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                                 Else
-                                    i = AddListItem(mcpSource.Caption, mcpSource, ImageLoader.EnumOIMG.member)
+                                    i = AddListItem(mcpSource.Caption, mcpSource, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                                 End If
 
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
@@ -218,9 +218,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
 
                             If cpm.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.cube_measure)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                             Else
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.member)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                             End If
 
                             RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
@@ -259,9 +259,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End If
 
                                 If mcpSource.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                    i = AddListItem(mcpSource.Caption, mcpSource, ImageLoader.EnumOIMG.cube_measure)
+                                    i = AddListItem(mcpSource.Caption, mcpSource, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                                 Else
-                                    i = AddListItem(mcpSource.Caption, mcpSource, ImageLoader.EnumOIMG.member)
+                                    i = AddListItem(mcpSource.Caption, mcpSource, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                                 End If
 
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
@@ -346,9 +346,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
 
                             If cpm.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.cube_measure)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                             Else
-                                i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.member)
+                                i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                             End If
 
                             RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
@@ -391,9 +391,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End If
 
                                 If cpm.Heirarchy.DimensionType = DimensionTypeEnum.Measure Then
-                                    i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.cube_measure)
+                                    i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure)
                                 Else
-                                    i = AddListItem(cpm.Caption, cpm, ImageLoader.EnumOIMG.member)
+                                    i = AddListItem(cpm.Caption, cpm, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member)
                                 End If
 
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)

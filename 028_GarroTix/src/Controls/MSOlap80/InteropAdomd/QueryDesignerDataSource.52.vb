@@ -47,7 +47,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim UdjenoUlag As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
                     fsl.ImageList16 = ImageList16
                     fsl.ImageList16Olap = ImageList16Olap
                     fsl.SetButtonIcons()
@@ -137,7 +137,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim UdjenoUlag As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
                     fsl.ImageList16 = ImageList16
                     fsl.ImageList16Olap = ImageList16Olap
                     fsl.SetButtonIcons()
@@ -222,7 +222,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim IsLagAdded As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
 
                     'Add ICONS and COLORS resource.
 
@@ -442,7 +442,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim UdjenoUlag As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
                     fsl.ImageList16 = ImageList16
                     fsl.ImageList16Olap = ImageList16Olap
                     fsl.SetButtonIcons()
@@ -527,7 +527,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim UdjenoUlag As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
                     fsl.ImageList16 = ImageList16
                     fsl.ImageList16Olap = ImageList16Olap
                     fsl.SetButtonIcons()
@@ -610,7 +610,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim UdjenoUlag As Boolean = False
 
-                    Dim fsl As New FormSelecteLag_New("", "")
+                    Dim fsl As New FormSelectLag("", "")
                     fsl.ImageList16 = ImageList16
                     fsl.ImageList16Olap = ImageList16Olap
                     fsl.SetButtonIcons()

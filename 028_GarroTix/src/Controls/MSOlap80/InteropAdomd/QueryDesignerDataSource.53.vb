@@ -45,11 +45,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()
@@ -137,11 +137,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()
@@ -216,11 +216,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()
@@ -295,11 +295,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()
@@ -374,11 +374,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()
@@ -485,11 +485,11 @@ Partial Public Class QueryDesignerDataSource
                     TimeMeber = DirectCast(mvarSelectedItem, CPMember).TimeMember_Member
                     If TimeMeber.Dimension.IsTimeDimension = False Then Exit Sub
 
-                    Dim FCPLag As FormSelecteLag_New
+                    Dim FCPLag As FormSelectLag
                     Dim DA As Boolean = False
                     Dim Index As Integer
 
-                    FCPLag = New FormSelecteLag_New("", "")
+                    FCPLag = New FormSelectLag("", "")
                     FCPLag.ImageList16 = Me.ImageList16
                     FCPLag.ImageList16Olap = Me.ImageList16Olap
                     FCPLag.SetButtonIcons()

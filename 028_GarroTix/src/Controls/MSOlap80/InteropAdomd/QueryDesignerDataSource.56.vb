@@ -15,26 +15,26 @@ Partial Public Class QueryDesignerDataSource
 
         ' Types are compared exactly, so subclasses of Member or CPMember do nothing here.
         Select Case True
-            Case mvarSelectedItem.GetType Is GetType(Server.Member)
+            Case mvarSelectedItem.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
                 ' PostaviIndeksVremenskogPomaka is reset to 0 before a plain member is passed on
                 ' to OnMenuLastYear.
                 PostaviIndeksVremenskogPomaka = 0
 
                 OnMenuLastYear(sender, e)
 
-            Case mvarSelectedItem.GetType Is GetType(Server.CPMember)
+            Case mvarSelectedItem.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember)
                 Try
 
                     ' Only a CPMember that wraps a member of a time dimension can take a lag.
-                    If DirectCast(mvarSelectedItem, Server.CPMember).TimeMember_Member Is Nothing Then Exit Sub
-                    Dim zMember As Server.Member = DirectCast(mvarSelectedItem, Server.CPMember).TimeMember_Member
+                    If DirectCast(mvarSelectedItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).TimeMember_Member Is Nothing Then Exit Sub
+                    Dim zMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member = DirectCast(mvarSelectedItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).TimeMember_Member
                     If Not zMember.Dimension.IsTimeDimension Then Exit Sub
 
                     Dim LagIndexOption As Integer
                     Dim bAddLagIndex As Boolean = False
 
-                    Dim icSelectLag As FormSelecteLag_New
-                    icSelectLag = New FormSelecteLag_New("", "")
+                    Dim icSelectLag As FormSelectLag
+                    icSelectLag = New FormSelectLag("", "")
                     icSelectLag.ImageList16 = ImageList16
                     icSelectLag.ImageList16Olap = ImageList16Olap
                     icSelectLag.SetButtonIcons()
@@ -64,8 +64,8 @@ Partial Public Class QueryDesignerDataSource
                     ' A lag option of 0 adds nothing, even when the dialog was confirmed.
                     If LagIndexOption = 0 Then Exit Sub
 
-                    Dim zCPMember As New Server.CPMember(zMember, True, True)
-                    zCPMember.CPMemberOption = Server.CPMember.CPOption.TimeFunction
+                    Dim zCPMember As New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember(zMember, True, True)
+                    zCPMember.CPMemberOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.TimeFunction
                     zCPMember.Lag = LagIndexOption
 
                     Dim bIsItemPresent As Boolean = True
@@ -90,62 +90,62 @@ Partial Public Class QueryDesignerDataSource
     ''' <summary>
     ''' True when any tagged list item belongs to the given dimension.
     ''' </summary>
-    Friend Function IsItemPresent(ByRef MyItem As Server.Dimension) As Boolean
+    Friend Function IsItemPresent(ByRef MyItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension) As Boolean
 
         If ListViewControl.Items.Count > 0 Then
             For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
                 If Not zItem.Tag Is Nothing Then
 
                     Select Case True
-                        Case zItem.Tag.GetType Is GetType(Server.Level)
-                            If DirectCast(zItem.Tag, Server.Level).Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level).Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.Member)
-                            If DirectCast(zItem.Tag, Server.Member).Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPMember)
-                            If DirectCast(zItem.Tag, Server.CPMember).Parent.Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).Parent.Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPLevel)
-                            If DirectCast(zItem.Tag, Server.CPLevel).Level.Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel).Level.Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
                         ' KPIs, measures and measure groups belong to the measures dimension, so
                         ' they match only when MyItem is that dimension.
-                        Case zItem.Tag.GetType Is GetType(Server.KPIMember)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPIMember)
                             If MyItem.IsMeasureDimension Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.RangeMember)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)
                             ' A range matches when either its start or its end member lies in the
                             ' given dimension.
-                            With DirectCast(zItem.Tag, Server.RangeMember)
-                                If .StartMember.Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
-                                If .EndMember.Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)
+                                If .StartMember.Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
+                                If .EndMember.Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
                             End With
 
-                        Case zItem.Tag.GetType Is GetType(Server.TimeMember)
-                            With DirectCast(zItem.Tag, Server.TimeMember)
-                                If .Member.Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)
+                                If .Member.Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
                             End With
 
-                        Case zItem.Tag.GetType Is GetType(Server.Measure)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
                             If MyItem.IsMeasureDimension Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPMeasureGroup)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup)
                             If MyItem.IsMeasureDimension Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.LocalCalculatedMember)
-                            If DirectCast(zItem.Tag, Server.LocalCalculatedMember).Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember).Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.LocalCalculatedSet)
-                            If DirectCast(zItem.Tag, Server.LocalCalculatedSet).Dimension.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).Dimension.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.NamedSet)
-                            With DirectCast(zItem.Tag, Server.NamedSet)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
                                 If .Heirarchies.Count > 0 Then
-                                    For Each zHeirarchy As Server.Heirarchy In .Heirarchies
+                                    For Each zHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In .Heirarchies
                                         ' Named sets compare case-insensitively through ToUpper;
                                         ' every other branch uses a case-sensitive Equals.
-                                        If zHeirarchy.Dimension.UniqueName.ToUpper.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName.ToUpper) Then Return True
+                                        If zHeirarchy.Dimension.UniqueName.ToUpper.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName.ToUpper) Then Return True
                                     Next
                                 End If
                             End With
@@ -167,59 +167,59 @@ Partial Public Class QueryDesignerDataSource
     ''' <summary>
     ''' True when any tagged list item belongs to the given hierarchy.
     ''' </summary>
-    Friend Function IsItemPresent(ByRef MyItem As Server.Heirarchy) As Boolean
+    Friend Function IsItemPresent(ByRef MyItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) As Boolean
 
         If ListViewControl.Items.Count > 0 Then
             For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
                 If Not zItem.Tag Is Nothing Then
 
                     Select Case True
-                        Case zItem.Tag.GetType Is GetType(Server.Level)
-                            If DirectCast(zItem.Tag, Server.Level).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.Member)
-                            If DirectCast(zItem.Tag, Server.Member).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPMember)
-                            If DirectCast(zItem.Tag, Server.CPMember).Parent.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).Parent.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPLevel)
-                            If DirectCast(zItem.Tag, Server.CPLevel).Level.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel).Level.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.KPIMember)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPIMember)
                             If MyItem.IsMeasureHierarchy Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.RangeMember)
-                            With DirectCast(zItem.Tag, Server.RangeMember)
-                                If .StartMember.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
-                                If .EndMember.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)
+                                If .StartMember.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
+                                If .EndMember.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
                             End With
 
-                        Case zItem.Tag.GetType Is GetType(Server.TimeMember)
-                            With DirectCast(zItem.Tag, Server.TimeMember)
-                                If .Member.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)
+                                If .Member.Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
                             End With
 
-                        Case zItem.Tag.GetType Is GetType(Server.Measure)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
                             If MyItem.IsMeasureHierarchy Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.CPMeasureGroup)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup)
                             If MyItem.IsMeasureHierarchy Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.LocalCalculatedMember)
-                            If DirectCast(zItem.Tag, Server.LocalCalculatedMember).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.LocalCalculatedSet)
-                            If DirectCast(zItem.Tag, Server.LocalCalculatedSet).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)
+                            If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).Heirarchy.UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
 
-                        Case zItem.Tag.GetType Is GetType(Server.NamedSet)
-                            With DirectCast(zItem.Tag, Server.NamedSet)
+                        Case zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
+                            With DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
                                 If .Heirarchies.Count > 0 Then
-                                    For Each zHeirarchy As Server.Heirarchy In .Heirarchies
+                                    For Each zHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In .Heirarchies
                                         ' Here each hierarchy of the named set is compared
                                         ' directly, not through its dimension as in the dimension
                                         ' overload.
-                                        If DirectCast(zHeirarchy, Server.BaseObject).UniqueName.ToUpper.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName.ToUpper) Then Return True
+                                        If DirectCast(zHeirarchy, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName.ToUpper.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName.ToUpper) Then Return True
                                     Next
                                 End If
                             End With
@@ -238,14 +238,14 @@ Partial Public Class QueryDesignerDataSource
 
     End Function
 
-    Friend Function IsItemPresent(ByRef MyItem As Server.Measure) As Boolean
+    Friend Function IsItemPresent(ByRef MyItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) As Boolean
 
         If ListViewControl.Items.Count > 0 Then
             For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
                 ' Only items tagged exactly as Measure are compared; calculated members and other
                 ' types never count as duplicates here.
-                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Server.Measure) Then
-                    If DirectCast(zItem.Tag, Server.Measure).UniqueName.Equals(DirectCast(MyItem, Server.BaseObject).UniqueName) Then Return True
+                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
+                    If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName.Equals(DirectCast(MyItem, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName) Then Return True
                 End If
             Next
         End If
@@ -254,14 +254,14 @@ Partial Public Class QueryDesignerDataSource
 
     End Function
 
-    Friend Function IsItemPresent(ByRef MyItem As Server.CPMeasureGroup) As Boolean
+    Friend Function IsItemPresent(ByRef MyItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup) As Boolean
 
         If ListViewControl.Items.Count > 0 Then
             For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
                 ' Only items tagged exactly as CPMeasureGroup are compared, by unique name and
                 ' case-sensitively.
-                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Server.CPMeasureGroup) Then
-                    If DirectCast(zItem.Tag, Server.CPMeasureGroup).UniqueName.Equals(MyItem.UniqueName) Then Return True
+                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup) Then
+                    If DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup).UniqueName.Equals(MyItem.UniqueName) Then Return True
                 End If
             Next
         End If
@@ -275,7 +275,7 @@ Partial Public Class QueryDesignerDataSource
         If ListViewControl.Items.Count > 0 Then
             For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
                 ' True as soon as one item is tagged with a DesignerInnerQuery.
-                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Solutions.DesignerInnerQuery) Then Return True
+                If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQuery) Then Return True
             Next
         End If
 
@@ -292,7 +292,7 @@ Partial Public Class QueryDesignerDataSource
 
                 ' Items without a tag are ignored, and a single tagged item of any other type
                 ' disallows an inner query. An empty list allows one.
-                If Not zItem.Tag Is Nothing AndAlso Not zItem.Tag.GetType Is GetType(Solutions.DesignerInnerQuery) Then
+                If Not zItem.Tag Is Nothing AndAlso Not zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQuery) Then
                     bReturnValue = False
                     Exit For
                 End If
@@ -309,15 +309,15 @@ Partial Public Class QueryDesignerDataSource
         ' Inner queries are offered only in the filter list and only for SQL Analysis Services
         ' cubes.
         If DataType <> DataTypeEnum.FilterData Then Exit Sub
-        If mvarQueryDesigner.Cube.ServerType <> Server.OlapServerType.SQLAnalysisServices Then Exit Sub
-        Dim zInnerQueries As Solutions.DesignerInnerQueries = mvarQueryDesigner.DesignerInnerQueries
+        If mvarQueryDesigner.Cube.ServerType <> Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SQLAnalysisServices Then Exit Sub
+        Dim zInnerQueries As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQueries = mvarQueryDesigner.DesignerInnerQueries
 
         ' The list is cleared only when there is at least one inner query to show and inner
         ' queries are in use; otherwise the existing items stay.
         If Not zInnerQueries Is Nothing AndAlso zInnerQueries.Count > 0 AndAlso mvarQueryDesigner.UseInnerQuery Then
             ClearAllItems(False)
-            For Each zItem As Solutions.DesignerInnerQuery In zInnerQueries
-                Dim zCPInnerQuery As Server.CPInnerQuery = Nothing
+            For Each zItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQuery In zInnerQueries
+                Dim zCPInnerQuery As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPInnerQuery = Nothing
                 zCPInnerQuery = Cube.CPInnerQuery(zItem.GroupName, zItem.ItemName)
                 ' Inner queries the cube cannot resolve are skipped and get no list item.
                 If Not zCPInnerQuery Is Nothing Then
@@ -339,26 +339,26 @@ Partial Public Class QueryDesignerDataSource
             ' Server types not listed fall out of the Select, and the property then returns False,
             ' the default for Boolean.
             Select Case mvarQueryDesigner.Cube.ServerType
-                Case Server.OlapServerType.LocalCube : Return True
-                Case Server.OlapServerType.MicrosoftAnalysisServices : Return True
-                Case Server.OlapServerType.OracleOLAP : Return True
-                Case Server.OlapServerType.SAPBW : Return True
-                Case Server.OlapServerType.SAPHana : Return True
-                Case Server.OlapServerType.SQLAnalysisServices : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.LocalCube : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.MicrosoftAnalysisServices : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.OracleOLAP : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SAPBW : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SAPHana : Return True
+                Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.SQLAnalysisServices : Return True
             End Select
         End Get
     End Property
 
-    Public ReadOnly Property DesignerInnerQueries() As Solutions.DesignerInnerQueries
+    Public ReadOnly Property DesignerInnerQueries() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQueries
         Get
             ' A new collection is built on every read, in list order, and is empty when the list
             ' holds no inner queries.
-            Dim zInnerQueries As New Solutions.DesignerInnerQueries
+            Dim zInnerQueries As New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQueries
 
             If ListViewControl.Items.Count > 0 Then
                 For Each zItem As Windows.Forms.ListViewItem In ListViewControl.Items
-                    If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Solutions.DesignerInnerQuery) Then
-                        zInnerQueries.Add(DirectCast(zItem.Tag, Solutions.DesignerInnerQuery))
+                    If Not zItem.Tag Is Nothing AndAlso zItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQuery) Then
+                        zInnerQueries.Add(DirectCast(zItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.DesignerInnerQuery))
                     End If
                 Next
             End If

@@ -283,11 +283,11 @@ Partial Public Class QueryDesignerDataSource
         End Try
     End Sub
     ''' <summary>
-    ''' Adds a last-N-periods member with a lag chosen in FormSelecteLag_New. The GetType
+    ''' Adds a last-N-periods member with a lag chosen in FormSelectLag. The GetType
     ''' comparisons are exact, so a sender or Tag of a derived type is ignored.
     ''' </summary>
     Private Sub OnMenuLastPeriodsExtended(ByVal MySender As Object, ByVal e As System.EventArgs)
-        Dim myform As FormSelecteLag_New
+        Dim myform As FormSelectLag
         Dim MyCPMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember
         Dim OK As Boolean
         Dim myLag As Integer
@@ -311,7 +311,7 @@ Partial Public Class QueryDesignerDataSource
             End If
 
             OK = False
-            myform = New FormSelecteLag_New("", "")
+            myform = New FormSelectLag("", "")
             myform.ImageList16 = Me.ImageList16
             myform.ImageList16Olap = Me.ImageList16Olap
 
@@ -535,9 +535,9 @@ Partial Public Class QueryDesignerDataSource
                     fMemberPresent = IsItemPresent(CType(MyMember.Current, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member))
                     If fMemberPresent = False Then
                         If CType(MyMember.Current, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).IsCalculatedMember = True Then
-                            iIcon = OLAP_CALCULATED_MEMBER_ICON
+                            iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.CalculatedMember
                         Else
-                            iIcon = OLAP_MEMBER_ICON
+                            iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member
                         End If
                         Item = New ListViewItem
                         Item.ImageIndex = iIcon
@@ -550,9 +550,9 @@ Partial Public Class QueryDesignerDataSource
             Do While MyMember.MoveNext
                 If MyMember.Current.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Then
                     If CType(MyMember.Current, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).IsCalculatedMember = True Then
-                        iIcon = OLAP_CALCULATED_MEMBER_ICON
+                        iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.CalculatedMember
                     Else
-                        iIcon = OLAP_MEMBER_ICON
+                        iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Member
                     End If
                     Item = New ListViewItem
                     Item.ImageIndex = iIcon
@@ -592,9 +592,9 @@ Partial Public Class QueryDesignerDataSource
                 fMemberPresent = IsItemPresent(MyMeasure)
                 If fMemberPresent = False Then
                     If MyMeasure.IsCalculatedMember = True Then
-                        iIcon = OLAP_CALCULATED_MEASURE_ICON
+                        iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.MeasureCalculated
                     Else
-                        iIcon = OLAP_MEMBER_MEASURE_ICON
+                        iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure
                     End If
                     Item = New ListViewItem
                     Item.ImageIndex = iIcon
@@ -605,9 +605,9 @@ Partial Public Class QueryDesignerDataSource
         Else
             For Each MyMeasure In MyArrayList
                 If MyMeasure.IsCalculatedMember = True Then
-                    iIcon = OLAP_CALCULATED_MEASURE_ICON
+                    iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.MeasureCalculated
                 Else
-                    iIcon = OLAP_MEMBER_MEASURE_ICON
+                    iIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.Measure
                 End If
                 Item = New ListViewItem
                 Item.ImageIndex = iIcon

@@ -133,39 +133,39 @@ Partial Public Class QueryDesignerDataSource
         Dim DataDestination As String = "ROW"
 
         Dim IconIndex As AdomdControlBase.OlapIcons16
-        Dim MemberLevel As Level
+        Dim MemberLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
         Dim LevelAndMembers() As String
         Dim MemberItems() As String
         Dim MemberCaption As String
         Dim MemberParts() As String
         Dim MeasureGroup As CPMeasureGroup
-        Dim NewMeasureItem As Measure
-        Dim NewMemberItem As Member
+        Dim NewMeasureItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
+        Dim NewMemberItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim HierarchyObject As Heirarchy
         Dim HierarchyName As String
-        Dim LevelItem As Level
+        Dim LevelItem As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
         Dim LevelName As String
         Dim SelectedItem As ListViewItem
-        Dim MemberObject As Member
-        Dim CPMemberMember As Member
+        Dim MemberObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
+        Dim CPMemberMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim OldCPMember As CPMember
         Dim NewCPMember As CPMember
-        Dim ParentMember As Member
+        Dim ParentMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim HierarchyUniqueName As String
-        Dim LevelObject As Level
+        Dim LevelObject As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
         Dim OldCPLevel As CPLevel
         Dim NewCPLevel As CPLevel
-        Dim NewParentLevel As Level
-        Dim NewMeasure As Measure
-        Dim OldMeasure As Measure
+        Dim NewParentLevel As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
+        Dim NewMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
+        Dim OldMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
         Dim OldRange As RangeMember
         Dim NewRange As RangeMember
-        Dim RangeBoundMember As Member
+        Dim RangeBoundMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim NewParallelPeriod As CPParallelPeriod
         Dim NewPeriodsToDate As CPPeriodsToDate
         Dim OldTimeMember As TimeMember
         Dim NewTimeMember As TimeMember
-        Dim TimeBaseMember As Member
+        Dim TimeBaseMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
 
         If DataType = DataTypeEnum.ColumnData Then
             DataDestination = "COLUMN"
@@ -220,14 +220,14 @@ Partial Public Class QueryDesignerDataSource
                                 ' own CPMeasureGroup built on the level, instead of a Member.
                                 If DataDestination = "MEASURE" Then
                                     MeasureGroup = New CPMeasureGroup(MemberLevel, MeasureGroupEnum.Standard)
-                                    NewMeasureItem = New Measure(MeasureGroup, MeasureScopeEnum.Local)
+                                    NewMeasureItem = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(MeasureGroup, MeasureScopeEnum.Local)
                                     NewMeasureItem.UniqueName = MemberParts(0)
                                     NewMeasureItem.Caption = MemberCaption
                                     NewMeasureItem.MemberCaption = MemberCaption
                                     NewMeasureItem.Name = MemberCaption
                                     DropItemOnListView(NewMeasureItem, False)
                                 Else
-                                    NewMemberItem = New Member(MemberLevel)
+                                    NewMemberItem = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member(MemberLevel)
                                     NewMemberItem.UniqueName = MemberParts(0)
                                     NewMemberItem.Caption = MemberCaption
                                     NewMemberItem.MemberCaption = MemberCaption
@@ -288,8 +288,8 @@ Partial Public Class QueryDesignerDataSource
                     ' GetType Is compares exact runtime types, so a subclass of Member or Level
                     ' does not match here and falls to its own branch below. The order of these
                     ' branches decides which replacement a tag gets.
-                    If (SelectedItem.Tag.GetType Is GetType(Member) AndAlso ReturnObjectType = "Members") Or _
-                       (SelectedItem.Tag.GetType Is GetType(Level) AndAlso ReturnObjectType = "Members") Then
+                    If (SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) AndAlso ReturnObjectType = "Members") Or _
+                       (SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) AndAlso ReturnObjectType = "Members") Then
 
                         MemberObject = Cube.MemberFromUniqueName(ElementName)
                         SelectedItem.Text = MemberObject.Caption
@@ -331,8 +331,8 @@ Partial Public Class QueryDesignerDataSource
                         SelectedItem.Text = NewCPMember.Caption
                         SelectedItem.Tag = NewCPMember
 
-                    ElseIf SelectedItem.Tag.GetType Is GetType(Level) Or _
-                           (SelectedItem.Tag.GetType Is GetType(Member) Or ReturnObjectType = "Levels") Then
+                    ElseIf SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) Or _
+                           (SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Or ReturnObjectType = "Levels") Then
 
                         LevelObject = Cube.LevelFromUniqueName(ElementName)
                         With LevelObject
@@ -396,15 +396,15 @@ Partial Public Class QueryDesignerDataSource
                         SelectedItem.Text = NewCPLevel.Caption
                         SelectedItem.Tag = NewCPLevel
 
-                    ElseIf SelectedItem.Tag.GetType Is GetType(Measure) Then
+                    ElseIf SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
 
-                        OldMeasure = CType(SelectedItem.Tag, Measure)
+                        OldMeasure = CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure)
 8:                      NewMeasure = Cube.MeasureFromUniqueName(ElementName)
 
                         ' Only template-based measures (type neither empty nor "0") are rebuilt. A
                         ' plain measure is swapped for the cube measure as it is.
-                        If CType(SelectedItem.Tag, Measure).MeasureTemplateType <> "" AndAlso _
-                           CType(SelectedItem.Tag, Measure).MeasureTemplateType <> "0" Then
+                        If CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MeasureTemplateType <> "" AndAlso _
+                           CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MeasureTemplateType <> "0" Then
 
                             ' The comparison ignores case. Operand 1 of the simple calculation is
                             ' written on the old measure, which is then passed to Clone.
@@ -416,8 +416,8 @@ Partial Public Class QueryDesignerDataSource
 
                             ' Caption, solve order and format string are passed from the old
                             ' measure, and the template type is applied again afterwards.
-                            NewMeasure = NewMeasure.Clone(CType(SelectedItem.Tag, Measure), CType(SelectedItem.Tag, Measure).MemberCaption, CType(SelectedItem.Tag, Measure).SolveOrder, CType(SelectedItem.Tag, Measure).FormatString)
-                            NewMeasure = NewMeasure.MeasureTemplate(CType(SelectedItem.Tag, Measure).MeasureTemplateType, "", "", "", "", "", "", "")
+                            NewMeasure = NewMeasure.Clone(CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure), CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MemberCaption, CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).SolveOrder, CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).FormatString)
+                            NewMeasure = NewMeasure.MeasureTemplate(CType(SelectedItem.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).MeasureTemplateType, "", "", "", "", "", "", "")
                         End If
 
                         SelectedItem.Text = NewMeasure.Caption

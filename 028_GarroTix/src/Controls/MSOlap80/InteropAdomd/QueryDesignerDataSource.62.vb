@@ -64,6 +64,104 @@ Partial Public Class QueryDesignerDataSource
         ColumnFunction_External = 30
         Item_UseTuple = 31
         RepaintRows = 32
+        ' Names the files of this part use that were not declared.
+        ListViewItems
+        ItemsChanged
+        ItemModified
+        BlocCheckedChangeProperty
+        InnerQueries
+        FontBold
+        FontItalic
+        FontUnderline
+        FontStrikeout
+        CellProperties
+        Underline2000
+        Bold2000
+        Italic2000
+        Undoline2000
+        NotBold2000
+        NotItalic2000
+        FontFore1
+        FontFore2
+        FontBack1
+        FontBack2
+        CellFore1
+        CellFore2
+        CellBack1
+        CellBack2
+        CustomMemberFore1
+        CustomMemberFore2
+        CustomMemberBack1
+        CustomMemberBack2
+        Highlight
+        Writable
+        RemoveMemberProperies
+        QueryCode
+        ColumnFunctionSelected
+        RowFunctionSelected
+        ColumnFunctionDeleted
+        RowFunctionDeleted
+        SwapFilterToColumn
+        SwapRowToFilter
+        ShowFilterAction
+        SetNonEmpty
+        InsertHierarchyInMsGroup
+        InsertHierarchyInSet
+        InsertDimensionInSet
+        InsertHierarchyAsTupleSet
+        DropMeasures
+        DropChapters
+        DropDimInListOlap
+        SwapAxes
+        ItemSelectedExecuteProperty
+        ClearDataArea
+        MoveDimensionToRows
+        MoveDimensionToColumns
+        MoveDimensionToFilter
+        PropertyPostBack
+        RefreshDesigner
+        Member
+        MemberAdded
+        HasChanged
+        ShowColumns
+        PropListView
+        ListViewControl
+        SlicerAddMember
+        NoItemSelectedForMove
+        SelectedItemForMove
+        ItemMoveUpDown
+        RefreshDataSource
+        InitialiseDataSource
+        NothingSpecial
+        ClearAllItems
+        PropertyTag
+        NewCPParralleMember
+        Ev_CPMemberUpdate
+        SelectedHierarchy
+        ToolStripButtonEnable
+        [Default]
+        ItemsCleared
+        SpecialFunctionAppliedToObject
+        SpecialFunctionAppliedToObject_MEASURE
+        SetChanged
+        SpecialFunctionAppliedToObject_PlainFunction
+        SpecialFunctionRemovedFromObject
+        SpecialFunctionRemovedFromObject_MEASURE
+        SpecialFunctionEdit
+        SpecialFunctionEdit_MEASURE
+        HierarchiesInDesignerColumnList
+        IS_AddPeriods
+        IS_RemovePeriods
+        None
+        Explicite_ReorderADOMD
+        Empthy
+        LeftAsInternal
+        RightAsInternal
+        ExpandMember
+        NodeIsChecked
+        listRebind
+        PropertyMeasureAdded
+        PropertyDimensionFunctionsChanged
     End Enum
 
     Public Enum DataTypeEnum
@@ -75,6 +173,16 @@ Partial Public Class QueryDesignerDataSource
         ColumnData = 1
         MeasureData = 2
         FilterData = 3
+        ' Names the files of this part use that were not declared.
+        Columns
+        Rows
+        RowsData
+        ColumnsData
+        Column
+        Row
+        PageData
+        Dimension
+        Measure
     End Enum
 
 
@@ -300,6 +408,15 @@ Partial Public Class QueryDesignerDataSource
             passCount = 0
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' The fallback selection after an item is added when the caller holds no list item of its
+    ''' own: the last item of the list, where AddListItem puts a new one. An empty list keeps no
+    ''' selection.
+    ''' </summary>
+    Public Sub ListViewSelectItem()
+        If ListViewControl.Items.Count > 0 Then ListViewControl_Selection(ListViewControl.Items.Count - 1)
     End Sub
 
     ''' <summary>

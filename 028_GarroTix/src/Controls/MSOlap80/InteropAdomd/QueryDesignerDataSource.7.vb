@@ -386,7 +386,7 @@ Partial Public Class QueryDesignerDataSource
     ''' Wraps a caption and an OLAP element in a new item and adds it through the ListViewItem
     ''' overload.
     ''' </summary>
-    Friend Function AddListItem(ByVal caption As String, ByVal olapElement As Object, Optional ByVal imageIx As Integer = -1) As ListViewItem
+    Friend Shadows Function AddListItem(ByVal caption As String, ByVal olapElement As Object, Optional ByVal imageIx As Integer = -1) As ListViewItem
         Dim NewItem As ListViewItem
         ' The default of -1 means no image; any index from 0 upward picks an image from the list
         ' view's image list.

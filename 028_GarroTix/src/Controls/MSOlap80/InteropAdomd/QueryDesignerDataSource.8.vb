@@ -152,7 +152,7 @@ Partial Public Class QueryDesignerDataSource
 
         If MyPropertiesClause = "" Then
 
-            If UCase(Strings.Left(Trim(MyAxisClause), Len("NON EMPTY"))) = "NON EMPTY" Then
+            If UCase(Microsoft.VisualBasic.Strings.Left(Trim(MyAxisClause), Len("NON EMPTY"))) = "NON EMPTY" Then
                 NoDimensionPropertiesString = Trim(Mid$(MyAxisClause, Len("NON EMPTY") + 1))
             Else
                 NoDimensionPropertiesString = MyAxisClause
@@ -160,19 +160,19 @@ Partial Public Class QueryDesignerDataSource
 
         Else
 
-            If UCase(Strings.Left(Trim(MyAxisClause), Len("NON EMPTY"))) = "NON EMPTY" Then
+            If UCase(Microsoft.VisualBasic.Strings.Left(Trim(MyAxisClause), Len("NON EMPTY"))) = "NON EMPTY" Then
                 NoDimensionPropertiesString = Trim(Mid$(MyAxisClause, Len("NON EMPTY") + 1))
 
                 ' Searched again because removing NON EMPTY shifted the clause position.
                 TmpStrStart = InStr(1, NoDimensionPropertiesString, "DIMENSION PROPERTIES", CompareMethod.Text)
                 MyPropertiesClause = Mid$(NoDimensionPropertiesString, TmpStrStart)
-                NoDimensionPropertiesString = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.CommonRoutines.OptimizeMdxCommand(Strings.Left(NoDimensionPropertiesString, TmpStrStart - 1))
+                NoDimensionPropertiesString = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.CommonRoutines.OptimizeMdxCommand(Microsoft.VisualBasic.Strings.Left(NoDimensionPropertiesString, TmpStrStart - 1))
             Else
                 NoDimensionPropertiesString = MyAxisClause
 
                 TmpStrStart = InStr(1, NoDimensionPropertiesString, "DIMENSION PROPERTIES", CompareMethod.Text)
                 MyPropertiesClause = Mid$(NoDimensionPropertiesString, TmpStrStart)
-                NoDimensionPropertiesString = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.CommonRoutines.OptimizeMdxCommand(Strings.Left(NoDimensionPropertiesString, TmpStrStart - 1))
+                NoDimensionPropertiesString = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.CommonRoutines.OptimizeMdxCommand(Microsoft.VisualBasic.Strings.Left(NoDimensionPropertiesString, TmpStrStart - 1))
 
             End If
         End If

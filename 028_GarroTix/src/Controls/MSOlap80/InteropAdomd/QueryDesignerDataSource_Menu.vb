@@ -490,7 +490,7 @@ Partial Public Class QueryDesignerDataSource
         ' BlocCheckedChange stays set while the items move and is cleared afterwards.
         ' ItemMoveUpDown is raised only when the helper returns True.
         BlocCheckedChange = True
-        If Global.Tools.ListItemMoveUpDown_External(ListViewControl, MoveUp, Hun) Then
+        If Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryDesigner.Tools.ListItemMoveUpDown_External(ListViewControl, MoveUp, Hun) Then
             RaiseEvent PropertyChanged(Me, PropertyEnum.ItemMoveUpDown, Nothing)
         End If
 

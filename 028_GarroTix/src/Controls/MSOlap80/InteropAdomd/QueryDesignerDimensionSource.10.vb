@@ -39,6 +39,53 @@ Namespace Controls.MSOlap80.InteropAdomd
       InnerQueryDelete = 24
       InnerQueryGroupDelete = 25
       OlapEdit = 26
+        ' Names the files of this part use that were not declared.
+        NamedSet_DeleteItem
+        NamedSetGroup_DeleteItem
+        KPI_ViewKPIs
+        AddMembersToFilter
+        AddToRows
+        AddToColumns
+        AddToFilters
+        AddToMeasures
+        AddToMemberProperties
+        MemberProperties
+        IsAddinChanging
+        AlteredCalculatedMember
+        QueryDesignerEditorInnerQuery
+        GlobalMeasureToLocal
+        GlobalMeasureToMaster
+        ColumnsClear
+        FilterClear
+        MeasuresClear
+        MemberPropertiesClear
+        RowsClear
+        AddToMeasuresDblClick
+        AddMembersToRows
+        AddMembersToColumns
+        DragDropOnRows
+        DragDropOnColumns
+        DragDropOnFilters
+        InsertMemberOnRows
+        InsertMemberOnColumns
+        InsertMeasureItem
+        InsertFilterItem
+        InsertMemberPropertyItem
+        ShowProperty
+        SetDynamicTimeFunctions
+        ClearColumns
+        ClearMeasures
+        ClearCriteria
+        ClearRows
+        ClearMemberProperties
+        ShowKPIS
+        ExportToCatalog
+        ExportToMasterCatalog
+        ShowInnerQuery
+        ChangeInnerQuery
+        DeleteInnerQuery
+        DeleteInnerQueryGroup
+        ClearAllItems
     End Enum
 
     Public Enum PropertyImportLocal As Integer
@@ -50,6 +97,15 @@ Namespace Controls.MSOlap80.InteropAdomd
       ImportMasterMeasure = 5
       ImportMasterLocalSet = 6
       ImportMasterNamedSet = 7
+        ' Names the files of this part use that were not declared.
+        MasterCPMeasureGroup
+        MasterLocalCalculatedMembers
+        MasterLocalCalculatedSets
+        MasterNamedSetGroup
+        CPMeasureGroup
+        LocalCalculatedMembers
+        LocalCalculatedSets
+        NamedSetGroup
     End Enum
 
     Public Delegate Sub PropertyImportLocalHandler(ByVal MySender As QueryDesignerDimensionSource, ByVal MyProperty As PropertyImportLocal, ByRef MyData1 As Object, ByRef MyData2 As Object)
@@ -70,7 +126,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         Dim MenuItem As ToolStripMenuItem
         If Not MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.All) Is Nothing Then
-          MenuItem = New ToolStripMenuItem("All", Me.ImageList16Olap.Images(AdomdControlBase.ImageListOlap16.KPI), AddressOf OnAddKPI)
+          MenuItem = New ToolStripMenuItem("All", Me.ImageList16Olap.Images(AdomdControlBase.OlapIcons16.KPI), AddressOf OnAddKPI)
           MenuItem.Tag = MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.All)
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           ' A part is disabled when the measure source already holds an item with the same
@@ -81,28 +137,28 @@ Namespace Controls.MSOlap80.InteropAdomd
         If menuOlapAddToMeasures.DropDownItems.Count > 0 Then menuOlapAddToMeasures.DropDownItems.Add(New ToolStripSeparator)
         ' Value Member
         If Not MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.ValueMember) Is Nothing Then
-          MenuItem = New ToolStripMenuItem("Value", Me.ImageList16Olap.Images(AdomdControlBase.ImageListOlap16.KPI), AddressOf OnAddKPI)
+          MenuItem = New ToolStripMenuItem("Value", Me.ImageList16Olap.Images(AdomdControlBase.OlapIcons16.KPI), AddressOf OnAddKPI)
           MenuItem.Tag = MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.ValueMember)
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           MenuItem.Enabled = Not (MySource.MeasureDataSource.IsItemPresent(MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.ValueMember).ObjectID, MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.ValueMember).UniqueName))
         End If
         ' Goal Member
         If Not MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.GoalMember) Is Nothing Then
-          MenuItem = New ToolStripMenuItem("Goal", Me.ImageList16Olap.Images(AdomdControlBase.ImageListOlap16.KPI), AddressOf OnAddKPI)
+          MenuItem = New ToolStripMenuItem("Goal", Me.ImageList16Olap.Images(AdomdControlBase.OlapIcons16.KPI), AddressOf OnAddKPI)
           MenuItem.Tag = MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.GoalMember)
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           MenuItem.Enabled = Not (MySource.MeasureDataSource.IsItemPresent(MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.GoalMember).ObjectID, MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.GoalMember).UniqueName))
         End If
         ' Status Member
         If Not MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.StatusMember) Is Nothing Then
-          MenuItem = New ToolStripMenuItem("Status", Me.ImageList16Olap.Images(AdomdControlBase.ImageListOlap16.KPI), AddressOf OnAddKPI)
+          MenuItem = New ToolStripMenuItem("Status", Me.ImageList16Olap.Images(AdomdControlBase.OlapIcons16.KPI), AddressOf OnAddKPI)
           MenuItem.Tag = MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.StatusMember)
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           MenuItem.Enabled = Not (MySource.MeasureDataSource.IsItemPresent(MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.StatusMember).ObjectID, MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.StatusMember).UniqueName))
         End If
         ' Trend Member
         If Not MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember) Is Nothing Then
-          MenuItem = New ToolStripMenuItem("Trend", Me.ImageList16Olap.Images(AdomdControlBase.ImageListOlap16.KPI), AddressOf OnAddKPI)
+          MenuItem = New ToolStripMenuItem("Trend", Me.ImageList16Olap.Images(AdomdControlBase.OlapIcons16.KPI), AddressOf OnAddKPI)
           MenuItem.Tag = MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember)
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           MenuItem.Enabled = Not (MySource.MeasureDataSource.IsItemPresent(MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember).ObjectID, MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember).UniqueName))
@@ -173,7 +229,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           If Me.Cube.CPInnerQueryGroups.Count > 0 Then
             For Each InnerQueryGroup As AdomdInterop.Server.CPInnerQueryGroup In Me.Cube.CPInnerQueryGroups
               Dim MyChildNode As System.Windows.Forms.TreeNode
-              MyChildNode = New System.Windows.Forms.TreeNode(InnerQueryGroup.Name, ImageListOlap16.InnerQueryGroup, ImageListOlap16.InnerQueryGroup)
+              MyChildNode = New System.Windows.Forms.TreeNode(InnerQueryGroup.Name, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQueryGroup, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQueryGroup)
               ' Group nodes carry their CPInnerQueryGroup in Tag. AddInnerQueries and
               ' OnMenuCreateInnerQuery depend on this.
               MyChildNode.Tag = InnerQueryGroup
@@ -182,7 +238,7 @@ Namespace Controls.MSOlap80.InteropAdomd
               If Not InnerQueryGroup.CPInnerQueries Is Nothing Then
                 If InnerQueryGroup.CPInnerQueries.Count > 0 Then
                   For Each Query As AdomdInterop.Server.CPInnerQuery In InnerQueryGroup.CPInnerQueries
-                    Dim MyQueryNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(Query.Name, ImageListOlap16.InnerQuery, ImageListOlap16.InnerQuery)
+                    Dim MyQueryNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(Query.Name, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery)
                     MyQueryNode.Tag = Query
                     MyChildNode.Nodes.Add(MyQueryNode)
                   Next
@@ -210,7 +266,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         If Not InnerQueryGroup.CPInnerQueries Is Nothing Then
           If InnerQueryGroup.CPInnerQueries.Count > 0 Then
             For Each Query As AdomdInterop.Server.CPInnerQuery In InnerQueryGroup.CPInnerQueries
-              Dim MyQueryNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(Query.Name, ImageListOlap16.InnerQuery, ImageListOlap16.InnerQuery)
+              Dim MyQueryNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(Query.Name, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery)
               MyQueryNode.Tag = Query
               MyNode.Nodes.Add(MyQueryNode)
             Next
@@ -271,7 +327,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         If Not CPInnerQuery Is Nothing Then
           ' Add InnerQuery to the Tree
           If Not InnerQueryReplaced Then
-            Dim MyChildNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(CPInnerQuery.Name, ImageListOlap16.InnerQuery, ImageListOlap16.InnerQuery)
+            Dim MyChildNode As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode(CPInnerQuery.Name, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.InnerQuery)
             MyChildNode.Tag = CPInnerQuery
             ParentNode.Nodes.Add(MyChildNode)
             SelectNode(ParentNode, MyChildNode.Text)

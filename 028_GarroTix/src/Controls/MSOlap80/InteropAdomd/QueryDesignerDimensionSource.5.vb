@@ -247,7 +247,7 @@ Partial Public Class QueryDesignerDimensionSource
             If CreatedNow Or wasDisposed Then finder.Clear()
 
         Catch ex As Exception
-            Utility.E(ex)
+            Orion.Utility.E(ex)
         End Try
     End Sub
     ''' <summary>
@@ -311,7 +311,7 @@ Partial Public Class QueryDesignerDimensionSource
             End If
 
         Catch ex As Exception
-            Utility.E(ex)
+            Orion.Utility.E(ex)
         End Try
         ' The flag is reset after the Try as well, so an exception cannot leave it set for the
         ' next call.

@@ -11,6 +11,11 @@ Public Class QueryDesignerFunctionSelector
         ItemDeleted = 1
         ItemMoved = 2
         ItemSelected = 3
+        ' Names the files of this part use that were not declared.
+        Add
+        Delete
+        First
+        Edit
     End Enum
     ''' <summary>
     ''' ItemSelected carries the selected ParserFunction in MyData; the other events raised here

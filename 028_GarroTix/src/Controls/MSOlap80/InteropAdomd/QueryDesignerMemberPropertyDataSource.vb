@@ -45,6 +45,17 @@ Partial Public Class QueryDesignerMemberPropertyDataSource
         Properties = 8
         StatusInfo = 9
         ItemClearAll = 10
+        ' Names the files of this part use that were not declared.
+        DragDropOnRows
+        DragDropOnColumns
+        DragDropOnFilters
+        InsertItem
+        DeleteItem
+        SelectPopupMenu
+        SetPopupMenu
+        UnsetPopupMenu
+        ShowProperty
+        ClearAllItems
     End Enum
 
     ''' <summary>

@@ -14,6 +14,10 @@ Partial Public Class QueryDesignerMemberPropertySource
         ItemSelected
         Properties
         StatusInfo
+        ' Names the files of this part use that were not declared.
+        DragDropOnRows
+        SelectPopupMenu
+        ShowProperty
     End Enum
 
     ''' <summary>

@@ -330,7 +330,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 ButtonCancel.Image = ImageList16.Images(169)
 
                 'setup images for the form
-                Me.Icon = GetCubePlayerIcon32()
+                Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()
 
             Catch ex As Exception
 

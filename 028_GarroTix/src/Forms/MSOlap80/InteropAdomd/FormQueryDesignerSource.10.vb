@@ -59,7 +59,7 @@ Partial Public Class FormQueryDesignerSource
         Dim _qqquery As String = ""
         Dim _with As String = "", _withmember As String = "", _withset As String = ""
         Dim _mdxfilter As String = ""
-        Dim _CPHeirarchy As Server.Heirarchy
+        Dim _CPHeirarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
         Dim _ParserMemberPropertiesWith As ParserMemberProperties
         Dim _ParserHeirarchy As ParserHeirarchy
         Dim ilist As New Generic.Dictionary(Of String, String)
@@ -428,11 +428,11 @@ Partial Public Class FormQueryDesignerSource
                                                     ' A time member can add two expressions: its
                                                     ' period-to-date member and the base WITH member.
                                                     ' Each one is skipped when it is empty.
-                                                    If Not CType(d4.ServerObject, BaseObject).WithMemberExpression = String.Empty Then
+                                                    If Not CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression = String.Empty Then
                                                         If _mdxfilter <> "" Then
-                                                            _mdxfilter = _mdxfilter & "|" & CType(d4.ServerObject, BaseObject).WithMemberExpression & "|"
+                                                            _mdxfilter = _mdxfilter & "|" & CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression & "|"
                                                         Else
-                                                            _mdxfilter = CType(d4.ServerObject, BaseObject).WithMemberExpression & "|"
+                                                            _mdxfilter = CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression & "|"
                                                         End If
                                                     End If
                                                 End If
@@ -444,11 +444,11 @@ Partial Public Class FormQueryDesignerSource
                                                         _mdxfilter = CType(d4.ServerObject, TimeMember).PTDWithMemberExpression & "|"
                                                     End If
                                                 End If
-                                                If Not CType(d4.ServerObject, BaseObject).WithMemberExpression = String.Empty Then
+                                                If Not CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression = String.Empty Then
                                                     If _mdxfilter <> "" Then
-                                                        _mdxfilter = _mdxfilter & "|" & CType(d4.ServerObject, BaseObject).WithMemberExpression & "|"
+                                                        _mdxfilter = _mdxfilter & "|" & CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression & "|"
                                                     Else
-                                                        _mdxfilter = CType(d4.ServerObject, BaseObject).WithMemberExpression & "|"
+                                                        _mdxfilter = CType(d4.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).WithMemberExpression & "|"
                                                     End If
                                                 End If
                                             End If

@@ -521,12 +521,12 @@ Namespace Forms.MSOlap80.InteropAdomd
               End If
              End If
 
-            Case under.ServerObject.[GetType]() Is GetType(NamedSet)
-             If Not CType(under.ServerObject, NamedSet).WithSetExpression = String.Empty Then
+            Case under.ServerObject.[GetType]() Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
+             If Not CType(under.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet).WithSetExpression = String.Empty Then
               If Not FilterCubeCommand = "" Then
-               FilterCubeCommand += "|" + CType(under.ServerObject, NamedSet).WithSetExpression + "|"
+               FilterCubeCommand += "|" + CType(under.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet).WithSetExpression + "|"
               Else
-               FilterCubeCommand = CType(under.ServerObject, NamedSet).WithSetExpression + "|"
+               FilterCubeCommand = CType(under.ServerObject, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet).WithSetExpression + "|"
               End If
              End If
            End Select

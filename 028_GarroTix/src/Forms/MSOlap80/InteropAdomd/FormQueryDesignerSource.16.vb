@@ -12,20 +12,8 @@ Partial Public Class FormQueryDesignerSource
     Inherits FormQueryResultsSource
 
 #Region "** Constants ***"
-    Protected Const TAB_PAGE_MEMBER_PROPERTIES As Integer = 0
 #End Region
 #Region "** Members, Properties ***"
-    Protected mvarQueryDesigner As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner
-    Protected mvarPageMemberProperties As Controls.ControlBase.SuperTabPage
-    ''' <summary>
-    ''' Row and column pivot data handed to the table source before an automatic run. Nothing here
-    ''' writes to these dictionaries.
-    ''' </summary>
-    Public PivotHrows As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
-    Public PivotHcolumns As Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
-    Protected WithEvents mvarMemberPropertyDimensionSource As Controls.MSOlap80.InteropAdomd.QueryDesignerMemberPropertySource
-    Protected WithEvents mvarMeasureDataSource As Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource
-    Protected WithEvents mvarMemberPropertyDataSource As Controls.MSOlap80.InteropAdomd.QueryDesignerMemberPropertyDataSource
 #End Region
 
     ''' <summary>

@@ -18,6 +18,13 @@ Partial Public Class FormQueryDesignerSource
 
     Inherits FormQueryResultsSource
 
+	''' <summary>
+	''' The form's own calls, which pass a property with no data.
+	''' </summary>
+	Protected Sub OnQueryDesignerDataSource(MySender As GarroTix.Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource, ByVal MyProperty As QueryDesignerDataSource.PropertyEnum)
+		OnQueryDesignerDataSource(MySender, MyProperty, Nothing)
+	End Sub
+
 	Protected Overridable Sub OnQueryDesignerDataSource(MySender As GarroTix.Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource, ByVal MyProperty As QueryDesignerDataSource.PropertyEnum, ByRef MyData As Object) Handles mvarRowDataSource.PropertyChanged, mvarColumnDataSource.PropertyChanged, mvarMeasureDataSource.PropertyChanged, mvarFilterDataSource.PropertyChanged
 
 		' A source with an undefined data type clears the MDX command and stops. Nothing is

@@ -22,15 +22,8 @@ Namespace Forms.MSOlap80.InteropAdomd
 #End If
         Inherits FormQueryResultsSource
 
-        Protected mvarQueryDesigner As QueryDesigner
 
-        Protected WithEvents mvarStandardDimensionSource As QueryDesignerDimensionSource
-        Protected WithEvents mvarTimeDimensionSource As QueryDesignerDimensionSource
-        Protected WithEvents mvarMeasureDimensionSource As QueryDesignerDimensionSource
-        Protected WithEvents mvarRowDataSource As QueryDesignerDataSource
-        Protected WithEvents mvarColumnDataSource As QueryDesignerDataSource
 
-        Protected WithEvents mvarMeasureDataSource As QueryDesignerDataSource
 #Region "With Member Extraction"
 
         Protected Sub ExtractWithMembers(ByRef MyWithMembers As QueryWithMembers, ByVal MyWithMdx As String)

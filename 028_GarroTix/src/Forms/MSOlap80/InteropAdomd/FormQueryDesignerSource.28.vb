@@ -66,6 +66,40 @@ Partial Public Class FormQueryDesignerSource
         PivotTable
         MixedTable_ON
         MixedTable_OFF
+        ' Names the files of this part use that were not declared.
+        FontBold
+        FontItalic
+        FontUnderline
+        FontStrikeout
+        LocalCubeCreate
+        LocalCubeEdit
+        CellProperties
+        ResultsDataExecuteQuery
+        ResultsDataRefresh
+        RunQuery
+        SortAscending
+        SortDescending
+        Underline2000
+        Bold2000
+        Italic2000
+        Undoline2000
+        NotBold2000
+        NotItalic2000
+        FontFore1
+        FontFore2
+        FontBack1
+        FontBack2
+        CellFore1
+        CellFore2
+        CellBack1
+        CellBack2
+        CustomMemberFore1
+        CustomMemberFore2
+        CustomMemberBack1
+        CustomMemberBack2
+        Highlight
+        Writable
+        RemoveMemberProperies
     End Enum
 
 #End Region

@@ -377,7 +377,7 @@ Partial Class FormQueryDesignerSource
 
         IndxI = InStr(1, MyDimUniqueName, "].[", CompareMethod.Text)
         If IndxI > 0 Then
-            MyDimUniqueName = Strings.Left(MyDimUniqueName, IndxI)
+            MyDimUniqueName = Microsoft.VisualBasic.Strings.Left(MyDimUniqueName, IndxI)
         End If
 
         ' Only the measure source is checked. The group is looked up by both ObjectID and
@@ -420,7 +420,7 @@ Partial Class FormQueryDesignerSource
 
         IndxI = InStr(1, MyDimUniqueName, "].[", CompareMethod.Text)
         If IndxI > 0 Then
-            MyDimUniqueName = Strings.Left(MyDimUniqueName, IndxI)
+            MyDimUniqueName = Microsoft.VisualBasic.Strings.Left(MyDimUniqueName, IndxI)
         End If
 
         ' A measure that is already in the measure source leaves the menu and its Tag as they
