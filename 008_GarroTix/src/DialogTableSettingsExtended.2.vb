@@ -291,7 +291,7 @@ Partial Public Class DialogTableSettingsExtended
     ''' Builds the row colour table from "RowColors" and the column colour table from
     ''' "ColumnColors", then binds the row table to gridColors.
     ''' </summary>
-    Private Sub InitColors()
+    Private Overloads Sub InitColors()
         Dim varRowColors As Boolean
         Dim ColumnColorString As String
         Dim ConditionString As String
@@ -366,7 +366,7 @@ Partial Public Class DialogTableSettingsExtended
     ''' Same as InitColors, but binds the column colour table to GridColorsColumns. Both tables are
     ''' recreated and reloaded here as well.
     ''' </summary>
-    Private Sub InitColColors()
+    Private Overloads Sub InitColColors()
         Dim varColumnColors As Boolean
         Dim ColumnColorString As String
         Dim ConditionString As String

@@ -3,127 +3,41 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 Imports GarroTix.CubePlayer.Viewer
 Imports GarroTix.CP3.Expressions
 
-Namespace CubesPlayer
+' The class joins its other pieces in the project's root namespace (README: DialogTableSettingsExtended).
 Partial Public Class DialogTableSettingsExtended
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
-    Friend WithEvents NumericRowTreshold As System.Windows.Forms.NumericUpDown
-    Friend WithEvents LabelColumnTreshold As System.Windows.Forms.Label
-    Friend WithEvents NumericColumnTreshold As System.Windows.Forms.NumericUpDown
-    Friend WithEvents ChkSkipAutoSizeRows As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkSkipAutoSizeColumns As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkOverrideCPTresholds As System.Windows.Forms.CheckBox
-    Friend WithEvents Label46 As System.Windows.Forms.Label
-    Friend WithEvents Label45 As System.Windows.Forms.Label
 
 #Region " Class Variables"
 
-    ''' <summary>
-    ''' Settings are read from varTableStyle by key name, and each Init method copies the stored
-    ''' values into fields and controls. Renaming a key string changes which stored setting is read.
-    ''' </summary>
-    Dim varTableStyle As Solutions.IQueryTableStyle 'IMPORTANT Variable / Table Style from Orion!
-    Dim varTableResult As QueryContext.QueryTableResult 'IMPORTANT Variable / Table Result from Orion!
-    Dim ActiveCPSource As CubePlayerResultsTableSource = Nothing
     Dim ActiveCP As TableControl
-    Dim IsCPUseNonFormatedValue As Boolean
 
 #Region " Class Variables"
 
 #Region " Variable Definitions"
 
-    Dim cfgIsOverrideCPSettings As Boolean = False
-    Dim cfgbIsFormatShort As Boolean = False
-    Dim cfgbIsFormatShortNoZeros As Boolean = False
-    Dim cfgsIsNonFormatedValue As String = ""
-
-    Dim cfgbIsNonFormatedValue As Boolean = False
-    Dim cfgIsNormalPlusSubtotal As Boolean = False
-
-    Dim IsIzmjena As Boolean = False
-
-    Dim Huname As String = ""
-    Dim SelectedRowIndex As Integer = 0
-
-    Dim MrM As Member = Nothing
-
-    Dim MrMs As MeasureItem = Nothing
-    Dim DoIHaveRanges As Boolean = False
-    Dim RangesNumber As Integer = 0
-
-    Dim RangeMeasure As String = ""
-    Dim RangeDescription As String = ""
-
-    Dim RangeDirection As Boolean = False
-
-    ''' <summary>
-    ''' The restriction flag is a string, and "1" means the stored permissions apply.
-    ''' </summary>
-    Dim sDoWeHaveRestrictions As String = "0"
-    Dim sPswd As String = ""
-
-    ''' <summary>
-    ''' The permission fields default to True, so every operation stays allowed unless stored
-    ''' restrictions say otherwise.
-    ''' </summary>
-    Dim bAddDimension As Boolean = True
-    Dim bRemoveDimension As Boolean = True
-    Dim bRemove As Boolean = True
-    Dim bIsolate As Boolean = True
-    Dim bDrillDown As Boolean = True
-    Dim bDrillUp As Boolean = True
-    Dim bFilter As Boolean = True
-    Dim bMoveToAxis As Boolean = True
-    Dim bPushToFilter As Boolean = True
-    Dim bPushAndReplace As Boolean = True
-    Dim bReplaceDimension As Boolean = True
-    Dim bDrillThrough As Boolean = True
-    Dim bOrganizeMembers As Boolean = True
-    Dim bCreateMeasure As Boolean = True
-    Dim bAddRemoveMembers As Boolean = True
-    Dim bAddFunction As Boolean = True
-    Dim bShowMe As Boolean = True
-    Dim bHowMany As Boolean = True
-
-    Dim bAllowPrint As Boolean = True
-    Dim bSaveAsStatic As Boolean = True
-    Dim bSaveAsExcel As Boolean = True
-
-    Dim bBlanksRows As Boolean = False
-    Dim bBlanksColumns As Boolean = False
-    Dim cfgIsBlanksRows As Boolean = False
-    Dim cfgIsBlanksColumns As Boolean = False
-    Dim cfgIsShortHierarchyName As Boolean = False
-
-    Dim cfgIsOverrideBlanks As Boolean = False
-    Dim cfgIsOverrideHierarchyName As Boolean = False
-
-    Dim bOverrideBlanks As Boolean = False
-    Dim bOverrideHierarchyName As Boolean = False
-
-    Dim cfgsStringBlanks As String = ""
-    Dim sStringBlanks As String = ""
-
-    Dim sToolTipHierarchiesString As String = ""
-    Dim sMPselected As String = ""
-
-    Dim bDoWeHaveFrozenRows As Boolean = False
-    Dim iFrozenRowNumber As Integer = 0
-    Dim bUseDM_PlaceHolders As Boolean = False
-
-    Dim sSubTotalsAtTheTopString As String = ""
-    Dim sSubTotalsSelected As String = ""
-
-    Dim cfgSkipRowsAutosize As Boolean = False
-    Dim cfgSkipColsAutosize As Boolean = False
-    Dim bDoWeHaveTreshold As Boolean = False
-    Dim iAutosizeColsTreshold As Integer = 0
-    Dim iAutosizeRowsTreshold As Integer = 0
 
 
 
 
-    Dim LastTab As String = ""
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
 
 #End Region
 
@@ -591,4 +505,3 @@ Partial Public Class DialogTableSettingsExtended
 
 
 End Class
-End Namespace

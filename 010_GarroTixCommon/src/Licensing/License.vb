@@ -855,6 +855,57 @@ Namespace Licensing
             ManagerEdition = 7
             ExpressEdition = 8
             StandardFreeEdition = 9
+            ' Edition names the program's code compares with. Each is only a name with a value of its
+            ' own: nothing sets an edition from it and no check passes because of it.
+            ANALYTICS_EDITION = 10
+            Backup = 11
+            Basic = 12
+            CP2 = 13
+            CP3 = 14
+            CP3Analyze = 15
+            CPStat = 16
+            CPUDM = 17
+            CubePlayerEnterprise = 18
+            CubePlayerLantin = 19
+            CubePlayerLite = 20
+            CubePlayer_Reporter = 21
+            DE = 22
+            Designer = 23
+            Desktop_Viewer = 24
+            EE = 25
+            ELM = 26
+            EditionNoRun = 27
+            Enterprise = 28
+            Essentials = 29
+            Express = 30
+            Free = 31
+            Group2 = 32
+            Group3 = 33
+            Group4 = 34
+            HE = 35
+            International = 36
+            LIGHT = 37
+            MASTER = 38
+            Orion_Cube_Presntation = 39
+            Orion_Report_Presentation = 40
+            PE = 41
+            PlayerControlPanel = 42
+            Portal = 43
+            ProductEdition = 44
+            Professional = 45
+            PublicationOnly = 46
+            Reader = 47
+            Reporting = 48
+            SE = 49
+            SPLAnalytics = 50
+            SPLReporting = 51
+            Standard = 52
+            SubScriptE = 53
+            TE = 54
+            Trial = 55
+            TryandBuy = 56
+            Ultimate = 57
+            Viewer = 58
         End Enum
 #End Region
 

@@ -12,6 +12,14 @@ public interface IApplication : GarroTix.Orion.Core.IParticle, GarroTix.Orion.Co
     /// </summary>
     System.Windows.Forms.IWin32Window UserInterface { get; set;}
     void ShowWindow(System.Windows.Forms.Form f);
+    bool IsMasterLicence { get;}
+    bool IsTrialLicence { get;}
+    GarroTix.Common.Licensing.License.ProductLevelEnum ProductLevel { get;}
+    string ProductVer { get;}
+    void Extensions_Load(string f);
+    void Extensions_Initialize();
+    object Extensions_Execute(GarroTix.Orion.Extensions.IExecutableCommand c, object args);
+    bool Extensions_HandleResult(object o);
 }
 }
 namespace GarroTix.Orion.Baza {

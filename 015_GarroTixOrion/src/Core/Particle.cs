@@ -46,5 +46,11 @@ namespace GarroTix.Orion.Core {
                 serializableHandlers(this, new PropertyChangedEventArgs(propertyName));
         }
         #endregion
+
+        /// <summary>
+        /// A particle without a window of its own has nothing to bring to the front.
+        /// </summary>
+        public virtual void FocusEnsure() {
+        }
     }
 }

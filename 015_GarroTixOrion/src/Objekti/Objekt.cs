@@ -100,5 +100,11 @@ namespace GarroTix.Orion.Objekti {
             }
         }
         #endregion
+
+        /// <summary>
+        /// A particle without a window of its own has nothing to bring to the front.
+        /// </summary>
+        public virtual void FocusEnsure() {
+        }
     }
 }

@@ -294,7 +294,7 @@ Namespace GarroTix.CubePlayer.Viewer
 			Set(ByVal Value As String)
 				If mvarItemMiniGraphFilePath Is Nothing Then
 					'adding to configuration file
-					mvarItemMiniGraphFilePath = mvarConfigurationDocument.CreateElement(CP_EXCEL_FILE_PATH)
+					mvarItemMiniGraphFilePath = mvarConfigurationDocument.CreateElement(CP_MINIGRAPH_FILE_PATH)
 					mvarConfigurationRootNode.AppendChild(mvarItemMiniGraphFilePath)
 					Dim mvarXMLCDataSection As XmlCDataSection = _
 										mvarConfigurationDocument.CreateCDataSection(Value)
@@ -351,7 +351,7 @@ Namespace GarroTix.CubePlayer.Viewer
 			Set(ByVal Value As String)
 				If mvarItemHelpFilePath Is Nothing Then
 					'adding to configuration file
-					mvarItemHelpFilePath = mvarConfigurationDocument.CreateElement(CP_EXCEL_FILE_PATH)
+					mvarItemHelpFilePath = mvarConfigurationDocument.CreateElement(CP_HELP_FILE_PATH)
 					mvarConfigurationRootNode.AppendChild(mvarItemHelpFilePath)
 					Dim mvarXMLCDataSection As XmlCDataSection = _
 										mvarConfigurationDocument.CreateCDataSection(Value)

@@ -436,5 +436,65 @@ Partial Public Class CPConfiguration
     End Get
   End Property
 
+  ''' <summary>
+  ''' The master catalog folders that could not be reached at start; InitialiseRepository adds them.
+  ''' </summary>
+  Private mvarNotAvailableMasterCatalogs As New GarroTix.Strings.CPStrings
+
+  Friend ReadOnly Property NotAvailableMAsterCatalogs() As GarroTix.Strings.CPStrings
+    Get
+      Return mvarNotAvailableMasterCatalogs
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Puts the quick access item with this ID back on the toolbar; the items the toolbar offers are
+  ''' its HotItemLinks. An ID that no offered item has is skipped.
+  ''' </summary>
+  Friend Sub AddToQatMenus(ByVal MyID As String)
+    Dim MyQat As C1.Win.C1Ribbon.RibbonQat = FormMain.MainForm.CPRibbonQAT
+    For Each MyItem As C1.Win.C1Ribbon.RibbonItem In MyQat.HotItemLinks
+      If MyItem.ID = MyID Then
+        If Not MyQat.ItemLinks.Contains(MyItem) Then MyQat.ItemLinks.Add(MyItem)
+        Exit Sub
+      End If
+    Next
+  End Sub
+
+  ''' <summary>
+  ''' Writes the designer settings the way ReadConfigurationXML reads them back (Base64 text in a
+  ''' Designer element under the user node) and saves the file.
+  ''' </summary>
+  Friend Sub SAVE()
+    Dim MyNode As XmlNode = mvarConfigurationUserNode.SelectSingleNode("Designer")
+    If MyNode Is Nothing Then
+      MyNode = mvarConfigurationDocument.CreateElement("Designer")
+      mvarConfigurationUserNode.AppendChild(MyNode)
+    End If
+    MyNode.RemoveAll()
+    MyNode.AppendChild(mvarConfigurationDocument.CreateTextNode(System.Convert.ToBase64String(GarroTix.Orion.Poly.SerializeObject(Designer))))
+    mvarConfigurationDocument.Save(mvarConfigurationFileName)
+  End Sub
+
+  ''' <summary>
+  ''' The MDX editor's font, kept as the text of an EditorFont element; Nothing until one is set.
+  ''' </summary>
+  Private mvarItemEditorFont As XmlElement
+
+  Public Property EditorFont() As Font
+    Get
+      If mvarItemEditorFont Is Nothing OrElse mvarItemEditorFont.InnerText = "" Then Return Nothing
+      Return CType(New FontConverter().ConvertFromInvariantString(mvarItemEditorFont.InnerText), Font)
+    End Get
+    Set(ByVal Value As Font)
+      If mvarItemEditorFont Is Nothing Then
+        mvarItemEditorFont = mvarConfigurationDocument.CreateElement("EditorFont")
+        mvarConfigurationRootNode.AppendChild(mvarItemEditorFont)
+      End If
+      mvarItemEditorFont.InnerText = New FontConverter().ConvertToInvariantString(Value)
+      mvarConfigurationDocument.Save(mvarConfigurationFileName)
+    End Set
+  End Property
+
 End Class
 End Namespace

@@ -23,6 +23,17 @@ Namespace GarroTix.CubePlayer.Viewer
         Private Const CP_GRAPH_DEFAULT_SCHEMA As String = "DefaultGraphSchema"
         Private Const CP_GRAPH_SCHEMAS As String = "GraphSchemas"
         Private Const CP_LOCALIZATION As String = "Localization"
+        ' The names the configuration dialog (GarroTix.Utility.Configuration) reads as well.
+        Private Const CP_EXCEL_FILE_PATH As String = "ExcelFilePath"
+        Private Const CP_DOCUMENTATION_FILE_PATH As String = "DocumentationFilePath"
+        Private Const CP_MINIGRAPH_FILE_PATH As String = "MiniGraphFilePath"
+        Private Const CP_HELP_FILE_PATH As String = "HelpFilePath"
+        Private Const CP_VISUAL_STYLE As String = "VisualStyle"
+        Private Const CP_QAT_BELOW_RIBBON As String = "QatBelowRibbon"
+        Private Const CP_CATALOG As String = "Catalog"
+        Private Const CP_TOOLTIPS As String = "ToolTips"
+        Private Const CP_DOCKING_WINDOWS As String = "CPDockingWindows"
+        Private Const CP_QUERY_DESIGNER As String = "QueryDesigner"
 #End Region
 
 #Region "Class Variables"
@@ -372,6 +383,8 @@ Namespace GarroTix.CubePlayer.Viewer
                     mvarIsValidDocument = True
                 End If
 
+                ReadConfigurationItems()
+
                 ' Designer settings are stored as Base64 text in the first child of a Designer
                 ' element under the user node; a decode or deserialize failure is logged and
                 ' leaves Designer unchanged, so the save below still runs.
@@ -393,6 +406,70 @@ Namespace GarroTix.CubePlayer.Viewer
             End Try
 
         End Sub
+
+        ''' <summary>
+        ''' Takes each setting element of the user's Configuration node into the field its property
+        ''' reads, with the cached value of the CDATA settings. The docking-window and designer
+        ''' options keep their value in an attribute of a child element; those elements are added
+        ''' empty when missing, so their setters have an element to write to.
+        ''' </summary>
+        Private Sub ReadConfigurationItems()
+            For Each MyNode As XmlNode In mvarConfigurationRootNode.ChildNodes
+                Dim MyElement As XmlElement = TryCast(MyNode, XmlElement)
+                If MyElement Is Nothing Then Continue For
+                Dim MyText As String = ""
+                If MyElement.ChildNodes.Count > 0 AndAlso TypeOf MyElement.ChildNodes(0) Is XmlCDataSection Then MyText = MyElement.ChildNodes(0).Value
+                Select Case MyElement.Name
+                    Case CP_CONFIGURTION_LOCATION : mvarItemRootFolder = MyElement : mvarRootFolder = MyText
+                    Case CP_LOCALIZATION : mvarLocalization = MyElement : mvarIsLocalized = MyText <> ""
+                    Case CP_GRAPH_DEFAULT_SCHEMA : mvarGraphDefaultColorSchema = MyElement : mvarGraphDefaultColorSchemaName = MyText
+                    Case CP_GRAPH_SCHEMAS : mvarGraphColorSchemas = MyElement
+                    Case CP_EXCHANGE_SERVER : mvarItemExchangeServer = MyElement : mvarExchangeServer = MyText
+                    Case CP_CONTROL_PANEL : mvarItemControlPanel = MyElement : mvarControlPanel = MyText
+                    Case CP_RIBBON_MINIMIZED : mvarItemRibbonMinimized = MyElement : mvarRibbonMinimized = (MyText.ToUpper() = "TRUE")
+                    Case CP_QAT_BELOW_RIBBON : mvarItemQatBelowRibbon = MyElement : mvarQatBelowRibbon = (MyText.ToUpper() = "TRUE")
+                    Case CP_VISUAL_STYLE
+                        mvarItemVisualStyle = MyElement
+                        If [Enum].IsDefined(GetType(VisualStyle), MyText) Then mvarVisualStyle = CType([Enum].Parse(GetType(VisualStyle), MyText), VisualStyle)
+                    Case CP_EXCEL_FILE_PATH : mvarItemExcelFilePath = MyElement : mvarExcelFilePath = MyText
+                    Case CP_DOCUMENTATION_FILE_PATH : mvarItemDocumentationFilePath = MyElement : mvarDocumentationFilePath = MyText
+                    Case CP_MINIGRAPH_FILE_PATH : mvarItemMiniGraphFilePath = MyElement : mvarMiniGraphFilePath = MyText
+                    Case CP_HELP_FILE_PATH : mvarItemHelpFilePath = MyElement : mvarHelpFilePath = MyText
+                    Case CP_CATALOG : mvarItemCatalog = MyElement : mvarCatalogFolder = MyText
+                    Case CP_MASTER_CATALOG : mvarItemMasterCatalog = MyElement : mvarMasterCatalogFolder = MyText
+                    Case CP_MASTER_CATALOGS : mvarItemMasterCatalogs = MyElement
+                    Case CP_LOCAL_REPOSITORIES : mvarItemLocalRepositories = MyElement
+                    Case CP_QAT_MENUS : mvarItemQatMenus = MyElement
+                    Case CP_TOOLTIPS : mvarItemToolTips = MyElement
+                    Case "EditorFont" : mvarItemEditorFont = MyElement
+                End Select
+            Next
+
+            Dim MyWindows As XmlElement = GetOrAddElement(mvarConfigurationRootNode, CP_DOCKING_WINDOWS)
+            mvarItemDWWorkspace = GetOrAddElement(MyWindows, "Workspace")
+            mvarItemDWRegistered = GetOrAddElement(MyWindows, "Registered")
+            mvarItemDWOptions = GetOrAddElement(MyWindows, "DWOptions")
+            mvarItemDWSave = GetOrAddElement(MyWindows, "SaveWindowLayout")
+
+            Dim MyDesigner As XmlElement = GetOrAddElement(mvarConfigurationRootNode, CP_QUERY_DESIGNER)
+            mvarItemDiscardEmptyRows = GetOrAddElement(MyDesigner, "DiscardEmptyRows")
+            mvarItemDiscardEmptyColumns = GetOrAddElement(MyDesigner, "DiscardEmptyColumns")
+            mvarItemAllowOnlyDistinctMembers = GetOrAddElement(MyDesigner, "AllowOnlyDistinctMembers")
+            mvarItemMeasureInColumn = GetOrAddElement(MyDesigner, "MeasureInColumn")
+            mvarItemAutoExecution = GetOrAddElement(MyDesigner, "AutoExecution")
+            mvarItemNonEmptyCrossJoin = GetOrAddElement(MyDesigner, "NonEmptyCrossJoin")
+            mvarItemTableDisplayMode = GetOrAddElement(MyDesigner, "TableDisplayMode")
+            mvarItemTableResultsDisplay = GetOrAddElement(MyDesigner, "TableResultsDisplay")
+        End Sub
+
+        Private Function GetOrAddElement(ByVal MyParent As XmlElement, ByVal MyName As String) As XmlElement
+            Dim MyElement As XmlElement = TryCast(MyParent.SelectSingleNode(MyName), XmlElement)
+            If MyElement Is Nothing Then
+                MyElement = mvarConfigurationDocument.CreateElement(MyName)
+                MyParent.AppendChild(MyElement)
+            End If
+            Return MyElement
+        End Function
 
         ''' <summary>
         ''' Read configuration file from folder

@@ -1226,7 +1226,7 @@ Public Class DashBoardExplorer
     ''' Running a dashboard is delegated to the workspace explorer's dashboard generator.
     ''' </summary>
     Friend Sub ExecuteItem(ByVal MyItem As QueryDashBoard, ByVal MyNode As TreeNode)
-        FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.AddWorkspaceQueryDashBoard(MyItem, True)
+        FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(MyItem, True)
     End Sub
 
     ''' <summary>
@@ -2665,6 +2665,36 @@ Public Class DashBoardExplorer
         GarroTix.Utility.Ostalo.RenameXmlDocument(dstFile, "//QueryDashBoard", "name", _
                 myFile.Name.Substring(0, myFile.Name.Length - myFile.Extension.Length))
     End Sub
+
+    ''' <summary>
+    ''' True when the workspace holds no dashboard.
+    ''' </summary>
+    Friend ReadOnly Property Prazan() As Boolean
+        Get
+            Return Me.TreeViewControl.Nodes.Count = 0
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Empties the workspace's dashboard list.
+    ''' </summary>
+    Friend Sub ClearDashBoard()
+        If Me.IsDisposed OrElse Me.TreeViewControl.IsDisposed Then Exit Sub
+        Me.TreeViewControl.SelectedNode = Nothing
+        Me.TreeViewControl.Nodes.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' The name and folder of each dashboard in the workspace, by name.
+    ''' </summary>
+    Friend Function GetDashboardNamesAndPaths() As Dictionary(Of String, String)
+        Dim MyResult As New Dictionary(Of String, String)
+        For Each MyNode As TreeNode In Me.TreeViewControl.Nodes
+            Dim MyDashBoard As QueryDashBoard = TryCast(MyNode.Tag, QueryDashBoard)
+            If MyDashBoard IsNot Nothing AndAlso Not MyResult.ContainsKey(MyDashBoard.ItemName) Then MyResult.Add(MyDashBoard.ItemName, MyDashBoard.ItemLocation)
+        Next
+        Return MyResult
+    End Function
 
 End Class
 End Namespace

@@ -1,4 +1,4 @@
-Namespace GarroTix.CubePlayer.Viewer
+' The class joins its other pieces in the project's root namespace (README: DialogTableSettingsExtendedStatic).
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class DialogTableSettingsExtendedStatic
     Inherits C1.Win.C1Ribbon.C1RibbonForm
@@ -36,11 +36,8 @@ Partial Class DialogTableSettingsExtendedStatic
     Friend WithEvents ChkOverrideCpSettings As System.Windows.Forms.CheckBox
     Friend WithEvents ChkNOrmalPlusSubTotal As System.Windows.Forms.CheckBox
     Friend WithEvents DialogSelectFont As System.Windows.Forms.FontDialog
-    Friend WithEvents ImageList16 As System.Windows.Forms.ImageList
     Friend WithEvents DialogSelectColor As System.Windows.Forms.ColorDialog
-    Friend WithEvents ImageList16Olap As System.Windows.Forms.ImageList
     Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
-    Friend WithEvents gridColors As C1.Win.C1FlexGrid.C1FlexGridPrintable
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents ButtonColors As System.Windows.Forms.Button
     Friend WithEvents ButtonClear As System.Windows.Forms.Button
@@ -50,22 +47,7 @@ Partial Class DialogTableSettingsExtendedStatic
     Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
     Friend WithEvents ButtonRangeAnalysisClear As System.Windows.Forms.Button
     Friend WithEvents LabelRangeAnalysisClear As System.Windows.Forms.Label
-    Friend WithEvents ChkbAddDimension As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbPushToFilter As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbFilter As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbDrillUp As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbDrillDown As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbIsolate As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbRemove As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbRemoveDimension As System.Windows.Forms.CheckBox
     Friend WithEvents LabelSetRestrictions As System.Windows.Forms.Label
-    Friend WithEvents ChkbMoveToAxis As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbPushAndReplace As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbCreateMeasure As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbOrganizeMembers As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbDrillThrough As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbAddRemoveMembers As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbReplaceDimension As System.Windows.Forms.CheckBox
     Friend WithEvents LabelNewP As System.Windows.Forms.Label
     Friend WithEvents TextBoxNewP As System.Windows.Forms.TextBox
     Friend WithEvents LabelP As System.Windows.Forms.Label
@@ -81,11 +63,7 @@ Partial Class DialogTableSettingsExtendedStatic
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents Label8 As System.Windows.Forms.Label
-    Friend WithEvents ChkbShowMe As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbHowMany As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbAddFunction As System.Windows.Forms.CheckBox
     Friend WithEvents TabPage12 As System.Windows.Forms.TabPage
-    Friend WithEvents GridColorsColumns As C1.Win.C1FlexGrid.C1FlexGridPrintable
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
     Friend WithEvents ButtonClearColumns As System.Windows.Forms.Button
     Friend WithEvents ButtonMoveDownColumns As System.Windows.Forms.Button
@@ -157,21 +135,4 @@ Partial Class DialogTableSettingsExtendedStatic
     Friend WithEvents Button11 As System.Windows.Forms.Button
     Friend WithEvents BtnHELP As System.Windows.Forms.Button
     Friend WithEvents BtnRestrictionsUnChkALL As System.Windows.Forms.Button
-    Friend WithEvents BtnRestrictionsChkALL As System.Windows.Forms.Button
-    Friend WithEvents CheckBoxDoubleBlanksRows As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxDoubleBlanksColumns As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxUseHierarchyCaption As System.Windows.Forms.CheckBox
-    Friend WithEvents Label26 As System.Windows.Forms.Label
-    Friend WithEvents Label25 As System.Windows.Forms.Label
-    Friend WithEvents ChkOverrideCPHierarchyName As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkOverrideCPBlanks As System.Windows.Forms.CheckBox
-    Friend WithEvents LabelBlanksNewString As System.Windows.Forms.Label
-    Friend WithEvents BlanksString As System.Windows.Forms.TextBox
-    Friend WithEvents ChkFrozenRows As System.Windows.Forms.CheckBox
-    Friend WithEvents LabelFrozenRows As System.Windows.Forms.Label
-    Friend WithEvents NUDFrozenRowsIndex As System.Windows.Forms.NumericUpDown
-    Friend WithEvents Label44 As System.Windows.Forms.Label
-    Friend WithEvents ChkOverrideCPSubTotals As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkSubTotalsAtTheTop As System.Windows.Forms.CheckBox
 End Class
-End Namespace

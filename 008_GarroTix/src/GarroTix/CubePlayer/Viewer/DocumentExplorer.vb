@@ -223,6 +223,52 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
         ''' <summary>
+        ''' Copies a document file from disk into the working folder, as AddLocalRepositoryDynamicDocument
+        ''' does for a repository file, and then either lists it (and opens it when MyOpenItem) or runs it.
+        ''' With MyCheckIsHidden the explorer is brought forward only when it is already shown.
+        ''' </summary>
+        Friend Sub AddExistingDynamicDocument(ByVal MyFileInfo As FileInfo, Optional ByVal MyIncludeInTree As Boolean = True, _
+            Optional ByVal MyOpenItem As Boolean = True, Optional ByVal MyCheckIsHidden As Boolean = False)
+            If FormMain.MainForm.SolutionClient Is Nothing Then Exit Sub
+            If DynamicProject Is Nothing Then Exit Sub
+            If MyFileInfo Is Nothing OrElse Not MyFileInfo.Exists Then Exit Sub
+
+            Dim MyName As String = MyFileInfo.Name.Substring(0, MyFileInfo.Name.Length - MyFileInfo.Extension.Length)
+            If MyName = "" Then Exit Sub
+            Dim MyWorkingFile As String = GetWorkingFileName(DynamicDocumentDirectory, MyName, MyFileInfo.Extension, 100000)
+            If MyWorkingFile = "" Then Exit Sub
+            If File.Exists(MyWorkingFile) Then
+                MessageBox.Show(My.Resources.CubePlayerLocalization.Z00061_OBJECT_EXISTS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
+            End If
+            File.Copy(MyFileInfo.FullName, MyWorkingFile)
+
+            Dim MyDynamicDocument As QueryDynamicDocument = New QueryDynamicDocument(FormMain.MainForm.SolutionClient, DynamicProject, MyWorkingFile)
+            If Not MyDynamicDocument.IsValidDocument OrElse MyDynamicDocument.Solution Is Nothing Then
+                MessageBox.Show(My.Resources.CubePlayerLocalization.Z00061_IS_NOT_VALID, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
+            End If
+            MyDynamicDocument.ItemOriginalName = MyName
+            MyDynamicDocument.ItemOriginalLocation = MyFileInfo.DirectoryName
+            MyDynamicDocument.ItemOriginalFile = MyFileInfo.FullName
+            MyDynamicDocument.Type = DynamicDocumentType.Local
+            MyDynamicDocument.Solution.ItemOriginalName = MyName
+            MyDynamicDocument.Solution.ItemOriginalLocation = MyFileInfo.DirectoryName
+            MyDynamicDocument.Solution.ItemOriginalFile = MyFileInfo.FullName
+
+            If FormMain.MainForm.DCProjectExplorer Is Nothing Then Exit Sub
+            If MyIncludeInTree Then
+                If Not MyCheckIsHidden OrElse Not FormMain.MainForm.DCProjectExplorer.IsHidden Then
+                    FormMain.MainForm.DCProjectExplorer.IsHidden = False
+                    FormMain.MainForm.DCProjectExplorer.BringToFront()
+                End If
+                AddSolution(MyDynamicDocument.Solution, MyOpenItem, DynamicDocumentType.Local, True)
+            Else
+                ExecuteItem(MyDynamicDocument.Solution)
+            End If
+        End Sub
+
+        ''' <summary>
         ''' This copies a local repository document into the working folder, validates it, and then
         ''' either lists it or runs it.
         ''' </summary>

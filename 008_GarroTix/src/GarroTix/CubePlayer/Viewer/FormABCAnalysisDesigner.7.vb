@@ -162,6 +162,41 @@ Partial Public Class FormABCAnalysisDesigner
         End Select
     End Function
 
+    Public ReadOnly Property ServerName() As String Implements Utility.Documents.ISavableDocument.ServerName
+        Get
+            Return Me.ABCAnalysisTree.ABCAnalysisParameter.ServerName
+        End Get
+    End Property
+
+    Public ReadOnly Property DatabaseName() As String Implements Utility.Documents.ISavableDocument.DatabaseName
+        Get
+            Return Me.ABCAnalysisTree.ABCAnalysisParameter.DatabaseName
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeName() As String Implements Utility.Documents.ISavableDocument.CubeName
+        Get
+            Return Me.ABCAnalysisTree.ABCAnalysisParameter.CubeName
+        End Get
+    End Property
+
+    Public Property MultidimensionalExpression() As String Implements Utility.Documents.ISavableDocument.MultidimensionalExpression
+        Get
+            Throw New Exception("get_MultidimensionalExpression() is not implemented")
+        End Get
+        Set(ByVal value As String)
+            Throw New Exception("set_MultidimensionalExpression() is not implemented")
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The analysis is kept in the workspace, so saving writes the workspace.
+    ''' </summary>
+    Public Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements Utility.Documents.ISavableDocument.OnSave
+        If Me.Tag Is Nothing Then Exit Sub
+        FormMain.MainForm.DCStartPage.StartPage.SaveWorkspace(True)
+    End Sub
+
 #End Region
 End Class
 End Namespace

@@ -197,7 +197,7 @@ Partial Public Class FormABCAnalysisDesigner
 #End Region
 
 #Region "Properties"
-    Public Property LastTab() As String
+    Public Property LastTab() As String Implements Utility.Documents.ISavableDocument.LastTab
         Get
             Return mvarLastTab
         End Get

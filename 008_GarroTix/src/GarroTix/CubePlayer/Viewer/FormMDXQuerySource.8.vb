@@ -758,6 +758,50 @@ Partial Public Class FormMDXQuerySource
     End Property
 
     ''' <summary>
+    ''' The query editor this form edits.
+    ''' </summary>
+    Public ReadOnly Property QueryEditor() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
+        Get
+            Return Me.mvarQueryEditor
+        End Get
+    End Property
+
+    Public Property LastTab() As String Implements Utility.Documents.ISavableDocument.LastTab
+        Get
+            Return mvarLastTab
+        End Get
+        Set(ByVal value As String)
+            mvarLastTab = value
+        End Set
+    End Property
+
+    Public ReadOnly Property ServerName() As String Implements Utility.Documents.ISavableDocument.ServerName
+        Get
+            Return Me.mvarQueryEditor.ServerName
+        End Get
+    End Property
+
+    Public ReadOnly Property DatabaseName() As String Implements Utility.Documents.ISavableDocument.DatabaseName
+        Get
+            Return Me.mvarQueryEditor.DatabaseName
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeName() As String Implements Utility.Documents.ISavableDocument.CubeName
+        Get
+            Return Me.mvarQueryEditor.CubeName
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Writes the edited MDX back into the query editor this form edits.
+    ''' </summary>
+    Public Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements Utility.Documents.ISavableDocument.OnSave
+        If Me.mvarQueryEditor Is Nothing Then Exit Sub
+        Me.mvarQueryEditor.MdxCommand = Me.MdxQueryEditor.MdxCommand
+    End Sub
+
+    ''' <summary>
     ''' DocumentType values not listed do nothing. No Return is reached, so the result is False for
     ''' every type.
     ''' </summary>
@@ -773,6 +817,26 @@ Partial Public Class FormMDXQuerySource
                 FormMain.MainForm.Save(Me, type)
         End Select
     End Function
+
+    ''' <summary>
+    ''' Runs MyMdx, or the editor's text when it is Nothing, in a results window of its own through
+    ''' the query editor this form edits. A given MDX runs once; the editor keeps its own command.
+    ''' </summary>
+    Friend Sub Execute(ByVal MyMdx As String)
+        If Me.mvarQueryEditor Is Nothing Then Exit Sub
+        If MyMdx Is Nothing Then
+            Me.mvarQueryEditor.MdxCommand = Me.MdxQueryEditor.MdxCommand
+            FormMain.MainForm.RunItem(Me.mvarQueryEditor)
+        Else
+            Dim MyOwnCommand As String = Me.mvarQueryEditor.MdxCommand
+            Me.mvarQueryEditor.MdxCommand = MyMdx
+            Try
+                FormMain.MainForm.RunItem(Me.mvarQueryEditor)
+            Finally
+                Me.mvarQueryEditor.MdxCommand = MyOwnCommand
+            End Try
+        End If
+    End Sub
 
     Public Sub ExecuteSelectedMdxFragment(Optional ByVal getOnlyCaptions As Boolean = False)
         Dim SelectedMDX As String = Me.MdxQueryEditor.SelectedText

@@ -132,14 +132,14 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' <summary>
         ''' Pull any other catalog from the MC
         ''' </summary>
-        Friend Function ImportMasterTableStyles() As QueryTableSettings
+        Friend Function ImportMasterTableStyle() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting
             Dim fi As FileInfo
             Dim ItemName As String = ""
             Dim ItemDescription As String
             Dim NewItemName As String = ""
             Dim dlg As OpenFileDialog
             Dim sd As QueryTableSetting
-            Dim retVal As QueryTableSettings = Nothing
+            Dim retVal As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = Nothing
             sd = Nothing
             Dim MyDialogImportFromMasterCatalog As DialogImportFromMasterCatalog
             Dim myerror As VirtualErrorInfoBase
@@ -246,8 +246,8 @@ Namespace GarroTix.CubePlayer.Viewer
                         If xerror.Name <> "QueryTableStyle" Then Return Nothing
                         If xerror.ChildNodes.Count <= 0 Then Return Nothing
                         sd = MainForm.SolutionClient.RegisterTableStyle(NewItemName, xerror.InnerXml)
-                        If retVal Is Nothing Then Return Nothing
-                        Return retVal
+                        If sd Is Nothing Then Return Nothing
+                        Return sd
                     End If
 
                 End If
@@ -259,14 +259,14 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' <summary>
         ''' Pull any other catalog from the MC
         ''' </summary>
-        Friend Function ImportMasterGraphStyles() As QueryGraphColorSchemas
+        Friend Function ImportMasterGraphStyle() As QueryGraphColorSchema
             Dim fi As FileInfo
             Dim ItemName As String = ""
             Dim ItemDescription As String
             Dim NewItemName As String = ""
             Dim dlg As OpenFileDialog
             Dim sd As QueryGraphColorSchema
-            Dim retVal As QueryGraphColorSchemas = Nothing
+            Dim retVal As QueryGraphColorSchema = Nothing
             sd = Nothing
             Dim MyDialogImportFromMasterCatalog As DialogImportFromMasterCatalog
             Dim myerror As VirtualErrorInfoBase
@@ -383,8 +383,8 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' The scheme is built from the configuration and the XML. The file name
                         ' derived above is not passed to this call.
                         sd = CPConfiguration.GetSchemabyInnerXml(xerror.InnerXml)
-                        If retVal Is Nothing Then Return Nothing
-                        Return retVal
+                        If sd Is Nothing Then Return Nothing
+                        Return sd
                     End If
 
                 End If
@@ -396,14 +396,14 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' <summary>
         ''' Pull any other catalog from the MC
         ''' </summary>
-        Friend Function ImportMasterGraphSettings() As CPGraph2DSettings
+        Friend Function ImportMasterGraphSetting() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting
             Dim fi As FileInfo
             Dim ItemName As String = ""
             Dim ItemDescription As String
             Dim NewItemName As String = ""
             Dim dlg As OpenFileDialog
             Dim sd As CPGraph2DSetting = Nothing
-            Dim retVal As CPGraph2DSettings = Nothing
+            Dim retVal As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting = Nothing
             Dim MyDialogImportFromMasterCatalog As DialogImportFromMasterCatalog
             Dim myerror As VirtualErrorInfoBase
             Dim di As DirectoryInfo
@@ -510,8 +510,8 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' registered under the name taken from the file.
                         If xerror.ChildNodes.Count <= 0 Then Return Nothing
                         sd = MainForm.SolutionClient.RegisterGraphSettings(NewItemName, xerror.InnerXml)
-                        If retVal Is Nothing Then Return Nothing
-                        Return retVal
+                        If sd Is Nothing Then Return Nothing
+                        Return sd
                     End If
 
                 End If

@@ -133,11 +133,11 @@ Partial Public Class FormMain
             Dim isDashBoardEmpty As Boolean = MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.Prazan
             Dim isSoluitonCountZero As Boolean = MainForm.DCWorkspaceExplorer.SolutionCount < 1
             Select Case subsys
-                Case Subsytem.DashBoard
+                Case Subsytem.DashboardGenerator
                     If (Not isDashBoardEmpty) And Not state Then
                         clearEnableState = True
                     End If
-                Case Subsytem.Cubes
+                Case Subsytem.WorkspaceExplorer
                     If Not isSoluitonCountZero And Not state Then
                         clearEnableState = True
                     End If

@@ -407,6 +407,24 @@ Public Class FormQueryTableSubtotals1
 
     End Function
 
+    Private mvarLastTab As String
+
+    Public Property LastTab() As String Implements Utility.Documents.ISavableDocument.LastTab
+        Get
+            Return mvarLastTab
+        End Get
+        Set(ByVal value As String)
+            mvarLastTab = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Subtotals are saved as an Excel export, as Save does for ExportExcel.
+    ''' </summary>
+    Public Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements Utility.Documents.ISavableDocument.OnSave
+        Save(DocumentType.ExportExcel)
+    End Sub
+
     Public Property MultidimensionalExpression() As String Implements Utility.Documents.ISavableDocument.MultidimensionalExpression
         Get
             Throw New Exception("get_MultidimensionalExpression() is not implemented")

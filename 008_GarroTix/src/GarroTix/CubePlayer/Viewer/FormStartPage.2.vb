@@ -300,7 +300,7 @@ Partial Public Class FormStartPage
     ''' non-Enterprise editions, and the page is re-initialised with InitialiseControlState_OnSave
     ''' only when SaveControlPanel reports success.
     ''' </summary>
-    Friend Sub OnSave(ByVal MySender As System.Object, ByVal MyEventArgs As System.EventArgs)
+    Friend Sub OnSave(ByVal MySender As System.Object, ByVal MyEventArgs As System.EventArgs) Implements GarroTix.Utility.Documents.ISavableDocument.OnSave
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         Dim CP_Name As String = FormMain.MainForm.CPConfiguration.ControlPanel
         Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
@@ -597,5 +597,41 @@ Partial Public Class FormStartPage
         Me.StartPage.AddReportGroup(myNode2)
     End Sub
 
+
+    ''' <summary>
+    ''' The start page is saved by OnSave, whatever the document type.
+    ''' </summary>
+    Public Function Save(ByVal type As GarroTix.Utility.Management.DocumentType) As Boolean Implements GarroTix.Utility.Documents.ISavableDocument.Save
+        OnSave(Nothing, EventArgs.Empty)
+        Return True
+    End Function
+
+    ' The start page is bound to no cube and holds no expression.
+    Public ReadOnly Property ServerName() As String Implements GarroTix.Utility.Documents.ISavableDocument.ServerName
+        Get
+            Return ""
+        End Get
+    End Property
+
+    Public ReadOnly Property DatabaseName() As String Implements GarroTix.Utility.Documents.ISavableDocument.DatabaseName
+        Get
+            Return ""
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeName() As String Implements GarroTix.Utility.Documents.ISavableDocument.CubeName
+        Get
+            Return ""
+        End Get
+    End Property
+
+    Public Property MultidimensionalExpression() As String Implements GarroTix.Utility.Documents.ISavableDocument.MultidimensionalExpression
+        Get
+            Throw New Exception("get_MultidimensionalExpression() is not implemented")
+        End Get
+        Set(ByVal value As String)
+            Throw New Exception("set_MultidimensionalExpression() is not implemented")
+        End Set
+    End Property
 End Class
 End Namespace

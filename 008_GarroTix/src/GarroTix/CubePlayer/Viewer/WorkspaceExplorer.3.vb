@@ -551,6 +551,28 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
+    ''' Runs an editor through its whole parameter set, as the explorer does for a parameters node.
+    ''' MyOwner is the document that asked for it; the run does not depend on it.
+    ''' </summary>
+    Friend Sub ExecuteWithParameters(ByVal MyEditor As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor, ByVal MyDynamicDocument As Boolean, ByVal MyOwner As Object)
+        If MyEditor Is Nothing Then Exit Sub
+        ExecuteParameters(MyEditor.QueryParameters, MyDynamicDocument)
+    End Sub
+
+    ''' <summary>
+    ''' The first free solution folder name "S1", "S2"... under the workspace's solution folder,
+    ''' trying MyStartPoint to MyEndPoint; a unique name is built when none is free.
+    ''' </summary>
+    Friend Function GetSolutionName(Optional ByVal MyStartPoint As Integer = 1, Optional ByVal MyEndPoint As Integer = 100000) As String
+        Dim MyFolder As DirectoryInfo = FormMain.MainForm.DCWorkspaceExplorer.SolutionDirectory
+        For MyCounter As Integer = MyStartPoint To MyEndPoint
+            If MyFolder Is Nothing Then Exit For
+            If Not New DirectoryInfo(MyFolder.FullName & "\S" & MyCounter.ToString).Exists Then Return "S" & MyCounter.ToString
+        Next
+        Return "S_" + GarroTix.Strings.GuidHelper.GetGUID(False, True)
+    End Function
+
+    ''' <summary>
     ''' Same flow as ExecuteHistory, but the document is built from a parent editor's whole
     ''' parameter set.
     ''' </summary>

@@ -25,7 +25,7 @@ Imports GarroTix.Connectors.MSOlap80.Utils
 Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 #End Region
 
-Namespace GarroTix.Dialogs.MSOlap80.InteropAdomd
+' The class joins its other pieces in the project's root namespace (README: DialogTableSettingsExtended).
 
     Partial Public Class DialogTableSettingsExtended
 
@@ -552,4 +552,3 @@ Namespace GarroTix.Dialogs.MSOlap80.InteropAdomd
 #End Region
 
     End Class
-End Namespace

@@ -7,13 +7,11 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 Imports GarroTix.Connectors.MSOlap80
 Imports GarroTix.Controls.MSOlap80.InteropAdomd
 
-Namespace GarroTix.Dialogs.MSOlap80.InteropAdomd
+' The class joins its other pieces in the project's root namespace (README: DialogTableSettingsExtendedStatic).
 Partial Public Class DialogTableSettingsExtendedStatic
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
-    Private ActiveCPSource As CubePlayerStaticReportTableSource
 
-    Private varTableStyle As IQueryTableStyle
 
     Private varTableResult As QueryStaticResult
 
@@ -21,9 +19,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
     '//Enable to track any changes to existing Color Rules (Edit, Delete, Move...)
     Private IsIzmjena As Boolean
     '//Original Row Data table
-    Private dtRowColors As Data.DataTable
     '//Original Column Data Table
-    Private dtColumnColors As Data.DataTable
     '//Used for measuring hierarchy unique name
     Private Huname As String
 
@@ -32,7 +28,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
     ''' Holds "1" when at least one action is restricted, otherwise "0".
     ''' </summary>
     Private sDoWeHaveRestrictions As String
-    Private sPswd As String
 
 
     Private bAddDimension As Boolean
@@ -91,18 +86,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
     Friend WithEvents ChkbReplaceDimension As System.Windows.Forms.CheckBox
     Friend WithEvents ChkbShowMe As System.Windows.Forms.CheckBox
     Friend WithEvents ChkbHowMany As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkbAddFunction As System.Windows.Forms.CheckBox
-    Friend WithEvents GridColorsColumns As C1.Win.C1FlexGrid.C1FlexGridPrintable
-    Friend WithEvents CheckBoxDoubleBlanksRows As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxDoubleBlanksColumns As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxUseHierarchyCaption As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkOverrideCPHierarchyName As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkOverrideCPBlanks As System.Windows.Forms.CheckBox
-    Friend WithEvents BlanksString As System.Windows.Forms.TextBox
-    Friend WithEvents ChkFrozenRows As System.Windows.Forms.CheckBox
-    Friend WithEvents NUDFrozenRowsIndex As System.Windows.Forms.NumericUpDown
-    Friend WithEvents ChkOverrideCPSubTotals As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkSubTotalsAtTheTop As System.Windows.Forms.CheckBox
 
 #Region "Set Band Properties"
 
@@ -597,4 +580,3 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
 
 End Class
-End Namespace
