@@ -134,7 +134,7 @@ Public MustInherit Class CPBaseCollection(Of T As IBaseObject)
   ''' Returns the first item whose name matches ignoring case, or Nothing when the collection is
   ''' empty or has no match.
   ''' </summary>
-  Default Public ReadOnly Property Item(ByVal Mykey As String) As IBaseObject
+  Default Public Overloads ReadOnly Property Item(ByVal Mykey As String) As IBaseObject
     Get
       Dim oTmpO As IBaseObject
       If Me.Count <= 0 Then

@@ -3,7 +3,7 @@ Imports GarroTixAdomdServer2000.Constants.Styles
 Imports GarroTix.Connectors.MSOlap80.Constants
 Imports GarroTix.Strings
 <Serializable()> Public Class BaseObject
-  Implements GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IBaseObject
+  Implements GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IBaseObject, IStyle
 
   ''' <summary>
   ''' Subclasses assign this field to report their own ObjectType, since the property has no setter.
@@ -50,7 +50,7 @@ Imports GarroTix.Strings
   ''' declare a public property with that member's exact name, or SetValue throws
   ''' NullReferenceException. When no member matches, nothing is set and no error is raised.
   ''' </summary>
-  Public Sub SetStyle(ByVal styleName As String, ByVal style As String)
+  Public Sub SetStyle(ByVal styleName As String, ByVal style As String) Implements IStyle.SetStyle
     Dim oAr As Array = [Enum].GetValues(GetType(TableStyle))
     Dim myVar As Object
     Dim sName As String = styleName.ToLower
@@ -68,7 +68,7 @@ Imports GarroTix.Strings
   ''' Property lookup is case-sensitive and exact, and a missing property throws
   ''' NullReferenceException.
   ''' </summary>
-  Public Function GetStyle(ByVal styleName As String) As String
+  Public Function GetStyle(ByVal styleName As String) As String Implements IStyle.GetStyle
     Dim p As Reflection.PropertyInfo = Me.GetType.GetProperty(styleName)
     Dim Value As String = p.GetValue(Me, Nothing)
     Return Value

@@ -724,7 +724,7 @@ AppDataEnds:
 
             ' The new file is read back and parsed through the same path as an existing one.
             ' This sets the user node the Projects property depends on.
-            projectsXMLData = GarroTix.Utility.XMLHelper.ReadFile(mvarRegisteredProjectsFileName, myErrorInfo)
+            projectsXMLData = XMLHelper.ReadFile(mvarRegisteredProjectsFileName, myErrorInfo)
             ReadProjectXML(projectsXMLData)
 
         Catch ex As Exception
@@ -934,7 +934,7 @@ AppDataEnds:
 
             Dim dashBoardsXMLData As String
 
-            dashBoardsXMLData = GarroTix.Utility.XMLHelper.ReadFile(dashBoardConfigurationFileName, myErrorInfo)
+            dashBoardsXMLData = XMLHelper.ReadFile(dashBoardConfigurationFileName, myErrorInfo)
 
             ReadDashBoardXML(dashBoardsXMLData)
 

@@ -384,7 +384,7 @@ Partial Public Class Client
         mvarQueryDashBoards = New QueryDashBoards(Me)
         mvarStaticReports = New StaticReports(Me)
         mvarDynamicDocuments = New QueryDynamicDocuments(Me)
-        mvarTableStyles = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableSettings()
+        mvarTableStyles = New QueryTableSettings()
         mvarQueryGraphColorSchemas = New QueryGraphColorSchemas()
         mvarCPGraph2DSettings = New CPGraph2DSettings()
         ' A fresh server client is created for every Client. None is shared between instances.
@@ -452,7 +452,7 @@ Partial Public Class Client
         mvarQueryDashBoards = New QueryDashBoards(Me)
         mvarStaticReports = New StaticReports(Me)
         mvarDynamicDocuments = New QueryDynamicDocuments(Me)
-        mvarTableStyles = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableSettings()
+        mvarTableStyles = New QueryTableSettings()
         mvarQueryGraphColorSchemas = New QueryGraphColorSchemas()
         mvarCPGraph2DSettings = New CPGraph2DSettings()
         mvarInteropAdomdServerClient = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client
@@ -516,7 +516,7 @@ Partial Public Class Client
         mvarQueryDashBoards = New QueryDashBoards(Me)
         mvarStaticReports = New StaticReports(Me)
         mvarDynamicDocuments = New QueryDynamicDocuments(Me)
-        mvarTableStyles = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableSettings()
+        mvarTableStyles = New QueryTableSettings()
         mvarQueryGraphColorSchemas = New QueryGraphColorSchemas()
         mvarCPGraph2DSettings = New CPGraph2DSettings()
         mvarInteropAdomdServerClient = New Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client

@@ -7,9 +7,9 @@ Public Interface IQueryBase
 
 #Region " Properties "
 
-    ReadOnly Property Client As Solutions.Client
-    ReadOnly Property Solution As Solutions.Solution
-    ReadOnly Property Project As Solutions.Project
+    ReadOnly Property Client As Client
+    ReadOnly Property Solution As Solution
+    ReadOnly Property Project As Project
     ReadOnly Property Server As Server.Server
     ReadOnly Property Database As Server.Database
     ReadOnly Property Cube As Server.Cube
@@ -22,8 +22,8 @@ Public Interface IQueryBase
     Property CubeName As String
     Property MdxCommand As String
 
-    ReadOnly Property QueryParameters As Solutions.QueryParameters
-    ReadOnly Property QueryHistories As Solutions.QueryHistories
+    ReadOnly Property QueryParameters As QueryParameters
+    ReadOnly Property QueryHistories As QueryHistories
 
 #End Region
 

@@ -12,6 +12,8 @@ Public Interface IQueryDashBoardPanelStyle
     ''' <returns>Dashboard Panel Type</returns>
     ''' <remarks></remarks>
     Property QueryDashBoardPanelType As QueryPanelTypeEnum
+    Property TableOperationsBaseMDX As String
+    Property TableOperationsListPacked As String
 
 #End Region
 

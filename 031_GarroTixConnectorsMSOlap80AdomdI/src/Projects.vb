@@ -48,9 +48,9 @@ Public Class Projects
 
 #Region " PROPERTIES "
 
-    Public Overrides ReadOnly Property ObjectType() As BaseObject.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return BaseObject.ObjectTypeEnum.Projects
+            Return ObjectTypeEnum.Projects
         End Get
     End Property
 

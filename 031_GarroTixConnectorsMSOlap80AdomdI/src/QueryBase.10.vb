@@ -218,41 +218,41 @@ Partial Public Class QueryBase
 
     End Function
 
-    Public Property PanelDirection() As GarroTix.Orion.Core.QueryDocumentDirection
+    Public Property PanelDirection() As QueryDocumentDirection
         Get
             If mvarItemPanelDirection Is Nothing Then
-                Return Core.QueryDocumentDirection.Vertical
+                Return QueryDocumentDirection.Vertical
             End If
 
             If mvarItemPanelDirection.Attributes.Count <= 0 Then
-                Return Core.QueryDocumentDirection.Vertical
+                Return QueryDocumentDirection.Vertical
             End If
 
             ' Only the first attribute is examined, and it must be named "value". Anything else,
             ' including an enum name in the wrong case, reads as Vertical.
             If mvarItemPanelDirection.Attributes(0).Name <> "value" Then
-                Return Core.QueryDocumentDirection.Vertical
+                Return QueryDocumentDirection.Vertical
             End If
 
             If mvarItemPanelDirection.Attributes(0).Value Is Nothing Then
-                Return Core.QueryDocumentDirection.Vertical
+                Return QueryDocumentDirection.Vertical
             End If
 
             If mvarItemPanelDirection.Attributes(0).Value.Trim = "" Then
-                Return Core.QueryDocumentDirection.Vertical
+                Return QueryDocumentDirection.Vertical
             End If
 
             Dim mm = mvarItemPanelDirection.Attributes(0).Value
-            If mm = Core.QueryDocumentDirection.Vertical.ToString Then
-                Return Core.QueryDocumentDirection.Vertical
-            ElseIf mm = Core.QueryDocumentDirection.Horizontal.ToString Then
-                Return Core.QueryDocumentDirection.Horizontal
+            If mm = QueryDocumentDirection.Vertical.ToString Then
+                Return QueryDocumentDirection.Vertical
+            ElseIf mm = QueryDocumentDirection.Horizontal.ToString Then
+                Return QueryDocumentDirection.Horizontal
             End If
 
-            Return Core.QueryDocumentDirection.Vertical
+            Return QueryDocumentDirection.Vertical
         End Get
 
-        Set(ByVal MyValue As GarroTix.Orion.Core.QueryDocumentDirection)
+        Set(ByVal MyValue As QueryDocumentDirection)
             ' If the element is missing, SetAttribute throws and the exception is swallowed, so
             ' nothing is saved.
             Try

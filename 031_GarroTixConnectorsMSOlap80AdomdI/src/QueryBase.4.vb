@@ -748,29 +748,5 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	''' <summary>
-	''' This style is read-only here. Its element is only read from the XML, never created or saved
-	''' by this class.
-	''' </summary>
-	Public ReadOnly Property QueryDifferenceRightStyle() As String
-		Get
-			Dim strRet As String = ""
-			If mvarItemQueryDifferenceRightStyle Is Nothing Then
-				Return strRet
-			End If
-			If mvarItemQueryDifferenceRightStyle.ChildNodes Is Nothing Then
-				Return strRet
-			End If
-			If mvarItemQueryDifferenceRightStyle.ChildNodes.Count <= 0 Then
-				Return strRet
-			End If
-			Dim objItem As System.Xml.XmlCDataSection
-			If mvarItemQueryDifferenceRightStyle.ChildNodes.Item(0).GetType().FullName = "System.Xml.XmlCDataSection" Then
-				objItem = DirectCast(mvarItemQueryDifferenceRightStyle.ChildNodes.Item(0), System.Xml.XmlCDataSection)
-				strRet = objItem.Value
-			End If
-			Return strRet.Trim
-		End Get
-	End Property
 	
 End Class

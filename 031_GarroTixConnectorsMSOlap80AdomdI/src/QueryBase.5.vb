@@ -12,6 +12,7 @@ Partial Public Class QueryBase
     Implements IQueryTableStyle
     Implements IQueryDisplayMode
     Implements IQueryGraphStyle
+    Implements IQueryCustomStyle, IQueryPercentStyle
 
 #Region "Variables declaration"
     'the defenition document
@@ -22,10 +23,27 @@ Partial Public Class QueryBase
 
 
     ''' <summary>
-    ''' Write-only. The stored text has no getter here and can only be read back through the XML
-    ''' document.
+    ''' Read from and written to the CDATA child of its element; reading never creates it.
     ''' </summary>
-    Public WriteOnly Property QueryDifferenceRightStyle As String Implements IQueryCustomStyle.QueryDifferenceRightStyle
+    Public Property QueryDifferenceRightStyle As String Implements IQueryCustomStyle.QueryDifferenceRightStyle
+        Get
+            Dim strRet As String = ""
+            If mvarItemQueryDifferenceRightStyle Is Nothing Then
+                Return strRet
+            End If
+            If mvarItemQueryDifferenceRightStyle.ChildNodes Is Nothing Then
+                Return strRet
+            End If
+            If mvarItemQueryDifferenceRightStyle.ChildNodes.Count <= 0 Then
+                Return strRet
+            End If
+            Dim objItem As System.Xml.XmlCDataSection
+            If mvarItemQueryDifferenceRightStyle.ChildNodes.Item(0).GetType().FullName = "System.Xml.XmlCDataSection" Then
+                objItem = DirectCast(mvarItemQueryDifferenceRightStyle.ChildNodes.Item(0), System.Xml.XmlCDataSection)
+                strRet = objItem.Value
+            End If
+            Return strRet.Trim
+        End Get
         Set(ByVal Value As String)
             ' There are three cases: no element yet, an element with no children, or an
             ' element whose first child is CDATA. Each case ends in a save.

@@ -418,7 +418,7 @@ Partial Public Class QueryBase
                                             MyMeasureStyle.Style = ""
                                         ElseIf (n.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection)) Then
                                             Dim mcs As XmlCDataSection = DirectCast(n.ChildNodes(0), XmlCDataSection)
-                                            If Not String.IsNullOrEmpty(mcs.Value) Then MyMeasureStyle.Display = Poly.ObjectFromBase64(Of GarroTix.MiniGraph.IMiniGraphConfiguration)(mcs.Value)
+                                            If Not String.IsNullOrEmpty(mcs.Value) Then MyMeasureStyle.Display = GarroTix.Orion.Poly.ObjectFromBase64(Of GarroTix.MiniGraph.IMiniGraphConfiguration)(mcs.Value)
                                         End If
                                 End Select
                             Next

@@ -107,7 +107,7 @@ Partial Public Class QueryBase
                     ByVal rootElement As XmlElement, _
                     ByRef memberVar As XmlElement, _
                     ByVal elementName As String, _
-                    ByVal defaultValue As String, _
+                    Optional ByVal defaultValue As String = "", _
                     Optional ByVal attributeName As String = Nothing, _
                     Optional ByVal cdata As String = Nothing) As CubePlayerXmlDocument
         ' Finds or creates the named element under rootElement, then binds memberVar to it.

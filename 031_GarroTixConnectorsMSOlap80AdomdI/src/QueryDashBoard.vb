@@ -2109,7 +2109,7 @@ Public Class QueryDashBoard
             mvarIsValidDocument = True
 
         Catch ex As Exception
-            Ostalo.Msg(ex, Me, Nothing, Ostalo.MsgType.Initialization, mvarItemFile)
+            Ostalo.Msg(ex, Me, Nothing, Ostalo.MsgType.ErrorReadingFile, mvarItemFile)
         End Try
 
     End Sub
@@ -2226,7 +2226,7 @@ Public Class QueryDashBoard
             mvarIsValidDocument = True
 
         Catch ex As Exception
-            Ostalo.Msg(ex, Me, Nothing, Ostalo.MsgType.Initialization, mvarItemFile)
+            Ostalo.Msg(ex, Me, Nothing, Ostalo.MsgType.ErrorReadingFile, mvarItemFile)
         End Try
 
     End Sub

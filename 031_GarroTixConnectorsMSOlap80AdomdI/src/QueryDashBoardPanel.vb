@@ -172,7 +172,7 @@ Public Class QueryDashBoardPanel
             ' The name must be the first attribute. A root whose first attribute is anything else
             ' is rejected even if it also has a "name" attribute.
             If Not mvarItemRoot.Attributes.Item(0).Name.Equals("name") Then Return
-            mvarItemName = mvarItemRoot.Attributes.Item("name").Value
+            mvarItemName = mvarItemRoot.Attributes("name").Value
             If mvarItemName.Trim.Equals("") Then Return
             If mvarItemRoot.ChildNodes.Count <= 0 Then Return
             ' Each child is typed as XmlElement. A comment or other non-element node among the
@@ -827,7 +827,7 @@ Public Class QueryDashBoardPanel
     End Property
 
 
-    Public Overrides ReadOnly Property Client() As GarroTix.Connectors.MSOlap80.AdomdInterop.Client
+    Public Overrides ReadOnly Property Client() As Client
         Get
             Return QueryDashBoard.Client
         End Get
@@ -864,7 +864,7 @@ Public Class QueryDashBoardPanel
     ''' Only the names Unknown, Table and Graph2D are recognised, and they are compared
     ''' case-sensitively. Any other stored value reads back as Unknown.
     ''' </summary>
-    Public Property QueryDashBoardPanelType() As QueryPanelTypeEnum
+    Public Property QueryDashBoardPanelType() As QueryPanelTypeEnum Implements IQueryDashBoardPanelStyle.QueryDashBoardPanelType
         Get
             If mvarItemPanelType Is Nothing Then Return QueryPanelTypeEnum.Unknown
             If mvarItemPanelType.Attributes.Count <= 0 Then Return QueryPanelTypeEnum.Unknown
@@ -2176,7 +2176,7 @@ Public Class QueryDashBoardPanel
                             ' The Property must carry a "value" attribute. If it is missing,
                             ' Item("value") is Nothing, the outer Try catches the exception, and
                             ' no parameter after this one is processed.
-                            If myFindServerName.ToUpper.Equals(serverNode.Attributes.Item("value").Value.ToUpper) Then
+                            If myFindServerName.ToUpper.Equals(serverNode.Attributes("value").Value.ToUpper) Then
                                 okServer = True
                             End If
                         End If
@@ -2186,7 +2186,7 @@ Public Class QueryDashBoardPanel
                         okDatabase = True
                     Else
                         If Not databaseNode Is Nothing Then
-                            If myFindDatabaseName.ToUpper.Equals(databaseNode.Attributes.Item("value").Value.ToUpper) Then
+                            If myFindDatabaseName.ToUpper.Equals(databaseNode.Attributes("value").Value.ToUpper) Then
                                 okDatabase = True
                             End If
                         End If
@@ -2196,7 +2196,7 @@ Public Class QueryDashBoardPanel
                         okCube = True
                     Else
                         If Not cubeNode Is Nothing Then
-                            If myFindCubeName.ToUpper.Equals(cubeNode.Attributes.Item("value").Value.ToUpper) Then
+                            If myFindCubeName.ToUpper.Equals(cubeNode.Attributes("value").Value.ToUpper) Then
                                 okCube = True
                             End If
                         End If
@@ -2207,8 +2207,8 @@ Public Class QueryDashBoardPanel
 
                             If FindServerName <> "" Then
                                 If Not serverNode Is Nothing Then
-                                    If myFindServerName.ToUpper.Equals(serverNode.Attributes.Item("value").Value.ToUpper) Then
-                                        serverNode.Attributes.Item("value").Value = MyServerName
+                                    If myFindServerName.ToUpper.Equals(serverNode.Attributes("value").Value.ToUpper) Then
+                                        serverNode.Attributes("value").Value = MyServerName
                                         changed = True
                                     End If
                                 End If
@@ -2217,8 +2217,8 @@ Public Class QueryDashBoardPanel
                         If MyDatabaseName <> "*" Then
                             If FindDatabaseName <> "" Then
                                 If Not databaseNode Is Nothing Then
-                                    If myFindDatabaseName.ToUpper.Equals(databaseNode.Attributes.Item("value").Value.ToUpper) Then
-                                        databaseNode.Attributes.Item("value").Value = MyDatabaseName
+                                    If myFindDatabaseName.ToUpper.Equals(databaseNode.Attributes("value").Value.ToUpper) Then
+                                        databaseNode.Attributes("value").Value = MyDatabaseName
                                         changed = True
                                     End If
                                 End If
@@ -2229,8 +2229,8 @@ Public Class QueryDashBoardPanel
                             ' names differ. This comparison is case-sensitive, unlike the ToUpper
                             ' matches above. When the cube changes, the substitution MDX is also
                             ' run through the parser so it names the new cube.
-                            If FindCubeName <> "" AndAlso Not cubeNode Is Nothing AndAlso myFindCubeName.ToUpper.Equals(cubeNode.Attributes.Item("value").Value.ToUpper) AndAlso Not myFindCubeName = MyCubeName Then
-                                cubeNode.Attributes.Item("value").Value = MyCubeName
+                            If FindCubeName <> "" AndAlso Not cubeNode Is Nothing AndAlso myFindCubeName.ToUpper.Equals(cubeNode.Attributes("value").Value.ToUpper) AndAlso Not myFindCubeName = MyCubeName Then
+                                cubeNode.Attributes("value").Value = MyCubeName
                                 changed = True
                                 mdxCommandNode = parameterNode.SelectSingleNode("QueryParameterSubstitutionMdxCommand/MDXCommand")
                                 If (Not mdxCommandNode Is Nothing) AndAlso (Not mdxCommandNode.ChildNodes Is Nothing) AndAlso mdxCommandNode.ChildNodes.Count > 0 AndAlso mdxCommandNode.ChildNodes.Item(0).GetType Is GetType(XmlCDataSection) Then

@@ -27,7 +27,7 @@ Public Class QueryDashBoardPanels
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal Mykey As String) As QueryDashBoardPanel
+    Default Public Overloads ReadOnly Property Item(ByVal Mykey As String) As QueryDashBoardPanel
         Get
             With Me
                 ' An empty collection returns Nothing without touching the key.

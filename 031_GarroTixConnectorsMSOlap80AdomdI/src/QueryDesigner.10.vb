@@ -162,7 +162,7 @@ Partial Public Class QueryDesigner
             If PO.ServerObject.GetType() Is GetType(Server.CPMember) Then
                 ' These values sit as attributes on the member element itself. Parent chain
                 ' entries with the same option store them as child elements instead.
-                If CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.TIME_MOVING_AVG Then
+                If CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.TIME_MOVING_AVG Then
                     ChildNode.SetAttribute("MojPomak", CType(PO.ServerObject, Server.CPMember).MojPomak)
                     ChildNode.SetAttribute("MojFormat", CType(PO.ServerObject, Server.CPMember).MojFormat)
 
@@ -445,7 +445,7 @@ Partial Public Class QueryDesigner
                 Dim CPMembers As Server.CPMembers
                 ' Nothing here is the enum's zero value, not a missing value. It keeps that
                 ' value whenever the parent chain has a single entry.
-                Dim PrevCPMTempCPMemberOption As Server.CPMember.CPOption = Nothing
+                Dim PrevCPMTempCPMemberOption As AdomdInterop.Server.CPMember.CPOption = Nothing
                 ' Chain elements are written only when the member has a parent. Otherwise the
                 ' member element gets no CP_PARENT_MEMBERS child.
                 If Not (CType(PO.ServerObject, Server.CPMember).ParentCPMember Is Nothing) Then
@@ -470,12 +470,12 @@ Partial Public Class QueryDesigner
                             ' When the chain has only one parent, the variable is never
                             ' assigned and keeps the enum's default value. The test then
                             ' compares that default, not the parent's own option.
-                            If (Not CPMember.ParentCPMember Is Nothing) AndAlso PrevCPMTempCPMemberOption <> Server.CPMember.CPOption.CURRENT_MEMBER Then
+                            If (Not CPMember.ParentCPMember Is Nothing) AndAlso PrevCPMTempCPMemberOption <> AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER Then
                                 ' The synthetic entry is built from the selected member's
                                 ' Parent, not from any chain entry. It exists only in this
                                 ' list and is only written to the file.
                                 Dim CurrentCPMember As Server.CPMember = New Server.CPMember(CPMember.Parent, True, True)
-                                CurrentCPMember.CPMemberOption = Server.CPMember.CPOption.CURRENT_MEMBER
+                                CurrentCPMember.CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER
                                 CPMembers.Add(CurrentCPMember, True)
                             End If
                         End If
@@ -494,7 +494,7 @@ Partial Public Class QueryDesigner
                             ' Each direction stores its own set of child elements. An option
                             ' not listed here gets only the Direction attribute.
                             Select Case CPMembers(idx).CPMemberOption
-                                Case Server.CPMember.CPOption.CURRENT_MEMBER
+                                Case AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER
                                     PstructElement = Me.QueryDocument.CreateElement("MUN")
                                     PstructElement.SetAttribute("name", CPMembers(idx).UniqueName)
                                     GrParent.AppendChild(PstructElement)
@@ -502,7 +502,7 @@ Partial Public Class QueryDesigner
                                     PstructElement.SetAttribute("name", CPMembers(idx).Caption)
                                     GrParent.AppendChild(PstructElement)
 
-                                Case Server.CPMember.CPOption.Ancestor
+                                Case AdomdInterop.Server.CPMember.CPOption.Ancestor
                                     PstructElement = Me.QueryDocument.CreateElement("MUN")
                                     PstructElement.SetAttribute("name", CPMembers(idx).UniqueName)
                                     GrParent.AppendChild(PstructElement)
@@ -544,7 +544,7 @@ Partial Public Class QueryDesigner
 
                                 ' MOVING_AVGCHILDREN is stored in the same form as
                                 ' MATHFUNCTION. SET_UN holds TupleMembersUN.
-                                Case Server.CPMember.CPOption.MATHFUNCTION, Server.CPMember.CPOption.MOVING_AVGCHILDREN
+                                Case AdomdInterop.Server.CPMember.CPOption.MATHFUNCTION, AdomdInterop.Server.CPMember.CPOption.MOVING_AVGCHILDREN
                                     PstructElement = Me.QueryDocument.CreateElement("SET_UN")
                                     PstructElement.SetAttribute("name", CPMembers(idx).TupleMembersUN)
                                     GrParent.AppendChild(PstructElement)
@@ -573,7 +573,7 @@ Partial Public Class QueryDesigner
 
                                 ' Unlike the Ancestor case, every operand value is written
                                 ' here without a Nothing test.
-                                Case Server.CPMember.CPOption.CROSSJOIN
+                                Case AdomdInterop.Server.CPMember.CPOption.CROSSJOIN
                                     PstructElement = Me.QueryDocument.CreateElement("MathBaseMemberCaption")
                                     PstructElement.SetAttribute("name", CPMembers(idx).MathBaseMemberCaption)
                                     GrParent.AppendChild(PstructElement)
@@ -613,7 +613,7 @@ Partial Public Class QueryDesigner
                                     PstructElement.SetAttribute("name", CPMembers(idx).DescendantLevel.UniqueName)
                                     GrParent.AppendChild(PstructElement)
 
-                                Case Server.CPMember.CPOption.LAG_MEMBER
+                                Case AdomdInterop.Server.CPMember.CPOption.LAG_MEMBER
                                     PstructElement = Me.QueryDocument.CreateElement("Lag")
                                     PstructElement.SetAttribute("name", CPMembers(idx).Lag.ToString)
                                     GrParent.AppendChild(PstructElement)
@@ -847,7 +847,7 @@ Partial Public Class QueryDesigner
 
                     ' For TUPLE, UniqueName is replaced by the tuple's member list, the same
                     ' value stored as TUPLE_UN.
-                    If CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.TUPLE Then
+                    If CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.TUPLE Then
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
                         ChildNode.SetAttribute("TUPLE_CAPTION", CType(PO.ServerObject, Server.CPMember).TupleCaption)
                         ChildNode.SetAttribute("TUPLE_UN", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
@@ -868,7 +868,7 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("MathCaptionByUser", CType(PO.ServerObject, Server.CPMember).MathCaptionByUser)
                         ChildNode.SetAttribute("MathSolveOrder", CType(PO.ServerObject, Server.CPMember).MathSolveOrder)
                         ChildNode.SetAttribute("MathOperationType", CType(PO.ServerObject, Server.CPMember).MathOperationType)
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.CROSSJOIN Then
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CROSSJOIN Then
                         ' CROSSJOIN keeps the member's own UniqueName, unlike TUPLE, and
                         ' writes both the tuple and the math operand attributes.
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).UniqueName)
@@ -891,7 +891,7 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("MathSolveOrder", CType(PO.ServerObject, Server.CPMember).MathSolveOrder)
                         ChildNode.SetAttribute("MathOperationType", CType(PO.ServerObject, Server.CPMember).MathOperationType)
 
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.Ancestor Then
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.Ancestor Then
                         ' Ancestor, PeriodsToDate and ParallelPeriod store only the tuple
                         ' attributes, with no math operands.
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
@@ -901,7 +901,7 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("TUPLE_DIMENSIONS", CType(PO.ServerObject, Server.CPMember).TupleDimensionsUN)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION", CType(PO.ServerObject, Server.CPMember).TupleWithMemberExpression)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION_STRINGS", CType(PO.ServerObject, Server.CPMember).TupleWithExpressionPack)
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.PeriodsToDate Then
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.PeriodsToDate Then
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
                         ChildNode.SetAttribute("TUPLE_CAPTION", CType(PO.ServerObject, Server.CPMember).TupleCaption)
                         ChildNode.SetAttribute("TUPLE_UN", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
@@ -909,7 +909,7 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("TUPLE_DIMENSIONS", CType(PO.ServerObject, Server.CPMember).TupleDimensionsUN)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION", CType(PO.ServerObject, Server.CPMember).TupleWithMemberExpression)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION_STRINGS", CType(PO.ServerObject, Server.CPMember).TupleWithExpressionPack)
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.ParallelPeriod Then
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.ParallelPeriod Then
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
                         ChildNode.SetAttribute("TUPLE_CAPTION", CType(PO.ServerObject, Server.CPMember).TupleCaption)
                         ChildNode.SetAttribute("TUPLE_UN", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
@@ -917,7 +917,7 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("TUPLE_DIMENSIONS", CType(PO.ServerObject, Server.CPMember).TupleDimensionsUN)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION", CType(PO.ServerObject, Server.CPMember).TupleWithMemberExpression)
                         ChildNode.SetAttribute("TUPLE_WITHEXPRESSION_STRINGS", CType(PO.ServerObject, Server.CPMember).TupleWithExpressionPack)
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = Server.CPMember.CPOption.MATHFUNCTION Then
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.MATHFUNCTION Then
                         ' MATHFUNCTION stores the same tuple values under SET_ names, matching
                         ' the SET_ elements used in parent chain entries.
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)
@@ -941,7 +941,7 @@ Partial Public Class QueryDesigner
                         Dim CPMember As Server.CPMember = CType(PO.ServerObject, Server.CPMember)
                         Dim CPMTemp As Server.CPMember = CPMember.ParentCPMember
                         Dim CPMembers As Server.CPMembers = New Server.CPMembers
-                        Dim PrevCPMTempCPMemberOption As Server.CPMember.CPOption = Nothing
+                        Dim PrevCPMTempCPMemberOption As AdomdInterop.Server.CPMember.CPOption = Nothing
                         Do Until CPMTemp Is Nothing
                             CPMembers.Add(CPMTemp, True)
                             If Not (CPMTemp.ParentCPMember Is Nothing) Then
@@ -953,9 +953,9 @@ Partial Public Class QueryDesigner
                                 ' entry is added only when the last option read is not
                                 ' CURRENT_MEMBER. A single-parent chain compares the enum
                                 ' default.
-                                If (Not CPMember.ParentCPMember Is Nothing) AndAlso PrevCPMTempCPMemberOption <> Server.CPMember.CPOption.CURRENT_MEMBER Then
+                                If (Not CPMember.ParentCPMember Is Nothing) AndAlso PrevCPMTempCPMemberOption <> AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER Then
                                     Dim CurrentCPMember As Server.CPMember = New Server.CPMember(CPMember.Parent, True, True)
-                                    CurrentCPMember.CPMemberOption = Server.CPMember.CPOption.CURRENT_MEMBER
+                                    CurrentCPMember.CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER
                                     CPMembers.Add(CurrentCPMember, True)
                                 End If
                             End If
@@ -971,7 +971,7 @@ Partial Public Class QueryDesigner
 
                                 Dim PstructElement As System.Xml.XmlElement
                                 Select Case CPMembers(idx).CPMemberOption
-                                    Case Server.CPMember.CPOption.CURRENT_MEMBER
+                                    Case AdomdInterop.Server.CPMember.CPOption.CURRENT_MEMBER
                                         PstructElement = Me.QueryDocument.CreateElement("MUN")
                                         PstructElement.SetAttribute("name", CPMembers(idx).UniqueName)
                                         GrParent.AppendChild(PstructElement)
@@ -979,7 +979,7 @@ Partial Public Class QueryDesigner
                                         PstructElement.SetAttribute("name", CPMembers(idx).Caption)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.Ancestor
+                                    Case AdomdInterop.Server.CPMember.CPOption.Ancestor
                                         PstructElement = Me.QueryDocument.CreateElement("MUN")
                                         PstructElement.SetAttribute("name", CPMembers(idx).UniqueName)
                                         GrParent.AppendChild(PstructElement)
@@ -997,7 +997,7 @@ Partial Public Class QueryDesigner
                                             GrParent.AppendChild(PstructElement)
                                         End If
 
-                                    Case Server.CPMember.CPOption.DESCENDANTS
+                                    Case AdomdInterop.Server.CPMember.CPOption.DESCENDANTS
                                         PstructElement = Me.QueryDocument.CreateElement("LEVEL_UN")
                                         PstructElement.SetAttribute("name", CPMembers(idx).DescendantLevel.UniqueName)
                                         GrParent.AppendChild(PstructElement)
@@ -1011,7 +1011,7 @@ Partial Public Class QueryDesigner
                                         PstructElement.SetAttribute("name", CPMembers(idx).WithMemberExpression)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.MATHFUNCTION, Server.CPMember.CPOption.MOVING_AVGCHILDREN
+                                    Case AdomdInterop.Server.CPMember.CPOption.MATHFUNCTION, AdomdInterop.Server.CPMember.CPOption.MOVING_AVGCHILDREN
                                         PstructElement = Me.QueryDocument.CreateElement("SET_UN")
                                         PstructElement.SetAttribute("name", CPMembers(idx).TupleMembersUN)
                                         GrParent.AppendChild(PstructElement)
@@ -1036,7 +1036,7 @@ Partial Public Class QueryDesigner
                                         PstructElement.SetAttribute("name", CPMembers(idx).TupleDimensionsUN)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.CROSSJOIN
+                                    Case AdomdInterop.Server.CPMember.CPOption.CROSSJOIN
                                         PstructElement = Me.QueryDocument.CreateElement("MathBaseMemberCaption")
                                         PstructElement.SetAttribute("name", CPMembers(idx).MathBaseMemberCaption)
                                         GrParent.AppendChild(PstructElement)
@@ -1071,17 +1071,17 @@ Partial Public Class QueryDesigner
                                         PstructElement.SetAttribute("name", CPMembers(idx).MathSolveOrder)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.FIRST_CHILD_TIME
+                                    Case AdomdInterop.Server.CPMember.CPOption.FIRST_CHILD_TIME
                                         PstructElement = Me.QueryDocument.CreateElement("DescendantLevel")
                                         PstructElement.SetAttribute("name", CPMembers(idx).DescendantLevel.UniqueName)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.LAG_MEMBER
+                                    Case AdomdInterop.Server.CPMember.CPOption.LAG_MEMBER
                                         PstructElement = Me.QueryDocument.CreateElement("Lag")
                                         PstructElement.SetAttribute("name", CPMembers(idx).Lag.ToString)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.TIME_MOVING_AVG
+                                    Case AdomdInterop.Server.CPMember.CPOption.TIME_MOVING_AVG
                                         PstructElement = Me.QueryDocument.CreateElement("MojPomak")
                                         PstructElement.SetAttribute("MojPomak", CPMembers(idx).MojPomak.ToString)
                                         GrParent.AppendChild(PstructElement)
@@ -1089,7 +1089,7 @@ Partial Public Class QueryDesigner
                                         PstructElement.SetAttribute("MojFormat", CPMembers(idx).MojFormat.ToString)
                                         GrParent.AppendChild(PstructElement)
 
-                                    Case Server.CPMember.CPOption.FUNCTIONTUPLE
+                                    Case AdomdInterop.Server.CPMember.CPOption.FUNCTIONTUPLE
                                         If CPMembers(idx).CPInnerFunction Is Nothing Then
                                             Exit Select
                                         End If

@@ -15,10 +15,6 @@ Partial Public Class QueryDesigner
     Inherits QueryBase
     Implements GarroTix.Connectors.MSOlap80.AdomdInterop.Server.ILocalization
 
-#Region "Private Members"
-    Private mvarItemDataAxis As XmlElement
-    Private mvarDataParserObjects As ParserObjects
-#End Region
 
 #Region "Public Method"
 

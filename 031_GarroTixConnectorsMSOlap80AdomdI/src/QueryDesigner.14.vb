@@ -198,14 +198,14 @@ Partial Public Class QueryDesigner
           mvarColumnParserObjects.Add(parentObj)
           ' Tags the object with the column axis after adding it, so later processing knows its
           ' area.
-          parentObj.AxisIndexEnum = Server.AxisIndexEnum.xAxisEnum
+          parentObj.AxisIndexEnum = AdomdInterop.Server.AxisIndexEnum.xAxisEnum
         Else
           Try
             If True Then
               parentObj = ReconstructMember(xItem, SourceName)
               If Not parentObj Is Nothing Then
                 mvarColumnParserObjects.Add(parentObj)
-                parentObj.AxisIndexEnum = Server.AxisIndexEnum.xAxisEnum
+                parentObj.AxisIndexEnum = AdomdInterop.Server.AxisIndexEnum.xAxisEnum
               Else ' Not found member
                 ReconstructErrorMessage(SourceName, xItem)
                 ItIsMissingMember(xItem)
@@ -273,14 +273,14 @@ Partial Public Class QueryDesigner
         parentObj = GetMember(xItem)
         If Not parentObj Is Nothing Then
           mvarFilterParserObjects.Add(parentObj)
-          parentObj.AxisIndexEnum = Server.AxisIndexEnum.FilterAxisEnum
+          parentObj.AxisIndexEnum = AdomdInterop.Server.AxisIndexEnum.FilterAxisEnum
         Else
           Try
             If True Then
               parentObj = ReconstructMember(xItem, SourceName)
               If Not parentObj Is Nothing Then
                 mvarFilterParserObjects.Add(parentObj)
-                parentObj.AxisIndexEnum = Server.AxisIndexEnum.FilterAxisEnum
+                parentObj.AxisIndexEnum = AdomdInterop.Server.AxisIndexEnum.FilterAxisEnum
               Else ' Not found member
                 ReconstructErrorMessage(SourceName, CType(Nothing, System.Xml.XmlElement))
                 ItIsMissingMember(xItem)

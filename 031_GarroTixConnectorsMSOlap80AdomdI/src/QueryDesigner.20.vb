@@ -27,7 +27,7 @@ Partial Public Class QueryDesigner
     ''' in Cube and carry at least one inner function are returned. As a side effect, this
     ''' refreshes mvarUseRowGenerate and may create and save the row section.
     ''' </summary>
-    Public Function GetRowCPHeirarchies() As CPHeirarchies Implements ILocalization.GetRowCPHeirarchies
+    Public Function GetRowCPHeirarchies() As CPHeirarchies
 
         ' A new collection is built on every call. The caller receives an empty collection
         ' rather than Nothing when there is nothing to read.

@@ -120,11 +120,11 @@ Partial Public Class QueryDesigner
             Dim mvarSubItemNode As Xml.XmlElement
             Dim mvarNodeName As String
             mvarUseInnerQuery = False
-            If Not (mvarItemDesignerInnerQueries.Attributes Is Nothing) AndAlso mvarItemDesignerInnerQueries.Attributes.Count > 0 AndAlso Not (mvarItemDesignerInnerQueries.Attributes.Item("UseInnerQuery") Is Nothing OrElse mvarItemDesignerInnerQueries.Attributes.Item("UseInnerQuery").Value Is Nothing) Then
+            If Not (mvarItemDesignerInnerQueries.Attributes Is Nothing) AndAlso mvarItemDesignerInnerQueries.Attributes.Count > 0 AndAlso Not (mvarItemDesignerInnerQueries.Attributes("UseInnerQuery") Is Nothing OrElse mvarItemDesignerInnerQueries.Attributes("UseInnerQuery").Value Is Nothing) Then
                 Try
                     ' XmlConvert.ToBoolean takes only "true", "false", "1" or "0"; any other
                     ' text throws and is read as False.
-                    mvarUseInnerQuery = Xml.XmlConvert.ToBoolean(mvarItemDesignerInnerQueries.Attributes.Item("UseInnerQuery").Value)
+                    mvarUseInnerQuery = Xml.XmlConvert.ToBoolean(mvarItemDesignerInnerQueries.Attributes("UseInnerQuery").Value)
                 Catch mvarException As Exception
                     mvarUseInnerQuery = False
                 End Try
@@ -213,7 +213,7 @@ Public Class DesignerInnerQuery
             mvarIncluded = Value
         End Set
     End Property
-    Public Property IsVisible() As Boolean Implements IHierarchy.IsVisible
+    Public Property IsVisible() As Boolean
         Get
             Return mvarVisible
         End Get
@@ -279,7 +279,7 @@ Public Class DesignerInnerQuery
     ''' </summary>
     ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
         Get
-            Dim mvarParentClient As New Client
+            Dim mvarParentClient As New Server.Client
             Dim mvarParentServer As New Server.Server(mvarParentClient, "DesignerInnerQuery", "DesignerInnerQuery", "DesignerInnerQuery", "DesignerInnerQuery", Now, "", OlapOriginTypeEnum.ConnectionString, "", "", "", "")
             Dim mvarParentDatabase As New Database(mvarParentServer)
             Dim mvarParentCube As New Cube(mvarParentDatabase)
@@ -365,7 +365,7 @@ Public Class QueryDesigners
         MyBase.New()
         mvarSolution = MySolution
     End Sub
-    Public Overrides ReadOnly Property ObjectType() As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
             Return ObjectTypeEnum.QueryDesigners
         End Get

@@ -27,13 +27,13 @@ Partial Public Class QueryDesigner
 
 #Region " Variable Decalrations "
 
-    Dim mvarItemRowAxis As Xml.XmlElement
-    Dim mvarItemColumnAxis As Xml.XmlElement
-    Dim mvarItemFilterAxis As Xml.XmlElement
-    Dim mvarItemDataAxis As Xml.XmlElement
+    Dim mvarItemRowAxis As System.Xml.XmlElement
+    Dim mvarItemColumnAxis As System.Xml.XmlElement
+    Dim mvarItemFilterAxis As System.Xml.XmlElement
+    Dim mvarItemDataAxis As System.Xml.XmlElement
 
-    Dim mvarItemLocalCalculatedMembers As Xml.XmlElement
-    Dim mvarItemLocalCalculatedSets As Xml.XmlElement
+    Dim mvarItemLocalCalculatedMembers As System.Xml.XmlElement
+    Dim mvarItemLocalCalculatedSets As System.Xml.XmlElement
 
     Dim mvarRowParserObjects As ParserObjects
     Dim mvarColumnParserObjects As ParserObjects
@@ -306,22 +306,22 @@ Partial Public Class QueryDesigner
     End Property
 
 
-    Public ReadOnly Property ItemRowAxis() As Xml.XmlElement
+    Public ReadOnly Property ItemRowAxis() As System.Xml.XmlElement
         Get
             Return mvarItemRowAxis
         End Get
     End Property
-    Public ReadOnly Property ItemColumnAxis() As Xml.XmlElement
+    Public ReadOnly Property ItemColumnAxis() As System.Xml.XmlElement
         Get
             Return mvarItemColumnAxis
         End Get
     End Property
-    Public ReadOnly Property ItemFilterAxis() As Xml.XmlElement
+    Public ReadOnly Property ItemFilterAxis() As System.Xml.XmlElement
         Get
             Return mvarItemFilterAxis
         End Get
     End Property
-    Public ReadOnly Property ItemDataAxis() As Xml.XmlElement
+    Public ReadOnly Property ItemDataAxis() As System.Xml.XmlElement
         Get
             Return mvarItemDataAxis
         End Get
@@ -453,7 +453,7 @@ Partial Public Class QueryDesigner
         Return myTexts
     End Function
 
-    Public Sub ResetLocalization()
+    Public Sub ResetLocalization() Implements Server.ILocalization.ResetLocalization
 
     End Sub
 
@@ -461,7 +461,7 @@ Partial Public Class QueryDesigner
     Private mvarSelectedLanguage As LanguageEnum = 0
     Private mvarCulture As CultureInfo
 
-    Public Property SelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum Implements Server.ILocalization.SelectedLanguage
+    Public Property SelectedLanguage As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum
         Get
             Return mvarSelectedLanguage
         End Get
@@ -480,15 +480,15 @@ Partial Public Class QueryDesigner
 
             ' Values not listed here keep the previous culture.
             Select Case mvarSelectedLanguage
-                Case LanguageEnum.en_US
+                Case LanguageEnum.English
                     mvarCulture = CultureInfo.CreateSpecificCulture("")
-                Case LanguageEnum.hr_HR
+                Case LanguageEnum.Croatian
                     mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
-                Case LanguageEnum.fr_FR
+                Case LanguageEnum.French
                     mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                Case LanguageEnum.de_DE
+                Case LanguageEnum.German
                     mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
-                Case LanguageEnum.es_ES
+                Case LanguageEnum.Spanish
                     mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
             End Select
         End Set
@@ -595,7 +595,7 @@ Partial Public Class QueryDesigner
     ''' </summary>
     Private Function FindMeasureHierarchyUniqueName(ByVal c As Server.Cube) As String
         For Each d As Server.Dimension In c.Dimensions
-            If d.DimensionType = Server.DimensionTypeEnum.Measure Then
+            If d.DimensionType = AdomdInterop.Server.DimensionTypeEnum.Measure Then
                 measuresHUn = d.UniqueName
                 Return d.UniqueName
 
@@ -622,12 +622,12 @@ Partial Public Class QueryDesigner
     End Property
 
     '--- Credits for parent-Child P ---
-    Private mvarItemRowCPHeirarchies As Xml.XmlElement
-    Private mvarItemColumnCPHeirarchies As Xml.XmlElement
+    Private mvarItemRowCPHeirarchies As System.Xml.XmlElement
+    Private mvarItemColumnCPHeirarchies As System.Xml.XmlElement
     Private mvarUseRowGenerate As Boolean
     Private mvarUseColumnGenerate As Boolean
     '--- UseInnerQuery ---
-    Private mvarItemDesignerInnerQueries As Xml.XmlElement
+    Private mvarItemDesignerInnerQueries As System.Xml.XmlElement
     Private mvarUseInnerQuery As Boolean
     Private mvarInnerQueries As DesignerInnerQueries
 

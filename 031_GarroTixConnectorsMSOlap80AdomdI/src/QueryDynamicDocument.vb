@@ -185,7 +185,7 @@ Public Class QueryDynamicDocument
 
             mvarIsValidDocument = True
         Catch ex As Exception
-            Msg(ex, Me, Nothing, MsgType.ErrorReport, mvarItemFile)
+            Msg(ex, Me, Nothing, MsgType.ErrorReadingFile, mvarItemFile)
         End Try
     End Sub
 

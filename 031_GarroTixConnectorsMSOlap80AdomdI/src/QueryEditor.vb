@@ -58,7 +58,7 @@ Public Class QueryEditor
             ' SetItem File here based on solution etc.
             Dim toReturn As String
 
-            toReturn = mvarProject.ItemLocation & "\"
+            toReturn = Project.ItemLocation & "\"
             toReturn &= mvarSolution.ItemName & "\"
             toReturn &= "Editors\"
             toReturn &= ItemName & ".editor-cfg"
@@ -78,7 +78,7 @@ Public Class QueryEditor
             ' SetItem Location here based on solution, project
             Dim toReturn As String
 
-            toReturn = mvarProject.ItemLocation & "\"
+            toReturn = Project.ItemLocation & "\"
             toReturn &= mvarSolution.ItemName & "\"
             toReturn &= "Editors"
             Return toReturn
@@ -291,9 +291,9 @@ Public Class QueryEditor
 
     End Function
 
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.LngNeutral
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.[Default]
 
-    Public Property SelectedLanguage As LanguageEnum Implements Server.ILocalization.SelectedLanguage
+    Public Property SelectedLanguage As LanguageEnum
         Get
             Return mvarSelectedLanguage
         End Get
@@ -310,15 +310,15 @@ Public Class QueryEditor
                 End If
                 ' A language not listed here keeps whatever culture was set before.
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.LngNeutral
+                    Case LanguageEnum.[Default]
                         Me.mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.LngCroatian
+                    Case LanguageEnum.Croatian
                         Me.mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.LngFrench
+                    Case LanguageEnum.French
                         Me.mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case LanguageEnum.LngGerman
+                    Case LanguageEnum.German
                         Me.mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("de-DE")
-                    Case LanguageEnum.LngSpanish
+                    Case LanguageEnum.Spanish
                         Me.mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
 
@@ -472,7 +472,7 @@ Public Class QueryEditor
                 If mvarItemFile = "|||||€€€€€|||||€€€€€|||||?????" Then
                     GoTo ExitEmpty
                 End If
-                Msg(Me, Nothing, MsgType.errFileNotFoundXml, mvarItemFile)
+                Msg(Me, Nothing, MsgType.ErrorReadingFile, mvarItemFile)
                 GoTo ExitEmpty
             End If
 
@@ -508,11 +508,11 @@ Public Class QueryEditor
                 GoTo ExitEmpty
             End If
 
-            mvarItemName = MyQueryEditor.Attributes.Item("name").Value
+            mvarItemName = MyQueryEditor.Attributes("name").Value
 
             ' The location is derived from the project and solution, not read from the file, and
             ' matches the ItemLocation getter.
-            mvarItemLocation = mvarProject.ItemLocation & "\"
+            mvarItemLocation = Project.ItemLocation & "\"
             mvarItemLocation &= mvarSolution.ItemName & "\"
             mvarItemLocation &= "Editors"
             '8
@@ -529,7 +529,7 @@ Public Class QueryEditor
             Else
                 ' A description is read only when it is exactly the second attribute.
                 If MyQueryEditor.Attributes(1).Name = "description" Then
-                    mvarItemDescription = MyQueryEditor.Attributes.Item("description").Value
+                    mvarItemDescription = MyQueryEditor.Attributes("description").Value
                 End If
 
             End If
@@ -559,7 +559,7 @@ Public Class QueryEditor
                         If Not el.Attributes(0).Name.Equals("name") Then
                             GoTo ExitEmpty
                         End If
-                        mvarServerName = el.Attributes.Item("name").Value
+                        mvarServerName = el.Attributes("name").Value
 
                         '13
                         If mvarServerName.Trim.Length <= 0 Then
@@ -576,7 +576,7 @@ Public Class QueryEditor
                         If Not el.Attributes(0).Name.Equals("name") Then
                             GoTo ExitEmpty
                         End If
-                        mvarDataSourceInfo = el.Attributes.Item("name").Value
+                        mvarDataSourceInfo = el.Attributes("name").Value
 
                         ' Unlike server, database and cube, a blank data source name is accepted.
                         If String.IsNullOrEmpty(mvarDataSourceInfo) Then
@@ -595,7 +595,7 @@ Public Class QueryEditor
                         If Not el.Attributes(0).Name.Equals("name") Then
                             GoTo ExitEmpty
                         End If
-                        mvarDatabaseName = el.Attributes.Item("name").Value
+                        mvarDatabaseName = el.Attributes("name").Value
                         '18
                         If mvarDatabaseName.Trim.Length <= 0 Then
                             GoTo ExitEmpty
@@ -610,7 +610,7 @@ Public Class QueryEditor
                         If Not el.Attributes(0).Name.Equals("name") Then
                             GoTo ExitEmpty
                         End If
-                        mvarCubeName = el.Attributes.Item("name").Value
+                        mvarCubeName = el.Attributes("name").Value
                         '18
                         If mvarCubeName.Trim.Length <= 0 Then
                             GoTo ExitEmpty

@@ -251,7 +251,7 @@ Partial Public Class QueryHistory
 
                     ElseIf xmlNodeName = "QueryExceptionsEx" Then
                         Try
-                            mvarQueryExceptions = Poly.ObjectFromBase64(xmlNode.InnerText)
+                            mvarQueryExceptions = GarroTix.Utility.Poly.ObjectFromBase64(xmlNode.InnerText)
                         Catch ex As Exception
                             GarroTix.Utility.Ostalo.E(ex)
                         End Try

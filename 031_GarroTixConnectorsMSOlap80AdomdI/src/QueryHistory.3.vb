@@ -15,256 +15,256 @@ Partial Public Class QueryHistory
 			' its element is Nothing, so settings already read from the file are kept. An
 			' exception ends the pass silently, and the elements created before it stay
 			' attached.
-			If MyBase.mvarItemTableDisplayMode Is Nothing Then
-				MyBase.mvarItemTableDisplayMode = Parent.QueryDocument.CreateElement("TableDisplayMode")
+			If Me.mvarItemTableDisplayMode Is Nothing Then
+				Me.mvarItemTableDisplayMode = Parent.QueryDocument.CreateElement("TableDisplayMode")
 				' The default is copied from the parent's current mode when the element is
 				' created. Later changes on the parent do not reach entries that already have
 				' the element.
-				MyBase.mvarItemTableDisplayMode.SetAttribute("value", Parent.QueryDisplayMode.ToString())
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemTableDisplayMode)
+				Me.mvarItemTableDisplayMode.SetAttribute("value", Parent.QueryDisplayMode.ToString())
+				Me.mvarItemRoot.AppendChild(Me.mvarItemTableDisplayMode)
 			End If
 
-			If MyBase.mvarItemTableResultsDisplay Is Nothing Then
-				MyBase.mvarItemTableResultsDisplay = Parent.QueryDocument.CreateElement("TableResultsDisplay")
-				MyBase.mvarItemTableResultsDisplay.SetAttribute("value", Parent.QueryTableResultsMode.ToString())
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemTableResultsDisplay)
+			If Me.mvarItemTableResultsDisplay Is Nothing Then
+				Me.mvarItemTableResultsDisplay = Parent.QueryDocument.CreateElement("TableResultsDisplay")
+				Me.mvarItemTableResultsDisplay.SetAttribute("value", Parent.QueryTableResultsMode.ToString())
+				Me.mvarItemRoot.AppendChild(Me.mvarItemTableResultsDisplay)
 			End If
 
-			If MyBase.mvarItemGraphType Is Nothing Then
-				MyBase.mvarItemGraphType = Parent.QueryDocument.CreateElement("GraphType")
+			If Me.mvarItemGraphType Is Nothing Then
+				Me.mvarItemGraphType = Parent.QueryDocument.CreateElement("GraphType")
 				' Unlike the other defaults, this value is fixed here rather than taken from
 				' Parent.
-				MyBase.mvarItemGraphType.SetAttribute("value", "2")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemGraphType)
+				Me.mvarItemGraphType.SetAttribute("value", "2")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemGraphType)
 			End If
 
-			If MyBase.mvarItemQueryTableRowHeaderStyle Is Nothing Then
-				MyBase.mvarItemQueryTableRowHeaderStyle = Parent.QueryDocument.CreateElement("TableRowHeaderStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableRowHeaderStyle)
+			If Me.mvarItemQueryTableRowHeaderStyle Is Nothing Then
+				Me.mvarItemQueryTableRowHeaderStyle = Parent.QueryDocument.CreateElement("TableRowHeaderStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableRowHeaderStyle)
 				' The style text is stored as CDATA, so markup characters in it are kept
 				' verbatim instead of being escaped.
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableRowHeaderStyle)
-				MyBase.mvarItemQueryTableRowHeaderStyle.AppendChild(cd)
+				Me.mvarItemQueryTableRowHeaderStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryTableColumnHeaderStyle Is Nothing Then
-				MyBase.mvarItemQueryTableColumnHeaderStyle = Parent.QueryDocument.CreateElement("TableColumnHeaderStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableColumnHeaderStyle)
+			If Me.mvarItemQueryTableColumnHeaderStyle Is Nothing Then
+				Me.mvarItemQueryTableColumnHeaderStyle = Parent.QueryDocument.CreateElement("TableColumnHeaderStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableColumnHeaderStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableColumnHeaderStyle)
-				MyBase.mvarItemQueryTableColumnHeaderStyle.AppendChild(cd)
+				Me.mvarItemQueryTableColumnHeaderStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryTableExtraRowHeaderStyle Is Nothing Then
-				MyBase.mvarItemQueryTableExtraRowHeaderStyle = Parent.QueryDocument.CreateElement("TableExtraRowHeaderStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableExtraRowHeaderStyle)
+			If Me.mvarItemQueryTableExtraRowHeaderStyle Is Nothing Then
+				Me.mvarItemQueryTableExtraRowHeaderStyle = Parent.QueryDocument.CreateElement("TableExtraRowHeaderStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableExtraRowHeaderStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableExtraRowHeaderStyle)
-				MyBase.mvarItemQueryTableExtraRowHeaderStyle.AppendChild(cd)
+				Me.mvarItemQueryTableExtraRowHeaderStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryTableExtraColumnHeaderStyle Is Nothing Then
-				MyBase.mvarItemQueryTableExtraColumnHeaderStyle = Parent.QueryDocument.CreateElement("TableExtraColumnHeaderStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableExtraColumnHeaderStyle)
+			If Me.mvarItemQueryTableExtraColumnHeaderStyle Is Nothing Then
+				Me.mvarItemQueryTableExtraColumnHeaderStyle = Parent.QueryDocument.CreateElement("TableExtraColumnHeaderStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableExtraColumnHeaderStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableExtraColumnHeaderStyle)
-				MyBase.mvarItemQueryTableExtraColumnHeaderStyle.AppendChild(cd)
+				Me.mvarItemQueryTableExtraColumnHeaderStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryTableDataStyle Is Nothing Then
-				MyBase.mvarItemQueryTableDataStyle = Parent.QueryDocument.CreateElement("DataStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableDataStyle)
+			If Me.mvarItemQueryTableDataStyle Is Nothing Then
+				Me.mvarItemQueryTableDataStyle = Parent.QueryDocument.CreateElement("DataStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableDataStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableDataStyle)
-				MyBase.mvarItemQueryTableDataStyle.AppendChild(cd)
+				Me.mvarItemQueryTableDataStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryTableEmptyAreaStyle Is Nothing Then
-				MyBase.mvarItemQueryTableEmptyAreaStyle = Parent.QueryDocument.CreateElement("EmptyArea")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableEmptyAreaStyle)
+			If Me.mvarItemQueryTableEmptyAreaStyle Is Nothing Then
+				Me.mvarItemQueryTableEmptyAreaStyle = Parent.QueryDocument.CreateElement("EmptyArea")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableEmptyAreaStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryTableEmptyAreaStyle)
-				MyBase.mvarItemQueryTableEmptyAreaStyle.AppendChild(cd)
+				Me.mvarItemQueryTableEmptyAreaStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQuerySumsRightStyle Is Nothing Then
-				MyBase.mvarItemQuerySumsRightStyle = Parent.QueryDocument.CreateElement("QuerySumsRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQuerySumsRightStyle)
+			If Me.mvarItemQuerySumsRightStyle Is Nothing Then
+				Me.mvarItemQuerySumsRightStyle = Parent.QueryDocument.CreateElement("QuerySumsRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQuerySumsRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QuerySumsRightStyle)
-				MyBase.mvarItemQuerySumsRightStyle.AppendChild(cd)
+				Me.mvarItemQuerySumsRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQuerySumsBottomStyle Is Nothing Then
-				MyBase.mvarItemQuerySumsBottomStyle = Parent.QueryDocument.CreateElement("QuerySumsBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQuerySumsBottomStyle)
+			If Me.mvarItemQuerySumsBottomStyle Is Nothing Then
+				Me.mvarItemQuerySumsBottomStyle = Parent.QueryDocument.CreateElement("QuerySumsBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQuerySumsBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QuerySumsBottomStyle)
-				MyBase.mvarItemQuerySumsBottomStyle.AppendChild(cd)
+				Me.mvarItemQuerySumsBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQuerySumsRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQuerySumsRightBottomStyle = Parent.QueryDocument.CreateElement("QuerySumsRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQuerySumsRightBottomStyle)
+			If Me.mvarItemQuerySumsRightBottomStyle Is Nothing Then
+				Me.mvarItemQuerySumsRightBottomStyle = Parent.QueryDocument.CreateElement("QuerySumsRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQuerySumsRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QuerySumsRightBottomStyle)
-				MyBase.mvarItemQuerySumsRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQuerySumsRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryPercentInSetRightStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSetRightStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSetRightStyle)
+			If Me.mvarItemQueryPercentInSetRightStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSetRightStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSetRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSetRightStyle)
-				MyBase.mvarItemQueryPercentInSetRightStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSetRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryPercentInSetBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSetBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSetBottomStyle)
+			If Me.mvarItemQueryPercentInSetBottomStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSetBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSetBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSetBottomStyle)
-				MyBase.mvarItemQueryPercentInSetBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSetBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryPercentInSetRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSetRightBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSetRightBottomStyle)
+			If Me.mvarItemQueryPercentInSetRightBottomStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSetRightBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSetRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSetRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSetRightBottomStyle)
-				MyBase.mvarItemQueryPercentInSetRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSetRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryPercentInSeriesRightStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSeriesRightStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSeriesRightStyle)
+			If Me.mvarItemQueryPercentInSeriesRightStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSeriesRightStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSeriesRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSeriesRightStyle)
-				MyBase.mvarItemQueryPercentInSeriesRightStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSeriesRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryPercentInSeriesBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSeriesBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSeriesBottomStyle)
+			If Me.mvarItemQueryPercentInSeriesBottomStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSeriesBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSeriesBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSeriesBottomStyle)
-				MyBase.mvarItemQueryPercentInSeriesBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSeriesBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryPercentInSeriesRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryPercentInSeriesRightBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryPercentInSeriesRightBottomStyle)
+			If Me.mvarItemQueryPercentInSeriesRightBottomStyle Is Nothing Then
+				Me.mvarItemQueryPercentInSeriesRightBottomStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryPercentInSeriesRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryPercentInSeriesRightBottomStyle)
-				MyBase.mvarItemQueryPercentInSeriesRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryPercentInSeriesRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryMaxStyle Is Nothing Then
-				MyBase.mvarItemQueryMaxStyle = Parent.QueryDocument.CreateElement("QueryMaxStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryMaxStyle)
+			If Me.mvarItemQueryMaxStyle Is Nothing Then
+				Me.mvarItemQueryMaxStyle = Parent.QueryDocument.CreateElement("QueryMaxStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryMaxStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryMaxStyle)
-				MyBase.mvarItemQueryMaxStyle.AppendChild(cd)
+				Me.mvarItemQueryMaxStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryMinStyle Is Nothing Then
-				MyBase.mvarItemQueryMinStyle = Parent.QueryDocument.CreateElement("QueryMinStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryMinStyle)
+			If Me.mvarItemQueryMinStyle Is Nothing Then
+				Me.mvarItemQueryMinStyle = Parent.QueryDocument.CreateElement("QueryMinStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryMinStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryMinStyle)
-				MyBase.mvarItemQueryMinStyle.AppendChild(cd)
+				Me.mvarItemQueryMinStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryAverageRightStyle Is Nothing Then
-				MyBase.mvarItemQueryAverageRightStyle = Parent.QueryDocument.CreateElement("QueryAverageRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryAverageRightStyle)
+			If Me.mvarItemQueryAverageRightStyle Is Nothing Then
+				Me.mvarItemQueryAverageRightStyle = Parent.QueryDocument.CreateElement("QueryAverageRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryAverageRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryAverageRightStyle)
-				MyBase.mvarItemQueryAverageRightStyle.AppendChild(cd)
+				Me.mvarItemQueryAverageRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryAverageBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryAverageBottomStyle = Parent.QueryDocument.CreateElement("QueryAverageBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryAverageBottomStyle)
+			If Me.mvarItemQueryAverageBottomStyle Is Nothing Then
+				Me.mvarItemQueryAverageBottomStyle = Parent.QueryDocument.CreateElement("QueryAverageBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryAverageBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryAverageBottomStyle)
-				MyBase.mvarItemQueryAverageBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryAverageBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryAverageRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryAverageRightBottomStyle = Parent.QueryDocument.CreateElement("QueryAverageRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryAverageRightBottomStyle)
+			If Me.mvarItemQueryAverageRightBottomStyle Is Nothing Then
+				Me.mvarItemQueryAverageRightBottomStyle = Parent.QueryDocument.CreateElement("QueryAverageRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryAverageRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryAverageRightBottomStyle)
-				MyBase.mvarItemQueryAverageRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryAverageRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryRankRightStyle Is Nothing Then
-				MyBase.mvarItemQueryRankRightStyle = Parent.QueryDocument.CreateElement("QueryRankRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryRankRightStyle)
+			If Me.mvarItemQueryRankRightStyle Is Nothing Then
+				Me.mvarItemQueryRankRightStyle = Parent.QueryDocument.CreateElement("QueryRankRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryRankRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryRankRightStyle)
-				MyBase.mvarItemQueryRankRightStyle.AppendChild(cd)
+				Me.mvarItemQueryRankRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryRankBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryRankBottomStyle = Parent.QueryDocument.CreateElement("QueryRankBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryRankBottomStyle)
+			If Me.mvarItemQueryRankBottomStyle Is Nothing Then
+				Me.mvarItemQueryRankBottomStyle = Parent.QueryDocument.CreateElement("QueryRankBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryRankBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryRankBottomStyle)
-				MyBase.mvarItemQueryRankBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryRankBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryRankRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryRankRightBottomStyle = Parent.QueryDocument.CreateElement("QueryRankRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryRankRightBottomStyle)
+			If Me.mvarItemQueryRankRightBottomStyle Is Nothing Then
+				Me.mvarItemQueryRankRightBottomStyle = Parent.QueryDocument.CreateElement("QueryRankRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryRankRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryRankRightBottomStyle)
-				MyBase.mvarItemQueryRankRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryRankRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryDifferenceRightStyle Is Nothing Then
-				MyBase.mvarItemQueryDifferenceRightStyle = Parent.QueryDocument.CreateElement("QueryDifferenceRightStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryDifferenceRightStyle)
+			If Me.mvarItemQueryDifferenceRightStyle Is Nothing Then
+				Me.mvarItemQueryDifferenceRightStyle = Parent.QueryDocument.CreateElement("QueryDifferenceRightStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryDifferenceRightStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryDifferenceRightStyle)
-				MyBase.mvarItemQueryDifferenceRightStyle.AppendChild(cd)
+				Me.mvarItemQueryDifferenceRightStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryDifferenceBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryDifferenceBottomStyle = Parent.QueryDocument.CreateElement("QueryDifferenceBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryDifferenceBottomStyle)
+			If Me.mvarItemQueryDifferenceBottomStyle Is Nothing Then
+				Me.mvarItemQueryDifferenceBottomStyle = Parent.QueryDocument.CreateElement("QueryDifferenceBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryDifferenceBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryDifferenceBottomStyle)
-				MyBase.mvarItemQueryDifferenceBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryDifferenceBottomStyle.AppendChild(cd)
 			End If
-			If MyBase.mvarItemQueryDifferenceRightBottomStyle Is Nothing Then
-				MyBase.mvarItemQueryDifferenceRightBottomStyle = Parent.QueryDocument.CreateElement("QueryDifferenceRightBottomStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryDifferenceRightBottomStyle)
+			If Me.mvarItemQueryDifferenceRightBottomStyle Is Nothing Then
+				Me.mvarItemQueryDifferenceRightBottomStyle = Parent.QueryDocument.CreateElement("QueryDifferenceRightBottomStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryDifferenceRightBottomStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryDifferenceRightBottomStyle)
-				MyBase.mvarItemQueryDifferenceRightBottomStyle.AppendChild(cd)
+				Me.mvarItemQueryDifferenceRightBottomStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQuerySubtotalStyle Is Nothing Then
-				MyBase.mvarItemQuerySubtotalStyle = Parent.QueryDocument.CreateElement("QuerySubtotalStyle")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQuerySubtotalStyle)
+			If Me.mvarItemQuerySubtotalStyle Is Nothing Then
+				Me.mvarItemQuerySubtotalStyle = Parent.QueryDocument.CreateElement("QuerySubtotalStyle")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQuerySubtotalStyle)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QuerySubtotalStyle)
-				MyBase.mvarItemQuerySubtotalStyle.AppendChild(cd)
+				Me.mvarItemQuerySubtotalStyle.AppendChild(cd)
 			End If
 
-			If MyBase.mvarItemQueryStyleType_Table Is Nothing Then
-				MyBase.mvarItemQueryStyleType_Table = Parent.QueryDocument.CreateElement("TableStyleType")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryStyleType_Table)
+			If Me.mvarItemQueryStyleType_Table Is Nothing Then
+				Me.mvarItemQueryStyleType_Table = Parent.QueryDocument.CreateElement("TableStyleType")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryStyleType_Table)
 				Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Parent.QueryStyleType_Table)
-				MyBase.mvarItemQueryStyleType_Table.AppendChild(cd)
+				Me.mvarItemQueryStyleType_Table.AppendChild(cd)
 			End If
 
 
-			If MyBase.mvarItemQueryTableRowHeaderLength Is Nothing Then
-				MyBase.mvarItemQueryTableRowHeaderLength = Parent.QueryDocument.CreateElement("TableRowHeaderLength")
-				MyBase.mvarItemQueryTableRowHeaderLength.SetAttribute("value", Parent.QueryTableRowHeaderLength.ToString)
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableRowHeaderLength)
+			If Me.mvarItemQueryTableRowHeaderLength Is Nothing Then
+				Me.mvarItemQueryTableRowHeaderLength = Parent.QueryDocument.CreateElement("TableRowHeaderLength")
+				Me.mvarItemQueryTableRowHeaderLength.SetAttribute("value", Parent.QueryTableRowHeaderLength.ToString)
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableRowHeaderLength)
 			End If
-			If MyBase.mvarItemQueryTableColumnHeaderLength Is Nothing Then
-				MyBase.mvarItemQueryTableColumnHeaderLength = Parent.QueryDocument.CreateElement("TableColumnHeaderLength")
-				MyBase.mvarItemQueryTableColumnHeaderLength.SetAttribute("value", Parent.QueryTableColumnHeaderLength.ToString)
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryTableColumnHeaderLength)
+			If Me.mvarItemQueryTableColumnHeaderLength Is Nothing Then
+				Me.mvarItemQueryTableColumnHeaderLength = Parent.QueryDocument.CreateElement("TableColumnHeaderLength")
+				Me.mvarItemQueryTableColumnHeaderLength.SetAttribute("value", Parent.QueryTableColumnHeaderLength.ToString)
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryTableColumnHeaderLength)
 			End If
 
 			' These container elements start empty and hold no default content.
-			If MyBase.mvarItemQueryMeasuresStyle Is Nothing Then
-				MyBase.mvarItemQueryMeasuresStyle = Parent.QueryDocument.CreateElement("QueryMeasuresStyles")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryMeasuresStyle)
+			If Me.mvarItemQueryMeasuresStyle Is Nothing Then
+				Me.mvarItemQueryMeasuresStyle = Parent.QueryDocument.CreateElement("QueryMeasuresStyles")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryMeasuresStyle)
 			End If
 
-			If MyBase.mvarItemQueryExceptionsStyle Is Nothing Then
-				MyBase.mvarItemQueryExceptionsStyle = Parent.QueryDocument.CreateElement("QueryExceptionsStyles")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryExceptionsStyle)
+			If Me.mvarItemQueryExceptionsStyle Is Nothing Then
+				Me.mvarItemQueryExceptionsStyle = Parent.QueryDocument.CreateElement("QueryExceptionsStyles")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryExceptionsStyle)
 			End If
 
-			If MyBase.mvarItemQueryMembersStyle Is Nothing Then
-				MyBase.mvarItemQueryMembersStyle = Parent.QueryDocument.CreateElement("QueryMembersStyles")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemQueryMembersStyle)
+			If Me.mvarItemQueryMembersStyle Is Nothing Then
+				Me.mvarItemQueryMembersStyle = Parent.QueryDocument.CreateElement("QueryMembersStyles")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemQueryMembersStyle)
 			End If
 
-			If MyBase.mvarItemAkString Is Nothing Then
-				MyBase.mvarItemAkString = Parent.QueryDocument.CreateElement("AkString")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemAkString)
+			If Me.mvarItemAkString Is Nothing Then
+				Me.mvarItemAkString = Parent.QueryDocument.CreateElement("AkString")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemAkString)
 			End If
 
-			If MyBase.mvarItemTableOperationsListPacked Is Nothing Then
-				MyBase.mvarItemTableOperationsListPacked = Parent.QueryDocument.CreateElement("TableOperationsListPacked")
-				MyBase.mvarItemRoot.AppendChild(MyBase.mvarItemTableOperationsListPacked)
+			If Me.mvarItemTableOperationsListPacked Is Nothing Then
+				Me.mvarItemTableOperationsListPacked = Parent.QueryDocument.CreateElement("TableOperationsListPacked")
+				Me.mvarItemRoot.AppendChild(Me.mvarItemTableOperationsListPacked)
 			End If
 
 			' This field belongs to this class (Me), unlike the MyBase fields above, but its
 			' element is still appended under the shared item root.
 			If Me.mvarTableOperationsBaseMDX Is Nothing Then
 				Me.mvarTableOperationsBaseMDX = Parent.QueryDocument.CreateElement("TableOperationsBaseMDX")
-				MyBase.mvarItemRoot.AppendChild(Me.mvarTableOperationsBaseMDX)
+				Me.mvarItemRoot.AppendChild(Me.mvarTableOperationsBaseMDX)
 			End If
 
 		Catch ex As Exception
@@ -311,7 +311,7 @@ Partial Public Class QueryHistory
 			End If
 			' A name is generated only when none is set. A name supplied by the caller is not
 			' checked for duplicates here.
-			If MyBase.mvarItemName = "" Then
+			If Me.mvarItemName = "" Then
 				' An unnamed entry with no MDX text is rejected before any name is generated.
 				If MyMdxCommand = "" Then
 					Return False
@@ -323,19 +323,19 @@ Partial Public Class QueryHistory
 					Return False
 				End If
 			End If
-			MyBase.mvarItemRoot = Parent.QueryDocument.CreateElement("QueryInternalQuery")
-			MyBase.mvarItemRoot.SetAttribute("name", MyBase.mvarItemName)
-			MyBase.mvarItemRoot.SetAttribute("description", MyBase.mvarItemDescription)
+			Me.mvarItemRoot = Parent.QueryDocument.CreateElement("QueryInternalQuery")
+			Me.mvarItemRoot.SetAttribute("name", Me.mvarItemName)
+			Me.mvarItemRoot.SetAttribute("description", Me.mvarItemDescription)
 			' The root goes into the shared history node before its children are built. Every
 			' later AppendChild therefore changes the live document that is saved below.
-			Parent.QueryHistoriesNode.AppendChild(MyBase.mvarItemRoot)
+			Parent.QueryHistoriesNode.AppendChild(Me.mvarItemRoot)
 
 			Dim xnodeDrill As XmlElement = Parent.QueryDocument.CreateElement("DrillType")
-			xnodeDrill.SetAttribute("value", MyBase.mvarInternalDrillType.ToString())
-			MyBase.mvarItemRoot.AppendChild(xnodeDrill)
+			xnodeDrill.SetAttribute("value", Me.mvarInternalDrillType.ToString())
+			Me.mvarItemRoot.AppendChild(xnodeDrill)
 
 			Dim xnodeMDX As XmlElement = Parent.QueryDocument.CreateElement("MdxCommand")
-			MyBase.mvarItemRoot.AppendChild(xnodeMDX)
+			Me.mvarItemRoot.AppendChild(xnodeMDX)
 			Dim cd As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(MyMdxCommand)
 			xnodeMDX.AppendChild(cd)
 
@@ -344,7 +344,7 @@ Partial Public Class QueryHistory
 			' '>', so the CDATA section below can never contain its own closing marker "]]>".
 			Dim xxReturnString As String = GarroTix.Utility.Poly.ObjectToBase64(Me.QueryExceptions)
 			Dim xnodeException As XmlElement = Parent.QueryDocument.CreateElement("QueryExceptionsEx")
-			MyBase.mvarItemRoot.AppendChild(xnodeException)
+			Me.mvarItemRoot.AppendChild(xnodeException)
 
 			Dim cd2 As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(xxReturnString)
 			xnodeException.AppendChild(cd2)
@@ -361,7 +361,7 @@ Partial Public Class QueryHistory
 				Parent.QueryHistories.Add(Me)
 			End If
 
-			Return MyBase.mvarIsValidDocument
+			Return Me.mvarIsValidDocument
 
 		Catch ex As Exception
 
@@ -435,16 +435,16 @@ Partial Public Class QueryHistory
 		Get
 			' Only the first attribute is read, and it must be named "value". A missing
 			' element, no attributes, another first attribute, or blank text all give 0.
-			If MyBase.mvarItemQueryTableRowHeaderLength Is Nothing Then Return 0
-			If MyBase.mvarItemQueryTableRowHeaderLength.Attributes.Count <= 0 Then Return 0
-			If MyBase.mvarItemQueryTableRowHeaderLength.Attributes(0).Name <> "value" Then Return 0
-			If MyBase.mvarItemQueryTableRowHeaderLength.Attributes(0).Value Is Nothing Then Return 0
-			If MyBase.mvarItemQueryTableRowHeaderLength.Attributes(0).Value.Trim = "" Then Return 0
+			If Me.mvarItemQueryTableRowHeaderLength Is Nothing Then Return 0
+			If Me.mvarItemQueryTableRowHeaderLength.Attributes.Count <= 0 Then Return 0
+			If Me.mvarItemQueryTableRowHeaderLength.Attributes(0).Name <> "value" Then Return 0
+			If Me.mvarItemQueryTableRowHeaderLength.Attributes(0).Value Is Nothing Then Return 0
+			If Me.mvarItemQueryTableRowHeaderLength.Attributes(0).Value.Trim = "" Then Return 0
 			Try
 				' CInt parses and rounds, so "12.6" gives 13 and "12.5" gives 12 (banker's
 				' rounding). Text that is not numeric, or that lies outside the Integer range
 				' such as "3000000000", throws and is mapped to 0.
-				Return CInt(MyBase.mvarItemQueryTableRowHeaderLength.Attributes(0).Value)
+				Return CInt(Me.mvarItemQueryTableRowHeaderLength.Attributes(0).Value)
 			Catch ex As Exception
 				Return 0
 			End Try
@@ -453,7 +453,7 @@ Partial Public Class QueryHistory
 			' Needs the element from ReadQueryConfiguration; when it is Nothing this line
 			' throws NullReferenceException. SetAttribute replaces an existing "value"
 			' attribute in place, so it is still the first one the getter reads.
-			MyBase.mvarItemQueryTableRowHeaderLength.SetAttribute("value", value.ToString)
+			Me.mvarItemQueryTableRowHeaderLength.SetAttribute("value", value.ToString)
 			' Every assignment saves the whole document to disk. Unlike SaveDocument, save
 			' errors are not caught and reach the caller.
 			Me.Parent.QueryDocument.Save(Me.Parent.ItemFile)
@@ -463,13 +463,13 @@ Partial Public Class QueryHistory
 		Get
 			' Same rules as the row header length: only a first attribute named "value" with
 			' numeric text counts, and anything else gives 0.
-			If MyBase.mvarItemQueryTableColumnHeaderLength Is Nothing Then Return 0
-			If MyBase.mvarItemQueryTableColumnHeaderLength.Attributes.Count <= 0 Then Return 0
-			If MyBase.mvarItemQueryTableColumnHeaderLength.Attributes(0).Name <> "value" Then Return 0
-			If MyBase.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value Is Nothing Then Return 0
-			If MyBase.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value.Trim = "" Then Return 0
+			If Me.mvarItemQueryTableColumnHeaderLength Is Nothing Then Return 0
+			If Me.mvarItemQueryTableColumnHeaderLength.Attributes.Count <= 0 Then Return 0
+			If Me.mvarItemQueryTableColumnHeaderLength.Attributes(0).Name <> "value" Then Return 0
+			If Me.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value Is Nothing Then Return 0
+			If Me.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value.Trim = "" Then Return 0
 			Try
-				Return CInt(MyBase.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value)
+				Return CInt(Me.mvarItemQueryTableColumnHeaderLength.Attributes(0).Value)
 			Catch ex As Exception
 				Return 0
 			End Try
@@ -477,7 +477,7 @@ Partial Public Class QueryHistory
 		Set(ByVal value As Integer)
 			' Needs the element from ReadQueryConfiguration, and each assignment saves the
 			' whole document, with save errors passed on to the caller.
-			MyBase.mvarItemQueryTableColumnHeaderLength.SetAttribute("value", value.ToString)
+			Me.mvarItemQueryTableColumnHeaderLength.SetAttribute("value", value.ToString)
 			Me.Parent.QueryDocument.Save(Me.Parent.ItemFile)
 		End Set
 	End Property

@@ -248,67 +248,7 @@ Partial Public Class QueryHistory
         End Set
     End Property
     
-    ''' <summary>
-    ''' This property has no setter, so this class does not create its element. The value comes only
-    ''' from an element already in the document, and a missing element reads as an empty string.
-    ''' </summary>
-    ReadOnly Property QueryTableDataStyle() As String
-        Get
-            Dim rtnVal As String = ""
-            If (mvarItemQueryTableDataStyle Is Nothing) Then Return rtnVal
-            If (mvarItemQueryTableDataStyle.ChildNodes Is Nothing) Then Return rtnVal
-            If (mvarItemQueryTableDataStyle.ChildNodes.Count <= 0) Then Return rtnVal
-            If (mvarItemQueryTableDataStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection") Then
-                Dim oCData As XmlCDataSection = _
-                    CType(mvarItemQueryTableDataStyle.ChildNodes(0), XmlCDataSection)
-                ' The same exact-type check applies here. A data style stored as plain text rather
-                ' than CDATA reads as an empty string.
-                rtnVal = oCData.Value
-            End If
-            Return rtnVal.Trim
-        End Get
-    End Property 
     
-    ''' <summary>
-    ''' Same pattern, stored in the element QueryPercentInSeriesRightStyle.
-    ''' </summary>
-    Property QueryPercentInSeriesRightStyle() As String
-        Get
-            Dim rtnVal As String = ""
-            If (mvarItemQueryPercentInSeriesRightStyle Is Nothing) Then Return rtnVal
-            If (mvarItemQueryPercentInSeriesRightStyle.ChildNodes Is Nothing) Then Return rtnVal
-            If (mvarItemQueryPercentInSeriesRightStyle.ChildNodes.Count <= 0) Then Return rtnVal
-            If (mvarItemQueryPercentInSeriesRightStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection") Then
-                Dim oCData As XmlCDataSection = _
-                    CType(mvarItemQueryPercentInSeriesRightStyle.ChildNodes(0), XmlCDataSection)
-                rtnVal = oCData.Value
-            End If
-            Return rtnVal.Trim
-        End Get
-        Set(ByVal Value As String)
-            If (mvarItemQueryPercentInSeriesRightStyle Is Nothing) Then
-                mvarItemQueryPercentInSeriesRightStyle = Parent.QueryDocument.CreateElement("QueryPercentInSeriesRightStyle")
-                mvarItemRoot.AppendChild(mvarItemQueryPercentInSeriesRightStyle)
-                Dim xmlCDataSection1 As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Value)
-                mvarItemQueryPercentInSeriesRightStyle.AppendChild(xmlCDataSection1)
-                Parent.QueryDocument.Save(Parent.ItemFile)
-            Else
-                If (mvarItemQueryPercentInSeriesRightStyle.ChildNodes Is Nothing) _
-                    Or (mvarItemQueryPercentInSeriesRightStyle.ChildNodes.Count <= 0) Then
-                    Dim xmlCDataSection1 As XmlCDataSection = Parent.QueryDocument.CreateCDataSection(Value)
-                    mvarItemQueryPercentInSeriesRightStyle.AppendChild(xmlCDataSection1)
-                    Parent.QueryDocument.Save(Parent.ItemFile)
-                Else
-                    If (mvarItemQueryPercentInSeriesRightStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection") Then
-                        Dim oCData As XmlCDataSection = _
-                            CType(mvarItemQueryPercentInSeriesRightStyle.ChildNodes(0), XmlCDataSection)
-                        oCData.Value = Value
-                        Parent.QueryDocument.Save(Parent.ItemFile)
-                    End If
-                End If
-            End If
-        End Set
-    End Property
     
     ''' <summary>
     ''' Same pattern, stored in the element QueryPercentInSetRightBottomStyle.

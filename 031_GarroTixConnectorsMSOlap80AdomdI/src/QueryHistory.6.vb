@@ -27,7 +27,7 @@ Partial Public Class QueryHistory
 #Region "Exceptions"
 
 
-    Public ReadOnly Property IsExceptionDefined() As Boolean Implements Server.ILocalization.IsExceptionDefined
+    Public ReadOnly Property IsExceptionDefined() As Boolean
         Get
             If mvarItemQueryExceptionsStyle Is Nothing Then Return False
             If mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") = False Then Return False
@@ -177,7 +177,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Get the display mode of the cube (grid)
     ''' </summary>
-    Public Property QueryDisplayMode() As QueryContext.DisplayModeEnum Implements Server.ILocalization.QueryDisplayMode
+    Public Property QueryDisplayMode() As QueryContext.DisplayModeEnum Implements IQueryDisplayMode.QueryDisplayMode
         Get
             If mvarItemTableDisplayMode Is Nothing Then Return QueryContext.DisplayModeEnum.Mixed
             If mvarItemTableDisplayMode.Attributes.Count <= 0 Then Return QueryContext.DisplayModeEnum.Mixed
@@ -260,7 +260,7 @@ Partial Public Class QueryHistory
 #End Region
 
 
-    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles Implements IQueryStatistics.QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles
         Get
             ' Created on first access, so this property never returns Nothing.
             If mvarQueryMeasureStyles Is Nothing Then
@@ -270,7 +270,7 @@ Partial Public Class QueryHistory
         End Get
     End Property
 
-    Public ReadOnly Property IsMeasureStyleDefined() As Boolean Implements IQueryStatistics.IsMeasureStyleDefined
+    Public ReadOnly Property IsMeasureStyleDefined() As Boolean
         Get
             If mvarItemQueryMeasuresStyle Is Nothing Then Return False
             If mvarItemQueryMeasuresStyle.Name.Equals("QueryMeasuresStyles") = False Then Return False
@@ -474,7 +474,7 @@ Partial Public Class QueryHistory
 
 #End Region
 
-    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument Implements IQueryStatistics.QueryDocument, IQueryDisplayMode.QueryDocument
+    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument
         Get
             ' This base implementation always returns Nothing and ignores assignments. The class
             ' itself reads and saves through Parent.QueryDocument instead.

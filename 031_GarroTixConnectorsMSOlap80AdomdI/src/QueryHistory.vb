@@ -16,7 +16,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Parser
 ''' </summary>
 Partial Public Class QueryHistory
     Inherits BaseObject
-    Implements IQueryStatistics, IQueryTableStyle, IQueryDisplayMode, ILocalization
+    Implements IQueryStatistics, IQueryTableStyle, IQueryDisplayMode, Server.ILocalization
 
 #Region "Parent subs"
 
@@ -62,7 +62,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Used for a step that already exists in the loaded query file.
     ''' </summary>
-    Public Sub New(ByVal MyParent As QueryBase, ByVal MyItemRoot As Xml.XmlElement)
+    Public Sub New(ByVal MyParent As QueryBase, ByVal MyItemRoot As System.Xml.XmlElement)
         Me.New(MyParent)
 
         ' The root is stored first so it is already in place when InitialiseDocument runs.
@@ -107,44 +107,44 @@ Partial Public Class QueryHistory
 #Region "Query History fields"
 
     Protected mvarParent As QueryBase
-    Protected mvarItemRoot As Xml.XmlElement
-    Protected mvarItemMdxCommand As Xml.XmlElement
-    Protected mvarItemMdxCommandCData As Xml.XmlCDataSection
-    Protected mvarItemComments As Xml.XmlElement
-    Protected mvarItemDrillType As Xml.XmlElement
-    Protected mvarItemGraphType As Xml.XmlElement
-    Protected mvarItemTableDisplayMode As Xml.XmlElement
-    Protected mvarItemTableResultsDisplay As Xml.XmlElement
-    Protected mvarItemQueryTableRowHeaderStyle As Xml.XmlElement
-    Protected mvarItemQueryTableColumnHeaderStyle As Xml.XmlElement
-    Protected mvarItemQueryTableExtraRowHeaderStyle As Xml.XmlElement
-    Protected mvarItemQueryTableExtraColumnHeaderStyle As Xml.XmlElement
-    Protected mvarItemQueryTableDataStyle As Xml.XmlElement
-    Protected mvarItemQueryTableEmptyAreaStyle As Xml.XmlElement
-    Protected mvarItemQuerySumsRightStyle As Xml.XmlElement
-    Protected mvarItemQuerySumsBottomStyle As Xml.XmlElement
-    Protected mvarItemQuerySumsRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSetRightStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSetBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSetRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSeriesRightStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSeriesBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryPercentInSeriesRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryMaxStyle As Xml.XmlElement
-    Protected mvarItemQueryMinStyle As Xml.XmlElement
-    Protected mvarItemQueryAverageRightStyle As Xml.XmlElement
-    Protected mvarItemQueryAverageBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryAverageRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryRankRightStyle As Xml.XmlElement
-    Protected mvarItemQueryRankBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryRankRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryDifferenceRightStyle As Xml.XmlElement
-    Protected mvarItemQueryDifferenceBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryDifferenceRightBottomStyle As Xml.XmlElement
-    Protected mvarItemQueryExceptionsStyle As Xml.XmlElement
-    Protected mvarItemQuerySubtotalStyle As Xml.XmlElement
-    Protected mvarItemQueryTableRowHeaderLength As Xml.XmlElement
-    Protected mvarItemQueryTableColumnHeaderLength As Xml.XmlElement
+    Protected mvarItemRoot As System.Xml.XmlElement
+    Protected mvarItemMdxCommand As System.Xml.XmlElement
+    Protected mvarItemMdxCommandCData As System.Xml.XmlCDataSection
+    Protected mvarItemComments As System.Xml.XmlElement
+    Protected mvarItemDrillType As System.Xml.XmlElement
+    Protected mvarItemGraphType As System.Xml.XmlElement
+    Protected mvarItemTableDisplayMode As System.Xml.XmlElement
+    Protected mvarItemTableResultsDisplay As System.Xml.XmlElement
+    Protected mvarItemQueryTableRowHeaderStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableColumnHeaderStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableExtraRowHeaderStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableExtraColumnHeaderStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableDataStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableEmptyAreaStyle As System.Xml.XmlElement
+    Protected mvarItemQuerySumsRightStyle As System.Xml.XmlElement
+    Protected mvarItemQuerySumsBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQuerySumsRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSetRightStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSetBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSetRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSeriesRightStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSeriesBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryPercentInSeriesRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryMaxStyle As System.Xml.XmlElement
+    Protected mvarItemQueryMinStyle As System.Xml.XmlElement
+    Protected mvarItemQueryAverageRightStyle As System.Xml.XmlElement
+    Protected mvarItemQueryAverageBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryAverageRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryRankRightStyle As System.Xml.XmlElement
+    Protected mvarItemQueryRankBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryRankRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryDifferenceRightStyle As System.Xml.XmlElement
+    Protected mvarItemQueryDifferenceBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryDifferenceRightBottomStyle As System.Xml.XmlElement
+    Protected mvarItemQueryExceptionsStyle As System.Xml.XmlElement
+    Protected mvarItemQuerySubtotalStyle As System.Xml.XmlElement
+    Protected mvarItemQueryTableRowHeaderLength As System.Xml.XmlElement
+    Protected mvarItemQueryTableColumnHeaderLength As System.Xml.XmlElement
 
     Protected mvarQueryParseTime As Double
     Protected mvarQueryExecutionTime As Double
@@ -154,10 +154,10 @@ Partial Public Class QueryHistory
 
     Protected mvarQueryExceptions As QueryExceptions
 
-    Protected mvarItemMeasurePosition As Xml.XmlElement
-    Protected mvarItemAkBool As Xml.XmlElement
-    Protected mvarIsPivottable As Xml.XmlElement
-    Protected mvarItemAkString As Xml.XmlElement
+    Protected mvarItemMeasurePosition As System.Xml.XmlElement
+    Protected mvarItemAkBool As System.Xml.XmlElement
+    Protected mvarIsPivottable As System.Xml.XmlElement
+    Protected mvarItemAkString As System.Xml.XmlElement
 
 #End Region
 
@@ -168,7 +168,7 @@ Partial Public Class QueryHistory
     ''' The stored text must be the first attribute, named exactly "value". It must also match
     ''' an enum name case-sensitively, otherwise UnKnown is returned.
     ''' </summary>
-    Public Property InternalDrillType() As InternalDrillTypeEnum Implements Server.IQueryHistory.InternalDrillType
+    Public Property InternalDrillType() As InternalDrillTypeEnum
         Get
 
             Dim StringInternalDrillType As String
@@ -265,7 +265,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' The getter returns "" when there is no CDATA node, so it never returns Nothing.
     ''' </summary>
-    Public Property MdxCommand() As String Implements Server.IQueryHistory.MdxCommand
+    Public Property MdxCommand() As String
         Get
 
             Dim ReturnValue As String = ""
@@ -296,7 +296,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' The labels are rebuilt only when the cached text has been cleared.
     ''' </summary>
-    Public Overrides ReadOnly Property LongTooltip() As String Implements Server.IQueryHistory.LongTooltip
+    Public Overrides ReadOnly Property LongTooltip() As String
         Get
 
             'This is a read-only property that returns a string value representing more detailed description or info
@@ -392,7 +392,7 @@ Partial Public Class QueryHistory
     ''' The result is cached in mvarShortTooltip and rebuilt only after the language or display
     ''' time changes.
     ''' </summary>
-    Public Overrides ReadOnly Property ShortTooltip() As String Implements Server.IQueryHistory.ShortTooltip
+    Public Overrides ReadOnly Property ShortTooltip() As String
         Get
 
             'This is a read-only property that returns a string value representing some brief description or info
@@ -582,11 +582,11 @@ Partial Public Class QueryHistory
 
 #Region "Query History private nodes"
 
-    Protected mvarItemTableOperationsListPacked As Xml.XmlElement
+    Protected mvarItemTableOperationsListPacked As System.Xml.XmlElement
 
-    Protected mvarTableOperationsBaseMDX As Xml.XmlElement
+    Protected mvarTableOperationsBaseMDX As System.Xml.XmlElement
 
-    Protected mvarItemUseCellProperties As Xml.XmlElement
+    Protected mvarItemUseCellProperties As System.Xml.XmlElement
 
 #End Region
 
@@ -594,10 +594,10 @@ Partial Public Class QueryHistory
 
     ''' <summary>
     ''' The setter only does work when the language actually changes. Because the default is
-    ''' English_USA, mvarCulture stays Nothing until another language is chosen, and while it is
+    ''' English, mvarCulture stays Nothing until another language is chosen, and while it is
     ''' Nothing the resources follow the thread's UI culture.
     ''' </summary>
-    Public Property SelectedLanguage() As LanguageEnum Implements Server.ILocalization.SelectedLanguage
+    Public Property SelectedLanguage() As LanguageEnum
         Get
             Return mvarSelectedLanguage
         End Get
@@ -612,20 +612,20 @@ Partial Public Class QueryHistory
                 End If
                 Select Case mvarSelectedLanguage
                     'Standard
-                    Case LanguageEnum.English_USA
+                    Case LanguageEnum.English
                         ' CreateSpecificCulture("") returns the invariant culture, so English
                         ' uses the neutral resources.
                         mvarCulture = CultureInfo.CreateSpecificCulture("")
                         'Additional
-                    Case LanguageEnum.Croatian_Croatia
+                    Case LanguageEnum.Croatian
                         ' A language not listed in this Select keeps whatever culture was set
                         ' before.
                         mvarCulture = CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.French_France
+                    Case LanguageEnum.French
                         mvarCulture = CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case LanguageEnum.German_German
+                    Case LanguageEnum.German
                         mvarCulture = CultureInfo.CreateSpecificCulture("de-DE")
-                    Case LanguageEnum.Spanish_Spain_TraditionalSort
+                    Case LanguageEnum.Spanish
                         mvarCulture = CultureInfo.CreateSpecificCulture("es-ES")
 
                 End Select
@@ -637,7 +637,7 @@ Partial Public Class QueryHistory
 
     End Sub
 
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English_USA
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English
     Private mvarCulture As CultureInfo
 
 #End Region
@@ -646,10 +646,10 @@ Partial Public Class QueryHistory
 
     Private FirstRun As Boolean = True
 
-    Protected mvarItemQueryStyleType_Table As Xml.XmlElement
-    Protected mvarItemQueryStyleType_Graph As Xml.XmlElement
-    Protected mvarItemQueryMeasuresStyle As Xml.XmlElement
-    Protected mvarItemQueryMembersStyle As Xml.XmlElement
+    Protected mvarItemQueryStyleType_Table As System.Xml.XmlElement
+    Protected mvarItemQueryStyleType_Graph As System.Xml.XmlElement
+    Protected mvarItemQueryMeasuresStyle As System.Xml.XmlElement
+    Protected mvarItemQueryMembersStyle As System.Xml.XmlElement
     Protected mvarQueryMeasureStyles As QueryMeasureStyles
 
 #End Region

@@ -47,9 +47,9 @@ Public Class QueryProperties
 
 #Region " PROPERTIES "
 
-    Public Overrides ReadOnly Property ObjectType() As BaseObject.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return BaseObject.ObjectTypeEnum.QueryProperties
+            Return ObjectTypeEnum.QueryProperties
         End Get
     End Property
 

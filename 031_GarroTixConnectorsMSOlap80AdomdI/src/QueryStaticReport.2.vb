@@ -295,7 +295,7 @@ TheEnd:
         End Set
     End Property
 
-    Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument Implements IQueryDisplayMode.QueryDocument
+    Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument
         Get
             ' The document is taken from the root element's owner, so the root must be set
             ' before this is read.
@@ -306,7 +306,7 @@ TheEnd:
         End Set
     End Property
 
-    Public Sub SetMeasureDisplayType(ByRef m As QueryMeasure) Implements IQueryTableStyle.SetMeasureDisplayType, IQueryDisplayMode.SetMeasureDisplayType
+    Public Sub SetMeasureDisplayType(ByRef m As QueryMeasure) Implements IQueryTableStyle.SetMeasureDisplayType
     End Sub
 
 #End Region

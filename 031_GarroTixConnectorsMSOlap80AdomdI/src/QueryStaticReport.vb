@@ -20,7 +20,7 @@ Imports System.Reflection
 ''' <remarks></remarks>
 Public Class QueryStaticReport
     Inherits BaseObject
-    Implements ILocalization
+    Implements Server.ILocalization
     '------------------------------------------
     ' QueryDocumentReportDoc Class variables
     '
@@ -44,7 +44,7 @@ Public Class QueryStaticReport
     '------------------------------------------
     ' Localization Properties
     '
-    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.EN
+    Private mvarSelectedLanguage As LanguageEnum = LanguageEnum.English
     Private mvarCulture As System.Globalization.CultureInfo
 
 
@@ -284,7 +284,7 @@ Public Class QueryStaticReport
     '---------------------------------------------------------------------------------------
     ' Localization
     '---------------------------------
-    Sub ResetLocalization() Implements ILocalization.ResetLocalization
+    Sub ResetLocalization() Implements Server.ILocalization.ResetLocalization
     End Sub
 
 #End Region
@@ -403,15 +403,15 @@ Public Class QueryStaticReport
                     mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
                 End If
                 Select Case mvarSelectedLanguage
-                    Case LanguageEnum.EN
+                    Case LanguageEnum.English
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("")
-                    Case LanguageEnum.HR
+                    Case LanguageEnum.Croatian
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("hr-HR")
-                    Case LanguageEnum.FR
+                    Case LanguageEnum.French
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("fr-FR")
-                    Case LanguageEnum.DE
+                    Case LanguageEnum.German
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("de-DE")
-                    Case LanguageEnum.ES
+                    Case LanguageEnum.Spanish
                         mvarCulture = Globalization.CultureInfo.CreateSpecificCulture("es-ES")
                 End Select
             End If
@@ -487,7 +487,7 @@ Public Class QueryStaticReport
 
             If myData = "" Then
                 ' Invalide Document File
-                Msg(Me, Nothing, MsgType.ErrorXmlFile, New Object() {mvarItemFile})
+                Msg(Me, Nothing, MsgType.ErrorReadingFile, New Object() {mvarItemFile})
                 Exit Sub
             End If
 
@@ -758,7 +758,7 @@ Public Class QueryStaticReport
                         mvarItemComments = mvarQueryDocument.CreateElement("Comments")
                         mvarItemRoot.AppendChild(mvarItemComments)
 
-                        Dim myCData As Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection("")
+                        Dim myCData As System.Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection("")
                         mvarItemComments.AppendChild(myCData)
 
                         mvarQueryDocument.AppendChild(mvarItemRoot)

@@ -116,7 +116,7 @@ Public Class QueryStaticReportGroup
                 Return
             End If
 
-            mvarItemName = mvarItemRoot.Attributes.Item("name").Value
+            mvarItemName = mvarItemRoot.Attributes("name").Value
             If mvarItemName.Trim.Equals("") Then
                 Return
             End If

@@ -11,10 +11,10 @@ Imports GarroTix.MiniGraph
 
 Partial Public Class QueryStaticReportPanel
     Inherits BaseObject
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.IQueryTableStyle
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.IQueryDisplayMode
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.IQueryStaticReportPanelStyle
-    Implements GarroTix.Connectors.MSOlap80.AdomdInterop.IQueryGraphStyle
+    Implements IQueryTableStyle
+    Implements IQueryDisplayMode
+    Implements IQueryStaticReportPanelStyle
+    Implements IQueryGraphStyle
 
 
 #Region "Class Level Declarations"

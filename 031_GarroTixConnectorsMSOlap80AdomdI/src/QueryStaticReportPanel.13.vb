@@ -921,36 +921,5 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	''' <summary>
-	''' This property is read-only, so the value comes only from a QueryDifferenceRightStyle
-	''' element already in the document.
-	''' </summary>
-	Public ReadOnly Property QueryDifferenceRightStyle() As String
-		Get
-			Dim strResult As String = ""
-
-			If mvarItemQueryDifferenceRightStyle Is Nothing Then
-				Return strResult
-			End If
-
-			If mvarItemQueryDifferenceRightStyle.ChildNodes Is Nothing Then
-				Return strResult
-			End If
-
-			If mvarItemQueryDifferenceRightStyle.ChildNodes.Count <= 0 Then
-				Return strResult
-			End If
-
-			Dim objItemCData As XmlCDataSection
-
-			If mvarItemQueryDifferenceRightStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
-				objItemCData = mvarItemQueryDifferenceRightStyle.ChildNodes(0)
-				strResult = objItemCData.Value
-			End If
-
-			Return strResult.Trim
-
-		End Get
-	End Property
 
 End Class

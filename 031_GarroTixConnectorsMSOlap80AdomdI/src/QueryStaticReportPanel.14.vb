@@ -11,10 +11,35 @@ Partial Public Class QueryStaticReportPanel
 #Region " Common Properties "
 
     ''' <summary>
-    ''' This property is WriteOnly, so nothing here reads the element back. The setter follows
-    ''' the same three cases as QueryMaxStyle and saves after each change.
+    ''' Reads the CDATA child of its element. The setter follows the same three cases as
+    ''' QueryMaxStyle and saves after each change.
     ''' </summary>
-    Public WriteOnly Property QueryDifferenceRightStyle() As String
+    Public Property QueryDifferenceRightStyle() As String
+        Get
+            Dim strResult As String = ""
+
+            If mvarItemQueryDifferenceRightStyle Is Nothing Then
+                Return strResult
+            End If
+
+            If mvarItemQueryDifferenceRightStyle.ChildNodes Is Nothing Then
+                Return strResult
+            End If
+
+            If mvarItemQueryDifferenceRightStyle.ChildNodes.Count <= 0 Then
+                Return strResult
+            End If
+
+            Dim objItemCData As XmlCDataSection
+
+            If mvarItemQueryDifferenceRightStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
+                objItemCData = mvarItemQueryDifferenceRightStyle.ChildNodes(0)
+                strResult = objItemCData.Value
+            End If
+
+            Return strResult.Trim
+
+        End Get
         Set(ByVal Value As String)
             Dim newCdata As XmlCDataSection
             If mvarItemQueryDifferenceRightStyle Is Nothing Then
@@ -542,31 +567,6 @@ Partial Public Class QueryStaticReportPanel
                 End If
             End If
         End Set
-    End Property
-    ''' <summary>
-    ''' This property is ReadOnly and has no setter, so it never creates its element. It returns
-    ''' "" until mvarItemQueryRankRightBottomStyle is assigned.
-    ''' </summary>
-    Public ReadOnly Property QueryRankRightBottomStyle() As String
-        Get
-            Dim value As String = ""
-            If mvarItemQueryRankRightBottomStyle Is Nothing Then
-                Return value
-            End If
-            If mvarItemQueryRankRightBottomStyle.ChildNodes Is Nothing Then
-                Return value
-            Else
-                If mvarItemQueryRankRightBottomStyle.ChildNodes.Count <= 0 Then
-                    Return value
-                Else
-                    If mvarItemQueryRankRightBottomStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
-                        Dim cdata As XmlCDataSection = mvarItemQueryRankRightBottomStyle.ChildNodes(0)
-                        value = cdata.Value
-                    End If
-                    Return value.Trim
-                End If
-            End If
-        End Get
     End Property
 #End Region
 End Class

@@ -7,7 +7,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports Garrotix.Orion.Core
 #Region "Olap Query Static Reports Panels"
 Partial Public Class QueryStaticReportPanel
-	Inherits Garrotix.Orion.Core.BaseObject
+	Inherits BaseObject
 #Region "Table Report Properties"
 	Implements IQueryTableStyle, IQueryDisplayMode
 #End Region

@@ -214,7 +214,7 @@ Partial Public Class QueryStaticReportPanel : Inherits BaseObject
         'Use the functionality from the base class
 
         'Define the Object Type
-        Me.mvarObjectType = GarroTix.Connectors.MSOlap80.AdomdInterop.ObjectTypeEnum.QueryStaticReportPanel
+        Me.mvarObjectType = ObjectTypeEnum.QueryStaticReportPanel
 
         'Store a reference to the View Engine
         Me.mvarQueryStaticReportGroup = MyQueryStaticReportGroup

@@ -1749,7 +1749,7 @@ Public Class QueryTableSetting
             End If
         End Set
     End Property
-    Public Property QueryTableResultsMode As GridResultsModeEnum
+    Public Property QueryTableResultsMode As GridResultsModeEnum Implements IQueryDisplayMode.QueryTableResultsMode
         Get
             ' Every unreadable case falls back to GridMeasureSelectedOnRightAndBottom, the
             ' same value ReadQueryConfiguration writes for a new file. Only the first
@@ -2027,13 +2027,13 @@ Public Class QueryTableSetting
     ''' </summary>
     Dim measureStyles As QueryMeasureStyles = New QueryMeasureStyles
 
-    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles Implements IQueryDisplayMode.QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles
         Get
             Return Me.measureStyles
         End Get
     End Property
 
-    Public ReadOnly Property IsMeasureStyleDefined As Boolean Implements IQueryDisplayMode.IsMeasureStyleDefined
+    Public ReadOnly Property IsMeasureStyleDefined As Boolean
         Get
 
         End Get

@@ -12,10 +12,24 @@ Partial Public Class QueryHistory
 #Region "Set of procedures which Add, Change or Remove Query parts which are defined in the Document Schema"
 #Region "Query Table Style"
     ''' <summary>
-    ''' The data style can only be written here. The text is stored as a CDATA section so markup in
-    ''' it needs no escaping.
+    ''' The text is stored as a CDATA section so markup in it needs no escaping; a missing element
+    ''' reads as an empty string.
     ''' </summary>
-    Public WriteOnly Property QueryTableDataStyle() As String
+    Public Property QueryTableDataStyle() As String
+        Get
+            Dim rtnVal As String = ""
+            If (mvarItemQueryTableDataStyle Is Nothing) Then Return rtnVal
+            If (mvarItemQueryTableDataStyle.ChildNodes Is Nothing) Then Return rtnVal
+            If (mvarItemQueryTableDataStyle.ChildNodes.Count <= 0) Then Return rtnVal
+            If (mvarItemQueryTableDataStyle.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection") Then
+                Dim oCData As XmlCDataSection = _
+                    CType(mvarItemQueryTableDataStyle.ChildNodes(0), XmlCDataSection)
+                ' The same exact-type check applies here. A data style stored as plain text rather
+                ' than CDATA reads as an empty string.
+                rtnVal = oCData.Value
+            End If
+            Return rtnVal.Trim
+        End Get
         Set(ByVal Value As String)
             If mvarItemQueryTableDataStyle Is Nothing Then
                 ' The element is created on first set and appended after the existing children of

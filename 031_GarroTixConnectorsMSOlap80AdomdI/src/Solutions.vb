@@ -1,6 +1,6 @@
 Option Explicit On
 Public Class Solutions
-    Inherits GarroTix.Orion.Core.BaseCollectionObject
+    Inherits BaseCollectionObject
     Private mvarProject As Project
     Public Sub New(ByRef MyProject As Project)
         mvarProject = MyProject
@@ -44,9 +44,9 @@ Public Class Solutions
         End If
     End Function
 #Region " Properties "
-    Public Overrides ReadOnly Property ObjectType() As GarroTix.Definitions.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            ObjectType = GarroTix.Definitions.ObjectTypeEnum.Solutions
+            ObjectType = ObjectTypeEnum.Solutions
         End Get
     End Property
     Public Overrides ReadOnly Property ModuleName() As String
@@ -72,7 +72,7 @@ Public Class Solutions
             Return Nothing
         End Get
     End Property
-    ReadOnly Property Client() As GarroTix.Connectors.MSOlap80.AdomdInterop.Clients.Client
+    ReadOnly Property Client() As Client
         Get
             ' Returns Nothing when the owning project has no client.
             If Not (mvarProject.Client Is Nothing) Then

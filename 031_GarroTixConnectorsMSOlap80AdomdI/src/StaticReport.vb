@@ -144,7 +144,7 @@ Public Class StaticReport
             Dim MyErrorInfo As ErrorInfo.VirtualErrorInfoBase = Nothing
             Dim MyRez As String = XMLHelper.ReadFile(mvarItemFile, MyErrorInfo)
             If MyRez = "" Then
-                Msg(Me, Nothing, MsgType.ErrorFileDoesNotExist, mvarItemFile)
+                Msg(Me, Nothing, MsgType.ErrorReadingFile, mvarItemFile)
                 Exit Sub
             End If
             ' Removes runs of exactly sixteen spaces before a "<". Indentation of any other

@@ -3,7 +3,7 @@
 ''' changed afterwards.
 ''' </summary>
 Public Class StaticReports
-    Inherits GarroTix.Classes.CPBaseCollection(Of StaticReport)
+    Inherits CPBaseCollection(Of StaticReport)
 
     Private mvarClient As Client
 
@@ -11,9 +11,9 @@ Public Class StaticReports
         Me.mvarClient = MyClient
     End Sub
 
-    Public Overrides ReadOnly Property ObjectType() As GarroTix.Classes.ObjectTypeEnum
+    Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return GarroTix.Classes.ObjectTypeEnum.StaticReports
+            Return ObjectTypeEnum.StaticReports
         End Get
     End Property
 

@@ -539,7 +539,7 @@ Partial Public Class QueryStaticReportPanel
 #End Region
 
 #Region "IQueryDisplayMode Implementation"
-    Public ReadOnly Property IsFullViewAvailable() As Boolean Implements IQueryDisplayMode.IsFullViewAvailable
+    Public ReadOnly Property IsFullViewAvailable() As Boolean
         Get
             Return mvarIsFullViewAvailable
         End Get
@@ -558,7 +558,7 @@ Partial Public Class QueryStaticReportPanel
     ''' first attribute, a blank value or an unparsable value gives False. XmlConvert accepts
     ''' "true", "false", "1" and "0".
     ''' </summary>
-    Public Property MeasureNotSpecified() As Boolean Implements IQueryDisplayMode.MeasureNotSpecified
+    Public Property MeasureNotSpecified() As Boolean
         Get
             If mvarItemMeasureNotSpecified Is Nothing Then
                 Return False
@@ -591,7 +591,7 @@ Partial Public Class QueryStaticReportPanel
     ''' non-integer value such as "abc" reads as 0, so 0 cannot be told apart from an unreadable
     ''' value.
     ''' </summary>
-    Public Property MeasureAxisPosition() As Integer Implements IQueryDisplayMode.MeasureAxisPosition
+    Public Property MeasureAxisPosition() As Integer
         Get
             If mvarItemMeasureAxisPosition Is Nothing Then
                 Return 0
@@ -623,7 +623,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Blank values are rejected with a trimmed test, but a non-blank value is returned
     ''' untrimmed, exactly as stored.
     ''' </summary>
-    Public Property MeasuresInStatic() As String Implements IQueryDisplayMode.MeasuresInStatic
+    Public Property MeasuresInStatic() As String
         Get
             If mvarItemMeasures Is Nothing Then
                 Return ""
@@ -655,7 +655,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Falls back to 0 under the same first-attribute "value" rule. Values like "2.0" or " 3x"
     ''' are not valid XML integers and read as 0.
     ''' </summary>
-    Public Property FixedRowCount() As Integer Implements IQueryDisplayMode.FixedRowCount
+    Public Property FixedRowCount() As Integer
         Get
             If mvarItemFixedRowCount Is Nothing Then
                 Return 0
@@ -684,7 +684,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' Falls back to 0 under the same first-attribute "value" rule used by FixedRowCount.
     ''' </summary>
-    Public Property FixedColumnCount() As Integer Implements IQueryDisplayMode.FixedColumnCount
+    Public Property FixedColumnCount() As Integer
         Get
             If mvarItemFixedColumnCount Is Nothing Then
                 Return 0
@@ -714,7 +714,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Falls back to 0 under the same first-attribute "value" rule. Negative integers are
     ''' returned as stored.
     ''' </summary>
-    Public Property RowCount() As Integer Implements IQueryDisplayMode.RowCount
+    Public Property RowCount() As Integer
         Get
             If mvarItemRowCount Is Nothing Then
                 Return 0
@@ -746,7 +746,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Falls back to 0 under the same first-attribute "value" rule. Negative integers are
     ''' returned as stored.
     ''' </summary>
-    Public Property ColumnCount() As Integer Implements IQueryDisplayMode.ColumnCount
+    Public Property ColumnCount() As Integer
         Get
             If mvarItemColumnCount Is Nothing Then
                 Return 0

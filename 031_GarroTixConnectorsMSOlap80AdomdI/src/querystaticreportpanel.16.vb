@@ -39,7 +39,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The mode is read only from the first attribute, and only if it is named "value". Any
     ''' other attribute placed before it makes the getter return Classic.
     ''' </summary>
-    Public Property QueryTableResultsMode() As QueryContext.GridResultsModeEnum
+    Public Property QueryTableResultsMode() As QueryContext.GridResultsModeEnum Implements IQueryDisplayMode.QueryTableResultsMode
         Get
             If mvarItemTableResultsDisplay Is Nothing Then Return GridResultsModeEnum.[Classic]
             If mvarItemTableResultsDisplay.Attributes.Count <= 0 Then Return GridResultsModeEnum.[Classic]

@@ -1,0 +1,69 @@
+Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
+
+Partial Public Class QueryDesigner
+
+    ''' <summary>
+    ''' Finds the cube object of a stored QueryAxisMember element (written by the Set*Members
+    ''' methods: type, DimensionUniqueName, HeirarchyUniqueName, LevelUniqueName, UniqueName,
+    ''' IsIncluded) and wraps it in a ParserObject. Nothing is returned when the cube holds no
+    ''' such object or the element cannot be read; the callers then rebuild the member from its
+    ''' expression or report it missing.
+    ''' </summary>
+    Private Function GetMember(ByVal MyElement As XmlElement) As ParserObject
+        Try
+            Dim MyType As String = MyElement.GetAttribute("type")
+            Dim MyUniqueName As String = MyElement.GetAttribute("UniqueName").ToUpper
+            Dim MyIncluded As String = MyElement.GetAttribute("IsIncluded")
+            Dim MyObject As ParserObject = Nothing
+
+            Select Case MyType
+                Case ParserObjectEnum.Member.ToString
+                    Dim MyMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute("UniqueName"))
+                    If MyMember Is Nothing Then Return Nothing
+                    If MyIncluded <> "" Then MyMember.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                    MyObject = New ParserObject(MyMember)
+
+                Case ParserObjectEnum.Measure.ToString
+                    For Each MyMeasure As Server.Measure In Cube.Measures
+                        If MyMeasure.UniqueName.ToUpper = MyUniqueName Then
+                            If MyIncluded <> "" Then MyMeasure.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                            MyObject = New ParserObject(MyMeasure)
+                            Exit For
+                        End If
+                    Next
+
+                Case ParserObjectEnum.Dimension.ToString, ParserObjectEnum.Hierarchy.ToString, ParserObjectEnum.Level.ToString
+                    For Each MyDimension As Server.Dimension In Cube.Dimensions
+                        If MyType = ParserObjectEnum.Dimension.ToString AndAlso MyDimension.UniqueName.ToUpper = MyUniqueName Then
+                            MyObject = New ParserObject(MyDimension)
+                            Exit For
+                        End If
+                        For Each MyHierarchy As Server.Heirarchy In MyDimension.Heirarchies
+                            If MyType = ParserObjectEnum.Hierarchy.ToString AndAlso MyHierarchy.UniqueName.ToUpper = MyUniqueName Then
+                                If MyIncluded <> "" Then MyHierarchy.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                                MyObject = New ParserObject(MyHierarchy)
+                                Exit For
+                            End If
+                            If MyType = ParserObjectEnum.Level.ToString Then
+                                For Each MyLevel As Server.Level In MyHierarchy.Levels
+                                    If MyLevel.UniqueName.ToUpper = MyUniqueName Then
+                                        If MyIncluded <> "" Then MyLevel.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                                        MyObject = New ParserObject(MyLevel)
+                                        Exit For
+                                    End If
+                                Next
+                            End If
+                            If MyObject IsNot Nothing Then Exit For
+                        Next
+                        If MyObject IsNot Nothing Then Exit For
+                    Next
+            End Select
+
+            Return MyObject
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
+End Class

@@ -1,0 +1,80 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports Xunit
+
+Public Class SolutionFileTests
+    Implements IDisposable
+
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "Solutions.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mvarRoot)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mvarRoot, True)
+        Catch
+        End Try
+    End Sub
+
+    ' A project with a solution holding one query is saved to the project file and the editor
+    ' file, and a second client reads the query back from them.
+    <Fact>
+    Public Sub ProjectSolutionAndQuerySurviveSaveAndLoad()
+        Const Mdx As String = "SELECT [Measures].[Amount] ON 0 FROM [Sales]"
+        Dim MyError As VirtualErrorInfoBase = Nothing
+
+        ' The project file as the workspace dialog writes it: a Project root with an empty
+        ' Solutions element.
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+
+        Dim MyClient As New Client(mvarRoot)
+        Dim MyProject As New Project(MyClient, MyProjectFile)
+        Assert.True(MyProject.IsValidDocument)
+        Assert.True(MyClient.RegisterProject(MyProject, MyError))
+
+        ' The solution folder with its Editors folder, as the workspace dialog creates it.
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim MySolution As New Solution(MyProject)
+        MySolution.ItemName = "Main"
+        MySolution.ServerName = "localhost"
+        MySolution.DatabaseName = "SalesDb"
+        MySolution.CubeName = "Sales"
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+
+        ' A plain MDX file, in the program's Unicode encoding, is imported as one query named
+        ' after the file.
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "Amounts.mdx")
+        File.WriteAllText(MyMdxFile, Mdx, System.Text.Encoding.Unicode)
+        Dim MyTemps As QueryTempEditors = MySolution.ParseManager4Query(MyMdxFile)
+        Assert.Equal(1, MyTemps.Count)
+        ' As the repository explorer does, the query takes the solution's connection.
+        MyTemps(0).ServerName = MySolution.ServerName
+        MyTemps(0).DatabaseName = MySolution.DatabaseName
+        MyTemps(0).CubeName = MySolution.CubeName
+        Dim MyEditor As QueryEditor = MySolution.AddManager4Query(MyTemps(0))
+        Assert.NotNull(MyEditor)
+        Assert.True(MySolution.RegisterEditorQuery(MyEditor, MyError))
+
+        Dim MyReadProject As New Project(New Client(mvarRoot), MyProjectFile)
+        Dim MyReadSolution As Solution = MyReadProject.Solutions("Main")
+        Assert.NotNull(MyReadSolution)
+        Assert.Equal("SalesDb", MyReadSolution.DatabaseName)
+        Assert.Equal(1, MyReadSolution.QueryEditors.Count)
+        Assert.Equal(Mdx, MyReadSolution.QueryEditors(0).MdxCommand)
+    End Sub
+
+    ' A first start writes the default table and graph settings from the part's resources, and
+    ' each then holds the DEFAULT style.
+    <Fact>
+    Public Sub NewClientGetsDefaultTableAndGraphSettings()
+        Dim MyClient As New Client(mvarRoot)
+
+        Assert.True(File.Exists(Path.Combine(mvarRoot, "RegisteredTableStyles.spm-cfg")))
+        Assert.Equal("DEFAULT", MyClient.TableStyles(0).ItemName)
+        Assert.Equal("DEFAULT", MyClient.CPGraph2DSettings(0).ItemName)
+    End Sub
+End Class
