@@ -1,5 +1,6 @@
 ' The Static dialog's counterpart of what DialogTableSettingsExtended.6.vb gives that dialog and
-' the Static dialog's code calls: the colour grids' edit restrictions and the last tab.
+' the Static dialog's code calls: the colour grids' edit restrictions, the option checkboxes and
+' the last tab.
 Partial Public Class DialogTableSettingsExtendedStatic
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
@@ -66,6 +67,38 @@ Partial Public Class DialogTableSettingsExtendedStatic
         End If
 
 
+    End Sub
+
+    Private Sub Mouse_C1_Grid_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridColors.MouseDown
+        GriColors_Edit_Restrictions()
+    End Sub
+
+    Private Sub gridColors_Drag(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles gridColors.AfterDragRow
+
+    End Sub
+
+    ''' <summary>
+    ''' Unchecking this both disables the non-formatted option and clears all three format
+    ''' checkboxes, so no format choice stays set while the override is off.
+    ''' </summary>
+    Private Sub ChkOverrideCpSettings_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChkOverrideCpSettings.CheckedChanged
+        If Me.ChkOverrideCpSettings.Checked Then
+            Me.ChkUseNonFormatedValues.Enabled = True
+        Else
+            Me.ChkUseNonFormatedValues.Enabled = False
+            Me.ChkUseNonFormatedValues.Checked = False
+            Me.ChkUseShortFormatNoZeros.Checked = False
+            Me.ChkUseShortFormat.Checked = False
+        End If
+    End Sub
+
+    Private Sub ChkFrozenRows_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChkFrozenRows.CheckedChanged
+        Me.LabelFrozenRows.Enabled = Me.ChkFrozenRows.Checked
+        Me.NUDFrozenRowsIndex.Enabled = Me.ChkFrozenRows.Checked
+    End Sub
+
+    Private Sub ChkOverrideCPSubTotals_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChkOverrideCPSubTotals.CheckedChanged
+        Me.ChkSubTotalsAtTheTop.Enabled = Me.ChkOverrideCPSubTotals.Checked
     End Sub
 
     Private Sub Tab(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl.SelectedIndexChanged

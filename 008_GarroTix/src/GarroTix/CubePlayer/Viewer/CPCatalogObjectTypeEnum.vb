@@ -41,5 +41,39 @@ Public Enum CPCatalogObjectTypeEnum
     MMG = 19  'MultiMiniGraph
     IQ = 20   'InfoLens
 
+    ' Other names the explorers and menus use for the kinds above.
+    Calculate = CalculatedObjects
+    LocalRepositoryFolder = CalculatedObjects
+    CubePlayer = CubePlayerObjects
+    Folder = CubePlayerObjects
+    CPStyles = CubePlayerStyles
+    Program = CubePlayerStyles
+    LocalSets = LocalSet
+    Measures = Measure
+    Members = Member
+    NamedSets = NamedSet
+    ABCAnalysis = ABC
+    Designers = Designer
+    DynamicDocuments = DynamicDocument
+    Solution = DynamicDocument
+    StaticDocuments = StaticReport
+    Presentation_TableStyle = TableStyle
+    Presentation_Graph2DDashboard = GraphSetting
+    DropDownMenu = ControlPanel
+
+    ' Catalog file kinds the local repository explorer gives their own icons.
+    Kpi = 21
+    XmlDocument = 22
+    Mdx = 23
+    Calculation = 24
+    StandardReport = 25
+    KpiReport = 26
+    Dreport = 27
+    UserDreport = 28
+    KpiTemplate = 29
+    Workflow = 30
+    WorkflowScoreboard = 31
+    IDashboard = 32
+
 End Enum
 End Namespace

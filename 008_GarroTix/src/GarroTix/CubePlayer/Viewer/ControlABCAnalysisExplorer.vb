@@ -664,7 +664,7 @@ Public Class ControlABCAnalysisExplorer
             ' first 35 characters plus "...", 38 in all. A name of exactly 35 characters is kept
             ' whole.
             If MyItem.Name.Length > 35 Then
-                MyNewPage.Text = MyItem.Name.Substring(0, Math.Min(35, MyItem.Name.Length)) & "..."
+                MyNewPage.Text = MyItem.Name.Substring(0, System.Math.Min(35, MyItem.Name.Length)) & "..."
             Else
                 MyNewPage.Text = MyItem.Name
             End If

@@ -165,7 +165,7 @@ Partial Public Class ControlDrillThrough
         aMyGrid = CType(MySender, C1FlexGrid)
 
         ' Check if column is of number type
-        If Me(CType(aMyGrid.Cols(MyColumn), C1.Win.C1FlexGrid.RowCol).DataType) = False Then
+        If isTypeNumeric(CType(aMyGrid.Cols(MyColumn), C1.Win.C1FlexGrid.RowCol).DataType) = False Then
             Try
                 Cursor = Cursors.WaitCursor
                 With aMyGrid

@@ -22,6 +22,9 @@ Partial Public Class ControlDrillThrough
     Private mvarColumnCount, mvarRowCount As Integer
     Private mvarPreviousView As AdomdInterop.QueryContext.GridResultsModeEnum
     Private QueryMeasures As AdomdInterop.QueryContext.QueryMeasures
+    Private mvarIsExceptionsDefined As Boolean
+    ''' <summary>Set by the window that starts an action from outside the result forms.</summary>
+    Public bIsRunFromOutside As Boolean
 #End Region
 
     Private Const ATTRIBUTE_TABLE_EXTRA_ROW_HEADER_STYLE As String = "TableExtraRowHeaderStyle"
@@ -38,6 +41,61 @@ Partial Public Class ControlDrillThrough
 #Region "#### CLASS PROCEDURES AND FUNCTIONS #####"
 
 #Region "PUBLIC PROCEDURES AND FUNCTIONS"
+    ''' <summary>True when the rows come from a drill-through, False for an action that returns rows.</summary>
+    Public Property bIsDrillThrough() As Boolean
+        Get
+            Return mvarIsDrillThrough
+        End Get
+        Set(ByVal value As Boolean)
+            mvarIsDrillThrough = value
+        End Set
+    End Property
+
+    ''' <summary>The action whose rows are shown.</summary>
+    Public ReadOnly Property DrilAction() As AdomdInterop.Server.Action
+        Get
+            Return varAction
+        End Get
+    End Property
+
+    Public ReadOnly Property ResultsMode() As AdomdInterop.QueryContext.GridResultsModeEnum
+        Get
+            Return mvarResultsMode
+        End Get
+    End Property
+
+    ''' <summary>True once any column measure has an exception defined.</summary>
+    Public Property IsExceptionsDefined() As Boolean
+        Get
+            Return mvarIsExceptionsDefined
+        End Get
+        Set(ByVal value As Boolean)
+            mvarIsExceptionsDefined = value
+        End Set
+    End Property
+
+    ''' <summary>The exceptions saved by SaveFastExceptions.</summary>
+    Public ReadOnly Property QueryExceptionsDT() As AdomdInterop.Solutions.QueryExceptions
+        Get
+            Return mvarQueryExceptions
+        End Get
+    End Property
+
+    ''' <summary>True for the numeric column types, whose cells take number formats and totals.</summary>
+    Private Function isTypeNumeric(ByVal MyType As Type) As Boolean
+        If MyType Is Nothing Then Return False
+        Select Case Type.GetTypeCode(MyType)
+            Case TypeCode.Byte, TypeCode.SByte, TypeCode.Int16, TypeCode.UInt16, TypeCode.Int32, TypeCode.UInt32, _
+                 TypeCode.Int64, TypeCode.UInt64, TypeCode.Single, TypeCode.Double, TypeCode.Decimal
+                Return True
+        End Select
+        Return False
+    End Function
+
+    Private Function MyIsNumeric(ByVal MyType As Type) As Boolean
+        Return isTypeNumeric(MyType)
+    End Function
+
     ''' <summary>
     ''' Runs the action's drill-through query, fills the grid with its rows, rebuilds the column
     ''' measure list and reapplies the display mode and exceptions. MyMaxcount caps the rows through

@@ -1658,7 +1658,7 @@ Public Class DashBoardExplorer
                                         If myDashBoard.ItemName.Length > 15 Then
                                             myForm.Text = _
                                                 myDashBoard.ItemName.Substring( _
-                                                0, Math.Min(15, myDashBoard.ItemName.Length)) & "..."
+                                                0, System.Math.Min(15, myDashBoard.ItemName.Length)) & "..."
                                         Else
                                             myForm.Text = _
                                                 myDashBoard.ItemName

@@ -60,7 +60,7 @@ Public Class DialogExportToMasterCatalog1
         Me.ListViewMasterCatalogs.ListView.Columns.AddRange(New ColumnHeader() {Me.CHName})
         Me.ListViewMasterCatalogs.ListView.Font = New Drawing.Font("Tahoma", 8.25, FontStyle.Regular, GraphicsUnit.Point, CType(238, Byte))
         Me.ListViewMasterCatalogs.ListView.SmallImageList = FormMain.MainForm.ImageList16
-        Me.ListViewMasterCatalogs.ListView.View = View.SmallIcon
+        Me.ListViewMasterCatalogs.ListView.View = System.Windows.Forms.View.SmallIcon
         Me.ListViewMasterCatalogs.ListView.CheckBoxes = True
         ' The list receives the same catalogs, added from first to last. A catalog folder that
         ' does not exist right now produces a warning and no row, so the list can end up empty.

@@ -492,6 +492,92 @@ Partial Public Class FormABCAnalysisDesigner
     End Sub
 
     ''' <summary>
+    ''' The solution that takes the analysis' query editors: the workspace solution of that display
+    ''' name, or, for an empty name, a new solution (with its Designers, Editors and Documents
+    ''' folders) on the analysis' server, database and cube. Nothing when there is no workspace or
+    ''' the new solution cannot be made.
+    ''' </summary>
+    Private Function GetSolution(ByVal MyDisplayName As String) As Solution
+        Dim Explorer As DockContentWorkspaceExplorer = FormMain.MainForm.DCWorkspaceExplorer
+        If Explorer Is Nothing OrElse Explorer.WorkspaceExplorerControl Is Nothing OrElse Explorer.Project Is Nothing Then Return Nothing
+        If MyDisplayName <> "" Then
+            If Explorer.Project.Solutions Is Nothing OrElse Explorer.Project.Solutions.Count <= 0 Then Return Nothing
+            Return Explorer.Project.Solutions.Item(MyDisplayName)
+        End If
+        If Explorer.SolutionDirectory Is Nothing OrElse ABCAnalysisTree.ABCAnalysisParameter Is Nothing Then Return Nothing
+
+        Dim SolutionName As String = Explorer.WorkspaceExplorerControl.GetSolutionName(1, 100000)
+        Dim di As New System.IO.DirectoryInfo(Explorer.SolutionDirectory.FullName & "\" & SolutionName)
+        If di.Exists Then Return Nothing
+        di.Create()
+        di.CreateSubdirectory("Designers")
+        di.CreateSubdirectory("Editors")
+        di.CreateSubdirectory("Documents")
+
+        Dim NewSolution As New Solution(Explorer.Project)
+        NewSolution.ItemName = SolutionName
+        NewSolution.DisplayName = SolutionName
+        NewSolution.ItemDescription = ""
+        NewSolution.ServerName = ABCAnalysisTree.ABCAnalysisParameter.ServerName
+        NewSolution.DatabaseName = ABCAnalysisTree.ABCAnalysisParameter.DatabaseName
+        NewSolution.CubeName = ABCAnalysisTree.ABCAnalysisParameter.CubeName
+        Dim ErrorInfo As VirtualErrorInfoBase = Nothing
+        If Not Explorer.Project.RegisterSolution(NewSolution, ErrorInfo) Then Return Nothing
+        Explorer.WorkspaceExplorerControl.AddSolution(NewSolution, False, False)
+        Return NewSolution
+    End Function
+
+    ''' <summary>
+    ''' Writes a query editor file for MyMdx on the analysis' server, database and cube, and registers
+    ''' it in MySolution. Nothing when the file is not a valid editor or registration fails.
+    ''' </summary>
+    Private Function CreateQueryFile(ByRef MySolution As Solution, ByVal MyFilename As String, ByVal MyItemName As String, ByVal MyMdx As String, ByRef MyErrorInfo As VirtualErrorInfoBase) As QueryEditor
+        Try
+            If MySolution Is Nothing OrElse ABCAnalysisTree.ABCAnalysisParameter Is Nothing Then Return Nothing
+            Dim xmlDoc As New Global.GarroTix.Orion.Core.CubePlayerXmlDocument
+            Dim root As System.Xml.XmlElement = xmlDoc.CreateElement("QueryEditor")
+            root.SetAttribute("name", MyItemName)
+            root.SetAttribute("description", "")
+            xmlDoc.AppendChild(root)
+            xmlDoc.InsertBefore(xmlDoc.CreateXmlDeclaration("1.0", "UTF-16", ""), root)
+
+            Dim element As System.Xml.XmlElement = xmlDoc.CreateElement("Server")
+            element.SetAttribute("name", ABCAnalysisTree.ABCAnalysisParameter.ServerName)
+            root.AppendChild(element)
+            element = xmlDoc.CreateElement("Database")
+            element.SetAttribute("name", ABCAnalysisTree.ABCAnalysisParameter.DatabaseName)
+            root.AppendChild(element)
+            element = xmlDoc.CreateElement("Cube")
+            element.SetAttribute("name", ABCAnalysisTree.ABCAnalysisParameter.CubeName)
+            root.AppendChild(element)
+            element = xmlDoc.CreateElement("QueryCommand")
+            root.AppendChild(element)
+            element.AppendChild(xmlDoc.CreateCDataSection(MyMdx))
+            For Each ElementName As String In New String() {"QueryInternalQueries", "QueryParameters", "QueryLayouts", "QueryProperties"}
+                root.AppendChild(xmlDoc.CreateElement(ElementName))
+            Next
+
+            Using sw As New System.IO.StreamWriter(MyFilename, False, Global.GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
+                xmlDoc.Save(sw)
+            End Using
+
+            Dim NewEditor As New QueryEditor(MySolution, MyFilename)
+            If NewEditor.IsValidDocument AndAlso MySolution.RegisterEditorQuery(NewEditor, MyErrorInfo) Then Return NewEditor
+        Catch ex As Exception
+        End Try
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Shows a new editor under its solution in the workspace explorer and opens its results.
+    ''' </summary>
+    Private Sub CreateNewWindow(ByRef MyEditor As QueryEditor)
+        If MyEditor Is Nothing Then Return
+        AddQueryEditorToWorkspace(MyEditor)
+        FormMain.MainForm.RunItem(MyEditor)
+    End Sub
+
+    ''' <summary>
     ''' Adds the editor under its solution's QueryEditors node in the workspace explorer. If the
     ''' editor, its solution, the node collection, the explorer or the node is missing, the method
     ''' returns without adding anything.

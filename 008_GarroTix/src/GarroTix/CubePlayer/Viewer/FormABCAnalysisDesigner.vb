@@ -331,7 +331,7 @@ Partial Public Class FormABCAnalysisDesigner
         ' Tab titles are capped at 15 characters plus "...". For example, "PP_ProductRevenueQ3"
         ' (19 characters) becomes "PP_ProductReven...".
         If tmpTitle.Length > 15 Then
-            clonedQuery.Text = tmpTitle.Substring(0, Math.Min(15, tmpTitle.Length)) + "..."
+            clonedQuery.Text = tmpTitle.Substring(0, System.Math.Min(15, tmpTitle.Length)) + "..."
         Else
             clonedQuery.Text = tmpTitle
         End If
@@ -468,7 +468,7 @@ Partial Public Class FormABCAnalysisDesigner
         End If
 
         If tmpTitle.Length > 15 Then
-            clonedQuery.Text = tmpTitle.Substring(0, Math.Min(15, tmpTitle.Length)) + "..."
+            clonedQuery.Text = tmpTitle.Substring(0, System.Math.Min(15, tmpTitle.Length)) + "..."
         Else
             clonedQuery.Text = tmpTitle
         End If
@@ -510,7 +510,7 @@ Partial Public Class FormABCAnalysisDesigner
         End If
 
         If tmpTitle.Length > 15 Then
-            clonedQuery.Text = tmpTitle.Substring(0, Math.Min(15, tmpTitle.Length)) + "..."
+            clonedQuery.Text = tmpTitle.Substring(0, System.Math.Min(15, tmpTitle.Length)) + "..."
         Else
             clonedQuery.Text = tmpTitle
         End If

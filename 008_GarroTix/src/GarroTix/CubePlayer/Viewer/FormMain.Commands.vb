@@ -231,5 +231,136 @@ Partial Public Class FormMain
 
 #End Region
 
+#Region "Import, print and table commands"
+
+    Private Sub OnMenuFileImportDynamicDocumentLocal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDynamicDocumentLocal.Click
+        ImportDynDoc(True)
+    End Sub
+
+    Private Sub OnMenuFileImportDynamicDocumentMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDynamicDocumentMaster.Click
+        ImportDynDoc(False)
+    End Sub
+
+    Private Sub OnMenuFileImportStaticReportLocal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportStaticReportLocal.Click
+        ImportStaticReport(True)
+    End Sub
+
+    Private Sub OnMenuFileImportStaticReportMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportStaticReportMaster.Click
+        ImportStaticReport(False)
+    End Sub
+
+    Private Sub OnMenuFileImportDesignerLocal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDesignerLocal.Click
+        ImportDesigner(True)
+    End Sub
+
+    Private Sub OnMenuFileImportDesignerMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDesignerMaster.Click
+        ImportDesigner(False)
+    End Sub
+
+    Private Sub OnMenuFileImportABCLocal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportABCLocal.Click
+        ImportABC(True)
+    End Sub
+
+    Private Sub OnMenuFileImportABCMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportABCMaster.Click
+        ImportABC(False)
+    End Sub
+
+    Private Sub OnMenuFileImportDashBoardLocal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDashBoardLocal.Click
+        ImportDashBoard(False)
+    End Sub
+
+    Private Sub OnMenuFileImportDashBoardMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFileImportDashBoardMaster.Click
+        ImportDashBoard(True)
+    End Sub
+
+    ''' <summary>
+    ''' As ImportDesigner, for a dashboard file of the local or the master catalog: an unset
+    ''' catalog first offers to configure it, and the file picked is added to the dashboards.
+    ''' </summary>
+    Private Sub ImportDashBoard(ByVal MyMaster As Boolean)
+        If Me.CPConfiguration Is Nothing Then Exit Sub
+        If String.IsNullOrEmpty(If(MyMaster, Me.CPConfiguration.MasterCatalogFolder, Me.CPConfiguration.CatalogFolder)) Then
+            If MessageBox.Show(If(MyMaster, My.Resources.CubePlayerLocalization.Z00061_MC_NOT_CONFIGURED, My.Resources.CubePlayerLocalization.Z00061_MY_NOT_CONFIGURED), "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Exit Sub
+            If MyMaster Then OnMenuConfigMasterCatalogFolder(Nothing, EventArgs.Empty) Else OnMenuConfigCatalogFolder(Nothing, EventArgs.Empty)
+        End If
+        Dim MyFolder As String = If(MyMaster, Me.CPConfiguration.MasterCataLogDashboard, Me.CPConfiguration.CataLogDashboard)
+        If String.IsNullOrEmpty(MyFolder) Then Exit Sub
+        If Not IO.Directory.Exists(MyFolder) Then
+            If MyMaster Then ErrorMastercatalogNotAvailable()
+            Exit Sub
+        End If
+
+        Dim dialog As New OpenFileDialog
+        dialog.Filter = "CubePlayer Dashboard (.dashboard-cfg)|*.dashboard-cfg"
+        dialog.Multiselect = False
+        dialog.InitialDirectory = MyFolder
+        If dialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
+
+        DCWorkspaceExplorer.DashBoardGeneratorControl.AddExistingDashBoard(New IO.FileInfo(dialog.FileName))
+    End Sub
+
+    ''' <summary>
+    ''' Runs the active document's own handler of that name, as the other table commands forward
+    ''' theirs; a document without one is left as it is.
+    ''' </summary>
+    Private Function ForwardToActiveDocument(ByVal MyMethod As String, ByVal ParamArray MyArguments() As Object) As Boolean
+        If Me.DockingManager.ActiveDocument Is Nothing Then Return False
+        Dim Doc As Object = Me.DockingManager.ActiveDocument.DockHandler.Form
+        If Doc.Tag Is Nothing Then Return False
+        If Doc.GetType.GetMember(MyMethod).Length = 0 Then Return False
+        CallByName(Doc, MyMethod, CallType.Method, MyArguments)
+        Return True
+    End Function
+
+    Private Sub OnMenuFilePrint(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFilePrint.Click
+        ForwardToActiveDocument("OnPrint", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuFilePrintSetup(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFilePrintSetup.Click
+        ForwardToActiveDocument("OnPrintSetup", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuTableDisplaySimple(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableDisplaySimple.Click
+        ForwardToActiveDocument("OnTableDisplaySimple", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuTableDisplayPartial(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableDisplayPartial.Click
+        ForwardToActiveDocument("OnTableDisplayPartial", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuTableDisplayFull(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableDisplayFull.Click
+        ForwardToActiveDocument("OnTableDisplayFull", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuTableAddCubeDimensions(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableAddCubeDimensions.Click
+        ForwardToActiveDocument("OnAddCubeDimensions", Nothing, EventArgs.Empty)
+    End Sub
+
+    Private Sub OnMenuTableFilter(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableFilter.Click
+        ForwardToActiveDocument("OnTableFilter", Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' The static single-source report names its handler OnTableShowNormalSubtotal.
+    ''' </summary>
+    Private Sub OnMenuTableResultsDisplayNormalSubTotal(ByVal sender As Object, ByVal e As EventArgs) Handles MenuTableResultsDisplayNormalSubTotal.Click
+        If Not ForwardToActiveDocument("OnTableShowAsNormalSubtotal", Nothing, EventArgs.Empty) Then
+            ForwardToActiveDocument("OnTableShowNormalSubtotal", Nothing, EventArgs.Empty)
+        End If
+    End Sub
+
+    Private Sub OnRBAnalysisRange(ByVal sender As Object, ByVal e As EventArgs) Handles RBAnalysisRange.Click
+        ForwardToActiveDocument("OnTableShowAsRangeAnalysis")
+    End Sub
+
+    ''' <summary>
+    ''' Lists the active graph's pair measures in the selected-measure menu.
+    ''' </summary>
+    Private Sub OnMenuGraph2DPairMeasures(ByVal sender As Object, ByVal e As EventArgs) Handles MenuGraph2DPairMeasures.Click
+        SetGraph2DMeasures_PairMeasures()
+    End Sub
+
+#End Region
+
 End Class
 End Namespace

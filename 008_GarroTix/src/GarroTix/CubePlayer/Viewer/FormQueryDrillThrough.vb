@@ -68,6 +68,7 @@ Public Class FormQueryDrillThrough
     Public Sub ExecuteQuery()
         Dim maxCount As Integer = CInt(NUDRows.Value)
         ControlDrillThrough.MaxNUDnumber = maxCount
+        ControlDrillThrough.bIsDrillThrough = bIsDrillThrough
         If bIsDrillThrough Then
             ControlDrillThrough.ExecuteQuery_DrillThrough(mvarAction, maxCount)
         Else

@@ -156,7 +156,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If Me.Tag.GetType.IsSubclassOf(GetType(SP2_CON_SOL.BaseObject)) Then strDocumentTitle &= "_" & DirectCast(Me.Tag, SP2_CON_SOL.BaseObject).ItemName
                 End If
                 If strDocumentTitle.Length > 15 Then
-                    formPrintSetup.Text = strDocumentTitle.Substring(0, Math.Min(15, strDocumentTitle.Length)) & "..."
+                    formPrintSetup.Text = strDocumentTitle.Substring(0, System.Math.Min(15, strDocumentTitle.Length)) & "..."
                 Else
                     formPrintSetup.Text = strDocumentTitle
                 End If
@@ -202,7 +202,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If Me.Tag.GetType.IsSubclassOf(GetType(SP2_CON_SOL.BaseObject)) Then strDocumentTitle &= "_" & DirectCast(Me.Tag, SP2_CON_SOL.BaseObject).ItemName
                 End If
                 If strDocumentTitle.Length > 15 Then
-                    formPrintSetup.Text = strDocumentTitle.Substring(0, Math.Min(15, strDocumentTitle.Length)) & "..."
+                    formPrintSetup.Text = strDocumentTitle.Substring(0, System.Math.Min(15, strDocumentTitle.Length)) & "..."
                 Else
                     formPrintSetup.Text = strDocumentTitle
                 End If

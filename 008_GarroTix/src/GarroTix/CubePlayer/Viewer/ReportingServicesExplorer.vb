@@ -665,7 +665,7 @@ Cleanup:
             GarroTix.CubePlayer.Viewer.FormMain.MainForm.IsTabChecking = True
             ' A 40-character report name becomes its first 35 characters plus "...".
             If MyReport.Name.Length > 35 Then
-                MyViewer.Text = MyReport.Name.Substring(0, Math.Min(35, MyReport.Name.Length)) & "..."
+                MyViewer.Text = MyReport.Name.Substring(0, System.Math.Min(35, MyReport.Name.Length)) & "..."
             Else
                 MyViewer.Text = MyReport.Name
             End If
@@ -772,7 +772,7 @@ Cleanup:
             Dim MyViewer As New FormReportViewer(MyReport)
             GarroTix.CubePlayer.Viewer.FormMain.MainForm.IsTabChecking = True
             If MyReport.Name.Length > 35 Then
-                MyViewer.Text = MyReport.Name.Substring(0, Math.Min(35, MyReport.Name.Length)) & "..."
+                MyViewer.Text = MyReport.Name.Substring(0, System.Math.Min(35, MyReport.Name.Length)) & "..."
             Else
                 MyViewer.Text = MyReport.Name
             End If
@@ -1200,7 +1200,7 @@ Cleanup:
                         ' its first 35 characters followed by "...", 38 characters in all. The
                         ' solution prefix is added afterwards, so the final title can be longer.
                         If MyEditor.ItemName.Length > 35 Then
-                            MyViewer.Text = MyEditor.ItemName.Substring(0, Math.Min(35, MyEditor.ItemName.Length)) & "..."
+                            MyViewer.Text = MyEditor.ItemName.Substring(0, System.Math.Min(35, MyEditor.ItemName.Length)) & "..."
                         Else
                             MyViewer.Text = MyEditor.ItemName
                         End If
@@ -1476,7 +1476,7 @@ Cleanup:
                         Dim MyViewer As New FormQueryResultsSource(MyEditor)
                         GarroTix.CubePlayer.Viewer.FormMain.MainForm.IsTabChecking = True
                         If MyEditor.ItemName.Length > 35 Then
-                            MyViewer.Text = MyEditor.ItemName.Substring(0, Math.Min(35, MyEditor.ItemName.Length)) & "..."
+                            MyViewer.Text = MyEditor.ItemName.Substring(0, System.Math.Min(35, MyEditor.ItemName.Length)) & "..."
                         Else
                             MyViewer.Text = MyEditor.ItemName
                         End If
@@ -1750,7 +1750,7 @@ Cleanup:
                         Dim MyViewer As New FormQueryResultsSource(MyEditor)
                         GarroTix.CubePlayer.Viewer.FormMain.MainForm.IsTabChecking = True
                         If MyEditor.ItemName.Length > 35 Then
-                            MyViewer.Text = MyEditor.ItemName.Substring(0, Math.Min(35, MyEditor.ItemName.Length)) & "..."
+                            MyViewer.Text = MyEditor.ItemName.Substring(0, System.Math.Min(35, MyEditor.ItemName.Length)) & "..."
                         Else
                             MyViewer.Text = MyEditor.ItemName
                         End If

@@ -133,6 +133,94 @@ Namespace GarroTix.CubePlayer.Viewer
         Private mvarCurrentHistory As ControlPanelHistory
 
         ''' <summary>
+        ''' Kind of report a tile opens; saved and read back by name in ReportType.
+        ''' </summary>
+        Public Enum ReportType
+            Unknown
+            RDL
+            DynamicDocument
+            DashBoard
+            StaticReport
+            RemoteFilesQuery
+            ExistingFilesQuery
+            LocalRepositoryFilesQuery
+            MasterCatalogFilesQuery
+        End Enum
+
+        ''' <summary>
+        ''' Short name shown on the start page button: the same value as ItemName.
+        ''' </summary>
+        Public ReadOnly Property Caption() As String
+            Get
+                Return ItemName
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Undo history of the user section; entry 0 is the state the page was loaded with.
+        ''' </summary>
+        Friend ReadOnly Property CPInternalQueries() As ControlPanelHistories
+            Get
+                If mvarHistories Is Nothing Then mvarHistories = New ControlPanelHistories
+                Return mvarHistories
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Records the user section as the newest history entry, dropping the entries after the
+        ''' current one. Nothing is recorded when MyRecordChange is False or no user node is loaded.
+        ''' </summary>
+        Friend Sub RecordChanges(ByVal MyRecordChange As Boolean)
+            If Not MyRecordChange OrElse mvarUserNode Is Nothing Then Exit Sub
+            Do While mvarCurrentHistoryIndex < CPInternalQueries.Count AndAlso CPInternalQueries.Count > 1
+                CPInternalQueries.RemoveAt(CPInternalQueries.Count - 1)
+            Loop
+            mvarCurrentHistory = New ControlPanelHistory(mvarUserNode.InnerXml)
+            If CPInternalQueries.Add(mvarCurrentHistory) >= 0 Then mvarCurrentHistory.Index = CPInternalQueries.Count
+            mvarCurrentHistoryIndex = CPInternalQueries.Count
+            UpdateHistoryMenus()
+        End Sub
+
+        Friend Sub UpdateHistoryMenus()
+            If CPInternalQueries.Count > 0 Then
+                FormMain.MainForm.MenuEditGotoFirst.Enabled = mvarCurrentHistoryIndex > 1
+                FormMain.MainForm.MenuEditUndo.Enabled = mvarCurrentHistoryIndex > 1
+                FormMain.MainForm.MenuEditRedo.Enabled = mvarCurrentHistoryIndex < CPInternalQueries.Count
+                FormMain.MainForm.MenuEditGotoLast.Enabled = mvarCurrentHistoryIndex < CPInternalQueries.Count
+            End If
+        End Sub
+
+        Friend Sub MoveFirst()
+            MoveTo(1)
+        End Sub
+
+        Friend Sub MovePrevious()
+            MoveTo(mvarCurrentHistoryIndex - 1)
+        End Sub
+
+        Friend Sub MoveNext()
+            MoveTo(mvarCurrentHistoryIndex + 1)
+        End Sub
+
+        Friend Sub MoveLast()
+            MoveTo(CPInternalQueries.Count)
+        End Sub
+
+        ''' <summary>
+        ''' Puts history entry MyIndex (1-based) back into the user section, saves and reloads the page.
+        ''' </summary>
+        Private Sub MoveTo(ByVal MyIndex As Integer)
+            If MyIndex < 1 OrElse MyIndex > CPInternalQueries.Count OrElse mvarUserNode Is Nothing Then Exit Sub
+            mvarCurrentHistoryIndex = MyIndex
+            mvarCurrentHistory = CPInternalQueries(MyIndex - 1)
+            mvarUserNode.InnerXml = mvarCurrentHistory.InnerXML
+            OnSaveDocument()
+            ClearPage()
+            ReadStartPageConfiguration(mvarFileName)
+            UpdateHistoryMenus()
+        End Sub
+
+        ''' <summary>
         ''' This reads the first User in the file, not the running account held in mvarUserName, and
         ''' on a read-only panel the two can differ. Any failure, including no document being
         ''' loaded, gives "".

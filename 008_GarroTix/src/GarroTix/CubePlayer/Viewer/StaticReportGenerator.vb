@@ -326,7 +326,7 @@ Public Class StaticReportGenerator
                     ' Titles longer than 35 characters are cut to 35 and given "...". For example,
                     ' a 40-character name shows as 38 characters.
                     If MyItem.ItemName.Length > 35 Then
-                        mvarFormSingle.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                        mvarFormSingle.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                     Else
                         mvarFormSingle.Text = MyItem.ItemName
                     End If
@@ -377,7 +377,7 @@ Public Class StaticReportGenerator
                     mvarIsNewMulti = True
                     mvarFormMulti = New FormQueryStaticReportMultiSource(MyItem)
                     If MyItem.ItemName.Length > 35 Then
-                        mvarFormMulti.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                        mvarFormMulti.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                     Else
                         mvarFormMulti.Text = MyItem.ItemName
                     End If

@@ -95,6 +95,16 @@ Partial Public Class FormDistributionAnalysisView
     ''' </summary>
     Private mvarReferenceValue As Double
 
+    ''' <summary>
+    ''' The measure picked in RMSelectedMeasure, or Nothing when none is picked.
+    ''' </summary>
+    Public ReadOnly Property DistributionMeasure() As DistributionMeasure
+        Get
+            If RMSelectedMeasure.Tag Is Nothing OrElse RMSelectedMeasure.Tag.GetType IsNot GetType(DistributionMeasure) Then Return Nothing
+            Return DirectCast(RMSelectedMeasure.Tag, DistributionMeasure)
+        End Get
+    End Property
+
 #Region "Range grid definition"
     ''' <summary>
     ''' Positions 0 to 4 give one per field, with no gaps or repeats. Adding a field means taking

@@ -32,7 +32,7 @@ Partial Public Class QueryContextExcelBook
             End Try
 
             'Limit sheet name to 30 char
-            If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, Math.Min(30, MySheetName.Length))
+            If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, System.Math.Min(30, MySheetName.Length))
 
             'Create non existant sheet name
             If Me.Sheets.Count > 0 Then
@@ -48,7 +48,7 @@ Partial Public Class QueryContextExcelBook
                 If sNameFound Then
                     ' The name is cut to 25 characters so that a numeric suffix still fits under
                     ' the 30-character limit.
-                    MySheetName = MySheetName.Substring(0, Math.Min(25, MySheetName.Length))
+                    MySheetName = MySheetName.Substring(0, System.Math.Min(25, MySheetName.Length))
                     For k As Integer = 1 To 100000
                         MySheetName &= k.ToString
                         sNameFound = False

@@ -60,7 +60,7 @@ Partial Public Class QueryContextExcelBook
 
             ' Names over 30 characters are cut to 30 before the duplicate check.
             If MySheetName.Length > 30 Then
-                MySheetName = MySheetName.Substring(0, Math.Min(30, MySheetName.Length))
+                MySheetName = MySheetName.Substring(0, System.Math.Min(30, MySheetName.Length))
             End If
 
             If Me.Sheets.Count > 0 Then
@@ -80,7 +80,7 @@ Partial Public Class QueryContextExcelBook
 
                     ' Cut to 25 characters so the base plus a suffix of up to six digits (100000)
                     ' stays within 31, the spreadsheet limit for sheet names.
-                    MySheetName = MySheetName.Substring(0, Math.Min(25, MySheetName.Length))
+                    MySheetName = MySheetName.Substring(0, System.Math.Min(25, MySheetName.Length))
                     Dim baseSheetName As String = MySheetName
 
                     ' The first free suffix wins: with "Sales" and "Sales1" present the new sheet

@@ -47,7 +47,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
             Try
 
                 ' Sheet names are kept to at most 30 characters before the uniqueness check.
-                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, Math.Min(30, MySheetName.Length))
+                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, System.Math.Min(30, MySheetName.Length))
                 If Me.Sheets.Count > 0 Then
                     Dim fSheetExists As Boolean = False
                     For Each mySheet In Me.Sheets
@@ -62,7 +62,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                         ' The base is cut to 25 characters so a numeric suffix still fits. For
                         ' example, a clashing 30-character name becomes its first 25 characters
                         ' plus "1", then "2", and so on until a candidate is not found.
-                        MySheetName = MySheetName.Substring(0, Math.Min(25, MySheetName.Length))
+                        MySheetName = MySheetName.Substring(0, System.Math.Min(25, MySheetName.Length))
                         Dim baseSheetName As String = MySheetName
                         For i As Integer = 1 To 100000
                             MySheetName = baseSheetName & i.ToString

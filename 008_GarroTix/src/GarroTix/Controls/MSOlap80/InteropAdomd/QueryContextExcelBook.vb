@@ -57,7 +57,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
             Try
                 ' Excel allows at most 31 characters in a sheet name, so longer names are cut to
                 ' 30 first.
-                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, Math.Min(30, MySheetName.Length))
+                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, System.Math.Min(30, MySheetName.Length))
 
                 If Me.Sheets.Count > 0 Then
                     SheetExists = False
@@ -74,7 +74,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                     If SheetExists Then
                         ' Cut to 25 characters so that a suffix of up to 6 digits still fits
                         ' Excel's limit. For example, 25 + "100000" = 31 characters.
-                        MySheetName = MySheetName.Substring(0, Math.Min(25, MySheetName.Length))
+                        MySheetName = MySheetName.Substring(0, System.Math.Min(25, MySheetName.Length))
 
                         ' Takes the first free suffix, so "Sales" becomes "Sales1", then "Sales2",
                         ' and so on. If every suffix is taken, the 25-character base name is used
@@ -335,7 +335,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
             Try
                 ' Excel allows at most 31 characters in a sheet name, so longer names are cut to
                 ' 30 first.
-                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, Math.Min(30, MySheetName.Length))
+                If MySheetName.Length > 30 Then MySheetName = MySheetName.Substring(0, System.Math.Min(30, MySheetName.Length))
 
                 If Me.Sheets.Count > 0 Then
                     SheetExists = False
@@ -352,7 +352,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                     If SheetExists Then
                         ' Cut to 25 characters so that a suffix of up to 6 digits still fits
                         ' Excel's limit. For example, 25 + "100000" = 31 characters.
-                        MySheetName = MySheetName.Substring(0, Math.Min(25, MySheetName.Length))
+                        MySheetName = MySheetName.Substring(0, System.Math.Min(25, MySheetName.Length))
 
                         For number = 1 To 100000
                             Dim NewSheetNAme As String = MySheetName & number.ToString()
@@ -519,6 +519,82 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                 MessageBox.Show(exc.Message)
             End Try
         End Sub
+
+#Region " Cell helpers "
+
+        ''' <summary>
+        ''' Writes the grid cell into the sheet cell: its number when MyKeepNumbers is set and the cell
+        ''' holds one (unless MyAsText), otherwise the text the grid shows.
+        ''' </summary>
+        Private Sub SetCellValue(ByVal MyCellRange As CellRange, ByVal MyXLCell As XLCell, ByVal MyKeepNumbers As Boolean, ByVal MyAsText As Boolean)
+            Dim MyData As Object = MyCellRange.Data
+            If MyKeepNumbers AndAlso Not MyAsText AndAlso Not MyData Is Nothing AndAlso Not TypeOf MyData Is String AndAlso IsNumeric(MyData) Then
+                MyXLCell.Value = MyData
+            Else
+                MyXLCell.Value = MyCellRange.DataDisplay
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The sheet style for a grid style of one kind ("C" row header, "R" column header, "RC"
+        ''' corner, "D"/"DR" data) and number format. Equal styles are shared through mvarStyles.
+        ''' </summary>
+        Private Function GetStyleFromFlexCell(ByVal MyStyle As CellStyle, ByVal MyKind As String, ByVal MyFormat As String) As XLStyle
+            If MyStyle Is Nothing Then Return Nothing
+            If mvarStyles Is Nothing Then mvarStyles = New Hashtable
+            Dim MyKey As String = MyKind & "|" & MyStyle.BackColor.ToArgb().ToString() & "|" & MyFormat
+            If mvarStyles.ContainsKey(MyKey) Then Return CType(mvarStyles(MyKey), XLStyle)
+            Dim MyXLStyle As New XLStyle(Me)
+            MyXLStyle.BackColor = MyStyle.BackColor
+            If Not String.IsNullOrEmpty(MyFormat) Then MyXLStyle.Format = MyFormat
+            mvarStyles.Add(MyKey, MyXLStyle)
+            Return MyXLStyle
+        End Function
+
+        ''' <summary>
+        ''' The number format for a cell: the grid's own format when it has one, otherwise one read
+        ''' from the shown text (group separator, decimals, percent). "" for text that is no number.
+        ''' </summary>
+        Private Function GetFormat(ByVal MyDisplay As String, ByVal MyValue As Object, ByVal MyIsFormatted As Boolean, ByVal MyGridFormat As String) As String
+            If Not String.IsNullOrEmpty(MyGridFormat) Then Return MyGridFormat
+            If String.IsNullOrEmpty(MyDisplay) Then Return ""
+            Dim MyText As String = MyDisplay.Trim
+            Dim IsPercent As Boolean = MyText.EndsWith("%")
+            If IsPercent Then MyText = MyText.TrimEnd("%"c).Trim
+            If Not IsNumeric(MyText) Then Return ""
+            Dim MyNumberFormat As System.Globalization.NumberFormatInfo = System.Globalization.CultureInfo.CurrentCulture.NumberFormat
+            Dim MyDecimals As Integer = 0
+            Dim MyPoint As Integer = MyText.LastIndexOf(MyNumberFormat.NumberDecimalSeparator)
+            If MyPoint >= 0 Then MyDecimals = MyText.Length - MyPoint - MyNumberFormat.NumberDecimalSeparator.Length
+            Dim MyFormat As String = If(MyText.Contains(MyNumberFormat.NumberGroupSeparator), "#,##0", "0")
+            If MyDecimals > 0 Then MyFormat &= "." & New String("0"c, MyDecimals)
+            If IsPercent Then MyFormat &= "%"
+            Return MyFormat
+        End Function
+
+        ''' <summary>
+        ''' How many cells from (nRow, nCol) down hold the same value, that one included.
+        ''' </summary>
+        Private Function CountSameRows(ByVal MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+            Dim iCount As Integer = 1
+            Do While nRow + iCount <= MyGridControl.Rows.Count - 1 AndAlso Object.Equals(MyGridControl.GetData(nRow, nCol), MyGridControl.GetData(nRow + iCount, nCol))
+                iCount += 1
+            Loop
+            Return iCount
+        End Function
+
+        ''' <summary>
+        ''' How many cells from (nRow, nCol) to the right hold the same value, that one included.
+        ''' </summary>
+        Private Function CountSameCols(ByVal MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+            Dim iCount As Integer = 1
+            Do While nCol + iCount <= MyGridControl.Cols.Count - 1 AndAlso Object.Equals(MyGridControl.GetData(nRow, nCol), MyGridControl.GetData(nRow, nCol + iCount))
+                iCount += 1
+            Loop
+            Return iCount
+        End Function
+
+#End Region
 
     End Class
 

@@ -7,6 +7,7 @@ Public Class CopyReplaceDialog
         Replace = 1
         DontCopy = 2
         KeepBothFiles = 3
+        KeepBoth = KeepBothFiles
     End Enum
 
     Public Class CopyReplaceDialogResult

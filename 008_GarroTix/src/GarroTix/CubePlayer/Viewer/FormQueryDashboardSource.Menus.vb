@@ -1,0 +1,35 @@
+' The document tab menu of the dashboard: its items and the commands they run.
+Namespace GarroTix.CubePlayer.Viewer
+Partial Public Class FormQueryDashboardSource
+
+    Private Sub MenuClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuClose.Click
+        OnClose(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' As the other documents' tab menus: the pane's documents are handed to the main form to close.
+    ''' </summary>
+    Private Sub MenuCloseAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuCloseAll.Click
+        CloseDocumentsOfPane(True)
+    End Sub
+
+    Private Sub MenuCloseAllExceptMe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuCloseAllExceptMe.Click
+        CloseDocumentsOfPane(False)
+    End Sub
+
+    Private Sub CloseDocumentsOfPane(ByVal MyIncludeMe As Boolean)
+        If Me.DockHandler.PanelPane Is Nothing OrElse Me.DockHandler.PanelPane.Contents Is Nothing Then Exit Sub
+        Dim dockcontents As New ArrayList
+        For Each dc As GarroTix.DockingManager.IDockContent In Me.DockHandler.PanelPane.Contents
+            If MyIncludeMe OrElse dc IsNot Me Then dockcontents.Add(dc)
+        Next
+        If dockcontents.Count = 0 Then Exit Sub
+        FormMain.MainForm.CloseDocumentsForThisPanel(dockcontents, False)
+    End Sub
+
+    Private Sub MenuNewWindow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuNewWindow.Click
+        OnMenuNewWindow(sender, e)
+    End Sub
+
+End Class
+End Namespace
