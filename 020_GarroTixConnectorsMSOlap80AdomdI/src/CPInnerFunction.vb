@@ -1489,6 +1489,9 @@ nextItem:
 		ExpressionOr = 2
 		ExpressionAndNot = 3
 		ExpressionOrNot = 4
+		' Names the upper parts use for the same values.
+		NONE_CP = ExpressionNone
+		ConnectorNone = ExpressionNone
 	End Enum
 
 	''' <summary>
@@ -1506,6 +1509,28 @@ nextItem:
 		OperatorNot = 7
 		OperatorNotIsEmpty = 8
 		OperatorNotNull = 9
+		' Names the upper parts use for the same values.
+		NoOperator = OperatorNone
+		ParserParameterOperatorNone = OperatorNone
+		NotIsEmpty = OperatorNotIsEmpty
+		NotNull = OperatorNotNull
+		NOT_ = OperatorNot
+		ParserParameterOperatorIsNot = OperatorNot
+		MoreOrEqual = OperatorMoreOrEqual
+		ParserParameterOperatorMoreOrEqualThan = OperatorMoreOrEqual
+		More = OperatorMore
+		ParserParameterOperatorMoreThan = OperatorMore
+		LessOrEqual = OperatorLessOrEqual
+		ParserParameterOperatorLessOrEqualThan = OperatorLessOrEqual
+		Less = OperatorLess
+		ParserParameterOperatorLessThan = OperatorLess
+		Equal = OperatorEqual
+		OperatorIs = OperatorEqual
+		ParserParameterOperatorIs = OperatorEqual
+		Different = OperatorDifferent
+		' Ordering and removing, which the function selector sets and had no value here.
+		Order_CP = 10
+		REMOVE_CP = 11
 	End Enum
 
 	''' <summary>

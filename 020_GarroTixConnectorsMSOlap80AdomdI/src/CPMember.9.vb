@@ -15,7 +15,7 @@ Partial Public Class CPMember
     ''' the level placeholder cannot be built. It throws when the destination is neither a Member
     ''' nor a CPMember, or has no level.
     ''' </summary>
-    Friend Shared Function CreateCPRangeMember(ByVal destinationH As IHierarchy, ByVal inputH As IHierarchy) As CPMember
+    Public Shared Function CreateCPRangeMember(ByVal destinationH As IHierarchy, ByVal inputH As IHierarchy) As CPMember
         Dim nCPRangeMember As CPMember = Nothing, nTupleMembersUniqueName As String = ""
         Dim oCaption As String = "", strLCM As String = ""
         ' Select Case True runs only the first Case whose TypeOf test holds, so an input matching

@@ -26,6 +26,29 @@ Public Class CPParallelPeriod
 	Public Enum CPOption
 		CPOption_Single = 0
 		CPOption_Aggregate = 1
+		' Options the upper parts set that had no value here; each gets its own.
+		MemberExpression = 2
+		FromStringExpression = 3
+		Member_Caption_1_Name = 4
+		AllPeriods = 5
+		Periodtodate = 6
+		CurrentMemberColl = 7
+		ChildrenAvgGrowth = 8
+		' Names the upper parts use: the plain parallel period is the single one.
+		Aggregate = CPOption_Aggregate
+		cpAggregate = CPOption_Aggregate
+		cpNone = CPOption_Single
+		NoAction = CPOption_Single
+		CP_None = CPOption_Single
+		None = CPOption_Single
+		ActionNone = CPOption_Single
+		cpParallelPeriod = CPOption_Single
+		AddParallelPeriod = CPOption_Single
+		rsParalellPeriod = CPOption_Single
+		cpParallelPeriod_LParen_ = CPOption_Single
+		Parallel_Period_Expression = CPOption_Single
+		MemberExpression1Only = MemberExpression
+		PPWithMemberExpressionOnly = MemberExpression
 	End Enum
 	''' <summary>
 	''' Used only by Clone. Setting the empty name lets the Name getter build it again on first
@@ -62,6 +85,13 @@ Public Class CPParallelPeriod
 				End If
 			End If
 		End If
+	End Sub
+	''' <summary>
+	''' The parallel period of a range member: from its start member to its end member.
+	''' </summary>
+	Public Sub New(ByRef MyRangeMember As RangeMember, Optional ByRef MyLevel As Level = Nothing, Optional ByVal MyLag As Integer = 1, Optional ByVal MyCPOption As CPOption = CPOption.CPOption_Single)
+		Me.New(MyRangeMember.StartMember, MyLevel, MyLag, MyCPOption)
+		mvarEndMember = MyRangeMember.EndMember
 	End Sub
 	''' <summary>
 	''' Copies every field and the current name, so a name already built or set is kept by the copy.

@@ -9,6 +9,20 @@ Public Class CubeView
         Cube
         MeasureGroup
         UserDefined
+        ' Kinds the upper parts name that had no value here; each gets its own.
+        MDX = 3
+        cvTypeTools = 4
+        cvTypeSet = 5
+        CubeView_MemberType = 6
+        CubeView_DimensionType = 7
+        ' Names the upper parts use for the same values.
+        System = Cube
+        CubeCubeView = Cube
+        MeasureGroupCubeView = MeasureGroup
+        CubeView_MeasureType = MeasureGroup
+        Persistent = UserDefined
+        UserDefinedCubeView = UserDefined
+        VisualMDX = MDX
     End Enum
 
 

@@ -27,6 +27,18 @@ Public Enum ActionTypeEnum
     Statement = 4
     URL = 1
     DrillThroughDefault = 4096
+    ' Kinds the upper parts name that had no value here; each gets its own.
+    Standard = 4097
+    Menu = 4098
+    ' Names the upper parts use for the same values.
+    adActionTypeHtml = HTML
+    UrlContent = URL
+    Navigate = URL
+    Reporting = Report
+    Program = CommandLine
+    Command = CommandLine
+    Drill = DrillThrough
+    adActionTypeDrillthrough = DrillThrough
 End Enum
 
 Public Enum ActionTargetTypeEnum

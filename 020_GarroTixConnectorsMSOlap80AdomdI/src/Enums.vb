@@ -45,6 +45,17 @@ Public Enum DimensionTypeEnum
     Organization
     BillOfMaterials
     Geography
+    ' Names the upper parts use for the same values.
+    TimeDimension = Time
+    MSOLAP_DIM_TIME = Time
+    DimMeasures = Measure
+    Measures = Measure
+    MeasureDimension = Measure
+    msmMeasure = Measure
+    adDimMeasures = Measure
+    MeasuresDimension = Measure
+    MD_DIMTYPE_MEASURE = Measure
+    Dimension_Measure = Measure
 End Enum
 
 Public Enum DimensionPropertyEnum
@@ -103,12 +114,61 @@ Public Enum HierarchyStructureEnum
     RaggedBalanced
     UnBalanced
     Network
+    ' Names the upper parts use for parent-child hierarchies, which are unbalanced.
+    ParentDimensionStructure = UnBalanced
+    Parent_Child = UnBalanced
 End Enum
 
 Public Enum HierarchyOriginEnum
     User = 1
     Attribute = 2
     ParentChild = 3
+    ' Kinds the upper parts name that had no value here; each gets its own.
+    NotSet = 4
+    Cohort = 5
+    Time = 6
+    Standard = 7
+    Derived = 8
+    FullHierarchy = 9
+    UserInvisibleHierarchy = 10
+    dimHeirarchyOriginEmployee = 11
+    dimHeirarchyOriginAccount = 12
+    Origin_DimensionReference = 13
+    Origin_DimensionCalculatedMember = 14
+    OLAP_VIRTUAL_DIMENSION = 15
+    OLAP_SHARED_DIMENSION = 16
+    OLAP_LOCAL_DIMENSION = 17
+    HierarchyOriginCubeDimension = 18
+    ' Names the upper parts use for the same values.
+    USER_DEFINED = User
+    UserDefined = User
+    oltUserDefinedHierarchy = User
+    enumMultiLevelHierarchy = User
+    enumNaturalHierarchy = User
+    Natural = User
+    MULTILEVEL_HIERARCHY = User
+    adhiOriginUserDefined = User
+    adhiOriginUnnatural = User
+    User_Hierarchy = User
+    UserHierarchy = User
+    HierarchyOriginUserDefined = User
+    oltAttributeHierarchy = Attribute
+    enumAttributeHierarchy = Attribute
+    ATTRIBUTE_HIERARCHY = Attribute
+    adhiOriginAttribute = Attribute
+    AttributeHierarchy = Attribute
+    User_Attribute = Attribute
+    AttributeOrNamedSet = Attribute
+    oltPropertyHierarchy = Attribute
+    Parent = ParentChild
+    Parent_Child = ParentChild
+    TimeRelated = Time
+    Normal = Standard
+    Origin_StandardDimension = Standard
+    dimHeirarchyOriginRegular = Standard
+    USER_DERIVED = Derived
+    FULLY_EXPANDED_LEVEL_HIERARCHY = FullHierarchy
+    HierarchyOriginCalculationFormula = Origin_DimensionCalculatedMember
 End Enum
 
 Public Enum LevelPropertyEnum
@@ -184,6 +244,20 @@ Public Enum LevelTypeEnum
     GeographyCity = 8198
     GeographyPostalCode = 8199
     GeographyPoint = 8200
+    ' Names the upper parts use for the same values.
+    tlYear = TimeYears
+    MDLEVEL_TYPE_TIME_YEARS = TimeYears
+    tlQuarter = TimeQuarters
+    MDLEVEL_TYPE_TIME_QUARTERS = TimeQuarters
+    tlHalfYear = TimeHalfYears
+    MDLEVEL_TYPE_TIME_HALF_YEAR = TimeHalfYears
+    tlAll = All
+    MDLEVEL_TYPE_TIME_WEEKS = TimeWeeks
+    MDLEVEL_TYPE_TIME_SECONDS = TimeSeconds
+    MDLEVEL_TYPE_TIME_MONTHS = TimeMonths
+    MDLEVEL_TYPE_TIME_MINUTES = TimeMinutes
+    MDLEVEL_TYPE_TIME_HOURS = TimeHours
+    MDLEVEL_TYPE_TIME_DAYS = TimeDays
 End Enum
 
 Public Enum LevelHideIf
@@ -210,11 +284,47 @@ Public Enum MeasureScopeEnum
     UserDefined
     ' A measure whose related WITH expression must come before the others (ABC analysis MDX).
     IncompatibleMeasureWith
+    ' Names the upper parts use for the same scopes: cube measures are the server's, the calculated ones the user's.
+    GlobalDefault = Server
+    msCube = Server
+    RegularMeasure = Server
+    MeasureScopeGlobal = Server
+    Cube = Server
+    BUILT_IN = Server
+    msGlobal = Server
+    ServerCube = Server
+    LocalCube = Server
+    Calculation = UserDefined
+    MeasureTemplate_QueryMeasure = UserDefined
+    Local = UserDefined
+    Calculated = UserDefined
+    WITH_MEMBER = UserDefined
+    NamePlusMDX = UserDefined
+    LocalCalculatedMeasure = UserDefined
+    CalcMeasure = UserDefined
+    Session = UserDefined
+    MESURE_SCOPE_MEMORY_ = UserDefined
+    CalculatedMember = UserDefined
+    CalculatedMeasure = UserDefined
+    CPMeasure = UserDefined
+    CPDeclaredMeasure = UserDefined
+    msCrossPlan = UserDefined
+    NamedSet = UserDefined
 End Enum
 
 Public Enum MeasureGroupEnum
     [DefaultGroup]
     [UserDefinedGroup]
+    ' Names the upper parts use: the cube's own groups are the default, calculated and query groups the user's.
+    Measure = DefaultGroup
+    Standard = DefaultGroup
+    Data = DefaultGroup
+    Dimension = DefaultGroup
+    MeasureGroupNotSet = DefaultGroup
+    CalculatedMeasureGroup = UserDefinedGroup
+    mgCalculated = UserDefinedGroup
+    VirtualMeasureGroup = UserDefinedGroup
+    Query = UserDefinedGroup
 End Enum
 
 Public Enum MeasurePropertyEnum
@@ -291,12 +401,18 @@ End Enum
 Public Enum NamedSetGroupEnum
     [DefaultGroup]
     [UserDefinedGroup]
+    ' Name the upper parts use for the same group.
+    UserDefined = UserDefinedGroup
 End Enum
 
 Public Enum NamedSetScopeType
     Undefined
     [Global]
     Session
+    ' Names the upper parts use for the same values.
+    NamedSetSharedScope = [Global]
+    LocalCalculated = Session
+    MDXQuery = Session
 End Enum
 
 Public Enum AggregationUsage
@@ -314,6 +430,10 @@ Public Enum AxisIndexEnum
     AxisIndexColumn = 0
     AxisIndexRow = 1
     AxisIndexFilter = 2
+    ' Names the upper parts use for the same values.
+    RowAxisIndex = AxisIndexRow
+    PageAxisIndex = AxisIndexFilter
+    FilterAxisIndex = AxisIndexFilter
 End Enum
 
 Public Enum KpiPropertyEnum

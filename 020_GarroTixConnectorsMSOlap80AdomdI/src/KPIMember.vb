@@ -13,6 +13,12 @@ Public Class KPIMember
         CPOption_Goal = 2
         CPOption_Status = 3
         CPOption_Trend = 4
+        ' Names the upper parts use for the same values.
+        All = CPOption_All
+        ValueMember = CPOption_Value
+        GoalMember = CPOption_Goal
+        StatusMember = CPOption_Status
+        TrendMember = CPOption_Trend
     End Enum
 
 #End Region

@@ -25,6 +25,16 @@ Public Class LocalCalculatedMembers
         End Get
     End Property
 
+    ''' <summary>The definition with this unique name, or Nothing.</summary>
+    Public ReadOnly Property ItembyUniqueName(ByVal MyUniqueName As String) As LocalCalculatedMember
+        Get
+            For Each MyMember As LocalCalculatedMember In List
+                If MyMember.UniqueName = MyUniqueName Then Return MyMember
+            Next
+            Return Nothing
+        End Get
+    End Property
+
     ''' <summary>The hierarchy the definitions belong to.</summary>
     Public ReadOnly Property Heirarchy() As Heirarchy
         Get

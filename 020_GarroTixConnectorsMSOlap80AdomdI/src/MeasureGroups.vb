@@ -66,6 +66,14 @@ Public Class MeasureGroupDimensions
             Return CType(List(Index), MeasureGroupDimension)
         End Get
     End Property
+
+    ''' <summary>The group's dimension with this name (case ignored), or Nothing.</summary>
+    Public Function FindByDimensionName(ByVal MyName As String) As MeasureGroupDimension
+        For Each oDimension As MeasureGroupDimension In List
+            If String.Equals(oDimension.Name, MyName, StringComparison.OrdinalIgnoreCase) Then Return oDimension
+        Next
+        Return Nothing
+    End Function
 End Class
 
 ''' <summary>

@@ -813,6 +813,12 @@ Public Class Member
             Return mvarLevel.Dimension
         End Get
     End Property
+    ''' <summary>True for a member of the measures dimension.</summary>
+    Public ReadOnly Property IsMeasureMember() As Boolean
+        Get
+            Return Dimension IsNot Nothing AndAlso Dimension.IsMeasureDimension
+        End Get
+    End Property
     Public ReadOnly Property Cube() As Cube
         Get
             Return mvarLevel.Cube

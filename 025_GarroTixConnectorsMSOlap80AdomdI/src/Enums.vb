@@ -17,6 +17,53 @@ Public Enum ParserParameterOperator
     OperatorNot
     OperatorNotIsEmpty
     OperatorNotNull
+    ' Operators the upper parts set that had no value here; each gets its own.
+    [IN] = 10
+    NotIn = 11
+    SEARCH_CONDITION = 12
+    IsNull = 13
+    [LIKE] = 14
+    ParserParameterOperator_UserParam = 15
+    Value = 16
+    ' Names the upper parts use for the same values.
+    NONE = OperatorNone
+    [Empty] = OperatorNone
+    ParserParameterOperatorNone = OperatorNone
+    NOTEQUAL = OperatorDifferent
+    E_NotEqual = OperatorDifferent
+    NOT_EQUAL = OperatorDifferent
+    optionOperatorNotIsEmpty = OperatorNotIsEmpty
+    E_LesserThen = OperatorLess
+    LESSTHAN = OperatorLess
+    LESS = OperatorLess
+    optionOperatorLess = OperatorLess
+    ParserParameterOperatorLessThan = OperatorLess
+    E_LesserEqual = OperatorLessOrEqual
+    LESSTHANOREQUAL = OperatorLessOrEqual
+    LESS_OR_EQUAL = OperatorLessOrEqual
+    optionOperatorLessOrEqual = OperatorLessOrEqual
+    optionOperatorLE = OperatorLessOrEqual
+    ParserParameterOperatorLessOrEqualThan = OperatorLessOrEqual
+    E_GreaterThen = OperatorMore
+    GREATER = OperatorMore
+    MORETHAN = OperatorMore
+    optionOperatorMore = OperatorMore
+    ParserParameterOperatorMoreThan = OperatorMore
+    E_GreaterEqual = OperatorMoreOrEqual
+    GREATER_OR_EQUAL = OperatorMoreOrEqual
+    MORETHANOREQUAL = OperatorMoreOrEqual
+    optionOperatorMoreOrEqual = OperatorMoreOrEqual
+    ParserParameterOperatorMoreOrEqualThan = OperatorMoreOrEqual
+    E_Equal = OperatorEqual
+    EQUAL = OperatorEqual
+    optionOperatorEqual = OperatorEqual
+    ParserParameterOperatorIs = OperatorEqual
+    optionOperatorNotNull = OperatorNotNull
+    ISNOTNULL = OperatorNotNull
+    optionOperatorNot = OperatorNot
+    ParserParameterOperatorIsNot = OperatorNot
+    _IN = [IN]
+    optionOperatorNULL = IsNull
 End Enum
 
 ''' <summary>
@@ -28,6 +75,21 @@ Public Enum ParserAxisIndex
     AxisIndexColumns = 0
     AxisIndexRows = 1
     AxisIndexFilter = 2
+    ' Names the upper parts use for the same axes.
+    Columns = AxisIndexColumns
+    ColumnsAxis = AxisIndexColumns
+    Column = AxisIndexColumns
+    cpAxisColumns = AxisIndexColumns
+    olapColumnAxis = AxisIndexColumns
+    ParserAxisColumn = AxisIndexColumns
+    AxisColumn = AxisIndexColumns
+    Rows = AxisIndexRows
+    RowsAxis = AxisIndexRows
+    Row = AxisIndexRows
+    cpAxisRows = AxisIndexRows
+    olapRowAxis = AxisIndexRows
+    ParserAxisRow = AxisIndexRows
+    AxisRow = AxisIndexRows
 End Enum
 
 Public Enum ParserMultisetFunction
@@ -60,6 +122,8 @@ Public Enum ParserObjectEnum
     KPIMember
     CPLevel
     CPInnerQuery
+    ' Name the upper parts use for the same object.
+    pot_MEMBER = Member
 End Enum
 
 Public Enum ParserParameterExpressionConnector
@@ -68,4 +132,11 @@ Public Enum ParserParameterExpressionConnector
     ExpressionOr
     ExpressionAndNot
     ExpressionOrNot
+    ' Names the upper parts use for the same connectors.
+    [Null] = ExpressionNone
+    NONE = ExpressionNone
+    E_AND = ExpressionAnd
+    E_ANDNOT = ExpressionAndNot
+    E_OR = ExpressionOr
+    E_ORNOT = ExpressionOrNot
 End Enum

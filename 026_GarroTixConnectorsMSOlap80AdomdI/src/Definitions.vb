@@ -24,6 +24,56 @@ Public Enum TableAxisIndexEnum
     taiRow = AxisIndexRow
     RowAxisIndex = AxisIndexRow
     AXIS_ROWS = AxisIndexRow
+    ' Names the upper parts use for the same axes: the top side is the columns, the left side the rows.
+    ColumnAxis = AxisIndexColumn
+    TableColumnOlapDimension = AxisIndexColumn
+    COL_INDEX = AxisIndexColumn
+    TABLE_AXIS_COLUMNS = AxisIndexColumn
+    TopSideQueryAxis = AxisIndexColumn
+    x_Column = AxisIndexColumn
+    tiColumnAxis = AxisIndexColumn
+    XColumnAxis = AxisIndexColumn
+    ColumnsIndex = AxisIndexColumn
+    taiColumns = AxisIndexColumn
+    oncolumns = AxisIndexColumn
+    TableColumnAxisIndex = AxisIndexColumn
+    Cols = AxisIndexColumn
+    COLUMNS_INDEX = AxisIndexColumn
+    taxColumn = AxisIndexColumn
+    TableColumnAxis = AxisIndexColumn
+    ColumnsAxis = AxisIndexColumn
+    ColumnIndex = AxisIndexColumn
+    ColumnAxisTable = AxisIndexColumn
+    ColAxis = AxisIndexColumn
+    CCCOLUMNS = AxisIndexColumn
+    AxisColumns = AxisIndexColumn
+    RowAxis = AxisIndexRow
+    TableRowOlapDimension = AxisIndexRow
+    ROW_INDEX = AxisIndexRow
+    TABLE_AXIS_ROWS = AxisIndexRow
+    LeftSideQueryAxis = AxisIndexRow
+    y_Row = AxisIndexRow
+    tiRowAxis = AxisIndexRow
+    YRowAxis = AxisIndexRow
+    taiRows = AxisIndexRow
+    onrows = AxisIndexRow
+    RowsIndex = AxisIndexRow
+    TableRowAxisIndex = AxisIndexRow
+    ROWS_INDEX = AxisIndexRow
+    taxRow = AxisIndexRow
+    RowsAxis = AxisIndexRow
+    RowIndex = AxisIndexRow
+    RowAxisTable = AxisIndexRow
+    CCROWS = AxisIndexRow
+    AxisRows = AxisIndexRow
+    Filter = AxisIndexFilter
+    PageAxis = AxisIndexFilter
+    IndexFilter = AxisIndexFilter
+    FilterIndex = AxisIndexFilter
+    ' Names of part 031's repeat of this enum, so that one copy can serve both.
+    heMyTableAxisCols = AxisIndexColumn
+    XAxis = AxisIndexColumn
+    heMyTableAxisRows = AxisIndexRow
 End Enum
 
 Public Enum TableDrillTypeEnum

@@ -61,4 +61,7 @@ Public Enum ObjectTypeEnum
     QueryAxisObjects
     QueryDrillDown
     QueryDrillUp
+    ' The table result and graph member objects of the upper parts, which had no value here.
+    TableResult = 22
+    QueryGraph2DAllMember = 23
 End Enum

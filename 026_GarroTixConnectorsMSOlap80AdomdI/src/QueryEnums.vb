@@ -9,12 +9,44 @@ Public Enum QueryWithTypeEnum
     QWT_SET
     QWT_CACHE
     QWT_CELL_CALCULATION
+    ' A kind the upper parts set that had no value here.
+    ViewType = 6
+    ' Names the upper parts use for the same values.
+    qwtMeasure = QWT_MEASURE
+    Measure = QWT_MEASURE
+    qwtCalculatedMember = QWT_MEMBER
+    CalculatedMember = QWT_MEMBER
+    AddingQueryWithMember = QWT_MEMBER
+    [Set] = QWT_SET
+    NamedSet = QWT_SET
+    Cache = QWT_CACHE
+    Cell = QWT_CELL_CALCULATION
+    qwtCalculationPeriod = QWT_CELL_CALCULATION
 End Enum
 
 Public Enum SortModeEnum
     Undefined
     Ascending
     Descending
+    ' Sorts on both axes that the upper parts set and had no value here; each gets its own.
+    XDESCYASC = 3
+    XASCYASC = 4
+    ' Names the upper parts use for the same values.
+    modeDescending = Descending
+    adomdSortDesc = Descending
+    Desc = Descending
+    SortModeDescending = Descending
+    ColumnDesc = Descending
+    modeAscending = Ascending
+    adomdSortAsc = Ascending
+    Asc = Ascending
+    SortModeAscending = Ascending
+    ColumnAsc = Ascending
+    None = Undefined
+    NoSort = Undefined
+    modeNone = Undefined
+    Unsorted = Undefined
+    SortModeNone = Undefined
 End Enum
 
 ''' <summary>

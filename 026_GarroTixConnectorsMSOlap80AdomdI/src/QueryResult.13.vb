@@ -258,6 +258,23 @@ Partial Public Class QueryResult
         dmCompleted = PrepareCompleted
         LastError = PrepareFailed
         dmError = PrepareFailed
+        ' Changes the upper parts raise that had no value here; each gets its own.
+        Grid = 9
+        HitTestChanged = 10
+        DisplayOptionsChanged = 11
+        CopyObjectInfo = 12
+        ' Names the upper parts use for the same values.
+        State_Error = PrepareFailed
+        Error_LastError = PrepareFailed
+        ErrorShow = PrepareFailed
+        ErrorReceived = PrepareFailed
+        ErrorInfo = PrepareFailed
+        State_Ready = PrepareCompleted
+        CellSetComplete = PrepareCompleted
+        Results_Displayed = DisplayCompleted
+        BeforeGridPrepare = PrepareStarted
+        Refresh = PrepareStarted
+        BeforeDraw = DisplayStarted
     End Enum
 
 

@@ -21,7 +21,7 @@ Namespace HTMLHelp
             Help.ShowHelp(Control.FromHandle(MyHandle), HelpFile(MyLanguage), MyNavigator, MyParameter)
         End Sub
 
-        Public Shared Sub ShowHelpTopic(ByVal MyHandle As IntPtr, ByVal MyTopic As Integer, ByVal MyLanguage As LanguageEnum)
+        Public Shared Sub ShowHelpTopic(ByVal MyHandle As IntPtr, ByVal MyTopic As Integer, Optional ByVal MyLanguage As LanguageEnum = LanguageEnum.Default)
             Show(MyHandle, MyLanguage, HelpNavigator.TopicId, MyTopic.ToString)
         End Sub
 
