@@ -20,4 +20,9 @@ Public Enum FolderType
     FolderCydalioStaticReports = 12
     FolderCydalioOlapQueries = 13
     FolderRegular = 14
+    ''' <summary>
+    ''' Dashboard documents: shown beside the dashboard and document folders. A cube's subfolder
+    ''' named CubePlayerDocumentDashBoard takes this type.
+    ''' </summary>
+    CubePlayerDocumentDashBoard = 15
 End Enum

@@ -13,6 +13,10 @@ Public Class SuperTree
         ''' Raised when an item is dropped on a node that accepts it.
         ''' </summary>
         ItemDropped = 0
+        ''' <summary>
+        ''' No particular property: the start page passes it with the data dropped on its nodes.
+        ''' </summary>
+        UNDEFINED = 1
     End Enum
 
     ''' <summary>

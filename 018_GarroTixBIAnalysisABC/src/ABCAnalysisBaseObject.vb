@@ -8,10 +8,20 @@ Public MustInherit Class ABCAnalysisBaseObject
     Protected mvarName As String = String.Empty
     Protected mvarUniqueName As String = String.Empty
     Protected mvarShortTooltip As String = String.Empty
+    Protected mvarObjectID As String = GarroTix.Strings.GuidHelper.GetGUID(False, True)
 
     Public ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
             Return mvarObjectType
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A GUID made when the object is built, so two objects of the same name stay apart.
+    ''' </summary>
+    Public Overridable ReadOnly Property ObjectID() As String
+        Get
+            Return mvarObjectID
         End Get
     End Property
 

@@ -728,6 +728,9 @@ Public Class ABCAnalysisParameter
             End If
 
             Dim _SimulationValue As String = mvarItemSimulation.Attributes(0).Value
+            ' Each simulation has several names, so ToString may give any of them: every name is read.
+            Dim _Simulation As SimulationType
+            If [Enum].TryParse(_SimulationValue, _Simulation) AndAlso [Enum].IsDefined(GetType(SimulationType), _Simulation) Then Return _Simulation
 
             If _SimulationValue = SimulationType.Simulation_ABC.ToString Then
                 Return SimulationType.Simulation_ABC

@@ -60,6 +60,7 @@ Public Enum ABCAnalysisProperty
     OnSliceRows
     OnViewBarChart
     OnViewLineChart
+    DisplayedChart
     ' The names the result window handles the control's switches under.
     OnViewAsTable = SwitchToResultTableWindow
     OnPrint = SwitchToPrint
@@ -69,6 +70,12 @@ Public Enum ABCAnalysisProperty
     OnConnectABCAsDashboard = SwitchToABCAnalysisDashboard
     OnConnectABCExpectedAsDashboard = SwitchToABCExpectedDashboard
     OnConnectABCFoundAsDashboard = SwitchToABCFoundDashboard
+    ' The names the designer window handles the same steps and switches under.
+    Calculated = DoneExecutingAbcAnalysis
+    Pareto2D = SwitchToParetoChart
+    Segments2D = SwitchToSegmentsChart
+    DisplayingData = Displaying
+    DisplayedData = Displayed
 
 End Enum
 
@@ -84,6 +91,52 @@ Public Enum ABCSegmentTypeEnum
     ABCSegment_D
     ABCSegment_E
     ABCSegment_F
+    ' The names the result tables, charts and cells test for the same segments; a cell's segment
+    ' stays Unknown (None) until the analysis assigns it.
+    None = ABCSegment_None
+    Unknown = ABCSegment_None
+    A = ABCSegment_A
+    SegmentA = ABCSegment_A
+    AType = ABCSegment_A
+    atypeA = ABCSegment_A
+    ABCSegmentType_A = ABCSegment_A
+    SegmentTypeA = ABCSegment_A
+    Type_A = ABCSegment_A
+    B = ABCSegment_B
+    SegmentB = ABCSegment_B
+    BType = ABCSegment_B
+    atypeB = ABCSegment_B
+    ABCSegmentType_B = ABCSegment_B
+    SegmentTypeB = ABCSegment_B
+    Type_B = ABCSegment_B
+    C = ABCSegment_C
+    SegmentC = ABCSegment_C
+    [CType] = ABCSegment_C
+    atypeC = ABCSegment_C
+    ABCSegmentType_C = ABCSegment_C
+    SegmentTypeC = ABCSegment_C
+    Type_C = ABCSegment_C
+    D = ABCSegment_D
+    SegmentD = ABCSegment_D
+    DType = ABCSegment_D
+    atypeD = ABCSegment_D
+    ABCSegmentType_D = ABCSegment_D
+    SegmentTypeD = ABCSegment_D
+    Type_D = ABCSegment_D
+    E = ABCSegment_E
+    SegmentE = ABCSegment_E
+    EType = ABCSegment_E
+    atypeE = ABCSegment_E
+    ABCSegmentType_E = ABCSegment_E
+    SegmentTypeE = ABCSegment_E
+    Type_E = ABCSegment_E
+    F = ABCSegment_F
+    SegmentF = ABCSegment_F
+    FType = ABCSegment_F
+    atypeF = ABCSegment_F
+    ABCSegmentType_F = ABCSegment_F
+    SegmentTypeF = ABCSegment_F
+    Type_F = ABCSegment_F
 
 End Enum
 
@@ -204,6 +257,29 @@ Public Enum SimulationType
     ABCD = Simulation_ABCD
     ABCDE = Simulation_ABCDE
     ABCDEF = Simulation_ABCDEF
+    ' The names the simulation panel, tables and charts test: each group has three to six
+    ' segments in turn (SimulationA sizes A and B and leaves C the rest; NormaLity colours A to C,
+    ' Pareto_Light A to D, Pareto_Medium A to E, Pareto_Heavy A to F).
+    A_B_C = Simulation_ABC
+    by3 = Simulation_ABC
+    TwoClasses_ABC = Simulation_ABC
+    SimulationA = Simulation_ABC
+    NormaLity = Simulation_ABC
+    A_B_C_D = Simulation_ABCD
+    by4 = Simulation_ABCD
+    FourClasses_ABCD = Simulation_ABCD
+    SimulationAB = Simulation_ABCD
+    Pareto_Light = Simulation_ABCD
+    A_B_C_D_E = Simulation_ABCDE
+    by5 = Simulation_ABCDE
+    FiveClasses_ABCDE = Simulation_ABCDE
+    SimulationABC = Simulation_ABCDE
+    Pareto_Medium = Simulation_ABCDE
+    A_B_C_D_E_F = Simulation_ABCDEF
+    by6 = Simulation_ABCDEF
+    SixClasses_ABCDEF = Simulation_ABCDEF
+    SimulationABCD = Simulation_ABCDEF
+    Pareto_Heavy = Simulation_ABCDEF
 End Enum
 
 #End Region
