@@ -788,6 +788,13 @@ Partial Public Class CubePlayerBaseSource
 
     End Sub
 
+    ''' <summary>
+    ''' A notification without data: the callers that pass only the property.
+    ''' </summary>
+    Protected Sub OnPropertyChanged(ByVal MyProperty As PropertyEnum)
+        OnPropertyChanged(MyProperty, Nothing)
+    End Sub
+
     Overridable Sub OnMenuTableChangeAxis(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuTableChangeAxis.Click
 
 

@@ -163,14 +163,14 @@ Partial Public Class CubePlayerResultsTableSource
             ' category axis. With fewer axes the matching strings stay empty and the later
             ' branches skip that part.
             If QueryTableResult.QueryAxisObjects.Count > 0 Then
-                Dim queryAxisInfo As QueryAxisInfo = QueryTableResult.QueryAxisObjects(0)
+                Dim queryAxisInfo As QueryAxisObject = QueryTableResult.QueryAxisObjects(0)
                 strBaseDimensionPropertiesMdx = queryAxisInfo.NoDimensionPropertiesString
                 strOperationWithClauseMdx = strOperationWithClauseMdx & queryAxisInfo.DimensionPropertiesString(True)
 
             End If
 
             If QueryTableResult.QueryAxisObjects.Count > 1 Then
-                Dim queryAxisInfo As QueryAxisInfo = QueryTableResult.QueryAxisObjects(1)
+                Dim queryAxisInfo As QueryAxisObject = QueryTableResult.QueryAxisObjects(1)
                 strCategoryBaseDimension = queryAxisInfo.NoDimensionPropertiesString
                 strAdditionalColumnMemberDimensionPropertiesMdx = strAdditionalColumnMemberDimensionPropertiesMdx & queryAxisInfo.DimensionPropertiesString(True)
 

@@ -23,7 +23,7 @@ Partial Public Class CubePlayerResultsTableSource
   ''' count item is tagged with the cell, and each Best/Worst item is tagged with the level, so a
   ''' click handler can reach both through the item and its OwnerItem chain.
   ''' </summary>
-  Private Sub PrepareIsolateDecendantLevelMenus(ByRef MyTableCell As Cell, ByRef MyMenu As ToolStripMenuItem, ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
+  Private Overloads Sub PrepareIsolateDecendantLevelMenus(ByRef MyTableCell As Cell, ByRef MyMenu As ToolStripMenuItem, ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
     Try
       Dim mnuBest As ToolStripMenuItem = Nothing
       Dim mnu As ToolStripMenuItem = Nothing

@@ -111,14 +111,14 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
             Measure1_Index = -1
             Measure2_Index = -1
             cPairs = 0
-            For ii1 = 0 To QueryMeasures.Count - 1
-                If QMs(0).MeasureName = QueryMeasures(ii1).MeasureName Then
+            For ii1 = 0 To QMeasures.Count - 1
+                If QMs(0).MeasureName = QMeasures(ii1).MeasureName Then
                     Measure1_Index = ii1
                     Exit For
                 End If
             Next ii1
-            For ii2 = 0 To QueryMeasures.Count - 1
-                If QMs(1).MeasureName = QueryMeasures(ii2).MeasureName Then
+            For ii2 = 0 To QMeasures.Count - 1
+                If QMs(1).MeasureName = QMeasures(ii2).MeasureName Then
                     Measure2_Index = ii2
                     Exit For
                 End If
@@ -126,7 +126,7 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
             QueryGraph2DAllMWithNewMeasures.Measure1index = Measure1_Index
             QueryGraph2DAllMWithNewMeasures.Measure2index = Measure2_Index
 
-            ' If either pair measure is missing from QueryMeasures, the method returns before
+            ' If either pair measure is missing from QMeasures, the method returns before
             ' touching QueryGraph2DAllM, so the existing pair member stays in place.
             If Measure1_Index = -1 Or Measure2_Index = -1 Then
                 Exit Sub

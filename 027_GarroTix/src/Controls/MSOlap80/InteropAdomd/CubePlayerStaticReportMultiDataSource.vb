@@ -75,6 +75,11 @@ Public Class CubePlayerStaticReportMultiDataSource
     ''' </summary>
     Public Const TAB_PAGE_GRID As Integer = 0
     Public Const TAB_PAGE_GRAPH2D As Integer = 1
+    ' The display SelectedDisplay returns: the index of the page shown.
+    Public Enum CubePlayerStaticReportMultiDataSourceDisplayEnum
+        GRID = TAB_PAGE_GRID
+        GRAPH = TAB_PAGE_GRAPH2D
+    End Enum
 
     ' These are the various objects we need for our form
 #Region " Query Variables & Methods "

@@ -462,7 +462,7 @@ Partial Public Class CubePlayerTableSource
                 ' collection is forced, so a large cellset is freed before the next query.
                 If Not QueryTableResult Is Nothing Then
                     QueryTableResult.ClearedAfterExecution = True
-                    Me(False, Nothing, -1) = Nothing
+                    Me.CellSet(False, Nothing, -1) = Nothing
                     CPAsynQuery.Cellset = Nothing '' Sa ova go voedof reference countot
                     GC.Collect()
                     GC.WaitForPendingFinalizers()

@@ -280,7 +280,7 @@ NextHier:
     ''' Builds the top-level add menu with one item per dimension that still has something to add.
     ''' Each item carries its dimension in Tag and is wired to OnMenuAddDimensionAddHierarchy.
     ''' </summary>
-    Private Sub PrepareLevelMenus_New(ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
+    Private Sub PrepareLevelMenus(ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
         MyMenu.DropDownItems.Clear()
         If Me.QueryTableResult Is Nothing Then
             Exit Sub

@@ -202,7 +202,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 QueryTableResult.SetTableResultsModeFast_AfterFilter(GridQueryControl, QueryTableResult.ResultsMode)
 
             Catch ex As Exception
-                E(ex)
+                GarroTix.Utility.Ostalo.E(ex)
             End Try
 
 
@@ -220,7 +220,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
             Catch ex As Exception
-                E(ex)
+                GarroTix.Utility.Ostalo.E(ex)
             End Try
 
             CalculateSelection()

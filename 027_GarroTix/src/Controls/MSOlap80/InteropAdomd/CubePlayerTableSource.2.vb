@@ -26,8 +26,8 @@ Partial Public Class CubePlayerTableSource
     ''' Caption substrings that mark the sum and average measures. Measures whose caption contains
     ''' either one are left out when the query is rebuilt from the stored base MDX.
     ''' </summary>
-    Public SUMA_STRING As String = "Σ(x)"
-    Public AVG_STRING As String = "Avg(x)"
+    Public Const SUMA_STRING As String = "Σ(x)"
+    Public Const AVG_STRING As String = "Avg(x)"
 
     ''' <summary>
     ''' Starts True and is cleared only as the last step of the constructor, so any check of it

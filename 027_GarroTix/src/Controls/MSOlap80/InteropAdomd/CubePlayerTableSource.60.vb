@@ -206,7 +206,7 @@ Partial Public Class CubePlayerTableSource
                 strMdxCommandWhereFilter = ""
 
                 If QueryTableResult.WhereClause <> "" Then
-                    strMdxCommandWhereFilter = mdFilters.UseAsFilter_GetWhereClause2005(QueryTableResult)
+                    strMdxCommandWhereFilter = mdFilters.GetWhereClause2005(QueryTableResult)
                 End If
 
                 If MyTableAxisIndex = TableAxisIndexEnum.Filter Then

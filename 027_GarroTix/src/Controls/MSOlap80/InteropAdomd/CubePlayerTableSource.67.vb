@@ -179,7 +179,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 CommandToExecute = rowDimensionUN
                 ' A member property, or any cell type not matched above, goes to
-                ' RemoveMemberProperties, and the handler stops without running a query.
+                ' RemoveMemberProperties_26, and the handler stops without running a query.
                 If rowDimension <> "" AndAlso rowDimensionUN <> "" AndAlso MemberPropertyCheckUnique = False Then
 
 
@@ -191,7 +191,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' Dimension ( Time.Year )".
                     Me.mvarQueryInternalBase.FriendlyName = "Remove Dimension ( " & Me.mvarQueryInternalBase.ShortName & " )"
                 Else
-                    Me.RemoveMemberProperties(Nothing, rowDimension, rowDimensionUN, "1")
+                    Me.RemoveMemberProperties_26(Nothing, rowDimension, rowDimensionUN, "1")
                     Exit Sub
                 End If
 

@@ -45,7 +45,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim aGMB As Double = 0
             Dim aGMB_Settings As Dictionary(Of String, IMiniGraphConfiguration) = Nothing
 
-            Dim InfoPanelMsg As String = Z0017_PLEASE_WAIT
+            Dim InfoPanelMsg As String = My.Resources.CubePlayerLocalization.Z0017_PLEASE_WAIT
 
             If (Not (TypeOf Me.ParentForm.Tag Is QueryDashBoard)) Then
                 InfoPanel_Show(InfoPanelMsg & " ...")

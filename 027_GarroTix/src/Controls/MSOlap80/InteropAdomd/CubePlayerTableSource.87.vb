@@ -273,7 +273,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
             If Not vbCancel Then
                 ' The indexer assignment hands the cellset to the grid. -1 goes in the third
                 ' argument when no execution time is known.
-                Me(False, Nothing, -1) = MyCellSet
+                Me.CellSet(False, Nothing, -1) = MyCellSet
             Else
                 errorInfo = New ApplicationError(ErrorTypeEnum.ErrorAlert, ErrorSeverityEnum.ESCritical, 65535, _
                     My.Resources.CubePlayerLocalization.MESSAGE_EMPTY_CELLSET, _
@@ -364,9 +364,9 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                 If Not MyCPAsynQuery Is Nothing Then
                     ' The asynchronous query's execution time is passed in place of -1 when a
                     ' CPAsynQuery is supplied.
-                    Me(False, Nothing, MyCPAsynQuery.QueryExecutionTime) = MyCellSet
+                    Me.CellSet(False, Nothing, MyCPAsynQuery.QueryExecutionTime) = MyCellSet
                 Else
-                    Me(False, Nothing, -1) = MyCellSet
+                    Me.CellSet(False, Nothing, -1) = MyCellSet
                 End If
             Else
                 errorInfo = New ApplicationError(ErrorTypeEnum.ErrorAlert, ErrorSeverityEnum.ESCritical, 65535, _
@@ -476,7 +476,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
             End Select
 
             If Not vbCancel Then
-                Me(False, Nothing, -1) = MyCellSet
+                Me.CellSet(False, Nothing, -1) = MyCellSet
             Else
                 errorInfo = New ApplicationError(ErrorTypeEnum.ErrorAlert, ErrorSeverityEnum.ESCritical, 65535, _
                     My.Resources.CubePlayerLocalization.MESSAGE_EMPTY_CELLSET, _

@@ -263,9 +263,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                     QueryTableResult.CleanupALL()
                     QueryTableResult = oQueryTableResult
 
-                    ' Setting CheckCellset hands the new cellset to the grid, together with the
+                    ' Setting CellSet hands the new cellset to the grid, together with the
                     ' measures saved when exceptions were defined.
-                    CheckCellset(True, oExistingQueryMeasures) = tableCellset
+                    CellSet(True, oExistingQueryMeasures) = tableCellset
 
                 Else
                     oErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError(ErrorTypeEnum.Warning, ErrorSeverityEnum.Critical, 65535, My.Resources.CubePlayerLocalization.MESSAGE_EMPTY_CELLSET, "GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextTableSource", "Class:  GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextTableSource" & vbNewLine & "Function: ExecuteQuery()")

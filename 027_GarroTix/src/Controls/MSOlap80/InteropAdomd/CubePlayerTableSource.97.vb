@@ -835,7 +835,7 @@ stopYourself:
 
                         PopupMenu.Items.Add(menuTableChangeAxis)
                         ' Changing the axis is enabled only when the result has exactly two axes.
-                        menuTableChangeAxis.Enabled = Me(False, Nothing, -1).Axes.Count = 2
+                        menuTableChangeAxis.Enabled = Me.CellSet(False, Nothing, -1).Axes.Count = 2
 
                         ' Measure members are recognised by their level name, compared without
                         ' case. They get filter, isolate, copy and paste, calculated measures and

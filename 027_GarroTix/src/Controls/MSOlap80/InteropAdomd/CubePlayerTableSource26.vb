@@ -133,7 +133,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             MPstring = ""
             Hierarchy = cptmp.Level.HierarchyUniqueName
             ColumnRow = "0"
-            For Each tempHierarchy As Heirarchy In CubePlayerTableSource.QueryTableResult.CPRowQueryHierarchies
+            For Each tempHierarchy As Heirarchy In Me.QueryTableResult.CPRowQueryHierarchies
                 If Hierarchy = tempHierarchy.UniqueName Then
                     ColumnRow = "1"
                     Exit For
@@ -141,7 +141,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Next
             ' The column loop runs after the row loop, so a hierarchy found on both axes ends as
             ' "0". One found on neither stays "0" too.
-            For Each tempHierarchy As Heirarchy In CubePlayerTableSource.QueryTableResult.CPColumnQueryHierarchies
+            For Each tempHierarchy As Heirarchy In Me.QueryTableResult.CPColumnQueryHierarchies
                 If Hierarchy = tempHierarchy.UniqueName Then
                     ColumnRow = "0"
                     Exit For
@@ -262,7 +262,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             tempDimension = ""
             tempMeasureGroup = ""
             IsItColumnOrRow = False
-            For Each tempHierarchy As Heirarchy In CubePlayerTableSource.QueryTableResult.CPRowQueryHierarchies
+            For Each tempHierarchy As Heirarchy In Me.QueryTableResult.CPRowQueryHierarchies
                 If Hierarchy = tempHierarchy.UniqueName Then
                     tempDimension = Hierarchy
                     tempMeasureGroup = tempHierarchy.Dimension.UniqueName
@@ -274,7 +274,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' Unlike the tooltip handler, rows take priority here. Columns are searched only when
             ' the hierarchy is not on rows.
             If IsItColumnOrRow = False Then
-                For Each tempHierarchy As Heirarchy In CubePlayerTableSource.QueryTableResult.CPColumnQueryHierarchies
+                For Each tempHierarchy As Heirarchy In Me.QueryTableResult.CPColumnQueryHierarchies
                     If Hierarchy = tempHierarchy.UniqueName Then
                         tempDimension = Hierarchy
                         tempMeasureGroup = tempHierarchy.Dimension.UniqueName

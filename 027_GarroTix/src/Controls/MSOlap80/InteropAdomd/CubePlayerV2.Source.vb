@@ -139,7 +139,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     ' This default-property assignment is the only path in this method that fills
                     ' the grid.
-                    Me(False, MyQueryMeasures, -1.0) = xCellSet
+                    Me.CellSet(False, MyQueryMeasures, -1.0) = xCellSet
 
                 Else
                     xErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError(GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.Parsing, _

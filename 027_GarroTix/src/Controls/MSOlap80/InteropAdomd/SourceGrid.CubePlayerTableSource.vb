@@ -199,7 +199,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' Each drill starts a fresh history entry of type DrillDown_NextLevel. The level
             ' caption and unique name identify it in the query history.
             If Not mvarQueryInternalBase Is Nothing Then : mvarQueryInternalBase = Nothing : End If
-            mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
+            mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
             mvarQueryInternalBase.ShortName = el.Caption
             mvarQueryInternalBase.ItemUniqueName = el.UniqueName
             mvarQueryInternalBase.FriendlyName = "DD " & itemtextval & My.Resources.CubePlayerLocalization.MENU_LEVEL & "(" & el.Caption & ")"
@@ -222,7 +222,7 @@ Namespace Controls.MSOlap80.InteropAdomd
           Case GetType(Microsoft.AnalysisServices.AdomdClient.Member)
             Dim tpm As Microsoft.AnalysisServices.AdomdClient.Member = CType(itm.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
             If Not mvarQueryInternalBase Is Nothing Then : mvarQueryInternalBase = Nothing : End If
-            mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
+            mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
             mvarQueryInternalBase.ShortName = el.Caption
             mvarQueryInternalBase.ItemUniqueName = el.UniqueName
             mvarQueryInternalBase.FriendlyName = "DD " & itemtextval & My.Resources.CubePlayerLocalization.MENU_LEVEL & "(" & el.Caption & " )"
@@ -264,7 +264,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                   Dim tpm As QueryTableParserMember = CType(itm.OwnerItem.OwnerItem.Tag, QueryTableParserMember)
 
                   If Not mvarQueryInternalBase Is Nothing Then : mvarQueryInternalBase = Nothing : End If
-                  mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
+                  mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
                   mvarQueryInternalBase.ShortName = el.Caption
                   mvarQueryInternalBase.ItemUniqueName = el.UniqueName
                   mvarQueryInternalBase.FriendlyName = "DD " & itemtextval & My.Resources.CubePlayerLocalization.MENU_LEVEL & "(" & el.Caption & ")"
@@ -285,7 +285,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Case GetType(Microsoft.AnalysisServices.AdomdClient.Member)
                   Dim tpm As Microsoft.AnalysisServices.AdomdClient.Member = CType(itm.OwnerItem.OwnerItem.Tag, Microsoft.AnalysisServices.AdomdClient.Member)
                   If Not mvarQueryInternalBase Is Nothing Then : mvarQueryInternalBase = Nothing : End If
-                  mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
+                  mvarQueryInternalBase = New Solutions.QueryHistory(mvarQueryHistories.Parent, Solutions.InternalDrillTypeEnum.DrillDown_NextLevel)
                   mvarQueryInternalBase.ShortName = el.Caption
                   mvarQueryInternalBase.ItemUniqueName = el.UniqueName
                   mvarQueryInternalBase.FriendlyName = "DD " & itemtextval & My.Resources.CubePlayerLocalization.MENU_LEVEL & "(" & el.Caption & " )"

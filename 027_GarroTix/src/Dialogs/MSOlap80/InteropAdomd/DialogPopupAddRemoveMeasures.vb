@@ -850,7 +850,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 ButtonOk.Image = ImageList16.Images(168)
                 ButtonCancel.Image = ImageList16.Images(169)
 
-                Me.Icon = Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
+                Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
             Catch ex As Exception
             End Try
         End Sub

@@ -319,7 +319,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                     End If
 
                     ' ---- create ReportName, Filters. 
-                    .ReportName = CType(ControlTag, BaseObject).ItemName
+                    .ReportName = CType(Me.Tag, BaseObject).ItemName
                     Dim Filters As String = ""
 
                     ' ---- initialize ReportName, Filters into Documnet title

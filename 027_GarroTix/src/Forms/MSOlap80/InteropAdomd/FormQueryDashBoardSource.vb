@@ -174,7 +174,7 @@ Partial Public Class FormQueryDashBoardSource
         End If
     End Sub
 
-    Protected Overridable Function CreateQueryFile(ByRef MySolution As Connectors.MSOlap80.AdomdInterop.Solutions.Solution, ByVal MyFilename As String, ByVal MyItemName As String, ByRef MyErrorInfo As Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase, ByRef MyMdx As String) As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
+    Protected Overridable Overloads Function CreateQueryFile(ByRef MySolution As Connectors.MSOlap80.AdomdInterop.Solutions.Solution, ByVal MyFilename As String, ByVal MyItemName As String, ByRef MyErrorInfo As Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase, ByRef MyMdx As String) As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
         Try
             'Create a dummy file then add to collection of objects for Solution newly craeated
             'THose files will be overwritten as soon as its first save is done automatically
@@ -301,9 +301,9 @@ Partial Public Class FormQueryDashBoardSource
             Case Connectors.MSOlap80.AdomdInterop.Solutions.QueryDocumentDirection.Horizontal
                 ' The main group runs across the document direction, while each group runs along
                 ' it, so a horizontal document stacks its groups vertically.
-                MainPanelGroup.PanelDirection = Controls.SmartPanel.SmartPanelGrouper.PanelDirectionEnum.Vertical
+                MainPanelGroup.PanelDirection = GarroTix.Controls.SmartPanel.SmartPanelGrouper.PanelDirectionEnum.Vertical
             Case Connectors.MSOlap80.AdomdInterop.Solutions.QueryDocumentDirection.Vertical
-                MainPanelGroup.PanelDirection = Controls.SmartPanel.SmartPanelGrouper.PanelDirectionEnum.Horizontal
+                MainPanelGroup.PanelDirection = GarroTix.Controls.SmartPanel.SmartPanelGrouper.PanelDirectionEnum.Horizontal
         End Select
         AddPanelViewers()
         ' Arranging is only needed when there are at least two groups to share the space.
@@ -349,9 +349,9 @@ Partial Public Class FormQueryDashBoardSource
             End If
             Select Case mvarQueryDashBoard.Direction
                 Case Connectors.MSOlap80.AdomdInterop.Solutions.QueryDocumentDirection.Horizontal
-                    panelViewer.PanelDirection = Controls.SmartPanel.SmartPanelViewer.PanelDirectionEnum.Horizontal
+                    panelViewer.PanelDirection = GarroTix.Controls.SmartPanel.SmartPanelViewer.PanelDirectionEnum.Horizontal
                 Case Connectors.MSOlap80.AdomdInterop.Solutions.QueryDocumentDirection.Vertical
-                    panelViewer.PanelDirection = Controls.SmartPanel.SmartPanelViewer.PanelDirectionEnum.Vertical
+                    panelViewer.PanelDirection = GarroTix.Controls.SmartPanel.SmartPanelViewer.PanelDirectionEnum.Vertical
             End Select
             MainPanelGroup.SmartPanelGroups.Add(panelViewer)
             ' The Tag must be set before AddPanels, because AddPanels returns without adding
@@ -436,40 +436,40 @@ Partial Public Class FormQueryDashBoardSource
     ''' These drop hooks do nothing here, and dropping only has an effect where a derived form
     ''' overrides them.
     ''' </summary>
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor)
 
     End Sub
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner)
 
     End Sub
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoard)
-
-    End Sub
-
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoardPanel)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoard)
 
     End Sub
 
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.StaticReport)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoardPanel)
 
     End Sub
 
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReport)
-
-    End Sub
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.Solution)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.StaticReport)
 
     End Sub
 
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportPanel, Optional ByVal MyUseParentName As Boolean = False)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReport)
+
+    End Sub
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.Solution)
 
     End Sub
 
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableCellMember)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportPanel, Optional ByVal MyUseParentName As Boolean = False)
 
     End Sub
 
-    Protected Overridable Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Server.Connection)
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableCellMember)
+
+    End Sub
+
+    Protected Overridable Overloads Sub DropItemOnSmartPanel(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Server.Connection)
 
     End Sub
 

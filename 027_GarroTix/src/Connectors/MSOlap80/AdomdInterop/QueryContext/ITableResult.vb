@@ -66,7 +66,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         Property LastMeasureName() As String
         ReadOnly Property ResultsMode() As GridResultsModeEnum
         ReadOnly Property QueryGraph2DAllMembers() As QueryGraph2DAllMembers
-        Property IsExceptionDefined() As Boolean
+        ReadOnly Property IsExceptionDefined() As Boolean
         ReadOnly Property SumRowCount() As Integer
         ReadOnly Property SumColumnCount() As Integer
         ReadOnly Property IsTrueTableMember(ByVal MyMember As QueryTableParserMember) As Boolean

@@ -21,7 +21,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 		Private Sub CalculateRowRank(ByRef MyGridControl As C1FlexGrid, ByVal MyCheckRow As Integer, Optional ByVal MyCalculate As Boolean = True)
 			If mvarDataArray Is Nothing Then Exit Sub
 			Dim myOrderArray As QueryTableCell() = Nothing
-			For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
 					If myCell.CellRowOriginal = MyCheckRow Then
@@ -62,7 +62,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 				rowcount1 += 1
 				rank += 1
 			Next
-			For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
 					If myCell.CellRowOriginal = MyCheckRow Then
@@ -79,7 +79,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			Next
 			With MyGridControl
 				If Not mvarDataArray Is Nothing Then
-					For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+					For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 						For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 							' The data array indices are used directly as grid row and column, so
 							' mvarDataArray(r, c) must line up with grid cell (r, c).
@@ -126,7 +126,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 				Dim myOrderArray As RankSetter() = Nothing
 				With MyGridControl
-					For rowCount = Me.mvarFixedRowCount To .Rows.Count - 1
+					For rowCount As Integer = Me.mvarFixedRowCount To .Rows.Count - 1
 						If myOrderArray Is Nothing Then
 							ReDim myOrderArray(0)
 						Else
@@ -164,7 +164,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 						myOrderArray(rankCount).Rank = rank
 						rank += 1
 					Next
-					For rowCount = Me.mvarFixedRowCount To .Rows.Count - 1
+					For rowCount As Integer = Me.mvarFixedRowCount To .Rows.Count - 1
 						For rankCount1 = myOrderArray.GetLowerBound(0) To myOrderArray.GetUpperBound(0)
 							If myOrderArray(rankCount1).Index = rowCount Then
 								' The rank replaces the column's value in the grid, and the
@@ -183,7 +183,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			If mvarDataArray Is Nothing Then Exit Sub
 			Dim myOrderArray As QueryTableCell() = Nothing
 
-			For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
 					If myCell.CellColumnOriginal = MyColumn Then
@@ -221,7 +221,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 				rowcount1 += 1
 				rank += 1
 			Next
-			For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
 					If myCell.CellColumnOriginal = MyColumn Then
@@ -238,7 +238,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			Next
 			With MyGridControl
 				If Not mvarDataArray Is Nothing Then
-					For rowCount = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+					For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 						For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 							Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
 							If Not myCell Is Nothing Then

@@ -384,7 +384,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 #End Region
 
         Protected Overrides Sub OnPropertyChanged(MyProperty As QueryResult.PropertyEnum, ByRef MyData As Object)
-            RaiseEvent PropertyChange(Me, MyProperty, MyData)
+            RaiseEvent PropertyChangeEvent(Me, MyProperty, MyData)
         End Sub
 
 #Region "Add Rank Functions"

@@ -79,7 +79,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Select Case MeasuresAxisPosition
                     ' For each measure in NewQMS, this sums every data cell of each grid column
                     ' whose measure has the same name and is numeric.
-                    Case Interop.QueryContext.TableAxisIndexEnum.Columns
+                    Case AdomdInterop.QueryContext.TableAxisIndexEnum.Columns
 
                         Dim MyGroupSetters As GroupSetters
                         Dim MySumGroupSetter As GroupSetter
@@ -279,7 +279,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         End With
                     ' Same steps as the Columns branch, but the measures walked are
                     ' Me.QueryMeasures, not NewQMS.
-                    Case Interop.QueryContext.TableAxisIndexEnum.Rows
+                    Case AdomdInterop.QueryContext.TableAxisIndexEnum.Rows
                         '+++++++++++++++++++++++++++++++++++++++++++++++++++
                         'proto fast-----------------------------------------------------------------------
                         Dim MyGroupSetters As GroupSetters
@@ -502,7 +502,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Select Case MeasuresAxisPosition
                 ' Sums whole grid columns, choosing them by the measure found in their first data
                 ' row.
-                Case Interop.QueryContext.TableAxisIndexEnum.Columns
+                Case AdomdInterop.QueryContext.TableAxisIndexEnum.Columns
                     Dim MyGroupSetters As GroupSetters
                     Dim MySumGroupSetter As GroupSetter
 
@@ -708,7 +708,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     End With
                 ' Same as the Rows branch of PrepareGraph2dSomeMeasuresFast, except that a failing
                 ' cell is skipped instead of ending the method.
-                Case Interop.QueryContext.TableAxisIndexEnum.Rows
+                Case AdomdInterop.QueryContext.TableAxisIndexEnum.Rows
                     '+++++++++++++++++++++++++++++++++++++++++++++++++++
                     'proto fast-----------------------------------------------------------------------
                     Dim MyGroupSetters As GroupSetters

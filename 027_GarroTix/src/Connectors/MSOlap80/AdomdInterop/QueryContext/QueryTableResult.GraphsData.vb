@@ -13,7 +13,7 @@ Partial Public Class QueryTableResult
     ''' Builds one chart member per numeric measure, then a combined all-measures chart and a chart
     ''' of the first two numeric measures. Any earlier members are discarded first.
     ''' </summary>
-    Friend Sub PrepareGraphData(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal GraphType As C1.Win.C1Chart.Chart2DTypeEnum, ByVal Groups As C1.Win.C1Chart.ChartGroups)
+    Friend Overloads Sub PrepareGraphData(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal GraphType As C1.Win.C1Chart.Chart2DTypeEnum, ByVal Groups As C1.Win.C1Chart.ChartGroups)
         ' ****************************************************************************************
         ' this method is prepare data for Graphs (All measures is all graphs... one in one)
         If Not QueryGraph2DAllMembers Is Nothing Then QueryGraph2DAllMembers.Clear()

@@ -1,0 +1,49 @@
+Namespace Forms.MSOlap80.InteropAdomd
+
+    Partial Public Class FormQueryDashBoardSource
+
+        ''' <summary>
+        ''' The dashboard item this window shows.
+        ''' </summary>
+        Public ReadOnly Property QueryDashBoard() As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoard
+            Get
+                Return mvarQueryDashBoard
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The data source of the panel last activated; the main form reads it for the panel
+        ''' commands.
+        ''' </summary>
+        Public ReadOnly Property CurrentPanelSource() As Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource
+            Get
+                Return mvarCurrentPanelSource
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Runs the dashboard under its linked parameters. The base runs every panel; the viewer's
+        ''' dashboard overrides it to apply the parameter named paramName first.
+        ''' </summary>
+        Protected Overridable Sub ExecuteLinkedParameters(Optional ByVal paramName As String = Nothing)
+            ExecuteWithLinkedParameters()
+        End Sub
+
+    End Class
+
+    ''' <summary>
+    ''' Settings the dashboard files are written with.
+    ''' </summary>
+    Public NotInheritable Class StaticPreferences
+        ''' <summary>
+        ''' The encoding of the program's files (015's EncodingUtility); its HeaderName goes into
+        ''' the XML declaration.
+        ''' </summary>
+        Public Shared ReadOnly Property CubePlayerEncoding() As System.Text.Encoding
+            Get
+                Return GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding()
+            End Get
+        End Property
+    End Class
+
+End Namespace
