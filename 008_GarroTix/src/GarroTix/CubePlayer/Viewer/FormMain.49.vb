@@ -313,7 +313,7 @@ Partial Public Class FormMain
     ''' Opens the query of the active document in the query editor. Each branch requires the form's
     ''' Tag to be exactly the expected solution type, and a mismatch ends the handler silently.
     ''' </summary>
-    Private Sub OnMenuEditInEditor(ByVal sender As Object, ByVal e As EventArgs) Handles MenuEditInEditor.Click
+    Friend Sub OnMenuEditInEditor(ByVal sender As Object, ByVal e As EventArgs) Handles MenuEditInEditor.Click
         If Me.DockingManager.ActiveDocument Is Nothing Then Exit Sub
         ' This check must stay before the Tag.GetType calls below, which would throw on a Tag of
         ' Nothing.

@@ -31,5 +31,25 @@ Partial Public Class FormQueryDashboardSource
         OnMenuNewWindow(sender, e)
     End Sub
 
+    ''' <summary>
+    ''' Opens this document's query in the editor, as the main form's Edit in Editor does.
+    ''' </summary>
+    Private Sub MenuEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuEdit.Click
+        FormMain.MainForm.OnMenuEditInEditor(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' The dashboard is renamed in the workspace's dashboard tree, where its node is found and edited.
+    ''' </summary>
+    Private Sub MenuRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRename.Click
+        If Me.QueryDashBoard Is Nothing OrElse FormMain.MainForm.DCWorkspaceExplorer Is Nothing Then Exit Sub
+        Dim MyExplorer As DashBoardExplorer = FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl
+        MyExplorer.FindNode = Nothing
+        MyExplorer.FindTreeNode(Me.QueryDashBoard, Nothing, True)
+        If MyExplorer.FindNode Is Nothing Then Exit Sub
+        MyExplorer.TreeViewControl.SelectedNode = MyExplorer.FindNode
+        MyExplorer.OnMenuRename(sender, e)
+    End Sub
+
 End Class
 End Namespace

@@ -36,5 +36,16 @@ Partial Public Class FormQueryDesignerSource
         FormMain.MainForm.RenameItem(Me.QueryDesigner)
     End Sub
 
+    Private Sub MenuNewWindow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuNewWindow.Click
+        OnMenuMenuNewWindow(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Opens this document's query in the editor, as the main form's Edit in Editor does.
+    ''' </summary>
+    Private Sub MenuEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuEdit.Click
+        FormMain.MainForm.OnMenuEditInEditor(sender, e)
+    End Sub
+
 End Class
 End Namespace
