@@ -1492,6 +1492,27 @@ nextItem:
 		' Names the upper parts use for the same values.
 		NONE_CP = ExpressionNone
 		ConnectorNone = ExpressionNone
+		' Names the solutions part (031) uses for the same values.
+		[DEFAULT] = ExpressionNone
+		LogicalAnd = ExpressionAnd
+		[And] = ExpressionAnd
+		ConnectorAnd = ExpressionAnd
+		INLINE_CONNECTOR_AND = ExpressionAnd
+		LogicalOr = ExpressionOr
+		ConnectorOr = ExpressionOr
+		INLINE_CONNECTOR_OR = ExpressionOr
+		AndNot = ExpressionAndNot
+		ConnectorAndNot = ExpressionAndNot
+		ConnectorOrNot = ExpressionOrNot
+		' Connectors 031 sets that had no value here; each gets its own.
+		LogicalXor = 5
+		OperatorIncrement = 6
+		OperatorDecrement = 7
+		Sum = 8
+		INLINE_CONNECTOR_UNION = 9
+		INLINE_CONNECTOR_NOT_EQUAL = 10
+		[XOR] = LogicalXor
+		INLINE_CONNECTOR_XOR = LogicalXor
 	End Enum
 
 	''' <summary>
@@ -1531,6 +1552,39 @@ nextItem:
 		' Ordering and removing, which the function selector sets and had no value here.
 		Order_CP = 10
 		REMOVE_CP = 11
+		' Names the solutions part (031) uses for the same values.
+		_none = OperatorNone
+		INLINE_OPERATOR_EQUAL = OperatorEqual
+		NotEqual = OperatorDifferent
+		OperatorNotEqual = OperatorDifferent
+		INLINE_OPERATOR_NOTEQUAL = OperatorDifferent
+		Smaller = OperatorLess
+		INLINE_OPERATOR_LESS_THAN = OperatorLess
+		SmallerEqual = OperatorLessOrEqual
+		LessAndEqual = OperatorLessOrEqual
+		INLINE_OPERATOR_LESS_THAN_OR_EQUAL = OperatorLessOrEqual
+		Greater = OperatorMore
+		OperatorGreater = OperatorMore
+		INLINE_OPERATOR_GREATER_THAN = OperatorMore
+		GreaterEqual = OperatorMoreOrEqual
+		GreaterAndEqual = OperatorMoreOrEqual
+		OperatorGreaterOrEqual = OperatorMoreOrEqual
+		INLINE_OPERATOR_GREATER_THAN_OR_EQUAL = OperatorMoreOrEqual
+		IsNotNullOrEmpty = OperatorNotIsEmpty
+		IsFalse = OperatorNot
+		' Operators 031 sets that had no value here; each gets its own.
+		IsNullOrEmpty = 12
+		Containing = 13
+		[Like] = 14
+		NotLike = 15
+		OperatorIn = 16
+		INLINE_OPERATOR_NOTIN = 17
+		OperatorBetween = 18
+		[Null] = IsNullOrEmpty
+		OperatorLike = [Like]
+		INLINE_OPERATOR_LIKE = [Like]
+		INLINE_OPERATOR_NOTLIKE = NotLike
+		INLINE_OPERATOR_IN = OperatorIn
 	End Enum
 
 	''' <summary>

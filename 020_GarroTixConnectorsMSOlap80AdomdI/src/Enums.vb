@@ -434,6 +434,10 @@ Public Enum AxisIndexEnum
     RowAxisIndex = AxisIndexRow
     PageAxisIndex = AxisIndexFilter
     FilterAxisIndex = AxisIndexFilter
+    ' Names the solutions part (031) uses for the same values.
+    AXIS0 = AxisIndexColumn
+    xAxisEnum = AxisIndexColumn
+    FilterAxisEnum = AxisIndexFilter
 End Enum
 
 Public Enum KpiPropertyEnum

@@ -258,6 +258,8 @@ Public Enum OlapOriginTypeEnum
     All = 63
     ' Name the upper parts use for a server connection.
     MultiDimensionOnlineAnalyticsProcessor = RegisteredServers
+    ' An origin given by a plain connection string (031's designer queries).
+    ConnectionString = 64
 End Enum
 
 Public Enum ActionPropertyEnum

@@ -64,6 +64,43 @@ Public Enum ParserParameterOperator
     ParserParameterOperatorIsNot = OperatorNot
     _IN = [IN]
     optionOperatorNULL = IsNull
+    ' Names the solutions part (031) uses for the same values.
+    NoOperator = OperatorNone
+    _none = OperatorNone
+    INLINE_OPERATOR_EQUAL = OperatorEqual
+    Different = OperatorDifferent
+    NotEquals = OperatorDifferent
+    OperatorNotEqual = OperatorDifferent
+    INLINE_OPERATOR_NOTEQUAL = OperatorDifferent
+    Smaller = OperatorLess
+    Lower = OperatorLess
+    LowerThan = OperatorLess
+    INLINE_OPERATOR_LESS_THAN = OperatorLess
+    SmallerEqual = OperatorLessOrEqual
+    LessEqual = OperatorLessOrEqual
+    LessAndEqual = OperatorLessOrEqual
+    LowerEqual = OperatorLessOrEqual
+    LowerThanOrEqual = OperatorLessOrEqual
+    INLINE_OPERATOR_LESS_THAN_OR_EQUAL = OperatorLessOrEqual
+    Bigger = OperatorMore
+    GreaterThan = OperatorMore
+    OperatorGreater = OperatorMore
+    INLINE_OPERATOR_GREATER_THAN = OperatorMore
+    BiggerEqual = OperatorMoreOrEqual
+    GreaterEqual = OperatorMoreOrEqual
+    GreaterAndEqual = OperatorMoreOrEqual
+    GreaterThanOrEqual = OperatorMoreOrEqual
+    OperatorGreaterOrEqual = OperatorMoreOrEqual
+    INLINE_OPERATOR_GREATER_THAN_OR_EQUAL = OperatorMoreOrEqual
+    INLINE_OPERATOR_LIKE = [LIKE]
+    ParameterValue = Value
+    [Equals] = OperatorEqual
+    ' Operators 031 uses that had no value here; each gets its own.
+    Containing = 17
+    NotLike = 18
+    ParameterNotValue = 19
+    Contains = Containing
+    ConsistsOf = Containing
 End Enum
 
 ''' <summary>
@@ -90,6 +127,9 @@ Public Enum ParserAxisIndex
     olapRowAxis = AxisIndexRows
     ParserAxisRow = AxisIndexRows
     AxisRow = AxisIndexRows
+    ' Names the solutions part (031) uses for the same axes.
+    onColumns = AxisIndexColumns
+    onRows = AxisIndexRows
 End Enum
 
 Public Enum ParserMultisetFunction
@@ -124,6 +164,10 @@ Public Enum ParserObjectEnum
     CPInnerQuery
     ' Name the upper parts use for the same object.
     pot_MEMBER = Member
+    ' Names the solutions part (031) uses for the same objects, and one of its own.
+    Child = ChildMember
+    Range = RangeMember
+    PeriodToDate = 18
 End Enum
 
 Public Enum ParserParameterExpressionConnector
@@ -139,4 +183,35 @@ Public Enum ParserParameterExpressionConnector
     E_ANDNOT = ExpressionAndNot
     E_OR = ExpressionOr
     E_ORNOT = ExpressionOrNot
+    ' Names the solutions part (031) uses for the same connectors.
+    NoExpression = ExpressionNone
+    ConnectorNone = ExpressionNone
+    [DEFAULT] = ExpressionNone
+    LogicalAnd = ExpressionAnd
+    [And] = ExpressionAnd
+    ConnectorAnd = ExpressionAnd
+    INLINE_CONNECTOR_AND = ExpressionAnd
+    LogicalOr = ExpressionOr
+    [Or] = ExpressionOr
+    ConnectorOr = ExpressionOr
+    INLINE_CONNECTOR_OR = ExpressionOr
+    AndNot = ExpressionAndNot
+    ConnectorAndNot = ExpressionAndNot
+    ConnectorOrNot = ExpressionOrNot
+    ' Connectors, arithmetic and brackets 031 uses that had no value here; each gets its own.
+    LogicalXor = 5
+    OperatorIncrement = 6
+    OperatorDecrement = 7
+    Sum = 8
+    INLINE_CONNECTOR_UNION = 9
+    INLINE_CONNECTOR_NOT_EQUAL = 10
+    [Not] = 11
+    Plus = 12
+    Minus = 13
+    Multiply = 14
+    DivideBy = 15
+    ConnectorOPEN = 16
+    ConnectorCLOSE = 17
+    [Xor] = LogicalXor
+    INLINE_CONNECTOR_XOR = LogicalXor
 End Enum

@@ -87,4 +87,24 @@ Public Enum DisplayModeEnum
     QueryTable = dmTableMode
     TableFlat = dmTableMode
     Rendering = dmTableMode
+    ' How the solutions part (031) shows members in a query's table; its query files store the
+    ' member name, so each mode has a value of its own.
+    Mixed = 7
+    Dynamic = 8
+    [Static] = 9
+    Transpose = 10
+    Unknown = 11
+    None = 12
+    DISPLAY_TABLE = 13
+    TableCellProperty = 14
+    MemberIdMemberCaption = 15
+    Automatic = 16
+    GraphColumns = 17
+    NamePlusSize = 18
+    Name = 19
+    Caption = 20
+    DimensionInRows = 21
+    MeasureInRows = 22
+    GridWithCascadingCaptions = 23
+    Unkown = Unknown
 End Enum

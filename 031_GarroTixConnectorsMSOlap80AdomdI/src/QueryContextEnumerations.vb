@@ -63,30 +63,4 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         IndikatorTrending
     End Enum
 
-    ''' <summary>
-    ''' How members are shown in a query's table: by name, caption, both, and where dimensions and
-    ''' measures stand. The query files store the member name.
-    ''' </summary>
-    Public Enum DisplayModeEnum
-        Mixed
-        Dynamic
-        [Static]
-        Transpose
-        Undefined
-        Unknown
-        Unkown
-        None
-        DISPLAY_TABLE
-        TableCellProperty
-        MemberIdMemberCaption
-        Automatic
-        GraphColumns
-        NamePlusSize
-        Name
-        Caption
-        DimensionInRows
-        MeasureInRows
-        GridWithCascadingCaptions
-    End Enum
-
 End Namespace

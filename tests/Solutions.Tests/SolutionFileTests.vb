@@ -67,6 +67,23 @@ Public Class SolutionFileTests
         Assert.Equal(Mdx, MyReadSolution.QueryEditors(0).MdxCommand)
     End Sub
 
+    ' A briefing-book file (.bbk) is imported through the converter as one query holding the
+    ' page's MDX command.
+    <Fact>
+    Public Sub BriefingBookImportsItsPageQuery()
+        Const Mdx As String = "SELECT [Measures].[Amount] ON 0 FROM [Sales]"
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Books.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Books"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MySolution As New Solution(New Project(New Client(mvarRoot), MyProjectFile))
+
+        Dim MyBookFile As String = Path.Combine(mvarRoot, "Sales.bbk")
+        File.WriteAllText(MyBookFile, "<BriefingBook><BriefingPage><MdxCommand><![CDATA[" & Mdx & "]]></MdxCommand></BriefingPage></BriefingBook>")
+        Dim MyTemps As QueryTempEditors = MySolution.ParseManager4Query(MyBookFile)
+
+        Assert.Equal(1, MyTemps.Count)
+        Assert.Equal(Mdx, MyTemps(0).MdxCommand)
+    End Sub
+
     ' A first start writes the default table and graph settings from the part's resources, and
     ' each then holds the DEFAULT style.
     <Fact>
