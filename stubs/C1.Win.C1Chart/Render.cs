@@ -248,7 +248,7 @@ namespace C1.Win.C1Chart
                 {
                     var ser = list[s];
                     if (ser.Display == SeriesDisplayEnum.Exclude) continue;
-                    PointF[] pts = ser.PointData;
+                    PointF[] pts = ser.PointData.ToArray();
                     for (int i = 0; i < pts.Length; i++)
                     {
                         if (float.IsNaN(pts[i].X) || float.IsNaN(pts[i].Y)) continue;
@@ -400,7 +400,7 @@ namespace C1.Win.C1Chart
             {
                 var ser = list[s];
                 if (!Shown(ser)) continue;
-                PointF[] pts = ser.PointData;
+                PointF[] pts = ser.PointData.ToArray();
                 var mapped = new List<PointF>();
                 var bottoms = new List<PointF>();
                 for (int i = 0; i < pts.Length; i++)
@@ -638,7 +638,7 @@ namespace C1.Win.C1Chart
             {
                 var ser = list[s];
                 if (!Shown(ser)) continue;
-                PointF[] pts = ser.PointData;
+                PointF[] pts = ser.PointData.ToArray();
                 var mapped = new List<PointF>();
                 for (int i = 0; i < pts.Length; i++)
                 {

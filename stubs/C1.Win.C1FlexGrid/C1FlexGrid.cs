@@ -396,6 +396,13 @@ namespace C1.Win.C1FlexGrid
             Invalidate();
         }
 
+        /// <summary>Selects the range; show scrolls its first cell into view.</summary>
+        public void Select(CellRange rg, bool show)
+        {
+            Select(rg.r1, rg.c1, rg.r2, rg.c2);
+            if (show && rg.r1 >= 0 && rg.c1 >= 0) ShowCell(rg.r1, rg.c1);
+        }
+
         // ---- update control ----
         [Browsable(false)]
         public bool Redraw

@@ -269,6 +269,9 @@ namespace C1.Win.C1FlexGrid
             Reset();
         }
 
+        /// <summary>A free-standing collection of the built-in styles, with those the "Name{Key:Value;...}" text defines.</summary>
+        public CellStyleCollection(string styles) : this((C1FlexGridBase)null) { ParseAll(styles); }
+
         void Reset()
         {
             list.Clear(); byName.Clear();

@@ -116,6 +116,19 @@ namespace C1.Win.C1FlexGrid
             LayoutChanged();
         }
 
+        /// <summary>Reorders count rows from row on by a comparer of Row objects; equal rows keep their order.</summary>
+        public void Sort(int row, int count, IComparer comparer)
+        {
+            FinishEditing();
+            int top = Math.Max(0, row), bottom = Math.Min(rows.Count - 1, row + count - 1);
+            if (bottom <= top || comparer == null) return;
+            var list = new List<Row>();
+            for (int r = top; r <= bottom; r++) list.Add(rows[r]);
+            var sorted = list.OrderBy(r => r, Comparer<Row>.Create((a, b) => comparer.Compare(a, b))).ToList();
+            rows.Reorder(top, sorted);
+            LayoutChanged();
+        }
+
         int CompareCells(Row a, Row b, int c, SortFlags f)
         {
             if ((f & SortFlags.AsDisplayed) != 0)

@@ -203,9 +203,16 @@ namespace GarroTix.DockingManager
             OnActivated(EventArgs.Empty);
         }
 
+        /// <summary>What the panel calls when the user closes the content (its tab's middle
+        /// click); a form may override it to ask first and close through DockHandler.Close.</summary>
+        public virtual void CloseContent()
+        {
+            CloseNow();
+        }
+
         /// <summary>Hides instead of closing where HideOnClose is set; otherwise raises the
         /// closing events and, unless one cancels, the closed events, and disposes the form.</summary>
-        internal void CloseContent()
+        internal void CloseNow()
         {
             if (HideOnClose) { Hide(); return; }
             var e = new FormClosingEventArgs(CloseReason.UserClosing, false);
@@ -260,6 +267,6 @@ namespace GarroTix.DockingManager
         public bool IsActivated { get { return content.DockPanel != null && content.DockPanel.ActiveContent == content; } }
         public void Activate() { content.Activate(); }
         public void Hide() { content.Hide(); }
-        public void Close() { content.CloseContent(); }
+        public void Close() { content.CloseNow(); }
     }
 }

@@ -73,7 +73,7 @@ namespace GarroTix.DockingManager
             {
                 if (!GetTabRect(i).Contains(e.Location)) continue;
                 var content = (DockContent)TabPages[i].Tag;
-                if (e.Button == MouseButtons.Middle && content.CloseButton) content.DockHandler.Close();
+                if (e.Button == MouseButtons.Middle && content.CloseButton) content.CloseContent();
                 if (e.Button != MouseButtons.Right) return;
                 content.Activate();
                 if (content.TabPageContextMenuStrip != null) content.TabPageContextMenuStrip.Show(this, e.Location);
