@@ -119,7 +119,7 @@ Partial Public Class CubePlayerTableSource
     ''' fixed rows.
     ''' </summary>
     Private Sub SetTableExtendedTableProperties_SetColumnWidth(ByVal Type As String, ByVal HierarchyUN As String,
-    ByVal ColumnIndex As Integer, ByVal ColumnWidth As Integer, Optional ByVal DoIhaveToRedrawGrid As Boolean = True)
+    ByVal ColumnIndex As Integer, Optional ByVal ColumnWidth As Integer = 0, Optional ByVal DoIhaveToRedrawGrid As Boolean = True)
         Try
             'APPLY CHANGE TO COLUMN OF THE GRID
             GridQueryControl.Redraw = False

@@ -714,7 +714,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' empty collection, leaves without adding.
         ''' </summary>
         Public Sub PrepareGraphLabels(ByRef MyCellMembers As Object, _
-                                     ByVal MyMeasureAxisPosition As Integer, _
+                                     Optional ByVal MyMeasureAxisPosition As Integer = 0, _
                                      Optional ByVal MyMeasureName As String = "")
             Dim i As Integer
             Dim CaptionChartLegd As String

@@ -25,7 +25,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' Replaces each numeric data cell with its share of its series total. Measures in columns
         ''' use a column as the series, and measures in rows use a row.
         ''' </summary>
-        Private Sub ShowPercentInSeriesDataFast_1(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByRef MyImageList16Olap As ImageList = Nothing)
+        Private Sub ShowPercentInSeriesDataFast_1(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByRef MyImageList16Olap As ImageList = Nothing) Implements ITableResult.ShowPercentInSeriesDataFast
 
             Dim cStyle As C1.Win.C1FlexGrid.CellStyle = Nothing
 
