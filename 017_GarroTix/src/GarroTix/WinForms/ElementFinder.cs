@@ -386,7 +386,7 @@ namespace GarroTix.WinForms
       // that has items and a current selection. Top level hides Up and bottom level hides Down.
       if (itIsDesigner)
       {
-        if (view.ToString() == "Members")
+        if (view == ElementFinderView.Members)
         {
           if (elements.Count > 0)
           {
@@ -689,7 +689,8 @@ namespace GarroTix.WinForms
       string foundTag = finderFunction.ToString();
       foreach (ToolStripItem tsi in tbFunction.DropDown.Items)
       {
-        if (tsi.Tag != null && tsi.Tag.ToString() == foundCaption)
+        if (tsi.Tag != null && Enum.IsDefined(typeof(ElementFinderFunction), tsi.Tag.ToString())
+            && (ElementFinderFunction)Enum.Parse(typeof(ElementFinderFunction), tsi.Tag.ToString()) == finderFunction)
         {
           foundTag = tsi.Text;
           foundCaption = tsi.Tag.ToString();
@@ -1959,12 +1960,49 @@ namespace GarroTix.WinForms
     /// All is 1|2|4|32|64 = 103. It leaves out every checkbox flag (8, 16, 128), and since it
     /// includes OnlyFunction, the All default hides the search tools in member view.
     /// </summary>
-    All = Levels | Members | Functions | OnlyFunction | SingleMemberLevel
+    All = Levels | Members | Functions | OnlyFunction | SingleMemberLevel,
+    // Names the query parameter dialogs and the MDX IntelliSense form use: aliases where they
+    // mean an existing view, own flags for the views they tell apart.
+    None = 0,
+    MemberItem = Members,
+    Elements = Members,
+    ListOfMembers = Members,
+    MemberSelectionItem = Members,
+    LevelsItem = Levels,
+    ListOfLevels = Levels,
+    LevelMember = Levels | Members,
+    Both = Levels | Members,
+    SingleSelection = SingleMemberLevel,
+    Attributes = 256,
+    Filter = 512,
+    Users = 1024,
+    SelectionItem = 2048,
+    CustomValue = 4096,
+    Hierarchies = 8192,
+    Generic = 16384,
+    Sets = 32768,
+    Measures = 65536,
+    MeasureItem = Measures,
+    MDX = 131072,
+    Lists = 262144,
+    DimensionAndValues = 524288,
+    CubeDimension = 1048576
   }
   /// <summary>
   /// Enumerated type view to describe that the view of ElementList control, shows elements or collection levels at the moment.
   /// </summary>
-  public enum ElementFinderView { Levels, Members, Functions }
+  public enum ElementFinderView
+  {
+    Levels, Members, Functions,
+    // Names the query parameter dialogs use: aliases where they mean an existing view.
+    Level = Levels, LevelsItem = Levels, ListOfLevels = Levels,
+    Elements = Members, MembersItem = Members,
+    ByFunctions = Functions,
+    Hierarchies, Hierarchy = Hierarchies, ByHierarchies = Hierarchies,
+    Measures, MeasuresItem = Measures,
+    ByRadio, OverView, Browser, Classic, Cube, Dimensions, Filter, Flat, Hierarchical,
+    HierarchiesLevelsMembers, List, Lists, OlapStructured
+  }
   /// <summary>
   /// Enumerated type to describe what is the fucntion of searching wished to be. 
   /// That function defines elements which will be selected when user executes search.
@@ -1998,6 +2036,11 @@ namespace GarroTix.WinForms
   /// </item>
   /// </list>
   /// </summary>
-  public enum ElementFinderFunction { All, Begins, Contains, Ends, Greater, Less, Equal, First, Last }
+  public enum ElementFinderFunction
+  {
+    All, Begins, Contains, Ends, Greater, Less, Equal, First, Last,
+    // Names the query parameter dialogs use for a search that returns all elements.
+    Members = All, GetElements = All, GetAll = All, AllMembers = All, AllChildren = All, FindAllHierarchies = All
+  }
   #endregion
 }

@@ -45,7 +45,7 @@ Public Class FrmFind
             ' rest of the setup below is skipped.
             For Each f As SuperTabPage In src.SuperTabPages
                 If f.Controls(0).GetType() Is GetType(QueryDesignerDimensionSource) Then
-                    trees.Add(CType(CType(f.Controls(0), QueryDesignerDimensionSource), BaseHeaderTreeView).TreeViewControl)
+                    trees.Add(CType(CType(f.Controls(0), QueryDesignerDimensionSource), AdomdControlBase.BaseHeaderTreeView).TreeViewControl)
                 End If
             Next
             If trees.Count > 0 Then

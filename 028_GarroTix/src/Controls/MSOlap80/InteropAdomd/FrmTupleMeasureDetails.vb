@@ -51,6 +51,15 @@ Namespace Controls.MSOlap80.InteropAdomd
             AddHandler cmdCancel.Click, Sub() Finish(False)
         End Sub
 
+        ''' <summary>
+        ''' Opens with the given measure name and format string filled in.
+        ''' </summary>
+        Public Sub New(ByVal MyMeasureName As String, ByVal MyFormatString As String)
+            Me.New()
+            MeasureName = MyMeasureName
+            FormatString = MyFormatString
+        End Sub
+
         Private Sub Finish(ByVal MyOk As Boolean)
             mvarDialogOk = MyOk
             Hide()

@@ -558,8 +558,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             If Not CType(itenIHierarchy, IBaseObject).GetType Is GetType(Measure) Then
                                                 ' Skipped only when the target's runtime type is
                                                 ' exactly Measure. A type derived from Measure still
-                                                ' goes through CheckDropedItemOnListView.
-                                                CheckDropedItemOnListView(insItemIHierarchy, itenIHierarchy, False)
+                                                ' goes through CheckDropedItemOnListView_External.
+                                                CheckDropedItemOnListView_External(insItemIHierarchy, itenIHierarchy, False)
                                             End If
 
                                             ' [1] KONTROLA ODZNACENIA RELATIVE MEASURE
@@ -583,8 +583,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             DoWeHaveParallelTime()
 
                                             If ParalleTimeHierarchy <> "" Then
-                                                If CType(itenIHierarchy, IBaseObject).Heirarchy.UniqueName = ParalleTimeHierarchy Or _
-                                                    CType(insItemIHierarchy, IBaseObject).Heirarchy.UniqueName = ParalleTimeHierarchy Then
+                                                If itenIHierarchy.Heirarchy.UniqueName = ParalleTimeHierarchy Or _
+                                                    insItemIHierarchy.Heirarchy.UniqueName = ParalleTimeHierarchy Then
                                                     MessageBox.Show(My.Resources.CubePlayerLocalization.Z0048_ERROR_TUPLE_ANDPARALLEL & vbCrLf & _
                                                                     My.Resources.CubePlayerLocalization.Z0048_ERROR_TUPLE_ANDPARALLEL_1 & "." & vbCrLf, _
                                                                     "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)

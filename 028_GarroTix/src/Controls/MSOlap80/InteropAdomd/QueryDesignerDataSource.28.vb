@@ -1,6 +1,6 @@
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports DSOServer = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
-Imports MS = Microsoft.AnalysisServices.AdomdClient
+Imports AdomdMS = Microsoft.AnalysisServices.AdomdClient
 Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 Imports GarroTix.Forms.MSOlap80.InteropAdomd
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop
@@ -18,7 +18,7 @@ Partial Public Class QueryDesignerDataSource
 #Region "Functions and Methods"
 
 #Region "Create Math Measures"
-    Private Sub OnMenuExternal_CreateMathMeasure(ByVal MySender As System.Object, ByVal MyEvents As System.EventArgs, ByVal MyCommand As String, ByVal MyHierarchy As DSOServer.Heirarchy, ByVal MyLevel As DSOServer.Level, ByVal MyDDLevel As DSOServer.Level, ByVal MyMembersAsString As String, ByVal MyMember As Object, ByVal MyMemberA As MS.Member, Optional ByVal FunctionType As String = "", Optional ByVal Measure1 As Object = Nothing, Optional ByVal Measure2 As Object = Nothing)
+    Private Sub OnMenuExternal_CreateMathMeasure(ByVal MySender As System.Object, ByVal MyEvents As System.EventArgs, ByVal MyCommand As String, ByVal MyHierarchy As DSOServer.Heirarchy, ByVal MyLevel As DSOServer.Level, ByVal MyDDLevel As DSOServer.Level, ByVal MyMembersAsString As String, ByVal MyMember As Object, ByVal MyMemberA As AdomdMS.Member, Optional ByVal FunctionType As String = "", Optional ByVal Measure1 As Object = Nothing, Optional ByVal Measure2 As Object = Nothing)
         ' Any failure while parsing or building ends the method without a message and without
         ' changing the list.
         Try

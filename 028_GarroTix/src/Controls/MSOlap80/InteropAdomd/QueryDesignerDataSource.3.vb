@@ -37,7 +37,7 @@ Partial Public Class QueryDesignerDataSource
     Private msgPOPUP_MENU_NEW_SET As String = My.Resources.CubePlayerLocalization.Z0082_LOCAL_CALCULATED_ELEMENTS & vbCrLf & "_____________________________________" & vbCrLf & My.Resources.CubePlayerLocalization.Z0082_LOCAL_CALCULATED_ELEMENTS_1 & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z0082_LOCAL_CALCULATED_ELEMENTS_2 & vbCrLf & My.Resources.CubePlayerLocalization.Z0082_LOCAL_CALCULATED_ELEMENTS_3 & "."
     Private msgPOPUP_MENU_FUNCTIONS As String = My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION & vbCrLf & "_____________________________________" & vbCrLf & My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_1 & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_2 & vbCrLf & My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_3 & "."
     Private msgChangeMeasurePosition As String = My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS & vbCrLf & "_____________________________________" & vbCrLf & My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS_1 & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS_2 & "."
-    Private CPHierarchiesChecked As New CPStrings()
+    Friend CPHierarchiesChecked As New CPStrings()
     Private CollectedHierarchiesChecked As Boolean = False
     Private BlockListViewItemSelection As Boolean = False
     Private IsPrepareParserObject As Boolean = False

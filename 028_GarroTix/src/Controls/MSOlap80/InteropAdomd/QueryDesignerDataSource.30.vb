@@ -26,7 +26,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' <summary>
         ''' This code handles the Create Member context menu on left mouse click.
         ''' </summary>
-        Private Overloads Sub OnMenuCreateMember(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MenuCreate.MouseUp
+        Private Shadows Sub OnMenuCreateMember(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MenuCreate.MouseUp
             If False Then
                 'this code calls new local calc members dialog
                 OnMenuEditMember_New(sender, e)

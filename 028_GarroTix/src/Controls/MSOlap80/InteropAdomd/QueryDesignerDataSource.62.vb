@@ -162,6 +162,7 @@ Partial Public Class QueryDesignerDataSource
         listRebind
         PropertyMeasureAdded
         PropertyDimensionFunctionsChanged
+        OlapClearAll = ItemClearAll
     End Enum
 
     Public Enum DataTypeEnum

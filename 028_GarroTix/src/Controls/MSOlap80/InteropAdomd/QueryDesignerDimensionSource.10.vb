@@ -86,6 +86,9 @@ Namespace Controls.MSOlap80.InteropAdomd
         DeleteInnerQuery
         DeleteInnerQueryGroup
         ClearAllItems
+        ' The designer's clear commands name the data and filter areas these ways too.
+        OlapClearMeasures = OlapClearData
+        OlapClearFilters = OlapClearFilter
     End Enum
 
     Public Enum PropertyImportLocal As Integer

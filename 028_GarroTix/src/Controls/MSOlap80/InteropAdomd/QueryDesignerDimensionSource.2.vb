@@ -17,6 +17,16 @@ Partial Public Class QueryDesignerDimensionSource
     End Sub
 
     ''' <summary>
+    ''' A tree over the designer's cube; the settings go to DimensionAllSource as for the other
+    ''' dimension sources, and the designer is kept for the designer's own commands.
+    ''' </summary>
+    Public Sub New(ByRef MyQueryDesigner As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner, Optional ByVal MyDisplayMode As DimensionSource.DisplayModeEnum = 0, Optional ByVal MyDisplayDepth As DimensionSource.DisplayDepthEnum = 2, Optional ByVal MyShowHeaders As Boolean = True, Optional ByVal MyShowMenu As Boolean = True, Optional ByVal MyShowTooltip As Boolean = True, Optional ByVal MyIncludeHierarchyCache As Boolean = False, Optional ByVal MyIncludeHierarchyMemberDefinitions As Boolean = False, Optional ByVal MyIncludeHierarchySetDefinitions As Boolean = False)
+        MyBase.New(MyQueryDesigner.Cube, MyDisplayMode, MyDisplayDepth, MyShowHeaders, MyShowMenu, MyShowTooltip, MyIncludeHierarchyCache, MyIncludeHierarchyMemberDefinitions, MyIncludeHierarchySetDefinitions)
+        Me.InitializeComponent()
+        mvarQueryDesigner = MyQueryDesigner
+    End Sub
+
+    ''' <summary>
     ''' Disables the common items and the add, clear, import and export items. Items tied to a
     ''' display mode are disabled only in that mode; in other modes they keep their current state.
     ''' </summary>

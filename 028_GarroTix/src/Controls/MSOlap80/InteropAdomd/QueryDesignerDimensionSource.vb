@@ -14,7 +14,7 @@ Partial Public Class QueryDesignerDimensionSource
 #Region "Events"
     Public Event PropertyChanged As PropertyChangeHandler
     Public Event PropertyChangedImportLocal As PropertyImportLocalHandler
-    Public Event UseDimensionMeasureCompatibilityChanged(ByVal tDimension As String, ByVal tValue As Boolean)
+    Public Event UseDimensionMeasureCompatibilityChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 #End Region
 
 #Region "Private variables and consts"

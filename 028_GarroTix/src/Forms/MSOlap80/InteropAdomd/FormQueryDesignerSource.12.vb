@@ -54,7 +54,7 @@ Namespace Forms.MSOlap80.InteropAdomd
   Protected Overridable Sub OnPrepareNonEmpty()
 
    ' When this condition is true, OnPrepareNonEmpty_Pivot builds the query instead.
-   If Me(False) Or IsMixedTable(False) Then
+   If Me.IsPivotTable(False) Or IsMixedTable(False) Then
     OnPrepareNonEmpty_Pivot()
    Else
     'Variables

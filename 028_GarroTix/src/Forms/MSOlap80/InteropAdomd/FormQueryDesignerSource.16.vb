@@ -22,7 +22,7 @@ Partial Public Class FormQueryDesignerSource
     ''' everything below applies only to plain tables.
     ''' </summary>
     Private Sub OnPrepareNonEmptyNoColumns()
-        If Me(False) Or Me.IsMixedTable(False) Then
+        If Me.IsPivotTable(False) Or Me.IsMixedTable(False) Then
             OnPrepareNonEmptyNoColumns_Pivot()
         Else
             Dim mdxCommand, mdxWithClause, mdxWithMemberClause, mdxWithSetClause, fromClause,
@@ -449,7 +449,7 @@ Partial Public Class FormQueryDesignerSource
             If IsAutoExecution AndAlso Not CType(CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).IsQuery2000Busy Then
                 ' The pivot dictionaries and table mode must reach the table source before
                 ' ExecuteQuery.
-                CType(CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me(False), Me.IsMixedTable(False))
+                CType(CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsPivotTable(False), Me.IsMixedTable(False))
                 CType(CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).ExecuteQuery(mvarQueryDesigner)
             Else
                 Me.OnGeneralPropertyChanged(GeneralPropertyEnum.AdjustMenus, "", Nothing, Nothing)

@@ -462,10 +462,10 @@ Partial Public Class FormQueryDesignerSource
                 ' order columns, rows, filters, measures, and always go after the other WITH
                 ' parts.
                 Dim withFromHidenWithMembers As String = ""
-                withFromHidenWithMembers &= WithFromHidenWithMembers(cubeColumnParserObjects_With)
-                withFromHidenWithMembers &= WithFromHidenWithMembers(cubeRowParserObjects_With)
-                withFromHidenWithMembers &= WithFromHidenWithMembers(cubeFilterParserObjects_With)
-                withFromHidenWithMembers &= WithFromHidenWithMembers(cubeMeasureParserObjects_With)
+                withFromHidenWithMembers &= Me.WithFromHidenWithMembers(cubeColumnParserObjects_With)
+                withFromHidenWithMembers &= Me.WithFromHidenWithMembers(cubeRowParserObjects_With)
+                withFromHidenWithMembers &= Me.WithFromHidenWithMembers(cubeFilterParserObjects_With)
+                withFromHidenWithMembers &= Me.WithFromHidenWithMembers(cubeMeasureParserObjects_With)
                 If withFromHidenWithMembers <> "" Then
                     If Not String.IsNullOrEmpty(withMember) Then
                         withMember &= "|" & withFromHidenWithMembers

@@ -1157,7 +1157,7 @@ Partial Public Class FormQueryDesignerSource
 				UseGenerateColumn = Me.ColumnDataSource.UseGenerateFunction 'This is flag for swapping its set in the end of procedure
 				UseGenerateRow = Me.RowDataSource.UseGenerateFunction
 
-				If Me(False) = True Then
+				If Me.IsPivotTable(False) = True Then
 					Me.PivotHcolumns.Clear()
 					Me.PivotHrows.Clear()
 				End If

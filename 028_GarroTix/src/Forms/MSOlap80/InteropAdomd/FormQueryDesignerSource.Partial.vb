@@ -240,7 +240,7 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                     ' Or evaluates both calls. The result lets the row designer check positions
                     ' for the pivot and mixed table layouts.
-                    Dim checkPosition = Me.IsPivot_2012_Dimension(False) Or Me.IsMixedTable(False)
+                    Dim checkPosition = Me.IsPivotTable(False) Or Me.IsMixedTable(False)
 
                     If (Not pob Is Nothing) Then
                         If (pob.Count > 0) Then
@@ -465,7 +465,7 @@ Namespace Forms.MSOlap80.InteropAdomd
             ' Otherwise only the designer menus are adjusted.
             If (IsAutoExecution) AndAlso Not CubePlayerResultsTableSource.IsQuery2000Busy Then
                 ' default - PivotHcolumns = nothing
-                CubePlayerResultsTableSource.SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsPivot_2012_Dimension(False), Me.IsMixedTable(False))
+                CubePlayerResultsTableSource.SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsPivotTable(False), Me.IsMixedTable(False))
                 CubePlayerResultsTableSource.ExecuteQuery(mvarQueryDesigner)
             Else
                 ' Enable control menus - Designer Window

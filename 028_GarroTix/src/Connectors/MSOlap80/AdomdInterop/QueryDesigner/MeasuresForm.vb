@@ -10,12 +10,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryDesigner
 #Region "PublicMembers"
 
 #Region "Measures"
-        Private _Measures As IMeasures
-        Public Property Measures() As IMeasures
+        Private _Measures As Measures
+        Public Property Measures() As Measures
             Get
                 Return _Measures
             End Get
-            Set(ByVal Value As IMeasures)
+            Set(ByVal Value As Measures)
                 _Measures = Value
             End Set
         End Property
