@@ -48,7 +48,7 @@ Public Class CPGraphStyle
     Private mvarCPGraph2DSetting As CPGraph2DSetting
 
 #Region "IQueryGraphStyle"
-    Public Property AxisXReversed() As Boolean
+    Public Property AxisXReversed() As Boolean Implements IQueryGraphStyle.AxisXReversed
         Get
             Return mvarAxisXReversed
         End Get
@@ -57,7 +57,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property AxisXVisible() As Boolean
+    Public Property AxisXVisible() As Boolean Implements IQueryGraphStyle.AxisXVisible
         Get
             Return mvarAxisXVisible
         End Get
@@ -66,7 +66,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property AxisYReversed() As Boolean
+    Public Property AxisYReversed() As Boolean Implements IQueryGraphStyle.AxisYReversed
         Get
             Return mvarAxisYReversed
         End Get
@@ -75,7 +75,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property AxisYVisible() As Boolean
+    Public Property AxisYVisible() As Boolean Implements IQueryGraphStyle.AxisYVisible
         Get
             Return mvarAxisYVisible
         End Get
@@ -88,7 +88,7 @@ Public Class CPGraphStyle
     ''' No range is enforced on ClusterOverlap, ClusterWidth, Offset or the 3D values, so any
     ''' Integer, negative ones included, is stored as given.
     ''' </summary>
-    Public Property ClusterOverlap() As Integer
+    Public Property ClusterOverlap() As Integer Implements IQueryGraphStyle.ClusterOverlap
         Get
             Return mvarClusterOverlap
         End Get
@@ -97,7 +97,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ClusterWidth() As Integer
+    Public Property ClusterWidth() As Integer Implements IQueryGraphStyle.ClusterWidth
         Get
             Return mvarClusterWidth
         End Get
@@ -106,7 +106,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property DrawGradient() As Boolean
+    Public Property DrawGradient() As Boolean Implements IQueryGraphStyle.DrawGradient
         Get
             Return mvarDrawGradient
         End Get
@@ -115,7 +115,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property DrawHatched() As Boolean
+    Public Property DrawHatched() As Boolean Implements IQueryGraphStyle.DrawHatched
         Get
             Return mvarDrawHatched
         End Get
@@ -124,7 +124,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property GridLinesAxisX() As Boolean
+    Public Property GridLinesAxisX() As Boolean Implements IQueryGraphStyle.GridLinesAxisX
         Get
             Return mvarGridLinesAxisX
         End Get
@@ -133,7 +133,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property GridLinesAxisY() As Boolean
+    Public Property GridLinesAxisY() As Boolean Implements IQueryGraphStyle.GridLinesAxisY
         Get
             Return mvarGridLinesAxisY
         End Get
@@ -142,7 +142,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property LastMeasure() As String
+    Public Property LastMeasure() As String Implements IQueryGraphStyle.LastMeasure
         Get
             Return mvarLastMeasure
         End Get
@@ -151,7 +151,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Offset() As Integer
+    Public Property Offset() As Integer Implements IQueryGraphStyle.Offset
         Get
             Return mvarOffset
         End Get
@@ -163,7 +163,7 @@ Public Class CPGraphStyle
     ''' <summary>
     ''' Kept as a plain Integer, so any value is accepted without a check against known graph types.
     ''' </summary>
-    Public Property QueryGraph2DType() As Integer
+    Public Property QueryGraph2DType() As Integer Implements IQueryGraphStyle.QueryGraph2DType
         Get
             Return mvarQueryGraph2DType
         End Get
@@ -181,7 +181,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Show3D() As Boolean
+    Public Property Show3D() As Boolean Implements IQueryGraphStyle.Show3D
         Get
             Return mvarShow3D
         End Get
@@ -190,7 +190,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Show3DDepth() As Integer
+    Public Property Show3DDepth() As Integer Implements IQueryGraphStyle.Show3DDepth
         Get
             Return mvarShow3DDepth
         End Get
@@ -199,7 +199,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Show3DElevation() As Integer
+    Public Property Show3DElevation() As Integer Implements IQueryGraphStyle.Show3DElevation
         Get
             Return mvarShow3DElevation
         End Get
@@ -208,7 +208,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Show3DRotation() As Integer
+    Public Property Show3DRotation() As Integer Implements IQueryGraphStyle.Show3DRotation
         Get
             Return mvarShow3DRotation
         End Get
@@ -217,7 +217,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property Show3DShading() As Integer
+    Public Property Show3DShading() As Integer Implements IQueryGraphStyle.Show3DShading
         Get
             Return mvarShow3DShading
         End Get
@@ -226,7 +226,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowInverted() As Boolean
+    Public Property ShowInverted() As Boolean Implements IQueryGraphStyle.ShowInverted
         Get
             Return mvarShowInverted
         End Get
@@ -235,7 +235,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowLabels() As Boolean
+    Public Property ShowLabels() As Boolean Implements IQueryGraphStyle.ShowLabels
         Get
             Return mvarShowLabels
         End Get
@@ -244,7 +244,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowLabelsX() As Boolean
+    Public Property ShowLabelsX() As Boolean Implements IQueryGraphStyle.ShowLabelsX
         Get
             Return mvarShowLabelsX
         End Get
@@ -253,7 +253,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowLabelsY() As Boolean
+    Public Property ShowLabelsY() As Boolean Implements IQueryGraphStyle.ShowLabelsY
         Get
             Return mvarShowLabelsY
         End Get
@@ -262,7 +262,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowLegend() As Boolean
+    Public Property ShowLegend() As Boolean Implements IQueryGraphStyle.ShowLegend
         Get
             Return mvarShowLegend
         End Get
@@ -271,7 +271,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowOutline() As Boolean
+    Public Property ShowOutline() As Boolean Implements IQueryGraphStyle.ShowOutline
         Get
             Return mvarShowOutline
         End Get
@@ -280,7 +280,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property ShowStacked() As Boolean
+    Public Property ShowStacked() As Boolean Implements IQueryGraphStyle.ShowStacked
         Get
             Return mvarShowStacked
         End Get
@@ -312,7 +312,7 @@ Public Class CPGraphStyle
     ''' <summary>
     ''' Read-only, so a style stays tied to the one setting it was created with.
     ''' </summary>
-    Public ReadOnly Property CPGraph2DSetting As CPGraph2DSetting
+    Public ReadOnly Property CPGraph2DSetting As CPGraph2DSetting Implements IQueryGraphStyle.CPGraph2DSetting
         Get
             Return mvarCPGraph2DSetting
         End Get

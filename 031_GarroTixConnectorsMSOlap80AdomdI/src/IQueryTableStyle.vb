@@ -4,7 +4,50 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 ''' Table style contract; it also carries the named style strings of IStyle.
 ''' </summary>
 Public Interface IQueryTableStyle
-    Inherits IStyle
+    Inherits IStyle, IQueryDisplayMode
+
+#Region " Properties "
+
+    Property QuerySubtotalStyle As String
+    Property QueryAverageBottomStyle As String
+    Property QueryTableRowHeaderStyle As String
+    Property QueryTableExtraRowHeaderStyle As String
+    Property QueryTableExtraColumnHeaderStyle As String
+    Property QueryTableEmptyAreaStyle As String
+    Property QueryTableDataStyle As String
+    Property QueryTableColumnHeaderStyle As String
+    Property QuerySumsRightStyle As String
+    Property QuerySumsRightBottomStyle As String
+    Property QuerySumsBottomStyle As String
+    Property QueryRankRightStyle As String
+    Property QueryRankRightBottomStyle As String
+    Property QueryRankBottomStyle As String
+    Property QueryPercentInSetRightStyle As String
+    Property QueryPercentInSetRightBottomStyle As String
+    Property QueryPercentInSetBottomStyle As String
+    Property QueryPercentInSeriesRightStyle As String
+    Property QueryPercentInSeriesRightBottomStyle As String
+    Property QueryPercentInSeriesBottomStyle As String
+    Property QueryMinStyle As String
+    Property QueryMaxStyle As String
+    Property QueryDifferenceRightStyle As String
+    Property QueryDifferenceRightBottomStyle As String
+    Property QueryDifferenceBottomStyle As String
+    Property QueryAverageRightStyle As String
+    Property QueryAverageRightBottomStyle As String
+    ReadOnly Property QueryMeasureStyles As QueryMeasureStyles
+    Property QueryTableRowHeaderLength As Integer
+    Property QueryTableColumnHeaderLength As Integer
+    ReadOnly Property QueryExceptions As QueryExceptions
+    Property QueryStyleType_Table As String
+    ReadOnly Property IsExceptionDefined As Boolean
+    ReadOnly Property IsMeasureStyleDefined As Boolean
+    ''' <summary>
+    ''' The document the style is saved in; implementations may also let it be set.
+    ''' </summary>
+    ReadOnly Property QueryDocument As GarroTix.Orion.Core.CubePlayerXmlDocument
+
+#End Region
 
 #Region " Methods "
 

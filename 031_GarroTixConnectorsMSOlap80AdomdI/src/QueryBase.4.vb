@@ -312,7 +312,7 @@ Partial Public Class QueryBase
 	''' This is the only place that creates the document on demand. The XML-backed members below use
 	''' mvarQueryDocument directly, so it must be assigned before they are called.
 	''' </summary>
-	Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument
+	Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument Implements IQueryTableStyle.QueryDocument
 		Get
 			If mvarQueryDocument Is Nothing Then
 				mvarQueryDocument = New GarroTix.Orion.Core.CubePlayerXmlDocument
@@ -415,7 +415,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryTableRowHeaderLength() As Integer
+	Public Property QueryTableRowHeaderLength() As Integer Implements IQueryTableStyle.QueryTableRowHeaderLength
 		Get
 			' The width is read only from the first attribute, and only when that attribute is
 			' named "value". Attribute order therefore matters. A missing, blank or non-numeric
@@ -443,7 +443,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryTableColumnHeaderLength() As Integer
+	Public Property QueryTableColumnHeaderLength() As Integer Implements IQueryTableStyle.QueryTableColumnHeaderLength
 		Get
 			
 			' Same rules as the row header width: first attribute named "value", numeric text,
@@ -473,7 +473,7 @@ Partial Public Class QueryBase
 	''' The style text is taken only from a CDATA section that is the element's first child, then
 	''' trimmed. A missing element, no children, or a plain text first child all give "".
 	''' </summary>
-	Public Property QuerySubtotalStyle() As String
+	Public Property QuerySubtotalStyle() As String Implements IQueryTableStyle.QuerySubtotalStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQuerySubtotalStyle Is Nothing Then
@@ -523,7 +523,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryAverageBottomStyle() As String
+	Public Property QueryAverageBottomStyle() As String Implements IQueryTableStyle.QueryAverageBottomStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQueryAverageBottomStyle Is Nothing Then
@@ -571,7 +571,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryAverageRightBottomStyle() As String
+	Public Property QueryAverageRightBottomStyle() As String Implements IQueryTableStyle.QueryAverageRightBottomStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQueryAverageRightBottomStyle Is Nothing Then
@@ -614,7 +614,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryAverageRightStyle() As String
+	Public Property QueryAverageRightStyle() As String Implements IQueryTableStyle.QueryAverageRightStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQueryAverageRightStyle Is Nothing Then
@@ -660,7 +660,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryDifferenceBottomStyle() As String
+	Public Property QueryDifferenceBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceBottomStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQueryDifferenceBottomStyle Is Nothing Then
@@ -704,7 +704,7 @@ Partial Public Class QueryBase
 		End Set
 	End Property
 	
-	Public Property QueryDifferenceRightBottomStyle() As String
+	Public Property QueryDifferenceRightBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceRightBottomStyle
 		Get
 			Dim strRet As String = ""
 			If mvarItemQueryDifferenceRightBottomStyle Is Nothing Then

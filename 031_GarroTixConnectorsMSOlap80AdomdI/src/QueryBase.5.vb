@@ -25,7 +25,7 @@ Partial Public Class QueryBase
     ''' <summary>
     ''' Read from and written to the CDATA child of its element; reading never creates it.
     ''' </summary>
-    Public Property QueryDifferenceRightStyle As String Implements IQueryCustomStyle.QueryDifferenceRightStyle
+    Public Property QueryDifferenceRightStyle As String Implements IQueryCustomStyle.QueryDifferenceRightStyle, IQueryTableStyle.QueryDifferenceRightStyle
         Get
             Dim strRet As String = ""
             If mvarItemQueryDifferenceRightStyle Is Nothing Then
@@ -89,7 +89,7 @@ Partial Public Class QueryBase
     ''' Maximum style, held in the QueryMaxStyle element. Reading and writing follow the same
     ''' rules as QueryDifferenceRightStyle, plus a getter.
     ''' </summary>
-    Public Property QueryMaxStyle As String Implements IQueryCustomStyle.QueryMaxStyle
+    Public Property QueryMaxStyle As String Implements IQueryCustomStyle.QueryMaxStyle, IQueryTableStyle.QueryMaxStyle
         Get
             ' An empty string is returned when the element is missing, has no children, or has
             ' a first child that is not CDATA.
@@ -143,7 +143,7 @@ Partial Public Class QueryBase
     ''' Minimum style, held in the QueryMinStyle element. It follows the same read and write
     ''' rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryMinStyle As String Implements IQueryCustomStyle.QueryMinStyle
+    Public Property QueryMinStyle As String Implements IQueryCustomStyle.QueryMinStyle, IQueryTableStyle.QueryMinStyle
         Get
             ' An empty string covers a missing element, one with no children, or a non-CDATA
             ' first child.
@@ -194,7 +194,7 @@ Partial Public Class QueryBase
     ''' Percent-in-series style for the bottom position, held in the
     ''' QueryPercentInSeriesBottomStyle element. It follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSeriesBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesBottomStyle
+    Public Property QueryPercentInSeriesBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesBottomStyle, IQueryTableStyle.QueryPercentInSeriesBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSeriesBottomStyle Is Nothing Then
@@ -244,7 +244,7 @@ Partial Public Class QueryBase
     ''' Percent-in-series style for the right and bottom positions, held in
     ''' QueryPercentInSeriesRightBottomStyle. It follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesRightBottomStyle
+    Public Property QueryPercentInSeriesRightBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesRightBottomStyle, IQueryTableStyle.QueryPercentInSeriesRightBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSeriesRightBottomStyle Is Nothing Then
@@ -291,7 +291,7 @@ Partial Public Class QueryBase
     ''' Percent-in-series style for the right position, held in QueryPercentInSeriesRightStyle.
     ''' It follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesRightStyle
+    Public Property QueryPercentInSeriesRightStyle As String Implements IQueryPercentStyle.QueryPercentInSeriesRightStyle, IQueryTableStyle.QueryPercentInSeriesRightStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSeriesRightStyle Is Nothing Then
@@ -340,7 +340,7 @@ Partial Public Class QueryBase
     ''' Percent-in-set style for the bottom position, held in QueryPercentInSetBottomStyle. It
     ''' follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSetBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSetBottomStyle
+    Public Property QueryPercentInSetBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSetBottomStyle, IQueryTableStyle.QueryPercentInSetBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSetBottomStyle Is Nothing Then
@@ -387,7 +387,7 @@ Partial Public Class QueryBase
     ''' Percent-in-set style for the right and bottom positions, held in
     ''' QueryPercentInSetRightBottomStyle. It follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSetRightBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSetRightBottomStyle
+    Public Property QueryPercentInSetRightBottomStyle As String Implements IQueryPercentStyle.QueryPercentInSetRightBottomStyle, IQueryTableStyle.QueryPercentInSetRightBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSetRightBottomStyle Is Nothing Then
@@ -434,7 +434,7 @@ Partial Public Class QueryBase
     ''' Percent-in-set style for the right position, held in QueryPercentInSetRightStyle. It
     ''' follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryPercentInSetRightStyle As String Implements IQueryPercentStyle.QueryPercentInSetRightStyle
+    Public Property QueryPercentInSetRightStyle As String Implements IQueryPercentStyle.QueryPercentInSetRightStyle, IQueryTableStyle.QueryPercentInSetRightStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryPercentInSetRightStyle Is Nothing Then
@@ -481,7 +481,7 @@ Partial Public Class QueryBase
     ''' Rank style for the bottom position, held in QueryRankBottomStyle. It follows the same
     ''' rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryRankBottomStyle As String Implements IQueryCustomStyle.QueryRankBottomStyle
+    Public Property QueryRankBottomStyle As String Implements IQueryCustomStyle.QueryRankBottomStyle, IQueryTableStyle.QueryRankBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryRankBottomStyle Is Nothing Then
@@ -528,7 +528,7 @@ Partial Public Class QueryBase
     ''' Table style type, kept as text. It reads back trimmed, or as an empty string when no
     ''' TableStyleType element exists or its first child is not CDATA.
     ''' </summary>
-    Public Property QueryStyleType_Table As String
+    Public Property QueryStyleType_Table As String Implements IQueryTableStyle.QueryStyleType_Table
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryStyleType_Table Is Nothing Then
@@ -580,7 +580,7 @@ Partial Public Class QueryBase
     ''' Rank style for the right and bottom positions, held in QueryRankRightBottomStyle. It
     ''' follows the same rules as QueryMaxStyle.
     ''' </summary>
-    Public Property QueryRankRightBottomStyle As String Implements IQueryCustomStyle.QueryRankRightBottomStyle
+    Public Property QueryRankRightBottomStyle As String Implements IQueryCustomStyle.QueryRankRightBottomStyle, IQueryTableStyle.QueryRankRightBottomStyle
         Get
             Dim auxReturn As String = ""
             If mvarItemQueryRankRightBottomStyle Is Nothing Then

@@ -13,7 +13,7 @@ Partial Public Class QueryBase
     ''' Style for the rank column on the right, stored as a CDATA section inside a
     ''' QueryRankRightStyle element.
     ''' </summary>
-    Public Property QueryRankRightStyle() As String
+    Public Property QueryRankRightStyle() As String Implements IQueryTableStyle.QueryRankRightStyle
         Get
             Dim s As String = ""
             ' An empty string comes back when the element is missing, has no children, or its
@@ -71,7 +71,7 @@ Partial Public Class QueryBase
     ''' Style for the bottom totals, stored as CDATA in a QuerySumsBottomStyle element. Read and
     ''' write rules are the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QuerySumsBottomStyle() As String
+    Public Property QuerySumsBottomStyle() As String Implements IQueryTableStyle.QuerySumsBottomStyle
         Get
             Dim s As String = ""
             If mvarItemQuerySumsBottomStyle Is Nothing Then Return s
@@ -113,7 +113,7 @@ Partial Public Class QueryBase
     ''' Style stored as CDATA in a QuerySumsRightBottomStyle element. Read and write rules are the
     ''' same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QuerySumsRightBottomStyle() As String
+    Public Property QuerySumsRightBottomStyle() As String Implements IQueryTableStyle.QuerySumsRightBottomStyle
         Get
             Dim s As String = ""
             If mvarItemQuerySumsRightBottomStyle Is Nothing Then Return s
@@ -156,7 +156,7 @@ Partial Public Class QueryBase
     ''' Style for the right-hand totals, stored as CDATA in a QuerySumsRightStyle element. Read and
     ''' write rules are the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QuerySumsRightStyle() As String
+    Public Property QuerySumsRightStyle() As String Implements IQueryTableStyle.QuerySumsRightStyle
         Get
             Dim s As String = ""
             If mvarItemQuerySumsRightStyle Is Nothing Then Return s
@@ -199,7 +199,7 @@ Partial Public Class QueryBase
     ''' the property. Existing files use that element name. Read and write rules are the same as for
     ''' QueryRankRightStyle.
     ''' </summary>
-    Public Property QueryTableDataStyle() As String
+    Public Property QueryTableDataStyle() As String Implements IQueryTableStyle.QueryTableDataStyle
         Get
             Dim s As String = ""
             If mvarItemQueryTableDataStyle Is Nothing Then Return s
@@ -241,7 +241,7 @@ Partial Public Class QueryBase
     ''' Style for the row headers, stored as CDATA in an element named TableRowHeaderStyle. Read and
     ''' write rules are the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QueryTableRowHeaderStyle() As String
+    Public Property QueryTableRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableRowHeaderStyle
         Get
             Dim s As String = ""
             If mvarItemQueryTableRowHeaderStyle Is Nothing Then Return s
@@ -283,7 +283,7 @@ Partial Public Class QueryBase
     ''' Style for the column headers, stored as CDATA in an element named TableColumnHeaderStyle.
     ''' Read and write rules are the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QueryTableColumnHeaderStyle() As String
+    Public Property QueryTableColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableColumnHeaderStyle
         Get
             Dim s As String = ""
             If mvarItemQueryTableColumnHeaderStyle Is Nothing Then Return s
@@ -325,7 +325,7 @@ Partial Public Class QueryBase
     ''' Style stored as CDATA in an element named TableExtraRowHeaderStyle. Read and write rules are
     ''' the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QueryTableExtraRowHeaderStyle() As String
+    Public Property QueryTableExtraRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraRowHeaderStyle
         Get
             Dim s As String = ""
             If mvarItemQueryTableExtraRowHeaderStyle Is Nothing Then Return s
@@ -367,7 +367,7 @@ Partial Public Class QueryBase
     ''' Style stored as CDATA in an element named TableExtraColumnHeaderStyle. Read and write rules
     ''' are the same as for QueryRankRightStyle.
     ''' </summary>
-    Public Property QueryTableExtraColumnHeaderStyle() As String
+    Public Property QueryTableExtraColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraColumnHeaderStyle
         Get
             Dim s As String = ""
             If mvarItemQueryTableExtraColumnHeaderStyle Is Nothing Then Return s

@@ -16,7 +16,7 @@ Partial Public Class QueryBase
 #End Region
 
 #Region "Public Properties"
-    Public Property QueryTableEmptyAreaStyle() As String
+    Public Property QueryTableEmptyAreaStyle() As String Implements IQueryTableStyle.QueryTableEmptyAreaStyle
         Get
             Dim val As String = ""
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then
@@ -293,7 +293,7 @@ Partial Public Class QueryBase
         mvarItemQueryExceptionsStyle.AppendChild(item)
     End Sub
 
-    Public ReadOnly Property QueryExceptions() As QueryExceptions
+    Public ReadOnly Property QueryExceptions() As QueryExceptions Implements IQueryTableStyle.QueryExceptions
         Get
             Return mvarQueryExceptions
         End Get
@@ -304,7 +304,7 @@ Partial Public Class QueryBase
     ''' the collection holds any entry afterwards. Only entries that pass IsValidDocument are
     ''' added.
     ''' </summary>
-    Public ReadOnly Property IsExceptionDefined() As Boolean
+    Public ReadOnly Property IsExceptionDefined() As Boolean Implements IQueryTableStyle.IsExceptionDefined
         Get
             If mvarItemQueryExceptionsStyle Is Nothing Then
                 Return False

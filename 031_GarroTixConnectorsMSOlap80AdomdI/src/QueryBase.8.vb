@@ -45,7 +45,7 @@ Partial Public Class QueryBase
       ''' Returns the settings object, creating its element under the root when no element with
       ''' the class name exists yet.
       ''' </summary>
-      Public ReadOnly Property CPGraph2DSetting() As CPGraph2DSetting
+      Public ReadOnly Property CPGraph2DSetting() As CPGraph2DSetting Implements IQueryGraphStyle.CPGraph2DSetting
           Get
               ' GetElementsByTagName searches every descendant of the root, not only its direct
               ' children. Indexing an empty result gives Nothing, and the check below depends on
@@ -74,7 +74,7 @@ Partial Public Class QueryBase
           End Get
       End Property
 
-      Public Property QueryGraph2DType() As Integer
+      Public Property QueryGraph2DType() As Integer Implements IQueryGraphStyle.QueryGraph2DType
           Get
               ' Graph type from the "value" attribute. It is 2 when the element is missing, when
               ' the first attribute is not "value", or when the text is blank or cannot be
@@ -139,7 +139,7 @@ Partial Public Class QueryBase
       End Property
 
       ' AxisXReversed value="True"
-      Public Property AxisXReversed() As Boolean
+      Public Property AxisXReversed() As Boolean Implements IQueryGraphStyle.AxisXReversed
           Get
               ' Returns True only when the first attribute is "value" and holds an accepted true
               ' text. Every other case gives False.
@@ -199,7 +199,7 @@ Partial Public Class QueryBase
       End Property
 
       ' AxisXVisible value="True"
-      Public Property AxisXVisible() As Boolean
+      Public Property AxisXVisible() As Boolean Implements IQueryGraphStyle.AxisXVisible
           Get
               ' Same rules as AxisXReversed: False unless the first attribute is "value" and
               ' reads as true.
@@ -252,7 +252,7 @@ Partial Public Class QueryBase
 
 
       ' AxisYReversed value="True"
-      Public Property AxisYReversed() As Boolean
+      Public Property AxisYReversed() As Boolean Implements IQueryGraphStyle.AxisYReversed
           Get
               ' Same rules as AxisXReversed, read from the Y axis element.
               Dim blnRetVal As Boolean
@@ -303,7 +303,7 @@ Partial Public Class QueryBase
       End Property
 
       ' AxisYVisible value="True"
-      Public Property AxisYVisible() As Boolean
+      Public Property AxisYVisible() As Boolean Implements IQueryGraphStyle.AxisYVisible
           Get
               ' Same rules as AxisXReversed. A missing element reads as a hidden axis.
               Dim blnRetVal As Boolean
@@ -354,7 +354,7 @@ Partial Public Class QueryBase
       End Property
 
       ' ClusterOverlap value="-2"
-      Public Property ClusterOverlap() As Integer
+      Public Property ClusterOverlap() As Integer Implements IQueryGraphStyle.ClusterOverlap
           Get
               ' Signed integer; the comment above shows -2 as a valid value. It is 0 when
               ' missing, blank or unreadable.
@@ -409,7 +409,7 @@ Partial Public Class QueryBase
       End Property
 
       ' ClusterWidth value="0"
-      Public Property ClusterWidth() As Integer
+      Public Property ClusterWidth() As Integer Implements IQueryGraphStyle.ClusterWidth
           Get
               ' Integer read with the same rules as ClusterOverlap, defaulting to 0.
               Dim intRetVal As Integer
@@ -462,7 +462,7 @@ Partial Public Class QueryBase
 
 
       ' DrawGradient value="True"
-      Public Property DrawGradient() As Boolean
+      Public Property DrawGradient() As Boolean Implements IQueryGraphStyle.DrawGradient
           Get
               ' False unless the first attribute is "value" and reads as true.
               Dim blnRetVal As Boolean
@@ -570,7 +570,7 @@ Partial Public Class QueryBase
 
 
       ' DrawHatched value="True"
-      Public Property DrawHatched() As Boolean
+      Public Property DrawHatched() As Boolean Implements IQueryGraphStyle.DrawHatched
           Get
               ' False unless the first attribute is "value" and reads as true.
               Dim blnRetVal As Boolean
@@ -622,7 +622,7 @@ Partial Public Class QueryBase
 
 
       ' GridLinesAxisX value="True"
-      Public Property GridLinesAxisX() As Boolean
+      Public Property GridLinesAxisX() As Boolean Implements IQueryGraphStyle.GridLinesAxisX
           Get
               ' Gridlines on the X axis are off unless the stored text reads as true.
               Dim blnRetVal As Boolean
@@ -673,7 +673,7 @@ Partial Public Class QueryBase
       End Property
 
       ' GridLinesAxisY value="False"
-      Public Property GridLinesAxisY() As Boolean
+      Public Property GridLinesAxisY() As Boolean Implements IQueryGraphStyle.GridLinesAxisY
           Get
               ' Gridlines on the Y axis are off unless the stored text reads as true.
               Dim blnRetVal As Boolean
@@ -724,7 +724,7 @@ Partial Public Class QueryBase
       End Property
 
       ' Offset value="2"
-      Public Property Offset() As Integer
+      Public Property Offset() As Integer Implements IQueryGraphStyle.Offset
           Get
               ' Integer read with XmlConvert.ToInt32 rules, defaulting to 0.
               Dim intRetVal As Integer
@@ -775,7 +775,7 @@ Partial Public Class QueryBase
       End Property
 
       ' Show3D value="False"
-      Public Property Show3D() As Boolean
+      Public Property Show3D() As Boolean Implements IQueryGraphStyle.Show3D
           Get
               ' 3D view is off unless the stored text reads as true.
               Dim blnRetVal As Boolean
@@ -826,7 +826,7 @@ Partial Public Class QueryBase
       End Property
 
       ' Show3DDepth value="0"
-      Public Property Show3DDepth() As Integer
+      Public Property Show3DDepth() As Integer Implements IQueryGraphStyle.Show3DDepth
           Get
               ' Integer depth, 0 when missing, blank or unreadable.
               Dim intRetVal As Integer
@@ -878,7 +878,7 @@ Partial Public Class QueryBase
 
 
       ' Show3DElevation value="0"
-      Public Property Show3DElevation() As Integer
+      Public Property Show3DElevation() As Integer Implements IQueryGraphStyle.Show3DElevation
           Get
               ' Integer elevation, 0 when missing, blank or unreadable.
               Dim intRetVal As Integer
@@ -930,7 +930,7 @@ Partial Public Class QueryBase
       End Property
 
       ' Show3DRotation value = "0"
-      Public Property Show3DRotation() As Integer
+      Public Property Show3DRotation() As Integer Implements IQueryGraphStyle.Show3DRotation
           Get
               ' Integer rotation, 0 when missing, blank or unreadable.
               Dim intRetVal As Integer
@@ -984,7 +984,7 @@ Partial Public Class QueryBase
       ''' Shading stored as an integer in the "value" attribute of GraphShow3DShading. It follows
       ''' the same read and write rules as the other 3D settings and defaults to 0.
       ''' </summary>
-      Public Property Show3DShading() As Integer
+      Public Property Show3DShading() As Integer Implements IQueryGraphStyle.Show3DShading
           Get
               Dim intRetVal As Integer
               If mvarShow3DShading Is Nothing Then

@@ -31,7 +31,7 @@ Partial Public Class QueryBase
 
 #Region " Properties - Public "
 
-    Public Property ShowInverted() As Boolean
+    Public Property ShowInverted() As Boolean Implements IQueryGraphStyle.ShowInverted
         Get
             If mvarShowInverted Is Nothing Then Return False
             If mvarShowInverted.Attributes.Count <= 0 Then Return False
@@ -52,7 +52,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowLabels() As Boolean
+    Public Property ShowLabels() As Boolean Implements IQueryGraphStyle.ShowLabels
         Get
             If mvarShowLabels Is Nothing Then Return False
             If mvarShowLabels.Attributes.Count <= 0 Then Return False
@@ -73,7 +73,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowLabelsX() As Boolean
+    Public Property ShowLabelsX() As Boolean Implements IQueryGraphStyle.ShowLabelsX
         Get
             If mvarShowLabelsX Is Nothing Then Return False
             If mvarShowLabelsX.Attributes.Count <= 0 Then Return False
@@ -94,7 +94,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowLabelsY() As Boolean
+    Public Property ShowLabelsY() As Boolean Implements IQueryGraphStyle.ShowLabelsY
         Get
             If mvarShowLabelsY Is Nothing Then Return False
             If mvarShowLabelsY.Attributes.Count <= 0 Then Return False
@@ -115,7 +115,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowLegend() As Boolean
+    Public Property ShowLegend() As Boolean Implements IQueryGraphStyle.ShowLegend
         Get
             If mvarShowLegend Is Nothing Then Return False
             If mvarShowLegend.Attributes.Count <= 0 Then Return False
@@ -136,7 +136,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowOutline() As Boolean
+    Public Property ShowOutline() As Boolean Implements IQueryGraphStyle.ShowOutline
         Get
             If mvarShowOutline Is Nothing Then Return False
             If mvarShowOutline.Attributes.Count <= 0 Then Return False
@@ -157,7 +157,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property ShowStacked() As Boolean
+    Public Property ShowStacked() As Boolean Implements IQueryGraphStyle.ShowStacked
         Get
             If mvarShowStacked Is Nothing Then Return False
             If mvarShowStacked.Attributes.Count <= 0 Then Return False
@@ -178,7 +178,7 @@ Partial Public Class QueryBase
         End Set
     End Property
 
-    Public Property LastMeasure() As String
+    Public Property LastMeasure() As String Implements IQueryGraphStyle.LastMeasure
         Get
             Dim MyValue As String = ""
             If mvarLastMeasure Is Nothing Then Return MyValue
@@ -354,7 +354,7 @@ Partial Public Class QueryBase
         QueryDocument.Save(mvarItemFile)
     End Sub
 
-    Public ReadOnly Property QueryMeasureStyles() As QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles() As QueryMeasureStyles Implements IQueryTableStyle.QueryMeasureStyles
         Get
             If mvarQueryMeasureStyles Is Nothing Then
                 mvarQueryMeasureStyles = New QueryMeasureStyles
@@ -363,7 +363,7 @@ Partial Public Class QueryBase
         End Get
     End Property
 
-    Public ReadOnly Property IsMeasureStyleDefined() As Boolean
+    Public ReadOnly Property IsMeasureStyleDefined() As Boolean Implements IQueryTableStyle.IsMeasureStyleDefined
         Get
             If mvarItemQueryMeasuresStyle Is Nothing Then Return False
 

@@ -431,7 +431,7 @@ Partial Public Class QueryHistory
 		End Set
 	End Property
 
-	Public Property QueryTableRowHeaderLength() As Integer
+	Public Property QueryTableRowHeaderLength() As Integer Implements IQueryTableStyle.QueryTableRowHeaderLength
 		Get
 			' Only the first attribute is read, and it must be named "value". A missing
 			' element, no attributes, another first attribute, or blank text all give 0.
@@ -459,7 +459,7 @@ Partial Public Class QueryHistory
 			Me.Parent.QueryDocument.Save(Me.Parent.ItemFile)
 		End Set
 	End Property
-	Public Property QueryTableColumnHeaderLength() As Integer
+	Public Property QueryTableColumnHeaderLength() As Integer Implements IQueryTableStyle.QueryTableColumnHeaderLength
 		Get
 			' Same rules as the row header length: only a first attribute named "value" with
 			' numeric text counts, and anything else gives 0.

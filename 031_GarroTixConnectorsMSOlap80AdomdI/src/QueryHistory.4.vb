@@ -30,7 +30,7 @@ Partial Public Class QueryHistory
 	''' &lt;QuerySubtotalStyle&gt;&lt;![CDATA[Bold]]&gt;&lt;/QuerySubtotalStyle&gt; to the root and
 	''' saves the file.
 	''' </summary>
-	Public Property QuerySubtotalStyle() As String
+	Public Property QuerySubtotalStyle() As String Implements IQueryTableStyle.QuerySubtotalStyle
 		Get
 			' Empty string is the result for a missing element, an element with no children, or a
 			' first child of any other node type.
@@ -96,7 +96,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryAverageBottomStyle; the
 	''' value is trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryAverageBottomStyle() As String
+	Public Property QueryAverageBottomStyle() As String Implements IQueryTableStyle.QueryAverageBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -145,7 +145,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryAverageRightBottomStyle;
 	''' the value is trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryAverageRightBottomStyle() As String
+	Public Property QueryAverageRightBottomStyle() As String Implements IQueryTableStyle.QueryAverageRightBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -194,7 +194,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryAverageRightStyle; the
 	''' value is trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryAverageRightStyle() As String
+	Public Property QueryAverageRightStyle() As String Implements IQueryTableStyle.QueryAverageRightStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -243,7 +243,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryDifferenceBottomStyle;
 	''' the value is trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryDifferenceBottomStyle() As String
+	Public Property QueryDifferenceBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -293,7 +293,7 @@ Partial Public Class QueryHistory
 	''' QueryDifferenceRightBottomStyle; the value is trimmed on read and the file is saved on every
 	''' assignment.
 	''' </summary>
-	Public Property QueryDifferenceRightBottomStyle() As String
+	Public Property QueryDifferenceRightBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceRightBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -342,7 +342,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryDifferenceRightStyle; the
 	''' value is trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryDifferenceRightStyle() As String
+	Public Property QueryDifferenceRightStyle() As String Implements IQueryTableStyle.QueryDifferenceRightStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -391,7 +391,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryMaxStyle; the value is
 	''' trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryMaxStyle() As String
+	Public Property QueryMaxStyle() As String Implements IQueryTableStyle.QueryMaxStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -440,7 +440,7 @@ Partial Public Class QueryHistory
 	''' Same storage rules as QuerySubtotalStyle, kept in the element QueryMinStyle; the value is
 	''' trimmed on read and the file is saved on every assignment.
 	''' </summary>
-	Public Property QueryMinStyle() As String
+	Public Property QueryMinStyle() As String Implements IQueryTableStyle.QueryMinStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -490,7 +490,7 @@ Partial Public Class QueryHistory
 	''' QueryPercentInSeriesBottomStyle; the value is trimmed on read and the file is saved on every
 	''' assignment.
 	''' </summary>
-	Public Property QueryPercentInSeriesBottomStyle() As String
+	Public Property QueryPercentInSeriesBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -540,7 +540,7 @@ Partial Public Class QueryHistory
 	''' QueryPercentInSeriesRightBottomStyle; the value is trimmed on read and the file is saved on
 	''' every assignment.
 	''' </summary>
-	Public Property QueryPercentInSeriesRightBottomStyle() As String
+	Public Property QueryPercentInSeriesRightBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesRightBottomStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection
@@ -590,7 +590,7 @@ Partial Public Class QueryHistory
 	''' QueryPercentInSeriesRightStyle; the value is trimmed on read and the file is saved on every
 	''' assignment.
 	''' </summary>
-	Public Property QueryPercentInSeriesRightStyle() As String
+	Public Property QueryPercentInSeriesRightStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesRightStyle
 		Get
 			Dim strReturn As String = ""
 			Dim xmlcdsSection As XmlCDataSection

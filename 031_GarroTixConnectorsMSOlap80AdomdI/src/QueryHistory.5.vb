@@ -15,7 +15,7 @@ Partial Public Class QueryHistory
     ''' missing element, an empty element and an existing CDATA child, then saves. A change to this
     ''' pattern has to be repeated in every property.
     ''' </summary>
-    Property QueryRankRightBottomStyle() As String
+    Property QueryRankRightBottomStyle() As String Implements IQueryTableStyle.QueryRankRightBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryRankRightBottomStyle Is Nothing) Then Return rtnVal
@@ -83,7 +83,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern as QueryRankRightBottomStyle, stored in the element QueryRankRightStyle.
     ''' </summary>
-    Property QueryRankRightStyle() As String
+    Property QueryRankRightStyle() As String Implements IQueryTableStyle.QueryRankRightStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryRankRightStyle Is Nothing) Then Return rtnVal
@@ -128,7 +128,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QuerySumsRightBottomStyle.
     ''' </summary>
-    Property QuerySumsRightBottomStyle() As String
+    Property QuerySumsRightBottomStyle() As String Implements IQueryTableStyle.QuerySumsRightBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQuerySumsRightBottomStyle Is Nothing) Then Return rtnVal
@@ -169,7 +169,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QuerySumsBottomStyle.
     ''' </summary>
-    Property QuerySumsBottomStyle() As String
+    Property QuerySumsBottomStyle() As String Implements IQueryTableStyle.QuerySumsBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQuerySumsBottomStyle Is Nothing) Then Return rtnVal
@@ -210,7 +210,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QuerySumsRightStyle.
     ''' </summary>
-    Property QuerySumsRightStyle() As String
+    Property QuerySumsRightStyle() As String Implements IQueryTableStyle.QuerySumsRightStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQuerySumsRightStyle Is Nothing) Then Return rtnVal
@@ -253,7 +253,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QueryPercentInSetRightBottomStyle.
     ''' </summary>
-    Property QueryPercentInSetRightBottomStyle() As String
+    Property QueryPercentInSetRightBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSetRightBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryPercentInSetRightBottomStyle Is Nothing) Then Return rtnVal
@@ -294,7 +294,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QueryPercentInSetBottomStyle.
     ''' </summary>
-    Property QueryPercentInSetBottomStyle() As String
+    Property QueryPercentInSetBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSetBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryPercentInSetBottomStyle Is Nothing) Then Return rtnVal
@@ -335,7 +335,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QueryPercentInSetRightStyle.
     ''' </summary>
-    Property QueryPercentInSetRightStyle() As String
+    Property QueryPercentInSetRightStyle() As String Implements IQueryTableStyle.QueryPercentInSetRightStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryPercentInSetRightStyle Is Nothing) Then Return rtnVal
@@ -376,7 +376,7 @@ Partial Public Class QueryHistory
     ''' <summary>
     ''' Same pattern, stored in the element QueryRankBottomStyle.
     ''' </summary>
-    Property QueryRankBottomStyle() As String
+    Property QueryRankBottomStyle() As String Implements IQueryTableStyle.QueryRankBottomStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryRankBottomStyle Is Nothing) Then Return rtnVal
@@ -418,7 +418,7 @@ Partial Public Class QueryHistory
     ''' Same read and write cases as the other style properties, but the element name does not match
     ''' the property name.
     ''' </summary>
-    Property QueryStyleType_Table() As String
+    Property QueryStyleType_Table() As String Implements IQueryTableStyle.QueryStyleType_Table
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryStyleType_Table Is Nothing) Then Return rtnVal

@@ -27,7 +27,7 @@ Partial Public Class QueryHistory
 #Region "Exceptions"
 
 
-    Public ReadOnly Property IsExceptionDefined() As Boolean
+    Public ReadOnly Property IsExceptionDefined() As Boolean Implements IQueryTableStyle.IsExceptionDefined
         Get
             If mvarItemQueryExceptionsStyle Is Nothing Then Return False
             If mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") = False Then Return False
@@ -260,7 +260,7 @@ Partial Public Class QueryHistory
 #End Region
 
 
-    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles Implements IQueryTableStyle.QueryMeasureStyles
         Get
             ' Created on first access, so this property never returns Nothing.
             If mvarQueryMeasureStyles Is Nothing Then
@@ -270,7 +270,7 @@ Partial Public Class QueryHistory
         End Get
     End Property
 
-    Public ReadOnly Property IsMeasureStyleDefined() As Boolean
+    Public ReadOnly Property IsMeasureStyleDefined() As Boolean Implements IQueryTableStyle.IsMeasureStyleDefined
         Get
             If mvarItemQueryMeasuresStyle Is Nothing Then Return False
             If mvarItemQueryMeasuresStyle.Name.Equals("QueryMeasuresStyles") = False Then Return False
@@ -474,7 +474,7 @@ Partial Public Class QueryHistory
 
 #End Region
 
-    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument
+    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument Implements IQueryTableStyle.QueryDocument
         Get
             ' This base implementation always returns Nothing and ignores assignments. The class
             ' itself reads and saves through Parent.QueryDocument instead.

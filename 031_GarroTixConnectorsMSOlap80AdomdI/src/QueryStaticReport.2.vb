@@ -295,7 +295,7 @@ TheEnd:
         End Set
     End Property
 
-    Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument
+    Public Overridable Property QueryDocument() As GarroTix.Orion.Core.CubePlayerXmlDocument Implements IQueryTableStyle.QueryDocument
         Get
             ' The document is taken from the root element's owner, so the root must be set
             ' before this is read.

@@ -414,7 +414,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryTableRowHeaderLength() As Integer
+	Public Property QueryTableRowHeaderLength() As Integer Implements IQueryTableStyle.QueryTableRowHeaderLength
 		Get
 
 			' Zero covers every case where no usable length is stored: no element, no
@@ -460,7 +460,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryTableColumnHeaderLength() As Integer
+	Public Property QueryTableColumnHeaderLength() As Integer Implements IQueryTableStyle.QueryTableColumnHeaderLength
 		Get
 
 			If mvarItemQueryTableColumnHeaderLength Is Nothing Then
@@ -499,7 +499,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QuerySubtotalStyle() As String
+	Public Property QuerySubtotalStyle() As String Implements IQueryTableStyle.QuerySubtotalStyle
 		Get
 			Dim strResult As String = ""
 
@@ -576,7 +576,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryAverageBottomStyle() As String
+	Public Property QueryAverageBottomStyle() As String Implements IQueryTableStyle.QueryAverageBottomStyle
 		Get
 			Dim strResult As String = ""
 
@@ -645,7 +645,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryAverageRightBottomStyle() As String
+	Public Property QueryAverageRightBottomStyle() As String Implements IQueryTableStyle.QueryAverageRightBottomStyle
 		Get
 			Dim strResult As String = ""
 
@@ -714,7 +714,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryAverageRightStyle() As String
+	Public Property QueryAverageRightStyle() As String Implements IQueryTableStyle.QueryAverageRightStyle
 		Get
 			Dim strResult As String = ""
 
@@ -783,7 +783,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryDifferenceBottomStyle() As String
+	Public Property QueryDifferenceBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceBottomStyle
 		Get
 			Dim strResult As String = ""
 
@@ -852,7 +852,7 @@ Partial Public Class QueryStaticReportPanel
 		End Set
 	End Property
 
-	Public Property QueryDifferenceRightBottomStyle() As String
+	Public Property QueryDifferenceRightBottomStyle() As String Implements IQueryTableStyle.QueryDifferenceRightBottomStyle
 		Get
 			Dim strResult As String = ""
 

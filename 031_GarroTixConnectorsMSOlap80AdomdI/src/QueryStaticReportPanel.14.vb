@@ -14,7 +14,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Reads the CDATA child of its element. The setter follows the same three cases as
     ''' QueryMaxStyle and saves after each change.
     ''' </summary>
-    Public Property QueryDifferenceRightStyle() As String
+    Public Property QueryDifferenceRightStyle() As String Implements IQueryTableStyle.QueryDifferenceRightStyle
         Get
             Dim strResult As String = ""
 
@@ -82,7 +82,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Reading returns "" when the element or its content is absent, so an unset style cannot
     ''' be told apart from an empty one.
     ''' </summary>
-    Public Property QueryMaxStyle() As String
+    Public Property QueryMaxStyle() As String Implements IQueryTableStyle.QueryMaxStyle
         Get
             Dim value As String = ""
             ' A field of Nothing means the element has not been created or attached to this
@@ -143,7 +143,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle, but the value is stored in an element
     ''' named TableStyleType and is saved through mvarItemFile.
     ''' </summary>
-    Public Property QueryStyleType_Table() As String
+    Public Property QueryStyleType_Table() As String Implements IQueryTableStyle.QueryStyleType_Table
         Get
             Dim value As String = ""
             If mvarItemQueryStyleType_Table Is Nothing Then
@@ -196,7 +196,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a QueryMinStyle
     ''' element and trimmed on read.
     ''' </summary>
-    Public Property QueryMinStyle() As String
+    Public Property QueryMinStyle() As String Implements IQueryTableStyle.QueryMinStyle
         Get
             Dim value As String = ""
             If mvarItemQueryMinStyle Is Nothing Then
@@ -243,7 +243,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSeriesBottomStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSeriesBottomStyle() As String
+    Public Property QueryPercentInSeriesBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesBottomStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSeriesBottomStyle Is Nothing Then
@@ -290,7 +290,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSeriesRightBottomStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightBottomStyle() As String
+    Public Property QueryPercentInSeriesRightBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesRightBottomStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSeriesRightBottomStyle Is Nothing Then
@@ -337,7 +337,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSeriesRightStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightStyle() As String
+    Public Property QueryPercentInSeriesRightStyle() As String Implements IQueryTableStyle.QueryPercentInSeriesRightStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSeriesRightStyle Is Nothing Then
@@ -384,7 +384,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSetBottomStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSetBottomStyle() As String
+    Public Property QueryPercentInSetBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSetBottomStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSetBottomStyle Is Nothing Then
@@ -431,7 +431,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSetRightBottomStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSetRightBottomStyle() As String
+    Public Property QueryPercentInSetRightBottomStyle() As String Implements IQueryTableStyle.QueryPercentInSetRightBottomStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSetRightBottomStyle Is Nothing Then
@@ -478,7 +478,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryPercentInSetRightStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryPercentInSetRightStyle() As String
+    Public Property QueryPercentInSetRightStyle() As String Implements IQueryTableStyle.QueryPercentInSetRightStyle
         Get
             Dim value As String = ""
             If mvarItemQueryPercentInSetRightStyle Is Nothing Then
@@ -525,7 +525,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The read and write rules match QueryMaxStyle. The value is stored in a
     ''' QueryRankBottomStyle element and trimmed on read.
     ''' </summary>
-    Public Property QueryRankBottomStyle() As String
+    Public Property QueryRankBottomStyle() As String Implements IQueryTableStyle.QueryRankBottomStyle
         Get
             Dim value As String = ""
             If mvarItemQueryRankBottomStyle Is Nothing Then

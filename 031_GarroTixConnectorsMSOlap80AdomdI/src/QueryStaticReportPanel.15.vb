@@ -15,7 +15,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Rank area at the right bottom. The rules below apply to every style property in this
     ''' class.
     ''' </summary>
-    Public Property QueryRankRightBottomStyle() As String
+    Public Property QueryRankRightBottomStyle() As String Implements IQueryTableStyle.QueryRankRightBottomStyle
         Get
             ' An absent element, an element with no children, or a first child that is not
             ' CDATA all read as the empty string. Reading never creates an element or saves.
@@ -70,7 +70,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryRankRightStyle() As String
+    Public Property QueryRankRightStyle() As String Implements IQueryTableStyle.QueryRankRightStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -112,7 +112,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QuerySumsBottomStyle() As String
+    Public Property QuerySumsBottomStyle() As String Implements IQueryTableStyle.QuerySumsBottomStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -154,7 +154,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QuerySumsRightBottomStyle() As String
+    Public Property QuerySumsRightBottomStyle() As String Implements IQueryTableStyle.QuerySumsRightBottomStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -197,7 +197,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QuerySumsRightStyle() As String
+    Public Property QuerySumsRightStyle() As String Implements IQueryTableStyle.QuerySumsRightStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -239,7 +239,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryTableDataStyle() As String
+    Public Property QueryTableDataStyle() As String Implements IQueryTableStyle.QueryTableDataStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -282,7 +282,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryTableRowHeaderStyle() As String
+    Public Property QueryTableRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableRowHeaderStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -325,7 +325,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryTableColumnHeaderStyle() As String
+    Public Property QueryTableColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableColumnHeaderStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -368,7 +368,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryTableExtraRowHeaderStyle() As String
+    Public Property QueryTableExtraRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraRowHeaderStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection
@@ -411,7 +411,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same rules as QueryRankRightBottomStyle: empty when the element or its leading CDATA
     ''' child is missing, trimmed on read, stored untrimmed on write.
     ''' </summary>
-    Public Property QueryTableExtraColumnHeaderStyle() As String
+    Public Property QueryTableExtraColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraColumnHeaderStyle
         Get
             Const cn_DefaultProperty As String = ""
             Dim objCData As System.Xml.XmlCDataSection

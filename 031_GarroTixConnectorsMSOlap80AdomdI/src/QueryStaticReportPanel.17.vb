@@ -27,7 +27,7 @@ Partial Public Class QueryStaticReportPanel
     ''' element with no attributes, a first attribute not named "value", or a blank value all
     ''' give False. As a result, a stored false and an absent setting read the same.
     ''' </summary>
-    Public Property AxisXReversed() As Boolean
+    Public Property AxisXReversed() As Boolean Implements IQueryGraphStyle.AxisXReversed
         Get
             If mvarAxisXReversed Is Nothing Then
                 Return False
@@ -74,7 +74,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the AxisXReversed read and write rules. It reads False when the
     ''' element is missing or malformed, and the setter saves the document.
     ''' </summary>
-    Public Property AxisXVisible() As Boolean
+    Public Property AxisXVisible() As Boolean Implements IQueryGraphStyle.AxisXVisible
         Get
             If mvarAxisXVisible Is Nothing Then
                 Return False
@@ -103,7 +103,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property AxisYReversed() As Boolean
+    Public Property AxisYReversed() As Boolean Implements IQueryGraphStyle.AxisYReversed
         Get
             If mvarAxisYReversed Is Nothing Then
                 Return False
@@ -132,7 +132,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property AxisYVisible() As Boolean
+    Public Property AxisYVisible() As Boolean Implements IQueryGraphStyle.AxisYVisible
         Get
             If mvarAxisYVisible Is Nothing Then
                 Return False
@@ -162,7 +162,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The Integer properties use the same guard chain with 0 as the default, so a stored 0
     ''' cannot be told apart from a missing or malformed setting.
     ''' </summary>
-    Public Property ClusterOverlap() As Integer
+    Public Property ClusterOverlap() As Integer Implements IQueryGraphStyle.ClusterOverlap
         Get
             If mvarClusterOverlap Is Nothing Then
                 Return 0
@@ -199,7 +199,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the ClusterOverlap rules. A value such as "12.5" is not a whole
     ''' number and reads as 0.
     ''' </summary>
-    Public Property ClusterWidth() As Integer
+    Public Property ClusterWidth() As Integer Implements IQueryGraphStyle.ClusterWidth
         Get
             If mvarClusterWidth Is Nothing Then
                 Return 0
@@ -228,7 +228,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property DrawGradient() As Boolean
+    Public Property DrawGradient() As Boolean Implements IQueryGraphStyle.DrawGradient
         Get
             If mvarDrawGradient Is Nothing Then
                 Return False
@@ -258,7 +258,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' It is stored independently of DrawGradient, so both may be true at once.
     ''' </summary>
-    Public Property DrawHatched() As Boolean
+    Public Property DrawHatched() As Boolean Implements IQueryGraphStyle.DrawHatched
         Get
             If mvarDrawHatched Is Nothing Then
                 Return False
@@ -287,7 +287,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property GridLinesAxisX() As Boolean
+    Public Property GridLinesAxisX() As Boolean Implements IQueryGraphStyle.GridLinesAxisX
         Get
             If mvarGridLinesAxisX Is Nothing Then
                 Return False
@@ -316,7 +316,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property GridLinesAxisY() As Boolean
+    Public Property GridLinesAxisY() As Boolean Implements IQueryGraphStyle.GridLinesAxisY
         Get
             If mvarGridLinesAxisY Is Nothing Then
                 Return False
@@ -346,7 +346,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the ClusterOverlap rules. Negative values round-trip, so "-5"
     ''' reads as -5.
     ''' </summary>
-    Public Property Offset() As Integer
+    Public Property Offset() As Integer Implements IQueryGraphStyle.Offset
         Get
             If mvarOffset Is Nothing Then
                 Return 0
@@ -376,7 +376,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' The four Show3D Integer settings are read and saved independently of this flag.
     ''' </summary>
-    Public Property Show3D() As Boolean
+    Public Property Show3D() As Boolean Implements IQueryGraphStyle.Show3D
         Get
             If mvarShow3D Is Nothing Then
                 Return False
@@ -405,7 +405,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the ClusterOverlap rules, with 0 as the default.
     ''' </summary>
-    Public Property Show3DDepth() As Integer
+    Public Property Show3DDepth() As Integer Implements IQueryGraphStyle.Show3DDepth
         Get
             If mvarShow3DDepth Is Nothing Then
                 Return 0
@@ -435,7 +435,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the ClusterOverlap rules, with 0 as the default. No range is
     ''' checked on read or write.
     ''' </summary>
-    Public Property Show3DElevation() As Integer
+    Public Property Show3DElevation() As Integer Implements IQueryGraphStyle.Show3DElevation
         Get
             If mvarShow3DElevation Is Nothing Then
                 Return 0
@@ -465,7 +465,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the ClusterOverlap rules, with 0 as the default. No range is
     ''' checked on read or write, so 450 is stored as given.
     ''' </summary>
-    Public Property Show3DRotation() As Integer
+    Public Property Show3DRotation() As Integer Implements IQueryGraphStyle.Show3DRotation
         Get
             If mvarShow3DRotation Is Nothing Then
                 Return 0
@@ -494,7 +494,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the ClusterOverlap rules, with 0 as the default.
     ''' </summary>
-    Public Property Show3DShading() As Integer
+    Public Property Show3DShading() As Integer Implements IQueryGraphStyle.Show3DShading
         Get
             If mvarShow3DShading Is Nothing Then
                 Return 0
@@ -523,7 +523,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property ShowInverted() As Boolean
+    Public Property ShowInverted() As Boolean Implements IQueryGraphStyle.ShowInverted
         Get
             If mvarShowInverted Is Nothing Then
                 Return False
@@ -553,7 +553,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property uses the same guard chain as the other Boolean properties, but it parses
     ''' with CBool rather than XmlConvert, so it accepts a wider set of strings.
     ''' </summary>
-    Public Property ShowLabels() As Boolean
+    Public Property ShowLabels() As Boolean Implements IQueryGraphStyle.ShowLabels
         Get
             If mvarShowLabels Is Nothing Then
                 Return False
@@ -588,7 +588,7 @@ Partial Public Class QueryStaticReportPanel
     ''' This property follows the AxisXReversed read and write rules and is independent of
     ''' ShowLabels, so "True" reads as True there but False here.
     ''' </summary>
-    Public Property ShowLabelsX() As Boolean
+    Public Property ShowLabelsX() As Boolean Implements IQueryGraphStyle.ShowLabelsX
         Get
             If mvarShowLabelsX Is Nothing Then
                 Return False
@@ -617,7 +617,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property ShowLabelsY() As Boolean
+    Public Property ShowLabelsY() As Boolean Implements IQueryGraphStyle.ShowLabelsY
         Get
             If mvarShowLabelsY Is Nothing Then
                 Return False
@@ -646,7 +646,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' This property follows the AxisXReversed read and write rules, with False as the default.
     ''' </summary>
-    Public Property ShowLegend() As Boolean
+    Public Property ShowLegend() As Boolean Implements IQueryGraphStyle.ShowLegend
         Get
             If mvarShowLegend Is Nothing Then
                 Return False

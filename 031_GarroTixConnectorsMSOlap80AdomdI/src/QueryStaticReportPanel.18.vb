@@ -33,7 +33,7 @@ Partial Public Class QueryStaticReportPanel
     ''' "value". A missing element, a blank value or text XmlConvert cannot parse all read as
     ''' False instead of throwing. XmlConvert accepts "true", "false", "1" and "0".
     ''' </summary>
-    Public Property ShowOutline() As Boolean
+    Public Property ShowOutline() As Boolean Implements IQueryGraphStyle.ShowOutline
         Get
             If mvarShowOutline Is Nothing OrElse mvarShowOutline.Attributes.Count <= 0 OrElse Not mvarShowOutline.Attributes(0).Name = "value" OrElse mvarShowOutline.Attributes(0).Value Is Nothing OrElse mvarShowOutline.Attributes(0).Value.Trim() = "" Then Return False
             Try
@@ -55,7 +55,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Same reading rules as ShowOutline: first attribute named "value", and anything
     ''' unreadable gives False.
     ''' </summary>
-    Public Property ShowStacked() As Boolean
+    Public Property ShowStacked() As Boolean Implements IQueryGraphStyle.ShowStacked
         Get
             If mvarShowStacked Is Nothing OrElse mvarShowStacked.Attributes.Count <= 0 OrElse Not mvarShowStacked.Attributes(0).Name = "value" OrElse mvarShowStacked.Attributes(0).Value Is Nothing OrElse mvarShowStacked.Attributes(0).Value.Trim() = "" Then Return False
             Try
@@ -78,7 +78,7 @@ Partial Public Class QueryStaticReportPanel
     ''' The value is kept as a CDATA first child and returned trimmed. If the first child is
     ''' plain text or any other node, "" is returned.
     ''' </summary>
-    Public Property LastMeasure() As String
+    Public Property LastMeasure() As String Implements IQueryGraphStyle.LastMeasure
         Get
             Dim rValue As String
 
@@ -596,7 +596,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' Created on first access, so callers never receive Nothing.
     ''' </summary>
-    Public ReadOnly Property QueryMeasureStyles() As QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles() As QueryMeasureStyles Implements IQueryTableStyle.QueryMeasureStyles
         Get
             If mvarQueryMeasureStyles Is Nothing Then mvarQueryMeasureStyles = New QueryMeasureStyles
             Return mvarQueryMeasureStyles
@@ -609,7 +609,7 @@ Partial Public Class QueryStaticReportPanel
     ''' property to "". A non-CDATA first child leaves the property untouched. Only styles that
     ''' pass IsValid are added.
     ''' </summary>
-    Public ReadOnly Property IsMeasureStyleDefined() As Boolean
+    Public ReadOnly Property IsMeasureStyleDefined() As Boolean Implements IQueryTableStyle.IsMeasureStyleDefined
         Get
             If mvarItemQueryMeasuresStyle Is Nothing Then Return False
             If Not mvarItemQueryMeasuresStyle.Name.Equals("QueryMeasuresStyles") Then Return False

@@ -536,7 +536,7 @@ Public Class QueryTableSetting
         End Get
     End Property
 
-    Public Property QueryAverageBottomStyle As String
+    Public Property QueryAverageBottomStyle As String Implements IQueryTableStyle.QueryAverageBottomStyle
         Get
             ' Returns "" when the element is absent, has no children, or has a first child
             ' that is not a CDATA section; a plain text child also gives "". Only the first
@@ -596,7 +596,7 @@ Public Class QueryTableSetting
     ''' QueryAverageBottomStyle. Its default is the string shared by the Right and RightBottom
     ''' elements.
     ''' </summary>
-    Public Property QueryAverageRightBottomStyle As String
+    Public Property QueryAverageRightBottomStyle As String Implements IQueryTableStyle.QueryAverageRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryAverageRightBottomStyle Is Nothing Then
@@ -642,7 +642,7 @@ Public Class QueryTableSetting
     ''' Element QueryAverageRightStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' the shared Right string.
     ''' </summary>
-    Public Property QueryAverageRightStyle As String
+    Public Property QueryAverageRightStyle As String Implements IQueryTableStyle.QueryAverageRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryAverageRightStyle Is Nothing Then
@@ -688,7 +688,7 @@ Public Class QueryTableSetting
     ''' Element QueryDifferenceBottomStyle, handled as in QueryAverageBottomStyle. Its default
     ''' is the shared Bottom string.
     ''' </summary>
-    Public Property QueryDifferenceBottomStyle As String
+    Public Property QueryDifferenceBottomStyle As String Implements IQueryTableStyle.QueryDifferenceBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryDifferenceBottomStyle Is Nothing Then
@@ -734,7 +734,7 @@ Public Class QueryTableSetting
     ''' Element QueryDifferenceRightBottomStyle, handled as in QueryAverageBottomStyle. Its
     ''' default is the shared Right string.
     ''' </summary>
-    Public Property QueryDifferenceRightBottomStyle As String
+    Public Property QueryDifferenceRightBottomStyle As String Implements IQueryTableStyle.QueryDifferenceRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryDifferenceRightBottomStyle Is Nothing Then
@@ -780,7 +780,7 @@ Public Class QueryTableSetting
     ''' Element QueryDifferenceRightStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' the shared Right string.
     ''' </summary>
-    Public Property QueryDifferenceRightStyle As String
+    Public Property QueryDifferenceRightStyle As String Implements IQueryTableStyle.QueryDifferenceRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryDifferenceRightStyle Is Nothing Then
@@ -826,7 +826,7 @@ Public Class QueryTableSetting
     ''' Element QueryMaxStyle, handled as in QueryAverageBottomStyle. Its default is a string of
     ''' its own, not the shared Right or Bottom one.
     ''' </summary>
-    Public Property QueryMaxStyle As String
+    Public Property QueryMaxStyle As String Implements IQueryTableStyle.QueryMaxStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryMaxStyle Is Nothing Then
@@ -872,7 +872,7 @@ Public Class QueryTableSetting
     ''' Element QueryMinStyle, handled as in QueryAverageBottomStyle. Like QueryMaxStyle, its
     ''' default is a string of its own.
     ''' </summary>
-    Public Property QueryMinStyle As String
+    Public Property QueryMinStyle As String Implements IQueryTableStyle.QueryMinStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryMinStyle Is Nothing Then
@@ -918,7 +918,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSeriesBottomStyle, handled as in QueryAverageBottomStyle. Its
     ''' default is the shared Bottom string.
     ''' </summary>
-    Public Property QueryPercentInSeriesBottomStyle As String
+    Public Property QueryPercentInSeriesBottomStyle As String Implements IQueryTableStyle.QueryPercentInSeriesBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSeriesBottomStyle Is Nothing Then
@@ -964,7 +964,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSeriesRightBottomStyle, handled as in QueryAverageBottomStyle. Its
     ''' default is the shared Right string.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightBottomStyle As String
+    Public Property QueryPercentInSeriesRightBottomStyle As String Implements IQueryTableStyle.QueryPercentInSeriesRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSeriesRightBottomStyle Is Nothing Then
@@ -1010,7 +1010,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSeriesRightStyle, handled as in QueryAverageBottomStyle. Its
     ''' default is the shared Right string.
     ''' </summary>
-    Public Property QueryPercentInSeriesRightStyle As String
+    Public Property QueryPercentInSeriesRightStyle As String Implements IQueryTableStyle.QueryPercentInSeriesRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSeriesRightStyle Is Nothing Then
@@ -1056,7 +1056,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSetBottomStyle, handled as in QueryAverageBottomStyle. Its default
     ''' is the shared Bottom string.
     ''' </summary>
-    Public Property QueryPercentInSetBottomStyle As String
+    Public Property QueryPercentInSetBottomStyle As String Implements IQueryTableStyle.QueryPercentInSetBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSetBottomStyle Is Nothing Then
@@ -1102,7 +1102,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSetRightBottomStyle, handled as in QueryAverageBottomStyle. Its
     ''' default is the shared Right string.
     ''' </summary>
-    Public Property QueryPercentInSetRightBottomStyle As String
+    Public Property QueryPercentInSetRightBottomStyle As String Implements IQueryTableStyle.QueryPercentInSetRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSetRightBottomStyle Is Nothing Then
@@ -1148,7 +1148,7 @@ Public Class QueryTableSetting
     ''' Element QueryPercentInSetRightStyle, handled as in QueryAverageBottomStyle. Its default
     ''' is the shared Right string.
     ''' </summary>
-    Public Property QueryPercentInSetRightStyle As String
+    Public Property QueryPercentInSetRightStyle As String Implements IQueryTableStyle.QueryPercentInSetRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryPercentInSetRightStyle Is Nothing Then
@@ -1195,7 +1195,7 @@ Public Class QueryTableSetting
     ''' returns "" until a value is assigned, and this setter is the only place that creates the
     ''' element.
     ''' </summary>
-    Public Property QueryStyleType_Table As String
+    Public Property QueryStyleType_Table As String Implements IQueryTableStyle.QueryStyleType_Table
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryStyleType_Table Is Nothing Then
@@ -1242,7 +1242,7 @@ Public Class QueryTableSetting
     ''' Element QueryRankBottomStyle, handled as in QueryAverageBottomStyle. Its default is the
     ''' shared Bottom string.
     ''' </summary>
-    Public Property QueryRankBottomStyle As String
+    Public Property QueryRankBottomStyle As String Implements IQueryTableStyle.QueryRankBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryRankBottomStyle Is Nothing Then
@@ -1288,7 +1288,7 @@ Public Class QueryTableSetting
     ''' Element QueryRankRightBottomStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' the shared Right string.
     ''' </summary>
-    Public Property QueryRankRightBottomStyle As String
+    Public Property QueryRankRightBottomStyle As String Implements IQueryTableStyle.QueryRankRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryRankRightBottomStyle Is Nothing Then
@@ -1334,7 +1334,7 @@ Public Class QueryTableSetting
     ''' Element QueryRankRightStyle, handled as in QueryAverageBottomStyle. Its default is the
     ''' shared Right string.
     ''' </summary>
-    Public Property QueryRankRightStyle As String
+    Public Property QueryRankRightStyle As String Implements IQueryTableStyle.QueryRankRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryRankRightStyle Is Nothing Then
@@ -1381,7 +1381,7 @@ Public Class QueryTableSetting
     ''' Element QuerySumsBottomStyle, handled as in QueryAverageBottomStyle. Its default is the
     ''' shared Bottom string.
     ''' </summary>
-    Public Property QuerySumsBottomStyle As String
+    Public Property QuerySumsBottomStyle As String Implements IQueryTableStyle.QuerySumsBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQuerySumsBottomStyle Is Nothing Then
@@ -1427,7 +1427,7 @@ Public Class QueryTableSetting
     ''' Element QuerySumsRightBottomStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' the shared Right string.
     ''' </summary>
-    Public Property QuerySumsRightBottomStyle As String
+    Public Property QuerySumsRightBottomStyle As String Implements IQueryTableStyle.QuerySumsRightBottomStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQuerySumsRightBottomStyle Is Nothing Then
@@ -1473,7 +1473,7 @@ Public Class QueryTableSetting
     ''' Element QuerySumsRightStyle, handled as in QueryAverageBottomStyle. Its default is the
     ''' shared Right string.
     ''' </summary>
-    Public Property QuerySumsRightStyle As String
+    Public Property QuerySumsRightStyle As String Implements IQueryTableStyle.QuerySumsRightStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQuerySumsRightStyle Is Nothing Then
@@ -1521,7 +1521,7 @@ Public Class QueryTableSetting
     ''' the load loop, in ReadQueryConfiguration and in this setter, or existing files lose
     ''' their data style and gain a second default element.
     ''' </summary>
-    Public Property QueryTableDataStyle As String
+    Public Property QueryTableDataStyle As String Implements IQueryTableStyle.QueryTableDataStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableDataStyle Is Nothing Then
@@ -1568,7 +1568,7 @@ Public Class QueryTableSetting
     ''' Element TableRowHeaderStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' centred text.
     ''' </summary>
-    Public Property QueryTableRowHeaderStyle As String
+    Public Property QueryTableRowHeaderStyle As String Implements IQueryTableStyle.QueryTableRowHeaderStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableRowHeaderStyle Is Nothing Then
@@ -1615,7 +1615,7 @@ Public Class QueryTableSetting
     ''' Element TableColumnHeaderStyle, handled as in QueryAverageBottomStyle. Its default is
     ''' left-aligned text with the same colours as the row header.
     ''' </summary>
-    Public Property QueryTableColumnHeaderStyle As String
+    Public Property QueryTableColumnHeaderStyle As String Implements IQueryTableStyle.QueryTableColumnHeaderStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableColumnHeaderStyle Is Nothing Then
@@ -1661,7 +1661,7 @@ Public Class QueryTableSetting
     ''' Element TableExtraRowHeaderStyle, handled as in QueryAverageBottomStyle. Its default
     ''' includes a Border entry.
     ''' </summary>
-    Public Property QueryTableExtraRowHeaderStyle As String
+    Public Property QueryTableExtraRowHeaderStyle As String Implements IQueryTableStyle.QueryTableExtraRowHeaderStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableExtraRowHeaderStyle Is Nothing Then
@@ -1707,7 +1707,7 @@ Public Class QueryTableSetting
     ''' Element TableExtraColumnHeaderStyle, handled as in QueryAverageBottomStyle. Its default
     ''' includes Border, Trimming and WordWrap entries.
     ''' </summary>
-    Public Property QueryTableExtraColumnHeaderStyle As String
+    Public Property QueryTableExtraColumnHeaderStyle As String Implements IQueryTableStyle.QueryTableExtraColumnHeaderStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableExtraColumnHeaderStyle Is Nothing Then
@@ -1801,7 +1801,7 @@ Public Class QueryTableSetting
     ''' The element is named EmptyArea, not after the property. The name must match in the load
     ''' loop, in ReadQueryConfiguration and in this setter.
     ''' </summary>
-    Public Property QueryTableEmptyAreaStyle As String
+    Public Property QueryTableEmptyAreaStyle As String Implements IQueryTableStyle.QueryTableEmptyAreaStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then
@@ -1848,7 +1848,7 @@ Public Class QueryTableSetting
     ''' Element QuerySubtotalStyle, handled as in QueryAverageBottomStyle. Its default is the
     ''' only total-style default that is not bold.
     ''' </summary>
-    Public Property QuerySubtotalStyle As String
+    Public Property QuerySubtotalStyle As String Implements IQueryTableStyle.QuerySubtotalStyle
         Get
             Dim DefaultValue As String = ""
             If mvarItemQuerySubtotalStyle Is Nothing Then
@@ -1895,7 +1895,7 @@ Public Class QueryTableSetting
     ''' The value is kept in the first attribute, which must be named "value". Every unreadable
     ''' case gives 0, the same number ReadQueryConfiguration writes for a new file.
     ''' </summary>
-    Public Property QueryTableRowHeaderLength As Integer
+    Public Property QueryTableRowHeaderLength As Integer Implements IQueryTableStyle.QueryTableRowHeaderLength
         Get
             If mvarItemQueryTableRowHeaderLength Is Nothing Then Return 0
             If mvarItemQueryTableRowHeaderLength.Attributes.Count <= 0 Then Return 0
@@ -1925,7 +1925,7 @@ Public Class QueryTableSetting
     ''' The value is kept in the first attribute, which must be named "value". Every unreadable
     ''' case gives 0, as for the row header length.
     ''' </summary>
-    Public Property QueryTableColumnHeaderLength As Integer
+    Public Property QueryTableColumnHeaderLength As Integer Implements IQueryTableStyle.QueryTableColumnHeaderLength
         Get
             ' Conversion works as for QueryTableRowHeaderLength: non-numeric or out-of-range
             ' text gives 0.
@@ -1964,13 +1964,13 @@ Public Class QueryTableSetting
     End Sub
 
 
-    Public ReadOnly Property IsExceptionDefined As Boolean
+    Public ReadOnly Property IsExceptionDefined As Boolean Implements IQueryTableStyle.IsExceptionDefined
         Get
 
         End Get
     End Property
 
-    Public ReadOnly Property QueryExceptions As QueryExceptions
+    Public ReadOnly Property QueryExceptions As QueryExceptions Implements IQueryTableStyle.QueryExceptions
         Get
 
         End Get
@@ -2027,13 +2027,13 @@ Public Class QueryTableSetting
     ''' </summary>
     Dim measureStyles As QueryMeasureStyles = New QueryMeasureStyles
 
-    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles
+    Public ReadOnly Property QueryMeasureStyles As QueryMeasureStyles Implements IQueryTableStyle.QueryMeasureStyles
         Get
             Return Me.measureStyles
         End Get
     End Property
 
-    Public ReadOnly Property IsMeasureStyleDefined As Boolean
+    Public ReadOnly Property IsMeasureStyleDefined As Boolean Implements IQueryTableStyle.IsMeasureStyleDefined
         Get
 
         End Get
@@ -2058,7 +2058,7 @@ Public Class QueryTableSetting
     ''' document is assigned, saves write that document and no longer include edits made to
     ''' these elements.
     ''' </summary>
-    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument
+    Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument Implements IQueryTableStyle.QueryDocument
         Get
             Return Me.mvarQueryDocument
         End Get

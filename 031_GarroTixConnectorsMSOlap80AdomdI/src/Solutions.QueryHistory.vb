@@ -15,7 +15,7 @@ Partial Public Class QueryHistory
     ''' The text is stored as a CDATA section so markup in it needs no escaping; a missing element
     ''' reads as an empty string.
     ''' </summary>
-    Public Property QueryTableDataStyle() As String
+    Public Property QueryTableDataStyle() As String Implements IQueryTableStyle.QueryTableDataStyle
         Get
             Dim rtnVal As String = ""
             If (mvarItemQueryTableDataStyle Is Nothing) Then Return rtnVal
@@ -63,7 +63,7 @@ Partial Public Class QueryHistory
             End If
         End Set
     End Property
-    Public Property QueryTableRowHeaderStyle() As String
+    Public Property QueryTableRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableRowHeaderStyle
         Get
             Dim myValue As String = ""
             ' A missing, empty or non-CDATA element reads as an empty string, never Nothing.
@@ -106,7 +106,7 @@ Partial Public Class QueryHistory
             End If
         End Set
     End Property
-    Public Property QueryTableColumnHeaderStyle() As String
+    Public Property QueryTableColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableColumnHeaderStyle
         Get
             Dim myValue As String = ""
             If mvarItemQueryTableColumnHeaderStyle Is Nothing Then Return myValue
@@ -144,7 +144,7 @@ Partial Public Class QueryHistory
             End If
         End Set
     End Property
-    Public Property QueryTableExtraRowHeaderStyle() As String
+    Public Property QueryTableExtraRowHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraRowHeaderStyle
         Get
             Dim myValue As String = ""
             If mvarItemQueryTableExtraRowHeaderStyle Is Nothing Then Return myValue
@@ -182,7 +182,7 @@ Partial Public Class QueryHistory
             End If
         End Set
     End Property
-    Public Property QueryTableExtraColumnHeaderStyle() As String
+    Public Property QueryTableExtraColumnHeaderStyle() As String Implements IQueryTableStyle.QueryTableExtraColumnHeaderStyle
         Get
             Dim myValue As String = ""
             If mvarItemQueryTableExtraColumnHeaderStyle Is Nothing Then Return myValue
@@ -269,7 +269,7 @@ Partial Public Class QueryHistory
             Parent.QueryDocument.Save(Parent.ItemFile)
         End Set
     End Property
-    Public Property QueryTableEmptyAreaStyle() As String
+    Public Property QueryTableEmptyAreaStyle() As String Implements IQueryTableStyle.QueryTableEmptyAreaStyle
         Get
             Dim myValue As String = ""
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then Return myValue
@@ -394,7 +394,7 @@ Partial Public Class QueryHistory
     ''' Returns the held object as is. Nothing in this file updates it when exception entries are
     ''' added or removed.
     ''' </summary>
-    Public ReadOnly Property QueryExceptions() As QueryExceptions
+    Public ReadOnly Property QueryExceptions() As QueryExceptions Implements IQueryTableStyle.QueryExceptions
         Get
             Return mvarQueryExceptions
         End Get

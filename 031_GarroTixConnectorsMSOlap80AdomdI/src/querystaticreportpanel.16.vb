@@ -76,7 +76,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' The style is kept as the CDATA first child of a DataStyle element under the root.
     ''' </summary>
-    Public Property QueryTableEmptyAreaStyle() As String
+    Public Property QueryTableEmptyAreaStyle() As String Implements IQueryTableStyle.QueryTableEmptyAreaStyle
         Get
             Dim MyReturn As String = ""
             Dim MyItem As XmlCDataSection
@@ -237,7 +237,7 @@ Partial Public Class QueryStaticReportPanel
     ''' document. The result is True only when the collection holds at least one entry
     ''' afterwards.
     ''' </summary>
-    Public ReadOnly Property IsExceptionDefined() As Boolean
+    Public ReadOnly Property IsExceptionDefined() As Boolean Implements IQueryTableStyle.IsExceptionDefined
         Get
             If mvarItemQueryExceptionsStyle Is Nothing Then Return False
             If Not mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") Then Return False
@@ -367,7 +367,7 @@ Partial Public Class QueryStaticReportPanel
         End Get
     End Property
 
-    Public ReadOnly Property QueryExceptions() As QueryExceptions
+    Public ReadOnly Property QueryExceptions() As QueryExceptions Implements IQueryTableStyle.QueryExceptions
         Get
             Return mvarQueryExceptions
         End Get
@@ -470,7 +470,7 @@ Partial Public Class QueryStaticReportPanel
     ''' On first use this creates a CPGraph2DSetting element under the root without saving the
     ''' document. The same wrapper is returned afterwards.
     ''' </summary>
-    Public ReadOnly Property CPGraph2DSetting() As CPGraph2DSetting
+    Public ReadOnly Property CPGraph2DSetting() As CPGraph2DSetting Implements IQueryGraphStyle.CPGraph2DSetting
         Get
             If mvarItemCPGraph2DSetting Is Nothing Then
                 mvarItemCPGraph2DSetting = QueryStaticReport.QueryDocument.CreateElement(GetType(CPGraph2DSetting).Name)
@@ -485,7 +485,7 @@ Partial Public Class QueryStaticReportPanel
     ''' <summary>
     ''' The default graph type is 2, used when the attribute is missing, empty or not a number.
     ''' </summary>
-    Public Property QueryGraph2DType() As Integer
+    Public Property QueryGraph2DType() As Integer Implements IQueryGraphStyle.QueryGraph2DType
         Get
             If mvarItemGraphType Is Nothing Then Return 2
             If mvarItemGraphType.Attributes.Count <= 0 Then Return 2
