@@ -598,6 +598,8 @@ Partial Public Class CPMember
             ' Names 031 uses for the same values.
             CURRENT_MEMBER = CPOption_CurrentMember
             DESCENDANTS = CPOption_Descendants
+            ' The name 028 reads for the member that carries its own format and offset (MojFormat, MojPomak).
+            Format = cpFormatiraj_kao
         End Enum
 
         Public Enum MathematicOperationType As Integer

@@ -150,6 +150,7 @@ Public Enum OlapServerType
     stOlapServer = MSOLAPServer_2005
     Xmla = MSOLAPServer_2005
     SSAS = MSOLAPServer_2005
+    fcSsasOlapServer = MSOLAPServer_2005
     Msolap = MSOLAPServer_2005
     MSAS = MSOLAPServer_2005
     oltAnalysisServices = MSOLAPServer_2005

@@ -103,6 +103,15 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server
         End Property
 
         ''' <summary>
+        ''' With MyUnique set, a hierarchy whose unique name is already in the list is not added
+        ''' again, as CPMeasures.Add does.
+        ''' </summary>
+        Public Overloads Sub Add(ByVal MyItem As CPHeirarchy, ByVal MyUnique As Boolean)
+            If MyUnique AndAlso Item(MyItem.UniqueName) IsNot Nothing Then Return
+            MyBase.Add(MyItem)
+        End Sub
+
+        ''' <summary>
         ''' A copy of each hierarchy and its functions; with MyUniqueNames, only the hierarchies
         ''' whose unique name is in that list.
         ''' </summary>

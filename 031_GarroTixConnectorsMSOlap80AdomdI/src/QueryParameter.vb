@@ -1396,6 +1396,17 @@ Public Class QueryParameter
     End Function
 
     ''' <summary>
+    ''' The first declared name of an enumeration value. The enumerations also hold other names
+    ''' for the same values, which ToString may return and the loader does not read.
+    ''' </summary>
+    Private Shared Function DeclaredName(ByVal Value As [Enum]) As String
+        For Each f As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If f.GetValue(Nothing).Equals(Value) Then Return f.Name
+        Next
+        Return Value.ToString
+    End Function
+
+    ''' <summary>
     ''' The parameter has the same name as the field mvarMdxQP and hides it inside this method.
     ''' Everything below goes into the element that was passed in. The CreateXMLNode variants
     ''' assign the field to that same element before calling, so both refer to one node there.
@@ -1449,12 +1460,12 @@ Public Class QueryParameter
 
             mvarMdxQPType = CType(Parent.QueryDocument, XmlDocument).CreateElement("Property")
             mvarMdxQPType.SetAttribute("name", "Type")
-            mvarMdxQPType.SetAttribute("value", mvarMdxParameterType.ToString)
+            mvarMdxQPType.SetAttribute("value", DeclaredName(mvarMdxParameterType))
             mvarMdxQPProperties.AppendChild(mvarMdxQPType)
 
             mvarMdxQPItemType = CType(Parent.QueryDocument, XmlDocument).CreateElement("Property")
             mvarMdxQPItemType.SetAttribute("name", "ItemType")
-            mvarMdxQPItemType.SetAttribute("value", mvarMdxParameterItemType.ToString)
+            mvarMdxQPItemType.SetAttribute("value", DeclaredName(mvarMdxParameterItemType))
             mvarMdxQPProperties.AppendChild(mvarMdxQPItemType)
 
             mvarMdxQPItemSubstitutionMode = CType(Parent.QueryDocument, XmlDocument).CreateElement("Property")
@@ -1474,7 +1485,7 @@ Public Class QueryParameter
 
             mvarMdxQPItemSubstitutionMode = CType(Parent.QueryDocument, XmlDocument).CreateElement("Property")
             mvarMdxQPItemSubstitutionMode.SetAttribute("name", "ItemSubstitutionMode")
-            mvarMdxQPItemSubstitutionMode.SetAttribute("value", mvarMdxParameterSubstitutionMode.ToString)
+            mvarMdxQPItemSubstitutionMode.SetAttribute("value", DeclaredName(mvarMdxParameterSubstitutionMode))
             mvarMdxQPProperties.AppendChild(mvarMdxQPItemSubstitutionMode)
 
             mvarMdxQPSubstitutionMdxProperties = CType(Parent.QueryDocument, XmlDocument).CreateElement("Properties")
@@ -1544,8 +1555,8 @@ Public Class QueryParameter
                         mvarMdxQPSubstitutionMdxProperties.ChildNodes(0).Attributes("value").Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionServerName
                         mvarMdxQPSubstitutionMdxProperties.ChildNodes(1).Attributes("value").Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionDatabaseName
                         mvarMdxQPSubstitutionMdxProperties.ChildNodes(2).Attributes("value").Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionCubeName
-                        mvarMdxQPSubstitutionMdxProperties.ChildNodes(3).Attributes("value").Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionRule.MdxSubstitutionDisplayName.ToString
-                        mvarMdxQPSubstitutionMdxProperties.ChildNodes(4).Attributes("value").Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionRule.MdxSubstitutionKeyName.ToString
+                        mvarMdxQPSubstitutionMdxProperties.ChildNodes(3).Attributes("value").Value = DeclaredName(mvarMdxParameterSubstitutionMDX.MdxSubstitutionRule.MdxSubstitutionDisplayName)
+                        mvarMdxQPSubstitutionMdxProperties.ChildNodes(4).Attributes("value").Value = DeclaredName(mvarMdxParameterSubstitutionMDX.MdxSubstitutionRule.MdxSubstitutionKeyName)
                         mvarMdxQPSubstitutionMdxConnectStringCData.Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionConnectString
                         mvarMdxQPSubstitutionMdxCommandCData.Value = mvarMdxParameterSubstitutionMDX.MdxSubstitutionMDX
                     End If

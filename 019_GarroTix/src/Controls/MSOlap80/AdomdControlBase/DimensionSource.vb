@@ -68,6 +68,36 @@ Public Class DimensionSource
         KPIs = 5
         ' The mode in which the ABC analysis browser's double-click adds the item (018).
         OlapDatasource = 6
+        ' The other names the callers use for the same modes.
+        StandardDimension = Standard
+        Dimension = Standard
+        TimeDimension = Time
+        DisplayTimeDimension = Time
+        MeasureDimension = Measures
+        DimensionDisplayMode_Measures = Measures
+        NamedSetDimension = NamedSets
+        NamedSet = NamedSets
+        DimensionDisplayMode_NamedSets = NamedSets
+        KpiDimension = KPIs
+        DimensionDisplayMode_KPIs = KPIs
+        ' Modes of the query designer's selectors (028) with no meaning above.
+        MeasureSelector = 7
+        MeasuresAndCalculatedMembers = 8
+        MeasuresOnly = 9
+        CalculatedMembersOnly = 10
+        Metadata = 11
+        ComboDimension = 12
+        ComboKPI = 13
+        ComboUDM = 14
+        Dimension_Master = 15
+        Dimension_Viewer = 16
+        NamedSet_Viewer = 17
+        Measure_Viewer = 18
+        Kpi_Viewer = 19
+        DimensionDisplayMode_AutoLayout = 20
+        DimensionDisplayMode_ExtendedView = 21
+        DisplayMemberTree = 22
+        Ordinal = 23
     End Enum
 
 #Region "Sub routines"

@@ -19,6 +19,11 @@ Public Class CalculatedDimensionSource
         CopyLevelFunction
         CopySearchLevelMembers
         CopyDrillDownMemberDescendantLevel
+        ' The names the member selection dialog (028) reads: a double-clicked item is chosen,
+        ' and the Properties menu shows the item's properties.
+        DialogOk = AddSelectedItem
+        ShowProperty = Properties
+        DialogCancel = 6
     End Enum
     ''' <summary>
     ''' MyData is ByRef, so a handler may assign it.

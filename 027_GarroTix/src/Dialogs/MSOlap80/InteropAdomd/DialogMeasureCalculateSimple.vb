@@ -22,6 +22,17 @@ Public Class DialogMeasureCalculateSimple
 		Product
 		Relative
 		Math
+		' The other names the query designer (028) uses for the same operators.
+		Add = Sum
+		diff = Difference
+		CalculationRelative = Relative
+		MathCalculation = Math
+		' The designer's own kinds of calculation, with no operator above.
+		None = 8
+		CalculatedMeasure = 9
+		Param = 10
+		Choice = 11
+		Template = 12
 	End Enum
 	Private Sub EnableMathOperationDialogParts(ByVal OK As Boolean)
 		ButtonTestExpression.Visible = OK
