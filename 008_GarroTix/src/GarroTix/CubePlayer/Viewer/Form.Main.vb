@@ -248,7 +248,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' caption becomes its first 35 characters followed by "...", 38 in all. "Sales"
             ' becomes "ST_Sales".
             If m_TabName.Length > 35 Then
-                DirectCast(m_subtotals1, Form).Text = m_TabName.Substring(0, Math.Min(35, m_TabName.Length)) & "..."
+                DirectCast(m_subtotals1, Form).Text = m_TabName.Substring(0, System.Math.Min(35, m_TabName.Length)) & "..."
             Else
                 DirectCast(m_subtotals1, Form).Text = m_TabName
             End If

@@ -428,7 +428,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' Names over 35 characters are cut to 35 and followed by "...". A 50-character
                 ' name becomes a 38-character title; a 35-character name is kept whole.
                 If MyItem.ItemName.Length > 35 Then
-                    CurrentDocument.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) + "..."
+                    CurrentDocument.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) + "..."
                 Else
                     CurrentDocument.Text = MyItem.ItemName
                 End If
@@ -464,7 +464,7 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim CurrentDocument As New FormQueryResultsSource(MyItem)
             mvarTabCheck = True
             If MyItem.ItemName.Length > 35 Then
-                CurrentDocument.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) + "..."
+                CurrentDocument.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) + "..."
             Else
                 CurrentDocument.Text = MyItem.ItemName
             End If
@@ -505,7 +505,7 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim CurrentDocument As New FormQueryResultsSource(MyItem)
             mvarTabCheck = True
             If MyItem.ItemName.Length > 35 Then
-                CurrentDocument.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) + "..."
+                CurrentDocument.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) + "..."
             Else
                 CurrentDocument.Text = MyItem.ItemName
             End If

@@ -73,7 +73,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' Names over 35 characters become their first 35 characters plus "...": a
                 ' 40-character name shows as 38 characters.
                 If MyItem.ItemName.Length > 35 Then
-                    MyForm.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyForm.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else : MyForm.Text = MyItem.ItemName
                 End If
 
@@ -127,7 +127,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 mvarTabCheck = True
 
                 If MyItem.ItemName.Length > 35 Then
-                    MyForm.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyForm.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else : MyForm.Text = MyItem.ItemName
                 End If
 
@@ -168,15 +168,19 @@ Namespace GarroTix.CubePlayer.Viewer
 #Region "   Execute Item   "
 
         Friend Sub ExecuteItem(ByRef MyItem As QueryDesigner)
+            RunItem(MyItem)
         End Sub
 
         Friend Sub ExecuteItem(ByRef MyQueryHistory As QueryHistory)
+            RunItem(MyQueryHistory)
         End Sub
 
         Friend Sub ExecuteItem(ByRef MyQueryParameter As QueryParameter)
+            RunItem(MyQueryParameter)
         End Sub
 
         Friend Sub ExecuteItem(ByRef MyItem As QueryEditor)
+            RunItem(MyItem)
         End Sub
 
 #End Region
@@ -214,7 +218,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If MyDockingDocuments.Count <= 0 Then Exit Sub
             For Each MyDockContent As DockContent In MyDockingDocuments
                 If MyItem.ItemName.Length > 35 Then
-                    MyDockContent.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyDockContent.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else
                     MyDockContent.Text = MyItem.ItemName
                 End If
@@ -287,7 +291,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If MyDockingDocuments.Count <= 0 Then Exit Sub
             For Each MyDockContent As DockContent In MyDockingDocuments
                 If MyItem.ItemName.Length > 35 Then
-                    MyDockContent.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyDockContent.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else
                     MyDockContent.Text = MyItem.ItemName
                 End If
@@ -323,7 +327,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If MyDockingDocuments.Count <= 0 Then Exit Sub
             For Each MyDockContent As DockContent In MyDockingDocuments
                 If MyItem.ItemName.Length > 35 Then
-                    MyDockContent.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyDockContent.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else : MyDockContent.Text = MyItem.ItemName
                 End If
                 ' The prefix uses the solution's ItemName and is added after truncation.
@@ -359,7 +363,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If MyDockingDocuments.Count <= 0 Then Exit Sub
             For Each MyDockContent As DockContent In MyDockingDocuments
                 If MyItem.ItemName.Length > 35 Then
-                    MyDockContent.Text = MyItem.ItemName.Substring(0, Math.Min(35, MyItem.ItemName.Length)) & "..."
+                    MyDockContent.Text = MyItem.ItemName.Substring(0, System.Math.Min(35, MyItem.ItemName.Length)) & "..."
                 Else
                     MyDockContent.Text = MyItem.ItemName
                 End If
@@ -391,7 +395,7 @@ Namespace GarroTix.CubePlayer.Viewer
             For Each MyDockContent As DockContent In MyDockingDocuments
                 ' ABC items take their title from Name, not ItemName, and get no solution prefix.
                 If MyItem.Name.Length > 35 Then
-                    MyDockContent.Text = MyItem.Name.Substring(0, Math.Min(35, MyItem.Name.Length)) & "..."
+                    MyDockContent.Text = MyItem.Name.Substring(0, System.Math.Min(35, MyItem.Name.Length)) & "..."
                 Else
                     MyDockContent.Text = MyItem.Name
                 End If

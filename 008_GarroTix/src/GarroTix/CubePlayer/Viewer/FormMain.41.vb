@@ -353,12 +353,12 @@ Partial Public Class FormMain
         ''' </summary>
         Public ReadOnly Property IsItFree As Boolean
             Get
-                Return Registration.IsItFree
+                Return ModuleMain.Registration.IsItFree
             End Get
         End Property
 
         Private Sub OnMenuHelpAboutUs(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpAboutUs.Click
-            Dim dialogAuilificationInfo As New DialogAboutCubePlayer(Registration.IsItFree)
+            Dim dialogAuilificationInfo As New DialogAboutCubePlayer(ModuleMain.Registration.IsItFree)
             dialogAuilificationInfo.ShowDialog(Me)
 
             ' The caption is refreshed only when the about dialog was closed with OK.
@@ -373,21 +373,21 @@ Partial Public Class FormMain
         Private Sub OnMenuHelpContents(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpContents.Click
             ' Help errors are swallowed, so a missing help file shows no message.
             Try
-                HTMLHelp.ShowHelpContents(Handle, SelectedLanguage)
+                HTMLHelp.HTMLHelp.ShowHelpContents(Handle, SelectedLanguage)
             Catch exc As Exception
             End Try
         End Sub
 
         Private Sub OnMenuHelpIndex(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpIndex.Click
             Try
-                HTMLHelp.ShowHelpIndex(Me.Handle, SelectedLanguage)
+                HTMLHelp.HTMLHelp.ShowHelpIndex(Me.Handle, SelectedLanguage)
             Catch exc As Exception
             End Try
         End Sub
 
         Private Sub OnMenuHelpSearch(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHelpSearch.Click
             Try
-                HTMLHelp.ShowHelpSearch(Me.Handle, SelectedLanguage)
+                HTMLHelp.HTMLHelp.ShowHelpSearch(Me.Handle, SelectedLanguage)
             Catch exc As Exception
             End Try
         End Sub

@@ -617,7 +617,7 @@ Partial Public Class FormMain
         ' Names over 30 characters are cut to their first 15 characters plus "...". A 40-character
         ' name gives an 18-character tab title. Names of 30 characters or fewer are shown whole.
         If MyItem.Name.Length > 30 Then
-            frm.Text = MyItem.Name.Substring(0, Math.Min(15, MyItem.Name.Length)) & "..."
+            frm.Text = MyItem.Name.Substring(0, System.Math.Min(15, MyItem.Name.Length)) & "..."
         Else
             frm.Text = MyItem.Name
         End If

@@ -58,7 +58,7 @@ Partial Public Class FormMain
             ' Names over 35 characters are cut to 35 and given "..." at the end. For example, a
             ' 40-character name becomes a 38-character title.
             If (MyAction.Name.Length > 35) Then
-                DTFrom.Text = MyAction.Name.Substring(0, Math.Min(35, MyAction.Name.Length)) & "..."
+                DTFrom.Text = MyAction.Name.Substring(0, System.Math.Min(35, MyAction.Name.Length)) & "..."
             Else
                 DTFrom.Text = MyAction.Name
             End If
@@ -130,7 +130,7 @@ Partial Public Class FormMain
             IsTabChecking = True ' To disable the OnTabChanged method
 
             If (MyAction.Name.Length > 35) Then
-                DTFrom.Text = MyAction.Name.Substring(0, Math.Min(35, MyAction.Name.Length)) & "..."
+                DTFrom.Text = MyAction.Name.Substring(0, System.Math.Min(35, MyAction.Name.Length)) & "..."
             Else
                 DTFrom.Text = MyAction.Name
             End If
@@ -198,7 +198,7 @@ Partial Public Class FormMain
             IsTabChecking = True ' To disable the OnTabChanged method
 
             If (MyAction.Name.Length > 35) Then
-                DTFrom.Text = MyAction.Name.Substring(0, Math.Min(35, MyAction.Name.Length)) & "..."
+                DTFrom.Text = MyAction.Name.Substring(0, System.Math.Min(35, MyAction.Name.Length)) & "..."
             Else
                 DTFrom.Text = MyAction.Name
             End If
@@ -262,7 +262,7 @@ Partial Public Class FormMain
             IsTabChecking = True ' To disable the OnTabChanged method
 
             If (MyAction.Name.Length > 35) Then
-                DTFrom.Text = MyAction.Name.Substring(0, Math.Min(35, MyAction.Name.Length)) & "..."
+                DTFrom.Text = MyAction.Name.Substring(0, System.Math.Min(35, MyAction.Name.Length)) & "..."
             Else
                 DTFrom.Text = MyAction.Name
             End If
@@ -326,7 +326,7 @@ Partial Public Class FormMain
             IsTabChecking = True ' To disable the OnTabChanged method
 
             If (MyAction.Name.Length > 35) Then
-                DTFrom.Text = MyAction.Name.Substring(0, Math.Min(35, MyAction.Name.Length)) & "..."
+                DTFrom.Text = MyAction.Name.Substring(0, System.Math.Min(35, MyAction.Name.Length)) & "..."
             Else
                 DTFrom.Text = MyAction.Name
             End If

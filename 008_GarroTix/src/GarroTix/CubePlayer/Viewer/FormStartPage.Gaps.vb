@@ -1,0 +1,69 @@
+Imports Cydalio.SuperLibrary.Controls.DimensionTree
+
+Namespace GarroTix.CubePlayer.Viewer
+Partial Public Class FormStartPage
+
+    ''' <summary>
+    ''' Tells a master licence that the panel is read-only; the caller goes on with the change.
+    ''' </summary>
+    Private Sub MasterWarning()
+        MessageBox.Show(My.Resources.CubePlayerLocalization.Z00046_CONTROL_PANEL_READ_ONLY & vbCrLf & My.Resources.CubePlayerLocalization.Z00047_CP_RO1, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+    End Sub
+
+    ''' <summary>
+    ''' Tells every other user that the panel is read-only; the caller stops.
+    ''' </summary>
+    Private Sub ReadOnlyMode()
+        MessageBox.Show(My.Resources.CubePlayerLocalization.Z00046_CONTROL_PANEL_READ_ONLY & vbCrLf & My.Resources.CubePlayerLocalization.Z00047_CP_RO_RO, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+    End Sub
+
+    Private Function QuestionDelete(ByVal MyCaption As String) As DialogResult
+        Return MessageBox.Show(MyCaption & vbCrLf & My.Resources.CubePlayerLocalization.MESSAGE_WILL_BE_DELETED, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+    End Function
+
+    ''' <summary>
+    ''' An object dropped on a node of the panel (StartPageExplorer's drag and drop) gets its own
+    ''' node beside it, in the same level, and the panel is saved.
+    ''' </summary>
+    Friend Sub InvokeNodePropertyChanged(ByVal MyNode As SuperNode, ByVal MyProperty As SuperTree.PropertyEnum, ByVal MyValue As Object)
+        If MyNode Is Nothing OrElse MyValue Is Nothing OrElse MyNode.SuperLevel Is Nothing Then Exit Sub
+        If IsControlPanelReadOnly(FormMain.MainForm.CPConfiguration.ControlPanel, Nothing, "False") Then
+            If FormMain.MainForm.IsMasterLicence Then
+                MasterWarning()
+            Else
+                ReadOnlyMode()
+                Exit Sub
+            End If
+        End If
+        Dim NewNode As SuperNode = MyNode.Clone()
+        Dim Caption As String
+        Try
+            Caption = CStr(MyValue.DisplayName)
+        Catch ex As Exception
+            Caption = MyValue.ToString()
+        End Try
+        NewNode.Caption = Caption
+        NewNode.CanBeDeleted = True
+        NewNode.Tag = MyValue
+        MyNode.SuperLevel.SuperNodes.Add(NewNode)
+        Me.Refresh()
+        mvarStartPage.SaveReport(True)
+    End Sub
+
+    ''' <summary>
+    ''' A click on a node selects it; the right button opens the node menu with the node's object
+    ''' (or the node itself when it holds none) for the Delete and Open With commands.
+    ''' </summary>
+    Friend Sub InvokeNodeMouseUp(ByVal MySender As Object, ByVal e As SuperNodeMouseEventArgs)
+        mvarSelectedNode = e.SuperNode
+        If mvarSelectedNode Is Nothing Then Exit Sub
+        If e.Button <> MouseButtons.Right Then Exit Sub
+        Dim NodeObject As Object = mvarSelectedNode.Tag
+        If NodeObject Is Nothing Then NodeObject = mvarSelectedNode
+        MenuDelete.Tag = NodeObject
+        MenuOpenWith.Tag = NodeObject
+        PopupMenu.Show(Me.MainPanel.SuperTreeContainer, e.Location)
+    End Sub
+
+End Class
+End Namespace
