@@ -152,6 +152,12 @@ Partial Public Class Measure
         End Set
     End Property
 
+    ''' <summary>
+    ''' Names of the measures a calculated measure's WITH MEMBER definition depends on, as the
+    ''' result table collects them.
+    ''' </summary>
+    Public ReadOnly Property TupleDependentMembers() As New List(Of String)
+
     Public Property TemplateWithMeasureBase() As String
         Get
             TemplateWithMeasureBase = mvarTemplateWithMeasureBase

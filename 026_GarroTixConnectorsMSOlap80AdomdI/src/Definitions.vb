@@ -74,6 +74,35 @@ Public Enum TableAxisIndexEnum
     heMyTableAxisCols = AxisIndexColumn
     XAxis = AxisIndexColumn
     heMyTableAxisRows = AxisIndexRow
+    ' Names part 027's files use for the same axes.
+    ColumnTableAxis = AxisIndexColumn
+    cpColumnOnCube = AxisIndexColumn
+    tiColumnIndex = AxisIndexColumn
+    eColumn = AxisIndexColumn
+    TARGET_COLUMNS_INDEX = AxisIndexColumn
+    COLUMNS_Axis = AxisIndexColumn
+    COLUMN_INDEX = AxisIndexColumn
+    TableAxisColumn = AxisIndexColumn
+    On_Columns = AxisIndexColumn
+    Axis0Index = AxisIndexColumn
+    RowTableAxis = AxisIndexRow
+    cpRowOnCube = AxisIndexRow
+    tiRowIndex = AxisIndexRow
+    eRow = AxisIndexRow
+    TARGET_ROWS_INDEX = AxisIndexRow
+    ROWS_Axis = AxisIndexRow
+    TableAxisRow = AxisIndexRow
+    On_Rows = AxisIndexRow
+    Axis1Index = AxisIndexRow
+    Roue = AxisIndexRow
+    FilterAxis = AxisIndexFilter
+    VariableAxis = AxisIndexFilter
+    Unknown = AxisIndexUndefined
+    None = AxisIndexUndefined
+    NO_AXIS = AxisIndexUndefined
+    Undefined = AxisIndexUndefined
+    ' The columns axis when it also holds the measures (part 027), told apart from the plain columns.
+    ColumnsAndMeasures = 3
 End Enum
 
 Public Enum TableDrillTypeEnum
@@ -86,4 +115,12 @@ Public Enum TableDrillTypeEnum
     TableDrillDownSet
     TableDrillUpMember
     TableDrillUpSet
+End Enum
+
+''' <summary>
+''' The hierarchy count QueryAxisObject.GetDrillUpMemberString is given: a member on an axis of
+''' more than one hierarchy is drilled up through Extract.
+''' </summary>
+Public Enum TableLevelEnum
+    tblpDrillUpMemberMore = 2
 End Enum

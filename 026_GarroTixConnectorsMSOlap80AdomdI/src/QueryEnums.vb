@@ -55,7 +55,12 @@ End Enum
 ''' </summary>
 Public Enum DisplayModeEnum
     Undefined = -1
-    dmFastMode
+    ' The result table's modes (part 027): their values are kept as they were there.
+    Normal = 0
+    Master = 1
+    Detailed = 2
+    FilterView = 3 'for cube ranges it expands extra columns (the same as in 'Excel' mode), for other ranges HIDES existing behaviour - shows only newly clicked slice and tops
+    dmFastMode = 24
     dmFullMode
     dmTableMode
     dmPivot_AxisSet
@@ -107,4 +112,124 @@ Public Enum DisplayModeEnum
     MeasureInRows = 22
     GridWithCascadingCaptions = 23
     Unkown = Unknown
+    ' Names part 027's files use for its result views.
+    Table_B = 31
+    Table_A
+    Table_C
+    PartialMember
+    MembersOnly
+    FullMember
+    Full_FlatDrilled
+    WaterFall
+    FastMode
+    PrintMode
+    FullMode
+    Total
+    FormatedWithExcelColor
+    TwoDimensionalGridPivoted
+    DoNotDisplayCellResults
+    TableOnly
+    Values
+    ElementsOnly
+    DataInRows
+    DataInColumns
+    DataInPageColumns
+    Table
+    SingleFlat
+    SingleTree
+    eMixedLayout
+    eVariableLayout
+    eFullLayout
+    Standard
+    [Partial]
+    ModeGridAndGraph
+    ModeNone
+    ModeGraph
+    Simple
+    Fast
+    Fast_Teoriman
+    FULL_VIEW
+    DrillRowsMembersByIndex
+    DrillRowsMembersUniqueName
+    Datatable
+    StripesCross
+    StripesCurrentAndHierarchy
+    StripesCurrentOnly
+    FastQueryResultSet
+    CubePlayer1
+    FlatTwoDimensional
+    Classical
+    FullView
+    TreeView
+    Tabular
+    Pivot_Table
+    DISPLAY_SIMPLE
+    DISPLAY_PARTIAL
+    DISPLAY_NORMAL
+    MultiQuery
+    [Text]
+    ChartAndNormal
+    DMProgressiv
+    TopLevelRowsLandscape
+    CompactPivot
+    ecdsmNONE
+    ecdsmGrid
+    Flattened
+    Columns
+    DisplayMemberWithParents
+    Flattened2D
+    DisplayFull
+    Display_Topdown
+    Display_Bottomup
+    Display_columnsTotal
+    Members
+    UniqueNames
+    MembersAndUniqueNames
+    TotalOnly
+    FastOnDemand
+    FastDisplay
+    BasicMultiCube
+    PivotGrid
+    Designer
+    SimpleDisplay
+    PartialDisplay
+    FullDisplay
+    RowsAsSets
+    TableAndChart
+    Chart
+    BrowserControl
+    GraphModeTable
+    Value
+    Current_Level
+    ShowHierarchicalMeasureRows
+    ShowAllMeasureRows
+    ShowColumnMeasuresAsDataColumns
+    RelationalMode
+    NormalMode
+    UsingQueryTableParserMemberExcVListChange
+    ADMS_FULL
+    ADMS_FAST
+    ADMS_FASTDIM
+    BySelection
+    ByMember
+    ByMemberParser
+    DisplayMode_None
+    Color
+    DisplayMode_Simple
+    DisplayMode_Partial
+    eCaptionName
+    eUniqueName
+    eFriendlyName
+    displayUndefined
+    displayTABLE
+    RelationalTable
+    StandardReportView
+    ShowAll
+    OLAPOnly
+    ' The static result's header layouts (part 027).
+    ClassicModeWithLongCaption
+    ClassicModeWithOutCaption
+    ModernMode1
+    ModernMode2
+    ModernMode3
 End Enum

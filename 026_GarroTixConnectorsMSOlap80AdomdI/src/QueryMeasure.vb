@@ -14,6 +14,14 @@ Public Class QueryMeasure
     Inherits BaseObject
     Implements IException
 
+    ''' <summary>
+    ''' Where a result's measures lie, against QueryResult.MeasuresAxisPosition: None is the 0 it
+    ''' gives when no later axis holds the measures.
+    ''' </summary>
+    Public Enum MeasuresLocationEnum
+        None = 0
+    End Enum
+
     Private mvarMeasureName As String = ""
     Private mvarMeasureCaption As String = ""
     Private mvarMeasureCellCount As Integer = 0

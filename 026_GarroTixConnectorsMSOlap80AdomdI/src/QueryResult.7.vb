@@ -67,8 +67,9 @@ Partial Public Class QueryResult
     ''' the hierarchies already there in the order of MyHeirarchies. It keeps the other axis,
     ''' the WITH definitions, the cube name and the WHERE text. MyHierarchy's unique name marks
     ''' where in that order the set goes.
+    ''' Callers that define no WITH members leave myWithMemberExpression out; every caller names MyIndex.
     ''' </summary>
-    Public Function GetInsertDimensionMdx(ByRef MyHierarchy As Heirarchy, ByRef MyHeirarchies As CPStrings, ByVal MySet As String, ByVal myWithMemberExpression As String, ByVal MyIndex As TableAxisIndexEnum, Optional ByVal MyCheckNonEmptyOnColumn As Boolean = True, Optional ByVal MyCheckNonEmptyOnRow As Boolean = True) As String
+    Public Function GetInsertDimensionMdx(ByRef MyHierarchy As Heirarchy, ByRef MyHeirarchies As CPStrings, ByVal MySet As String, Optional ByVal myWithMemberExpression As String = "", Optional ByVal MyIndex As TableAxisIndexEnum = TableAxisIndexEnum.AxisIndexColumn, Optional ByVal MyCheckNonEmptyOnColumn As Boolean = True, Optional ByVal MyCheckNonEmptyOnRow As Boolean = True) As String
         Dim mdx_sb As String = ""
         Dim mdx_prop_string As String = ""
         Dim where_condition As String = ""

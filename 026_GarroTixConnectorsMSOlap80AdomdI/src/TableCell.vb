@@ -19,6 +19,14 @@ Public Class TableCell
         mvarQueryMeasure = MyQueryMeasure
         ExtractTableMembers(MyCellMembers)
     End Sub
+    ''' <summary>
+    ''' A result table's cell: its measure and its members.
+    ''' </summary>
+    Public Sub New(ByRef MyQueryTableCell As QueryTableCell)
+        If MyQueryTableCell Is Nothing Then Exit Sub
+        mvarQueryMeasure = MyQueryTableCell.QueryMeasure
+        ExtractTableMembers(MyQueryTableCell.CellMembers)
+    End Sub
 
     ''' <summary>
     ''' Nothing or any other type leaves the list empty. The type test is exact, so subclasses of

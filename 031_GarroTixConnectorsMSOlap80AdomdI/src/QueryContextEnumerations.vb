@@ -5,7 +5,25 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
     ''' readers map each name back to its member.
     ''' </summary>
     Public Enum GridResultsModeEnum
-        ModeFlat
+        ' The result views' query kinds (part 027): their values are kept as they were there.
+        LabelQuery = 0
+        TableQuery = 1
+        TrendingQuery = 2
+        CorrelationQuery = 3
+        KpiQuery = 4
+        DecompositionQuery = 5
+        HistogramQuery = 6
+        ''' <summary>
+        ''' ParetoQuery is 14, out of declaration order, and Generic is 16. Values are compared
+        ''' directly, so never renumber them by position.
+        ''' </summary>
+        ParetoQuery = 14
+        PieGraph = 7
+        VerticalBars = 8
+        HorizontalBars = 9
+        ' Use this enumeration for SELECT statement transformation
+        Generic = 16
+        ModeFlat = 17
         ModeMDXFlat
         ModeMDXGrid
         ModeHierarchical
@@ -61,6 +79,173 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         TranspondedMonthAndDayHeader
         TranspondedZoomRevealPackMonths
         IndikatorTrending
+        ' Names part 027's files use for its result views.
+        GridResultsMode_Table
+        normal
+        From_Query
+        LargeNumbers
+        OlapResult
+        Value
+        OlapNavigator
+        ResultsPerMeasure
+        NoMember
+        GarroTix_Extended
+        GridModeGrid
+        GridModeNormalPlusSubTotals
+        GridModeSummaryRight
+        GridModeSummaryBottom
+        GridModeSummaryBoth
+        GridModePercentInSet
+        GridModePercentInSeries
+        GridModeMaxMin
+        GridModeDifference
+        GridModeAverage
+        GridModeRank
+        GridModeDissipation
+        Decompositon
+        Rows
+        PeriodicalResults
+        Query
+        ComparativeResults
+        SqlQueryString
+        Spider
+        Tube
+        Motion
+        MiniGraph
+        Donut
+        PartOfSum
+        RowHeatMap
+        TableHeatMap
+        ColumnHeatMap
+        MiniBars
+        SideBySideBars
+        ColumnStackedBars
+        StaticHeatMap
+        RowStackedBars
+        ColumnScreeNote
+        RowScreeNote
+        RowTreeMap
+        ColumnTreeMap
+        AssociationChart
+        gridresModeUnknown
+        gridresModeValue
+        Average
+        Difference
+        DispersionInSet
+        MaxMin
+        QueryResults
+        PercentSeries
+        PercentSet
+        RankSeries
+        NormalSubTotal
+        Sums_Both
+        Sums_Bottom
+        Sums_Right
+        GridTable
+        sumboth
+        sumbottom
+        sumright
+        normalplussubtotals
+        percent_in_series
+        percent_in_set
+        rank
+        dissipation
+        Data
+        KPIvalue
+        General
+        QUERY_TABLE_RESULTS
+        ResultsTotals
+        ResultsDifferences
+        ResultsMaxMin
+        ResultsPercentages
+        ResultsPercentagesInSetOnly
+        ResultsRank
+        ResultsSumsBottomOnly
+        ResultsSubTotalsBottomOnly
+        ResultsLeafsBottomOnly
+        SummaryInRowsAndColumns
+        SummaryInColumns
+        SummaryInRows
+        PercentageInSet
+        PercentInSeries
+        Max_Min
+        None
+        DatatableMode
+        _RegularSets
+        _RegularSumRow
+        _RegularSumColumn
+        Both
+        _PercentInSet
+        PercentInSelection
+        _MaxMin
+        _Difference
+        _Average
+        DissipationSet
+        SubTotal
+        FlatDatatableMode
+        modeExtended
+        modeNone
+        FastQueryTableResult
+        RegularGrid
+        ModeSumRows
+        FullView
+        Table
+        Cell
+        DataPrintPreview
+        PlanView
+        GridSubtotalsNormal
+        CelDocument
+        GridQueryResults
+        GridSumsRight
+        GridSumsBottom
+        GridSumsBoth
+        GridPercentSet
+        GridPercentSeries
+        GridMaxMin
+        GridDifference
+        GridAverage
+        GridRank
+        GridDissipationInSet
+        DissipationInSet
+        SumsBoth
+        SumsBottom
+        SumsRight
+        DRILL_THROUGH
+        Collapsed
+        Expanded
+        SetGridStyle
+        PercentInSet
+        SummaryRight
+        SummaryBottom
+        SummaryBoth
+        PivotGridForRelationship
+        SimpleperformanceOLAP
+        OLAP
+        ModeRegular
+        NormalGrid
+        NormalGrid_GroupMeasures
+        Percentage_In_Series
+        Percentage_In_Set
+        Sum
+        Movement
+        Movement_GroupMeasures
+        Min_Max
+        Times
+        DifferenceInPercent
+        MarginAndDifferencePercentInSet
+        DifferencePercentInSet
+        adomdResultsRowSets
+        eCompactReport
+        InterpretAsCube
+        NormalResults
+        Original
+        TableView
+        NormalPlusSubTotal
+        ShowALL
+        RawData
+        ExcelMode
+        ResultsActiveXMSChart
+        gremGraphic
     End Enum
 
 End Namespace

@@ -63,7 +63,7 @@ Partial Public Class CubePlayerResultsGraph2DSource 'v048
                     Next
                 End If
 
-                MyQueryCellMembers = QueryTableResult.GetFastDrillDownElements(QueryTableSource.GridQueryControl, MyRow, MyColumn, Member)
+                MyQueryCellMembers = QueryTableResult.GetFastDrillDownElements(QueryTableSource.GridQueryControl, MyRow, MyColumn)
 
                 ' Both exits happen before any menu is cleared, so a click on an empty cell leaves
                 ' the earlier menus as they were.

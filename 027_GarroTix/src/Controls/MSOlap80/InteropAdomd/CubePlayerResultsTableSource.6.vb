@@ -302,12 +302,12 @@ Partial Public Class CubePlayerResultsTableSource
 
         If QueryTableResult.QueryAxisObjects.Count > 0 Then
             mvarColumnAxisString = QueryTableResult.QueryAxisObjects(0).NoDimensionPropertiesString
-            mvarColumnDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(0).DimensionPropertiesString()
+            mvarColumnDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(0).DimensionPropertiesString(False)
         End If
 
         If QueryTableResult.QueryAxisObjects.Count > 1 Then
             mvarRowAxisString = QueryTableResult.QueryAxisObjects(1).NoDimensionPropertiesString
-            mvarRowDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(1).DimensionPropertiesString()
+            mvarRowDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(1).DimensionPropertiesString(False)
         End If
 
 
@@ -458,12 +458,12 @@ Partial Public Class CubePlayerResultsTableSource
 
         If QueryTableResult.QueryAxisObjects.Count > 0 Then
             mvarColumnAxisString = QueryTableResult.QueryAxisObjects(0).NoDimensionPropertiesString
-            mvarColumnDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(0).DimensionPropertiesString()
+            mvarColumnDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(0).DimensionPropertiesString(False)
         End If
 
         If QueryTableResult.QueryAxisObjects.Count > 1 Then
             mvarRowAxisString = QueryTableResult.QueryAxisObjects(1).NoDimensionPropertiesString
-            mvarRowDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(1).DimensionPropertiesString()
+            mvarRowDimensionPropertiesString &= QueryTableResult.QueryAxisObjects(1).DimensionPropertiesString(False)
         End If
 
         If mvarColumnAxisString = "" Then Exit Sub

@@ -25,7 +25,7 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
 , ByVal MeasurePairSeparatePoints As Boolean _
 , ByVal WatterFalls As Boolean _
 )
-        Dim QueryGraph2DAllMWithNewMeasures As New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember
+        Dim QueryGraph2DAllMWithNewMeasures As New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember("")
         Dim QueryMeasuresWithNewMeasures As New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasures
         Dim ii1 As Integer
         Dim ii2 As Integer

@@ -220,7 +220,7 @@ Partial Public Class CubePlayerTableSource
                     ' Only measures that have a Display configuration are passed to the mini
                     ' graph.
                     If MiniGraph.Active Then
-                        Dim mgcList As New List(Of IMiniGraphConfiguration)
+                        Dim mgcList As New List(Of GarroTix.MiniGraph.IMiniGraphConfiguration)
                         For Each QM As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In QueryTableResult.QueryMeasures
                             If Not QM.Display Is Nothing Then
                                 mgcList.Add(QM.Display)

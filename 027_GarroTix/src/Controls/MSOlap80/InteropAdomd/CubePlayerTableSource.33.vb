@@ -131,21 +131,21 @@ Partial Public Class CubePlayerTableSource
                         ' ShortName and ItemUniqueName collect every checked level,
                         ' comma-separated, in list order. For example, checking Year and then
                         ' Month gives ShortName "Year,Month".
-                        If CType(mvarQueryInternalBase, BaseObject).ShortName = "" Then
-                            CType(mvarQueryInternalBase, BaseObject).ShortName = dMember.LevelCaption
+                        If CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = "" Then
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = dMember.LevelCaption
                         Else
-                            CType(mvarQueryInternalBase, BaseObject).ShortName &= "," & dMember.LevelCaption
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName &= "," & dMember.LevelCaption
                         End If
 
-                        If CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = "" Then
-                            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = dMember.LevelUniqueName
+                        If CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = "" Then
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = dMember.LevelUniqueName
                         Else
-                            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName &= "," & dMember.LevelUniqueName
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName &= "," & dMember.LevelUniqueName
                         End If
 
                         ' FriendlyName is rebuilt after each level, so the final value lists all
                         ' levels, e.g. "DD <level> <more>(Year,Month)".
-                        CType(mvarQueryInternalBase, BaseObject).FriendlyName = "DD " & My.Resources.CubePlayerLocalization.MENU_LEVEL & " " & My.Resources.CubePlayerLocalization.MORE & "(" & CType(mvarQueryInternalBase, BaseObject).ShortName & ")"
+                        CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "DD " & My.Resources.CubePlayerLocalization.MENU_LEVEL & " " & My.Resources.CubePlayerLocalization.MORE & "(" & CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName & ")"
                     End If
 
                 Next
@@ -207,21 +207,21 @@ Partial Public Class CubePlayerTableSource
                             mvarTempAxisQueryTableResult = mvarTempAxisQueryTableResult.Clone(mvarMDX, True)
                         End If
 
-                        If CType(mvarQueryInternalBase, BaseObject).ShortName = "" Then
-                            CType(mvarQueryInternalBase, BaseObject).ShortName = mvarCurrentCube.GetParentLevelCaption(dMember)
+                        If CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = "" Then
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = mvarCurrentCube.GetParentLevelCaption(dMember)
                         Else
-                            CType(mvarQueryInternalBase, BaseObject).ShortName &= "," & mvarCurrentCube.GetParentLevelCaption(dMember)
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName &= "," & mvarCurrentCube.GetParentLevelCaption(dMember)
                         End If
 
                         ' ADOMD members record LevelName here, while parser members record
                         ' LevelUniqueName.
-                        If CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = "" Then
-                            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = dMember.LevelName
+                        If CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = "" Then
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = dMember.LevelName
                         Else
-                            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName &= "," & dMember.LevelName
+                            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName &= "," & dMember.LevelName
                         End If
 
-                        CType(mvarQueryInternalBase, BaseObject).FriendlyName = "DD " & My.Resources.CubePlayerLocalization.MENU_LEVEL & " " & My.Resources.CubePlayerLocalization.MORE & "(" & CType(mvarQueryInternalBase, BaseObject).ShortName & ")"
+                        CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "DD " & My.Resources.CubePlayerLocalization.MENU_LEVEL & " " & My.Resources.CubePlayerLocalization.MORE & "(" & CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName & ")"
                     End If
 
                 Next
@@ -364,9 +364,9 @@ Partial Public Class CubePlayerTableSource
                 VMDX = mvarTempQueryTableResult.QueryDrillDown.GetDrillDownMemberMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(mvarTag))
             End If
 
-            CType(mvarQueryInternalBase, BaseObject).ShortName = mvarTag.Caption
-            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = mvarTag.UniqueName
-            CType(mvarQueryInternalBase, BaseObject).FriendlyName = "DD " & sSign & My.Resources.CubePlayerLocalization.Z0007_MEMBER & "(" & mvarTag.Caption & ")"
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = mvarTag.Caption
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = mvarTag.UniqueName
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "DD " & sSign & My.Resources.CubePlayerLocalization.Z0007_MEMBER & "(" & mvarTag.Caption & ")"
 
         ElseIf mnuItem.Tag.GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) = True Then
 
@@ -384,9 +384,9 @@ Partial Public Class CubePlayerTableSource
                 VMDX = mvarTempQueryTableResult.QueryDrillDown.GetDrillDownMemberMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(mvarTag, Me.mvarCurrentCube.GetParentLevel(mvarTag), GetTableAxisIndex(mvarTag)))
             End If
 
-            CType(mvarQueryInternalBase, BaseObject).ShortName = mvarTag.Caption
-            CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = mvarTag.UniqueName
-            CType(mvarQueryInternalBase, BaseObject).FriendlyName = "DD " & sSign & My.Resources.CubePlayerLocalization.Z0007_MEMBER & "(" & mvarTag.Caption & ")"
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = mvarTag.Caption
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = mvarTag.UniqueName
+            CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "DD " & sSign & My.Resources.CubePlayerLocalization.Z0007_MEMBER & "(" & mvarTag.Caption & ")"
         Else
             ' For any other tag type nothing is executed.
             Return

@@ -86,7 +86,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             For Each pthc As Heirarchy In qtr.CPRowQueryHierarchies
                                 ' The measures hierarchy gets no Total member in the column case.
                                 ' Every other row hierarchy gets one.
-                                If pthc.DimensionType <> DimensionTypeEnum.MsrDimension Then
+                                If pthc.DimensionType <> Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.DimensionTypeEnum.Measure Then
                                     csetRow.Add(pthc.UniqueName)
                                 End If
                             Next

@@ -140,9 +140,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 			End If
 
 			' Names are recorded even when mvarMdxQuery is empty and no query runs.
-			CType(mvarQueryInternalBase, BaseObject).ShortName = MyQueryTableMember.Caption
-			CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = MyQueryTableMember.UniqueName
-			CType(mvarQueryInternalBase, BaseObject).FriendlyName = "Filter Parent ( " & MyQueryTableMember.Caption & " )"
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = MyQueryTableMember.Caption
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = MyQueryTableMember.UniqueName
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "Filter Parent ( " & MyQueryTableMember.Caption & " )"
 
 			If (mvarMdxQuery <> "") Then ExecuteInternalQuery(mvarMdxQuery, False)
 		End Sub
@@ -217,9 +217,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 			mvarMdxQuery = QueryTableResult.QueryDrillDown.GetIsolateParentMdx(MyQueryTableMember, leveldepthStat)
 
-			CType(mvarQueryInternalBase, BaseObject).ShortName = MyQueryTableMember.Caption
-			CType(mvarQueryInternalBase, BaseObject).ItemUniqueName = MyQueryTableMember.UniqueName
-			CType(mvarQueryInternalBase, BaseObject).FriendlyName = "Isolate Parent ( " & MyQueryTableMember.Caption & " )"
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ShortName = MyQueryTableMember.Caption
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName = MyQueryTableMember.UniqueName
+			CType(mvarQueryInternalBase, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).FriendlyName = "Isolate Parent ( " & MyQueryTableMember.Caption & " )"
 
 			If (mvarMdxQuery <> "") Then ExecuteInternalQuery(mvarMdxQuery, False)
 		End Sub

@@ -120,10 +120,10 @@ Partial Public Class CubePlayerTableSource
         ' stay empty. Server types not listed below also get no items.
         If QueryTableResult.WhereClause <> "" Then
             Select Case mvarCurrentCube.ServerType
-                Case OlapServerType.Enums.EnuOlapMsAnalysicesServices_2000,
-                    OlapServerType.Enums.EnuOlapMsAnalysicesServices_2005,
-                    OlapServerType.Enums.EnuOlapMsAnalysicesServices_2008,
-                    OlapServerType.Enums.EnuOlapMsAnalysicesServices_2012
+                Case OlapServerType.MSOLAPServer_2000,
+                    OlapServerType.MSOLAPServer_2005,
+                    OlapServerType.MSOLAPServer_2008,
+                    OlapServerType.MSOLAPServer_2012
                     Dim objLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level
                     Dim strHier As String
                     ' Any exception ends the scan; items already added stay in the menu.
@@ -168,7 +168,7 @@ Partial Public Class CubePlayerTableSource
                     End Try
 
 
-                Case OlapServerType.Enums.EnuOlapHyperion_Essbase
+                Case OlapServerType.ESSBASE
                     ' Filters are grouped by dimension, so one menu item can stand for several
                     ' filters on the same dimension.
                     Dim lstGroupMainFilters As New QueryTableFilters
@@ -270,10 +270,10 @@ Partial Public Class CubePlayerTableSource
         ' submenu is complete.
         If menuRemoveFilter.DropDownItems.Count > 0 Then
             Select Case mvarCurrentCube.ServerType
-                Case OlapServerType.Enums.EnuOlapMsAnalysicesServices_2000,
-                OlapServerType.Enums.EnuOlapMsAnalysicesServices_2005,
-                OlapServerType.Enums.EnuOlapMsAnalysicesServices_2008,
-                OlapServerType.Enums.EnuOlapMsAnalysicesServices_2012
+                Case OlapServerType.MSOLAPServer_2000,
+                OlapServerType.MSOLAPServer_2005,
+                OlapServerType.MSOLAPServer_2008,
+                OlapServerType.MSOLAPServer_2012
                     For Each item As System.Windows.Forms.ToolStripItem In menuRemoveFilter.DropDownItems
                         ' The type must match exactly, so separators and subclasses of
                         ' ToolStripMenuItem are skipped.
@@ -285,7 +285,7 @@ Partial Public Class CubePlayerTableSource
                         newitem.Tag = item.Tag
                         menuReplaceFilter.DropDownItems.Add(newitem)
                     Next
-                Case OlapServerType.Enums.EnuOlapHyperion_Essbase
+                Case OlapServerType.ESSBASE
                     For Each item As System.Windows.Forms.ToolStripItem In menuRemoveFilter.DropDownItems
                         ' Only items tagged with a filter group are mirrored. Each replace item
                         ' gets just the first filter of that group. Every group built above has at

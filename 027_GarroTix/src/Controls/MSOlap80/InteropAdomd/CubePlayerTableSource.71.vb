@@ -233,7 +233,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             For Each plex As Expression In DirectCast(mdx.WithExpression, ExpressionWithArguments).Arguments
                 If Not (plex.GetType() Is GetType(WithMemberExpression)) Then Continue For
                 If DirectCast(plex, WithMemberExpression).NameExpression.Expression.Trim.ToUpper <> qm.MeasureName.Trim.ToUpper Then Continue For
-                QMeasure.TupleWithMemberExpression = CType(plex, WithMemberExpression).Expression
+                QMeasure.TupleWithMemberExpressionMDX = CType(plex, WithMemberExpression).Expression
 
                 '=========================================================
                 'Cela funkcija IIF [DimensionName].CURRENTMEMBER IN ([MeasureName], [MeasureName]) IIF(..., 0 , [MeasureName]) 

@@ -11,6 +11,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 		Inherits CubePlayerBaseSource
 
 		Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
+		Implements GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryInternalDrill
 
         ''' <summary>
         ''' Runs MySourceMdx on a new connection with every server parameter bound by name and

@@ -99,7 +99,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         DesignerCommandClick(MySender, Nothing, "MoveH", True, HierarchyUniqueName, Nothing, "10", CurrentCommand, Nothing, Nothing)
                     End If
                 Catch ex As Exception
-                    Utility.E(ex)
+                    GarroTix.Orion.Utility.E(ex)
                 End Try
             Else
 
@@ -314,7 +314,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             DesignerCommandClick(MySender, Nothing, "PushToFilter", True, HierarchyUniqueName, Nothing, "99", actionName, Nothing, Nothing)
                         End If
                     Catch ex As Exception
-                        Utility.E(ex)
+                        GarroTix.Orion.Utility.E(ex)
                     End Try
                 Else
 

@@ -355,7 +355,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
                         End If
                     Catch exmp As Exception
-                        Utility.E(exmp)
+                        GarroTix.Orion.Utility.E(exmp)
                     End Try
                     ' In designer mode the designer command alone applies the change, so nothing
                     ' is added locally.

@@ -621,7 +621,7 @@ Public Class DialogIsolateDimensionMembers
             Me.ButtonHelp.Image = Me.ImageList16.Images(167)
             Me.ButtonOk.Image = Me.ImageList16.Images(168)
             Me.ButtonCancel.Image = Me.ImageList16.Images(169)
-            Me.Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
+            Me.Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception
         End Try
     End Sub

@@ -322,7 +322,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseMember).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else
@@ -386,7 +386,7 @@ Cleanup:
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseMember).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else
@@ -456,7 +456,7 @@ done:
                         If Not m Is Nothing Then
                             If m.Count > 0 Then
                                 If Not m.ItemByUniqueName(Member.UniqueName) Is Nothing Then
-                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).MemberExpression <> "") Then
+                                    If (CType(m.ItemByUniqueName(Member.UniqueName), Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseMember).MemberExpression <> "") Then
                                         LVitem.ImageIndex = 31
                                     End If
                                 Else

@@ -722,7 +722,7 @@ Public Class DialogOrganizeSearchMembersDT
                     Case "hr-HR"
                         GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.Mappings._70004, GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.Croatian)
                         Exit Sub
-                    Case GarroTix.Constants.CultureInfo.English_United_States
+                    Case "en-US"
                         GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.Mappings._70004, GarroTix.Connectors.MSOlap80.Constants.LanguageEnum.English)
                         Exit Sub
                 End Select
@@ -818,7 +818,7 @@ Public Class DialogOrganizeSearchMembersDT
             ButtonHelp.Image = ImageList16.Images(167)
             ButtonOk.Image = ImageList16.Images(168)
             ButtonCancel.Image = ImageList16.Images(169)
-            Me.Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
+            Me.Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 
         Catch ex As Exception
 

@@ -601,7 +601,7 @@ Public Class DialogPopupAddMeasures : Inherits GarroTix.Forms.FormBase.DialogPop
             ButtonOk.Image = ImageList16.Images(168)
             ButtonCancel.Image = ImageList16.Images(169)
 
-            Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
+            Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception
         End Try
     End Sub

@@ -519,7 +519,7 @@ Public Class DialogPopupSelectMeasures
                     HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, HTMLHelp.Mappings.DIALOG_SELECT_MEASURES, LanguageEnum.CroatianLanguage)
                     Exit Sub
                 End If
-                If myName = Constants.LanguageCodeEnglish Then
+                If myName = "en-US" Then
                     HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, HTMLHelp.Mappings.DIALOG_SELECT_MEASURES, LanguageEnum.EnglishLanguage)
                     Exit Sub
                 End If

@@ -205,6 +205,17 @@ Partial Public Class DialogSelectDimension
         Return WhereStr
     End Function
     ''' <summary>
+    ''' The same list for a filter being replaced: the replaced member MyUniqueName is left out
+    ''' too, so the new selection takes its place. MyLevel is the replaced member's level.
+    ''' </summary>
+    Public Function GetWhereClause(ByRef MyQueryResult As AdomdInterop.QueryContext.QueryTableResult, ByRef MyLevel As AdomdInterop.Server.Level, ByVal MyUniqueName As String) As String
+        Dim MyKept As New List(Of String)
+        For Each MyItem As String In Split(GetWhereClause(MyQueryResult), " ,|")
+            If MyItem <> "" AndAlso MyItem <> MyUniqueName Then MyKept.Add(MyItem)
+        Next
+        Return String.Join(" ,|", MyKept.ToArray())
+    End Function
+    ''' <summary>
     ''' Builds the same " ,|" list from the filter axis, keeping only members named in the stored
     ''' WhereClause.
     ''' </summary>

@@ -149,7 +149,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                         MyQueryEditor.Paste(MyDataSource.QueryDashBoardPanel, True)
 
                         ' The graph is shown only when the panel displays a 2-D graph.
-                        MyQueryEditor.Show2DGraph = (MyDataSource.SelectedDisplay = GarroTix.Connectors.MSOlap80.QueryStructures.OlapName._2_D_GRAPH) 'GRAPH SETTING
+                        MyQueryEditor.Show2DGraph = (MyDataSource.SelectedDisplay = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerMultiResultsDataSource.TAB_PAGE_GRAPH2D) 'GRAPH SETTING
 
                         Return MyQueryEditor
 

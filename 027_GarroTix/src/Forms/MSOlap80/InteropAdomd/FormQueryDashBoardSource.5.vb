@@ -77,7 +77,7 @@ Partial Public Class FormQueryDashBoardSource
                     '' RULES
 
                     '' #####################
-                    Dim Rules As LinkedParameters = Nothing
+                    Dim Rules As String = Nothing
                     If mvarQueryDashBoard IsNot Nothing Then
                         If mvarQueryDashBoard.LinkedParameters IsNot Nothing Then
                             If mvarQueryDashBoard.LinkedParameters.Count > 0 Then
@@ -134,7 +134,7 @@ Partial Public Class FormQueryDashBoardSource
                     '' RULES
 
                     '' #####################
-                    Dim Rules As LinkedParameters = Nothing
+                    Dim Rules As String = Nothing
                     If mvarQueryDashBoard IsNot Nothing Then
                         If mvarQueryDashBoard.LinkedParameters IsNot Nothing Then
                             If mvarQueryDashBoard.LinkedParameters.Count > 0 Then

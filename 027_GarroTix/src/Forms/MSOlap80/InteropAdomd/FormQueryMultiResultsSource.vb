@@ -252,10 +252,10 @@ Namespace Forms.MSOlap80.InteropAdomd
 
 
                 If Not Me.Tag Is Nothing Then
-                    If Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) = True Then
+                    If Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) = True Then
                         ' The title is "PP" alone unless Tag derives from BaseObject. IsSubclassOf
                         ' excludes an object whose type is exactly BaseObject.
-                        MyNameForTab = MyNameForTab + "_" + CType(Me.Tag, BaseObject).ItemName
+                        MyNameForTab = MyNameForTab + "_" + CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                     End If
                 End If
 
@@ -307,11 +307,11 @@ Namespace Forms.MSOlap80.InteropAdomd
                     .StartDoc()
 
                     If Not Me.Tag Is Nothing Then
-                        If Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) = True Then
+                        If Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) = True Then
                             ' The document title is replaced with the item name only when Tag
                             ' derives from BaseObject. Otherwise the title set by SetDocumentInfo
                             ' is kept.
-                            .DocumentInfo.Title = CType(Me.Tag, BaseObject).ItemName
+                            .DocumentInfo.Title = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                         End If
                     End If
 
@@ -456,7 +456,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                     ' The casts below require Me.Tag to be a BaseObject, and a QueryDashBoard when
                     ' object properties are included. Any other Tag makes the cast throw, and the
                     ' catch below reports it.
-                    .DocumentInfo.Title = CType(Me.Tag, BaseObject).ItemName
+                    .DocumentInfo.Title = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
 
                     .GenerateTitlePage(.DocumentInfo.Title)
 
@@ -581,9 +581,9 @@ Namespace Forms.MSOlap80.InteropAdomd
 
 
                 If Not Me.Tag Is Nothing Then
-                    If Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) = True Then
+                    If Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) = True Then
                         ' The tab text stays empty unless Tag derives from BaseObject.
-                        MyNameForTab = CType(Me.Tag, BaseObject).ItemName
+                        MyNameForTab = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                     End If
                 End If
 
@@ -637,8 +637,8 @@ Namespace Forms.MSOlap80.InteropAdomd
         Protected Overridable Sub SetDocumentInfo(ByVal MyDocInfo As C1.C1Preview.DocumentInfo)
             With MyDocInfo
                 If Not Me.Tag Is Nothing Then
-                    If Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) = True Then
-                        .Title = CType(Me.Tag, BaseObject).ItemName
+                    If Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) = True Then
+                        .Title = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                     End If
                 End If
 

@@ -463,8 +463,8 @@ Public Class FormQueryStaticReportSingleSource
 
             ' IsSubclassOf is False for BaseObject itself, so only derived types supply a title.
             ' Otherwise the title stays empty.
-            If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) Then
-                MyTitle = CType(Me.Tag, BaseObject).ItemName
+            If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) Then
+                MyTitle = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
             End If
             ' Titles longer than 15 characters are cut to 15 and get "..." appended. A
             ' 20-character name becomes 18 characters.
@@ -553,8 +553,8 @@ Public Class FormQueryStaticReportSingleSource
             With MyPrintDocument
                 SetDocumentInfo(.DocumentInfo)
 
-                If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) Then
-                    .ReportName = CType(Me.Tag, BaseObject).ItemName
+                If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) Then
+                    .ReportName = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                 End If
                 Dim myFilters As String = ""
 
@@ -567,8 +567,8 @@ Public Class FormQueryStaticReportSingleSource
                 .StartDoc()
 
                 If Not Me.Tag Is Nothing Then
-                    If Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) Then
-                        .DocumentInfo.Title = CType(Me.Tag, BaseObject).ItemName
+                    If Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) Then
+                        .DocumentInfo.Title = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                     End If
                 End If
                 .GenerateTitlePage(.DocumentInfo.Title)
@@ -579,7 +579,7 @@ Public Class FormQueryStaticReportSingleSource
                     myOldStyle.Font = New Font(myOldStyle.Font.FontFamily, 16, FontStyle.Bold)
                     ' This cast requires Tag to be a BaseObject whenever IncludeObjectProperties
                     ' is set.
-                    .RenderBlockText(CType(Me.Tag, BaseObject).ItemName, myOldStyle)
+                    .RenderBlockText(CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName, myOldStyle)
                     .RenderBlockText(" ")
                     .InsertQueryStaticResultPanelInfo(Me.Tag, GetComments())
                     .NewPage()
@@ -1193,8 +1193,8 @@ Public Class FormQueryStaticReportSingleSource
 
             MyForm = New GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextPrintSource(AddressOf GeneratePrintDocumentContentsAsImage)
 
-            If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) Then
-                MyTitle = CType(Me.Tag, BaseObject).ItemName
+            If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) Then
+                MyTitle = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
             End If
             If MyTitle.Length > 15 Then
                 MyForm.Text = MyTitle.Substring(0, System.Math.Min(15, MyTitle.Length)) & "..."

@@ -11,7 +11,7 @@ Imports System.Drawing
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 Partial Public Class QueryGraph2DAllMember
-    Inherits GarroTix.BaseObject
+    Inherits BaseObject
 
 #Region "mvar Declarations"
     ' The data points in the chart

@@ -472,9 +472,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End Get
         End Property
 
-        Public Overrides ReadOnly Property ObjectType() As GarroTix.ErrorInfo.ObjectTypeEnum
+        Public Overrides ReadOnly Property ObjectType() As ObjectTypeEnum
             Get
-                Return GarroTix.ErrorInfo.ObjectTypeEnum.Table
+                Return ObjectTypeEnum.BaseCollection
             End Get
         End Property
 

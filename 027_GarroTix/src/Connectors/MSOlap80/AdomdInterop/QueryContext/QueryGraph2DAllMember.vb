@@ -9,7 +9,7 @@ Imports GarroTix.CommonDefinitions.ErrorInfo
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     Partial Public Class QueryGraph2DAllMember
-        Inherits GarroTix.BaseObject
+        Inherits BaseObject
         'holds info about graph for All clause
         'vaznost:
         'mora biti objekt koji ima sva polja koja ima i obicni graf i jos posebna koja su vezna samo za ALL

@@ -114,7 +114,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ' height is always a font height plus 2 pixels of padding; for example, a 15-pixel
                 ' font gives a 17-pixel row.
                 Select Case DisplayMode
-                    Case GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ClassicModeWithLongCaption, GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ClassicModeWithOutCaption
+                    Case DisplayModeEnum.ClassicModeWithLongCaption, DisplayModeEnum.ClassicModeWithOutCaption
                         ' A row is resized only when its style font is taller than the grid font,
                         ' so rows are never shrunk below what the grid font already gives them.
                         If MyGrid.Font.Height < RowHeaderCellStyle.Font.Height And FixedRowCount > 0 Then
@@ -138,7 +138,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 MyGrid.Rows(I).Height = J + 2
                             Next
                         End If
-                    Case GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ModernMode1, GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ModernMode2, GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ModernMode3
+                    Case DisplayModeEnum.ModernMode1, DisplayModeEnum.ModernMode2, DisplayModeEnum.ModernMode3
                         If MyGrid.Font.Height < RowHeaderCellStyle.Font.Height And FixedRowCount > 0 Then
                             For I = 0 To FixedRowCount - 1
                                 MyGrid.Rows(I).Height = RowHeaderCellStyle.Font.Height + 2
@@ -539,7 +539,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             RowHeaderCellStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
                         End If
 
-                    Case GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ClassicModeWithLongCaption, GarroTix.Connectors.MSOlap80.AdomdInterop.AdomdConstants.DisplayModeEnum.ClassicModeWithOutCaption
+                    Case DisplayModeEnum.ClassicModeWithLongCaption, DisplayModeEnum.ClassicModeWithOutCaption
                         ' Rows that hold indicators are raised to at least 36 pixels, and taller
                         ' rows are left alone. The range stops before the last mvarSumRowCount
                         ' rows, so sum rows keep their own height.

@@ -30,12 +30,12 @@ Partial Public Class QueryTableResult
     Friend Sub SortGridByColumn1(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyColumn As Integer, Optional ByRef MyImageList16Olap As ImageList = Nothing, Optional ByVal MyStringComparer As Boolean = False)
         Dim i As Integer, j As Integer
         Dim c As CellRange
-        Dim myHie As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserHeirarchy
-        Dim myQueryTableParserLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserLevel
+        Dim myHie As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserHeirarchy
+        Dim myQueryTableParserLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel
         Dim al As System.Collections.ArrayList
         Dim myCol As Integer
-        Dim myQueryTableParserHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserHeirarchy
-        Dim myQueryTableParserLevel1 As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserLevel
+        Dim myQueryTableParserHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserHeirarchy
+        Dim myQueryTableParserLevel1 As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel
 
         ' Without the data array there is nothing to keep in step, so the sort state is left
         ' untouched as well.
@@ -154,7 +154,7 @@ Partial Public Class QueryTableResult
                             ' The level is matched by hierarchy and level unique names. Nothing
                             ' here means the column belongs to another hierarchy, and it is
                             ' skipped.
-                            myQueryTableParserLevel = myQueryTableParserHeirarchy.TableLevels(myQueryTableParserHeirarchy.HiearchyUniqueName, CType(CType(.GetUserData(myCol, i), QueryTableParserLevel).Level, BaseObject).UniqueName)
+                            myQueryTableParserLevel = myQueryTableParserHeirarchy.TableLevels(myQueryTableParserHeirarchy.HiearchyUniqueName, CType(CType(.GetUserData(myCol, i), QueryTableParserLevel).Level, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName)
                             If Not myQueryTableParserLevel Is Nothing Then
                                 For j = .Rows.Fixed To .Rows.Count - mvarSumRowCount - 1
                                     If Not .GetUserData(j, i) Is Nothing AndAlso .GetUserData(j, i).GetType Is GetType(QueryTableParserMember) Then
@@ -271,12 +271,12 @@ Partial Public Class QueryTableResult
     Friend Sub SortGridByExtraColumn1(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyColumn As Integer, Optional ByRef MyImageList16Olap As ImageList = Nothing)
         Dim i As Integer, j As Integer
         Dim c As CellRange
-        Dim myHie As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserHeirarchy
-        Dim myQueryTableParserLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserLevel
+        Dim myHie As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserHeirarchy
+        Dim myQueryTableParserLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel
         Dim al As System.Collections.ArrayList
         Dim myCol As Integer
-        Dim myQueryTableParserHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserHeirarchy
-        Dim myQueryTableParserLevel1 As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.Structs.QueryTableParserLevel
+        Dim myQueryTableParserHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserHeirarchy
+        Dim myQueryTableParserLevel1 As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableParserLevel
 
         If mvarDataArray Is Nothing Then
             Exit Sub
@@ -357,7 +357,7 @@ Partial Public Class QueryTableResult
                         If Not .GetUserData(myCol, i) Is Nothing Then
                             If .GetUserData(myCol, i).GetType Is GetType(QueryTableParserLevel) Then
                                 myQueryTableParserLevel = Nothing
-                                myQueryTableParserLevel = myQueryTableParserHeirarchy.TableLevels(myQueryTableParserHeirarchy.HiearchyUniqueName, CType(CType(.GetUserData(myCol, i), QueryTableParserLevel).Level, BaseObject).UniqueName)
+                                myQueryTableParserLevel = myQueryTableParserHeirarchy.TableLevels(myQueryTableParserHeirarchy.HiearchyUniqueName, CType(CType(.GetUserData(myCol, i), QueryTableParserLevel).Level, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName)
                                 If Not myQueryTableParserLevel Is Nothing Then
                                     For j = .Rows.Fixed To .Rows.Count - mvarSumRowCount - 1
                                         If Not .GetUserData(j, i) Is Nothing Then

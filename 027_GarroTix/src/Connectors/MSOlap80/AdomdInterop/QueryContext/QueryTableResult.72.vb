@@ -453,6 +453,16 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 #End Region
 
+        ''' <summary>The table's display mode, as the result base class keeps it.</summary>
+        Public Overrides Property DisplayMode() As DisplayModeEnum Implements ITableResult.DisplayMode
+            Get
+                Return MyBase.DisplayMode
+            End Get
+            Set(ByVal value As DisplayModeEnum)
+                MyBase.DisplayMode = value
+            End Set
+        End Property
+
     End Class
 
 #End Region

@@ -115,7 +115,7 @@ Partial Public Class QueryTableResult
                                 clonedLevel = Nothing
                                 ' Levels are matched by hierarchy and level unique name. A header
                                 ' column with no matching level in the clone adds nothing.
-                                clonedLevel = clonedParserHeirarchy.TableLevels(clonedParserHeirarchy.HiearchyUniqueName, DirectCast(DirectCast(.GetUserData(rR, aCol), QueryTableParserLevel).Level, BaseObject).UniqueName)
+                                clonedLevel = clonedParserHeirarchy.TableLevels(clonedParserHeirarchy.HiearchyUniqueName, DirectCast(DirectCast(.GetUserData(rR, aCol), QueryTableParserLevel).Level, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName)
                                 If Not clonedLevel Is Nothing Then
                                     For aRow As Integer = .Rows.Fixed To .Rows.Count - mvarSumRowCount - 1
                                         If .GetUserData(aRow, aCol) IsNot Nothing AndAlso _
@@ -200,7 +200,7 @@ Partial Public Class QueryTableResult
                                 If .GetUserData(rR, aCol) IsNot Nothing AndAlso _
                                             .GetUserData(rR, aCol).GetType Is GetType(QueryTableParserLevel) Then
                                     clonedLevel = Nothing
-                                    clonedLevel = clonedParserHeirarchy.TableLevels(clonedParserHeirarchy.HiearchyUniqueName, DirectCast(DirectCast(.GetUserData(rR, aCol), QueryTableParserLevel).Level, BaseObject).UniqueName)
+                                    clonedLevel = clonedParserHeirarchy.TableLevels(clonedParserHeirarchy.HiearchyUniqueName, DirectCast(DirectCast(.GetUserData(rR, aCol), QueryTableParserLevel).Level, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName)
                                     If Not clonedLevel Is Nothing Then
                                         For aRow As Integer = .Rows.Fixed To .Rows.Count - mvarSumRowCount - 1
                                             If .GetUserData(aRow, aCol) IsNot Nothing AndAlso _

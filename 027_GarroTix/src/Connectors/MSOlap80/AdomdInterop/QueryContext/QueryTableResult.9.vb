@@ -11,7 +11,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         Protected Overridable Sub PrepareFullGrid(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid)
             Try
-                Call C.GridHelperClass.ClearGrid(MyGridControl)
+                Call GridHelperClass.ClearGrid(MyGridControl)
                 Dim s As Integer
                 If Not MyGridControl.Styles Is Nothing Then
                     If MyGridControl.Styles.Count > 0 Then
