@@ -478,7 +478,7 @@ Partial Public Class QueryDesignerDataSource
         Dim ListViewItem As System.Windows.Forms.ListViewItem
         Dim xMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
         Dim xNode As TreeNode
-        Dim CurrentMembers As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Generic.Members
+        Dim CurrentMembers As List(Of GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
 
         Me.ListViewControl.BeginUpdate()
 
@@ -490,7 +490,7 @@ Partial Public Class QueryDesignerDataSource
             ' When the list already has items, members are collected first and then added. Time
             ' dimensions get image 53 and others get a fixed 33. The empty-list branch below
             ' reuses the node's own ImageIndex instead.
-            CurrentMembers = New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Generic.Members
+            CurrentMembers = New List(Of GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
 
             'Check to see if items are of Type TreeNode
             While TmpEnum.MoveNext()
