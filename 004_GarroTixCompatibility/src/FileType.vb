@@ -37,4 +37,5 @@ Public Enum FileType
     FileRankAnalysisResults = 22    'Sherpa's Rank Analysis results
     FileCydalioOlapQueryDesigner = 23    'Cydalio OLAP query designer file
     FileCydalioABCAnalysis = 24          'Cydalio ABC Analysis file
+    Manager4Analysis = 25                'Manager4 analysis file, opened as a solution of query editors
 End Enum

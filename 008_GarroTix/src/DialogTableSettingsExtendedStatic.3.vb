@@ -113,7 +113,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
             End With
         Catch ex As Exception
             ' The first exception stops the remaining styling.
-            E(ex)
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub

@@ -3,6 +3,8 @@ Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Imports GarroTix.Common.Licensing
 Imports GarroTix.Orion
 
+' Joins the rest of the dialog in GarroTix/CubePlayer/Viewer (README: FrmMiniGraphConfiguration).
+Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FrmMiniGraphConfiguration
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
@@ -391,7 +393,7 @@ Partial Public Class FrmMiniGraphConfiguration
             End If
 
         Catch ex As Exception
-            Utility.E(ex)
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
 
@@ -426,7 +428,7 @@ Partial Public Class FrmMiniGraphConfiguration
                 btnOk.Enabled = True
             End If
         Catch ex As Exception
-            Utility.E(ex)
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
 
@@ -670,3 +672,4 @@ Partial Public Class FrmMiniGraphConfiguration
         End If
     End Sub
 End Class
+End Namespace

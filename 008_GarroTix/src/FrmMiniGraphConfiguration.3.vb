@@ -1,22 +1,9 @@
 Imports GarroTix.MiniGraph
 
+' Joins the rest of the dialog in GarroTix/CubePlayer/Viewer (README: FrmMiniGraphConfiguration).
+Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FrmMiniGraphConfiguration
     Inherits C1.Win.C1Ribbon.C1RibbonForm
-
-    ''' <summary>
-    ''' This is the configuration the dialog was opened with. Load and save read its cp_graph_type,
-    ''' and save clones it instead of changing it.
-    ''' </summary>
-    Private cfg_orig As IMiniGraphConfiguration
-    ''' <summary>
-    ''' This renderer draws the preview and may be Nothing, which the load handler checks.
-    ''' </summary>
-    Private sampleRenderer As IGraphRenderer
-
-    Friend WithEvents ButtonRemoveMGforMeasure As System.Windows.Forms.Button
-    Friend WithEvents CheckBoxNumeric_First As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxNumeric_Sum As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBoxNumeric_Last As System.Windows.Forms.CheckBox
 
     ''' <summary>
     ''' Help opens in a language only when the resource culture name matches exactly. For example,
@@ -650,3 +637,4 @@ Partial Public Class FrmMiniGraphConfiguration
     End Sub
 
 End Class
+End Namespace

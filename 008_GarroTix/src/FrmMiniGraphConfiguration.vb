@@ -2,6 +2,8 @@ Imports GarroTix.Common.Tooltips
 Imports GarroTixSystemLibraries
 Imports GarroTix.MiniGraph
 
+' Joins the rest of the dialog in GarroTix/CubePlayer/Viewer (README: FrmMiniGraphConfiguration).
+Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FrmMiniGraphConfiguration
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
@@ -687,3 +689,4 @@ Partial Public Class FrmMiniGraphConfiguration
 
 
 End Class
+End Namespace

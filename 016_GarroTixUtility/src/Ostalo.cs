@@ -11,7 +11,12 @@ namespace GarroTix.Utility
             Unknown,
             Custom,
             ErrorReadingFile,
-            ErrorWritingFile
+            ErrorWritingFile,
+            Error,
+            Error_Invalid_File,
+            Warning,
+            XmlNotFound,
+            LocalizationCannotReadThisFileS
         }
 
         public static void E(Exception ex)
@@ -43,6 +48,19 @@ namespace GarroTix.Utility
                 case MsgType.ErrorReadingFile:
                     result = "Error reading file:\r\n{0}";
                     break;
+                case MsgType.Error:
+                case MsgType.LocalizationCannotReadThisFileS:
+                    result = "Cannot read this file:\r\n{0}";
+                    break;
+                case MsgType.Error_Invalid_File:
+                    result = "Invalid file:\r\n{0}";
+                    break;
+                case MsgType.Warning:
+                    result = "The file is empty or could not be read:\r\n{0}";
+                    break;
+                case MsgType.XmlNotFound:
+                    result = "No XML definition found for:\r\n{0}";
+                    break;
 
             }
 
@@ -56,6 +74,7 @@ namespace GarroTix.Utility
 
         public static MessageBoxIcon GetMsgIcon(MsgType msgType)
         { 
+            if (msgType == MsgType.Warning || msgType == MsgType.XmlNotFound) return MessageBoxIcon.Warning;
             return MessageBoxIcon.Asterisk;
         }
 

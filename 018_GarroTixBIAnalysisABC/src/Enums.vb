@@ -280,6 +280,11 @@ Public Enum SimulationType
     SixClasses_ABCDEF = Simulation_ABCDEF
     SimulationABCD = Simulation_ABCDEF
     Pareto_Heavy = Simulation_ABCDEF
+    ' The names the ABC view's run tests: one to four sized segments, the last the rest.
+    OneA = Simulation_ABC
+    TwoAB = Simulation_ABCD
+    TwoABC = Simulation_ABCDE
+    TwoABCD = Simulation_ABCDEF
 End Enum
 
 #End Region

@@ -86,6 +86,29 @@ Public Enum DisplayModeEnum
     DisplayModePivotTable = dmFullMode
     GridBrowser = dmFullMode
     PreviewAll = dmFullMode
+    ' Names the analysis views of part 008 use: the first of each pair reads the grid's cell set
+    ' cells (fast mode), the second its QueryTableCell objects (full mode).
+    Personalized = dmFastMode
+    DisplayModeNormalized = dmFastMode
+    DisplayModeOriginal = dmFastMode
+    DisplayModeNoFilters = dmFullMode
+    TwoWay = dmFastMode
+    Classic = dmFastMode
+    Matrix = dmFastMode
+    Live = dmFullMode
+    PivotTable = dmFastMode
+    CrossJoin = dmFullMode
+    PropertiesOnColumns = dmFastMode
+    PropertiesOnColumnsAndProperties = dmFullMode
+    Standart = dmFastMode
+    NoTopNII = dmFullMode
+    AdomdValues = dmFastMode
+    BothAdomdValuesAndGarroTixFormattedValues = dmFastMode
+    GarroTixOriginalValues = dmFullMode
+    DisplayValues = dmFastMode
+    DisplayValuesPercentInRowHierarchy = dmFastMode
+    DisplayValuesPercentInColumnHierarchy = dmFastMode
+    DisplayPercentValues = dmFullMode
     PartialGrid = dmTableMode
     ComplexData = dmTableMode
     DisplayModeTable = dmTableMode
@@ -95,7 +118,6 @@ Public Enum DisplayModeEnum
     ' How the solutions part (031) shows members in a query's table; its query files store the
     ' member name, so each mode has a value of its own.
     Mixed = 7
-    Dynamic = 8
     [Static] = 9
     Transpose = 10
     Unknown = 11
@@ -141,11 +163,9 @@ Public Enum DisplayModeEnum
     eVariableLayout
     eFullLayout
     Standard
-    [Partial]
     ModeGridAndGraph
     ModeNone
     ModeGraph
-    Simple
     Fast
     Fast_Teoriman
     FULL_VIEW
@@ -232,4 +252,33 @@ Public Enum DisplayModeEnum
     ModernMode1
     ModernMode2
     ModernMode3
+    ' The main window's modes (part 008): a line-wise OLAP view, a result with its pivot hidden, and
+    ' the two views that show the measures tab.
+    ModeLineOLAP
+    DoNotShowPivot
+    DisplayMeasures
+    DisplayMeasuresMembers
+    ' The result grid's kinds the application's results window (part 008) sizes report columns for.
+    ResultsGridCubes
+    ResultsGridDimensions
+    ResultsGridParameters
+    ' The configuration's table layouts (008 CPConfiguration): the corners the row and column headers take.
+    TopLeft_TopRight
+    TopLeft_BottomRight
+    BottomLeft_TopRight
+    BottomLeft_BottomRight
+    ' The table settings dialog's modes (008) whose sample style is the displayed one.
+    Code
+    Calculations
+    ' The multidimensional results grid the main window locks, under both names it uses.
+    GridMDResults
+    DisplayResults = GridMDResults
+    ' The dashboard's column-width measure (part 008) tells a relational table and an Excel view.
+    AccessDB
+    Excel
+    ' A query's default mode (031) is the result table's own default layout, the partial one.
+    Dynamic = Table_B
+    ' The modes the result tables (027) give their query result are the ones it prepares a grid for.
+    Simple = SimpleGrid
+    [Partial] = PartialGrid
 End Enum

@@ -172,7 +172,7 @@ Public Class CPGraphStyle
         End Set
     End Property
 
-    Public Property SchemaName() As String
+    Public Property SchemaName() As String Implements IQueryGraphStyle.SchemaName
         Get
             Return mvarSchemaName
         End Get

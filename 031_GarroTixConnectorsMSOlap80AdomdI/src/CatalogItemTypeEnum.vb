@@ -14,4 +14,25 @@ Public Enum CatalogItemTypeEnum
     TableStyle = 9
     GraphStyle = 10
     GraphSetting = 11
+    DGraphStyle = 13
+
+    ' Other names the catalog dialogs use for the kinds above.
+    Measures = Measure
+    LocalCalculatedMeasure = Measure
+    Members = Member
+    LocalCalculatedMember = Member
+    LocalSets = LocalSet
+    LocalCalculatedSet = LocalSet
+    NamedSets = NamedSet
+    ClientNamedSet = NamedSet
+    DashboardItem = Dashboard
+    DynamicDocument = DynDoc
+    SmartReport = StaticReport
+    SegmentationItem = ABC
+    ABCAnalysisConfiguration = ABC
+    ABCDesignerEx = ABC
+    DesignerItem = Designer
+    QueryTableSetting = TableStyle
+    GraphColorSchema = GraphStyle
+    QueryGraphColorSchema = GraphStyle
 End Enum

@@ -15,3 +15,11 @@ Public Enum LevelTableAxisIndexEnum
     Col = TableAxisIndexEnum.AxisIndexColumn
     Row = TableAxisIndexEnum.AxisIndexRow
 End Enum
+
+''' <summary>
+''' The axis that holds a static report's measures, as its MeasureAxisPosition numbers it.
+''' </summary>
+Public Enum MeasureAxisPositions
+    Columns = 0
+    Rows = 1
+End Enum

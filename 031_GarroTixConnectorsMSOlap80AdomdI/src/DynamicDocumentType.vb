@@ -5,4 +5,11 @@ Public Enum DynamicDocumentType
     Registered = 0
     Existing = 1
     Repository = 2
+    Normal
+    Standard
+    Local
+    Temporary
+    None
+    DynamicDocument
+    DynamicDocumentReport
 End Enum

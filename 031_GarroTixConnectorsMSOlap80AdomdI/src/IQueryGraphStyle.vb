@@ -31,6 +31,7 @@ Public Interface IQueryGraphStyle
     Property AxisYReversed As Boolean
     Property AxisXVisible As Boolean
     Property AxisXReversed As Boolean
+    Property SchemaName As String
 
 #End Region
 

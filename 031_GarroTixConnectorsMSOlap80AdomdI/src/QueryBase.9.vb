@@ -214,7 +214,7 @@ Partial Public Class QueryBase
     ''' </summary>
     ''' <value>String.</value>
     ''' <returns> Returns color schema name string </returns>
-    Public Property SchemaName() As String
+    Public Property SchemaName() As String Implements IQueryGraphStyle.SchemaName
         Get
             Dim MyValue As String = "Red Sky"
             If Not Client Is Nothing Then

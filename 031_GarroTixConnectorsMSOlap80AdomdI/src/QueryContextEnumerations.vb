@@ -246,6 +246,41 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         ExcelMode
         ResultsActiveXMSChart
         gremGraphic
+        ' The main window's result modes (part 008).
+        DrillMembers
+        Array
+        QueryResult
+        ' The modes the Excel export (part 008) reads.
+        Cube
+        LogicalResultsView
+        Banding
+        MeasuresWorkflow
+        PropertyWorkflow
+        DimesionMeasureWorkflow
+        ' The result modes the application's designer and result windows (part 008) show a status for.
+        AverageField
+        DifferenceField
+        MaxMinField
+        NormalField
+        PercInSeriesField
+        PercSetField
+        RankField
+        ThisSetField
+        WithSetField
+        InsertSetField
+        NoneField
+        SumInRows
+        SumInSeries
+        ' The configuration's top and bottom row filters (008 CPConfiguration).
+        TOP_25
+        TOP_100
+        TOP_1000
+        TOP_10_Percent
+        TOP_25_Percent
+        BOTTOM_25
+        BOTTOM_100
+        BOTTOM_1000
+        BOTTOM_10_Percent
     End Enum
 
 End Namespace

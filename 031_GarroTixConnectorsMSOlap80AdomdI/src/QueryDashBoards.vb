@@ -38,7 +38,7 @@ Public Class QueryDashBoards
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal Mykey As String) As QueryDashBoard
+    Default Public Overloads ReadOnly Property Item(ByVal Mykey As String) As QueryDashBoard
         Get
             With Me
                 If .Count <= 0 Then

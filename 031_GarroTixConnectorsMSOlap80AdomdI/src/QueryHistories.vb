@@ -43,6 +43,18 @@ Public Class QueryHistories
         End Get
     End Property
 
+    Public ReadOnly Property Solution() As Solution
+        Get
+            Return mvarParent.Solution
+        End Get
+    End Property
+
+    Public ReadOnly Property Project() As Project
+        Get
+            Return mvarParent.Project
+        End Get
+    End Property
+
     Public Function CheckingExistingItem(ByVal Key As String) As Boolean
         For Each MyQueryHistory As QueryHistory In List
             If MyQueryHistory.ItemName = Key Then Return True

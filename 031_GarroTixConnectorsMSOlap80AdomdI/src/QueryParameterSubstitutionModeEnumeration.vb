@@ -73,4 +73,9 @@ Public Enum QueryParameterSubstitutionModeEnumeration
   qpsmUserDefinedList = 32
   simple_match = 33
   within = 34
+  ' The report parameter import names the default mode and the member property a value is matched by.
+  [Default] = MdxParameterSubstituteSingle
+  CaptionProperty = 35
+  UniqueNameProperty = 36
+  NameProperty = 37
 End Enum

@@ -138,7 +138,7 @@ Partial Public Class QueryStaticReportPanel
     ''' Defaults to "Red Sky" when the element is missing or has no children. An empty CDATA
     ''' section still returns "".
     ''' </summary>
-    Public Property SchemaName() As String
+    Public Property SchemaName() As String Implements IQueryGraphStyle.SchemaName
         Get
             Dim rValue As String
 

@@ -5,4 +5,5 @@ Public Enum StaticReportType
     Registered = 0
     Existing = 1
     Repository = 2
+    Normal
 End Enum

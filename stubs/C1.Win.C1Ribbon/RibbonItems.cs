@@ -355,11 +355,32 @@ namespace C1.Win.C1Ribbon
         public event EventHandler SelectedIndexChanged;
         public RibbonItem SelectedItem { get; set; }
 
+        public RibbonGallery() { Items = new RibbonItemCollection(this); }
+
+        /// <summary>The choices, shown as a drop-down list: clicking one selects it.</summary>
+        public RibbonItemCollection Items { get; }
+
         public int SelectedIndex
         {
             get => selectedIndex;
-            set { if (selectedIndex == value) return; selectedIndex = value; Raise(SelectedIndexChanged); }
+            set
+            {
+                if (selectedIndex == value) return;
+                selectedIndex = value;
+                if (value >= 0 && value < Items.Count) SelectedItem = Items[value];
+                Raise(SelectedIndexChanged);
+            }
         }
+
+        protected override ToolStripItem MakeView(bool inMenu)
+        {
+            ToolStripDropDownItem view = inMenu ? new ToolStripMenuItem() : (ToolStripDropDownItem)new ToolStripDropDownButton();
+            RibbonItemCollection.Fill(view.DropDownItems, Items, true);
+            view.DropDownItemClicked += (s, e) => { if (e.ClickedItem.Tag is RibbonItem item && Items.Contains(item)) SelectedIndex = Items.IndexOf(item); };
+            return view;
+        }
+
+        internal override void ItemsChanged() => RebuildDropDowns(Items);
     }
 
     /// <summary>A quick access button that opens the items of a whole group.</summary>

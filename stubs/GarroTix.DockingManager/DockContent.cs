@@ -203,6 +203,12 @@ namespace GarroTix.DockingManager
             OnActivated(EventArgs.Empty);
         }
 
+        /// <summary>What the pane calls before it opens the tab menu, so a form can set the state
+        /// and text of its items.</summary>
+        public virtual void InitialisePopupMenu()
+        {
+        }
+
         /// <summary>What the panel calls when the user closes the content (its tab's middle
         /// click); a form may override it to ask first and close through DockHandler.Close.</summary>
         public virtual void CloseContent()

@@ -76,7 +76,9 @@ namespace GarroTix.DockingManager
                 if (e.Button == MouseButtons.Middle && content.CloseButton) content.CloseContent();
                 if (e.Button != MouseButtons.Right) return;
                 content.Activate();
-                if (content.TabPageContextMenuStrip != null) content.TabPageContextMenuStrip.Show(this, e.Location);
+                if (content.TabPageContextMenuStrip == null) return;
+                content.InitialisePopupMenu();
+                content.TabPageContextMenuStrip.Show(this, e.Location);
                 return;
             }
         }

@@ -47,11 +47,7 @@ Public Class OlapServerFixture
         Get
             If mvarConnection Is Nothing Then
                 mvarConnection = New Connection(AdomdClient, "Sales", "", "http://127.0.0.1:" & Port & "/xmla", "", "Sales", "Sales", Date.Now, "u")
-                Dim answer As New Windows.Forms.Timer With {.Interval = 100}
-                AddHandler answer.Tick, Sub() AnswerPasswordDialog("p")
-                answer.Start()
-                mvarCube = mvarConnection.Cube
-                answer.Stop()
+                mvarCube = WithPasswordAnswered(Function() mvarConnection.Cube)
             End If
             Return mvarConnection
         End Get
@@ -63,6 +59,18 @@ Public Class OlapServerFixture
             Return Nothing
         End Get
     End Property
+
+    ''' <summary>Runs a call that opens the program's password dialog, a timer answering it.</summary>
+    Public Shared Function WithPasswordAnswered(Of T)(ByVal work As Func(Of T)) As T
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub() AnswerPasswordDialog("p")
+        answer.Start()
+        Try
+            Return work()
+        Finally
+            answer.Stop()
+        End Try
+    End Function
 
     Private Shared Sub AnswerPasswordDialog(ByVal password As String)
         For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms

@@ -10,7 +10,7 @@ Partial Public Class DialogTableSettingsExtended
 
 #Region " Class Variables"
 
-    Dim ActiveCP As TableControl
+    Dim ActiveCP As CubePlayerTableSource
 
 #Region " Class Variables"
 

@@ -60,6 +60,10 @@ Public Enum CPCatalogObjectTypeEnum
     Presentation_TableStyle = TableStyle
     Presentation_Graph2DDashboard = GraphSetting
     DropDownMenu = ControlPanel
+    ' The three subfolders of the styles folder, as the local repository explorer lists them.
+    PreferredSoftware = TableStyle
+    SoftwareStack = GraphStyle
+    ServerStack = GraphSetting
 
     ' Catalog file kinds the local repository explorer gives their own icons.
     Kpi = 21

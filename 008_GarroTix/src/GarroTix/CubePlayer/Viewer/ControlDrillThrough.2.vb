@@ -434,7 +434,7 @@ Partial Public Class ControlDrillThrough
             Sort(GridQueryResults, Nothing, e.Col, 0)
             e.Handled = True
         Catch exp As Exception
-            Orion.E(exp)
+            GarroTix.Orion.Utility.E(exp)
         End Try
     End Sub
     Private Sub GridQueryResults_MouseEnterCell(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)

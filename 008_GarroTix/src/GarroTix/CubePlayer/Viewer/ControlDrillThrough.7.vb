@@ -118,10 +118,10 @@ Partial Public Class ControlDrillThrough
         ' below still sees the old mode.
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowSummaryBottom
+        mvarResultsMode = GridResultsModeEnum.SummaryBottom
         ' Leaving min/max view clears the formatting it applied, so it does not stay on the new
         ' display.
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         Me.ShowSummaryBottomDataFast(GridQueryResults, Nothing)
@@ -136,8 +136,8 @@ Partial Public Class ControlDrillThrough
 
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowPercentInSeries
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        mvarResultsMode = GridResultsModeEnum.PercentInSeries
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         Me.ShowPercentInSeriesDataFast(GridQueryResults, Nothing)
@@ -151,8 +151,8 @@ Partial Public Class ControlDrillThrough
 
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowAverage
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        mvarResultsMode = GridResultsModeEnum.Average
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         ' Resets the flag so later code treats the min/max values as not yet calculated.
@@ -169,8 +169,8 @@ Partial Public Class ControlDrillThrough
 
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowRank
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        mvarResultsMode = GridResultsModeEnum.Rank
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         DidWeCalculateMeasureMinMax = False
@@ -186,10 +186,10 @@ Partial Public Class ControlDrillThrough
 
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowMaxMin
+        mvarResultsMode = GridResultsModeEnum.MaxMin
         ' Choosing min/max again clears the existing min/max formatting before ShowMaxMin draws it
         ' again.
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         DidWeCalculateMeasureMinMax = False
@@ -205,8 +205,8 @@ Partial Public Class ControlDrillThrough
 
         mvarPreviousView = mvarResultsMode
 
-        mvarResultsMode = GridResultsModeEnum.ShowNormal
-        If mvarPreviousView = GridResultsModeEnum.ShowMaxMin Then
+        mvarResultsMode = GridResultsModeEnum.Normal
+        If mvarPreviousView = GridResultsModeEnum.MaxMin Then
             Me.ClearFormats(GridQueryResults)
         End If
         DidWeCalculateMeasureMinMax = False

@@ -1223,10 +1223,59 @@ Public Class DashBoardExplorer
     End Sub
 
     ''' <summary>
-    ''' Running a dashboard is delegated to the workspace explorer's dashboard generator.
+    ''' One node per parameter of the panel under its Parameters node, as the workspace explorer
+    ''' lists an editor's parameters.
+    ''' </summary>
+    Friend Sub AddQueryParameters(ByVal MyPanel As QueryDashBoardPanel, ByVal MyParametersNode As TreeNode)
+        If MyPanel Is Nothing OrElse MyParametersNode Is Nothing Then Exit Sub
+        If MyPanel.QueryParameters Is Nothing OrElse MyPanel.QueryParameters.Count <= 0 Then Exit Sub
+        TreeViewControl.BeginUpdate()
+        For Each MyParameter As QueryParameter In MyPanel.QueryParameters
+            Dim MyNode As New TreeNode(MyParameter.MdxParameterName, 103, 103)
+            MyNode.Tag = MyParameter
+            MyParametersNode.Nodes.Add(MyNode)
+        Next
+        TreeViewControl.EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the dashboard in a document window, or brings its open window forward, as the static
+    ''' report generator does for its reports; a new window runs its panels' queries.
     ''' </summary>
     Friend Sub ExecuteItem(ByVal MyItem As QueryDashBoard, ByVal MyNode As TreeNode)
-        FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(MyItem, True)
+        If MyItem Is Nothing Then Exit Sub
+        Dim MyForm As FormQueryDashboardSource = CheckObjectExists(MyItem)
+        FormMain.MainForm.IsTabChecking = True
+        If MyForm Is Nothing Then
+            MyForm = New FormQueryDashboardSource(MyItem)
+            Dim MyName As String = MyItem.ItemName
+            If MyItem.FriendlyName <> "" Then MyName = MyItem.FriendlyName
+            If MyName.Length > 35 Then
+                MyForm.Text = MyName.Substring(0, 35) & "..."
+            Else
+                MyForm.Text = MyName
+            End If
+            MyForm.TabText = MyForm.Text
+            MyForm.DockAreas = GarroTix.DockingManager.DockAreas.Document
+            MyForm.DockPadding.All = 0
+            MyForm.CloseButton = True
+            MyForm.HideOnClose = False
+            MyForm.DockPanel = FormMain.MainForm.DockingManager
+            MyForm.Tag = MyItem
+            MyForm.Show()
+            FormMain.MainForm.HideAllDockingContents()
+            FormMain.MainForm.IsTabChecking = False
+            FormMain.MainForm.Refresh()
+            Application.DoEvents()
+            FormMain.MainForm.Cursor = Cursors.WaitCursor
+            MyForm.ExecuteQuery()
+            FormMain.MainForm.Cursor = Cursors.Default
+        Else
+            MyForm.Show(FormMain.MainForm.DockingManager)
+            MyForm.BringToFront()
+            FormMain.MainForm.HideAllDockingContents()
+            FormMain.MainForm.IsTabChecking = False
+        End If
     End Sub
 
     ''' <summary>
@@ -1242,6 +1291,19 @@ Public Class DashBoardExplorer
                 FindNode.Remove()
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' With MyUnRegister the dashboard is unregistered as above; with MyRemoveNode its node leaves
+    ''' this tree whether or not it was unregistered, as when its window is closed.
+    ''' </summary>
+    Friend Sub DeleteItem(ByVal MyItem As QueryDashBoard, ByVal MyUnRegister As Boolean, ByVal MyRemoveNode As Boolean)
+        If MyItem Is Nothing Then Exit Sub
+        If MyUnRegister Then DeleteItem(MyItem)
+        If Not MyRemoveNode Then Exit Sub
+        FindNode = Nothing
+        FindTreeNode(MyItem)
+        If Not FindNode Is Nothing Then FindNode.Remove()
     End Sub
 
     ''' <summary>

@@ -37,9 +37,9 @@ Public Class DialogConfigMailServer
             MyBase.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
             ' Cargo los Iconos
-            MyBase.ButtonHelp.Image = MainForm.MainForm.ImageList16.Images(ImagenesMenu.Ayuda)
-            MyBase.ButtonOk.Image = MainForm.MainForm.ImageList16.Images(ImagenesMenu.Aceptar)
-            MyBase.ButtonCancel.Image = MainForm.MainForm.ImageList16.Images(ImagenesMenu.Cancelar)
+            MyBase.ButtonHelp.Image = MainForm.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            MyBase.ButtonOk.Image = MainForm.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            MyBase.ButtonCancel.Image = MainForm.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             Me.Icon = CType(MainForm, Form).Icon
         Catch ex As System.Exception

@@ -72,7 +72,7 @@ Public Class DialogConfigMasterCatalog
 
     Protected Overrides Sub OnButtonHelpClick(ByVal MySender As System.Object, ByVal e As System.EventArgs)
         Try
-            GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, GarroTix.Common.Enums.HelpConstants.MASTER_CATALOG)
+            GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.Mappings.HELP_MASTER_CATALOG_HELP_BUTTON)
         Catch ex As Exception
         End Try
 

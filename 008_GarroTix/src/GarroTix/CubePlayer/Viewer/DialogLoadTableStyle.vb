@@ -180,7 +180,7 @@ Public Class DialogLoadTableStyle
 
     Protected Overrides Sub OnButtonHelpClick(ByVal MySender As Object, ByVal e As System.EventArgs)
         Try
-            AdomdInterop.Constants.HTMLHelp.HTMLHelp.ShowHelpContents(Me.Handle, FormMain.MainForm.SelectedLanguage)
+            GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpContents(Me.Handle, FormMain.MainForm.SelectedLanguage)
         Catch ex As Exception
 
         End Try

@@ -14,9 +14,15 @@ Public Class DialogLocalization
         MyBase.New()
         Me.Text = "Language"
         AddField(CreateFieldTable(Me), "Language:", ComboLanguage)
-        ' Default shares its value with English, so only the named languages are offered.
-        For Each name As String In [Enum].GetNames(GetType(LanguageEnum))
-            If name <> "Default" Then ComboLanguage.Items.Add(name)
+        ' The enum gives each language several names; each language is offered once, under the
+        ' first name declared for it other than Default (English for 0).
+        Dim MyValues As New List(Of Integer)
+        For Each MyField As System.Reflection.FieldInfo In GetType(LanguageEnum).GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static)
+            Dim MyValue As Integer = CInt(MyField.GetValue(Nothing))
+            If MyField.Name <> "Default" AndAlso Not MyValues.Contains(MyValue) Then
+                MyValues.Add(MyValue)
+                ComboLanguage.Items.Add(MyField.Name)
+            End If
         Next
         If ComboLanguage.Items.Count > 0 Then ComboLanguage.SelectedIndex = 0
         ButtonOk.Enabled = True

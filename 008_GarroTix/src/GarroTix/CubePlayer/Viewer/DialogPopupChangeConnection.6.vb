@@ -338,7 +338,7 @@ Partial Public Class DialogPopupChangeConnection
             Dim FirstDash As Integer
             FirstDash = InStr(1, MyFullServerName, "\")
             If FirstDash > 0 Then
-                GetServerNameOnly = Strings.Left(MyFullServerName, FirstDash - 1)
+                GetServerNameOnly = Microsoft.VisualBasic.Strings.Left(MyFullServerName, FirstDash - 1)
             Else
                 GetServerNameOnly = MyFullServerName
             End If

@@ -40,7 +40,7 @@ Partial Public Class DialogPopupChangeConnection
 
             Dim VirtualErrorInfo As MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
 
-            Dim DocumentString As String = Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
+            Dim DocumentString As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
             ' An unreadable or empty file returns False before any parsing is attempted.
             If (DocumentString = "") Then
                 Return False
@@ -437,7 +437,7 @@ Partial Public Class DialogPopupChangeConnection
 
             Dim ChangeDone As Boolean = False
             Dim VirtualErrorInfo As MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-            Dim DocumentString As String = Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
+            Dim DocumentString As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
             If (DocumentString = "") Then
                 Return False
             End If
@@ -602,7 +602,7 @@ Partial Public Class DialogPopupChangeConnection
 
             Dim ChangeDone As Boolean = False
             Dim VirtualErrorInfo As MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-            Dim DocumentString As String = Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
+            Dim DocumentString As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(MyLocalRepositoryFile.DisplayFile, VirtualErrorInfo)
             If (DocumentString = "") Then
                 Return (False)
             End If

@@ -41,9 +41,9 @@ Partial Public Class DialogSuperNodeOption
             ButtonSelectBorderColor.Text = My.Resources.CubePlayerLocalization.ELEMENT_SELECT
             ButtonSelectForeColor.Text = My.Resources.CubePlayerLocalization.ELEMENT_SELECT
 
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndex.Help)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndex.CheckBoxChecked16x16)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndex.CheckBoxUnchecked16x16)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             ' The item order here fixes the index mapping used by the Select below and by the
             ' Gradient property. Reordering one means reordering all three.

@@ -23,7 +23,7 @@ Partial Public Class DockContentTableStyle
     ''' and its button icons from the main form's image lists, so FormMain.MainForm must be set by
     ''' then.
     ''' </summary>
-    Public Sub InitialiseControlState(ByRef gridStyle As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IGridSyle)
+    Public Sub InitialiseControlState(ByRef gridStyle As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle)
         Try
             If mvarFirstPass1 Then
                 If (Not QuerySettingsTable Is Nothing) Then
@@ -51,11 +51,11 @@ Partial Public Class DockContentTableStyle
         ' Each request is answered by writing to the ByRef MyData. Early exits, a cancelled dialog
         ' and the Portal edition leave MyData as it came in.
         Select Case MyProperty
-            Case QueryContextTableProperty.PropertyEnum.ImportLocalStyle
+            Case QueryContextTableProperty.PropertyEnum.ImportLocal
                 Dim lQTS As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = FormMain.MainForm.ImportLocalTableStyle()
                 MyData = lQTS
 
-            Case QueryContextTableProperty.PropertyEnum.ImportMasterStyle
+            Case QueryContextTableProperty.PropertyEnum.ImportMaster
 
                 ' The Portal edition may not import from the master catalog; it gets a restriction
                 ' message instead of a style.
@@ -70,14 +70,14 @@ Partial Public Class DockContentTableStyle
 
             ' Setting the default returns the first registered table style. Without a solution
             ' client or any style, nothing is returned and no message is shown.
-            Case QueryContextTableProperty.PropertyEnum.SaveGridObject
+            Case QueryContextTableProperty.PropertyEnum.DefaultStyle
                 If (FormMain.MainForm.SolutionClient Is Nothing) Then Exit Sub
                 If (FormMain.MainForm.SolutionClient.TableStyles.Count() < 1) Then Exit Sub
 
                 MyData = FormMain.MainForm.SolutionClient.TableStyles(0)
                 MessageBox.Show("Current style is set as default", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-            Case QueryContextTableProperty.PropertyEnum.SaveAsGridObject
+            Case QueryContextTableProperty.PropertyEnum.SaveStyle
                 Dim sAlias As String = ""
                 Dim bOverWrite As Boolean = False
                 Dim bOk As Boolean = False
@@ -112,7 +112,7 @@ Partial Public Class DockContentTableStyle
                 MyData = lQGP
 
             ' Only a style picked in a dialog closed with OK is returned.
-            Case QueryContextTableProperty.PropertyEnum.LoadTableStyle
+            Case QueryContextTableProperty.PropertyEnum.LoadStyle
                 Dim lQTS As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = Nothing
                 Dim fs As DialogLoadTableStyle = New DialogLoadTableStyle()
                 fs.InitialiseControlState()

@@ -210,7 +210,7 @@ Partial Public Class DocumentExplorer
             If Not SW Is Nothing Then SW.Close()
 
             If ItemRegister = True Then
-                Dim DynamicDocumentClient As Client = FormMain.MainForm.SolutionClient
+                Dim DynamicDocumentClient As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client = FormMain.MainForm.SolutionClient
                 Dim DynamicDocumentProject As Project = FormMain.MainForm.SolutionClient.DynamicProject
 
                 Dim DynamicDocument As QueryDynamicDocument = New QueryDynamicDocument(DynamicDocumentClient, DynamicDocumentProject, ItemFile)
@@ -430,7 +430,7 @@ Partial Public Class DocumentExplorer
             If Not SW Is Nothing Then SW.Close()
 
             If ItemRegister = True Then
-                Dim DynamicDocumentClient As Client = FormMain.MainForm.SolutionClient
+                Dim DynamicDocumentClient As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client = FormMain.MainForm.SolutionClient
                 Dim DynamicDocumentProject As Project = FormMain.MainForm.SolutionClient.DynamicProject
 
                 Dim DynamicDocument As QueryDynamicDocument = New QueryDynamicDocument(DynamicDocumentClient, DynamicDocumentProject, ItemFile)

@@ -641,7 +641,7 @@ Partial Public Class DocumentExplorer
 
     End Sub
 
-    Friend Sub FindTreeNode(ByRef MyItem As Solutions.Solution, Optional ByVal MyNodes As TreeNodeCollection = Nothing, Optional ByVal MySelectNode As Boolean = False)
+    Friend Sub FindTreeNode(ByRef MyItem As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution, Optional ByVal MyNodes As TreeNodeCollection = Nothing, Optional ByVal MySelectNode As Boolean = False)
         Dim xTreeNode As TreeNode = Nothing
         Dim xSolution As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
         Dim xForeColor As Drawing.Color
@@ -690,7 +690,7 @@ Partial Public Class DocumentExplorer
     ''' Matches on ItemName alone, case-sensitively, unlike the string overload of FindTreeNode,
     ''' which ignores case.
     ''' </summary>
-    Friend Sub FindTreeNodeByName(ByRef MyItem As Solutions.Solution, Optional ByVal MyNodes As TreeNodeCollection = Nothing, Optional ByVal MySelectNode As Boolean = False)
+    Friend Sub FindTreeNodeByName(ByRef MyItem As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution, Optional ByVal MyNodes As TreeNodeCollection = Nothing, Optional ByVal MySelectNode As Boolean = False)
         Dim xTreeNode As TreeNode = Nothing
         Dim xSolution As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
         Dim xForeColor As Drawing.Color

@@ -527,14 +527,14 @@ Public Class DocumentGenerator
         ' Select Case True runs the first matching branch. GetType Is compares exact types, so
         ' subclasses of QueryEditor or QueryDashBoard match no branch.
         Select Case mySelect
-            Case aListItem.Tag.GetType Is GetType(Solutions.QueryEditor)
+            Case aListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryEditor)
                 aName = DirectCast(aListItem.Tag, QueryEditor).ItemName
                 aToolTipText = aToolTipText & "Name       : " & DirectCast(aListItem.Tag, QueryEditor).ItemName & vbCrLf
                 aToolTipText = aToolTipText & "Server      : " & DirectCast(aListItem.Tag, QueryEditor).ServerName & vbCrLf
                 aToolTipText = aToolTipText & "Database : " & DirectCast(aListItem.Tag, QueryEditor).DatabaseName & vbCrLf
                 aToolTipText = aToolTipText & "Cube        : " & DirectCast(aListItem.Tag, QueryEditor).CubeName
 
-            Case aListItem.Tag.GetType Is GetType(Solutions.QueryDashBoard)
+            Case aListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryDashBoard)
                 aName = DirectCast(aListItem.Tag, QueryDashBoard).ItemName
                 aToolTipText = aToolTipText & "Name       : " & aName & vbCrLf
 
@@ -573,8 +573,8 @@ Public Class DocumentGenerator
                 Exit Sub
             End If
 
-            If item.Tag.GetType IsNot GetType(Solutions.QueryEditor) And _
-               item.Tag.GetType IsNot GetType(Solutions.QueryDashBoard) Then
+            If item.Tag.GetType IsNot GetType(AdomdInterop.Solutions.QueryEditor) And _
+               item.Tag.GetType IsNot GetType(AdomdInterop.Solutions.QueryDashBoard) Then
                 Exit Sub
             End If
 
@@ -604,9 +604,9 @@ Public Class DocumentGenerator
         End If
         Dim select1 As Boolean = True
         Select Case select1
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryEditor)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryEditor)
                 ExecuteItem(DirectCast(Me.mvarSelectedListItem.Tag, QueryEditor))
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryDashBoard)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryDashBoard)
                 ExecuteItem(DirectCast(Me.mvarSelectedListItem.Tag, QueryDashBoard))
         End Select
 
@@ -631,7 +631,7 @@ Public Class DocumentGenerator
                         Dim select1 As Boolean = True
 
                         Select Case select1
-                            Case MyItem.Tag.GetType Is GetType(Solutions.QueryEditor)
+                            Case MyItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryEditor)
 
                                 Dim myEditor As QueryEditor = CType(MyItem.Tag, QueryEditor)
 
@@ -647,7 +647,7 @@ Public Class DocumentGenerator
 
                                 End If
 
-                            Case MyItem.Tag.GetType Is GetType(Solutions.QueryDashBoard)
+                            Case MyItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryDashBoard)
 
                                 Dim myDashBoard As QueryDashBoard = CType(MyItem.Tag, QueryDashBoard)
 
@@ -713,11 +713,11 @@ Public Class DocumentGenerator
         Dim myDashboard As QueryDashBoard = Nothing
 
         Select Case True
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryEditor)
-                myQueryEditor = DirectCast(mvarSelectedListItem.Tag, Solutions.QueryEditor)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryEditor)
+                myQueryEditor = DirectCast(mvarSelectedListItem.Tag, AdomdInterop.Solutions.QueryEditor)
                 sname = myQueryEditor.ItemName
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryDashBoard)
-                myDashboard = DirectCast(mvarSelectedListItem.Tag, Solutions.QueryDashBoard)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryDashBoard)
+                myDashboard = DirectCast(mvarSelectedListItem.Tag, AdomdInterop.Solutions.QueryDashBoard)
                 sname = myDashboard.ItemName
             Case Else
                 Exit Sub
@@ -800,9 +800,9 @@ Public Class DocumentGenerator
         Dim select1 As Boolean = True
 
         Select Case select1
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryEditor)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryEditor)
                 ExecuteItem(DirectCast(Me.mvarSelectedListItem.Tag, QueryEditor))
-            Case mvarSelectedListItem.Tag.GetType Is GetType(Solutions.QueryDashBoard)
+            Case mvarSelectedListItem.Tag.GetType Is GetType(AdomdInterop.Solutions.QueryDashBoard)
                 ExecuteItem(DirectCast(Me.mvarSelectedListItem.Tag, QueryDashBoard))
             Case Else
 

@@ -175,7 +175,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     ' Dashboard and multi-source static report forms take their source object from
                     ' the current panel. The other forms use their own Tag.
                     If DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).IsTableDisplayEnabled Then
-                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = QueryContext.MeasureAxisEnum.ColumnsAxis Then
+                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
                             m_table = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).GridQueryControl
                             m_QueryTableResult = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult
                             m_objectsource = CType(DockingManager.ActiveDocument, FormQueryDashboardSource).CurrentPanelSource.QueryDashBoardPanel
@@ -183,7 +183,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
                     If DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).IsTableDisplayEnabled Then
-                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = QueryContext.MeasureAxisEnum.ColumnsAxis Then
+                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
                             m_table = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).CubePlayerResultsTableSource, CubePlayerTableSource).GridQueryControl
                             m_QueryTableResult = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult
                             m_objectsource = CType(DockingManager.ActiveDocument, FormQueryDesignerSource).Tag
@@ -194,7 +194,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 Case "GarroTix.CubePlayer.Viewer.FormQueryPrintSource"
                 Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
                     If DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).IsTableDisplayEnabled Then
-                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = QueryContext.MeasureAxisEnum.ColumnsAxis Then
+                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
                             m_table = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).GridQueryControl
                             m_QueryTableResult = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult
                             m_objectsource = CType(DockingManager.ActiveDocument, FormQueryResultsSource).Tag
@@ -202,7 +202,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
                     If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).IsTableDisplayEnabled Then
-                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = QueryContext.MeasureAxisEnum.ColumnsAxis Then
+                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
                             m_table = CType(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource.GridQueryControl
                             m_QueryStaticResult = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult
                             m_objectsource = CType(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).Tag
@@ -216,7 +216,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End Try
                 Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
                     If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).IsTableDisplayEnabled Then
-                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = QueryContext.MeasureAxisEnum.ColumnsAxis Then
+                        If DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
                             m_table = CType(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource.GridQueryControl
                             m_QueryStaticResult = DirectCast(DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult
                             m_objectsource = CType(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CurrentPanelSource.QueryStaticReportPanel
@@ -238,8 +238,8 @@ Namespace GarroTix.CubePlayer.Viewer
             MainForm.IsTabChecking = True
             ' IsSubclassOf is false for a plain BaseObject, so only derived objects supply the tab
             ' name. In every other case the name stays "Subtotals".
-            If Not m_objectsource Is Nothing AndAlso m_objectsource.GetType.IsSubclassOf(GetType(BaseObject)) Then
-                m_TabName = DirectCast(m_objectsource, BaseObject).ItemName
+            If Not m_objectsource Is Nothing AndAlso m_objectsource.GetType.IsSubclassOf(GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject)) Then
+                m_TabName = DirectCast(m_objectsource, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                 m_subtotals1.SourceName = m_TabName
             End If
             m_TabName = "ST_" & m_TabName
@@ -377,12 +377,12 @@ Namespace GarroTix.CubePlayer.Viewer
             Catch ex As Exception
             End Try
             rbtCELL_PROPERTIES.Pressed = FormQueryDesignerSource.IsUseCell_Properties
-            MenuTGSClearAll.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.AllDimension)
-            menuTGSClearColumns.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.ColumnDimension)
-            menuTGSClearFilter.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.FilterDimension)
-            menuTGSClearMeasures.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.MeasureDimension)
-            menuTGSClearMemberProperties.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.MemberProperty)
-            menuTGSClearRows.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.RowDimension)
+            MenuTGSClearAll.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearAll)
+            menuTGSClearColumns.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearColumns)
+            menuTGSClearFilter.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearFilters)
+            menuTGSClearMeasures.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearMeasures)
+            menuTGSClearMemberProperties.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearMemberProperties)
+            menuTGSClearRows.Enabled = FormQueryDesignerSource.IsClearDataEnabled(QueryDesignerDimensionSource.PropertyEnum.OlapClearRows)
         End Sub
 
         ''' <summary>

@@ -55,8 +55,8 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim aED As String = ""
             Dim aTmpFile As String = ""
             Dim aEditors As String = ""
-            Dim Solution As Solutions.Solution
-            Dim TheQueryEditor As Solutions.QueryEditor
+            Dim Solution As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
+            Dim TheQueryEditor As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
             Dim MailDirectory As DirectoryInfo
             Dim nDesigners As XmlElement
             Dim nEditors As XmlElement
@@ -331,8 +331,8 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim aED As String = ""
             Dim aTmpFile As String = ""
             Dim aEditors As String = ""
-            Dim Solution As Solutions.Solution
-            Dim TheQueryEditor As Solutions.QueryEditor
+            Dim Solution As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
+            Dim TheQueryEditor As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
             Dim MailDirectory As DirectoryInfo
             Dim nDesigners As XmlElement
             Dim nEditors As XmlElement

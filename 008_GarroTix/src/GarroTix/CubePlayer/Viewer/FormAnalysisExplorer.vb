@@ -46,7 +46,7 @@ Partial Public Class FormAnalysisExplorer
         If e.KeyCode = Keys.F1 Then
             Try
                 ' Help opens in the main form's selected language, and failures are ignored.
-                InteropAdomd.Constants.HTMLHelp.ShowHTMLHelpTopic(Me, InteropAdomd.Constants.HTMLHelp.Mappings.FormAnalysisExplorer, FormMain.MainForm.SelectedLanguage)
+                Global.GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.HTMLHelp.ShowHelpTopic(Me.Handle, Global.GarroTix.Connectors.MSOlap80.Constants.HTMLHelp.Mappings.HELP_ABC_ANALYSIS_BUSINESS_ANALYSIS_EXPLORER, FormMain.MainForm.SelectedLanguage)
             Catch ex As Exception
                 'do nothing
             End Try

@@ -27,7 +27,7 @@ Partial Public Class FormMDXQuerySource
         Try
             If MyCPRepositoryFile.IsValid Then
                 Select Case MyCPRepositoryFile.FileType
-                    Case LocalRepositoryFileEnum.CPRepositoryDashBoard
+                    Case LocalRepositoryFileEnum.DashBoard
                         Dim oDashBoard As QueryDashBoard = Nothing
                         oDashBoard = FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.GetDashboardfromLRF(MyCPRepositoryFile, False)
 
@@ -101,7 +101,7 @@ Partial Public Class FormMDXQuerySource
 
                         bResult = True
                         Exit Select
-                    Case LocalRepositoryFileEnum.CPRepositoryDynamicDocument
+                    Case LocalRepositoryFileEnum.DynamicDocument
                         Dim iCount As Integer = 0
                         Dim oSolution As Solution = Nothing
                         oSolution = FormMain.MainForm.DCProjectExplorer.DynamicDocumentExplorerControl.GetSolutionFromLRF(MyCPRepositoryFile, False)
@@ -245,7 +245,7 @@ Partial Public Class FormMDXQuerySource
                                 bResult = True
                             End If
                         End If
-                    Case LocalRepositoryFileEnum.CPRepositoryStaticReport
+                    Case LocalRepositoryFileEnum.StaticReport
 
                         Dim oStatic As StaticReport = Nothing
                         ' Static reports are loaded through the drop-on-editor variant rather than
@@ -309,7 +309,7 @@ Partial Public Class FormMDXQuerySource
                         Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
                         bResult = True
 
-                    Case LocalRepositoryFileEnum.CPRepositoryQueryDesigner
+                    Case LocalRepositoryFileEnum.Designers
                         Dim oQueryDesigner As QueryDesigner = Nothing
                         ' The designer is looked up by the file's DisplayFile, not by the
                         ' repository file object.

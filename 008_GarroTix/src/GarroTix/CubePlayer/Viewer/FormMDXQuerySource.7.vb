@@ -202,7 +202,7 @@ Partial Public Class FormMDXQuerySource
     Private Sub OnMenuCreateInnerQuery(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuCreateInnerQuery.Click
         Dim selectedGroup As CPInnerQueryGroup = Nothing
         Try
-            Dim cub As Cube = Me.QueryEditor.Cube
+            Dim cub As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = Me.QueryEditor.Cube
             Dim dg As New DialogSelectInnerQueryGroup(cub)
             dg.ImageList16 = FormMain.MainForm.ImageList16
             dg.ImageList16Olap = FormMain.MainForm.ImageList16Olap

@@ -27,6 +27,53 @@ Partial Public Class FormMDXQuerySource
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.DragOver, New DragEventHandler(AddressOf OnSecondaryTextAreaDragOver)
         MdxQueryEditor.ActiveTextAreaControl.TextArea.AllowDrop = True
         Me.TabPageContextMenuStrip = TabPagePopupMenu
+        AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.MouseDown, New MouseEventHandler(AddressOf OnActiveTextAreaMouseDown)
+        AddHandler MdxQueryEditor.ActiveTextAreaControl.Caret.PositionChanged, AddressOf OnCaretPositionChanged
+        AddHandler MdxQueryEditor.ActiveTextAreaControl.Caret.CaretModeChanged, AddressOf OnCaretModeChanged
+        Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = Nothing
+        Try
+            MyCube = MyQueryEditor.Cube
+        Catch ex As Exception
+        End Try
+        mvarIntelliSenseForm = New FormMdxIntelliSense(MdxQueryEditor, MyCube, BatchJobSeparator)
+        If FormMain.MainForm IsNot Nothing Then mvarIntelliSenseForm.ListViewControl.SmallImageList = FormMain.MainForm.ImageList16Olap
+        AddHandler mvarIntelliSenseForm.ProcessingStarted, AddressOf OnIntellisenseStart
+        InitialiseEditorMenu()
+    End Sub
+
+    ''' <summary>
+    ''' The editor's own popup menu: edit, find, create and insert commands, and the layout and
+    ''' syntax tools. The items' Handles clauses join their commands.
+    ''' </summary>
+    Private Sub InitialiseEditorMenu()
+        MenuUndo = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_UNDO)
+        MenuRedo = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_REDO)
+        MenuCut = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_CUT)
+        MenuCopy = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_COPY)
+        MenuPaste = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_PASTE)
+        MenuSelectAll = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_SELECT_ALL)
+        MenuFind = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_FIND) With {.ShortcutKeyDisplayString = "Ctrl+F"}
+        MenuGoto = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_GOTO_LINE)
+        MenuFont = New ToolStripMenuItem("Font...")
+        MenuCreateSet = New ToolStripMenuItem("Set...")
+        MenuCreateMember = New ToolStripMenuItem("Member...")
+        MenuCreateNamedSet = New ToolStripMenuItem("Named set...")
+        MenuCreateInnerQuery = New ToolStripMenuItem("Inner query...")
+        MenuCreate = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_CREATE, Nothing, New ToolStripItem() {MenuCreateSet, MenuCreateMember, MenuCreateNamedSet, MenuCreateInnerQuery})
+        MenuInsertWithMember = New ToolStripMenuItem("WITH MEMBER...")
+        MenuInsertWithSet = New ToolStripMenuItem("WITH SET...")
+        MenuInsertMdxFunction = New ToolStripMenuItem("MDX function...")
+        MenuInsertFormat = New ToolStripMenuItem("Format...") With {.ShortcutKeyDisplayString = "F2"}
+        MenuInsert = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_INSERT, Nothing, New ToolStripItem() {MenuInsertWithMember, MenuInsertWithSet, MenuInsertMdxFunction, MenuInsertFormat})
+        MenuOptimize = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_OPTIMIZE) With {.ShortcutKeyDisplayString = "F12"}
+        MenuComment = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_COMMENT_UNCOMMENT) With {.ShortcutKeyDisplayString = "F11"}
+        MenuFolding = New ToolStripMenuItem("Folding") With {.ShortcutKeyDisplayString = "F10"}
+        MenuSplit = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.ELEMENT_SPLIT_UNSPLIT) With {.ShortcutKeyDisplayString = "F9"}
+        MenuCheckSyntax = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z00032_CHECK_SYNTAX)
+        Dim MyMenu As New ContextMenuStrip(components)
+        MyMenu.Items.AddRange(New ToolStripItem() {MenuUndo, MenuRedo, New ToolStripSeparator(), MenuCut, MenuCopy, MenuPaste, MenuSelectAll, New ToolStripSeparator(), _
+            MenuFind, MenuGoto, MenuFont, New ToolStripSeparator(), MenuCreate, MenuInsert, New ToolStripSeparator(), MenuOptimize, MenuComment, MenuFolding, MenuSplit, MenuCheckSyntax})
+        MdxQueryEditor.PopupMenu = MyMenu
     End Sub
 
     Private Sub InitialiseDimensionBrowser()
@@ -212,9 +259,11 @@ Partial Public Class FormMDXQuerySource
 
     ''' <summary>
     ''' Counts the brackets of the query and lists each kind that does not pair up in the error
-    ''' list; MyShowResult also tells the user the outcome when everything pairs up.
+    ''' list; MyShowResult also tells the user the outcome when everything pairs up. The batch
+    ''' statement at the caret is found first, for the WITH commands that follow a check.
     ''' </summary>
     Private Sub CheckSyntax(ByVal MyShowResult As Boolean)
+        FindBatchPart()
         Dim Counts() As String = MdxQueryEditor.zagrade().Split(";"c)
         Dim Names() As String = {"( )", "{ }", "[ ]"}
         Dim Problems As String = ""
@@ -241,6 +290,28 @@ Partial Public Class FormMDXQuerySource
         ElseIf MyShowResult Then
             MessageBox.Show("OK", My.Resources.CubePlayerLocalization.Z00032_CHECK_SYNTAX, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Splits the editor's text into the statements of its batch (the lines that hold only the
+    ''' batch separator divide them) and takes the one at the caret as the part that the WITH
+    ''' commands edit: MDXArrayPublic, MDXindex, MDXdio and DoWeHaveCPGOSeparator.
+    ''' </summary>
+    Private Sub FindBatchPart()
+        Dim MyText As String = MdxQueryEditor.Text
+        Dim Caret As Integer = MdxQueryEditor.ActiveTextAreaControl.Caret.Offset
+        Dim Parts As New List(Of String)
+        Dim Start As Integer = 0
+        MDXindex = 0
+        For Each Separator As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(MyText, "^[ \t]*" & System.Text.RegularExpressions.Regex.Escape(BatchJobSeparator) & "[ \t]*\r?$", System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Parts.Add(MyText.Substring(Start, Separator.Index - Start))
+            If Caret >= Separator.Index + Separator.Length Then MDXindex = Parts.Count
+            Start = Separator.Index + Separator.Length
+        Next
+        Parts.Add(MyText.Substring(Start))
+        MDXArrayPublic = Parts.ToArray()
+        DoWeHaveCPGOSeparator = Parts.Count > 1
+        MDXdio = MDXArrayPublic(MDXindex)
     End Sub
 
 #End Region

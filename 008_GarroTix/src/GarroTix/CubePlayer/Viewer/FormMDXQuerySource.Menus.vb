@@ -1,4 +1,5 @@
 ' The MDX editor's menu items, its error list and its cancel button: the commands they run.
+Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormMDXQuerySource
 
@@ -80,6 +81,114 @@ Partial Public Class FormMDXQuerySource
             Me.MdxQueryEditor.SetLine(MyRow - 1)
         End If
         Me.MdxQueryEditor.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' F2: the line breaks of the selection (or of the whole query) are laid out again by pattern.
+    ''' </summary>
+    Private Sub MenuInsertFormat_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertFormat.Click
+        OnMenuNewLine(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' The selection goes into the query as an MDX function chosen in the function selector.
+    ''' </summary>
+    Private Sub MenuInsertMdxFunction_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertMdxFunction.Click
+        If QueryEditor Is Nothing OrElse QueryEditor.Cube Is Nothing Then Exit Sub
+        Dim Selector As New FormOlapFunctionSelector(QueryEditor.Cube)
+        Selector.ImageList16 = FormMain.MainForm.ImageList16
+        Selector.ImageList16Olap = FormMain.MainForm.ImageList16Olap
+        Selector.SetButtonIcons()
+        Selector.ShowDialog(Me)
+        ' The selector joins the function's parts with "|".
+        If Selector.DialogOk Then MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(Selector.ParserFunction.GetFunctionMdx(MdxQueryEditor.SelectedText).Replace("|", ""))
+        Selector.Close()
+        Selector.Dispose()
+        FormMain.MainForm.FocusEnsure()
+        CheckSyntax(False)
+    End Sub
+
+    ''' <summary>
+    ''' A calculated member is made in its editor and written into the query's WITH clause.
+    ''' </summary>
+    Private Sub MenuInsertWithMember_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertWithMember.Click
+        If IntelliSenseForm Is Nothing Then Exit Sub
+        IntelliSenseForm.ControlMember = True
+        Try
+            MenuCreateMember_Control_M(sender, e)
+        Finally
+            IntelliSenseForm.ControlMember = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A calculated set is made in its editor and written into the query's WITH clause.
+    ''' </summary>
+    Private Sub MenuInsertWithSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertWithSet.Click
+        If IntelliSenseForm Is Nothing Then Exit Sub
+        IntelliSenseForm.ControlSet = True
+        Try
+            MenuCreateSet_Control_S(sender, e)
+        Finally
+            IntelliSenseForm.ControlSet = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The cube browser's pages: a chosen (or copied) item goes into the query at the caret,
+    ''' Properties shows the item's properties, and the Insert menu's level functions, member
+    ''' search and descendant levels write their MDX at the caret.
+    ''' </summary>
+    Private Sub OnDimensionSourceProperty(ByVal MySender As CalculatedDimensionSource, ByVal MyProperty As CalculatedDimensionSource.PropertyEnum, ByRef MyData As Object) Handles mvarStandardDimensionSource.PropertyChanged, mvarTimeDimensionSource.PropertyChanged, mvarMeasureDimensionSource.PropertyChanged, mvarNamedSetDimensionSource.PropertyChanged
+        Dim MyMenu As ToolStripMenuItem = TryCast(MyData, ToolStripMenuItem)
+        Select Case MyProperty
+            Case CalculatedDimensionSource.PropertyEnum.AddSelectedItem
+                DropItemOnEditor(MyData)
+            Case CalculatedDimensionSource.PropertyEnum.Properties
+                GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.ShowProperty.ShowProperty(MyData, MySender.ImageList16)
+            Case CalculatedDimensionSource.PropertyEnum.CopyLevelFunction
+                ' The function's name is the item's text; its level is the Tag of the menu it sits in.
+                If MyMenu Is Nothing OrElse MyMenu.OwnerItem Is Nothing Then Exit Sub
+                Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = TryCast(MyMenu.OwnerItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
+                If MyLevel Is Nothing OrElse QueryEditor Is Nothing Then Exit Sub
+                Dim Selector As New FormOlapInnerFunctionSelector(QueryEditor.Cube, MyMenu.Text, "", MyLevel.Heirarchy.UniqueName)
+                Selector.ImageList16 = FormMain.MainForm.ImageList16
+                Selector.ImageList16Olap = FormMain.MainForm.ImageList16Olap
+                Selector.SetButtonIcons()
+                Selector.InitColors()
+                Selector.ShowDialog(Me)
+                If Selector.DialogOk AndAlso Selector.CPInnerFunction IsNot Nothing Then
+                    Dim MyCPLevel As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel(MyLevel, True, True)
+                    MyCPLevel.CPInnerFunction = Selector.CPInnerFunction
+                    DropItemOnEditor(MyCPLevel.UniqueName)
+                End If
+                Selector.Close()
+                Selector.Dispose()
+                FormMain.MainForm.FocusEnsure()
+            Case CalculatedDimensionSource.PropertyEnum.CopySearchLevelMembers
+                If QueryEditor Is Nothing Then Exit Sub
+                Dim Dialog As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectCubeMember(QueryEditor.Cube)
+                Dialog.ShowDialog(Me)
+                If Dialog.DialogOk AndAlso Dialog.Member IsNot Nothing Then DropItemOnEditor(Dialog.Member.UniqueName)
+                Dialog.Dispose()
+                FormMain.MainForm.FocusEnsure()
+            Case CalculatedDimensionSource.PropertyEnum.CopyDrillDownMemberDescendantLevel
+                ' The item's Tag is the level; the member is the Tag of the menu it sits in.
+                If MyMenu Is Nothing OrElse MyMenu.OwnerItem Is Nothing Then Exit Sub
+                Dim MyMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member = TryCast(MyMenu.OwnerItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)
+                Dim MyDescendantLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = TryCast(MyMenu.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
+                If MyMember Is Nothing OrElse MyDescendantLevel Is Nothing Then Exit Sub
+                DropItemOnEditor("Descendants(" & MyMember.UniqueName & ", " & MyDescendantLevel.UniqueName & ")")
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Adds the edited query to the dynamic document generator, its MDX saved first.
+    ''' </summary>
+    Private Sub OnSaveAsDynamicDocument()
+        If mvarQueryEditor Is Nothing Then Exit Sub
+        OnSave(Nothing, EventArgs.Empty)
+        FormMain.MainForm.DCWorkspaceExplorer.DocumentGeneratorControl.AddDocument(mvarQueryEditor)
     End Sub
 
 End Class

@@ -59,7 +59,7 @@ Partial Public Class FormMain
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableDisplayEnabled
 
 			Case GetType(FormQueryDesignerSource) Is Me.DockingManager.ActiveDocument.DockHandler.Form.GetType()
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableDisplayEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableDisplayEnabled
 
 			Case GetType(FormQueryResultsSource) Is Me.DockingManager.ActiveDocument.DockHandler.Form.GetType()
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource), FormQueryResultsSource).IsTableDisplayEnabled
@@ -389,7 +389,7 @@ Partial Public Class FormMain
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableExceptionEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableExceptionEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableExceptionEnabled
 			' VB does not fall through between Case blocks, so a print-source document matches
 			' here, runs nothing, and returns False at the end. It never reaches the
 			' results-source branch below.
@@ -429,7 +429,7 @@ Partial Public Class FormMain
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableDisplayEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryPrintSource"
 
 
@@ -467,7 +467,7 @@ Partial Public Class FormMain
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableDisplayEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource), FormQueryResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
@@ -507,17 +507,17 @@ Partial Public Class FormMain
 					' throws InvalidCastException if CubePlayerResultsTableSource is not
 					' convertible to CubePlayerTableSource, so the result source type must match
 					' this cast.
-					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionConst.sdMeasures_Default Then
+					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
 
 						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableChangeAxesEnabled
 					End If
 				End If
 
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				If CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableDisplayEnabled = True Then
-					If CType(CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionConst.sdMeasures_Default Then
+				If CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableDisplayEnabled = True Then
+					If CType(CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
 
-						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableChangeAxesEnabled
+						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableChangeAxesEnabled
 					End If
 
 				End If
@@ -528,7 +528,7 @@ Partial Public Class FormMain
 
 			Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
 				If CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource), FormQueryResultsSource).IsTableDisplayEnabled = True Then
-					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionConst.sdMeasures_Default Then
+					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult.MeasuresAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
 						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource), FormQueryResultsSource).IsTableChangeAxesEnabled
 					End If
 
@@ -540,7 +540,7 @@ Partial Public Class FormMain
 					' CubePlayerStaticReportBaseSource.QueryStaticResult.MeasureAxisPosition, with
 					' singular "Measure", not on QueryTableResult. Keep this cast in step with the
 					' source type the static report forms use.
-					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionConst.sdMeasures_Default Then
+					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
 						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource), FormQueryStaticReportSingleSource).IsTableChangeAxesEnabled
 					End If
 
@@ -548,7 +548,7 @@ Partial Public Class FormMain
 
 			Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
 				If CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource), FormQueryStaticReportMultiSource).IsTableDisplayEnabled = True Then
-					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionConst.sdMeasures_Default Then
+					If CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).QueryStaticResult.MeasureAxisPosition = MeasuresAxisPositionEnum.ColumnsAxis Then
 						Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource), FormQueryStaticReportMultiSource).IsTableChangeAxesEnabled
 					End If
 
@@ -577,7 +577,7 @@ Partial Public Class FormMain
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableShowAsEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableShowAsEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableShowAsEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryPrintSource"
 			Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource), FormQueryResultsSource).IsTableShowAsEnabled
@@ -664,7 +664,7 @@ Partial Public Class FormMain
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
 				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource), FormQueryMultiResultsSource).IsTableDisplayEnabled
 			Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
-				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), FormQueryResultsSource).IsTableDisplayEnabled
+				Return CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource), GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).IsTableDisplayEnabled
 			' Print-source and both static-report types have empty Cases. They fall to Return
 			' False, so adding dimensions is offered only for dashboard, designer and results
 			' documents with table display enabled.

@@ -156,7 +156,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Makes sure the folder exists, creating it when it is missing, and returns True on
         ''' success.
         ''' </summary>
-        Private Function CheckFolderExists(ByVal MyItemLocation As String) As Boolean
+        Friend Function CheckFolderExists(ByVal MyItemLocation As String) As Boolean
             Try
                 Dim di As New System.IO.DirectoryInfo(MyItemLocation)
                 If di.Exists = True Then
@@ -183,7 +183,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Returns the first unused ".editor-cfg" path in MyItemLocation and, through ByRef, the
         ''' item name that goes with it. A Nothing or empty MyItemName falls back to "Query".
         ''' </summary>
-        Private Function CheckFileExists(ByVal MyItemLocation As String, ByRef MyItemName As String) As String
+        Friend Function CheckFileExists(ByVal MyItemLocation As String, ByRef MyItemName As String) As String
             Dim i As Integer
             Dim flname As String
             Dim baseFileName As String = "Query"

@@ -53,7 +53,7 @@ Partial Public Class FormMain
     Friend WithEvents DCFilterExplorer As FormQueryFilterSource
     Friend WithEvents DCCommentExplorer As FormQueryCommentSource
     Friend WithEvents DCABCDesignerData As FormDCABCDesignerData
-    Friend WithEvents mvarControlQueryMdxCommandSource As GarroTix.Forms.MSOlap80.AdomdControlBase.QueryMdxCommandSource
+    Friend WithEvents mvarControlQueryMdxCommandSource As QueryMdxCommandSource
     Friend WithEvents DCCubeExplorer As DockContentCubeExplorer
 
 

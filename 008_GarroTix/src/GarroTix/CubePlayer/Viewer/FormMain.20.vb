@@ -208,7 +208,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                             QueryMeasure.ExcludeEmptyCells = qe.ExcludeEmptyCells
                                             QueryMeasure.IsExceptionDefined = True
 
-                                            QueryEditor.QueryExceptions.Add(Poly.Clone(qe))
+                                            QueryEditor.QueryExceptions.Add(GarroTix.Utility.Poly.Clone(qe))
                                             ' Only the first exception is added with True as the
                                             ' fourth argument; every later one gets False.
                                             If fla = 0 Then
@@ -381,7 +381,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                             QueryMeasure.ExcludeEmptyCells = qe.ExcludeEmptyCells
                                             QueryMeasure.IsExceptionDefined = True
 
-                                            QueryEditor.QueryExceptions.Add(Poly.Clone(qe))
+                                            QueryEditor.QueryExceptions.Add(GarroTix.Utility.Poly.Clone(qe))
                                             If fla = 0 Then
                                                 QueryEditor.AddExceptionMember(QueryMeasure, qe.MaxStyle, qe.MinStyle, True, True, "")
                                             Else

@@ -421,7 +421,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MyCtrl Is DockingPanel Then
 
                         If TypeOf DockingPanel.ActiveDocument Is FormMDXQuerySource Then
-                            DirectCast(DockingPanel.ActiveDocument, FormMDXQuerySource).PasteExternalFile(MyOutlookFiles)
+                            DirectCast(DockingPanel.ActiveDocument, FormMDXQuerySource).PasteExternalFile(New LocalRepositoryFile(MyOutlookFiles(0)))
                         End If
 
                     Else

@@ -204,20 +204,20 @@ Partial Public Class FormMain
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        GridLinesAxisX = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisX
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisX = Not GridLinesAxisX
+                        GridLinesAxisX = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisX
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisX = Not GridLinesAxisX
 
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        GridLinesAxisX = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisX
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisX = Not GridLinesAxisX
+                        GridLinesAxisX = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisX
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisX = Not GridLinesAxisX
 
                     End If
                 End If
@@ -272,20 +272,20 @@ Partial Public Class FormMain
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        GridLinesAxisY = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisY
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisY = Not GridLinesAxisY
+                        GridLinesAxisY = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisY
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisY = Not GridLinesAxisY
 
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        GridLinesAxisY = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisY
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).GridLinesAxisY = Not GridLinesAxisY
+                        GridLinesAxisY = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisY
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).GridLinesAxisY = Not GridLinesAxisY
 
                     End If
                 End If
@@ -336,20 +336,20 @@ Partial Public Class FormMain
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        ShowLegend = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).ShowLegend
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).ShowLegend = Not ShowLegend
+                        ShowLegend = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).ShowLegend
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).ShowLegend = Not ShowLegend
 
                     End If
                 End If
             Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
-                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource) Is Nothing Then
-                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).SelectedMeasure Is Nothing Then
+                If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource) Is Nothing Then
+                    If Not CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).SelectedMeasure Is Nothing Then
 
-                        ShowLegend = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).ShowLegend
-                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerGraph2DSource).ShowLegend = Not ShowLegend
+                        ShowLegend = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).ShowLegend
+                        CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportGraph2DSource).ShowLegend = Not ShowLegend
 
                     End If
                 End If

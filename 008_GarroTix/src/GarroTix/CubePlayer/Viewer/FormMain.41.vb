@@ -286,7 +286,7 @@ Partial Public Class FormMain
 
             ' PropertyEnum picks the area to empty. All clears every area at once, the other
             ' handlers clear one area each.
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.All)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearAll)
         End Sub
 
         Private Sub menuTGSClearColumns_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTGSClearColumns.Click
@@ -297,7 +297,7 @@ Partial Public Class FormMain
             Dim documentQueryDesigner As FormQueryDesignerSource = DockingManager.ActiveDocument
             If documentQueryDesigner Is Nothing Then Return
 
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.Column)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearColumns)
         End Sub
 
         Private Sub menuTGSClearFilter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTGSClearFilter.Click
@@ -308,7 +308,7 @@ Partial Public Class FormMain
             Dim documentQueryDesigner As FormQueryDesignerSource = DockingManager.ActiveDocument
             If documentQueryDesigner Is Nothing Then Return
 
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.Filter)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearFilter)
         End Sub
 
         Private Sub menuTGSClearMeasures_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTGSClearMeasures.Click
@@ -319,7 +319,7 @@ Partial Public Class FormMain
             Dim documentQueryDesigner As FormQueryDesignerSource = DockingManager.ActiveDocument
             If documentQueryDesigner Is Nothing Then Return
 
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.Measure)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearData)
         End Sub
 
         Private Sub menuTGSClearMemberProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTGSClearMemberProperties.Click
@@ -330,7 +330,7 @@ Partial Public Class FormMain
             Dim documentQueryDesigner As FormQueryDesignerSource = DockingManager.ActiveDocument
             If documentQueryDesigner Is Nothing Then Return
 
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.MemberProperty)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearMemberProperties)
         End Sub
 
         Private Sub menuTGSClearRows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTGSClearRows.Click
@@ -341,7 +341,7 @@ Partial Public Class FormMain
             Dim documentQueryDesigner As FormQueryDesignerSource = DockingManager.ActiveDocument
             If documentQueryDesigner Is Nothing Then Return
 
-            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.Row)
+            documentQueryDesigner.ClearDataArea(QueryDesignerDimensionSource.PropertyEnum.OlapClearRows)
         End Sub
 
 #End Region

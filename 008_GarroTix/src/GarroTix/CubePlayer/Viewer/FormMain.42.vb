@@ -21,7 +21,7 @@ Imports GarroTix.BIAnalysis.ABC
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormMain
     Inherits GarroTix.Forms.MSOlap80.AdomdControlBase.MainFormBase
-    Implements ILocalization, IApplication, IParticle
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization, IApplication, IParticle
 
 
     Private Sub OnMenuConfigQueryDesigner(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuConfigQueryDesigner.Click
@@ -123,7 +123,7 @@ Partial Public Class FormMain
     ''' exceed the registry quota.
     ''' </summary>
     Friend Function IsNewWindowCreateable(Optional ByVal MyGDICount As Integer = 200) As Boolean
-        Dim GDIC As New GDICounter
+        Dim GDIC As New Connectors.MSOlap80.AdomdInterop.QueryContext.GDICounter
         If GDIC Is Nothing Then Return False
         ' The test is strict. With a count of 9,800, a reserve of 200 and a quota of 10,000, the
         ' total is exactly 10,000, which is allowed. A count of 9,801 is refused and the message
@@ -165,9 +165,8 @@ Partial Public Class FormMain
     Private Sub OnToolButtonShowCloseAll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolButtonShowHideAll.Click
         Try
             If IsHideAll Then
-                ' Panels are brought back by rerunning the active-document change handler rather
-                ' than by reshowing each panel here.
-                OnActiveDocumentChanged1(Me, Nothing)
+                ' Panels are brought back to the visibility HideAllDockingContents_1 saved.
+                ShowAllDockingContents_1()
                 Me.ToolButtonShowHideAll.Text = My.Resources.CubePlayerLocalization.Z00094_HIDE
             Else
                 HideAllDockingContents_1()

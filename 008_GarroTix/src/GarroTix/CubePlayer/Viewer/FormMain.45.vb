@@ -7,7 +7,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Client
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
 Imports GarroTix.Connectors.MSOlap80.Constants
-Imports GarroTix.Connectors.MSOlap80.Constants.ILocalization
+Imports ILocalization = GarroTix.Connectors.MSOlap80.Constants.ILocalization
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Queries
 Imports GarroTix.Connectors.MSOlap80.SecurityService
@@ -160,7 +160,7 @@ Partial Public Class FormMain
             Dim strFullFileName As String = ""
             Dim strFileName As String = ""
 
-            Dim ofd As New OpenFileDialog
+            Dim ofd As New System.Windows.Forms.OpenFileDialog
             ofd.Filter = "CubePlayer Table Style (.tablestyle-cfg)|*.tablestyle-cfg"
             ofd.Multiselect = False
             ofd.InitialDirectory = CPConfiguration.CataLogTableStyle
@@ -195,7 +195,7 @@ Partial Public Class FormMain
             ' the message shows just the file path.
             Dim ItemXml As String = XMLHelper.ReadFile(strFullFileName, objError)
             If ItemXml = "" Then
-                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.Error, strFullFileName)
+                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.ErrorReadingFile, strFullFileName)
                 Return Nothing
             End If
             Dim d As New Orion.Core.CubePlayerXmlDocument
@@ -249,7 +249,7 @@ Partial Public Class FormMain
             Dim strFullFileName As String = ""
             Dim strFileName As String = ""
 
-            Dim ofd As New OpenFileDialog
+            Dim ofd As New System.Windows.Forms.OpenFileDialog
             ofd.Filter = "CubePlayer Table Style (.graphstyle-cfg)|*.graphstyle-cfg"
             ofd.Multiselect = False
             ofd.InitialDirectory = CPConfiguration.CataLogGraph
@@ -291,7 +291,7 @@ Partial Public Class FormMain
             Dim objError As VirtualErrorInfoBase = Nothing
             Dim ItemXml As String = XMLHelper.ReadFile(strFullFileName, objError)
             If ItemXml = "" Then
-                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.Error, strFullFileName)
+                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.ErrorReadingFile, strFullFileName)
                 Return Nothing
             End If
             Dim d As New Orion.Core.CubePlayerXmlDocument
@@ -340,7 +340,7 @@ Partial Public Class FormMain
             Dim strFullFileName As String = ""
             Dim strFileName As String = ""
 
-            Dim ofd As New OpenFileDialog
+            Dim ofd As New System.Windows.Forms.OpenFileDialog
             ofd.Filter = "CubePlayer Graph Setting (.graphsetting-cfg)|*.graphsetting-cfg"
             ofd.Multiselect = False
             ofd.InitialDirectory = CPConfiguration.CataLogGraphSetting
@@ -376,7 +376,7 @@ Partial Public Class FormMain
             Dim objError As VirtualErrorInfoBase = Nothing
             Dim ItemXml As String = XMLHelper.ReadFile(strFullFileName, objError)
             If ItemXml = "" Then
-                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.Error, strFullFileName)
+                Ostalo.Msg(Me, Nothing, Ostalo.MsgType.ErrorReadingFile, strFullFileName)
                 Return Nothing
             End If
             Dim d As New Orion.Core.CubePlayerXmlDocument

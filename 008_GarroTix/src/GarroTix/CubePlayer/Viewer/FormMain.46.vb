@@ -231,7 +231,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     ItemDescription = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(ItemName, myerror)
                     ' An empty result from ReadFile is taken as a missing or unreadable file.
                     If ItemDescription = "" Then
-                        Ostalo.Msg(Me, Nothing, MsgType.XmlNotFound, ItemName)
+                        Ostalo.Msg(Me, Nothing, MsgType.ErrorReadingFile, ItemName)
                         Return Nothing
                     Else
                         Dim xDoc As CubePlayerXmlDocument = New CubePlayerXmlDocument
@@ -367,7 +367,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     ItemDescription = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(ItemName, myerror)
                     ' An empty result from ReadFile is taken as a missing or unreadable file.
                     If ItemDescription = "" Then
-                        Ostalo.Msg(Me, Nothing, MsgType.XmlNotFound, ItemName)
+                        Ostalo.Msg(Me, Nothing, MsgType.ErrorReadingFile, ItemName)
                         Return Nothing
                     Else
                         Dim xDoc As CubePlayerXmlDocument = New CubePlayerXmlDocument
@@ -493,7 +493,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     ItemDescription = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(ItemName, myerror)
                     ' An empty result from ReadFile is taken as a missing or unreadable file.
                     If ItemDescription = "" Then
-                        Ostalo.Msg(Me, Nothing, MsgType.XmlNotFound, ItemName)
+                        Ostalo.Msg(Me, Nothing, MsgType.ErrorReadingFile, ItemName)
                         Return Nothing
                     Else
                         Dim xDoc As CubePlayerXmlDocument = New CubePlayerXmlDocument

@@ -541,14 +541,14 @@ Partial Public Class FormMain
 
             ' Without an ABC analysis client there is nowhere to register the group and parameter,
             ' so the file is not read at all.
-            If DCWorkspaceExplorer.ABCAnalysisClient Is Nothing Then Exit Sub
+            If Me.ABCAnalysisClient Is Nothing Then Exit Sub
 
             Dim myErrorInfo As VirtualErrorInfoBase = Nothing
             Dim configurazione As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(MyFilename, myErrorInfo)
             ' ReadFile returning "" is treated as an unreadable or empty file, and the user is
             ' warned with the file name.
             If configurazione = "" Then
-                GarroTix.Utility.Ostalo.Msg(Me, Nothing, Utility.Ostalo.MsgType.WARNING, MyFilename)
+                GarroTix.Utility.Ostalo.Msg(Me, Nothing, Utility.Ostalo.MsgType.ErrorReadingFile, MyFilename)
                 Exit Sub
             End If
 
@@ -567,9 +567,9 @@ Partial Public Class FormMain
 
             ' The parameter is registered only when a group was obtained. The item is executed
             ' only when both registrations return an object.
-            abcgroup = DCWorkspaceExplorer.ABCAnalysisClient.RegisterABCAnalyisisGroup
+            abcgroup = Me.ABCAnalysisClient.RegisterABCAnalyisisGroup(Nothing)
             abcanalysis = Nothing
-            If Not (abcgroup Is Nothing) Then abcanalysis = DCWorkspaceExplorer.ABCAnalysisClient.RegisterABCAnalysisParameter(abcgroup, DaAprire.InnerXml)
+            If Not (abcgroup Is Nothing) Then abcanalysis = Me.ABCAnalysisClient.RegisterABCAnalysisParameter(abcgroup, DaAprire.InnerXml)
             If Not (abcanalysis Is Nothing) Then Call ExecuteItem(abcanalysis)
 
         Catch exC As Exception
@@ -584,7 +584,7 @@ Partial Public Class FormMain
     ''' obtained.
     ''' </summary>
     Friend Sub ExecuteItem(ByVal MyItem As GarroTix.BIAnalysis.ABC.ABCAnalysisParameter)
-        Dim objCube As AdomdInterop.Server.Cube
+        Dim objCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube
         Dim frm As FormABCAnalysisDesigner
 
         If MyItem Is Nothing Then Exit Sub

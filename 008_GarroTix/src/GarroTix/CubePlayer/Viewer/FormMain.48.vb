@@ -10,7 +10,7 @@ Partial Public Class FormMain
 
     Friend Sub SetCheckedStateForTable()
         Dim MyDisplayMode As DisplayModeEnum = DisplayModeEnum.Undefined
-        Dim MyGridResultsMode As GridResultsModeEnum = GridResultsModeEnum.Undefined
+        Dim MyGridResultsMode As GridResultsModeEnum = GridResultsModeEnum.gridresModeUnknown
         ' These default icons stand for Simple and Standard, so they are shown whenever no mode is
         ' known.
         If ImageList32.Images.Count > 0 Then
@@ -98,21 +98,21 @@ Partial Public Class FormMain
             Me.MenuTableDisplayPartial.Pressed = (MyDisplayMode = DisplayModeEnum.Partial)
             Me.MenuTableDisplayFull.Pressed = (MyDisplayMode = DisplayModeEnum.Full)
         End If
-        If MyGridResultsMode <> GridResultsModeEnum.Undefined Then
+        If MyGridResultsMode <> GridResultsModeEnum.gridresModeUnknown Then
             Me.ToolButtonTableShowAs.Enabled = True
-            Me.MenuTableResultsDisplayQueryResults.Pressed = (MyGridResultsMode = GridResultsModeEnum.Standard)
-            Me.MenuTableResultsDisplaySumsRight.Pressed = (MyGridResultsMode = GridResultsModeEnum.SumsRight)
-            Me.MenuTableResultsDisplaySumsBottom.Pressed = (MyGridResultsMode = GridResultsModeEnum.SumsBottom)
-            Me.MenuTableResultsDisplaySumsBoth.Pressed = (MyGridResultsMode = GridResultsModeEnum.SumsBoth)
-            Me.MenuTableResultsDisplayPercentSeries.Pressed = (MyGridResultsMode = GridResultsModeEnum.PercentOfSeries)
-            Me.MenuTableResultsDisplayPercentSet.Pressed = (MyGridResultsMode = GridResultsModeEnum.PercentOfSet)
-            Me.MenuTableResultsDisplayMaxMin.Pressed = (MyGridResultsMode = GridResultsModeEnum.MinMax)
-            Me.MenuTableResultsDisplayDifference.Pressed = (MyGridResultsMode = GridResultsModeEnum.Differences)
-            Me.MenuTableResultsDisplayAverage.Pressed = (MyGridResultsMode = GridResultsModeEnum.Averages)
+            Me.MenuTableResultsDisplayQueryResults.Pressed = (MyGridResultsMode = GridResultsModeEnum.QueryResults)
+            Me.MenuTableResultsDisplaySumsRight.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Right)
+            Me.MenuTableResultsDisplaySumsBottom.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Bottom)
+            Me.MenuTableResultsDisplaySumsBoth.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Both)
+            Me.MenuTableResultsDisplayPercentSeries.Pressed = (MyGridResultsMode = GridResultsModeEnum.PercentSeries)
+            Me.MenuTableResultsDisplayPercentSet.Pressed = (MyGridResultsMode = GridResultsModeEnum.PercentSet)
+            Me.MenuTableResultsDisplayMaxMin.Pressed = (MyGridResultsMode = GridResultsModeEnum.MaxMin)
+            Me.MenuTableResultsDisplayDifference.Pressed = (MyGridResultsMode = GridResultsModeEnum.Difference)
+            Me.MenuTableResultsDisplayAverage.Pressed = (MyGridResultsMode = GridResultsModeEnum.Average)
             Me.MenuTableResultsDisplayRank.Pressed = (MyGridResultsMode = GridResultsModeEnum.Rank)
             Me.MenuTableResultsDisplayNormalSubTotal.Pressed = (MyGridResultsMode = GridResultsModeEnum.NormalSubtotal)
-            ' The Scalation results mode is shown on the Dissapation button.
-            Me.MenuTableResultsDisplayDissapation.Pressed = (MyGridResultsMode = GridResultsModeEnum.Scalation)
+            ' The dispersion-in-set results mode is shown on the Dissapation button.
+            Me.MenuTableResultsDisplayDissapation.Pressed = (MyGridResultsMode = GridResultsModeEnum.DispersionInSet)
         End If
 
         ' An empty ImageList32 leaves the images unchanged. Modes without a Case keep the defaults
@@ -128,25 +128,25 @@ Partial Public Class FormMain
             End Select
 
             Select Case MyGridResultsMode
-                Case GridResultsModeEnum.Averages
+                Case GridResultsModeEnum.Average
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(44)
-                Case GridResultsModeEnum.Differences
+                Case GridResultsModeEnum.Difference
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(43)
-                Case GridResultsModeEnum.MinMax
+                Case GridResultsModeEnum.MaxMin
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(42)
-                Case GridResultsModeEnum.Standard
+                Case GridResultsModeEnum.QueryResults
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(38)
-                Case GridResultsModeEnum.PercentOfSeries
+                Case GridResultsModeEnum.PercentSeries
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(41)
-                Case GridResultsModeEnum.PercentOfSet
+                Case GridResultsModeEnum.PercentSet
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(40)
                 Case GridResultsModeEnum.Rank
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(45)
                 ' All three sums variants share one icon and are told apart only by which menu
                 ' button is pressed.
-                Case GridResultsModeEnum.SumsBoth, GridResultsModeEnum.SumsRight, GridResultsModeEnum.SumsBottom
+                Case GridResultsModeEnum.Sums_Both, GridResultsModeEnum.Sums_Right, GridResultsModeEnum.Sums_Bottom
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(39)
-                Case GridResultsModeEnum.Scalation
+                Case GridResultsModeEnum.DispersionInSet
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(23)
                 Case GridResultsModeEnum.NormalSubtotal
                     Me.ToolButtonTableShowAs.LargeImage = ImageList32.Images(47)

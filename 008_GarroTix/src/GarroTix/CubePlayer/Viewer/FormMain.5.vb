@@ -190,7 +190,7 @@ Partial Public Class FormMain
       Catch ex As Exception
         ' Errors in the message format or a Nothing argument are reported through E rather than
         ' raised to the caller.
-        E(ex)
+        Orion.Utility.E(ex)
       End Try
 
     End Sub

@@ -53,7 +53,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                     Optional ByVal MyMember As Object = Nothing, _
                                                     Optional ByVal MyMemberA As Microsoft.AnalysisServices.AdomdClient.Member = Nothing, _
                                                     Optional ByVal MyMembersAsString As String = "", _
-                                                    Optional ByVal MyDDLevel As Server.Level = Nothing, _
+                                                    Optional ByVal MyDDLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing, _
                                                     Optional ByVal MySource As String = "", _
                                                     Optional ByVal FunctionType As String = "")
 

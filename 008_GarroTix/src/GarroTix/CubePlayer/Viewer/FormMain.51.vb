@@ -27,7 +27,7 @@ Imports GarroTix.CubePlayer.Analysis
 Namespace GarroTix.CubePlayer.Viewer
     Partial Public Class FormMain
         Inherits MainFormBase
-        Implements ILocalization
+        Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
         Implements IApplication, IParticle
 
 #Region " M e n u s "

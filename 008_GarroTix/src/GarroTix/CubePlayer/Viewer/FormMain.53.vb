@@ -21,7 +21,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContextSource
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormMain
     Inherits MainFormBase
-    Implements ILocalization
+    Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
     Implements IApplication
     Implements GarroTix.Orion.Core.IParticle
 

@@ -41,7 +41,7 @@ Namespace GarroTix.CubePlayer.Viewer
 #Region "FormMain Partial Class"
     Partial Public Class FormMain
         Inherits GarroTix.Forms.MSOlap80.AdomdControlBase.MainFormBase
-        Implements ILocalization
+        Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
         Implements GarroTix.Orion.Applications.IApplication
         Implements IParticle
 
@@ -530,6 +530,25 @@ Namespace GarroTix.CubePlayer.Viewer
             ElseIf doc = "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource" Then
                 OnTableShowAsDistributionAnalysisStaticMulti(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource))
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Opens the distribution analysis window over the table of a single static report.
+        ''' </summary>
+        Private Sub OnTableShowAsDistributionAnalysisStatic(ByVal MyForm As FormQueryStaticReportSingleSource)
+            If MyForm.CubePlayerResultsTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.StaticFormDistributionAnalysisView(MyForm.CubePlayerResultsTableSource)
+            MyView.Show(Me)
+        End Sub
+
+        ''' <summary>
+        ''' Opens the distribution analysis window over the table of the active panel of a
+        ''' multi-panel static report.
+        ''' </summary>
+        Private Sub OnTableShowAsDistributionAnalysisStaticMulti(ByVal MyForm As FormQueryStaticReportMultiSource)
+            If MyForm.CubePlayerResultsTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.StaticFormDistributionAnalysisView(MyForm.CubePlayerResultsTableSource)
+            MyView.Show(Me)
         End Sub
 
     End Class

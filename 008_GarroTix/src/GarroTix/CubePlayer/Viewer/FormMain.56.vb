@@ -588,6 +588,65 @@ Namespace GarroTix.CubePlayer.Viewer
 
 #End Region
 
+#Region " Current object (keys) "
+
+        ''' <summary>
+        ''' F3 in a document opens its query in the editor, as the Edit in Editor command does.
+        ''' </summary>
+        Private Sub EditCurrentObject()
+            OnMenuEditInEditor(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>
+        ''' Delete in a document removes the dashboard's current panel, as the Remove Panel command
+        ''' does; other documents hold nothing the key deletes.
+        ''' </summary>
+        Private Sub DeleteCurrentObject()
+            OnMenuWindowsRemovePanel(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>
+        ''' F7 opens a new dashboard with a panel of the active document's query, as the designer's
+        ''' New Window (Dashboard) does; the result and dashboard documents give their editor item
+        ''' or current panel with the shown MDX.
+        ''' </summary>
+        Private Sub NewWindowDashbaordCurrentObject()
+            If Me.DockingManager.ActiveDocument Is Nothing Then Exit Sub
+            Dim MyDocument As Object = Me.DockingManager.ActiveDocument.DockHandler.Form
+            Dim MyMdxs As New GarroTix.Strings.StringCollection
+            Select Case True
+                Case TypeOf MyDocument Is FormQueryDesignerSource
+                    Dim MySource As FormQueryDesignerSource = CType(MyDocument, FormQueryDesignerSource)
+                    Dim MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner = MySource.QueryDesigner
+                    If MyItem Is Nothing OrElse MySource.MultidimensionalExpression = "" Then Exit Sub
+                    MyMdxs.Add(MySource.MultidimensionalExpression)
+                    CreateExceptionDashboard(MyItem, MyMdxs)
+                Case TypeOf MyDocument Is FormQueryResultsSource
+                    Dim MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor = TryCast(CType(MyDocument, FormQueryResultsSource).Tag, Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor)
+                    If MyItem Is Nothing OrElse QueryResult Is Nothing Then Exit Sub
+                    MyMdxs.Add(QueryResult.SourceMdx)
+                    CreateExceptionDashboard(MyItem, MyMdxs)
+                Case TypeOf MyDocument Is FormQueryDashboardSource
+                    Dim MySource As FormQueryDashboardSource = CType(MyDocument, FormQueryDashboardSource)
+                    If MySource.CurrentPanelSource Is Nothing OrElse QueryResult Is Nothing Then Exit Sub
+                    Dim MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoardPanel = MySource.CurrentPanelSource.QueryDashBoardPanel
+                    If MyItem Is Nothing Then Exit Sub
+                    MyMdxs.Add(QueryResult.SourceMdx)
+                    CreateExceptionDashboard(MyItem, MyMdxs)
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' F11 turns the mini-graph preset of the active document on or off, as its ribbon toggle
+        ''' does.
+        ''' </summary>
+        Private Sub MGPreset_State()
+            If Not rbtMGLoadDefaults.Enabled Then Exit Sub
+            rbtMGLoadDefaults.Pressed = Not rbtMGLoadDefaults.Pressed
+        End Sub
+
+#End Region
+
     End Class
 
 End Namespace

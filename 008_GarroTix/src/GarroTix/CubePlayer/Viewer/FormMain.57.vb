@@ -230,7 +230,7 @@ Partial Public Class FormMain
                     ' The separator is matched case-insensitively on a lower-cased copy, and each
                     ' piece is then cut from the unmodified text by length so the query keeps its
                     ' original casing.
-                    BatchCommand = Strings.Split(f.MdxQueryEditor.SelectedText.ToLower, f.BatchJobSeparatorInEditor.ToLower + vbCrLf)
+                    BatchCommand = Microsoft.VisualBasic.Strings.Split(f.MdxQueryEditor.SelectedText.ToLower, f.BatchJobSeparatorInEditor.ToLower + vbCrLf)
                     For j = 0 To BatchCommand.Length - 1
                         If j = 0 Then
                             BatchCommand(j) = f.MdxQueryEditor.SelectedText.Substring(0, BatchCommand(j).Length)
@@ -250,7 +250,7 @@ Partial Public Class FormMain
 
                     ' This follows the same splitting rules as the selected-text branch, applied
                     ' to the full editor command.
-                    BatchCommand = Strings.Split(f.MdxQueryEditor.MdxCommand.ToLower, f.BatchJobSeparatorInEditor.ToLower + vbCrLf)
+                    BatchCommand = Microsoft.VisualBasic.Strings.Split(f.MdxQueryEditor.MdxCommand.ToLower, f.BatchJobSeparatorInEditor.ToLower + vbCrLf)
                     For i As Integer = 0 To BatchCommand.Length - 1
                         If i = 0 Then
                             BatchCommand(i) = f.MdxQueryEditor.MdxCommand.Substring(0, BatchCommand(i).Length)
@@ -363,7 +363,7 @@ Partial Public Class FormMain
             ar = myMDX.Split(CChar(vbCr))
             If ar.Length > 2 Then
                 If ar(1).ToUpper.Contains("STORAGE") Then
-                    ar1 = Strings.Split(ar(1), "'")
+                    ar1 = Microsoft.VisualBasic.Strings.Split(ar(1), "'")
                     If ar1.Length > 1 Then
                         If ar1(1) <> "" Then
                             path = ar1(1).Trim
@@ -519,7 +519,7 @@ Partial Public Class FormMain
                     ' The text after the first axis-0 clause decides whether an axis-1 clause is
                     ' still needed. For example, "SELECT {a} ON 0, {b}" becomes "SELECT {a} ON 0,
                     ' {b}ON AXIS(1)" followed by FROM [CubeName].
-                    Ax = Strings.Split(original.ToUpper, DefaultAxis)
+                    Ax = Microsoft.VisualBasic.Strings.Split(original.ToUpper, DefaultAxis)
                     If Ax.Length > 1 AndAlso Not String.IsNullOrEmpty(Ax(1)) Then
                         If Ax(1).ToUpper.Contains("ON 1") Or Ax(1).ToUpper.Contains("ON AXIS(1)") Or Ax(1).ToUpper.Contains("ON ROWS") Then
                             original = original + vbNewLine + "FROM" + vbNewLine + "[" + CubeName + "]" + vbNewLine

@@ -309,9 +309,9 @@ Partial Public Class FormMain
     ''' static reports and dashboards, the style is the panel held in the Tag five Parent levels
     ''' above the table.
     ''' </summary>
-    Public ReadOnly Property ActiveQueryTableStyle() As Solutions.IQueryTableStyle
+    Public ReadOnly Property ActiveQueryTableStyle() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle
         Get
-            Dim varQueryTableStyle As Solutions.IQueryTableStyle = Nothing
+            Dim varQueryTableStyle As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle = Nothing
 
             If Me.DockingManager.ActiveDocument Is Nothing Then Return varQueryTableStyle
             If Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is Nothing Then Return varQueryTableStyle
@@ -320,7 +320,7 @@ Partial Public Class FormMain
 
                 Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource Is Nothing) Then
-                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).Tag, Solutions.IQueryTableStyle)
+                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle)
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource Is Nothing) Then
@@ -342,12 +342,12 @@ Partial Public Class FormMain
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
-                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource).Tag, Solutions.IQueryTableStyle)
+                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource).Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle)
                     End If
 
                 Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
-                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).Tag, Solutions.IQueryTableStyle)
+                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle)
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource Is Nothing) Then

@@ -237,30 +237,30 @@ Partial Public Class FormMain
             Try
                 Select Case StariResultMod
 
-                    Case GridResultsModeEnum.ResultsAverage
+                    Case GridResultsModeEnum.Average
                         .OnMenuTableResultsDisplayAverage(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsDifference
+                    Case GridResultsModeEnum.Difference
                         .OnMenuTableResultsDisplayDifference(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsDissipationInSet
+                    Case GridResultsModeEnum.DispersionInSet
                         .OnMenuTableResultsDisplayDissipationInSet(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsMaxMin
+                    Case GridResultsModeEnum.MaxMin
                         .OnMenuTableResultsDisplayMaxMin(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsNormal
-                        ' ResultsNormal maps to the plain query results handler.
+                    Case GridResultsModeEnum.QueryResults
+                        ' The plain results mode runs the query results handler.
                         .OnMenuTableResultsDisplayQueryResults(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsPercentSeries
+                    Case GridResultsModeEnum.PercentSeries
                         .OnMenuTableResultsDisplayPercentSeries(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsPercentSet
+                    Case GridResultsModeEnum.PercentSet
                         .OnMenuTableResultsDisplayPercentSet(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsRank
+                    Case GridResultsModeEnum.Rank
                         .OnMenuTableResultsDisplayRank(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsNormalSubTotal
+                    Case GridResultsModeEnum.NormalSubTotal
                         .OnMenuTableResultsDisplayNormalSubTotal(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsSumsBoth
+                    Case GridResultsModeEnum.Sums_Both
                         .OnMenuTableResultsDisplaySumsBoth(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsSumsBottom
+                    Case GridResultsModeEnum.Sums_Bottom
                         .OnMenuTableResultsDisplaySumsBottom(Me, Nothing)
-                    Case GridResultsModeEnum.ResultsSumsRight
+                    Case GridResultsModeEnum.Sums_Right
                         .OnMenuTableResultsDisplaySumsRight(Me, Nothing)
                 End Select
             Catch w_ As Exception

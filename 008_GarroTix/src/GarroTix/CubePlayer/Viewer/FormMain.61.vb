@@ -69,18 +69,18 @@ Partial Public Class FormMain
         With ActiveCubePlayerResultsTableSource
             Try
                 Select Case StariResultMod
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsAverage : .OnMenuTableResultsDisplayAverage(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsDifference : .OnMenuTableResultsDisplayDifference(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsDissipationInSet : .OnMenuTableResultsDisplayDissipationInSet(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsMaxMin : .OnMenuTableResultsDisplayMaxMin(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsNormal : .OnMenuTableResultsDisplayQueryResults(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResults_Multiply_Percents : .OnMenuTableResultsDisplayPercentSeries(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsPercentSet : .OnMenuTableResultsDisplayPercentSet(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsRank : .OnMenuTableResultsDisplayRank(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsSubTotal : .OnMenuTableResultsDisplayNormalSubTotal(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsSum_Both : .OnMenuTableResultsDisplaySumsBoth(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsSum_FixedRows : .OnMenuTableResultsDisplaySumsBottom(Me, Nothing)
-                    Case QueryContext.GridResultsModeEnum.GridMDResultsSum_FixedColumns : .OnMenuTableResultsDisplaySumsRight(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Average : .OnMenuTableResultsDisplayAverage(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Difference : .OnMenuTableResultsDisplayDifference(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.DispersionInSet : .OnMenuTableResultsDisplayDissipationInSet(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.MaxMin : .OnMenuTableResultsDisplayMaxMin(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.QueryResults : .OnMenuTableResultsDisplayQueryResults(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.PercentSeries : .OnMenuTableResultsDisplayPercentSeries(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.PercentSet : .OnMenuTableResultsDisplayPercentSet(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Rank : .OnMenuTableResultsDisplayRank(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.NormalSubTotal : .OnMenuTableResultsDisplayNormalSubTotal(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Sums_Both : .OnMenuTableResultsDisplaySumsBoth(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Sums_Bottom : .OnMenuTableResultsDisplaySumsBottom(Me, Nothing)
+                    Case QueryContext.GridResultsModeEnum.Sums_Right : .OnMenuTableResultsDisplaySumsRight(Me, Nothing)
                 End Select
             Catch ex As Exception
                 MessageBox.Show("SetTableExtendedProperties_ActivateResultMode FormMain", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -395,7 +395,7 @@ Partial Public Class FormMain
             DoWeHavePareto = CPTS.IQueryTableStyle.GetValue(Of Boolean)("DoWeHavePareto")
             DoWeHaveStDev = CPTS.IQueryTableStyle.GetValue(Of Boolean)("DoWeHaveStDev")
         Catch ex As Exception
-            GarroTix.Utility.E(ex)
+            GarroTix.Utility.Ostalo.E(ex)
         End Try
     End Sub
     Private Sub GraphSetTypes(ByRef CPTS As CubePlayerStaticReportTableSource)
@@ -404,7 +404,7 @@ Partial Public Class FormMain
             DoWeHavePareto = CPTS.IQueryTableStyle.GetValue(Of Boolean)("DoWeHavePareto")
             DoWeHaveStDev = CPTS.IQueryTableStyle.GetValue(Of Boolean)("DoWeHaveStDev")
         Catch ex As Exception
-            GarroTix.Utility.E(ex)
+            GarroTix.Utility.Ostalo.E(ex)
         End Try
     End Sub
 #End Region

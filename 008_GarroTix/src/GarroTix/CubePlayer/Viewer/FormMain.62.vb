@@ -551,6 +551,29 @@ Namespace GarroTix.CubePlayer.Viewer
 
 #End Region
 
+#Region " Print "
+
+        ''' <summary>
+        ''' Prints the active document through its own print handler, as the Print command does for
+        ''' the documents IsPrintDocumentEnabled lists; the ABC designer names its handler
+        ''' OnPrintDocument.
+        ''' </summary>
+        Private Sub OnMenuFilePrintDocument(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFilePrintDocument.Click
+            If Not ForwardToActiveDocument("OnPrint", Nothing, EventArgs.Empty) Then
+                ForwardToActiveDocument("OnPrintDocument", Nothing, EventArgs.Empty)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Opens the active document's print preview, whose tool bar holds the page setup; a print
+        ''' preview document is left as it is, since it shows that tool bar already.
+        ''' </summary>
+        Private Sub OnMenuFilePageSetup(ByVal sender As Object, ByVal e As EventArgs) Handles MenuFilePageSetup.Click
+            ForwardToActiveDocument("OnPrintSetup", Nothing, EventArgs.Empty)
+        End Sub
+
+#End Region
+
     End Class
 
 End Namespace

@@ -19,13 +19,13 @@ Partial Public Class FormMain
     End Property
 
     ''' <summary>
-    ''' The query result of the active document; Nothing when it shows none.
+    ''' The query result of the active document's table; Nothing when it shows none.
     ''' </summary>
-    Public ReadOnly Property QueryResult() As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult
+    Public ReadOnly Property QueryResult() As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
         Get
             Dim Source As CubePlayerResultsTableSource = Me.ActiveCubePlayerResultsTableSource
             If Source Is Nothing Then Return Nothing
-            Return TryCast(Source.QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult)
+            Return Source.QueryTableResult
         End Get
     End Property
 

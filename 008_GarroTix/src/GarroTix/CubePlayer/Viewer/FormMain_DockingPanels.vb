@@ -202,8 +202,8 @@ Partial Public Class FormMain
                                     For Each ex As QueryException In ff.ControlDrillThrough.QueryExceptionsDT
 
                                         Dim objMeasure As New QueryMeasure
-                                        objMeasure.MeasureName = DirectCast(ex, BaseObject).ItemUniqueName
-                                        objMeasure.MeasureCaption = DirectCast(ex, BaseObject).ItemName
+                                        objMeasure.MeasureName = DirectCast(ex, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemUniqueName
+                                        objMeasure.MeasureCaption = DirectCast(ex, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
                                         objMeasure.MaximumValue = ex.MaxValue
                                         objMeasure.MinimumValue = ex.MinValue
                                         objMeasure.ExcludeEmptyCells = ex.ExcludeEmptyCells

@@ -39,10 +39,11 @@ Namespace GarroTix.CubePlayer.Viewer
 
         ''' <summary>
         ''' Compares the owner item's result with the current panel's result on the chosen row
-        ''' dimension. It then opens a query for the differing members in a new window.
+        ''' dimension. It then opens a query for the differing members (or, with MyIntersect, the common
+        ''' members) in a new window.
         ''' </summary>
-        Private Sub OnDifferenceRow(ByVal sender As System.Object, _
-             ByVal e As System.EventArgs)
+        Private Sub CompareOnRow(ByVal sender As System.Object, _
+             ByVal MyIntersect As Boolean)
             ' The query stays empty on every early exit, and the empty check after the Try is what
             ' stops the new window from opening.
             Dim _newMdx As String = ""
@@ -102,10 +103,10 @@ Namespace GarroTix.CubePlayer.Viewer
                 If _leftMembers.Count <= 0 Then Exit Try
                 If _rightMembers.Count <= 0 Then Exit Try
 
-                Dim _diffSet As String = Me.GetDifferenceSet(_leftMembers, _rightMembers)
+                Dim _diffSet As String = If(MyIntersect, Me.GetIntersectSet(_leftMembers, _rightMembers), Me.GetDifferenceSet(_leftMembers, _rightMembers))
                 ' An empty difference set is reported to the user and no window opens.
                 If _diffSet = "" Then
-                    MessageBox.Show("No Difference", "CubePlayer", _
+                    MessageBox.Show(If(MyIntersect, "No Intersection", "No Difference"), "CubePlayer", _
                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Try
                 End If
@@ -293,11 +294,11 @@ Namespace GarroTix.CubePlayer.Viewer
         End Sub
 
         ''' <summary>
-        ''' Column counterpart of OnDifferenceRow: axis 0 is rebuilt around the difference set and
+        ''' Column counterpart of CompareOnRow: axis 0 is rebuilt around the difference set and
         ''' axis 1 is copied from the compared result.
         ''' </summary>
-        Private Sub OnDifferenceColumn(ByVal sender As System.Object, _
-             ByVal e As System.EventArgs)
+        Private Sub CompareOnColumn(ByVal sender As System.Object, _
+             ByVal MyIntersect As Boolean)
             Dim _newMdx As String = ""
             Dim _dimProperties As String = ""
             Try
@@ -347,9 +348,9 @@ Namespace GarroTix.CubePlayer.Viewer
                 If _leftMembers.Count <= 0 Then Exit Try
                 If _rightMembers.Count <= 0 Then Exit Try
 
-                Dim _diffSet As String = Me.GetDifferenceSet(_leftMembers, _rightMembers)
+                Dim _diffSet As String = If(MyIntersect, Me.GetIntersectSet(_leftMembers, _rightMembers), Me.GetDifferenceSet(_leftMembers, _rightMembers))
                 If _diffSet = "" Then
-                    MessageBox.Show("No Difference", "CubePlayer", _
+                    MessageBox.Show(If(MyIntersect, "No Intersection", "No Difference"), "CubePlayer", _
                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Try
                 End If

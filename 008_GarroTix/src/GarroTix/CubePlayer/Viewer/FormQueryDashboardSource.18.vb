@@ -665,7 +665,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                                 ' example, three measures on columns give three
                                                                                 ' MatrixColumn entries and one MatrixRow of three
                                                                                 ' cells.
-                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = QueryResult.MeasuresAxisPositionEnum.MeasuresAxisPositionColumn Then
+                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns Then
 
                                                                                     For Each QueryMeasure In CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.QueryMeasures
 
@@ -695,7 +695,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                                 ' matches the single MatrixColumn written above.
                                                                                 Select Case CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition
 
-                                                                                    Case QueryResult.MeasuresAxisPositionEnum.MeasuresAxisPositionColumn
+                                                                                    Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns
 
                                                                                         .WriteStartElement("MatrixRow")
 
@@ -796,7 +796,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                                         .WriteEndElement() 'kraj od matrixcells
                                                                                         .WriteEndElement() 'kraj od matrixrow
 
-                                                                                    Case QueryResult.MeasuresAxisPositionEnum.MeasuresAxisPositionRow
+                                                                                    Case Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Rows
 
                                                                                         For Each QueryMeasure In CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.QueryMeasures
                                                                                             .WriteStartElement("MatrixRow")
@@ -1022,7 +1022,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                                 ' grouping only when measures are on columns. It
                                                                                 ' comes after all dynamic column groupings, so
                                                                                 ' measures form the innermost column level.
-                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = QueryResult.MeasuresAxisPositionEnum.MeasuresAxisPositionColumn Then
+                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns Then
 
                                                                                     .WriteStartElement("ColumnGrouping")
                                                                                     .WriteElementString("Height", GetFontHeight(TableRowHeaderStyle.Font))
@@ -1221,7 +1221,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                                 ' static row grouping 6cm wide. It comes after the
                                                                                 ' dynamic row groupings, so measures are the
                                                                                 ' innermost row level.
-                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = QueryResult.MeasuresAxisPositionEnum.MeasuresAxisPositionRow Then
+                                                                                If CubePlayerDashboardDataSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Rows Then
 
                                                                                     .WriteStartElement("RowGrouping")
                                                                                     .WriteElementString("Width", "6cm")

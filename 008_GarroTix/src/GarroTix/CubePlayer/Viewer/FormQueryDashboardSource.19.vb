@@ -537,7 +537,7 @@ Partial Public Class FormQueryDashboardSource
                           ' per row below: one per measure when measures lie on columns, and a
                           ' single one when they lie on rows. Changing one side without the other
                           ' breaks the matrix layout.
-                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasuresAxisPositionEnum.Columns Then
+                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns Then
                             For Each lMeasure In lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.QueryMeasures
                               .WriteStartElement("MatrixColumn")
                               .WriteElementString("Width", "3cm")
@@ -559,7 +559,7 @@ Partial Public Class FormQueryDashboardSource
                           ' written at all.
                           Select Case lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition
 
-                            Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasuresAxisPositionEnum.Columns
+                            Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns
                               .WriteStartElement("MatrixRow")
 
                               If lRowFieldsParent.Count > 0 Then
@@ -671,7 +671,7 @@ Partial Public Class FormQueryDashboardSource
                               .WriteEndElement()
 
                               .WriteEndElement()
-                            Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasuresAxisPositionEnum.Rows
+                            Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Rows
 
                               For Each lMeasure In lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.QueryMeasures
 
@@ -946,7 +946,7 @@ Partial Public Class FormQueryDashboardSource
                           ' Measure captions become a static column grouping written after the
                           ' dynamic ones. In a Matrix the first grouping is the outermost, so this
                           ' puts the measure captions innermost, directly above the data cells.
-                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasuresAxisPositionEnum.Columns Then
+                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Columns Then
 
                             .WriteStartElement("ColumnGrouping")
 
@@ -1234,7 +1234,7 @@ Partial Public Class FormQueryDashboardSource
 
                           ' With measures on rows, the captions form a 6 cm static row grouping
                           ' after any dynamic row groupings.
-                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasuresAxisPositionEnum.Rows Then
+                          If lQueryDashBoardSource.CubePlayerResultsTableSource.QueryTableResult.MeasuresAxisPosition = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.MeasuresAxisPositions.Rows Then
 
                             .WriteStartElement("RowGrouping")
                             .WriteElementString("Width", "6cm")

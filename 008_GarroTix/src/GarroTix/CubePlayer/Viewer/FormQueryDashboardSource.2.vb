@@ -62,7 +62,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                                                           ' Inner Try makes one panel's failure skip only that
                                                           ' panel. Each Exit Try jumps past
-                                                          ' AddPaneltoStaticGenerator to the next panel.
+                                                          ' AddtoStaticReportGenerator to the next panel.
                                                           Try
                                                                 If myDataSource.CubePlayerResultsTableSource Is Nothing Then Exit Try
                                                                 If myDataSource.CubePlayerResultsTableSource.QueryTableResult Is Nothing Then Exit Try
@@ -72,7 +72,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                 ' is skipped.
                                                                 If myDataSource.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count = 0 Then Exit Try
                                                                 If myDataSource.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count > 2 Then Exit Try
-                                                                AddPaneltoStaticGenerator(myDataSource)
+                                                                AddtoStaticReportGenerator(myDataSource)
                                                           Catch ex As Exception
 
                                                           End Try

@@ -71,7 +71,7 @@ Partial Public Class FormQueryDashboardSource
 
         Dim myQueryStaticReport As New QueryStaticReport
 
-        myQueryStaticReport.Direction = QueryDocumentDirection.ConfigurationDataUp
+        myQueryStaticReport.Direction = QueryDocumentDirection.Vertical
         myQueryStaticReport.ItemName = str_PanelName
         myQueryStaticReport.ItemFile = sGroupName
         myQueryStaticReport.ItemLocation = sDirName

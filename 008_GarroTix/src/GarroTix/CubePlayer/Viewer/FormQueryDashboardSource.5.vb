@@ -227,7 +227,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                         ' Raised before the paste and again after the run, so listeners see the
                         ' state both before and after the change.
-                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
 
                         MyCPPlayer.QueryDashBoardPanel.Paste(MyItem, Nothing)
 
@@ -247,7 +247,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                         MyCPPlayer.ExecuteQuery(False, Nothing)
                         OnQueryDashBoardPanelChanged(MyCPPlayer.QueryDashBoardPanel)
-                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
                     End If
                 End If
             End If
@@ -329,7 +329,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                 mvarIsPanelNameChanged = True
                             End If
                         End If
-                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
 
                         MyCPPlayer.QueryDashBoardPanel.Paste(MyPanel, Nothing)
                         '' Might throw an Exception.
@@ -344,7 +344,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                         MyCPPlayer.ExecuteQuery(False, Nothing)
                         OnQueryDashBoardPanelChanged(MyCPPlayer.QueryDashBoardPanel)
-                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+                        OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
                     End If
                 End If
             End If
@@ -369,7 +369,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False)
                 mvarIsPanelNameChanged = True
             End If
-            OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+            OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
             ' The measure styles of the current result are blanked before the new query is pasted.
             ' If there is no result yet, nothing is cleared.
             ClearFuckingMeasureStylesOnHostingPanel(MyCPPlayer)
@@ -400,7 +400,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     MyCPPlayer.ExecuteQuery(False, Nothing)
                 End If
                 OnQueryDashBoardPanelChanged(MyCPPlayer.QueryDashBoardPanel)
-                OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.CurrentTab, -1, Nothing)
+                OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
             End If
         End Sub
 

@@ -18,13 +18,13 @@ Namespace GarroTix.CubePlayer.Viewer
 
         Protected Overrides Sub DropItemOnSmartPanel(ByRef MyItem As QueryEditor)
 
-            If Not CurrentActivePanel Is Nothing AndAlso CurrentActivePanel.Controls.Count > 0 Then
+            If Not mvarCurrentPanel Is Nothing AndAlso mvarCurrentPanel.Controls.Count > 0 Then
                 '' Put items on a panel that has a datasource
                 Dim oCCPV As CubePlayerDashboardDataSource = Nothing
                 ' GetType Is checks the exact type, so a subclass of CubePlayerDashboardDataSource
                 ' is not used as a data source.
-                If CurrentActivePanel.Controls(0).GetType() Is GetType(CubePlayerDashboardDataSource) Then
-                    oCCPV = CType(CurrentActivePanel.Controls(0), CubePlayerDashboardDataSource)
+                If mvarCurrentPanel.Controls(0).GetType() Is GetType(CubePlayerDashboardDataSource) Then
+                    oCCPV = CType(mvarCurrentPanel.Controls(0), CubePlayerDashboardDataSource)
                 End If
                 If Not oCCPV Is Nothing Then
                     ClearFuckingMeasureStylesOnHostingPanel(oCCPV)
@@ -38,10 +38,10 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' If the query is already open in a window and has no parameters, its
                         ' current history MDX is pasted and run. This skips the normal paste path.
                         ' An empty history MDX falls through to the normal path.
-                        If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.IsDocumentOpened(MyItem) Then
+                        If TypeOf FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.GetEditorDocument(MyItem) Is FormQueryResultsSource Then
                             '' Check to see if the document is already open in another window.
                             Dim oCCPV2 As FormQueryResultsSource = Nothing
-                            oCCPV2 = FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.GetOpenedDocument(MyItem)
+                            oCCPV2 = CType(FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.GetEditorDocument(MyItem), FormQueryResultsSource)
                             If Not oCCPV2 Is Nothing Then
                                 '' The window is already open. Get the current history MDX and insert as text.
                                 If MyItem.QueryParameters Is Nothing OrElse MyItem.QueryParameters.Count <= 0 Then
@@ -51,13 +51,13 @@ Namespace GarroTix.CubePlayer.Viewer
                                         oCCPV.QueryDashBoardPanel.Paste(MyItem, oCCPV2.GetCurrentHistoryMDX(), False)
                                         oCCPV.ExecuteQuery(False, Nothing)
                                         OnQueryDashBoardPanelChanged(oCCPV.QueryDashBoardPanel)
-                                        OnQueryDocumentDataSource(oCCPV)
+                                        OnQueryDocumentDataSource(oCCPV, CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
                                         Exit Sub
                                     End If
                                 End If
                             End If
                         End If
-                        OnQueryDocumentDataSource(oCCPV)
+                        OnQueryDocumentDataSource(oCCPV, CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
                         Dim bUsesParams As Boolean = False
                         Dim sParamMdx As String = String.Empty
                         If Not MyItem.QueryParameters Is Nothing Then
@@ -84,7 +84,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                 oCCPV.ExecuteQuery(False, Nothing)
                             End If
                             OnQueryDashBoardPanelChanged(oCCPV.QueryDashBoardPanel)
-                            OnQueryDocumentDataSource(oCCPV)
+                            OnQueryDocumentDataSource(oCCPV, CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
                         End If
                     End If
                 End If
@@ -425,18 +425,18 @@ CONTINUE_HERE:
                                         Dim iQParamLength As Integer = Len(linkedp.MdxParameterDefaultValue)
                                         If iWantedTokenPosition > 0 Then
                                             Select Case linkedp.MdxParameterSubstitutionMode
-                                                Case QueryParameterSubstitutionModeEnumeration.SubstitutionPrefixMember, QueryParameterSubstitutionModeEnumeration.SubstitutionPrefixLevel, QueryParameterSubstitutionModeEnumeration.SubstitutionPostPrefixLevel
+                                                Case QueryParameterSubstitutionModeEnumeration.MdxParameterSubstituteSingle
                                                     sTempQParam = ""
                                                     ' This splice replaces only the chosen occurrence.
                                                     ' For example, with "ABC{X}DEF", token "{X}" at
                                                     ' position 4 and length 3, Left(…,3) gives "ABC" and
                                                     ' Mid(…,7) gives "DEF". The result is "ABC" & value
                                                     ' & "DEF".
-                                                    sTempQParam = sTempQParam & Strings.Left(linkedp.Parent.ParemeterisedMdxCommand, iWantedTokenPosition - 1)
+                                                    sTempQParam = sTempQParam & Microsoft.VisualBasic.Strings.Left(linkedp.Parent.ParemeterisedMdxCommand, iWantedTokenPosition - 1)
                                                     sTempQParam = sTempQParam & pParameter.MdxParameterCurrentValue
                                                     sTempQParam = sTempQParam & Mid(linkedp.Parent.ParemeterisedMdxCommand, iWantedTokenPosition + iQParamLength)
                                                     linkedp.Parent.ParemeterisedMdxCommand = sTempQParam
-                                                Case QueryParameterSubstitutionModeEnumeration.SubstitutionRaw
+                                                Case QueryParameterSubstitutionModeEnumeration.MdxParameterSubstituteAll
                                                     ' Raw mode replaces every occurrence of the default
                                                     ' token and ignores MdxParameterStartPosition.
                                                     ' Replace compares case-sensitively here, unlike the

@@ -99,10 +99,10 @@ Partial Public Class FormQueryDashboardSource
                                                 ' panel is still switched to a chart afterwards.
                                                 For Each tmpQueryMeasure In CType(DirectCast(tmpDataSource.CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult, QueryResult).QueryMeasures
                                                     If tmpQueryMeasure.IsFailedMeasure = True Then
-                                                        MessageBox.Show(CubePlayerLocalization.Z00105_MEASURE & ":" & vbCrLf & _
+                                                        MessageBox.Show(My.Resources.CubePlayerLocalization.Z00105_MEASURE & ":" & vbCrLf & _
                                                                            "               " & tmpQueryMeasure.MeasureCaption & vbCrLf & _
-                                                                           CubePlayerLocalization.Z00105_MEASURE_DATATYPE & "." & vbCrLf & _
-                                                                           CubePlayerLocalization.Z00105_MEASURE_DATATYPE_1 & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                                                           My.Resources.CubePlayerLocalization.Z00105_MEASURE_DATATYPE & "." & vbCrLf & _
+                                                                           My.Resources.CubePlayerLocalization.Z00105_MEASURE_DATATYPE_1 & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                                     Else
                                                     End If
                                                 Next
@@ -154,12 +154,12 @@ Partial Public Class FormQueryDashboardSource
                                             ' mvarUserInput is True here when the user answers No,
                                             ' meaning the query should keep running. In that case
                                             ' the close is abandoned and the dashboard stays open.
-                                            mvarUserInput = MessageBox.Show(CubePlayerLocalization.Z00083_CANCEL_QUERY_QUESTION & "?", "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No
+                                            mvarUserInput = MessageBox.Show(My.Resources.CubePlayerLocalization.Z00083_CANCEL_QUERY_QUESTION & "?", "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No
                                             If mvarUserInput = True Then
                                                 Exit Sub
                                             Else
                                                 FormMain.MainForm.Cursor = Cursors.WaitCursor
-                                                FormMain.MainForm.SetPanelStatus(CubePlayerLocalization.Z00083_CANCEL_QUERY_STATUS & " ...")
+                                                FormMain.MainForm.SetPanelStatus(My.Resources.CubePlayerLocalization.Z00083_CANCEL_QUERY_STATUS & " ...")
                                                 ' On Yes the same flag is reused to mean "cancel
                                                 ' queries". Only the first busy panel found triggers
                                                 ' the question, so the user is asked at most once

@@ -293,7 +293,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                     Me.DropItemOnSmartPanel(MyQueryEditor, False)
 
-                Case FileType.Solution
+                Case FileType.Manager4Analysis
                     Dim MySolutionName As String = ""
                     Dim MySolution As Solution = Nothing
                     MySolution = FormMain.MainForm.DCProjectExplorer.tvRFRepository.GetSolution(MyRF)
@@ -350,9 +350,9 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult Is Nothing Then Exit Sub
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult.CellSet Is Nothing Then Exit Sub
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count = 0 Then Exit Sub
-                    ' The panel's query is recalculated before the style is applied. This happens
-                    ' even if table display turns out to be disabled on the next line.
-                    Me.OnQueryDocumentDataSource(MyCPDS, CubePlayerMultiResultsDataSource.PropertyEnum.QueryRecalc, -1, Nothing)
+                    ' The panel is made the current one before the style is applied, so this
+                    ' form's table source below is the panel's.
+                    Me.OnQueryDocumentDataSource(MyCPDS, CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
 
                     If IsTableDisplayEnabled = False Then Exit Sub
                     Dim MyTableInterfaceElements As QueryTableSetting = Nothing
@@ -372,9 +372,9 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult Is Nothing Then Exit Sub
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult.CellSet Is Nothing Then Exit Sub
                     If MyCPDS.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count = 0 Then Exit Sub
-                    ' Recalculation runs before the graph checks. It is not undone if the graph
-                    ' setting cannot be applied.
-                    Me.OnQueryDocumentDataSource(MyCPDS, CubePlayerMultiResultsDataSource.PropertyEnum.QueryRecalc, -1, Nothing)
+                    ' The panel is made the current one before the graph checks, so this form's
+                    ' graph source below is the panel's.
+                    Me.OnQueryDocumentDataSource(MyCPDS, CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
 
 
                     If IsTableDisplayEnabled = False Then Exit Sub

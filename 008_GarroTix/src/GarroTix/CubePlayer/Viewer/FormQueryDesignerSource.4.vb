@@ -113,7 +113,7 @@ Partial Public Class FormQueryDesignerSource
         mvarCurrentHistoryIndex = CPInnerXMLs.Count
         ' Measure compatibility is applied only during the first run, and only when the designer
         ' asks for it.
-        If Is_First_Run Then
+        If IsFirstRun Then
             If mvarQueryDesigner.UseDimensionMeasureCompatibility Then
                 m_SetDimensionMeasureCompatibility()
             End If

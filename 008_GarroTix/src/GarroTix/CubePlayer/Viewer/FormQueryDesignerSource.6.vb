@@ -95,7 +95,7 @@ Partial Public Class FormQueryDesignerSource
             Try
                 Dim oCalculationsError As VirtualErrorInfoBase = Nothing
 
-                Dim oLevel As Level = Nothing
+                Dim oLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
 
                 ' Read the physical file into the variable sRawXMLOfCubePlayerObject
                 Dim sRawXMLOfCubePlayerObject As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(sFileName, oCalculationsError)
@@ -103,7 +103,7 @@ Partial Public Class FormQueryDesignerSource
                 ' An empty string from ReadFile is treated as an unreadable file and reported with
                 ' its name. oCalculationsError is not examined.
                 If sRawXMLOfCubePlayerObject = "" Then
-                    Msg(Me, Nothing, MsgType.LocalizationCannotReadThisFileS, sFileName)
+                    Ostalo.Msg(Me, Nothing, Ostalo.MsgType.LocalizationCannotReadThisFileS, sFileName)
                     Return Nothing
                 End If
 
@@ -366,11 +366,11 @@ Partial Public Class FormQueryDesignerSource
 
                 Dim oCalculationsError As VirtualErrorInfoBase = Nothing
 
-                Dim oLevel As Level = Nothing
+                Dim oLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
 
                 Dim sRawXMLOfCubePlayerObject As String = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.XMLHelper.ReadFile(sFileName, oCalculationsError)
                 If sRawXMLOfCubePlayerObject = "" Then
-                    Msg(Me, Nothing, MsgType.LocalizationCannotReadThisFileS, sFileName)
+                    Ostalo.Msg(Me, Nothing, Ostalo.MsgType.LocalizationCannotReadThisFileS, sFileName)
                     Return Nothing
                 End If
 

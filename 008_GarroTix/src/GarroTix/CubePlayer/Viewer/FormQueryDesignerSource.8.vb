@@ -81,7 +81,7 @@ Partial Public Class FormQueryDesignerSource
             ' type, falls through to the empty return at the end.
             If Me.Tag Is Nothing Then
 
-            ElseIf Me.Tag.GetType Is GetType(Solutions.QueryDesigner) Then
+            ElseIf Me.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner) Then
                 ' GetReportServiceMdx returns the MDX for the report. It also fills MyFixedColumns
                 ' and MyFixedRows with the query's column and row entries. An empty result means
                 ' there is nothing to report; no file is written and the method returns "".
@@ -1093,7 +1093,7 @@ Partial Public Class FormQueryDesignerSource
 
                     ' The item name is returned through MyItemName and used unchanged as the file
                     ' name. It is set only once the report XML has been built.
-                    MyItemName = CType(Me.Tag, Solutions.QueryDesigner).ItemName
+                    MyItemName = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner).ItemName
 
                     ' Each call gets its own folder, named by a new GUID under the mail directory.
                     ' Reports with the same item name therefore do not overwrite one another.

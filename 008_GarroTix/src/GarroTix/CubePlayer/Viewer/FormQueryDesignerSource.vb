@@ -29,9 +29,10 @@ Partial Public Class FormQueryDesignerSource
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call
+        TabPageContextMenuStrip = TabPagePopupMenu
     End Sub
 
-    Public Event ParamButtonClicked As ParamButtonClickedEventHandler
+    Public Event ParamButtonClicked As GarroTix.ParamDisplay.ParamButtonClickedEventHandler
 
     Dim CPcatalogFileO As CPCatalogFile = Nothing
     Dim CPcatalogFilePath As String = ""

@@ -62,7 +62,7 @@ Public Class FormQueryFilterSource
     ''' leaves an empty cache. Only Yukon and Cognos server types are read. An exception while
     ''' reading stops the loop quietly and keeps the members added so far.
     ''' </summary>
-    Friend Sub InitialiseControlState(ByRef MyFilterAxis As Axis, ByVal MyCube As Cube, Optional ByVal MyWithClause As String = "", Optional ByVal MyWhereClause As String = "")
+    Friend Sub InitialiseControlState(ByRef MyFilterAxis As Microsoft.AnalysisServices.AdomdClient.Axis, ByVal MyCube As Cube, Optional ByVal MyWithClause As String = "", Optional ByVal MyWhereClause As String = "")
 
         ListViewControl.SuspendLayout()
 
@@ -278,7 +278,7 @@ Public Class FormQueryFilterSource
     ''' <summary>
     ''' Never returns Nothing; an empty collection is created on first use.
     ''' </summary>
-    Friend ReadOnly Property CPFilterMembers() As GarroTix.CubePlayer.CPFilterMembers
+    Friend ReadOnly Property CPFilterMembers() As GarroTix.CubePlayer.Viewer.CPFilterMembers
         Get
             If (mvarCPFilterMembers Is Nothing) Then
                 mvarCPFilterMembers = New CPFilterMembers

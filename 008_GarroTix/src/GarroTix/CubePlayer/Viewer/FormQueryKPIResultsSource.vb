@@ -293,11 +293,11 @@ Namespace GarroTix.CubePlayer.Viewer
 
         Public Overrides Sub OnControlKPITableSource(ByRef MySender As GarroTix.Controls.MSOlap80.InteropAdomd.ControlKPITableSource, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.ControlKPITableSource.PropertyEnum, ByRef MyData As Object)
             Select Case MyProperty
-                Case SP2_ADOMD.ControlKPITableSource.PropertyEnum.ExecuteQueryBegin
+                Case SP2_ADOMD.ControlKPITableSource.PropertyEnum.ExecutingQuery
                     ' The status panel shows "executing" from the start of a query until
-                    ' ExecuteQueryEnd clears it.
+                    ' ExecutionCompleted or ErrorQuery clears it.
                     FormMain.MainForm.SetPanelStatus(My.Resources.CubePlayerLocalization.STATUS_EXECUTING)
-                Case SP2_ADOMD.ControlKPITableSource.PropertyEnum.ExecuteQueryEnd
+                Case SP2_ADOMD.ControlKPITableSource.PropertyEnum.ExecutionCompleted, SP2_ADOMD.ControlKPITableSource.PropertyEnum.ErrorQuery
                     'reset the state panel
                     FormMain.MainForm.SetPanelStatus("")
                     ' Menus and toolbars are rebuilt after a query only when the main form is not

@@ -21,25 +21,25 @@ Partial Class FormQueryPrintSource
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.PageSetupDialog = New System.Windows.Forms.PageSetupDialog()
-        CType(Me.PrintPreviewControl, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.PrintPreviewControl.SuspendLayout()
+        CType(Me.PreviewControl, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PreviewControl.SuspendLayout()
         Me.SuspendLayout()
         '
         'PrintPreviewControl
         '
-        Me.PrintPreviewControl.PreviewOutlineView.LineColor = System.Drawing.Color.Black
-        Me.PrintPreviewControl.PreviewOutlineView.Size = New System.Drawing.Size(165, 493)
-        Me.PrintPreviewControl.PreviewPane.Document = Nothing
-        Me.PrintPreviewControl.PreviewTextSearchPanel.Location = New System.Drawing.Point(492, 0)
-        Me.PrintPreviewControl.PreviewTextSearchPanel.Size = New System.Drawing.Size(200, 519)
-        Me.PrintPreviewControl.PreviewThumbnailView.Size = New System.Drawing.Size(165, 502)
-        Me.PrintPreviewControl.Size = New System.Drawing.Size(637, 575)
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Dock = System.Windows.Forms.DockStyle.None
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintPreviewControl.ToolBars.File.Open, Me.PrintPreviewControl.ToolBars.File.Save, Me.PrintPreviewControl.ToolBars.File.PageSetup, Me.PrintPreviewControl.ToolBars.File.Print, Me.PrintPreviewControl.ToolBars.File.Reflow})
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Location = New System.Drawing.Point(3, 0)
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Name = "fileStrip"
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Size = New System.Drawing.Size(134, 25)
-        DirectCast(Me.PrintPreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.TabIndex = 0
+        Me.PreviewControl.PreviewOutlineView.LineColor = System.Drawing.Color.Black
+        Me.PreviewControl.PreviewOutlineView.Size = New System.Drawing.Size(165, 493)
+        Me.PreviewControl.PreviewPane.Document = Nothing
+        Me.PreviewControl.PreviewTextSearchPanel.Location = New System.Drawing.Point(492, 0)
+        Me.PreviewControl.PreviewTextSearchPanel.Size = New System.Drawing.Size(200, 519)
+        Me.PreviewControl.PreviewThumbnailView.Size = New System.Drawing.Size(165, 502)
+        Me.PreviewControl.Size = New System.Drawing.Size(637, 575)
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Dock = System.Windows.Forms.DockStyle.None
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PreviewControl.ToolBars.File.Open, Me.PreviewControl.ToolBars.File.Save, Me.PreviewControl.ToolBars.File.PageSetup, Me.PreviewControl.ToolBars.File.Print, Me.PreviewControl.ToolBars.File.Reflow})
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Location = New System.Drawing.Point(3, 0)
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Name = "fileStrip"
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Size = New System.Drawing.Size(134, 25)
+        DirectCast(Me.PreviewControl.ToolBars.File, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.TabIndex = 0
         '
         'FormQueryPrintSource
         '
@@ -48,9 +48,9 @@ Partial Class FormQueryPrintSource
         Me.ClientSize = New System.Drawing.Size(637, 575)
         Me.Name = "FormQueryPrintSource"
         Me.Text = "CubePlayer"
-        CType(Me.PrintPreviewControl, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.PrintPreviewControl.ResumeLayout(False)
-        Me.PrintPreviewControl.PerformLayout()
+        CType(Me.PreviewControl, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PreviewControl.ResumeLayout(False)
+        Me.PreviewControl.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub

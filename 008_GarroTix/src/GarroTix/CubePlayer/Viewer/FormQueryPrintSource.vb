@@ -38,6 +38,24 @@ Public Class FormQueryPrintSource
             MessageBox.Show(My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_UNKNOWN + " " + ex.Message, My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_MESSAGE_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+    ''' <summary>
+    ''' Saves the preview into a file the user names: the document is printed to that file.
+    ''' </summary>
+    Friend Sub OnSave(ByVal MySender As Object, ByVal MyEvent As System.EventArgs)
+        If PrintDocument Is Nothing Then Exit Sub
+        Using MyDialog As New SaveFileDialog()
+            MyDialog.Filter = "PostScript (*.ps)|*.ps|All files (*.*)|*.*"
+            If MyDialog.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            Try
+                Dim MySettings As System.Drawing.Printing.PrinterSettings = PrintDocument.PageLayout.PageSettings.ToPageSettings().PrinterSettings
+                MySettings.PrintToFile = True
+                MySettings.PrintFileName = MyDialog.FileName
+                PrintDocument.Print(MySettings, False)
+            Catch ex As Exception
+                MessageBox.Show(My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_UNKNOWN + " " + ex.Message, My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_MESSAGE_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End Using
+    End Sub
     Public Overrides Sub OnClose(ByVal MySender As Object, ByVal MyEvent As System.EventArgs)
         Me.Close()
     End Sub

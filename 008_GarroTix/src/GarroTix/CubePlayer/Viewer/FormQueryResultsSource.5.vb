@@ -86,11 +86,11 @@ Namespace GarroTix.CubePlayer.Viewer
             ' Border styles without a mapping below, such as Flat or Raised, fall back to Solid.
             Dim BorderStyle As String = "Solid"
 
-            If ThisStyle.Border.Style = BorderStyleEnum.Double Then BorderStyle = "Double"
-            If ThisStyle.Border.Style = BorderStyleEnum.Inset Then BorderStyle = "Inset"
-            If ThisStyle.Border.Style = BorderStyleEnum.Dotted Then BorderStyle = "Dotted"
-            If ThisStyle.Border.Style = BorderStyleEnum.Groove Then BorderStyle = "Groove"
-            If ThisStyle.Border.Style = BorderStyleEnum.None Then BorderStyle = "None"
+            If ThisStyle.Border.Style = C1.Win.C1FlexGrid.BorderStyleEnum.Double Then BorderStyle = "Double"
+            If ThisStyle.Border.Style = C1.Win.C1FlexGrid.BorderStyleEnum.Inset Then BorderStyle = "Inset"
+            If ThisStyle.Border.Style = C1.Win.C1FlexGrid.BorderStyleEnum.Dotted Then BorderStyle = "Dotted"
+            If ThisStyle.Border.Style = C1.Win.C1FlexGrid.BorderStyleEnum.Groove Then BorderStyle = "Groove"
+            If ThisStyle.Border.Style = C1.Win.C1FlexGrid.BorderStyleEnum.None Then BorderStyle = "None"
 
             ' Writes into whichever element the caller has open. Any direction other than Both or
             ' Horizontal is written as Left and Right borders.

@@ -247,19 +247,19 @@ Namespace GarroTix.CubePlayer.Viewer
 
         End Function
 
-        Private Function GetFontSize(ByVal MyFont As Font) As String
+        Friend Shared Function GetFontSize(ByVal MyFont As Font) As String
             ' SizeInPoints.ToString follows the current culture, so a comma decimal separator is
             ' turned into a dot: 8,25 becomes "8.25pt".
             Return Replace(MyFont.SizeInPoints.ToString, ",", ".") + "pt"
         End Function
 
-        Private Function GetFontHeight(ByVal MyFont As Font) As String
+        Friend Shared Function GetFontHeight(ByVal MyFont As Font) As String
             ' Font.Height is the line spacing in pixels. Two is added and the result is labelled
             ' pt, so a height of 13 gives "15pt".
             Return CInt(MyFont.Height + 2).ToString + "pt"
         End Function
 
-        Private Function IsEmptyColor(ByVal MyColor As Color) As Boolean
+        Friend Shared Function IsEmptyColor(ByVal MyColor As Color) As Boolean
             Dim CountRed As Boolean = CBool(MyColor.R = 0)
             Dim CountGreen As Boolean = CBool(MyColor.G = 0)
             Dim CountBlue As Boolean = CBool(MyColor.B = 0)
@@ -277,7 +277,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' other listed characters are dropped, and everything else, including a leading digit,
         ''' passes through unchanged. For example, "Net Sales-Q1 (EUR)" becomes "Net_Sales_Q1_EUR".
         ''' </summary>
-        Private Function GetValidName(ByVal MyName As String) As String
+        Friend Shared Function GetValidName(ByVal MyName As String) As String
 
             Dim MyString As String = MyName
 
@@ -368,7 +368,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Hex writes no leading zero, so channels up to 15 are padded to keep two digits each.
         ''' R=10, G=200, B=5 gives "#0AC805". Alpha is not written.
         ''' </summary>
-        Private Function GetHTMLColor(ByVal MyColor As Color) As String
+        Friend Shared Function GetHTMLColor(ByVal MyColor As Color) As String
 
             Dim intRed As String = ""
             Dim intGreen As String = ""

@@ -24,6 +24,72 @@ Public Class FormQueryStaticReportMultiSource
         End Set
     End Property
 
+    Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)
+        If CurrentPanelSource Is Nothing OrElse CurrentPanelSource.CubePlayerResultsTableSource Is Nothing Then Exit Sub
+        CurrentPanelSource.CubePlayerResultsTableSource.OnShowNotes(sender, e)
+    End Sub
+
+    ''' <summary>The panel sources of the report, in the order of its groups and panels.</summary>
+    Private Function PanelSources() As List(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource)
+        PanelSources = New List(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource)
+        If MainPanelGroup Is Nothing OrElse MainPanelGroup.SmartPanelGroups Is Nothing Then Exit Function
+        For Each MyViewer As GarroTix.Controls.SmartPanel.SmartPanelViewer In MainPanelGroup.SmartPanelGroups
+            For Each MyPanel As GarroTix.Controls.SmartPanel.SmartPanel In MyViewer.SmartPanels
+                If MyPanel.Controls.Count > 0 AndAlso TypeOf MyPanel.Controls(0) Is GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource Then
+                    PanelSources.Add(CType(MyPanel.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource))
+                End If
+            Next
+        Next
+    End Function
+
+    ''' <summary>The report as a file to mail; "" when there is none.</summary>
+    Friend Function GetMailFile(ByRef MyItemName As String) As String
+        Return StaticReportSourceCommon.GetMailReportFile(QueryStaticReport, MyItemName)
+    End Function
+
+    ''' <summary>The current panel's table as shown, as an Excel file to mail; "" when there is none.</summary>
+    Friend Function GetMailExcelFile(ByRef MyItemName As String) As String
+        If QueryStaticReport Is Nothing OrElse CubePlayerResultsTableSource Is Nothing Then Return ""
+        MyItemName = QueryStaticReport.ItemName
+        Return MailAttachments.ExcelFile(CubePlayerResultsTableSource.GridQueryControl, MyItemName)
+    End Function
+
+    ''' <summary>The current panel's query is opened live from the cube in a window of its own.</summary>
+    Public Overrides Sub OnMenuTableConnect(ByVal sender As Object, ByVal e As EventArgs)
+        If CurrentPanelSource Is Nothing Then Exit Sub
+        StaticReportSourceCommon.LoadPanelInWorkspace(CurrentPanelSource.QueryStaticReportPanel, True)
+    End Sub
+
+    ''' <summary>The whole report is connected to the cube as a new dashboard, with its groups and panels.</summary>
+    Public Sub OnTableConnectAsDashBoard()
+        If QueryStaticReport Is Nothing OrElse FormMain.MainForm.DCProjectExplorer Is Nothing Then Exit Sub
+        FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.AddExistingDashBoard(QueryStaticReport)
+    End Sub
+
+    Public Sub OnMenuAddToDynamicDocumentGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        If CurrentPanelSource Is Nothing Then Exit Sub
+        StaticReportSourceCommon.AddPanelToDocumentGenerator(CurrentPanelSource.QueryStaticReportPanel, True)
+    End Sub
+
+    Public Sub AddAllPanelstoDocumentGenerator()
+        For Each MySource As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource In PanelSources()
+            StaticReportSourceCommon.AddPanelToDocumentGenerator(MySource.QueryStaticReportPanel, False)
+        Next
+    End Sub
+
+    ''' <summary>The report, which holds all its panels, goes to the static report generator.</summary>
+    Public Sub AddAllPanelstoStaticGenerator()
+        AddtoStaticReportGenerator()
+    End Sub
+
+    Public Sub OnMenuAddToStaticReportGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        AddtoStaticReportGenerator()
+    End Sub
+
+    Public Sub AddtoStaticReportGenerator()
+        StaticReportSourceCommon.AddReportToStaticReportGenerator(QueryStaticReport)
+    End Sub
+
 End Class
 
 End Namespace

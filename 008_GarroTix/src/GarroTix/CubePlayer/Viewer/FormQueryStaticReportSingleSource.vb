@@ -26,6 +26,45 @@ Public Class FormQueryStaticReportSingleSource
         End Set
     End Property
 
+    ''' <summary>The report panel this window shows (its Tag).</summary>
+    Private ReadOnly Property ReportPanel() As QueryStaticReportPanel
+        Get
+            Return TryCast(Me.Tag, QueryStaticReportPanel)
+        End Get
+    End Property
+
+    Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)
+        If CubePlayerResultsTableSource Is Nothing Then Exit Sub
+        CubePlayerResultsTableSource.OnShowNotes(sender, e)
+    End Sub
+
+    ''' <summary>The report holding the panel, as a file to mail; "" when there is none.</summary>
+    Friend Function GetMailFile(ByRef MyItemName As String) As String
+        If ReportPanel Is Nothing Then Return ""
+        Return StaticReportSourceCommon.GetMailReportFile(ReportPanel.QueryStaticReport, MyItemName)
+    End Function
+
+    ''' <summary>The panel's table as shown, as an Excel file to mail; "" when there is none.</summary>
+    Friend Function GetMailExcelFile(ByRef MyItemName As String) As String
+        If ReportPanel Is Nothing OrElse CubePlayerResultsTableSource Is Nothing Then Return ""
+        MyItemName = ReportPanel.ItemName
+        Return MailAttachments.ExcelFile(CubePlayerResultsTableSource.GridQueryControl, MyItemName)
+    End Function
+
+    ''' <summary>The panel's query is opened live from the cube in a window of its own.</summary>
+    Public Overrides Sub OnMenuTableConnect(ByVal sender As Object, ByVal e As EventArgs)
+        StaticReportSourceCommon.LoadPanelInWorkspace(ReportPanel, True)
+    End Sub
+
+    Public Sub OnMenuAddToDynamicDocumentGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        StaticReportSourceCommon.AddPanelToDocumentGenerator(ReportPanel, True)
+    End Sub
+
+    Public Sub OnMenuAddToStaticReportGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        If ReportPanel Is Nothing Then Exit Sub
+        StaticReportSourceCommon.AddReportToStaticReportGenerator(ReportPanel.QueryStaticReport)
+    End Sub
+
 End Class
 
 End Namespace

@@ -452,7 +452,7 @@ Partial Public Class FormStartPage
         Select Case MyNewNode.SuperNodeType
             Case SuperNodeTypeEnum.Connection
                 mvarStartPage.SaveConnection(True)
-            Case SuperNodeTypeEnum.StaticReport
+            Case SuperNodeTypeEnum.StaticReport, SuperNodeTypeEnum.Report
                 mvarStartPage.SaveReport(True)
             Case SuperNodeTypeEnum.Workspace
                 mvarStartPage.SaveWorkspace(True)

@@ -45,9 +45,9 @@ Partial Public Class FormStartPage
         NewNode.Caption = Caption
         NewNode.CanBeDeleted = True
         NewNode.Tag = MyValue
+        NewNode.SuperNodeType = GarroTix.CubePlayer.Viewer.StartPage.ItemNodeType(MyNode.SuperLevel)
         MyNode.SuperLevel.SuperNodes.Add(NewNode)
-        Me.Refresh()
-        mvarStartPage.SaveReport(True)
+        SaveNodeSection(NewNode)
     End Sub
 
     ''' <summary>
@@ -62,7 +62,63 @@ Partial Public Class FormStartPage
         If NodeObject Is Nothing Then NodeObject = mvarSelectedNode
         MenuDelete.Tag = NodeObject
         MenuOpenWith.Tag = NodeObject
+        PreparePopupMenu(mvarSelectedNode)
         PopupMenu.Show(Me.MainPanel.SuperTreeContainer, e.Location)
+    End Sub
+
+    ''' <summary>
+    ''' Fills the popup menu with the commands of the node: its group's add commands on a group
+    ''' node, and the run, load, move, delete and file commands of an entry, then the style and
+    ''' new-item commands every node has.
+    ''' </summary>
+    Private Sub PreparePopupMenu(ByVal MyNode As SuperNode)
+        PopupMenu.Items.Clear()
+        Dim MyItem As Object = MyNode.Tag
+        Dim MyLevelType As SuperLevelTypeEnum = SuperLevelTypeEnum.Report
+        If MyNode.SuperLevel IsNot Nothing Then MyLevelType = MyNode.SuperLevel.LevelType
+        If MyItem Is Nothing Then
+            Select Case MyLevelType
+                Case SuperLevelTypeEnum.Connection
+                    PopupMenu.Items.Add(MenuAddNewConnection)
+                Case SuperLevelTypeEnum.Workspace
+                    PopupMenu.Items.Add(MenuAddExistingWorkspace)
+                Case Else
+                    If MyNode.SuperLevel IsNot Nothing AndAlso MyNode.SuperLevel.CanBeDeleted Then PopupMenu.Items.Add(MenuDelete)
+            End Select
+            PopupMenu.Items.Add(MenuRename)
+            If mvarCopyObject IsNot Nothing Then PopupMenu.Items.Add(MenuPaste)
+        Else
+            Select Case True
+                Case TypeOf MyItem Is GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection
+                    PopupMenu.Items.Add(MenuConnectToWorkspace)
+                Case TypeOf MyItem Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project
+                    PopupMenu.Items.Add(MenuLoadWorkspace)
+                Case TypeOf MyItem Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
+                    PopupMenu.Items.Add(MenuExecuteItem)
+                    PopupMenu.Items.Add(MenuLoadWorkspace)
+                Case TypeOf MyItem Is CPUnknownObject
+                Case Else
+                    PopupMenu.Items.Add(MenuExecuteItem)
+            End Select
+            PopupMenu.Items.Add(New ToolStripSeparator)
+            PopupMenu.Items.Add(MenuMoveLeft)
+            PopupMenu.Items.Add(MenuMoveRight)
+            MenuMoveLeft.Enabled = MyNode.Index > 1
+            MenuMoveRight.Enabled = MyNode.SuperLevel IsNot Nothing AndAlso MyNode.Index < MyNode.SuperLevel.SuperNodes.Count - 1
+            PopupMenu.Items.Add(MenuCopy)
+            If mvarCopyObject IsNot Nothing Then PopupMenu.Items.Add(MenuPaste)
+            PopupMenu.Items.Add(MenuDelete)
+            PopupMenu.Items.Add(MenuOpenWith)
+            PopupMenu.Items.Add(MenuBrowse)
+            PopupMenu.Items.Add(MenuProperties)
+        End If
+        PopupMenu.Items.Add(New ToolStripSeparator)
+        PopupMenu.Items.Add(MenuOptions)
+        PopupMenu.Items.Add(MenuCopyStyle)
+        If mvarCopyStyle <> "" Then PopupMenu.Items.Add(MenuPasteStyle)
+        PopupMenu.Items.Add(New ToolStripSeparator)
+        PopupMenu.Items.Add(MenuNew)
+        PopupMenu.Items.Add(MenuNewGroup)
     End Sub
 
 End Class

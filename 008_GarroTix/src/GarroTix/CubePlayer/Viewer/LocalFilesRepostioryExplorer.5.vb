@@ -24,9 +24,9 @@ Namespace GarroTix.CubePlayer.Viewer
 				Select Case True
 					' This is an exact type match, so subclasses of these types do not match. Any
 					' other tag type leaves vRepositoryFile as Nothing.
-					Case TreeViewControl.SelectedNode.Tag.GetType Is GetType(CommonDefinitions.LocalRepositoryFile)
+					Case TreeViewControl.SelectedNode.Tag.GetType Is GetType(LocalRepositoryFile)
 						vRepositoryFile = DirectCast(TreeViewControl.SelectedNode.Tag, LocalRepositoryFile)
-					Case TreeViewControl.SelectedNode.Tag.GetType() Is GetType(CommonDefinitions.CPCatalogFile)
+					Case TreeViewControl.SelectedNode.Tag.GetType() Is GetType(CPCatalogFile)
 						vRepositoryFile = DirectCast(TreeViewControl.SelectedNode.Tag, CPCatalogFile).GetLocalRepositoryFile()
 				End Select
 
@@ -345,7 +345,7 @@ Namespace GarroTix.CubePlayer.Viewer
 				If TreeViewControl.SelectedNode.Tag Is Nothing Then Exit Sub
 
 				' Only exact LocalRepositoryFile tags are exported; catalog files are not.
-				If Not TreeViewControl.SelectedNode.Tag.GetType() Is GetType(CommonDefinitions.LocalRepositoryFile) Then Exit Sub
+				If Not TreeViewControl.SelectedNode.Tag.GetType() Is GetType(LocalRepositoryFile) Then Exit Sub
 				Dim vRepositoryFile As LocalRepositoryFile = DirectCast(TreeViewControl.SelectedNode.Tag, LocalRepositoryFile)
 				If vRepositoryFile Is Nothing Then Exit Sub
 

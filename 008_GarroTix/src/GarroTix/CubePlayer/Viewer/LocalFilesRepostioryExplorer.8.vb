@@ -375,7 +375,7 @@ Partial Public Class LocalFilesRepostioryExplorer
             End Select
             FormMain.MainForm.Cursor = System.Windows.Forms.Cursors.Default
         Catch ex As Exception
-            E(ex)
+            Ostalo.E(ex)
         End Try
         ' This runs after both a normal finish and an error passed to E. The early Exit Sub
         ' returns above skip it.

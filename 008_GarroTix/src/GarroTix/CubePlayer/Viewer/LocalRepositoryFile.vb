@@ -10,7 +10,7 @@ Namespace GarroTix.CubePlayer.Viewer
 ''' DisplayFile the full path, DisplayName the name without extension.
 ''' </summary>
 Public Class LocalRepositoryFile
-    Implements GarroTix.CP3.Expressions.ILocation
+    Implements ILocation
 
     Private mvarDisplayName As String = ""
     Private mvarDisplayLocation As String = ""
@@ -418,7 +418,7 @@ Public Class LocalRepositoryFile
     ''' Setting this only changes the stored folder. The file is not moved and DisplayFile keeps its
     ''' value, but RenameItem builds its target path from this folder.
     ''' </summary>
-    Public Property Location() As String Implements GarroTix.CP3.Expressions.ILocation.Location
+    Public Property Location() As String Implements ILocation.Location
         Get
             Return mvarDisplayLocation
         End Get

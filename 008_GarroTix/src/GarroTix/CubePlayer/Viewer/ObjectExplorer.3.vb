@@ -268,7 +268,7 @@ Partial Public Class ObjectExplorer
                 Dim className As String = e.Node.Tag.GetType.FullName
 
                 If className = GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project).FullName Then
-                    Dim itm As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project = CType(e.Node.Tag, Solutions.Project)
+                    Dim itm As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project = CType(e.Node.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project)
 
                     If Not itm Is Nothing Then
 
@@ -287,7 +287,7 @@ Partial Public Class ObjectExplorer
                     End If
 
                 ElseIf className = GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution).FullName Then
-                    Dim itm As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution = CType(e.Node.Tag, Solutions.Solution)
+                    Dim itm As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution = CType(e.Node.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution)
 
                     If Not itm Is Nothing Then
 
@@ -303,7 +303,7 @@ Partial Public Class ObjectExplorer
                             ' are that solution's.
                             If (Me.TreeViewControl.SelectedNode.Tag.GetType.FullName = GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution).FullName) Then
 
-                                Dim mySolution As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution = CType(Me.TreeViewControl.SelectedNode.Tag, Solutions.Solution)
+                                Dim mySolution As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution = CType(Me.TreeViewControl.SelectedNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution)
 
                                 For Each tempEditor As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor In mySolution.QueryEditors
 

@@ -409,9 +409,9 @@ Namespace GarroTix.CubePlayer.Viewer
                 SaveReport(frame, xmlElement)
 
                 For Each Item As SuperLevel In mvarFormStartPage.MainPanel.SuperLevels
-                    ' Only deletable custom levels with at least one node are saved. The group's
+                    ' Only deletable report levels (those New Report Group adds) with at least one node are saved. The group's
                     ' name and property string come from that level's first node.
-                    If Item.LevelType = SuperLevelTypeEnum.Custom AndAlso Item.CanBeDeleted AndAlso Item.SuperNodes.Count >= 1 Then
+                    If Item.LevelType = SuperLevelTypeEnum.Report AndAlso Item.CanBeDeleted AndAlso Item.SuperNodes.Count >= 1 Then
                         caption = Item.SuperNodes(0).Caption
                         Buildstring = Item.SuperNodes(0).BuildString()
 

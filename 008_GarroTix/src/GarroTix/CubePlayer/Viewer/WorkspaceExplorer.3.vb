@@ -263,8 +263,8 @@ Partial Public Class WorkspaceExplorer
 
         Dim MyFullFileName As String = String.Empty
 
-        If (CheckFolderExists(MyFileLocation) = True) Then
-            MyFullFileName = CheckFileExists(MyFileLocation, MyFileName1)
+        If (FormMain.MainForm.CheckFolderExists(MyFileLocation) = True) Then
+            MyFullFileName = FormMain.MainForm.CheckFileExists(MyFileLocation, MyFileName1)
         End If
 
         ' Stays empty when the folder check fails, so no file is written unless CheckFolderExists
@@ -442,8 +442,8 @@ Partial Public Class WorkspaceExplorer
 
         Dim MyFullFileName As String = String.Empty
 
-        If (CheckFolderExists(MyFileLocation) = True) Then
-            MyFullFileName = CheckFileExists(MyFileLocation, MyFileName1)
+        If (FormMain.MainForm.CheckFolderExists(MyFileLocation) = True) Then
+            MyFullFileName = FormMain.MainForm.CheckFileExists(MyFileLocation, MyFileName1)
         End If
 
         If MyFullFileName = "" Then
@@ -623,8 +623,8 @@ Partial Public Class WorkspaceExplorer
 
         Dim MyFullFileName As String = String.Empty
 
-        If (CheckFolderExists(MyFileLocation) = True) Then
-            MyFullFileName = CheckFileExists(MyFileLocation, MyFileName1)
+        If (FormMain.MainForm.CheckFolderExists(MyFileLocation) = True) Then
+            MyFullFileName = FormMain.MainForm.CheckFileExists(MyFileLocation, MyFileName1)
         End If
 
         If MyFullFileName = "" Then

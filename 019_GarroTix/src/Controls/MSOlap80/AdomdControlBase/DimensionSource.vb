@@ -80,6 +80,8 @@ Public Class DimensionSource
         DimensionDisplayMode_NamedSets = NamedSets
         KpiDimension = KPIs
         DimensionDisplayMode_KPIs = KPIs
+        ' The cube view (008) browses the whole object model.
+        ObjectModel = All
         ' Modes of the query designer's selectors (028) with no meaning above.
         MeasureSelector = 7
         MeasuresAndCalculatedMembers = 8

@@ -68,7 +68,7 @@ Partial Public Class QueryContextTableProperty
     Friend WithEvents LabelFont As System.Windows.Forms.Label
     Friend WithEvents DialogSelectFont As System.Windows.Forms.FontDialog
     Friend WithEvents DialogSelectColor As System.Windows.Forms.ColorDialog
-    Friend WithEvents ImageList16Olap As System.Windows.Forms.ImageList
+    Public WithEvents ImageList16Olap As System.Windows.Forms.ImageList
     Friend WithEvents pnlBorder As System.Windows.Forms.Panel
     Friend WithEvents lblBorderWidth As System.Windows.Forms.Label
     Friend WithEvents cmbBorderDirection As System.Windows.Forms.ComboBox

@@ -19,6 +19,8 @@ Public Class DialogOrganizeAllDimensionMembersColors
     Private mvarTupleCommand As String = ""
     Private mvarRowArrayList As New ArrayList
     Private mvarColArrayList As New ArrayList
+    ''' <summary>The hierarchy of the last colour entries taken on Accept, as in the static dialog.</summary>
+    Public Huname As String = ""
 
     Public Sub New(ByRef MyQueryTableResult As QueryTableResult, Optional ByVal bColumns As Boolean = False)
         MyBase.New(MyQueryTableResult)
@@ -174,7 +176,10 @@ Public Class DialogOrganizeAllDimensionMembersColors
                 myEntries.Add(String.Format("{0}||{1}|<>|{3}||{2}||0||16777215||Tahoma", _
                                             myHierarchy.UniqueName, myUniqueName, myCaption, myLevel))
             Next
-            If myEntries.Count > 0 Then myList.Add(myEntries)
+            If myEntries.Count > 0 Then
+                myList.Add(myEntries)
+                Huname = myHierarchy.UniqueName
+            End If
         Next
         Return myList
     End Function

@@ -50,6 +50,18 @@ Namespace Forms.MSOlap80.InteropAdomd
         Protected WithEvents mvarMenuIntersect As System.Windows.Forms.ToolStripMenuItem
         Protected WithEvents mvarMenuDifference As System.Windows.Forms.ToolStripMenuItem
 
+        ' What a form fills into the paste special, union, intersect and difference menus above.
+        Protected Overridable Sub PrepareSpecialMenus()
+        End Sub
+        Protected Overridable Sub PrepareUnionMenus()
+        End Sub
+        Protected Overridable Sub PrepareIntersectMenus()
+        End Sub
+        Protected Overridable Sub PrepareDifferenceMenus()
+        End Sub
+        Protected Overridable Sub SetPasteSpecialName()
+        End Sub
+
 
 
         Protected mvarFormatString As String

@@ -139,6 +139,14 @@ Namespace Forms.MSOlap80.InteropAdomd
             QueryTableSource.ExecuteQuery(MyItem)
         End Sub
 
+        ''' <summary>
+        ''' A query parameter's own query (FormMain.RunItem), run through its parent's settings.
+        ''' </summary>
+        Public Overridable Sub ExecuteQuery(ByRef MyItem As QueryParameter)
+            mvarIsFirstTimeExecution = True
+            QueryTableSource.ExecuteQuery(MyItem)
+        End Sub
+
         Public Overridable Sub OnRefresh(ByVal MySender As Object, ByVal MyEvent As EventArgs)
             If TypeOf Tag Is QueryDesigner Then
                 ExecuteQuery(CType(Tag, QueryDesigner))
@@ -411,6 +419,13 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Sub
 
         Public Overridable Sub OnMenuAddToStaticReport(ByVal sender As Object, ByVal e As EventArgs)
+            AddtoStaticReportGenerator()
+        End Sub
+
+        ''' <summary>
+        ''' Adds the result shown to the static report generator; a window that can do so overrides it.
+        ''' </summary>
+        Protected Overridable Sub AddtoStaticReportGenerator()
         End Sub
 
         Public Overridable Sub OnMenuExportToExcel(ByVal sender As Object, ByVal e As EventArgs)

@@ -162,6 +162,7 @@ Partial Public Class QueryDesignerDataSource
         listRebind
         PropertyMeasureAdded
         PropertyDimensionFunctionsChanged
+        RefreshQueryDimensionListProperty
         OlapClearAll = ItemClearAll
     End Enum
 

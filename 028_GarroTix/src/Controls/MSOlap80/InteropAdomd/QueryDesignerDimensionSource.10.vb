@@ -109,6 +109,15 @@ Namespace Controls.MSOlap80.InteropAdomd
         LocalCalculatedMembers
         LocalCalculatedSets
         NamedSetGroup
+        ' The names the application's designer (008) answers these imports under.
+        LocalMeasuresInfo = CPMeasureGroup
+        LocalMembersInfo = LocalCalculatedMembers
+        LocalSetsInfo = LocalCalculatedSets
+        LocalNamedSetsInfo = NamedSetGroup
+        MasterLocalMeasuresInfo = MasterCPMeasureGroup
+        MasterLocalMembersInfo = MasterLocalCalculatedMembers
+        MasterLocalSetsInfo = MasterLocalCalculatedSets
+        MasterLocalNamedSetsInfo = MasterNamedSetGroup
     End Enum
 
     Public Delegate Sub PropertyImportLocalHandler(ByVal MySender As QueryDesignerDimensionSource, ByVal MyProperty As PropertyImportLocal, ByRef MyData1 As Object, ByRef MyData2 As Object)

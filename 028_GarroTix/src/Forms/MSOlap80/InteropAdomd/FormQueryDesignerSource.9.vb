@@ -64,7 +64,7 @@ Partial Public Class FormQueryDesignerSource
 
     End Sub
 
-    Private Sub PostaviCaptionZaMjere()
+    Protected Sub PostaviCaptionZaMjere()
         Try
             ' Caption and tool button text follow the axis that holds the measures; a missing data
             ' source or button is skipped.

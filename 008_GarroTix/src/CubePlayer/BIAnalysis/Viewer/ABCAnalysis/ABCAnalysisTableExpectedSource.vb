@@ -3,7 +3,6 @@ Imports OR3 = GarroTix.Orion
 Imports SPM = GarroTix.MiniGraph
 Imports SPUB = GarroTix.BIAnalysis.ABC
 Imports SPMG = GarroTix.MiniGraph
-Imports SR = GarroTix.ReportingServices
 Imports SCCC = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 Imports SPU = GarroTix.Utility
 Imports SPFL = GarroTix.FileLibrary

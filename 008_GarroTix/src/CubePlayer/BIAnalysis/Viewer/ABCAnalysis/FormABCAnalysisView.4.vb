@@ -124,7 +124,7 @@ Inherits C1RibbonForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub OnMeActivated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnMeActivated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
         ' Preparation runs only while mvarPrepare is True.
         If Not mvarPrepare Then Exit Sub
 
@@ -151,7 +151,7 @@ Inherits C1RibbonForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
     End Sub
 
 

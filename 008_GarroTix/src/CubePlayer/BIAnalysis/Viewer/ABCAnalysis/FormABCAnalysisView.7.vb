@@ -292,7 +292,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
         End Sub
 
-        Private Sub OnGridRangeMouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Private Sub OnGridRangeMouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GridRange.MouseUp
             ' A click can change the selected row, so the settings panel is refreshed to match it.
             CheckValues()
         End Sub

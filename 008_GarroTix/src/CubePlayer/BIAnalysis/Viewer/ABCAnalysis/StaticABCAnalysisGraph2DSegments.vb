@@ -452,6 +452,18 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
     End Sub
 
     ''' <summary>
+    ''' The label format for a value of this size: plain under 1000, thousands under 1000000,
+    ''' millions above.
+    ''' </summary>
+    Private Function ReturnFormatString(ByVal MyValue As Double) As String
+        Select Case True
+            Case MyValue < 1000 : Return "#,#0.00"
+            Case MyValue < 1000000 : Return "#,#0,.00 K"
+            Case Else : Return "#,#0,,.00 M"
+        End Select
+    End Function
+
+    ''' <summary>
     ''' Picks the format from the larger magnitude of the two bounds. For example, Max 200 and Min
     ''' -1500 use 1500. When both are negative, -Min is used, because it is the larger magnitude.
     ''' </summary>

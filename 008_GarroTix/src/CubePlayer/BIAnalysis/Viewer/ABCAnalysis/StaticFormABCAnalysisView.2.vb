@@ -22,6 +22,16 @@ Partial Public Class StaticFormABCAnalysisView
     ''' </summary>
     Friend Shared MainFormABCAnalysisView As StaticFormABCAnalysisView = Nothing
 
+    ''' <summary>
+    ''' Adds a weak reference to the form to __ENCList, first dropping the entries whose forms are gone.
+    ''' </summary>
+    Private Shared Sub __ENCAddToList(ByVal MyValue As Object)
+        SyncLock __ENCList
+            __ENCList.RemoveAll(Function(MyReference As System.WeakReference) Not MyReference.IsAlive)
+            __ENCList.Add(New System.WeakReference(MyValue))
+        End SyncLock
+    End Sub
+
     Public Sub New(ByRef MyQueryTableSource As CubePlayerStaticReportTableSource)
         MyBase.New()
 

@@ -310,9 +310,8 @@ Partial Public Class StaticFormABCAnalysisView
                     ' The top-left corner cells take the row header style, replacing the styles
                     ' just copied into them from the source.
                     If .Rows.Fixed > 0 AndAlso .Cols.Fixed > 0 Then
-                        With .GetCellRange(0, 0, .Rows.Fixed - 1, .Cols.Fixed - 1)
-                            If Not .StyleNew.Equals(RowHeaderStyle) Then .Style = RowHeaderStyle
-                        End With
+                        Dim MyCorner As C1.Win.C1FlexGrid.CellRange = .GetCellRange(0, 0, .Rows.Fixed - 1, .Cols.Fixed - 1)
+                        If Not MyCorner.StyleNew.Equals(RowHeaderStyle) Then MyCorner.Style = RowHeaderStyle
                     End If
 
                     ' Row heights are only raised, never lowered, and only when a style's font is
@@ -477,9 +476,8 @@ Partial Public Class StaticFormABCAnalysisView
 
                     .AllowSorting = C1.Win.C1FlexGrid.AllowSortingEnum.None
                     If .Rows.Fixed > 0 AndAlso .Cols.Fixed > 0 Then
-                        With .GetCellRange(0, 0, .Rows.Fixed - 1, .Cols.Fixed - 1)
-                            If Not .StyleNew.Equals(RowHeaderStyle) Then .Style = RowHeaderStyle
-                        End With
+                        Dim MyCorner As C1.Win.C1FlexGrid.CellRange = .GetCellRange(0, 0, .Rows.Fixed - 1, .Cols.Fixed - 1)
+                        If Not MyCorner.StyleNew.Equals(RowHeaderStyle) Then MyCorner.Style = RowHeaderStyle
                     End If
 
                     If (.Font.Height < RowHeaderStyle.Font.Height) AndAlso (QueryTableResult.FixedRowCount > 0) Then

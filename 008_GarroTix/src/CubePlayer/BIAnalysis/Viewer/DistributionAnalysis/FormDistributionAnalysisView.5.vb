@@ -255,7 +255,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
 
         End Sub
 
-        Private Sub OnMeActivated(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnMeActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
 
             If mvarPrepare = True Then
                 FormMain.MainForm.Cursor = Cursors.WaitCursor
@@ -271,7 +271,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
 
         End Sub
 
-        Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         End Sub
 
 #End Region
@@ -438,7 +438,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
 
         End Sub
 
-        Private Sub RCPReferenceColor_SelectedColorChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub RCPReferenceColor_SelectedColorChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RCPReferenceColor.SelectedColorChanged
 
             If mvarFirstPass = True Then
             Else
@@ -462,7 +462,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
 
 #Region "Range Analysis Functions"
 
-        Private Sub OnRBCheckAll(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnRBCheckAll(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBCheckAll.Click
             ' The flag is raised for the bulk write and lowered before CheckValues, which raises
             ' and lowers it again itself. Row 0 is the header, so rows start at 1. An exception
             ' stops the loop, but the flag is still lowered.
@@ -477,7 +477,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
             CheckValues()
         End Sub
 
-        Private Sub OnRBUncheckAll(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnRBUncheckAll(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBUncheckAll.Click
             ' Same as check all, with every check cleared.
             mvarIsPreparingRangeGrid = True
             Try
@@ -490,7 +490,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
             CheckValues()
         End Sub
 
-        Private Sub OnRBRun(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnRBRun(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBRun.Click
             Me.Cursor = Cursors.WaitCursor
             SetPanelStatus("Preparing the Range Analysis view, please wait...")
 
@@ -655,7 +655,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
             Me.Cursor = Cursors.Default
         End Sub
 
-        Private Sub OnGridRangeMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Private Sub OnGridRangeMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GridRange.MouseUp
             Dim Row As Integer = GridRange.MouseRow
             Dim Col As Integer = GridRange.MouseCol
 

@@ -29,8 +29,8 @@ Partial Public Class FormDistributionAnalysisView
                 .ChartArea.AxisX.Visible = True
                 .ChartArea.AxisY.Visible = True
 
-                .ChartArea.AxisX.AnnoMethod = AnnotationMethodEnum.ValueLabels
-                .ChartArea.AxisY.AnnoMethod = AnnotationMethodEnum.ValueLabels
+                .ChartArea.AxisX.AnnoMethod = C1.Win.C1Chart3D.AnnotationMethodEnum.ValueLabels
+                .ChartArea.AxisY.AnnoMethod = C1.Win.C1Chart3D.AnnotationMethodEnum.ValueLabels
                 .ChartArea.AxisY.AnnoRotated = True
 
                 ' Axis titles join the captions of the non-measure hierarchies with "|", for
@@ -60,7 +60,7 @@ Partial Public Class FormDistributionAnalysisView
                 .ChartArea.AxisY.Title = ColumnsLabelContent
 
                 With .ChartArea.AxisZ
-                    .AnnoMethod = AnnotationMethodEnum.ValueLabels
+                    .AnnoMethod = C1.Win.C1Chart3D.AnnotationMethodEnum.ValueLabels
                     .Title = DistributionMeasure.Caption
                     ' The Z axis tops out at the measure's statistical maximum, so every bar fits
                     ' under it.
@@ -122,7 +122,7 @@ Partial Public Class FormDistributionAnalysisView
 
 #End Region
 
-    Private Sub ChartControl3D_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ChartControl3D_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ChartControl3D.MouseMove
         ' When tooltips are turned off in the main form, any tooltip still showing is cleared.
         If FormMain.MainForm.ShowToolTip = False Then
             mvarChart3DTooltips.ToolTipText = ""
@@ -214,7 +214,7 @@ ContinueTest:
         If MyToolTip <> mvarChart3DTooltips.ToolTipText Then mvarChart3DTooltips.ToolTipText = MyToolTip
     End Sub
 
-    Private Sub RBChartBarX_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RBChartBarX_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RTBGraph2DBarX.Click, RTBGraph2DLineX.Click, RTBGraph2DAreaX.Click
 
         Dim NewChartType As Chart2DTypeEnum
         NewChartType = Graph2DRangeAnalysis.ChartGroups(0).ChartType
@@ -262,7 +262,7 @@ ContinueTest:
 
 #Region " Export to Excel "
 
-    Private Sub OnRBExportExcel(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnRBExportExcel(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBExportExcel.Click
         Dim MySaveFileObject As QueryContextExcelBook
         Dim FileLocation As String = ""
         Dim sModelName As String = ""

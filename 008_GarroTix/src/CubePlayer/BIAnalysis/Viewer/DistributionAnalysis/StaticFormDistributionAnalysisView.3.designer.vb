@@ -68,12 +68,11 @@ Partial Class StaticFormDistributionAnalysisView
 #Region " Constructors "
 
     Public Sub New(ByRef MyQueryTableSource As CubePlayerStaticReportTableSource)
+        MyBase.New()
         Dim sH As System.Drawing.Rectangle
         Dim TmpException As Exception
         Dim TmpSize As System.Drawing.Size
         Dim TmpLocation As System.Drawing.Point
-
-        MyBase.New()
 
         'This call is required by the Windows Form Designer.
         mvarFirstPass = True

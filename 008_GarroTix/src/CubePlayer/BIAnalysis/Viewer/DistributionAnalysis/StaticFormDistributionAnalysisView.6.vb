@@ -110,14 +110,14 @@ Partial Public Class StaticFormDistributionAnalysisView
                 .BeginUpdate()
 
                 ' Row 0 is the header row. Column 4 shows the cell count of the row's
-                ' DistributionRange, and rows without one show 0.
+                ' StaticDistributionRange, and rows without one show 0.
                 For RowIndex As Integer = 1 To .Rows.Count - 1
                     .Item(RowIndex, 4) = 0
                     If Not (.Rows(RowIndex).UserData Is Nothing) _
-                        AndAlso (.Rows(RowIndex).UserData.GetType Is GetType(DistributionRange)) Then
+                        AndAlso (.Rows(RowIndex).UserData.GetType Is GetType(StaticDistributionRange)) Then
 
-                        Dim MyRange As DistributionRange = CType(.Rows(RowIndex).UserData, DistributionRange)
-                        .Item(RowIndex, 4) = MyRange.Cells.Count
+                        Dim MyRange As StaticDistributionRange = CType(.Rows(RowIndex).UserData, StaticDistributionRange)
+                        .Item(RowIndex, 4) = MyRange.StaticCells.Count
                     End If
                 Next
                 .AutoSizeCol(4)
@@ -212,8 +212,8 @@ Partial Public Class StaticFormDistributionAnalysisView
             For RowIndex = 1 To Me.GridRange.Rows.Count - 1
 
                 If Not Me.GridRange.Rows(RowIndex).UserData Is Nothing Then
-                    If Me.GridRange.Rows(RowIndex).UserData.GetType Is GetType(DistributionRange) Then
-                        Dim MyRange As DistributionRange = CType(Me.GridRange.Rows(RowIndex).UserData, DistributionRange)
+                    If Me.GridRange.Rows(RowIndex).UserData.GetType Is GetType(StaticDistributionRange) Then
+                        Dim MyRange As StaticDistributionRange = CType(Me.GridRange.Rows(RowIndex).UserData, StaticDistributionRange)
                         MyRange.IsSelected = CBool(Me.GridRange.Item(RowIndex, 2))
                     End If
                 End If
@@ -398,7 +398,7 @@ Partial Public Class StaticFormDistributionAnalysisView
             If IsSelected = True AndAlso Not Me.StaticDistributionMeasure Is Nothing _
                                     AndAlso Me.StaticDistributionMeasure.Cells > 0 Then
 
-                Dim MyDistributionCell As StaticDistributionCell = Me.StaticDistributionMeasure.Item(FinalRow, FinalColumn)
+                Dim MyDistributionCell As StaticDistributionCell = Me.StaticDistributionMeasure.Cell(FinalRow, FinalColumn)
 
                 If Not MyDistributionCell Is Nothing Then
 

@@ -54,41 +54,41 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 				Me.GridRange.Styles.EmptyArea.BackColor = Color.LightSteelBlue
 
 				FixedRowStyle = Me.GridRange.Styles.Add("FixedRow")
-				FixedRowStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				FixedRowStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				FixedRowStyle.BackColor = Color.DarkBlue
 				FixedRowStyle.ForeColor = Color.White
 				FixedRowStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
 
 				FixedColStyle = Me.GridRange.Styles.Add("FixedCol")
-				FixedColStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				FixedColStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				FixedColStyle.BackColor = Color.DarkBlue
 				FixedColStyle.ForeColor = Color.White
 				FixedColStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
 
 				MeasureColStyle = Me.GridRange.Styles.Add("RangeCol")
-				MeasureColStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				MeasureColStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				MeasureColStyle.BackColor = Color.White
 				MeasureColStyle.ForeColor = Color.Black
 				MeasureColStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
 				MeasureColStyle.Format = Me.RangeMeasure.QueryMeasure.FormatString
 
 				ColorColStyle = Me.GridRange.Styles.Add("ColorCol")
-				ColorColStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				ColorColStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				ColorColStyle.BackColor = Color.White
-				ColorColStyle.ForeColor = SystemColors.ControlText
+				ColorColStyle.ForeColor = System.Drawing.SystemColors.ControlText
 				ColorColStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
 				ColorColStyle.DataType = Type.GetType("System.Boolean")
 				ColorColStyle.ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter
 
 				RangeColStyle = Me.GridRange.Styles.Add("RangeCol")
-				RangeColStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				RangeColStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				RangeColStyle.BackColor = Color.White
 				RangeColStyle.ForeColor = Color.Black
 				RangeColStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
 				RangeColStyle.Format = Me.RangeMeasure.QueryMeasure.FormatString
 
 				NavigationStyle = Me.GridRange.Styles.Add("BooleanCol")
-				NavigationStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+				NavigationStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 				NavigationStyle.BackColor = Color.White
 				NavigationStyle.ForeColor = Color.Black
 				NavigationStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
@@ -420,7 +420,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 					' The style is keyed by the range ID, so each band gets its own style and
 					' colour.
 					MyStyle = Me.GridRange.Styles.Add(MyRange.ID)
-					MyStyle.Font = New Font(Me.GridRange.Font, FontStyle.Regular)
+					MyStyle.Font = New Font(Me.GridRange.Font, System.Drawing.FontStyle.Regular)
 					MyStyle.BackColor = Color.Bisque
 					MyStyle.ForeColor = Color.Black
 					MyStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter

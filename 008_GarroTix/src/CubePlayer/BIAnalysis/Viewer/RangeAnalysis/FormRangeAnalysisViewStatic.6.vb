@@ -1,4 +1,3 @@
-#If SGVERSION = "SG4" Then
 
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 Imports GarroTix.Common.Resources.ResourceStrings
@@ -14,6 +13,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
     Partial Public Class FormRangeAnalysisViewStatic
         Inherits C1.Win.C1Ribbon.C1RibbonForm
 
+        ' The SG4 version declares its own members and range checks; every version runs the rest.
+#If SGVERSION = "SG4" Then
 #Region " Member Variables "
 
         Private mvarFirstPass As Boolean
@@ -37,6 +38,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
         Friend WithEvents RBUncheckAll As C1.Win.C1Ribbon.RibbonButton
 
 #End Region
+#End If
 
 
 #Region "Run Event"
@@ -484,6 +486,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
 #End Region
 
+#If SGVERSION = "SG4" Then
 #Region "Check Values"
 
         Private Sub CheckValues()
@@ -567,6 +570,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
         End Sub
 
 #End Region
+#End If
 
 
 #Region " Events and Properties "
@@ -586,4 +590,3 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
     End Class
 End Namespace
 
-#End If

@@ -1,5 +1,5 @@
 ' The range grid's ribbon commands and the form's activation, as FormRangeAnalysisView has them for
-' its ranges; CheckValues and InitialiseSelectedItem as FormRangeAnalysisViewStatic.6.vb (kept for
+' its ranges; CheckValues and InitialiseSelectedItem as FormRangeAnalysisViewStatic.6.vb (its own for
 ' the SG4 version only) has them.
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Ribbon
@@ -469,6 +469,53 @@ Partial Public Class FormRangeAnalysisViewStatic
 
         End Sub
 
+        ''' <summary>
+        ''' Empties the selected range's grid and the 2D graph, each in its own Try, as FormRangeAnalysisView does.
+        ''' </summary>
+        Private Sub ClearAxisControls(Optional ByVal MyClearGrid As Boolean = True, Optional ByVal MyClearGraph As Boolean = True)
+            If MyClearGrid Then
+                Try
+                    Me.GridRangeSelected.Tag = Nothing
+                    Call GridHelperClass.ClearGrid(Me.GridRangeSelected)
+                    Call GridHelperClass.ClearGridStyles(Me.GridRangeSelected)
+                    Me.GridRangeSelected.Styles.Highlight.Clear(C1.Win.C1FlexGrid.StyleElementFlags.All)
+                    Me.GridRangeSelected.Styles.EmptyArea.BackColor = Color.FromArgb(255, 193, 219, 255)
+                Catch ex As Exception
+                End Try
+            End If
+            If MyClearGraph Then
+                Try
+                    Me.Graph2DSeriesX.ChartGroups(0).ChartData.SeriesList.Clear()
+                    Me.Graph2DSeriesX.ChartGroups(1).ChartData.SeriesList.Clear()
+                    Me.Graph2DSeriesX.Header.Text = ""
+                    Me.Graph2DSeriesX.Header.Visible = False
+                Catch ex As Exception
+                End Try
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The delimiter repeated once per level depth of the report member; empty at depth 0.
+        ''' </summary>
+        Private Function GetTokenSpace(ByRef Mymember As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMember, Optional ByVal MyDelimiter As String = " ") As String
+            Dim MySpace As String = String.Empty
+            For i As Integer = 1 To Mymember.LevelDepth
+                MySpace &= MyDelimiter
+            Next
+            Return MySpace
+        End Function
+
+        Friend Sub SetPanelStatus(Optional ByVal MyText As String = "")
+            Me.SBPanelStatus.Text = MyText
+            If Me.SBPanelStatus.Text = "" Then
+                Me.SBPanelProgressBar.Value = 0
+            Else
+                Me.SBPanelProgressBar.Value = 50
+            End If
+            Me.CPStatusbar.Refresh()
+        End Sub
+
+#If SGVERSION <> "SG4" Then
         Private Sub CheckValues()
             ' The flag stays set while the grid and its Ranges are synced. It is cleared only
             ' after both Try blocks have run.
@@ -549,5 +596,6 @@ Partial Public Class FormRangeAnalysisViewStatic
 
         End Sub
 
+#End If
 End Class
 End Namespace

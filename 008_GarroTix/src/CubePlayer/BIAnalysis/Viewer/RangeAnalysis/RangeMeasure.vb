@@ -9,11 +9,11 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
     ''' <summary>
     ''' The twin of RangeMeasureStatic for the results of a query (its ranges are Range objects);
-    ''' the grid styling by cell, which reads static report cells, stays with the static one.
+    ''' its grid styling by cell is in RangeMeasure.Styles.vb.
     ''' One measure's range analysis: the bounds and colours of its ranges, the statistics whose Min
     ''' and Max decide edge values, and the rows found in each range.
     ''' </summary>
-    Public Class RangeMeasure
+    Partial Public Class RangeMeasure
 
 
         ''' <summary>

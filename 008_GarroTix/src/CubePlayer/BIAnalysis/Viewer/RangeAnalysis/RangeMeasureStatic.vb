@@ -29,6 +29,19 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
             Max_40
             Max_60
             Max_80
+            ' The names InitialiseRangeControls tests for the same buttons.
+            Average0315 = Average_68_LOW
+            Average1685 = Average_68_HIGH
+            Average05 = Average_95_LOW
+            Average195 = Average_95_HIGH
+            AverageStdDevMinus = StdDev_1_LOW
+            AverageStdDev = StdDev_1_HIGH
+            Average3StdDevMinus = StdDev_3_LOW
+            Average3StdDev = StdDev_3_HIGH
+            Maximum25 = Max_20
+            Maximum50 = Max_40
+            Maximum75 = Max_60
+            Maximum95 = Max_80
         End Enum
 
 #Region "Member Variables"

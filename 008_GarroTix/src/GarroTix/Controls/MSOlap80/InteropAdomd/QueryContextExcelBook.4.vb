@@ -125,7 +125,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                 Dim adjust_col As Integer = 0
 
                 ' No capture MeasureNames como dato en DIV
-                If Not MyQueryTableResult.DisplayMode = QueryContext.DisplayModeEnum.DisplayInDifferentDataColumns Then
+                If Not MyQueryTableResult.DisplayMode = QueryContext.DisplayModeEnum.DataInPageColumns Then
                     adjust_col = 1
                 End If
 

@@ -69,7 +69,7 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 
                         ' If the member name is not found in the selected cube, this throws. The
                         ' Catch below then runs and none of the settings are written.
-                        Dim clevelUniqueName$ = DirectCast(DirectCast(ActiveCPSource, CubePlayerTableSource).QueryTableResult, QueryResult).SelectedCube.MemberFromUniqueName(GridColorsColumns.GetData(row.Index, "member").ToString).LevelUniqueName
+                        Dim clevelUniqueName$ = DirectCast(DirectCast(ActiveCPSource, CubePlayerTableSource).QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).SelectedCube.MemberFromUniqueName(GridColorsColumns.GetData(row.Index, "member").ToString).LevelUniqueName
 
                         ' Fore and back colours are stored as ToArgb integers. For example, opaque
                         ' white is written as "-1".
@@ -249,7 +249,7 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 
                 ' Without frozen rows, the count falls back to the query result's fixed column
                 ' count.
-                varTableStyle.SetValue("iFrozenRowNumber", DirectCast(DirectCast(ActiveCPSource, CubePlayerTableSource).QueryTableResult, QueryResult).FixedColumnCount)
+                varTableStyle.SetValue("iFrozenRowNumber", DirectCast(DirectCast(ActiveCPSource, CubePlayerTableSource).QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedColumnCount)
 
             End If
 
@@ -336,8 +336,8 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 
 
             Else
-                If DirectCast(varTableResult, QueryResult).SelectedCube Is Nothing Then Exit Sub
-                If DirectCast(varTableResult, QueryResult).CellSet Is Nothing Then Exit Sub
+                If DirectCast(varTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).SelectedCube Is Nothing Then Exit Sub
+                If DirectCast(varTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).CellSet Is Nothing Then Exit Sub
                 Dim DLG As New DialogOrganizeAllDimensionMembersColors(varTableResult, False)
                 DLG.ImageList16 = Me.ImageList16
                 DLG.ImageList16Olap = Me.ImageList16Olap
@@ -406,8 +406,8 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 
 
             Else
-                If DirectCast(varTableResult, QueryResult).SelectedCube Is Nothing Then Exit Sub
-                If DirectCast(varTableResult, QueryResult).CellSet Is Nothing Then Exit Sub
+                If DirectCast(varTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).SelectedCube Is Nothing Then Exit Sub
+                If DirectCast(varTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).CellSet Is Nothing Then Exit Sub
                 ' True opens the colour dialog for columns, where ButtonColors_Click passes False
                 ' for rows.
                 Dim DLG As New DialogOrganizeAllDimensionMembersColors(varTableResult, True)

@@ -342,7 +342,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
             ' The second argument is False here and True in the column handler, matching
             ' RowArrayListSet and ColArrayListSet.
-            Dim dlg As New DialogOrganizeAllDimensionMembersColorsStatic(varTableResult, False, ActiveCPSource)
+            Dim dlg As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColorsStatic(varTableResult, False, ActiveCPSource)
             dlg.ImageList16 = ImageList16
             dlg.ImageList16Olap = ImageList16Olap
             dlg.SetButtonIcons()
@@ -404,7 +404,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
         Else
 
 
-            Dim dlg As New DialogOrganizeAllDimensionMembersColorsStatic(varTableResult, True, ActiveCPSource)
+            Dim dlg As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColorsStatic(varTableResult, True, ActiveCPSource)
             dlg.ImageList16 = ImageList16
             dlg.ImageList16Olap = ImageList16Olap
             dlg.SetButtonIcons()

@@ -3,6 +3,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryFunction
 Public Enum GroupTypeEnum
     Server
     User
+    ' The function group dialog names a group the user makes this way.
+    [Function] = User
 End Enum
 
 ''' <summary>

@@ -51,8 +51,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         Private Function GetGDIObjects() As Integer
             Dim lHandle As IntPtr = Diagnostics.Process.GetCurrentProcess.Handle
             If lHandle.Equals(IntPtr.Zero) = False Then
-                ' Flag 0 asks GetGuiResources for GDI objects rather than USER objects.
-                Return GetGuiResources(lHandle, Me.GR_GDIOBJECTS)
+                ' Flag 0 asks GetGuiResources for GDI objects rather than USER objects. Where
+                ' User32 does not hold it (Mono on Linux) no count is known: 0.
+                Try
+                    Return GetGuiResources(lHandle, Me.GR_GDIOBJECTS)
+                Catch ex As EntryPointNotFoundException
+                    Return 0
+                End Try
             Else
                 Return 0
             End If

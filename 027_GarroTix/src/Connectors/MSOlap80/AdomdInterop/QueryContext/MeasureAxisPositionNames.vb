@@ -43,6 +43,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ColumnPosition_ROW = 1
     End Enum
 
+    ' The ABC view of part 008 names the measures' axis by the position its members take along
+    ' the other axis: RowAxisPosition when the measures run along the columns.
+    Public Enum ColumnAxisPositionEnum
+        RowAxisPosition = 0
+        ColumnAxisPosition = 1
+    End Enum
+
     Public Enum CrossJoinAxisEnum
         MeasureInColumn = 0
         MeasureInRow = 1
@@ -82,8 +89,23 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         AxisIndexFilter = TableAxisIndexEnum.AxisIndexFilter
     End Enum
 
+    Public Enum QueryAxisPosition
+        Columns = 0
+        Rows = 1
+    End Enum
+
     Public Enum QueryAxisPositionEnum
         None = 0
+    End Enum
+
+    Public Enum QueryDimensionAxisPositionEnum
+        Columns = 0
+        Rows = 1
+    End Enum
+
+    Public Enum QueryMembersRelationShipEnum
+        None = 0
+        Rows = 1
     End Enum
 
     Public Enum QueryMeasuresAxisEnum
@@ -94,6 +116,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
     Public Enum QueryMeasuresAxisPosiotionsEnum
         Columns = 0
         Rows = 1
+    End Enum
+
+    ' A static report's measures along the top (columns) or the left (rows).
+    Public Enum StaticMeasureAxisPosition
+        Top = 0
+        Left = 1
     End Enum
 
     Public Enum TableAxis

@@ -1,0 +1,84 @@
+Imports GarroTix.Controls.MSOlap80.InteropAdomd
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+
+' The dashboard saved as a static report (OnSaveAsStaticReport): one report group for each
+' dashboard group and one report panel for each panel that holds a table result.
+Namespace GarroTix.CubePlayer.Viewer
+Partial Public Class FormQueryDashboardSource
+
+    ''' <summary>
+    ''' Builds the report in the layout of the dashboard, each panel taking the connection, query,
+    ''' layout and table styles of its panel's result as AddtoStaticReportGenerator does for one
+    ''' panel. Returns Nothing when no panel holds a result or the report is not valid.
+    ''' </summary>
+    Private Function GetStaticReport(ByVal MyItemName As String, ByVal MyComments As String) As QueryStaticReport
+        If MainPanelGroup Is Nothing OrElse MainPanelGroup.SmartPanelGroups Is Nothing Then Return Nothing
+        Dim MyReport As New QueryStaticReport
+        MyReport.Direction = QueryDashBoard.Direction
+        MyReport.ItemName = MyItemName
+        MyReport.ItemComments = MyComments
+        Dim MySources As New List(Of CubePlayerDashboardDataSource)
+        Dim MyPanels As New List(Of QueryStaticReportPanel)
+        For Each MyViewer As GarroTix.Controls.SmartPanel.SmartPanelViewer In MainPanelGroup.SmartPanelGroups
+            Dim MyGroup As QueryStaticReportGroup = Nothing
+            For Each MySmartPanel As GarroTix.Controls.SmartPanel.SmartPanel In MyViewer.SmartPanels
+                If MySmartPanel.Controls.Count <= 0 OrElse Not TypeOf MySmartPanel.Controls(0) Is CubePlayerDashboardDataSource Then Continue For
+                Dim MySource As CubePlayerDashboardDataSource = CType(MySmartPanel.Controls(0), CubePlayerDashboardDataSource)
+                If MySource.QueryDashBoardPanel Is Nothing OrElse MySource.CubePlayerResultsTableSource Is Nothing Then Continue For
+                If MySource.CubePlayerResultsTableSource.QueryTableResult Is Nothing Then Continue For
+                If MyGroup Is Nothing Then
+                    MyGroup = New QueryStaticReportGroup(MyReport)
+                    MyGroup.ItemName = MyViewer.Name
+                    MyReport.QueryStaticReportGroups.Add(MyGroup)
+                End If
+                Dim MyPanel As New QueryStaticReportPanel(MyGroup)
+                MyPanel.ItemName = MySource.QueryDashBoardPanel.ItemName
+                MyGroup.QueryStaticReportPanels.Add(MyPanel)
+                MySources.Add(MySource)
+                MyPanels.Add(MyPanel)
+            Next
+        Next
+        If MyPanels.Count = 0 Then Return Nothing
+        Try
+            MyReport.CreateXMLNode()
+            If Not MyReport.IsValidDocument Then Return Nothing
+            For i As Integer = 0 To MyPanels.Count - 1
+                Dim MyTable As CubePlayerResultsTableSource = MySources(i).CubePlayerResultsTableSource
+                Dim MyResult As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult = MyTable.QueryTableResult
+                With MyPanels(i)
+                    .ServerName = MyResult.SelectedCube.Server.NetworkName
+                    .DatabaseName = MyResult.SelectedCube.Database.Name
+                    .CubeName = MyResult.SelectedCube.Name
+                    .MdxCommand = MyResult.SourceMdx
+                    .FixedRowCount = MyResult.FixedRowCount
+                    .FixedColumnCount = MyResult.FixedColumnCount
+                    .RowCount = MyResult.RowCount
+                    .ColumnCount = MyResult.ColumnCount
+                    .MeasureAxisPosition = MyResult.MeasuresAxisPosition
+                    .MeasureNotSpecified = MyResult.MeasureNotSpecified
+                    .QueryDisplayMode = MyResult.DisplayMode
+                    .QueryTableResultsMode = MyResult.ResultsMode
+                    If Not MyTable.IQueryTableStyle Is Nothing Then
+                        .QueryTableRowHeaderStyle = MyTable.IQueryTableStyle.QueryTableRowHeaderStyle
+                        .QueryTableColumnHeaderStyle = MyTable.IQueryTableStyle.QueryTableColumnHeaderStyle
+                        .QueryTableExtraRowHeaderStyle = MyTable.IQueryTableStyle.QueryTableExtraRowHeaderStyle
+                        .QueryTableExtraColumnHeaderStyle = MyTable.IQueryTableStyle.QueryTableExtraColumnHeaderStyle
+                        .QueryTableDataStyle = MyTable.IQueryTableStyle.QueryTableDataStyle
+                        .QueryTableEmptyAreaStyle = MyTable.IQueryTableStyle.QueryTableEmptyAreaStyle
+                        .QuerySubtotalStyle = MyTable.IQueryTableStyle.QuerySubtotalStyle
+                        .QueryTableRowHeaderLength = MyTable.IQueryTableStyle.QueryTableRowHeaderLength
+                        .QueryTableColumnHeaderLength = MyTable.IQueryTableStyle.QueryTableColumnHeaderLength
+                    End If
+                End With
+                ' The report keeps the panel's headers and data, as a static report of one panel does.
+                MyResult.AddTableHeaderMembers(MyTable.GridQueryControl, MyPanels(i))
+                MyResult.AddTableDataMembers(MyTable.GridQueryControl, MyPanels(i))
+            Next
+        Catch ex As Exception
+            Return Nothing
+        End Try
+        Return MyReport
+    End Function
+
+End Class
+End Namespace
