@@ -326,6 +326,8 @@ Partial Public Class DialogCreateQueryParameter
         With C1FlexSubstitutionList
             .Redraw = False
             For MyRow As Integer = MySheet.Rows.Fixed To MySheet.Rows.Count - 1
+                ' Blank rows, such as the empty grid's own rows when nothing was imported, are skipped.
+                If MySheet.Item(MyRow, MySheet.Cols.Fixed) Is Nothing Then Continue For
                 .Rows.Count = .Rows.Count + 1
                 .Item(.Rows.Count - 1, 0) = .Rows.Count - 1
                 .Item(.Rows.Count - 1, 1) = MySheet.Item(MyRow, MySheet.Cols.Fixed)
