@@ -3,7 +3,7 @@ Imports System.Globalization
 Imports System.Reflection
 
 ''' <summary>
-''' Sign-in dialog. After the form is hidden, the caller reads DialogOk and the trimmed field
+''' Sign-in dialog. After the dialog closes, the caller reads DialogOk and the trimmed field
 ''' values.
 ''' </summary>
 Public Class DialogPassword
@@ -99,14 +99,14 @@ Public Class DialogPassword
 
     Private Sub ButtonAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         mvarDialogOk = True
-        ' Hide rather than Close keeps the form alive, so the caller can still read DialogOk and
-        ' the fields afterwards.
-        Me.Hide()
+        ' Ending the modal loop by its result keeps the form alive, so the caller can still read
+        ' DialogOk and the fields afterwards (a hidden modal form leaves the other windows disabled).
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub ButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         mvarDialogOk = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub TextBoxUser_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxUser.TextChanged

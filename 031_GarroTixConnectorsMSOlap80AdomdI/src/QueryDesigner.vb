@@ -66,6 +66,14 @@ Partial Public Class QueryDesigner
         mvarMissingMembers = New StringCollection
     End Sub
 
+    ''' <summary>
+    ''' A designer file is read by Init (loaded and parsed into the designer's fields) on either
+    ''' version path; the base routine reads only an editor's query text.
+    ''' </summary>
+    Protected Overrides Sub InitialiseDocument()
+        Init()
+    End Sub
+
 #End Region
 
 #Region " Methods "

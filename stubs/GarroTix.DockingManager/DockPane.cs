@@ -45,14 +45,22 @@ namespace GarroTix.DockingManager
         internal void Remove(DockContent content)
         {
             contents.Remove(content);
-            TabPages.Remove(content.Page);
+            RemovePage(content.Page);
+        }
+
+        /// <summary>Mono's tab control keeps the old selected index when the selected page goes
+        /// while it holds the focus, and then fails on it: another tab is selected first.</summary>
+        void RemovePage(TabPage page)
+        {
+            if (SelectedTab == page) SelectedIndex = TabPages.IndexOf(page) == 0 ? (TabCount > 1 ? 1 : -1) : 0;
+            TabPages.Remove(page);
         }
 
         /// <summary>Shows or takes away the content's tab as its hidden flag says.</summary>
         internal void Sync(DockContent content)
         {
             bool shown = TabPages.Contains(content.Page);
-            if (content.IsHidden && shown) TabPages.Remove(content.Page);
+            if (content.IsHidden && shown) RemovePage(content.Page);
             if (content.IsHidden || shown) return;
             int at = contents.TakeWhile(c => c != content).Count(c => !c.DockHandler.IsHidden);
             TabPages.Insert(at, content.Page);

@@ -415,7 +415,7 @@ Partial Public Class CPConfiguration
             If s = QueryContext.DisplayModeEnum.TopLeft_TopRight.ToString Then Return QueryContext.DisplayModeEnum.TopLeft_TopRight
             If s = QueryContext.DisplayModeEnum.TopLeft_BottomRight.ToString Then Return QueryContext.DisplayModeEnum.TopLeft_BottomRight
             If s = QueryContext.DisplayModeEnum.BottomLeft_TopRight.ToString Then Return QueryContext.DisplayModeEnum.BottomLeft_TopRight
-            If s = QueryContext.DisplayModeEnum.BottomLeft_BottomRight.ToString Then Return QueryContext.DisplayModeEnum.TopLeft_TopRight
+            If s = QueryContext.DisplayModeEnum.BottomLeft_BottomRight.ToString Then Return QueryContext.DisplayModeEnum.BottomLeft_BottomRight
 
             Return QueryContext.DisplayModeEnum.TopLeft_BottomRight
 

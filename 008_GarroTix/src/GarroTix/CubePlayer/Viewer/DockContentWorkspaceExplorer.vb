@@ -196,7 +196,8 @@ Public Class DockContentWorkspaceExplorer
         Dim MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
         If Not mvarProject.RegisterSolution(MySolution, MyErrorInfo) Then Return False
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_WORKSPACE
-        WorkspaceExplorerControl.AddSolution(MySolution, connectDesigner, connectEditor)
+        WorkspaceExplorerControl.AddSolution(MySolution, connectDesigner)
+        If connectEditor Then WorkspaceExplorerControl.CreateQueryEditorItem(True)
         Return True
     End Function
 

@@ -410,7 +410,27 @@ Namespace GarroTix.CubePlayer.Viewer
 
 #Region " INTERFACCIA "
 
+        ''' <summary>
+        ''' Opens a designer as a document tab; the cube explorer and the designer's data and set
+        ''' function panels show its parts, as for an ABC analysis.
+        ''' </summary>
         Friend Sub ViewItem(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner)
+            Dim CurrentDocument As New FormQueryDesignerSource(MyItem)
+            CurrentDocument.Text = If(MyItem.ItemName.Length > 35, MyItem.ItemName.Substring(0, 35) + "...", MyItem.ItemName)
+            CurrentDocument.TabText = CurrentDocument.Text
+            CurrentDocument.DockAreas = GarroTix.DockingManager.DockAreas.Document
+            CurrentDocument.CloseButton = True
+            CurrentDocument.HideOnClose = False
+            CurrentDocument.Tag = MyItem
+            CurrentDocument.Show(DockingManager)
+            ' The panels' menu commands follow the new active document, else showing a panel hides it again.
+            InitialiseMenuState()
+            If DCCubeExplorer.IsHidden Then DCCubeExplorer.Show()
+            DCCubeExplorer.ViewItem(CurrentDocument.TabDimensionBrowser)
+            If DCDesignerDataSource.IsHidden Then DCDesignerDataSource.Show()
+            DCDesignerDataSource.ViewItem(CurrentDocument)
+            If DCDesignerMeasureSource.IsHidden Then DCDesignerMeasureSource.Show()
+            DCDesignerMeasureSource.ViewItem(CurrentDocument)
         End Sub
         Friend Sub ViewItem(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor)
         End Sub

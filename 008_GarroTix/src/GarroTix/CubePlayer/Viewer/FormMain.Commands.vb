@@ -349,8 +349,19 @@ Partial Public Class FormMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' Static reports open the range analysis of their table here, as the distribution analysis
+    ''' opens for them; other documents run their own handler.
+    ''' </summary>
     Private Sub OnRBAnalysisRange(ByVal sender As Object, ByVal e As EventArgs) Handles RBAnalysisRange.Click
-        ForwardToActiveDocument("OnTableShowAsRangeAnalysis")
+        Dim Doc As Object = If(Me.DockingManager.ActiveDocument Is Nothing, Nothing, Me.DockingManager.ActiveDocument.DockHandler.Form)
+        If TypeOf Doc Is FormQueryStaticReportSingleSource OrElse TypeOf Doc Is FormQueryStaticReportMultiSource Then
+            If Doc.Tag Is Nothing OrElse Doc.CubePlayerResultsTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.RangeAnalysis.FormRangeAnalysisViewStatic(CType(Doc.CubePlayerResultsTableSource, CubePlayerStaticReportTableSource))
+            MyView.Show(Me)
+        Else
+            ForwardToActiveDocument("OnTableShowAsRangeAnalysis")
+        End If
     End Sub
 
     ''' <summary>

@@ -27,14 +27,19 @@ Partial Public Class FormQueryDesignerSource
     Inherits GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryDesignerSource
     Implements Utility.Documents.ISavableDocument
 
+    ''' <summary>The designer's query as a report definition to mail (see the shared writer below).</summary>
+    Friend Function GetMailReportFile(ByRef MyItemName As String) As String
+        Return GetMailReportFile(Me, GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner), MyItemName)
+    End Function
+
     ''' <summary>
-    ''' Writes the current query as a report definition into a new folder under the mail directory
+    ''' Writes MyWindow's query (designer or results window) as a report definition into a new folder under the mail directory
     ''' and returns the full path of the .rdl file. MyItemName receives the query item's name, which
-    ''' is also the file name. Returns "" in three cases: the form has no QueryDesigner tag, the
+    ''' is also the file name. Returns "" in three cases: the form has no tag of MyTagType, the
     ''' query yields no MDX, or any step throws. In the last case the error is shown in a message
     ''' box first.
     ''' </summary>
-    Friend Function GetMailReportFile(ByRef MyItemName As String) As String
+    Friend Shared Function GetMailReportFile(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal MyTagType As Type, ByRef MyItemName As String) As String
         Dim cs As C1.Win.C1FlexGrid.CellStyle
         Dim csRowHeader As C1.Win.C1FlexGrid.CellStyle
         Dim csColumnHeader As C1.Win.C1FlexGrid.CellStyle
@@ -77,37 +82,37 @@ Partial Public Class FormQueryDesignerSource
 
         Try
 
-            ' Only a QueryDesigner tag produces a report. A missing tag, or a tag of any other
+            ' Only a MyTagType tag produces a report. A missing tag, or a tag of any other
             ' type, falls through to the empty return at the end.
-            If Me.Tag Is Nothing Then
+            If MyWindow.Tag Is Nothing Then
 
-            ElseIf Me.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner) Then
+            ElseIf MyWindow.Tag.GetType Is MyTagType Then
                 ' GetReportServiceMdx returns the MDX for the report. It also fills MyFixedColumns
                 ' and MyFixedRows with the query's column and row entries. An empty result means
                 ' there is nothing to report; no file is written and the method returns "".
-                FixedQuery = Me.QueryTableResult.GetReportServiceMdx(MyFixedColumns, MyFixedRows)
+                FixedQuery = MyWindow.QueryTableResult.GetReportServiceMdx(MyFixedColumns, MyFixedRows)
 
                 If FixedQuery = "" Then
 
                 Else
 
                     'Formatting
-                    If CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle") IsNot Nothing Then
-                        csRowHeader = CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle")
+                    If MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle") IsNot Nothing Then
+                        csRowHeader = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle")
                     Else
-                        csRowHeader = CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableRowHeaderStyle")
-                        csRowHeader.Font = New System.Drawing.Font(CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
+                        csRowHeader = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableRowHeaderStyle")
+                        csRowHeader.Font = New System.Drawing.Font(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
                         csRowHeader.BackColor = System.Drawing.SystemColors.ControlLight
                         csRowHeader.ForeColor = System.Drawing.SystemColors.ControlText
                         csRowHeader.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
                         csRowHeader.Border.Color = System.Drawing.SystemColors.Control
                     End If
 
-                    If CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle") IsNot Nothing Then
-                        csColumnHeader = CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle")
+                    If MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle") IsNot Nothing Then
+                        csColumnHeader = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle")
                     Else
-                        csColumnHeader = CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableColumnHeaderStyle")
-                        csColumnHeader.Font = New System.Drawing.Font(CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
+                        csColumnHeader = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableColumnHeaderStyle")
+                        csColumnHeader.Font = New System.Drawing.Font(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
                         csColumnHeader.BackColor = System.Drawing.SystemColors.ControlLight
                         csColumnHeader.ForeColor = System.Drawing.SystemColors.ControlText
                         csColumnHeader.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
@@ -116,11 +121,11 @@ Partial Public Class FormQueryDesignerSource
 
                     ' Data cells follow the same rule: the grid's DataStyle if present, otherwise
                     ' a new one added to the grid.
-                    If CubePlayerResultsTableSource.GridQueryControl.Styles("DataStyle") IsNot Nothing Then
-                        cs = CubePlayerResultsTableSource.GridQueryControl.Styles("DataStyle")
+                    If MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("DataStyle") IsNot Nothing Then
+                        cs = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("DataStyle")
                     Else
-                        cs = CubePlayerResultsTableSource.GridQueryControl.Styles.Add("DataStyle")
-                        cs.Font = New System.Drawing.Font(CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
+                        cs = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles.Add("DataStyle")
+                        cs.Font = New System.Drawing.Font(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font, System.Drawing.FontStyle.Regular)
                         cs.BackColor = System.Drawing.Color.White
                         cs.ForeColor = System.Drawing.SystemColors.ControlText
                         cs.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
@@ -130,7 +135,7 @@ Partial Public Class FormQueryDesignerSource
 
                     ' The grid font size is used for the corner cell and the placeholder row
                     ' grouping. The other cells take sizes from their own styles.
-                    MyFontSize = GetFontSize(CubePlayerResultsTableSource.GridQueryControl.Font)
+                    MyFontSize = GetFontSize(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font)
 
                     m = New MemoryStream
                     ' With a Nothing encoding the writer emits UTF-8 and leaves the encoding out
@@ -175,7 +180,7 @@ Partial Public Class FormQueryDesignerSource
                         ' The cube's connection string goes into the file as it is.
                         ' IntegratedSecurity makes the report connect with the viewing user's
                         ' Windows account.
-                        .WriteElementString("ConnectString", Me.QueryTableResult.SelectedCube.Database.ConnectionString)
+                        .WriteElementString("ConnectString", MyWindow.QueryTableResult.SelectedCube.Database.ConnectionString)
                         .WriteElementString("IntegratedSecurity", "true")
                         .WriteEndElement()
                         .WriteEndElement()
@@ -196,11 +201,11 @@ Partial Public Class FormQueryDesignerSource
                         If MyFixedColumns.Count > 0 Then
                             For i = 0 To MyFixedColumns.Count - 1
                                 MyColumnLevels = New CPStrings
-                                Me.QueryTableResult.ExtractColumnLevels(MyFixedColumns.Item(i), MyColumnLevels, False, True)
+                                MyWindow.QueryTableResult.ExtractColumnLevels(MyFixedColumns.Item(i), MyColumnLevels, False, True)
                                 If MyColumnLevels.Count > 0 Then
                                     For j = 0 To MyColumnLevels.Count - 1
                                         Dim MyColumnLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                        MyColumnLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyColumnLevels.Item(j))
+                                        MyColumnLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyColumnLevels.Item(j))
 
                                         If MyColumnLevel Is Nothing Then
 
@@ -216,7 +221,7 @@ Partial Public Class FormQueryDesignerSource
                                             ' Fields! expression and grouping name below is built
                                             ' from this name, so they all change with this rule.
                                             If MyColumnLevel.Heirarchy.UniqueName <> MyColumnLevel.Dimension.UniqueName Then
-                                                MyCaption = Me.GetValidName(MyColumnLevel.Dimension.Name & "_" & MyColumnLevel.Heirarchy.Name & "_" & MyColumnLevel.Caption)
+                                                MyCaption = GetValidName(MyColumnLevel.Dimension.Name & "_" & MyColumnLevel.Heirarchy.Name & "_" & MyColumnLevel.Caption)
                                             Else
                                                 MyCaption = GetValidName(MyColumnLevel.Dimension.Name & "_" & MyColumnLevel.Caption)
                                             End If
@@ -241,11 +246,11 @@ Partial Public Class FormQueryDesignerSource
                         If MyFixedRows.Count > 0 Then
                             For i = 0 To MyFixedRows.Count - 1
                                 MyRowLevels = New CPStrings
-                                Me.QueryTableResult.ExtractRowLevels(MyFixedRows.Item(i), MyRowLevels, False, True)
+                                MyWindow.QueryTableResult.ExtractRowLevels(MyFixedRows.Item(i), MyRowLevels, False, True)
                                 If MyRowLevels.Count > 0 Then
                                     For j = 0 To MyRowLevels.Count - 1
                                         Dim MyRowLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                        MyRowLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyRowLevels.Item(j))
+                                        MyRowLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyRowLevels.Item(j))
 
                                         If MyRowLevel Is Nothing Then
 
@@ -253,7 +258,7 @@ Partial Public Class FormQueryDesignerSource
                                             .WriteStartElement("Field")
                                             MyCaption = ""
                                             If MyRowLevel.Heirarchy.UniqueName <> MyRowLevel.Dimension.UniqueName Then
-                                                MyCaption = Me.GetValidName(MyRowLevel.Dimension.Name & "_" & MyRowLevel.Heirarchy.Name & "_" & MyRowLevel.Caption)
+                                                MyCaption = GetValidName(MyRowLevel.Dimension.Name & "_" & MyRowLevel.Heirarchy.Name & "_" & MyRowLevel.Caption)
                                             Else
                                                 MyCaption = GetValidName(MyRowLevel.Dimension.Name & "_" & MyRowLevel.Caption)
                                             End If
@@ -271,14 +276,14 @@ Partial Public Class FormQueryDesignerSource
                         End If
 
                         'Measure
-                        If Me.QueryTableResult.QueryMeasures.Count > 0 Then
-                            For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                        If MyWindow.QueryTableResult.QueryMeasures.Count > 0 Then
+                            For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                 .WriteStartElement("Field")
                                 ' Measure fields are named GetValidName(MeasureCaption). The
                                 ' matrix cells and the chart value build their Fields! references
                                 ' the same way, so the naming must stay identical in all of these
                                 ' places.
-                                .WriteAttributeString("Name", Me.GetValidName(MyQueryMeasure.MeasureCaption))
+                                .WriteAttributeString("Name", GetValidName(MyQueryMeasure.MeasureCaption))
                                 ' rd:TypeName relies on the rd prefix declared on the Report
                                 ' element. System.Object leaves the type open, matching measures
                                 ' that may or may not be numeric.
@@ -325,7 +330,7 @@ Partial Public Class FormQueryDesignerSource
                         .WriteElementString("CanGrow", "true")
                         .WriteElementString("Value", "")
                         .WriteStartElement("Style")
-                        .WriteElementString("FontFamily", CubePlayerResultsTableSource.GridQueryControl.Font.FontFamily.Name)
+                        .WriteElementString("FontFamily", MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font.FontFamily.Name)
                         .WriteElementString("FontSize", MyFontSize)
 
                         .WriteStartElement("BorderColor")
@@ -336,7 +341,7 @@ Partial Public Class FormQueryDesignerSource
                         .WriteElementString("Default", "Solid")
                         .WriteEndElement()
 
-                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor())
+                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor(MyWindow))
                         .WriteEndElement()
                         .WriteEndElement()
                         .WriteEndElement()
@@ -346,8 +351,8 @@ Partial Public Class FormQueryDesignerSource
                         ' MatrixColumn per measure, matching the static measure columns written
                         ' under ColumnGroupings. Otherwise the measures stack on rows and a single
                         ' column holds the data.
-                        If Me.QueryTableResult.MeasuresAxisPosition = 0 Then
-                            For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                        If MyWindow.QueryTableResult.MeasuresAxisPosition = 0 Then
+                            For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                 .WriteStartElement("MatrixColumn")
                                 .WriteElementString("Width", "3cm")
                                 .WriteEndElement()
@@ -364,7 +369,7 @@ Partial Public Class FormQueryDesignerSource
                         ' columns there is one row with a cell per measure. With measures on rows
                         ' there is one row per measure, each with a single cell, matching the
                         ' static rows under RowGroupings.
-                        Select Case Me.QueryTableResult.MeasuresAxisPosition
+                        Select Case MyWindow.QueryTableResult.MeasuresAxisPosition
                             Case 0 'ColumnsAxis
                                 .WriteStartElement("MatrixRow")
                                 If MyFixedRowsNames.Count > 0 Then
@@ -386,7 +391,7 @@ Partial Public Class FormQueryDesignerSource
                                     .WriteElementString("Height", GetFontHeight(cs.Font))
                                 End If
                                 .WriteStartElement("MatrixCells")
-                                For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                                For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                     .WriteStartElement("MatrixCell")
                                     .WriteStartElement("ReportItems")
                                     .WriteStartElement("Textbox")
@@ -394,9 +399,9 @@ Partial Public Class FormQueryDesignerSource
                                     ' values cannot be summed, so the first value in the cell
                                     ' scope is shown instead.
                                     If MyQueryMeasure.IsNumeric = True Then
-                                        .WriteElementString("Value", "=SUM(Fields!" & Me.GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
+                                        .WriteElementString("Value", "=SUM(Fields!" & GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
                                     Else
-                                        .WriteElementString("Value", "=First(Fields!" & Me.GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
+                                        .WriteElementString("Value", "=First(Fields!" & GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
                                     End If
                                     .WriteStartElement("Style")
                                     .WriteElementString("FontFamily", cs.Font.FontFamily.Name)
@@ -423,7 +428,7 @@ Partial Public Class FormQueryDesignerSource
                                 .WriteEndElement()
                                 .WriteEndElement()
                             Case 1 'RowsAxis
-                                For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                                For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                     .WriteStartElement("MatrixRow")
                                     If MyFixedRowsNames.Count > 0 Then
                                         If cs.Font.Height = csColumnHeader.Font.Height Then
@@ -448,9 +453,9 @@ Partial Public Class FormQueryDesignerSource
                                     ' measure different names.
                                     .WriteAttributeString("Name", GetValidName(MyQueryMeasure.MeasureCaption) & "_Cell")
                                     If MyQueryMeasure.IsNumeric = True Then
-                                        .WriteElementString("Value", "=SUM(Fields!" & Me.GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
+                                        .WriteElementString("Value", "=SUM(Fields!" & GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
                                     Else
-                                        .WriteElementString("Value", "=First(Fields!" & Me.GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
+                                        .WriteElementString("Value", "=First(Fields!" & GetValidName(MyQueryMeasure.MeasureCaption) & ".Value)")
                                     End If
                                     .WriteStartElement("Style")
                                     .WriteElementString("FontFamily", cs.Font.FontFamily.Name)
@@ -492,7 +497,7 @@ Partial Public Class FormQueryDesignerSource
                         If MyFixedColumnsNames.Count > 0 Then
                             For i = 0 To MyFixedColumnsNames.Count - 1
                                 Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                MyLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedColumnsTitle.Item(i))
+                                MyLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedColumnsTitle.Item(i))
                                 If MyLevel Is Nothing Then
 
                                 Else
@@ -528,7 +533,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteElementString("Default", "Solid")
                                         .WriteEndElement()
 
-                                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor())
+                                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor(MyWindow))
                                         If IsEmptyColor(csRowHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csRowHeader.ForeColor))
                                         .WriteEndElement()
                                         .WriteEndElement()
@@ -563,7 +568,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteElementString("Default", "Solid")
                                         .WriteEndElement()
 
-                                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor())
+                                        .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor(MyWindow))
                                         If IsEmptyColor(csRowHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csRowHeader.ForeColor))
                                         .WriteEndElement()
                                         .WriteEndElement()
@@ -584,11 +589,11 @@ Partial Public Class FormQueryDesignerSource
 
                         ' With measures on columns, their captions form a static grouping below
                         ' the dynamic column groupings, repeated under every column member.
-                        If Me.QueryTableResult.MeasuresAxisPosition = 0 Then
+                        If MyWindow.QueryTableResult.MeasuresAxisPosition = 0 Then
                             .WriteStartElement("ColumnGrouping")
                             .WriteElementString("Height", GetFontHeight(csRowHeader.Font))
                             .WriteStartElement("StaticColumns")
-                            For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                            For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                 .WriteStartElement("StaticColumn")
                                 .WriteStartElement("ReportItems")
                                 .WriteStartElement("Textbox")
@@ -608,7 +613,7 @@ Partial Public Class FormQueryDesignerSource
                                 .WriteElementString("Default", "Solid")
                                 .WriteEndElement()
 
-                                .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor())
+                                .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor(MyWindow))
                                 If IsEmptyColor(csRowHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csRowHeader.ForeColor))
                                 .WriteEndElement()
                                 .WriteEndElement()
@@ -627,7 +632,7 @@ Partial Public Class FormQueryDesignerSource
                         If MyFixedRowsNames.Count > 0 Then
                             For i = 0 To MyFixedRowsNames.Count - 1
                                 Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                MyLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedRowsTitle.Item(i))
+                                MyLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedRowsTitle.Item(i))
                                 If MyLevel Is Nothing Then
 
                                 Else
@@ -635,7 +640,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteStartElement("RowGrouping")
                                         ' GetColumnWidth gives a width in points, and 0 falls back
                                         ' to 3cm. Example: 120 is written as "120pt".
-                                        MyColumnWidth = GetColumnWidth(MyLevel)
+                                        MyColumnWidth = GetColumnWidth(MyWindow, MyLevel)
                                         If MyColumnWidth = 0 Then
                                             .WriteElementString("Width", "3cm")
                                         Else
@@ -664,7 +669,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteElementString("Default", "Solid")
                                         .WriteEndElement()
 
-                                        .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor())
+                                        .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor(MyWindow))
                                         If IsEmptyColor(csColumnHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csColumnHeader.ForeColor))
 
                                         .WriteEndElement()
@@ -680,7 +685,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteEndElement()
                                     Else
                                         .WriteStartElement("RowGrouping")
-                                        MyColumnWidth = GetColumnWidth(MyLevel)
+                                        MyColumnWidth = GetColumnWidth(MyWindow, MyLevel)
                                         If MyColumnWidth = 0 Then
                                             .WriteElementString("Width", "3cm")
                                         Else
@@ -704,7 +709,7 @@ Partial Public Class FormQueryDesignerSource
                                         .WriteElementString("Default", "Solid")
                                         .WriteEndElement()
 
-                                        .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor())
+                                        .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor(MyWindow))
                                         If IsEmptyColor(csColumnHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csColumnHeader.ForeColor))
 
                                         .WriteEndElement()
@@ -726,11 +731,11 @@ Partial Public Class FormQueryDesignerSource
 
                         ' With measures on rows, their captions form the innermost static row
                         ' grouping in a 6cm column.
-                        If Me.QueryTableResult.MeasuresAxisPosition = 1 Then
+                        If MyWindow.QueryTableResult.MeasuresAxisPosition = 1 Then
                             .WriteStartElement("RowGrouping")
                             .WriteElementString("Width", "6cm")
                             .WriteStartElement("StaticRows")
-                            For Each MyQueryMeasure In Me.QueryTableResult.QueryMeasures
+                            For Each MyQueryMeasure In MyWindow.QueryTableResult.QueryMeasures
                                 .WriteStartElement("StaticRow")
                                 .WriteStartElement("ReportItems")
                                 .WriteStartElement("Textbox")
@@ -750,7 +755,7 @@ Partial Public Class FormQueryDesignerSource
                                 .WriteElementString("Default", "Solid")
                                 .WriteEndElement()
 
-                                .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor())
+                                .WriteElementString("BackgroundColor", GetHTMLColumnHeaderBackgroundColor(MyWindow))
                                 If IsEmptyColor(csColumnHeader.ForeColor) = False Then .WriteElementString("Color", GetHTMLColor(csColumnHeader.ForeColor))
 
                                 .WriteEndElement()
@@ -775,7 +780,7 @@ Partial Public Class FormQueryDesignerSource
                                 .WriteElementString("Value", "")
 
                                 .WriteStartElement("Style")
-                                .WriteElementString("FontFamily", CubePlayerResultsTableSource.GridQueryControl.Font.FontFamily.Name)
+                                .WriteElementString("FontFamily", MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font.FontFamily.Name)
                                 .WriteElementString("FontSize", MyFontSize)
                                 .WriteElementString("VerticalAlign", "Middle")
 
@@ -787,7 +792,7 @@ Partial Public Class FormQueryDesignerSource
                                 .WriteElementString("Default", "Solid")
                                 .WriteEndElement()
 
-                                .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor)
+                                .WriteElementString("BackgroundColor", GetHTMLRowHeaderBackgroundColor(MyWindow))
                                 .WriteEndElement()
                                 .WriteEndElement()
                                 .WriteEndElement()
@@ -803,7 +808,7 @@ Partial Public Class FormQueryDesignerSource
 
                         ' The chart sits below the matrix in the same ReportItems and reads the
                         ' same dataset, "Set1". It is written only when the graph panel is shown.
-                        If Me.IsGraphPanelPresent() = True Then
+                        If MyWindow.IsGraphPanelPresent() = True Then
                             Dim MyChartType As String
                             Dim MyChartSubType As String
                             MyChartType = "Column"
@@ -820,10 +825,10 @@ Partial Public Class FormQueryDesignerSource
                             .WriteStartElement("Title")
                             ' The graph name is used three times: as the title, as the static
                             ' series label, and as the field summed in ChartData.
-                            .WriteElementString("Caption", QueryGraph2DSource.QueryGraph2DAllMember.GraphName)
+                            .WriteElementString("Caption", MyWindow.CubePlayerResultsGraph2DSource.QueryGraph2DAllMember.GraphName)
 
                             .WriteStartElement("Style")
-                            .WriteElementString("FontFamily", QueryTableSource.GridQueryControl.Font.FontFamily.Name)
+                            .WriteElementString("FontFamily", MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font.FontFamily.Name)
                             .WriteElementString("FontWeight", "Bold")
                             .WriteEndElement()
                             .WriteEndElement()
@@ -839,7 +844,7 @@ Partial Public Class FormQueryDesignerSource
 
 
                             'Legend
-                            If QueryGraph2DSource.Chart2DControl.Legend.Visible = True Then
+                            If MyWindow.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Visible = True Then
                                 .WriteStartElement("Legend")
                                 .WriteElementString("Visible", "true")
                                 .WriteStartElement("Style")
@@ -852,7 +857,7 @@ Partial Public Class FormQueryDesignerSource
                             End If
 
                             'Tip
-                            Select Case QueryGraph2DSource.Chart2DControl.ChartGroups(0).ChartType
+                            Select Case MyWindow.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType
                                 Case C1.Win.C1Chart.Chart2DTypeEnum.Area
                                     MyChartType = "Area"
                                 Case C1.Win.C1Chart.Chart2DTypeEnum.Bar
@@ -884,7 +889,7 @@ Partial Public Class FormQueryDesignerSource
                             End Select
 
                             'Podtip
-                            If QueryGraph2DSource.Chart2DControl.ChartGroups(0).Stacked Then
+                            If MyWindow.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).Stacked Then
                                 MyChartSubType = "Stacked"
                             Else
                                 MyChartSubType = "Plain"
@@ -903,10 +908,10 @@ Partial Public Class FormQueryDesignerSource
                             .WriteStartElement("ThreeDProperties")
                             ' Show3DDepth is written as the Inclination. Without 3D on screen,
                             ' Enabled is left out and only shading and wall thickness are set.
-                            If CubePlayerResultsGraph2DSource.Show3D Then
+                            If MyWindow.CubePlayerResultsGraph2DSource.Show3D Then
                                 .WriteElementString("Enabled", "true")
-                                .WriteElementString("Rotation", CubePlayerResultsGraph2DSource.Show3DRotation.ToString)
-                                .WriteElementString("Inclination", CubePlayerResultsGraph2DSource.Show3DDepth.ToString)
+                                .WriteElementString("Rotation", MyWindow.CubePlayerResultsGraph2DSource.Show3DRotation.ToString)
+                                .WriteElementString("Inclination", MyWindow.CubePlayerResultsGraph2DSource.Show3DDepth.ToString)
                             End If
                             .WriteElementString("Shading", "Simple")
                             .WriteElementString("WallThickness", "10")
@@ -929,7 +934,7 @@ Partial Public Class FormQueryDesignerSource
                             .WriteStartElement("Axis")
                             .WriteElementString("Title", "Naslov od category axis")
                             .WriteStartElement("MajorGridLines")
-                            If CubePlayerResultsGraph2DSource.GridLinesAxisX Then .WriteElementString("ShowGridLines", "true")
+                            If MyWindow.CubePlayerResultsGraph2DSource.GridLinesAxisX Then .WriteElementString("ShowGridLines", "true")
                             .WriteStartElement("Style")
                             .WriteStartElement("BorderStyle")
                             .WriteElementString("Default", "Solid")
@@ -939,7 +944,7 @@ Partial Public Class FormQueryDesignerSource
                             .WriteEndElement()
 
                             .WriteStartElement("MinorGridLines")
-                            If CubePlayerResultsGraph2DSource.GridLinesAxisX Then .WriteElementString("ShowGridLines", "true")
+                            If MyWindow.CubePlayerResultsGraph2DSource.GridLinesAxisX Then .WriteElementString("ShowGridLines", "true")
                             .WriteStartElement("Style")
                             .WriteStartElement("BorderStyle")
                             .WriteElementString("Default", "Solid")
@@ -959,7 +964,7 @@ Partial Public Class FormQueryDesignerSource
                             .WriteStartElement("Axis")
                             .WriteElementString("Title", "Title od value axis")
                             .WriteStartElement("MajorGridLines")
-                            If CubePlayerResultsGraph2DSource.GridLinesAxisY Then .WriteElementString("ShowGridLines", "true")
+                            If MyWindow.CubePlayerResultsGraph2DSource.GridLinesAxisY Then .WriteElementString("ShowGridLines", "true")
                             .WriteStartElement("Style")
                             .WriteStartElement("BorderStyle")
                             .WriteElementString("Default", "Solid")
@@ -969,7 +974,7 @@ Partial Public Class FormQueryDesignerSource
                             .WriteEndElement()
 
                             .WriteStartElement("MinorGridLines")
-                            If CubePlayerResultsGraph2DSource.GridLinesAxisY Then .WriteElementString("ShowGridLines", "true")
+                            If MyWindow.CubePlayerResultsGraph2DSource.GridLinesAxisY Then .WriteElementString("ShowGridLines", "true")
                             .WriteStartElement("Style")
                             .WriteStartElement("BorderStyle")
                             .WriteElementString("Default", "Solid")
@@ -993,7 +998,7 @@ Partial Public Class FormQueryDesignerSource
                             If MyFixedRowsNames.Count > 0 Then
                                 For i = 0 To MyFixedRowsNames.Count - 1
                                     Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                    MyLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedRowsTitle.Item(i))
+                                    MyLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedRowsTitle.Item(i))
                                     If MyLevel Is Nothing Then
 
                                     Else
@@ -1018,7 +1023,7 @@ Partial Public Class FormQueryDesignerSource
                             .WriteStartElement("SeriesGrouping")
                             .WriteStartElement("StaticSeries")
                             .WriteStartElement("StaticMember")
-                            .WriteElementString("Label", QueryGraph2DSource.QueryGraph2DAllMember.GraphName)
+                            .WriteElementString("Label", MyWindow.CubePlayerResultsGraph2DSource.QueryGraph2DAllMember.GraphName)
                             .WriteEndElement()
                             .WriteEndElement()
                             .WriteEndElement()
@@ -1031,7 +1036,7 @@ Partial Public Class FormQueryDesignerSource
                             If MyFixedColumnsNames.Count > 0 Then
                                 For i = 0 To MyFixedColumnsNames.Count - 1
                                     Dim MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing
-                                    MyLevel = Me.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedColumnsTitle.Item(i))
+                                    MyLevel = MyWindow.QueryTableResult.SelectedCube.LevelFromUniqueName(MyFixedColumnsTitle.Item(i))
                                     If MyLevel Is Nothing Then
 
                                     Else
@@ -1064,7 +1069,7 @@ Partial Public Class FormQueryDesignerSource
                             ' GetValidName(GraphName). It resolves only when the graph name, after
                             ' GetValidName, equals one of the field names written in the Fields
                             ' list.
-                            .WriteElementString("Value", "=Sum(Fields!" & GetValidName(QueryGraph2DSource.QueryGraph2DAllMember.GraphName) & ".Value)")
+                            .WriteElementString("Value", "=Sum(Fields!" & GetValidName(MyWindow.CubePlayerResultsGraph2DSource.QueryGraph2DAllMember.GraphName) & ".Value)")
                             .WriteEndElement()
                             .WriteEndElement()
                             .WriteElementString("DataLabel", "")
@@ -1093,7 +1098,7 @@ Partial Public Class FormQueryDesignerSource
 
                     ' The item name is returned through MyItemName and used unchanged as the file
                     ' name. It is set only once the report XML has been built.
-                    MyItemName = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner).ItemName
+                    MyItemName = MyWindow.Tag.ItemName
 
                     ' Each call gets its own folder, named by a new GUID under the mail directory.
                     ' Reports with the same item name therefore do not overwrite one another.

@@ -68,7 +68,7 @@ Partial Public Class FormQueryDesignerSource
     ''' <param name="ThisReportWriter">The XML Writer.</param>
     ''' <param name="QM">The current column.</param>
     ''' <remarks></remarks>
-    Private Sub MeasureFormat(ByRef ThisReportWriter As XmlTextWriter, ByVal QM As QueryMeasure)
+    Private Shared Sub MeasureFormat(ByRef ThisReportWriter As XmlTextWriter, ByVal QM As QueryMeasure)
         Dim thisStyle As String
 
         ' Non-numeric measures get no Format element, only right alignment, so they line up with

@@ -10,6 +10,10 @@ Partial Public Class FormQueryDesignerSource
         MyBase.New(MyQueryDesigner)
         InitializeComponent()
         TabPageContextMenuStrip = TabPagePopupMenu
+        ' The designer's lists and dimension browser are built with the main window's pictures.
+        ImageList16 = FormMain.MainForm.ImageList16
+        ImageList16Olap = FormMain.MainForm.ImageList16Olap
+        InitialiseControls()
     End Sub
 
     Public Shadows Property LastTab() As String Implements GarroTix.Utility.Documents.ISavableDocument.LastTab

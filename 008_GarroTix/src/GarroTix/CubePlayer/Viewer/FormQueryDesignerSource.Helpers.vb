@@ -109,11 +109,11 @@ Partial Public Class FormQueryDesignerSource
     End Function
 
     ''' <summary>
-    ''' The background of the grid's named style, which is added with the given colour and
-    ''' alignment when the grid has none yet.
+    ''' The background of the named style of MyWindow's grid, which is added with the given colour
+    ''' and alignment when the grid has none yet.
     ''' </summary>
-    Private Function GetHTMLStyleBackgroundColor(ByVal MyStyleName As String, ByVal MyBackColor As Color, ByVal MyAlign As TextAlignEnum) As String
-        Dim MyGrid As C1FlexGrid = QueryTableSource.GridQueryControl
+    Private Shared Function GetHTMLStyleBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal MyStyleName As String, ByVal MyBackColor As Color, ByVal MyAlign As TextAlignEnum) As String
+        Dim MyGrid As C1FlexGrid = MyWindow.CubePlayerResultsTableSource.GridQueryControl
         Dim MyStyle As CellStyle = MyGrid.Styles(MyStyleName)
         If MyStyle Is Nothing Then
             MyStyle = MyGrid.Styles.Add(MyStyleName)
@@ -126,11 +126,19 @@ Partial Public Class FormQueryDesignerSource
     End Function
 
     Private Function GetHTMLRowHeaderBackgroundColor() As String
-        Return GetHTMLStyleBackgroundColor("TableRowHeaderStyle", SystemColors.ControlLight, TextAlignEnum.CenterCenter)
+        Return GetHTMLRowHeaderBackgroundColor(Me)
+    End Function
+
+    Private Shared Function GetHTMLRowHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
+        Return GetHTMLStyleBackgroundColor(MyWindow, "TableRowHeaderStyle", SystemColors.ControlLight, TextAlignEnum.CenterCenter)
     End Function
 
     Private Function GetHTMLColumnHeaderBackgroundColor() As String
-        Return GetHTMLStyleBackgroundColor("TableColumnHeaderStyle", SystemColors.ControlLight, TextAlignEnum.LeftCenter)
+        Return GetHTMLColumnHeaderBackgroundColor(Me)
+    End Function
+
+    Private Shared Function GetHTMLColumnHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
+        Return GetHTMLStyleBackgroundColor(MyWindow, "TableColumnHeaderStyle", SystemColors.ControlLight, TextAlignEnum.LeftCenter)
     End Function
 
     ''' <summary>
@@ -139,9 +147,13 @@ Partial Public Class FormQueryDesignerSource
     ''' modes.
     ''' </summary>
     Private Function GetColumnWidth(ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) As Integer
-        Select Case Me.QueryTableResult.DisplayMode
+        Return GetColumnWidth(Me, MyLevel)
+    End Function
+
+    Private Shared Function GetColumnWidth(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) As Integer
+        Select Case MyWindow.QueryTableResult.DisplayMode
             Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ResultsGridCubes, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ResultsGridDimensions
-                Dim MyGrid As C1FlexGrid = Me.CubePlayerResultsTableSource.GridQueryControl
+                Dim MyGrid As C1FlexGrid = MyWindow.CubePlayerResultsTableSource.GridQueryControl
                 Dim MyRow As Integer = MyGrid.Rows.Fixed - 1
                 Dim MyColumn As Integer
                 For MyColumn = 0 To MyGrid.Cols.Fixed - 1

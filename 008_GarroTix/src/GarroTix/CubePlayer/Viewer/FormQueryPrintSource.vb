@@ -19,7 +19,7 @@ Public Class FormQueryPrintSource
             mvarLastTab = value
         End Set
     End Property
-    Friend Sub OnPrint()
+    Public Sub OnPrint(Optional ByVal MySender As Object = Nothing, Optional ByVal MyEvent As System.EventArgs = Nothing)
         ' Without a document, nothing prints and no message appears.
         If PrintDocument Is Nothing Then Exit Sub
         ' The Win32Exception handler must stay before the general one, or it is never reached.

@@ -25,6 +25,31 @@ Namespace GarroTix.CubePlayer.Viewer
 
 #End Region
 
+#Region " Analysis views "
+
+        ''' <summary>
+        ''' The ABC, distribution and range analyses open over this window's table in a window of
+        ''' their own, as the main window opens the distribution analysis of a static report.
+        ''' </summary>
+        Public Overrides Sub OnTableShowAsABC()
+            If QueryTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.ABCAnalysis.FormABCAnalysisView(QueryTableSource)
+            MyView.Show(FormMain.MainForm)
+        End Sub
+
+        Public Overrides Sub OnTableShowAsDistribution()
+            If QueryTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.FormDistributionAnalysisView(QueryTableSource)
+            MyView.Show(FormMain.MainForm)
+        End Sub
+
+        Public Overrides Sub OnTableShowAsRangeAnalysis()
+            If QueryTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.RangeAnalysis.FormRangeAnalysisView(QueryTableSource)
+            MyView.Show(FormMain.MainForm)
+        End Sub
+
+#End Region
 
     End Class
 

@@ -47,10 +47,9 @@ Friend NotInheritable Class HelperClass
             queryElement.SetAttribute("description", "")
             document.AppendChild(queryElement)
             document.InsertBefore(document.CreateXmlDeclaration("1.0", "UTF-16", ""), queryElement)
-            For Each elementName As String In New String() {"Server", "datasourceinfo", "Database", "Cube"}
-                Dim element As Xml.XmlElement = document.CreateElement(elementName)
-                element.SetAttribute("name", "")
-                queryElement.AppendChild(element)
+            ' The editor reads its connection from these names and refuses blank ones: the solution's.
+            For Each element As String() In New String()() {New String() {"Server", solution.ServerName}, New String() {"datasourceinfo", ""}, New String() {"Database", solution.DatabaseName}, New String() {"Cube", solution.CubeName}}
+                CType(queryElement.AppendChild(document.CreateElement(element(0))), Xml.XmlElement).SetAttribute("name", element(1))
             Next
             queryElement.AppendChild(document.CreateElement("QueryCommand")).AppendChild(document.CreateCDataSection(If(MyMdx, "")))
             For Each elementName As String In New String() {"QueryInternalQueries", "QueryParameters", "QueryLayouts", "QueryProperties"}
@@ -69,6 +68,30 @@ Friend NotInheritable Class HelperClass
                 "GarroTix.CubePlayer.Viewer.HelperClass", "Function: CreateQueryFile()")
             Return False
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Writes an empty query designer file named after MyItemName (made unique) on the solution's
+    ''' server, database and cube into its Designers folder, and returns the designer read from it.
+    ''' </summary>
+    Friend Shared Function CreateDesignerFile(ByVal MySolution As Solution, ByVal MyItemName As String) As QueryDesigner
+        Dim folder As String = MySolution.Project.ItemLocation & "\" & MySolution.ItemName & "\Designers"
+        IO.Directory.CreateDirectory(folder)
+        Dim fileName As String = GetFileName(folder, MyItemName, ".designer-cfg", 100000)
+        If fileName = "" Then Return Nothing
+        Dim document As New Xml.XmlDocument
+        Dim root As Xml.XmlElement = document.AppendChild(document.CreateElement("QueryDesigner"))
+        root.SetAttribute("name", MyItemName)
+        root.SetAttribute("description", "")
+        For Each element As String() In New String()() {New String() {"Server", MySolution.ServerName}, New String() {"Database", MySolution.DatabaseName}, New String() {"Cube", MySolution.CubeName}}
+            CType(root.AppendChild(document.CreateElement(element(0))), Xml.XmlElement).SetAttribute("name", element(1))
+        Next
+        root.AppendChild(document.CreateElement("QueryCommand"))
+        root.AppendChild(document.CreateElement("QueryParameters"))
+        document.Save(fileName)
+        Dim designer As New QueryDesigner(MySolution, fileName)
+        If Not designer.IsValidDocument Then Return Nothing
+        Return designer
     End Function
 
     ''' <summary>

@@ -167,5 +167,64 @@ Partial Public Class WorkspaceExplorer
         LoadItemInWorkspace(MySolution, False, True, True, MyChooseQueries)
     End Sub
 
+    ''' <summary>
+    ''' Shows a solution just registered in the workspace project: the tree is built anew from the
+    ''' project and the solution's node selected; with MyCreateDesigner a new designer opens on it.
+    ''' </summary>
+    Friend Overrides Sub AddSolution(ByRef MySolution As Solution, Optional ByVal MyCreateDesigner As Boolean = True, Optional ByVal MyCheckEditorInclude As Boolean = False)
+        If MySolution Is Nothing OrElse Project Is Nothing Then Exit Sub
+        TreeViewControl.ImageList = FormMain.MainForm.ImageList16
+        TreeViewControl.Nodes.Clear()
+        AddProject(Project)
+        mvarFindNode = Nothing
+        FindTreeNode(MySolution, Nothing, True)
+        If MyCreateDesigner Then CreateQueryDesignerItem(True)
+    End Sub
+
+    ''' <summary>
+    ''' The solution of the selected node or of its nearest parent that holds one.
+    ''' </summary>
+    Private Function SelectedSolution() As Solution
+        Dim MyNode As TreeNode = TreeViewControl.SelectedNode
+        While MyNode IsNot Nothing AndAlso Not TypeOf MyNode.Tag Is Solution
+            MyNode = MyNode.Parent
+        End While
+        If MyNode Is Nothing Then Return Nothing
+        Return CType(MyNode.Tag, Solution)
+    End Function
+
+    ''' <summary>
+    ''' A new empty designer in the selected solution, shown in the tree and, with MyOpenItem,
+    ''' opened in the query designer.
+    ''' </summary>
+    Friend Overrides Sub CreateQueryDesignerItem(Optional ByVal MyOpenItem As Boolean = True, Optional ByVal MyIncludeMdx As Boolean = False, Optional ByVal UseName As Boolean = False)
+        Dim MySolution As Solution = SelectedSolution()
+        If MySolution Is Nothing Then Exit Sub
+        Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
+        Dim MyDesigner As QueryDesigner = HelperClass.CreateDesignerFile(MySolution, "Designer")
+        If MyDesigner Is Nothing OrElse Not MySolution.RegisterDesignerQuery(MyDesigner, MyErrorInfo) Then Exit Sub
+        AddSolution(MySolution, False)
+        mvarFindNode = Nothing
+        FindTreeNode(MyDesigner, Nothing, True)
+        If MyOpenItem AndAlso mvarFindNode IsNot Nothing Then ViewItem(MyDesigner, mvarFindNode)
+    End Sub
+
+    ''' <summary>
+    ''' A new empty query editor in the selected solution, shown in the tree and, with MyOpenItem,
+    ''' opened in the MDX editor.
+    ''' </summary>
+    Friend Overrides Sub CreateQueryEditorItem(Optional ByVal MyOpenItem As Boolean = True, Optional ByVal MyIncludeMdx As Boolean = False)
+        Dim MySolution As Solution = SelectedSolution()
+        If MySolution Is Nothing Then Exit Sub
+        Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
+        Dim MyQueryEditor As QueryEditor = Nothing
+        If Not HelperClass.CreateQueryFile(MySolution.QueryEditors, MyQueryEditor, MyErrorInfo, "Query", "") Then Exit Sub
+        If Not MySolution.RegisterEditorQuery(MyQueryEditor, MyErrorInfo) Then Exit Sub
+        AddSolution(MySolution, False)
+        mvarFindNode = Nothing
+        FindTreeNode(MyQueryEditor, Nothing, True)
+        If MyOpenItem Then EditItem(MyQueryEditor)
+    End Sub
+
 End Class
 End Namespace

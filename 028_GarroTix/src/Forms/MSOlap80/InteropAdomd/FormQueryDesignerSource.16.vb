@@ -268,7 +268,7 @@ Partial Public Class FormQueryDesignerSource
                             End If
                             ' Nothing from the row designer is added when PrepareMdxCommand
                             ' returns False. The SELECT then keeps only the empty axis.
-                            If (parserDesignerSourceMemberProperties.PrepareMdxCommand(Connectors.MSOlap80.AdomdInterop.Parser.ParserAxisIndex.Columns, "")) Then
+                            If (parserDesignerSourceMemberProperties.PrepareMdxCommand(Connectors.MSOlap80.AdomdInterop.Parser.ParserAxisIndex.Rows, "")) Then
                                 mdxCommand = mdxCommand & parserDesignerSourceMemberProperties.SelectClause
                                 ' Pieces are joined with "|", and the member and set parts get a
                                 ' trailing "|". For example, member clause "A" then "B" gives "A|"

@@ -542,7 +542,8 @@ Partial Public Class FormQueryDesignerSource
 				End If
 				Me.Cursor = Cursors.Default
 
-			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted
+			' ClearDataArea's clear-all ends with ItemClearAll (OlapClearAll): the emptied layout is rebuilt too.
+			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted, QueryDesignerDataSource.PropertyEnum.ItemClearAll
 
 				If mvarQueryDesigner.UseDimensionMeasureCompatibility = True Then
 

@@ -233,9 +233,9 @@ Partial Public Class QueryTableResult
     Private bIsFirstPass As Boolean
 
     Private mvarFixedRowsFast_original As Integer
-    Private FRFbool As Boolean
+    Private FRFbool As Boolean = True
     Private mvarFixedColsFast_original As Integer
-    Private FCFbool As Boolean
+    Private FCFbool As Boolean = True
     Private mvarGridPreparedPassed As Boolean
 
     Private PivotColumnsHierarchiesLevelCount As Dictionary(Of String, Integer)

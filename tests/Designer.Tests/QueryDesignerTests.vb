@@ -1,0 +1,170 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports Xunit
+Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
+Imports Adomd = Microsoft.AnalysisServices.AdomdClient
+
+''' <summary>
+''' Part 028's query designer over a designer item of a solution whose connection is the
+''' stand-in server: items put on the row, column, measure and filter lists become the
+''' designer's MDX, which the stand-in answers.
+''' </summary>
+Public Class QueryDesignerTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    ''' <summary>
+    ''' The designer window as the viewer's documents make theirs: the main window's image lists
+    ''' (210 general and 70 cube-object pictures, blank here), controls built on creation.
+    ''' </summary>
+    Private Class DesignerWindow
+        Inherits GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryDesignerSource
+        Public Sub New(ByVal MyDesigner As QueryDesigner)
+            MyBase.New(MyDesigner)
+            For i As Integer = 1 To 210
+                ImageList16.Images.Add(New Bitmap(16, 16))
+                If i <= 70 Then ImageList16Olap.Images.Add(New Bitmap(16, 16))
+            Next
+            InitialiseControls()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A designer item read from its file by QueryBase.Init. 031's stable-version path
+    ''' (QueryBase.InitialiseDocument) reads a CDATA section that nothing sets for a designer and
+    ''' throws, so every designer file fails to load there (reported, part 031).
+    ''' </summary>
+    Private Class LoadedDesigner
+        Inherits QueryDesigner
+        Public Sub New(ByVal MySolution As Solution, ByVal MyFile As String)
+            MyBase.New(MySolution, MyFile)
+        End Sub
+        Protected Overrides Sub InitialiseDocument()
+            Init()
+        End Sub
+    End Class
+
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "Designer.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal server As OlapServerFixture)
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Designers"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(mvarRoot, True)
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' An empty designer item registered in a solution on the stand-in's connection, as the
+    ''' workspace explorer writes and registers one, its cube opened.
+    ''' </summary>
+    Private Function NewDesigner() As QueryDesigner
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MyClient As New Client(mvarRoot)
+        Dim MyProject As New Project(MyClient, MyProjectFile)
+        Assert.True(MyClient.RegisterProject(MyProject, MyError), "project")
+        Dim MySolution As New Solution(MyProject)
+        MySolution.ItemName = "Main"
+        MySolution.ServerName = mvarServer.SalesConnection.ServerName
+        MySolution.DatabaseName = "Sales"
+        MySolution.CubeName = "Sales"
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError), "solution")
+        Dim MyConnection As New Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u")
+        ' The server client is shared by the tests: a later test's registration of the same name is refused.
+        MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError)
+        ' The designer writes its table operations back into these two elements on every build.
+        Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Layout.designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Layout"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /><TableOperationsListPacked value="""" /><TableOperationsBaseMDX value="""" /></QueryDesigner>", MySolution.ServerName))
+        Dim MyDesigner As QueryDesigner = New LoadedDesigner(MySolution, MyFile)
+        Assert.True(MySolution.RegisterDesignerQuery(MyDesigner, MyError), "designer")
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyDesigner.Cube))
+        Return MyDesigner
+    End Function
+
+    ''' <summary>Amount and Quantity of a category in one region, from the stand-in's fact rule.</summary>
+    Private Shared Function Expected(ByVal category As String, ByVal region As Integer) As Double()
+        Dim products As String()() = {New String() {"Bikes", "1000"}, New String() {"Bikes", "1200"}, New String() {"Bikes", "300"}, New String() {"Clothing", "50"}, New String() {"Clothing", "20"}, New String() {"Accessories", "35"}, New String() {"Accessories", "5"}}
+        Dim amount As Double = 0, quantity As Double = 0
+        For p As Integer = 0 To products.Length - 1
+            If p = 2 OrElse products(p)(0) <> category Then Continue For
+            For m As Integer = 0 To 23
+                If (p + m + region) Mod 5 = 0 Then Continue For
+                Dim q As Integer = 1 + (3 * p + 5 * m + 7 * region) Mod 9
+                quantity += q
+                amount += q * CDbl(products(p)(1))
+            Next
+        Next
+        Return {amount, quantity}
+    End Function
+
+    <Fact>
+    Public Sub Designer_LayoutBecomesMdxAnsweredFromTheCube()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        ' The results table of 027 does not run a designer item yet; the MDX is run below.
+        MyWindow.IsAutoExecution = False
+
+        ' As the dimension browser hands its items on: measures, a level's members on rows, a
+        ' member as the slicer.
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        MyWindow.FilterDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Region].[Region].&[North]"))
+
+        Dim MyMdx As String = MyDesigner.MdxCommand
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Adomd.CellSet = MyCube.ExecuteCellSet(MyMdx, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyMdx & " " & If(MyError Is Nothing, "", MyError.Description))
+        Assert.Equal({"Amount", "Quantity"}, MyCellSet.Axes(0).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
+        Dim MyRows As String() = MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption).ToArray()
+        Assert.Equal({"Bikes", "Clothing", "Accessories"}, MyRows)
+        For r As Integer = 0 To MyRows.Length - 1
+            Dim MyExpected As Double() = Expected(MyRows(r), 0)
+            Assert.Equal(MyExpected(0), Convert.ToDouble(MyCellSet.Cells(0, r).Value))
+            Assert.Equal(MyExpected(1), Convert.ToDouble(MyCellSet.Cells(1, r).Value))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Rows without measures or columns: an empty column axis and the row members on axis 1
+    ''' (OnPrepareNonEmptyNoColumns).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_RowsWithoutColumnsListTheMembers()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Adomd.CellSet = MyCube.ExecuteCellSet(MyDesigner.MdxCommand, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyDesigner.MdxCommand)
+        Assert.Equal(0, MyCellSet.Axes(0).Positions.Count)
+        Assert.Equal({"Bikes", "Clothing", "Accessories"}, MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
+    End Sub
+
+    ''' <summary>The main window's Clear all: an empty layout leaves no query behind.</summary>
+    <Fact>
+    Public Sub Designer_ClearAllLeavesNoQuery()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        Assert.NotEqual("", MyDesigner.MdxCommand)
+
+        MyWindow.ClearDataArea()
+        Assert.True(String.IsNullOrEmpty(MyDesigner.MdxCommand), MyDesigner.MdxCommand)
+        Assert.True(String.IsNullOrEmpty(MyWindow.QueryEditorSource.MdxCommand), MyWindow.QueryEditorSource.MdxCommand)
+    End Sub
+End Class

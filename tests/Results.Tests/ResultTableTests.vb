@@ -1,0 +1,189 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports GarroTix.Controls.MSOlap80.InteropAdomd
+Imports Xunit
+Imports Adomd = Microsoft.AnalysisServices.AdomdClient
+
+''' <summary>
+''' Part 027's result table over a query editor of a solution whose connection is the stand-in
+''' server: the table source parses the editor's query and fills its grid from the cell set.
+''' </summary>
+Public Class ResultTableTests
+    Implements IClassFixture(Of OlapServerFixture)
+
+    Private Const CategoriesByMeasures As String = "SELECT {[Measures].[Amount], [Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]"
+    Private ReadOnly mvarServer As OlapServerFixture
+    ' One solution on the stand-in's connection for the test run: its connection is registered
+    ' and its cube opened (the password asked) once.
+    Private Shared ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "Results.Tests." & Guid.NewGuid().ToString("N"))
+    Private Shared mvarSolution As Solution
+
+    Public Sub New(ByVal server As OlapServerFixture)
+        mvarServer = server
+    End Sub
+
+    ''' <summary>
+    ''' A query editor as the repository explorer makes one: a solution on the stand-in's
+    ''' connection, the MDX imported from a file.
+    ''' </summary>
+    Friend Function NewEditor(ByVal mdx As String) As QueryEditor
+        If mvarSolution Is Nothing Then
+            Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+            Dim MyError As VirtualErrorInfoBase = Nothing
+            Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+            File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+            Dim MyClient As New Client(mvarRoot)
+            Dim MyProject As New Project(MyClient, MyProjectFile)
+            Assert.True(MyClient.RegisterProject(MyProject, MyError), "project")
+            mvarSolution = New Solution(MyProject)
+            mvarSolution.ItemName = "Main"
+            mvarSolution.ServerName = mvarServer.SalesConnection.ServerName
+            mvarSolution.DatabaseName = "Sales"
+            mvarSolution.CubeName = "Sales"
+            Assert.True(MyProject.RegisterSolution(mvarSolution, MyError), "solution")
+            ' The connection the explorer registers for the solution's server, database and cube.
+            Dim MyConnection As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", mvarSolution.ServerName, "", "Sales", "Sales", Date.Now, "u")
+            Assert.True(MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError), "connection")
+        End If
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "Query" & Guid.NewGuid().ToString("N") & ".mdx")
+        File.WriteAllText(MyMdxFile, mdx, System.Text.Encoding.Unicode)
+        Dim MyTemp As QueryTempEditor = mvarSolution.ParseManager4Query(MyMdxFile)(0)
+        MyTemp.ServerName = mvarSolution.ServerName
+        MyTemp.DatabaseName = mvarSolution.DatabaseName
+        MyTemp.CubeName = mvarSolution.CubeName
+        Dim MyEditor As QueryEditor = mvarSolution.AddManager4Query(MyTemp)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyEditor.Cube))
+        Return MyEditor
+    End Function
+
+    ''' <summary>
+    ''' The results window's table (FormQueryResultsSource.InitialiseControls): on a form, with the
+    ''' main window's image lists, handed the editor and the cell set the editor's cube returned.
+    ''' </summary>
+    Private Function ShowResult(ByVal MyEditor As QueryEditor, ByRef MyCellSet As Adomd.CellSet) As CubePlayerResultsTableSource
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        MyCellSet = MyEditor.Cube.ExecuteCellSet(MyEditor.MdxCommand, MyError)
+        Dim MyTable As New CubePlayerResultsTableSource With {.Dock = DockStyle.Fill, .ShowHeaders = True}
+        Dim MyIcons As New ImageList
+        For i As Integer = 1 To 256
+            MyIcons.Images.Add(New Bitmap(16, 16))
+        Next
+        MyTable.ImageList16 = MyIcons : MyTable.ImageList16Olap = MyIcons : MyTable.ImageList16KPI = MyIcons : MyTable.ImageList32KPI = MyIcons
+        Dim MyWindow As New Form
+        MyWindow.Controls.Add(MyTable)
+        MyWindow.Show()
+        Dim MyErrors As New List(Of String)
+        AddHandler MyTable.PropertyChanged, Sub(ByRef sender As CubePlayerBaseSource, p As CubePlayerBaseSource.PropertyEnum, ByRef data As Object)
+                                                If p = CubePlayerBaseSource.PropertyEnum.ErrorInformation Then MyErrors.Add(CType(data, VirtualErrorInfoBase).Description)
+                                            End Sub
+        MyTable.ExecuteQuery(MyEditor, MyCellSet)
+        Assert.Empty(MyErrors)
+        Return MyTable
+    End Function
+
+    Private Shared Function Text(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal r As Integer, ByVal c As Integer) As String
+        Return Convert.ToString(grid(r, c)).TrimStart("·"c, " "c)
+    End Function
+
+    <Fact>
+    Public Sub ResultTable_ShowsTheCellSetUnderItsHeaders()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet).GridQueryResults
+        Dim MyColumns As Adomd.PositionCollection = MyCellSet.Axes(0).Positions
+        Dim MyRows As Adomd.PositionCollection = MyCellSet.Axes(1).Positions
+        Assert.Equal(3, MyRows.Count)
+        Assert.Equal(New Integer() {1 + MyRows.Count, 1 + MyColumns.Count}, New Integer() {grid.Rows.Count, grid.Cols.Count})
+        Assert.Equal(New Integer() {1, 1}, New Integer() {grid.Rows.Fixed, grid.Cols.Fixed})
+        For c As Integer = 0 To MyColumns.Count - 1
+            Assert.Equal(MyColumns(c).Members(0).Caption, Text(grid, 0, 1 + c))
+        Next
+        Assert.Equal(New String() {"Amount", "Quantity"}, {Text(grid, 0, 1), Text(grid, 0, 2)})
+        For r As Integer = 0 To MyRows.Count - 1
+            Assert.Equal(MyRows(r).Members(0).Caption, Text(grid, 1 + r, 0))
+            For c As Integer = 0 To MyColumns.Count - 1
+                Assert.Equal(MyCellSet.Cells(c, r).FormattedValue, Text(grid, 1 + r, 1 + c))
+            Next
+        Next
+        Assert.Contains("Bikes", Enumerable.Range(1, MyRows.Count).Select(Function(r) Text(grid, r, 0)))
+    End Sub
+
+    ''' <summary>
+    ''' An exception rule saved on the query (the exceptions dialog's AddExceptionMember) colours
+    ''' the measure's cells that lie past its limits with the rule's maximum colour.
+    ''' </summary>
+    <Fact>
+    Public Sub ExceptionRule_ColoursTheCellsPastTheMaximum()
+        Dim MyEditor As QueryEditor = NewEditor(CategoriesByMeasures)
+        Dim MyRule As New QueryMeasure With {.MeasureName = "[Measures].[Amount]", .MeasureCaption = "Amount", .IsExceptionDefined = True,
+            .MinimumValue = 0, .MaximumValue = 100000, .MaximumBackColor = Color.Red, .MaximumForeColor = Color.White, .MinimumBackColor = Color.Blue, .MinimumForeColor = Color.White}
+        ' The exceptions dialog saves the rule with the grid styles of its two colours.
+        Dim MyStyles As C1.Win.C1FlexGrid.CellStyleCollection = New C1.Win.C1FlexGrid.C1FlexGrid().Styles
+        Dim MyMax As C1.Win.C1FlexGrid.CellStyle = MyStyles.Add("Max")
+        MyMax.BackColor = Color.Red : MyMax.ForeColor = Color.White
+        Dim MyMin As C1.Win.C1FlexGrid.CellStyle = MyStyles.Add("Min")
+        MyMin.BackColor = Color.Blue : MyMin.ForeColor = Color.White
+        MyEditor.AddExceptionMember(MyRule, MyMax.BuildString(), MyMin.BuildString(), True, True)
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = ShowResult(MyEditor, MyCellSet).GridQueryResults
+        For r As Integer = 0 To MyCellSet.Axes(1).Positions.Count - 1
+            Dim MyAmount As Double = CDbl(MyCellSet.Cells(0, r).Value)
+            Dim MyStyle As C1.Win.C1FlexGrid.CellStyle = grid.GetCellStyle(1 + r, 1)
+            Assert.Equal(MyAmount > 100000, MyStyle IsNot Nothing AndAlso MyStyle.BackColor.ToArgb() = Color.Red.ToArgb())
+            ' Quantity has no rule.
+            Dim MyOther As C1.Win.C1FlexGrid.CellStyle = grid.GetCellStyle(1 + r, 2)
+            Assert.False(MyOther IsNot Nothing AndAlso MyOther.BackColor.ToArgb() = Color.Red.ToArgb())
+        Next
+    End Sub
+
+    ''' <summary>The table's Change Axes command runs the query again with rows and columns exchanged.</summary>
+    <Fact>
+    Public Sub ChangeAxes_ExchangesRowsAndColumns()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        MyTable.OnMenuTableChangeAxis(Nothing, EventArgs.Empty)
+        ' The table runs the swapped query on a worker thread; the window's message loop takes its result.
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do While (MyTable.CPAsynQuery Is Nothing OrElse MyTable.CPAsynQuery.IsBusy OrElse MyTable.GridQueryResults.Rows.Count = 0) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyRows As Adomd.PositionCollection = MyCellSet.Axes(1).Positions
+        Assert.Equal(New Integer() {3, 1 + MyRows.Count}, New Integer() {grid.Rows.Count, grid.Cols.Count})
+        Assert.Equal(New String() {"Amount", "Quantity"}, {Text(grid, 1, 0), Text(grid, 2, 0)})
+        For r As Integer = 0 To MyRows.Count - 1
+            Assert.Equal(MyRows(r).Members(0).Caption, Text(grid, 0, 1 + r))
+            Assert.Equal(MyCellSet.Cells(0, r).FormattedValue, Text(grid, 1, 1 + r))
+            Assert.Equal(MyCellSet.Cells(1, r).FormattedValue, Text(grid, 2, 1 + r))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Categories drilled to their products: the table shows each category's row, the subtotal, above
+    ''' its products' rows, and the subtotal equals their sum.
+    ''' </summary>
+    <Fact>
+    Public Sub DrilledTable_SubtotalRowIsTheSumOfItsMembers()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = ShowResult(NewEditor("SELECT {[Measures].[Amount], [Measures].[Quantity]} ON COLUMNS, {DESCENDANTS([Product].[Product].[Category].Members, [Product].[Product].[Product], SELF_AND_BEFORE)} ON ROWS FROM [Sales]"), MyCellSet).GridQueryResults
+        Dim MyValue As Func(Of Integer, Integer, Double) = Function(r, c) If(Text(grid, r, c) = "", 0, Double.Parse(Text(grid, r, c), Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture))
+        Dim MySubtotals As Integer = 0
+        Dim r0 As Integer = 1
+        While r0 < grid.Rows.Count
+            Dim MyParent As Adomd.Member = MyCellSet.Axes(1).Positions(r0 - 1).Members(0)
+            Dim r1 As Integer = r0 + 1
+            While r1 < grid.Rows.Count AndAlso MyCellSet.Axes(1).Positions(r1 - 1).Members(0).LevelDepth > MyParent.LevelDepth
+                r1 += 1
+            End While
+            Assert.True(r1 - r0 > 1, MyParent.Caption & " has members")
+            For c As Integer = 1 To 2
+                Assert.Equal(MyValue(r0, c), Enumerable.Range(r0 + 1, r1 - r0 - 1).Sum(Function(r) MyValue(r, c)), 2)
+            Next
+            MySubtotals += 1
+            r0 = r1
+        End While
+        Assert.Equal(3, MySubtotals)
+    End Sub
+End Class
