@@ -221,9 +221,10 @@ Public Enum DisplayModeEnum
     GraphModeTable
     Value
     Current_Level
-    ShowHierarchicalMeasureRows
-    ShowAllMeasureRows
-    ShowColumnMeasuresAsDataColumns
+    ' The subtotal view (027's QueryTableResult) lays out the result tables' simple and partial grids.
+    ShowHierarchicalMeasureRows = dmFastMode
+    ShowAllMeasureRows = dmTableMode
+    ShowColumnMeasuresAsDataColumns = 119
     RelationalMode
     NormalMode
     UsingQueryTableParserMemberExcVListChange

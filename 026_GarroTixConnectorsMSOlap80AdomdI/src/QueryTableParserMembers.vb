@@ -212,7 +212,7 @@ Public Class QueryTableParserMembers
         End If
     End Function
 
-    Public ReadOnly Property Item(ByVal Mykey As String) As QueryTableParserMember
+    Public Overloads ReadOnly Property Item(ByVal Mykey As String) As QueryTableParserMember
         Get
             If Count <= 0 Then Return Nothing
             For Each nQueryTableParserMember As QueryTableParserMember In Me

@@ -145,8 +145,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         sumboth
         sumbottom
         sumright
-        normalplussubtotals
-        percent_in_series
+        ' QueryTableResult.SetTableResultsModeFast shows the subtotal view for 14.
+        normalplussubtotals = 14
+        percent_in_series = 139
         percent_in_set
         rank
         dissipation
@@ -240,8 +241,8 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         NormalResults
         Original
         TableView
-        NormalPlusSubTotal
-        ShowALL
+        NormalPlusSubTotal = 14
+        ShowALL = 234
         RawData
         ExcelMode
         ResultsActiveXMSChart

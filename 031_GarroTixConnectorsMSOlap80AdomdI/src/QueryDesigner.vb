@@ -68,10 +68,12 @@ Partial Public Class QueryDesigner
 
     ''' <summary>
     ''' A designer file is read by Init (loaded and parsed into the designer's fields) on either
-    ''' version path; the base routine reads only an editor's query text.
+    ''' version path; the base routine reads only an editor's query text. As for an editor, the
+    ''' settings the file lacks (TableOperationsListPacked, ...) are then added with their defaults.
     ''' </summary>
     Protected Overrides Sub InitialiseDocument()
         Init()
+        ReadQueryConfiguration()
     End Sub
 
 #End Region

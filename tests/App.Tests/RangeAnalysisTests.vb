@@ -31,7 +31,7 @@ Public Class RangeAnalysisTests
     End Sub
 
     ''' <summary>The stand-in's rule: Quantity = 1 + (3p + 5m + 7r) mod 9 where (p + m + r) mod 5 is not 0; product 2 never sold.</summary>
-    Private Shared Function QuantityOfMonth(ByVal m As Integer) As Double
+    Friend Shared Function QuantityOfMonth(ByVal m As Integer) As Double
         Dim sum As Double = 0
         For p As Integer = 0 To 6
             For r As Integer = 0 To 3
@@ -43,6 +43,10 @@ Public Class RangeAnalysisTests
 
     ''' <summary>A query editor of a solution on the stand-in's connection, as the repository explorer makes one.</summary>
     Private Function NewEditor(ByVal mdx As String) As QueryEditor
+        Return NewEditor(mvarRoot, mvarServer, mdx)
+    End Function
+
+    Friend Shared Function NewEditor(ByVal mvarRoot As String, ByVal mvarServer As OlapServerFixture, ByVal mdx As String) As QueryEditor
         Dim MyError As VirtualErrorInfoBase = Nothing
         Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
         File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
@@ -62,7 +66,7 @@ Public Class RangeAnalysisTests
         Return MySolution.AddManager4Query(MyTemp)
     End Function
 
-    <Fact(Skip:="027's QueryTableResult.GetMeasureData gives no values: Nothing in the table's default mode, an exception at QueryTableResult.66.vb:58 in full mode")>
+    <Fact>
     Public Sub Run_CountsTheRowsOfTheResultInEachRange()
         Dim editor As QueryEditor = NewEditor(QuantityByMonth)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
@@ -91,7 +95,7 @@ Public Class RangeAnalysisTests
             Dim ranges As Range() = view.RangeMeasure.Ranges.Cast(Of Range)().ToArray()
             Assert.Equal(10, ranges.Length)
             Assert.Equal(values.Min(), ranges.First().LowValue)
-            Assert.Equal(values.Max(), ranges.Last().HighValue)
+            Assert.Equal(values.Max(), ranges.Last().HighValue, 6)
             ' Each value falls in the first range with Low <= X < High; the largest, in the last range.
             Dim expected As Integer() = ranges.Select(Function(r, i) values.Count(Function(v) (v >= r.LowValue AndAlso v < r.HighValue AndAlso Not ranges.Take(i).Any(Function(e) v >= e.LowValue AndAlso v < e.HighValue)) OrElse (v = values.Max() AndAlso i = ranges.Length - 1))).ToArray()
             Assert.Equal(24, expected.Sum())

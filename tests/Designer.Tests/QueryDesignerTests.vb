@@ -29,21 +29,6 @@ Public Class QueryDesignerTests
         End Sub
     End Class
 
-    ''' <summary>
-    ''' A designer item read from its file by QueryBase.Init. 031's stable-version path
-    ''' (QueryBase.InitialiseDocument) reads a CDATA section that nothing sets for a designer and
-    ''' throws, so every designer file fails to load there (reported, part 031).
-    ''' </summary>
-    Private Class LoadedDesigner
-        Inherits QueryDesigner
-        Public Sub New(ByVal MySolution As Solution, ByVal MyFile As String)
-            MyBase.New(MySolution, MyFile)
-        End Sub
-        Protected Overrides Sub InitialiseDocument()
-            Init()
-        End Sub
-    End Class
-
     Private ReadOnly mvarServer As OlapServerFixture
     Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "Designer.Tests." & Guid.NewGuid().ToString("N"))
 
@@ -79,10 +64,10 @@ Public Class QueryDesignerTests
         Dim MyConnection As New Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u")
         ' The server client is shared by the tests: a later test's registration of the same name is refused.
         MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError)
-        ' The designer writes its table operations back into these two elements on every build.
+        ' The file as the program's new-designer writer leaves it (008 HelperClass).
         Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Layout.designer-cfg")
-        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Layout"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /><TableOperationsListPacked value="""" /><TableOperationsBaseMDX value="""" /></QueryDesigner>", MySolution.ServerName))
-        Dim MyDesigner As QueryDesigner = New LoadedDesigner(MySolution, MyFile)
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Layout"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
+        Dim MyDesigner As QueryDesigner = New QueryDesigner(MySolution, MyFile)
         Assert.True(MySolution.RegisterDesignerQuery(MyDesigner, MyError), "designer")
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyDesigner.Cube))
         Return MyDesigner
@@ -109,7 +94,8 @@ Public Class QueryDesignerTests
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Dim MyCube As Server.Cube = MyDesigner.Cube
         Dim MyWindow As New DesignerWindow(MyDesigner)
-        ' The results table of 027 does not run a designer item yet; the MDX is run below.
+        ' 027's results table runs the designer's query on its own thread (ExecuteQueryInNewThread)
+        ' and its grid stays empty here; the MDX is run below.
         MyWindow.IsAutoExecution = False
 
         ' As the dimension browser hands its items on: measures, a level's members on rows, a

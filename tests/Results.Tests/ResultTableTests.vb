@@ -60,9 +60,10 @@ Public Class ResultTableTests
 
     ''' <summary>
     ''' The results window's table (FormQueryResultsSource.InitialiseControls): on a form, with the
-    ''' main window's image lists, handed the editor and the cell set the editor's cube returned.
+    ''' main window's image lists, handed the editor and the cell set the editor's cube returned
+    ''' (without WithCellSet, handed the editor alone to run its query itself).
     ''' </summary>
-    Private Function ShowResult(ByVal MyEditor As QueryEditor, ByRef MyCellSet As Adomd.CellSet) As CubePlayerResultsTableSource
+    Private Function ShowResult(ByVal MyEditor As QueryEditor, ByRef MyCellSet As Adomd.CellSet, Optional ByVal WithCellSet As Boolean = True) As CubePlayerResultsTableSource
         Dim MyError As VirtualErrorInfoBase = Nothing
         MyCellSet = MyEditor.Cube.ExecuteCellSet(MyEditor.MdxCommand, MyError)
         Dim MyTable As New CubePlayerResultsTableSource With {.Dock = DockStyle.Fill, .ShowHeaders = True}
@@ -78,7 +79,7 @@ Public Class ResultTableTests
         AddHandler MyTable.PropertyChanged, Sub(ByRef sender As CubePlayerBaseSource, p As CubePlayerBaseSource.PropertyEnum, ByRef data As Object)
                                                 If p = CubePlayerBaseSource.PropertyEnum.ErrorInformation Then MyErrors.Add(CType(data, VirtualErrorInfoBase).Description)
                                             End Sub
-        MyTable.ExecuteQuery(MyEditor, MyCellSet)
+        If WithCellSet Then MyTable.ExecuteQuery(MyEditor, MyCellSet) Else MyTable.ExecuteQuery(MyEditor)
         Assert.Empty(MyErrors)
         Return MyTable
     End Function
@@ -185,5 +186,49 @@ Public Class ResultTableTests
             r0 = r1
         End While
         Assert.Equal(3, MySubtotals)
+    End Sub
+
+
+    ''' <summary>
+    ''' The table's subtotals command adds a subtotal row below the categories; each of its values
+    ''' is the sum of the categories' values.
+    ''' </summary>
+    <Fact>
+    Public Sub SubtotalsCommand_SubtotalRowIsTheSumOfItsMembers()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        MyTable.OnMenuTableResultsDisplayNormalSubTotal(Nothing, EventArgs.Empty)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyRows As List(Of Integer) = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).ToList()
+        Dim MySubtotal As Integer = MyRows.Single(Function(r) grid.Rows(r).IsNode)
+        MyRows.Remove(MySubtotal)
+        Assert.Equal(MyCellSet.Axes(1).Positions.Count, MyRows.Count)
+        For c As Integer = 0 To MyCellSet.Axes(0).Positions.Count - 1
+            Dim MyColumn As Integer = grid.Cols.Count - MyCellSet.Axes(0).Positions.Count + c
+            Assert.Equal(Enumerable.Range(0, MyRows.Count).Sum(Function(r) CDbl(MyCellSet.Cells(c, r).Value)), CDbl(grid(MySubtotal, MyColumn)), 2)
+            Assert.Equal(MyRows.Sum(Function(r) Double.Parse(Text(grid, r, MyColumn), Globalization.CultureInfo.InvariantCulture)), CDbl(grid(MySubtotal, MyColumn)), 2)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The editor's query run as the results window runs it, ExecuteQuery(editor): on a worker
+    ''' thread, its cell set shown when the window's message loop takes the completion.
+    ''' </summary>
+    <Fact>
+    Public Sub EditorQuery_RunInTheBackground_FillsTheGrid()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyEditor As QueryEditor = NewEditor("SELECT {[Measures].[Amount]} ON 0, [Product].[Product].[Category].MEMBERS ON 1 FROM [Sales]")
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, MyCellSet, False)
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do While (MyTable.CPAsynQuery Is Nothing OrElse MyTable.CPAsynQuery.IsBusy OrElse MyTable.GridQueryResults.Rows.Count = 0) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Assert.Equal(New Integer() {4, 2}, New Integer() {grid.Rows.Count, grid.Cols.Count})
+        For r As Integer = 0 To 2
+            Assert.Equal(MyCellSet.Axes(1).Positions(r).Members(0).Caption, Text(grid, 1 + r, 0))
+            Assert.Equal(MyCellSet.Cells(0, r).FormattedValue, Text(grid, 1 + r, 1))
+        Next
     End Sub
 End Class

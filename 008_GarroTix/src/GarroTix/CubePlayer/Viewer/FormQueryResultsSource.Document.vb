@@ -31,6 +31,11 @@ Partial Public Class FormQueryResultsSource
     ''' </summary>
     Private Sub InitialiseDocument(ByVal MyItem As Object)
         Tag = MyItem
+        ' The table's header and KPI pictures are the main window's, handed on by InitialiseControls.
+        ImageList16 = FormMain.MainForm.ImageList16
+        ImageList16Olap = FormMain.MainForm.ImageList16Olap
+        ImageList16KPI = FormMain.MainForm.ImageList16KPI
+        ImageList32KPI = FormMain.MainForm.ImageList32KPI
         InitialiseControls()
     End Sub
 

@@ -542,8 +542,9 @@ Partial Public Class FormQueryDesignerSource
 				End If
 				Me.Cursor = Cursors.Default
 
-			' ClearDataArea's clear-all ends with ItemClearAll (OlapClearAll): the emptied layout is rebuilt too.
-			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted, QueryDesignerDataSource.PropertyEnum.ItemClearAll
+			' ClearDataArea's clear-all ends with ItemClearAll (OlapClearAll), a one-area clear raises
+			' ItemsCleared: the emptied layout is rebuilt too.
+			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted, QueryDesignerDataSource.PropertyEnum.ItemClearAll, QueryDesignerDataSource.PropertyEnum.ItemsCleared
 
 				If mvarQueryDesigner.UseDimensionMeasureCompatibility = True Then
 

@@ -253,7 +253,7 @@ ExitSub:
         mvarQueryPrepareDataTime = Now.Ticks
 
         ' Only the full display mode prepares data, so other modes record a time close to zero.
-        If mvarDisplayMode = DisplayModeEnum.DisplayFull Then PrepareGridDataArrayFull(MyGridControl)
+        If mvarDisplayMode = DisplayModeEnum.Full Then PrepareGridDataArrayFull(MyGridControl)
 
         ' A tick is 100 ns, so dividing by 10,000,000 gives seconds. For example, 25,000,000 ticks
         ' is 2.5 seconds.
