@@ -139,12 +139,13 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         RankSeries
         NormalSubTotal
         Sums_Both
-        Sums_Bottom
-        Sums_Right
+        ' The sums-at-the-bottom command's mode: SetTableResultsMode shows it as SummaryInColumns, SetTableResultsModeFast for 10.
+        Sums_Bottom = 10
+        Sums_Right = 133
         GridTable
         sumboth
-        sumbottom
-        sumright
+        sumbottom = 10
+        sumright = 137
         ' QueryTableResult.SetTableResultsModeFast shows the subtotal view for 14.
         normalplussubtotals = 14
         percent_in_series = 139
@@ -165,8 +166,8 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         ResultsSubTotalsBottomOnly
         ResultsLeafsBottomOnly
         SummaryInRowsAndColumns
-        SummaryInColumns
-        SummaryInRows
+        SummaryInColumns = 10
+        SummaryInRows = 158
         PercentageInSet
         PercentInSeries
         Max_Min
