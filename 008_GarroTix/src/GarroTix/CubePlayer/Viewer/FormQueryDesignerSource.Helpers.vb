@@ -108,29 +108,12 @@ Partial Public Class FormQueryDesignerSource
         Return FormQueryResultsSource.GetHTMLColor(MyColor)
     End Function
 
-    ''' <summary>
-    ''' The background of the named style of MyWindow's grid, which is added with the given colour
-    ''' and alignment when the grid has none yet.
-    ''' </summary>
-    Private Shared Function GetHTMLStyleBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal MyStyleName As String, ByVal MyBackColor As Color, ByVal MyAlign As TextAlignEnum) As String
-        Dim MyGrid As C1FlexGrid = MyWindow.CubePlayerResultsTableSource.GridQueryControl
-        Dim MyStyle As CellStyle = MyGrid.Styles(MyStyleName)
-        If MyStyle Is Nothing Then
-            MyStyle = MyGrid.Styles.Add(MyStyleName)
-            MyStyle.Font = New Font(MyGrid.Font, FontStyle.Regular)
-            MyStyle.BackColor = MyBackColor
-            MyStyle.ForeColor = SystemColors.ControlText
-            MyStyle.TextAlign = MyAlign
-        End If
-        Return GetHTMLColor(MyStyle.BackColor)
-    End Function
-
     Private Function GetHTMLRowHeaderBackgroundColor() As String
         Return GetHTMLRowHeaderBackgroundColor(Me)
     End Function
 
     Private Shared Function GetHTMLRowHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
-        Return GetHTMLStyleBackgroundColor(MyWindow, "TableRowHeaderStyle", SystemColors.ControlLight, TextAlignEnum.CenterCenter)
+        Return FormQueryResultsSource.GetHTMLRowHeaderBackgroundColor(MyWindow)
     End Function
 
     Private Function GetHTMLColumnHeaderBackgroundColor() As String
@@ -138,33 +121,15 @@ Partial Public Class FormQueryDesignerSource
     End Function
 
     Private Shared Function GetHTMLColumnHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
-        Return GetHTMLStyleBackgroundColor(MyWindow, "TableColumnHeaderStyle", SystemColors.ControlLight, TextAlignEnum.LeftCenter)
+        Return FormQueryResultsSource.GetHTMLColumnHeaderBackgroundColor(MyWindow)
     End Function
 
-    ''' <summary>
-    ''' The report width in points (display width times 0.75) of the fixed column that shows the
-    ''' level's dimension or hierarchy, else of the first scrolling column; 0 for other display
-    ''' modes.
-    ''' </summary>
     Private Function GetColumnWidth(ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) As Integer
         Return GetColumnWidth(Me, MyLevel)
     End Function
 
     Private Shared Function GetColumnWidth(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByRef MyLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) As Integer
-        Select Case MyWindow.QueryTableResult.DisplayMode
-            Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ResultsGridCubes, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ResultsGridDimensions
-                Dim MyGrid As C1FlexGrid = MyWindow.CubePlayerResultsTableSource.GridQueryControl
-                Dim MyRow As Integer = MyGrid.Rows.Fixed - 1
-                Dim MyColumn As Integer
-                For MyColumn = 0 To MyGrid.Cols.Fixed - 1
-                    Dim MyData As Object = MyGrid.GetUserData(MyRow, MyColumn)
-                    If MyData Is Nothing Then Continue For
-                    If MyData.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension) AndAlso DirectCast(MyData, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension).UniqueName.Equals(MyLevel.Dimension.UniqueName) Then Return CInt(MyGrid.Cols(MyColumn).WidthDisplay * 0.75)
-                    If MyData.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) AndAlso DirectCast(MyData, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).UniqueName.Equals(MyLevel.Heirarchy.UniqueName) Then Return CInt(MyGrid.Cols(MyColumn).WidthDisplay * 0.75)
-                Next
-                Return CInt(MyGrid.Cols(MyColumn).WidthDisplay * 0.75)
-        End Select
-        Return 0
+        Return FormQueryResultsSource.GetColumnWidth(MyWindow, MyLevel)
     End Function
 
 End Class

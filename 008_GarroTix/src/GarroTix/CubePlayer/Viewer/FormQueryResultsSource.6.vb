@@ -204,12 +204,12 @@ Namespace GarroTix.CubePlayer.Viewer
 
         End Sub
 
-        Private Function GetColumnWidth(ByRef MyLevel As Level) As Integer
+        Friend Shared Function GetColumnWidth(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByRef MyLevel As Level) As Integer
 
-            Select Case Me.QueryTableResult.DisplayMode
+            Select Case MyWindow.QueryTableResult.DisplayMode
 
                 Case DisplayModeEnum.ResultsGridCubes, DisplayModeEnum.ResultsGridDimensions
-                    Dim C1Flex As C1.Win.C1FlexGrid.C1FlexGrid = Me.CubePlayerResultsTableSource.GridQueryControl
+                    Dim C1Flex As C1.Win.C1FlexGrid.C1FlexGrid = MyWindow.CubePlayerResultsTableSource.GridQueryControl
                     ' Only the last fixed row is read. The user data in its cells identifies the
                     ' dimension or hierarchy each fixed column shows.
                     Dim RowCounter As Integer = C1Flex.Rows.Fixed - 1
@@ -307,41 +307,41 @@ Namespace GarroTix.CubePlayer.Viewer
 
         End Function
 
-        Private Function GetHTMLRowHeaderBackgroundColor() As String
+        Friend Shared Function GetHTMLRowHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
 
             Dim MyStyle As CellStyle
 
             ' When the style is missing, it is added to the grid's Styles with default settings.
             ' This call therefore changes the grid, and later calls reuse that style.
-            If (Me.QueryTableSource.GridQueryControl.Styles("TableRowHeaderStyle") Is Nothing = False) Then
-                MyStyle = Me.QueryTableSource.GridQueryControl.Styles("TableRowHeaderStyle")
+            If (MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle") Is Nothing = False) Then
+                MyStyle = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableRowHeaderStyle")
             Else
-                MyStyle = Me.QueryTableSource.GridQueryControl.Styles.Add("TableRowHeaderStyle")
-                MyStyle.Font = New Font(Me.QueryTableSource.GridQueryControl.Font, FontStyle.Regular)
+                MyStyle = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableRowHeaderStyle")
+                MyStyle.Font = New Font(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font, FontStyle.Regular)
                 MyStyle.BackColor = SystemColors.ControlLight
                 MyStyle.ForeColor = SystemColors.ControlText
                 MyStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
             End If
 
-            Return Me.GetHTMLColor(MyStyle.BackColor)
+            Return GetHTMLColor(MyStyle.BackColor)
 
         End Function
-        Private Function GetHTMLColumnHeaderBackgroundColor() As String
+        Friend Shared Function GetHTMLColumnHeaderBackgroundColor(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As String
 
             Dim MyStyle As CellStyle
 
-            If (Me.QueryTableSource.GridQueryControl.Styles("TableColumnHeaderStyle") Is Nothing = False) Then
-                MyStyle = Me.QueryTableSource.GridQueryControl.Styles("TableColumnHeaderStyle")
+            If (MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle") Is Nothing = False) Then
+                MyStyle = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles("TableColumnHeaderStyle")
             Else
                 ' Same pattern as the row header style, but with left-centred text.
-                MyStyle = Me.QueryTableSource.GridQueryControl.Styles.Add("TableColumnHeaderStyle")
-                MyStyle.Font = New Font(Me.QueryTableSource.GridQueryControl.Font, FontStyle.Regular)
+                MyStyle = MyWindow.CubePlayerResultsTableSource.GridQueryControl.Styles.Add("TableColumnHeaderStyle")
+                MyStyle.Font = New Font(MyWindow.CubePlayerResultsTableSource.GridQueryControl.Font, FontStyle.Regular)
                 MyStyle.BackColor = SystemColors.ControlLight
                 MyStyle.ForeColor = SystemColors.ControlText
                 MyStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
             End If
 
-            Return Me.GetHTMLColor(MyStyle.BackColor)
+            Return GetHTMLColor(MyStyle.BackColor)
 
         End Function
 
