@@ -24,10 +24,36 @@ Public Module ModuleMain
 
     Public Sub Main(ByVal args() As String)
         System.Windows.Forms.Application.EnableVisualStyles()
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf GiveBackFormsOfHiddenDialogs
         mainForm = New FormMain()
         mainForm.StartUpSequence(args)
         ' A start-up that ends the program (ForceExit) has already closed the window.
         If Not mainForm.IsDisposed Then System.Windows.Forms.Application.Run(mainForm)
+    End Sub
+
+    Private ReadOnly ModalDialogsField As Reflection.FieldInfo = GetType(Form).GetField("modal_dialogs", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+    Private ReadOnly DisabledByDialogField As Reflection.FieldInfo = GetType(Form).GetField("disabled_by_showdialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+    ''' <summary>
+    ''' Mono: a dialog shown with ShowDialog that closes itself with Me.Hide() ends the call, but the
+    ''' forms it disabled (the main window among them) stay disabled: Mono gives them back only when
+    ''' the dialog is closed, .NET also when it is hidden. When the program is idle, each hidden
+    ''' dialog gives them back here as Mono's close does, once no dialog opened after it is still
+    ''' shown. Non-modal forms are not in Mono's list of dialogs; on .NET the fields do not exist.
+    ''' </summary>
+    Private Sub GiveBackFormsOfHiddenDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        If ModalDialogsField Is Nothing OrElse DisabledByDialogField Is Nothing Then Return
+        Dim dialogs As ArrayList = CType(ModalDialogsField.GetValue(Nothing), ArrayList)
+        For i As Integer = dialogs.Count - 1 To 0 Step -1
+            Dim dialog As Form = CType(dialogs(i), Form)
+            If dialog.Visible Then Return
+            Dim disabled As ArrayList = CType(DisabledByDialogField.GetValue(dialog), ArrayList)
+            For Each f As Form In disabled
+                f.Enabled = True
+            Next
+            disabled.Clear()
+            dialogs.RemoveAt(i)
+        Next
     End Sub
 
 End Module
