@@ -159,8 +159,6 @@ Partial Public Class CubePlayerBaseSource
         ProgressStatusMessage
         ' Names the application's result and designer windows (008) answer.
         AfterBeginQueryGraph2DSource
-        AfterBeginQueryResultsTable
-        AfterBeginQueryTableSource
         AfterCancelQueryGraph2DResults
         AfterCancelQueryGraph2DSource
         AfterCancelQueryResultsTable
@@ -172,7 +170,6 @@ Partial Public Class CubePlayerBaseSource
         BeforeBeginPrepareGraph2DArray
         BeforeBeginPrepareGridInfo
         BeforeBeginQueryResultsTable
-        BeforeBeginQueryTableSource
         BeginExecute
         BeginSorting
         CreateExceptionDashboard
@@ -195,9 +192,6 @@ Partial Public Class CubePlayerBaseSource
         OnExecuteQueryCancelled
         OnExecuteQueryCancelling
         OnExecuteQueryFinished
-        OnExecuteQueryFinishedOnServer
-        OnExecuteQueryFinishedWithError
-        OnExecuteQueryStart
         OnExecuteQueryStartingOnServer
         OnFillTreeGridHierarchiesByLevelFinished
         OnFillTreeGridHierarchiesByLevelStarting
@@ -208,7 +202,6 @@ Partial Public Class CubePlayerBaseSource
         OnPrepareDataArrayFinished
         OnPrepareGraphDataFinished
         OnPrepareGridInfoFinished
-        OnSetPanelProgress
         OnSetPanelStatus
         OnSortingOnColumnCanceled
         OnSortingOnColumnFinished
@@ -218,7 +211,6 @@ Partial Public Class CubePlayerBaseSource
         OnSortingOnColumnsStarted
         OnStatusbarSetCellValues
         RefreshQueryDimensionListProperty
-        ReportToProgressBar
         ShortcutActionDrill
         ShortcutActionDrillThrough
         ShortcutActionEditException
@@ -231,6 +223,16 @@ Partial Public Class CubePlayerBaseSource
         ShortcutActionSummary
         ShortcutMenu
         TableSourceCheckingModeChanged
+        ' The names the result and designer windows take for the events the table raises: the start of
+        ' a run, the result shown (once a display), its error and the result handed on.
+        OnExecuteQueryStart = ExecuteQuery
+        BeforeBeginQueryTableSource = ExecuteQuery
+        OnExecuteQueryFinishedOnServer = CurrentDisplayMode
+        AfterBeginQueryTableSource = CurrentDisplayMode
+        OnExecuteQueryFinishedWithError = ErrorQuery
+        AfterBeginQueryResultsTable = ErrorQuery
+        ReportToProgressBar = QueryTableResult
+        OnSetPanelProgress = QueryTableResult
     End Enum
 
     ''' <summary>
