@@ -137,15 +137,11 @@ Public Enum DisplayModeEnum
     ' Names part 027's files use for its result views.
     Table_B = 31
     Table_A
-    Table_C
     PartialMember
     MembersOnly
     FullMember
     Full_FlatDrilled
     WaterFall
-    FastMode
-    PrintMode
-    FullMode
     Total
     FormatedWithExcelColor
     TwoDimensionalGridPivoted
@@ -236,8 +232,6 @@ Public Enum DisplayModeEnum
     ByMemberParser
     DisplayMode_None
     Color
-    DisplayMode_Simple
-    DisplayMode_Partial
     eCaptionName
     eUniqueName
     eFriendlyName
@@ -282,4 +276,12 @@ Public Enum DisplayModeEnum
     ' The modes the result tables (027) give their query result are the ones it prepares a grid for.
     Simple = SimpleGrid
     [Partial] = PartialGrid
+    ' The result table's (027) three displays under the names its display commands, its display
+    ' and its right-click handler use: simple, partial (the default, Dynamic) and full.
+    DisplayMode_Simple = Table_A
+    PrintMode = Table_A
+    DisplayMode_Partial = Table_B
+    FastMode = Table_B
+    Table_C = Full
+    FullMode = Full
 End Enum

@@ -42,6 +42,9 @@ namespace GarroTix.DockingManager
         }
 
         public event EventHandler ActiveContentChanged;
+        /// <summary>The active document changed: another tab chosen, a document opened or closed.</summary>
+        public event EventHandler ActiveDocumentChanged;
+        IDockContent lastDocument;
 
         public IDockContent ActiveAutoHideContent { get; set; }
         public DocumentStyle DocumentStyle { get; set; }
@@ -184,6 +187,15 @@ namespace GarroTix.DockingManager
             activeContent = content;
             if (content != null) content.RaiseActivated();
             if (ActiveContentChanged != null) ActiveContentChanged(this, EventArgs.Empty);
+            CheckActiveDocument();
+        }
+
+        void CheckActiveDocument()
+        {
+            var document = ActiveDocument;
+            if (document == lastDocument) return;
+            lastDocument = document;
+            if (ActiveDocumentChanged != null) ActiveDocumentChanged(this, EventArgs.Empty);
         }
 
         /// <summary>Called when a content is hidden or leaves: the shown tab of its pane, else the
@@ -195,6 +207,7 @@ namespace GarroTix.DockingManager
             var next = (pane != null ? pane.ActiveContent : null) ?? (DockContent)ActiveDocument;
             if (next != null && next != content) SetActiveContent(next);
             else if (ActiveContentChanged != null) ActiveContentChanged(this, EventArgs.Empty);
+            CheckActiveDocument();
         }
 
         /// <summary>Writes the edge sizes and each pane's state, size share, shown tab and contents,

@@ -70,6 +70,45 @@ Public Class ResultsWindowTests
         Return CType(GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing), C1.Win.C1Ribbon.RibbonItem)
     End Function
 
+    ''' <summary>A member of the program's own (Friend) surface, read as its code reads it.</summary>
+    Private Shared Function Member(ByVal owner As Object, ByVal name As String) As Object
+        Dim MyType As Type = owner.GetType()
+        Do
+            Dim MyProperty As PropertyInfo = MyType.GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
+            If MyProperty IsNot Nothing Then Return MyProperty.GetValue(owner, Nothing)
+            Dim MyField As FieldInfo = MyType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
+            If MyField IsNot Nothing Then Return MyField.GetValue(owner)
+            MyType = MyType.BaseType
+        Loop
+    End Function
+
+    ''' <summary>The main window's ribbon command clicked, as its button in the ribbon is.</summary>
+    Private Sub Click(ByVal name As String)
+        Dim MyItem As C1.Win.C1Ribbon.RibbonItem = Ribbon(name)
+        Dim MyClick As [Delegate] = CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate])
+        Assert.True(MyItem.Enabled AndAlso MyClick IsNot Nothing, name)
+        MyClick.DynamicInvoke(MyItem, EventArgs.Empty)
+    End Sub
+
+    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    ''' <summary>The grid's shown text, row by row, cells joined with "|", the "· " of member captions left out.</summary>
+    Private Shared Function Shown(ByVal table As CubePlayerTableSource) As String()
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+        Return Enumerable.Range(0, grid.Rows.Count).Where(Function(r) grid.Rows(r).Visible).Select(Function(r) String.Join("|", Enumerable.Range(0, grid.Cols.Count).Where(Function(c) grid.Cols(c).Visible).Select(Function(c) Convert.ToString(grid(r, c)).TrimStart("·"c, " "c)))).ToArray()
+    End Function
+
+    ''' <summary>A results window of the MDX editor's Run over the query, its result shown.</summary>
+    Private Function RunEditor(ByVal mdx As String, ByVal rows As Integer) As FormQueryResultsSource
+        mvarProgram.MainWindow.Show()
+        Run("RunItem", NewEditor(mdx))
+        Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        WaitForResult(TableOf(results), rows)
+        Return results
+    End Function
+
     ''' <summary>The table of a results or designer window.</summary>
     Private Shared Function TableOf(ByVal window As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As CubePlayerResultsTableSource
         Return window.CubePlayerResultsTableSource
@@ -117,6 +156,166 @@ Public Class ResultsWindowTests
             designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
             WaitForResult(TableOf(designer), 4)
             Assert.All(MyCommands, Sub(c) Assert.True(Ribbon(c).Enabled, c))
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+    ''' <summary>The window's message loop until the condition holds (at most 20 s).</summary>
+    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do Until condition() OrElse MyWait.Elapsed.TotalSeconds > 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' A designer window (FormMain.ViewItem) given Amount, then the categories on rows, as the cube
+    ''' browser hands them on; its query shown each time.
+    ''' </summary>
+    Private Function ShowDesigner() As FormQueryDesignerSource
+        mvarProgram.MainWindow.Show()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Run("ViewItem", MyDesigner)
+        Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        designer.MeasureDataSource.DropItemOnListView(MyDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        WaitForResult(TableOf(designer), 2)
+        designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        WaitForResult(TableOf(designer), 4)
+        Return designer
+    End Function
+
+    ''' <summary>
+    ''' The Table > Display commands change the shown result's display (simple: captions without the
+    ''' level mark; partial, the default, again), the values staying under their headers; Show As >
+    ''' Average adds the row of each measure's average.
+    ''' </summary>
+    <Fact>
+    Public Sub TableCommands_ChangeTheDisplayWithTheRightValues()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim MyValues As String() = {"Product.Product|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}
+        Try
+            Assert.Equal(MyValues, Shown(table))
+            Click("MenuTableDisplaySimple")
+            Assert.Equal("Bikes", table.GridQueryResults(1, 0))
+            Assert.Equal(MyValues, Shown(table))
+            Click("MenuTableDisplayPartial")
+            Assert.StartsWith("·", CStr(table.GridQueryResults(1, 0)))
+            Assert.Equal(MyValues, Shown(table))
+
+            Click("MenuTableResultsDisplayAverage")
+            Dim MyAverage As String() = Shown(table).Last().Split("|"c)
+            Assert.Equal((863600 + 26450 + 15445) / 3.0, Double.Parse(MyAverage(1), Globalization.CultureInfo.InvariantCulture), 3)
+            Assert.Equal((785 + 760 + 773) / 3.0, Double.Parse(MyAverage(2), Globalization.CultureInfo.InvariantCulture), 3)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A right click on a row member of the shown result opens the table's menu; its drill down on
+    ''' the member (keeping the others) runs the query again with the member's children in its place.
+    ''' </summary>
+    <Fact>
+    Public Sub RightClickOnAMember_DrillsDown()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            ' The pointer over the caption Bikes, the right button released there.
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+            Dim MyCell As Rectangle = grid.GetCellRect(1, 0)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            Dim MyMenu As ContextMenuStrip = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+            Dim MyItems As New List(Of ToolStripItem)
+            Dim MyAdd As Action(Of ToolStripItemCollection) = Nothing
+            MyAdd = Sub(items)
+                        For Each item As ToolStripItem In items
+                            MyItems.Add(item)
+                            If TypeOf item Is ToolStripDropDownItem Then MyAdd(CType(item, ToolStripDropDownItem).DropDownItems)
+                        Next
+                    End Sub
+            MyAdd(CType(Member(table, "menuInternalDrillDownMember"), ToolStripMenuItem).DropDownItems)
+            MyMenu.Close()
+            ' Drill down member, keeping the other members: "(+) - Bikes".
+            MyItems.First(Function(i) i.Text = "(+) - Bikes").PerformClick()
+            WaitUntil(Function() Shown(table).Contains("Mountain Bike|392,000.00|392"))
+            Assert.Equal({"Mountain Bike|392,000.00|392", "Road Bike|471,600.00|393", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(table).Skip(1).Where(Function(r) Not r.StartsWith("Kids Bike")))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Each run of a query is listed in the History panel; running an entry opens its result again.</summary>
+    <Fact>
+    Public Sub History_ListsEachRunAndReopensOne()
+        Dim history As HistoryExplorer = CType(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "HistoryExplorerControl"), HistoryExplorer)
+        Dim list As ListView = CType(Member(history, "ListViewControl"), ListView)
+        Dim MyCount As Integer = list.Items.Count
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim again As FormQueryResultsSource = Nothing
+        Try
+            WaitUntil(Function() list.Items.Count = MyCount + 1)
+            ' The window's query run again (its Refresh).
+            results.OnRefresh(Nothing, EventArgs.Empty)
+            WaitUntil(Function() list.Items.Count = MyCount + 2)
+            Assert.Equal(MyCount + 2, list.Items.Count)
+
+            ' The entry run, as its Run menu and a double click run it.
+            Dim MyWindows As Object() = mvarProgram.MainWindow.DockingManager.Documents
+            ' The stand-in's connection registered in the program, as Add Connection registers it;
+            ' the cube opened for the entry asks for its password.
+            Dim MyWorkspace As Project = CType(Member(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "WorkspaceExplorerControl"), "Project"), Project)
+            Dim MyError As VirtualErrorInfoBase = Nothing
+            MyWorkspace.Client.InteropAdomdServerClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(MyWorkspace.Client.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", mvarSolution.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
+            OlapServerFixture.WithPasswordAnswered(Function() GetType(HistoryExplorer).GetMethod("RunItem", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(history, {list.Items(MyCount).Tag}))
+            WaitUntil(Function() mvarProgram.MainWindow.DockingManager.Documents.Except(MyWindows).OfType(Of FormQueryResultsSource).Any())
+            again = mvarProgram.MainWindow.DockingManager.Documents.Except(MyWindows).OfType(Of FormQueryResultsSource).First()
+            WaitForResult(TableOf(again), 4)
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(TableOf(again)))
+        Finally
+            If again IsNot Nothing Then again.Close()
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Choosing another designer's tab moves the ribbon and the cube explorer to it: the result
+    ''' commands follow the designer that shows a result, the explorer shows the active one's cube.
+    ''' </summary>
+    <Fact>
+    Public Sub SwitchingDesigners_MovesTheRibbonAndPanelsToTheActiveOne()
+        Dim first As FormQueryDesignerSource = ShowDesigner()
+        Run("ViewItem", NewDesigner())
+        Dim second As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Try
+            first.Activate()
+            Application.DoEvents()
+            Assert.True(Ribbon("MenuFilePrint").Enabled)
+            Assert.NotNull(first.TabDimensionBrowser.Parent)
+            Assert.Null(second.TabDimensionBrowser.Parent)
+            second.Activate()
+            Application.DoEvents()
+            Assert.False(Ribbon("MenuFilePrint").Enabled)
+            Assert.NotNull(second.TabDimensionBrowser.Parent)
+            Assert.Null(first.TabDimensionBrowser.Parent)
+        Finally
+            second.Close()
+            first.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Change Axes on a designer's result: the designer's rows and columns swapped, the values under their headers.</summary>
+    <Fact>
+    Public Sub ChangeAxes_OnADesignersResult_SwapsRowsAndColumns()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Click("MenuTableChangeAxis")
+            WaitForResult(TableOf(designer), 2)
+            Assert.Equal({"Measures|Bikes|Clothing|Accessories", "Amount|863,600.00|26,450.00|15,445.00"}, Shown(TableOf(designer)))
         Finally
             designer.Close()
         End Try

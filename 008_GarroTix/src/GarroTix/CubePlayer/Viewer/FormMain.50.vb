@@ -55,7 +55,9 @@ Namespace GarroTix.CubePlayer.Viewer
                                                     Optional ByVal MyMembersAsString As String = "", _
                                                     Optional ByVal MyDDLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Nothing, _
                                                     Optional ByVal MySource As String = "", _
-                                                    Optional ByVal FunctionType As String = "")
+                                                    Optional ByVal FunctionType As String = "", _
+                                                    Optional ByVal Measure1 As Object = Nothing, _
+                                                    Optional ByVal Measure2 As Object = Nothing)
 
             ' The form is repainted before the command is dispatched, so the menu or drop-down
             ' that raised it is cleared from the screen first.

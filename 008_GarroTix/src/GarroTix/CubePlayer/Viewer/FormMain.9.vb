@@ -93,6 +93,22 @@ Namespace GarroTix.CubePlayer.Viewer
             OnDockingManagerActiveDocumentChanged(Nothing, EventArgs.Empty)
         End Sub
 
+        ''' <summary>
+        ''' The ribbon and the side panels follow the document made active (a tab chosen, a document
+        ''' opened or closed): a designer's cube browser, data areas and MDX show in the panels, as
+        ''' when it opened. While a document is being set up (IsTabChecking) its own code does this.
+        ''' </summary>
+        Protected Overrides Sub OnDockingManagerActiveDocumentChanged(ByVal MySender As Object, ByVal e As System.EventArgs) Handles DockingManager.ActiveDocumentChanged
+            If IsTabChecking Then Exit Sub
+            InitialiseMenuState()
+            Dim Designer As FormQueryDesignerSource = TryCast(DockingManager.ActiveForm, FormQueryDesignerSource)
+            If Designer Is Nothing Then Exit Sub
+            If Not DCCubeExplorer Is Nothing Then DCCubeExplorer.ViewItem(Designer.TabDimensionBrowser)
+            If Not DCDesignerDataSource Is Nothing Then DCDesignerDataSource.ViewItem(Designer)
+            If Not DCDesignerMeasureSource Is Nothing Then DCDesignerMeasureSource.ViewItem(Designer)
+            If Not DCQueryEditorExplorer Is Nothing AndAlso Not DCQueryEditorExplorer.IsHidden Then DCQueryEditorExplorer.ViewItem(Designer.QueryEditorSource, Nothing)
+        End Sub
+
         Private Sub OnContentDockStateChanged()
 
             ' Without this gate, pane visibility is never adjusted, not even for disabled

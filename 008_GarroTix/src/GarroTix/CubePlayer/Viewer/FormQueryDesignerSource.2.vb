@@ -453,6 +453,11 @@ Namespace GarroTix.CubePlayer.Viewer
 
                     End Try
 
+                ' The table's Change Axes on the designer's result: the designer swaps its rows and
+                ' columns, as its own Swap Axes does, and runs the query again.
+                Case CubePlayerBaseSource.PropertyEnum.ChangeAxe
+                    OnQueryDesignerDataSource(RowDataSource, QueryDesignerDataSource.PropertyEnum.SwapAxes)
+
                 Case CubePlayerBaseSource.PropertyEnum.OnGetCellValue
                     ' The payload is passed on unchecked. The two other values are always empty
                     ' strings.

@@ -196,7 +196,6 @@ Partial Public Class CubePlayerBaseSource
         OnFillTreeGridHierarchiesByLevelFinished
         OnFillTreeGridHierarchiesByLevelStarting
         OnGetCellValue
-        OnHistoryAdded
         OnHistoryAddedRemoveRedo
         OnHistoryAddedStarting
         OnPrepareDataArrayFinished
@@ -233,6 +232,8 @@ Partial Public Class CubePlayerBaseSource
         AfterBeginQueryResultsTable = ErrorQuery
         ReportToProgressBar = QueryTableResult
         OnSetPanelProgress = QueryTableResult
+        ' The entry a shown result adds to the query's history.
+        OnHistoryAdded = GoBackExec
     End Enum
 
     ''' <summary>

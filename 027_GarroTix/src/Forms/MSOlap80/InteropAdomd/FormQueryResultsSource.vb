@@ -297,6 +297,26 @@ Namespace Forms.MSOlap80.InteropAdomd
             QueryTableResult.IsNormalPlusSubTotalView_PreviousView = False
         End Sub
 
+        ''' <summary>
+        ''' The table's display modes (the main window's Table > Display commands), the table
+        ''' marked as only changing its view while it redraws.
+        ''' </summary>
+        Public Overridable Sub OnTableDisplaySimple(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            RunDisplay(AddressOf QueryTableSource.OnMenuTableDisplaySimple)
+        End Sub
+        Public Overridable Sub OnTableDisplayPartial(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            RunDisplay(AddressOf QueryTableSource.OnMenuTableDisplayPartial)
+        End Sub
+        Public Overridable Sub OnTableDisplayFull(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            RunDisplay(AddressOf QueryTableSource.OnMenuTableDisplayFull)
+        End Sub
+        Private Sub RunDisplay(ByVal MyCommand As Action(Of Object, EventArgs))
+            If Not IsTableDisplayEnabled Then Exit Sub
+            QueryTableSource.IsItChangedView = True
+            MyCommand(Nothing, EventArgs.Empty)
+            QueryTableSource.IsItChangedView = False
+        End Sub
+
         Public Overridable Sub OnTableShowAsNormal(ByVal MySender As Object, ByVal MyEvent As EventArgs)
             RunShowAs(AddressOf QueryTableSource.OnMenuTableResultsDisplayQueryResults)
         End Sub
