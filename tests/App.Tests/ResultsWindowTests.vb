@@ -143,13 +143,12 @@ Public Class ResultsWindowTests
         Finally
             results.Close()
         End Try
-        Run("InitialiseMenuState")
-        Assert.All(MyCommands, Sub(c) Assert.False(Ribbon(c).Enabled, c))
 
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Run("ViewItem", MyDesigner)
         Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
         Try
+            Assert.All(MyCommands, Sub(c) Assert.False(Ribbon(c).Enabled, c))
             ' As the cube browser hands its items on: measures, then a level on rows; the designer runs its query.
             designer.MeasureDataSource.DropItemOnListView(MyDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Amount]"))
             WaitForResult(TableOf(designer), 2)
@@ -317,6 +316,59 @@ Public Class ResultsWindowTests
             WaitForResult(TableOf(designer), 2)
             Assert.Equal({"Measures|Bikes|Clothing|Accessories", "Amount|863,600.00|26,450.00|15,445.00"}, Shown(TableOf(designer)))
         Finally
+            designer.Close()
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Display 2D Graph on a designer's result: the graph shows one series per category with its
+    ''' amount, and the graph commands (its settings among them) follow the graph panel.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_ShowsTheResultAndEnablesItsSettings()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Assert.False(Ribbon("MenuGraph2DSettings").Enabled)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Dim MySeries As C1.Win.C1Chart.ChartDataSeriesCollection = designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList
+            Assert.Equal({"Bikes", "Clothing", "Accessories"}, MySeries.Cast(Of C1.Win.C1Chart.ChartDataSeries).Select(Function(s) s.Label))
+            Assert.Equal({863600.0, 26450.0, 15445.0}, MySeries.Cast(Of C1.Win.C1Chart.ChartDataSeries).Select(Function(s) CDbl(s.Y(0))))
+            Assert.True(Ribbon("MenuGraph2DSettings").Enabled)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
+    ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
+    ''' </summary>
+    <Fact>
+    Public Sub CellProperties_AreAskedForInTheDesignersQuery()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCellProperties AndAlso f.Visible Then
+                                            answer.Stop()
+                                            CType(Member(f, "CheckBoxActive"), CheckBox).Checked = True
+                                            CType(Member(f, "ButtonOk"), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Try
+            answer.Start()
+            Click("RBCellProperties")
+            answer.Stop()
+            Assert.True(CType(Ribbon("RBCellProperties"), C1.Win.C1Ribbon.RibbonToggleButton).Pressed)
+            ' The next layout change writes the designer's query with the clause.
+            designer.FilterDataSource.DropItemOnListView(designer.QueryDesigner.Cube.MemberFromUniqueName("[Region].[Region].&[North]"))
+            Assert.Contains("CELL PROPERTIES", designer.QueryDesigner.MdxCommand)
+            Assert.Contains("FORMATTED_VALUE", designer.QueryDesigner.MdxCommand)
+            WaitForResult(TableOf(designer), 4)
+        Finally
+            answer.Dispose()
             designer.Close()
         End Try
     End Sub

@@ -2012,7 +2012,7 @@ Partial Class FormMain
         '
         Me.RBCellProperties.ID = "RBCellProperties"
         Me.RBCellProperties.SmallImage = CType(resources.GetObject("RBCellProperties.SmallImage"), System.Drawing.Image)
-        Me.RBCellProperties.Text = "ToggleButton"
+        Me.RBCellProperties.Text = "Cell Properties"
         '
         'RBExecute
         '

@@ -176,5 +176,17 @@ Partial Public Class FormQueryDesignerSource
         End If
     End Sub
 
+    ''' <summary>
+    ''' The graph panel shown or removed: the graph commands follow it, as in the results window.
+    ''' </summary>
+    Public Overrides Sub OnShowGraph2D(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+        MyBase.OnShowGraph2D(MySender, MyEvent)
+        If FormMain.MainForm.IsTabChecking = False Then
+            FormMain.MainForm.InitialiseMenuState()
+            FormMain.MainForm.InitialiseGeneralToolbar()
+            FormMain.MainForm.InitialiseApplicationToolbar()
+        End If
+    End Sub
+
 End Class
 End Namespace

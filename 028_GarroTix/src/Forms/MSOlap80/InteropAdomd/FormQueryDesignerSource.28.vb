@@ -73,7 +73,6 @@ Partial Public Class FormQueryDesignerSource
         FontStrikeout
         LocalCubeCreate
         LocalCubeEdit
-        CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
         RunQuery
@@ -100,6 +99,8 @@ Partial Public Class FormQueryDesignerSource
         Highlight
         Writable
         RemoveMemberProperies
+        ' The cell properties command (CELL_PROPERTIES_Select) under the name its handler takes.
+        CellProperties = CELL_PROPERTIES_SELECT
     End Enum
 
 #End Region
