@@ -30,6 +30,8 @@ Public Enum ActionTypeEnum
     ' Kinds the upper parts name that had no value here; each gets its own.
     Standard = 4097
     Menu = 4098
+    ' The results window's action menu tells a drill apart from a drill-through (008).
+    Drill = 4099
     ' Names the upper parts use for the same values.
     adActionTypeHtml = HTML
     UrlContent = URL
@@ -37,7 +39,6 @@ Public Enum ActionTypeEnum
     Reporting = Report
     Program = CommandLine
     Command = CommandLine
-    Drill = DrillThrough
     adActionTypeDrillthrough = DrillThrough
 End Enum
 

@@ -152,8 +152,7 @@ Public Enum DisplayModeEnum
     DataInRows
     DataInColumns
     DataInPageColumns
-    Table
-    SingleFlat
+    SingleFlat = 49
     SingleTree
     eMixedLayout
     eVariableLayout
@@ -284,4 +283,7 @@ Public Enum DisplayModeEnum
     FastMode = Table_B
     Table_C = Full
     FullMode = Full
+    ' The full display lays its grid out as the table (parser) view: a hidden first column, the row
+    ' headers from the second.
+    Table = Full
 End Enum

@@ -236,6 +236,14 @@ Partial Public Class QueryResult
 						End If
 					Next
 			End Select
+			' fall back to the query result rows if nothing was found above, as the columns do
+			If MyRowHeirarchies.Count = 0 AndAlso Not Me.CPRowQueryHierarchies Is Nothing Then
+				For Each rHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPRowQueryHierarchies
+					If MyIncludeMeasureHirarchy OrElse Not rHier.IsMeasureHierarchy Then
+						MyRowHeirarchies.Add(rHier.UniqueName)
+					End If
+				Next
+			End If
 		Catch ex As Exception
 
 		End Try

@@ -488,11 +488,12 @@ Partial Public Class QueryBase
                 mvarItemTableResultsDisplay = QueryDocument.CreateElement("TableResultsDisplay")
                 mvarItemRoot.AppendChild(mvarItemTableResultsDisplay)
             End If
-            ' ToString writes the member name, which is the text the getter matches. A number
+            ' The member name is written (a table results mode under the table's own name), which is
+            ' the text the getter matches. A number
             ' outside the enum is written as digits and reads back as ModeFlat. An existing
             ' "value" attribute is replaced in place, while a new one is added after any
             ' attributes already on the element.
-            mvarItemTableResultsDisplay.SetAttribute("value", Value.ToString)
+            mvarItemTableResultsDisplay.SetAttribute("value", QueryContext.GridResultsModeNames.WrittenName(Value))
             ' The query file is written on every assignment, even when the value is unchanged.
             QueryDocument.Save(mvarItemFile)
         End Set

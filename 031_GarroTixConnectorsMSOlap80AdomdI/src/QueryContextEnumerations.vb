@@ -129,30 +129,14 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         AssociationChart
         gridresModeUnknown
         gridresModeValue
-        Average
-        Difference
-        DispersionInSet
-        MaxMin
-        QueryResults
-        PercentSeries
-        PercentSet
-        RankSeries
-        NormalSubTotal
-        Sums_Both
         ' The sums-at-the-bottom command's mode: SetTableResultsMode shows it as SummaryInColumns, SetTableResultsModeFast for 10.
+        ' The table's other result commands are joined at the end of the enum.
         Sums_Bottom = 10
-        Sums_Right = 133
-        GridTable
-        sumboth
+        GridTable = 134
         sumbottom = 10
-        sumright = 137
         ' QueryTableResult.SetTableResultsModeFast shows the subtotal view for 14.
         normalplussubtotals = 14
-        percent_in_series = 139
-        percent_in_set
-        rank
-        dissipation
-        Data
+        Data = 143
         KPIvalue
         General
         QUERY_TABLE_RESULTS
@@ -165,13 +149,8 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         ResultsSumsBottomOnly
         ResultsSubTotalsBottomOnly
         ResultsLeafsBottomOnly
-        SummaryInRowsAndColumns
         SummaryInColumns = 10
-        SummaryInRows = 158
-        PercentageInSet
-        PercentInSeries
-        Max_Min
-        None
+        None = 162
         DatatableMode
         _RegularSets
         _RegularSumRow
@@ -208,16 +187,11 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         GridAverage
         GridRank
         GridDissipationInSet
-        DissipationInSet
-        SumsBoth
-        SumsBottom
-        SumsRight
-        DRILL_THROUGH
+        DRILL_THROUGH = 203
         Collapsed
         Expanded
         SetGridStyle
-        PercentInSet
-        SummaryRight
+        SummaryRight = 208
         SummaryBottom
         SummaryBoth
         PivotGridForRelationship
@@ -283,6 +257,61 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         BOTTOM_100
         BOTTOM_1000
         BOTTOM_10_Percent
+        ' The table's result commands (027 CubePlayerTableSource) and their replays raise these
+        ' names; QueryTableResult.SetTableResultsMode draws a view under its joined name, and
+        ' SetTableResultsModeFast (used when a result is shown again) by the number given here.
+        QueryResults = Data
+        Sums_Right = 9
+        SumsRight = 9
+        SummaryInRows = 9
+        sumright = 9
+        Sums_Both = 2
+        SumsBoth = 2
+        SummaryInRowsAndColumns = 2
+        sumboth = 2
+        SumsBottom = Sums_Bottom
+        PercentSet = 11
+        PercentInSet = 11
+        PercentageInSet = 11
+        percent_in_set = 11
+        PercentSeries = 4
+        PercentInSeries = 4
+        percent_in_series = 4
+        MaxMin = 5
+        Max_Min = 5
+        Difference = 6
+        Average = 7
+        rank = 8
+        RankSeries = 8
+        dissipation = 13
+        DispersionInSet = 13
+        DissipationInSet = 13
+        NormalSubTotal = NormalPlusSubTotal
     End Enum
+
+    ''' <summary>
+    ''' The name a query file is given for a table results mode. The table's commands share their
+    ''' numbers with the views they are drawn as, and Mono may name such a number by any of its
+    ''' names, so these are written under the name the table sets them by.
+    ''' </summary>
+    Public Module GridResultsModeNames
+        Public Function WrittenName(ByVal Value As GridResultsModeEnum) As String
+            Select Case Value
+                Case GridResultsModeEnum.QueryResults : Return "QueryResults"
+                Case GridResultsModeEnum.Sums_Right : Return "Sums_Right"
+                Case GridResultsModeEnum.Sums_Both : Return "Sums_Both"
+                Case GridResultsModeEnum.Sums_Bottom : Return "Sums_Bottom"
+                Case GridResultsModeEnum.PercentSet : Return "PercentSet"
+                Case GridResultsModeEnum.PercentSeries : Return "PercentSeries"
+                Case GridResultsModeEnum.MaxMin : Return "MaxMin"
+                Case GridResultsModeEnum.DispersionInSet : Return "DispersionInSet"
+                Case GridResultsModeEnum.Rank : Return "rank"
+                Case GridResultsModeEnum.Average : Return "Average"
+                Case GridResultsModeEnum.Difference : Return "Difference"
+                Case GridResultsModeEnum.NormalPlusSubTotal : Return "NormalPlusSubTotal"
+            End Select
+            Return Value.ToString
+        End Function
+    End Module
 
 End Namespace

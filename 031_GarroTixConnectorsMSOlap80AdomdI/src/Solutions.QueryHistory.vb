@@ -265,7 +265,7 @@ Partial Public Class QueryHistory
             ' SetAttribute replaces an existing "value" attribute rather than adding a second one.
             ' This setter, unlike the style setters, does not create the element when it is
             ' missing.
-            mvarItemTableResultsDisplay.SetAttribute("value", Value.ToString)
+            mvarItemTableResultsDisplay.SetAttribute("value", GridResultsModeNames.WrittenName(Value))
             Parent.QueryDocument.Save(Parent.ItemFile)
         End Set
     End Property

@@ -187,8 +187,8 @@ Public Class ResultsWindowTests
 
     ''' <summary>
     ''' The Table > Display commands change the shown result's display (simple: captions without the
-    ''' level mark; partial, the default, again), the values staying under their headers; Show As >
-    ''' Average adds the row of each measure's average.
+    ''' level mark; full: hierarchy, level and member captions; partial, the default, again), the values staying under their headers; Show As >
+    ''' Average adds the row of each measure's average and is shown pressed; SubTotals adds the sum row.
     ''' </summary>
     <Fact>
     Public Sub TableCommands_ChangeTheDisplayWithTheRightValues()
@@ -203,11 +203,23 @@ Public Class ResultsWindowTests
             Click("MenuTableDisplayPartial")
             Assert.StartsWith("·", CStr(table.GridQueryResults(1, 0)))
             Assert.Equal(MyValues, Shown(table))
+            ' Full: each hierarchy's caption above its level and members.
+            Click("MenuTableDisplayFull")
+            Assert.Equal({"Product|Measures|Measures", "Category|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(table))
+            Click("MenuTableDisplayPartial")
+            Assert.Equal(MyValues, Shown(table))
 
             Click("MenuTableResultsDisplayAverage")
             Dim MyAverage As String() = Shown(table).Last().Split("|"c)
             Assert.Equal((863600 + 26450 + 15445) / 3.0, Double.Parse(MyAverage(1), Globalization.CultureInfo.InvariantCulture), 3)
             Assert.Equal((785 + 760 + 773) / 3.0, Double.Parse(MyAverage(2), Globalization.CultureInfo.InvariantCulture), 3)
+            Assert.True(CBool(CObj(Ribbon("MenuTableResultsDisplayAverage")).Pressed))
+            ' Subtotals, on an editor's result too, add the sum row; Normal shows the result again.
+            Click("MenuTableResultsDisplayNormalSubTotal")
+            Assert.EndsWith("|905495|2318", Shown(table).Last())
+            Assert.False(CBool(CObj(Ribbon("MenuTableResultsDisplayAverage")).Pressed))
+            Click("MenuTableResultsDisplayQueryResults")
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(table))
         Finally
             results.Close()
         End Try
@@ -215,20 +227,25 @@ Public Class ResultsWindowTests
 
     ''' <summary>
     ''' A right click on a row member of the shown result opens the table's menu; its drill down on
-    ''' the member (keeping the others) runs the query again with the member's children in its place.
+    ''' the member (keeping the others) runs the query again with the member's children in its place,
+    ''' and a drill up on one of the children brings their parent back.
     ''' </summary>
     <Fact>
-    Public Sub RightClickOnAMember_DrillsDown()
+    Public Sub RightClickOnAMember_DrillsDownAndUp()
         Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
         Dim table As CubePlayerResultsTableSource = TableOf(results)
         Try
-            ' The pointer over the caption Bikes, the right button released there.
+            ' The pointer over the caption of a row, the right button released there.
             Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
-            Dim MyCell As Rectangle = grid.GetCellRect(1, 0)
-            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
-            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
-            Dim MyMenu As ContextMenuStrip = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+            Dim RightClick As Action(Of Integer) = Sub(row)
+                                                       Dim MyCell As Rectangle = grid.GetCellRect(row, 0)
+                                                       Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+                                                       GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+                                                       GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+                                                       CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+                                                   End Sub
+            RightClick(1)
+            ' Drill down member, keeping the other members: "(+) - Bikes".
             Dim MyItems As New List(Of ToolStripItem)
             Dim MyAdd As Action(Of ToolStripItemCollection) = Nothing
             MyAdd = Sub(items)
@@ -238,12 +255,48 @@ Public Class ResultsWindowTests
                         Next
                     End Sub
             MyAdd(CType(Member(table, "menuInternalDrillDownMember"), ToolStripMenuItem).DropDownItems)
-            MyMenu.Close()
-            ' Drill down member, keeping the other members: "(+) - Bikes".
             MyItems.First(Function(i) i.Text = "(+) - Bikes").PerformClick()
             WaitUntil(Function() Shown(table).Contains("Mountain Bike|392,000.00|392"))
             Assert.Equal({"Mountain Bike|392,000.00|392", "Road Bike|471,600.00|393", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(table).Skip(1).Where(Function(r) Not r.StartsWith("Kids Bike")))
+            ' Drill up on Mountain Bike: Bikes in place of its products.
+            RightClick(1)
+            CType(Member(table, "menuInternalDrillUpMember"), ToolStripMenuItem).PerformClick()
+            WaitUntil(Function() Shown(table).Contains("Bikes|863,600.00|785"))
+            Assert.Equal({"Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(table).Skip(1))
         Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' In the full display a right click on a cell offers Drill Through; it opens the fact rows
+    ''' under the cell, whose amounts add up to the cell's value, each row with its region.
+    ''' </summary>
+    <Fact>
+    Public Sub FullDisplay_RightClickOnACell_DrillsThrough()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim MyDrill As FormQueryDrillThrough = Nothing
+        Try
+            Click("MenuTableDisplayFull")
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+            Dim MyRow As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(r) Convert.ToString(grid(r, 1)) = "Bikes")
+            Dim MyCell As Rectangle = grid.GetCellRect(MyRow, 2)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            Dim MyMenu As ContextMenuStrip = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+            MyMenu.Close()
+            MyMenu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Name = "Drill Through...").PerformClick()
+            WaitUntil(Function() TypeOf mvarProgram.MainWindow.DockingManager.ActiveDocument Is FormQueryDrillThrough)
+            MyDrill = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDrillThrough)
+            Dim MyFacts As C1.Win.C1FlexGrid.C1FlexGrid = CType(Member(MyDrill.ControlDrillThrough, "GridQueryResults"), C1.Win.C1FlexGrid.C1FlexGrid)
+            Dim MyColumn As Func(Of String, Integer) = Function(name) Enumerable.Range(0, MyFacts.Cols.Count).First(Function(c) Convert.ToString(MyFacts(0, c)) = name)
+            Dim MyRows As IEnumerable(Of Integer) = Enumerable.Range(1, MyFacts.Rows.Count - 1).Where(Function(r) MyFacts(r, MyColumn("[Sales].[Amount]")) IsNot Nothing)
+            Assert.Equal(863600.0, MyRows.Sum(Function(r) CDbl(MyFacts(r, MyColumn("[Sales].[Amount]")))), 2)
+            Assert.All(MyRows, Sub(r) Assert.Contains(Convert.ToString(MyFacts(r, MyColumn("[$Region].[Region]"))), {"North", "South", "East", "West"}))
+        Finally
+            If MyDrill IsNot Nothing Then MyDrill.Close()
             results.Close()
         End Try
     End Sub

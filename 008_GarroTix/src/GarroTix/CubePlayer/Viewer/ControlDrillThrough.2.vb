@@ -152,10 +152,11 @@ Partial Public Class ControlDrillThrough
                                 .Item(.Rows.Count - 1, a + 1) = rdr.Item(a)
                                 .SetCellStyle(.Rows.Count - 1, a + 1, data_style)
                             Next
-                            ' Column data types come from the first row's values only, once.
+                            ' Column data types come from the first row's values only, once;
+                            ' field a is in grid column a + 1.
                             If PrvoUcitavanje = True Then
                                 For a = 0 To rdr.FieldCount - 1
-                                    .Cols(a).DataType = rdr.Item(a).GetType
+                                    .Cols(a + 1).DataType = rdr.Item(a).GetType
                                 Next
                                 PrvoUcitavanje = False
                             End If

@@ -187,15 +187,13 @@ Partial Public Class CubePlayerBaseSource
         OnCellValueChanged
         OnDisplayAtWorkspaceExplorerFinished
         OnDisplayAtWorkspaceExplorerStart
-        OnDrillThrough
-        OnExecuteQueryCancel
+        OnExecuteQueryCancel = 163
         OnExecuteQueryCancelled
         OnExecuteQueryCancelling
         OnExecuteQueryFinished
         OnExecuteQueryStartingOnServer
         OnFillTreeGridHierarchiesByLevelFinished
-        OnFillTreeGridHierarchiesByLevelStarting
-        OnGetCellValue
+        OnGetCellValue = 170
         OnHistoryAddedRemoveRedo
         OnHistoryAddedStarting
         OnPrepareDataArrayFinished
@@ -211,8 +209,7 @@ Partial Public Class CubePlayerBaseSource
         OnStatusbarSetCellValues
         RefreshQueryDimensionListProperty
         ShortcutActionDrill
-        ShortcutActionDrillThrough
-        ShortcutActionEditException
+        ShortcutActionEditException = 187
         ShortcutActionLow
         ShortcutActionMax
         ShortcutActionMiddle
@@ -221,7 +218,6 @@ Partial Public Class CubePlayerBaseSource
         ShortcutActionShowAll
         ShortcutActionSummary
         ShortcutMenu
-        TableSourceCheckingModeChanged
         ' The names the result and designer windows take for the events the table raises: the start of
         ' a run, the result shown (once a display), its error and the result handed on.
         OnExecuteQueryStart = ExecuteQuery
@@ -234,6 +230,12 @@ Partial Public Class CubePlayerBaseSource
         OnSetPanelProgress = QueryTableResult
         ' The entry a shown result adds to the query's history.
         OnHistoryAdded = GoBackExec
+        ' A results mode the table has just changed to: the windows show which one is on.
+        OnFillTreeGridHierarchiesByLevelStarting = CP_PROP_QUERY_RESULTS_MODE
+        TableSourceCheckingModeChanged = CP_PROP_QUERY_RESULTS_MODE
+        ' A drill-through chosen on a cell: the windows run the action.
+        OnDrillThrough = DrillThrough
+        ShortcutActionDrillThrough = DrillThrough
     End Enum
 
     ''' <summary>

@@ -47,7 +47,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 Me.mvarResultsMode = MyResultsMode
                 Select Case Me.mvarResultsMode
-                    Case GridResultsModeEnum.DATA
+                    Case GridResultsModeEnum.DATA, GridResultsModeEnum.Original
+                        ' Original is the data the full display draws under its headers before the
+                        ' chosen view.
                         ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)
                     Case GridResultsModeEnum.NormalPlusSubTotals
                         ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)

@@ -12,8 +12,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' </summary>
         Public Sub New(ByRef MySelectedCube As Server.Cube, ByVal MyMdxCommand As String, Optional ByVal MyIsInternalQuery As Boolean = False)
             MyBase.New(MySelectedCube, MyMdxCommand)
-            MyBase.IsPivotTable = IsPivotTable
-            MyBase.IsMixedTable = IsMixedTable
+            ' A new result starts as neither a pivot nor a mixed table (its own flags); the table
+            ' source sets them afterwards from the designer or the query's style.
+            MyBase.IsPivotTable = mvarIsPivotTable
+            MyBase.IsMixedTable = mvarIsMixedTable
             mvarResultsMode = GridResultsModeEnum.RegularGrid
 
             'keep track of how long does parse takes
