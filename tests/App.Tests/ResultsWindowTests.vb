@@ -354,6 +354,12 @@ Public Class ResultsWindowTests
             Assert.False(Ribbon("MenuFilePrint").Enabled)
             Assert.NotNull(second.TabDimensionBrowser.Parent)
             Assert.Null(first.TabDimensionBrowser.Parent)
+            ' A panel another document hid (as a drill-through does) shows again for a designer.
+            Dim MyExplorer As GarroTix.DockingManager.DockContent = CType(Member(mvarProgram.MainWindow, "DCCubeExplorer"), GarroTix.DockingManager.DockContent)
+            MyExplorer.Hide()
+            first.Activate()
+            Application.DoEvents()
+            Assert.False(MyExplorer.IsHidden)
         Finally
             second.Close()
             first.Close()

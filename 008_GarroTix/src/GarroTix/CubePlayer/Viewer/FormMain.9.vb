@@ -103,9 +103,18 @@ Namespace GarroTix.CubePlayer.Viewer
             InitialiseMenuState()
             Dim Designer As FormQueryDesignerSource = TryCast(DockingManager.ActiveForm, FormQueryDesignerSource)
             If Designer Is Nothing Then Exit Sub
-            If Not DCCubeExplorer Is Nothing Then DCCubeExplorer.ViewItem(Designer.TabDimensionBrowser)
-            If Not DCDesignerDataSource Is Nothing Then DCDesignerDataSource.ViewItem(Designer)
-            If Not DCDesignerMeasureSource Is Nothing Then DCDesignerMeasureSource.ViewItem(Designer)
+            If Not DCCubeExplorer Is Nothing Then
+                If DCCubeExplorer.IsHidden Then DCCubeExplorer.Show()
+                DCCubeExplorer.ViewItem(Designer.TabDimensionBrowser)
+            End If
+            If Not DCDesignerDataSource Is Nothing Then
+                If DCDesignerDataSource.IsHidden Then DCDesignerDataSource.Show()
+                DCDesignerDataSource.ViewItem(Designer)
+            End If
+            If Not DCDesignerMeasureSource Is Nothing Then
+                If DCDesignerMeasureSource.IsHidden Then DCDesignerMeasureSource.Show()
+                DCDesignerMeasureSource.ViewItem(Designer)
+            End If
             If Not DCQueryEditorExplorer Is Nothing AndAlso Not DCQueryEditorExplorer.IsHidden Then DCQueryEditorExplorer.ViewItem(Designer.QueryEditorSource, Nothing)
         End Sub
 
