@@ -226,6 +226,39 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Show As over Quantity by categories and regions: sums on the right, the percent of the set
+    ''' with its totals, and sums on both sides, drawn again when the table is shown simple.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAs_SumsAndPercentsHaveTheRightValues()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] WHERE [Measures].[Quantity]", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+        Try
+            ' Quantity per category (rows) and region (columns), as the cube's facts give it.
+            Dim MyCells As Double(,) = {{192, 198, 197, 198}, {183, 193, 189, 195}, {201, 198, 191, 183}}
+            Click("MenuTableResultsDisplaySumsRight")
+            For r As Integer = 0 To 2
+                Assert.Equal(Enumerable.Range(0, 4).Sum(Function(c) MyCells(r, c)), CDbl(grid(1 + r, 5)), 2)
+            Next
+            Click("MenuTableResultsDisplayPercentSet")
+            For r As Integer = 0 To 2
+                For c As Integer = 0 To 3
+                    Assert.Equal(MyCells(r, c) / 2318, CDbl(grid(1 + r, 1 + c)), 6)
+                Next
+            Next
+            Assert.Equal(1.0, CDbl(grid(4, 5)), 6)
+            Click("MenuTableResultsDisplaySumsBoth")
+            Assert.Equal(2318.0, CDbl(grid(4, 5)), 2)
+            Click("MenuTableDisplaySimple")
+            Assert.Equal(New Integer() {5, 6}, New Integer() {grid.Rows.Count, grid.Cols.Count})
+            Assert.Equal(2318.0, CDbl(grid(4, 5)), 2)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A right click on a row member of the shown result opens the table's menu; its drill down on
     ''' the member (keeping the others) runs the query again with the member's children in its place,
     ''' and a drill up on one of the children brings their parent back.

@@ -231,38 +231,6 @@ Public Class ResultTableTests
     End Sub
 
     ''' <summary>
-    ''' The table's results modes over Quantity by categories and regions: sums on the right, the
-    ''' percent of the set with its totals, and sums on both sides, drawn again when the table is
-    ''' shown in another display.
-    ''' </summary>
-    <Fact>
-    Public Sub ResultsModes_SumsAndPercentsHaveTheRightValues()
-        Dim MyCellSet As Adomd.CellSet = Nothing
-        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] WHERE [Measures].[Quantity]"), MyCellSet)
-        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
-        Dim MyColumns As Integer = MyCellSet.Axes(0).Positions.Count, MyRows As Integer = MyCellSet.Axes(1).Positions.Count
-        Dim Cell As Func(Of Integer, Integer, Double) = Function(c, r) CDbl(MyCellSet.Cells(c, r).Value)
-        Dim MyTotal As Double = Enumerable.Range(0, MyRows).Sum(Function(r) Enumerable.Range(0, MyColumns).Sum(Function(c) Cell(c, r)))
-        MyTable.OnMenuTableResultsDisplaySumsRight(Nothing, EventArgs.Empty)
-        Assert.Equal(2 + MyColumns, grid.Cols.Count)
-        For r As Integer = 0 To MyRows - 1
-            Assert.Equal(Enumerable.Range(0, MyColumns).Sum(Function(c) Cell(c, r)), CDbl(grid(1 + r, 1 + MyColumns)), 2)
-        Next
-        MyTable.OnMenuTableResultsDisplayPercentSet(Nothing, EventArgs.Empty)
-        For r As Integer = 0 To MyRows - 1
-            For c As Integer = 0 To MyColumns - 1
-                Assert.Equal(Cell(c, r) / MyTotal, CDbl(grid(1 + r, 1 + c)), 6)
-            Next
-        Next
-        Assert.Equal(1.0, CDbl(grid(1 + MyRows, 1 + MyColumns)), 6)
-        MyTable.OnMenuTableResultsDisplaySumsBoth(Nothing, EventArgs.Empty)
-        Assert.Equal(MyTotal, CDbl(grid(1 + MyRows, 1 + MyColumns)), 2)
-        MyTable.OnMenuTableDisplaySimple(Nothing, EventArgs.Empty)
-        Assert.Equal(New Integer() {2 + MyRows, 2 + MyColumns}, New Integer() {grid.Rows.Count, grid.Cols.Count})
-        Assert.Equal(MyTotal, CDbl(grid(1 + MyRows, 1 + MyColumns)), 2)
-    End Sub
-
-    ''' <summary>
     ''' The editor's query run as the results window runs it, ExecuteQuery(editor): on a worker
     ''' thread, its cell set shown when the window's message loop takes the completion.
     ''' </summary>
