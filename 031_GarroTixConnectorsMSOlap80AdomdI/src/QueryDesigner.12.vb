@@ -77,11 +77,6 @@ Partial Public Class QueryDesigner
 								mvarItemRowAxis_QueryAxisMembers = myChild
 							ElseIf FieldName = "QueryAxisFunctions" Then
 								mvarItemRowAxis_QueryAxisFunctions = myChild
-							Else
-								' Scanning stops at the first child that is neither section, so a
-								' section placed after any other child is not found and a second,
-								' empty one gets appended below.
-								Exit For
 							End If
 						Next
 					End If
@@ -243,8 +238,6 @@ Partial Public Class QueryDesigner
 								mvarItemColumnAxis_QueryAxisMembers = myChild
 							ElseIf FieldName = "QueryAxisFunctions" Then
 								mvarItemColumnAxis_QueryAxisFunctions = myChild
-							Else
-								Exit For
 							End If
 						Next
 					End If

@@ -49,12 +49,6 @@ Partial Public Class QueryDesigner
                                 mvarItemAxisMembers = QueryAxisElement
                             Case "QueryAxisFunctions"
                                 mvarItemAxisFunctions = QueryAxisElement
-                            Case Else
-                                ' The search stops at the first child with another name. A
-                                ' QueryAxisMembers or QueryAxisFunctions that comes after such
-                                ' a child is not found, and a new container of that name is
-                                ' appended below.
-                                Exit For
                         End Select
                     Next
                 End If

@@ -49,18 +49,14 @@ Partial Public Class QueryDesigner
                 If Not mvarItemColumnAxis.ChildNodes Is Nothing Then
                     If mvarItemColumnAxis.ChildNodes.Count > 0 Then
                         ' The loop variable is typed XmlElement, so every child of the axis
-                        ' must be an element; any other node kind fails the cast. The scan
-                        ' also stops at the first child whose name is neither container. A
-                        ' container placed after such a child is not found, and a second one
-                        ' is appended below.
+                        ' must be an element; any other node kind fails the cast. Other
+                        ' children, such as the member properties, are passed over.
                         For Each elmQueryAxisColumns In mvarItemColumnAxis.ChildNodes
                             Select Case elmQueryAxisColumns.Name
                                 Case "QueryAxisMembers"
                                     elmQueryAxisMembers = elmQueryAxisColumns
                                 Case "QueryAxisFunctions"
                                     elmQueryAxisFunctions = elmQueryAxisColumns
-                                Case Else
-                                    Exit For
                             End Select
                         Next
                     End If

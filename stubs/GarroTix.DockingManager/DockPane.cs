@@ -1,5 +1,7 @@
-// Stand-in for the missing docking library GarroTix.DockingManager: a pane is a tab control that
-// holds one or more contents of the same dock state, hidden ones included.
+// Stand-in for the missing docking library GarroTix.DockingManager: a pane holds one or more contents
+// of the same dock state, hidden ones included. As in the library, the contents are the pane's own
+// children (the pane's parent is an edge or the document area of the panel), the one whose tab is
+// selected in the pane's tab strip shown.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -7,16 +9,22 @@ using System.Windows.Forms;
 
 namespace GarroTix.DockingManager
 {
-    public class DockPane : TabControl
+    public class DockPane : Panel
     {
         readonly List<IDockContent> contents = new List<IDockContent>();
+        /// <summary>The tabs, one a shown content; their pages stay empty.</summary>
+        readonly TabControl strip = new TabControl { Dock = DockStyle.Top };
 
         internal DockPane(DockPanel panel, DockState state)
         {
             DockPanel = panel;
             DockState = state;
             Weight = 1;
-            ImageList = new ImageList { ColorDepth = ColorDepth.Depth32Bit };
+            strip.ImageList = new ImageList { ColorDepth = ColorDepth.Depth32Bit };
+            strip.Height = strip.Font.Height + 10;
+            strip.SelectedIndexChanged += (s, e) => OnSelectedIndexChanged(e);
+            strip.MouseUp += (s, e) => OnStripMouseUp(e);
+            Controls.Add(strip);
         }
 
         /// <summary>All contents of the pane in tab order, hidden ones included.</summary>
@@ -26,18 +34,26 @@ namespace GarroTix.DockingManager
         public DockState DockState { get; private set; }
         /// <summary>Share of its area's length, against the other panes there.</summary>
         internal double Weight { get; set; }
-        internal bool HasVisibleContent { get { return TabPages.Count > 0; } }
+        internal bool HasVisibleContent { get { return strip.TabPages.Count > 0; } }
         /// <summary>The content whose tab is shown.</summary>
-        public DockContent ActiveContent { get { return SelectedTab == null ? null : (DockContent)SelectedTab.Tag; } }
+        public DockContent ActiveContent { get { return strip.SelectedTab == null ? null : (DockContent)strip.SelectedTab.Tag; } }
+
+        internal TabPage SelectedTab
+        {
+            get { return strip.SelectedTab; }
+            set { strip.SelectedTab = value; ShowActive(); }
+        }
 
         internal void Add(DockContent content, int index)
         {
             contents.Insert(index < 0 || index > contents.Count ? contents.Count : index, content);
-            content.Page.Controls.Add(content);
+            Controls.Add(content);
+            // In front of the strip, so that the strip is docked first and the content fills the rest.
+            content.BringToFront();
             if (DockState == DockState.Document && DockPanel.ShowDocumentIcon && content.Icon != null)
             {
-                ImageList.Images.Add(content.Icon.ToBitmap());
-                content.Page.ImageIndex = ImageList.Images.Count - 1;
+                strip.ImageList.Images.Add(content.Icon.ToBitmap());
+                content.Page.ImageIndex = strip.ImageList.Images.Count - 1;
             }
             Sync(content);
         }
@@ -46,47 +62,57 @@ namespace GarroTix.DockingManager
         {
             contents.Remove(content);
             RemovePage(content.Page);
+            Controls.Remove(content);
         }
 
         /// <summary>Mono's tab control keeps the old selected index when the selected page goes
         /// while it holds the focus, and then fails on it: another tab is selected first.</summary>
         void RemovePage(TabPage page)
         {
-            if (SelectedTab == page) SelectedIndex = TabPages.IndexOf(page) == 0 ? (TabCount > 1 ? 1 : -1) : 0;
-            TabPages.Remove(page);
+            if (strip.SelectedTab == page) strip.SelectedIndex = strip.TabPages.IndexOf(page) == 0 ? (strip.TabCount > 1 ? 1 : -1) : 0;
+            strip.TabPages.Remove(page);
+            ShowActive();
         }
 
         /// <summary>Shows or takes away the content's tab as its hidden flag says.</summary>
         internal void Sync(DockContent content)
         {
-            bool shown = TabPages.Contains(content.Page);
+            bool shown = strip.TabPages.Contains(content.Page);
             if (content.IsHidden && shown) RemovePage(content.Page);
-            if (content.IsHidden || shown) return;
+            if (content.IsHidden || shown) { ShowActive(); return; }
             int at = contents.TakeWhile(c => c != content).Count(c => !c.DockHandler.IsHidden);
-            TabPages.Insert(at, content.Page);
+            strip.TabPages.Insert(at, content.Page);
+            ShowActive();
         }
 
-        protected override void OnSelectedIndexChanged(EventArgs e)
+        /// <summary>Only the content of the selected tab is shown.</summary>
+        void ShowActive()
         {
-            base.OnSelectedIndexChanged(e);
+            var active = ActiveContent;
+            foreach (DockContent content in contents)
+                if (content.Visible != (content == active)) content.Visible = content == active;
+        }
+
+        protected virtual void OnSelectedIndexChanged(EventArgs e)
+        {
+            ShowActive();
             if (ActiveContent != null && !DockPanel.Loading) DockPanel.SetActiveContent(ActiveContent);
         }
 
         /// <summary>A right click selects the tab and opens the content's tab menu; a middle click
         /// closes the content where it has a close button.</summary>
-        protected override void OnMouseUp(MouseEventArgs e)
+        void OnStripMouseUp(MouseEventArgs e)
         {
-            base.OnMouseUp(e);
-            for (int i = 0; i < TabCount; i++)
+            for (int i = 0; i < strip.TabCount; i++)
             {
-                if (!GetTabRect(i).Contains(e.Location)) continue;
-                var content = (DockContent)TabPages[i].Tag;
+                if (!strip.GetTabRect(i).Contains(e.Location)) continue;
+                var content = (DockContent)strip.TabPages[i].Tag;
                 if (e.Button == MouseButtons.Middle && content.CloseButton) content.CloseContent();
                 if (e.Button != MouseButtons.Right) return;
                 content.Activate();
                 if (content.TabPageContextMenuStrip == null) return;
                 content.InitialisePopupMenu();
-                content.TabPageContextMenuStrip.Show(this, e.Location);
+                content.TabPageContextMenuStrip.Show(strip, e.Location);
                 return;
             }
         }

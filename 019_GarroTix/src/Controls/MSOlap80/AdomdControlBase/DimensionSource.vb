@@ -82,22 +82,25 @@ Public Class DimensionSource
         DimensionDisplayMode_KPIs = KPIs
         ' The cube view (008) browses the whole object model.
         ObjectModel = All
+        ' The query designer's (028) names for the modes of its tabs. Where its tests name two
+        ' modes together, they are its standard and time tabs, which both show hierarchies with
+        ' their member and set definitions; the measure items are the measures tab's.
+        MeasureSelector = Measures
+        MeasuresAndCalculatedMembers = Measures
+        MeasuresOnly = Standard
+        CalculatedMembersOnly = Time
+        Metadata = NamedSets
+        ComboDimension = Measures
+        ComboKPI = KPIs
+        ComboUDM = Time
+        Dimension_Master = Standard
+        Dimension_Viewer = Time
+        NamedSet_Viewer = NamedSets
+        Measure_Viewer = Measures
+        Kpi_Viewer = KPIs
+        DimensionDisplayMode_AutoLayout = Standard
+        DimensionDisplayMode_ExtendedView = Time
         ' Modes of the query designer's selectors (028) with no meaning above.
-        MeasureSelector = 7
-        MeasuresAndCalculatedMembers = 8
-        MeasuresOnly = 9
-        CalculatedMembersOnly = 10
-        Metadata = 11
-        ComboDimension = 12
-        ComboKPI = 13
-        ComboUDM = 14
-        Dimension_Master = 15
-        Dimension_Viewer = 16
-        NamedSet_Viewer = 17
-        Measure_Viewer = 18
-        Kpi_Viewer = 19
-        DimensionDisplayMode_AutoLayout = 20
-        DimensionDisplayMode_ExtendedView = 21
         DisplayMemberTree = 22
         Ordinal = 23
     End Enum

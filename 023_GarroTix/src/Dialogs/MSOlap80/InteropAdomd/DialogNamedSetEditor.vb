@@ -62,6 +62,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 item.SetDimensions = txtParent.Text.Trim
                 item.SetExpression = txtExpression.Text
                 item.IsItDesignerLocalObject = IsItDesignerCall
+                ' A set made here is the user's own: the designer edits, deletes and exports sets of this
+                ' scope, and its queries declare them (WITH SET).
+                item.SetScope = NamedSetScopeType.LocalCalculated
                 If Not mvarNamedSetGroup.CreateNamedSet(item) Then Return False
                 mvarNamedSet = item
                 Return True

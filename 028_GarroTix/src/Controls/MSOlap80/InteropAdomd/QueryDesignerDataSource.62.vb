@@ -129,12 +129,10 @@ Partial Public Class QueryDesignerDataSource
         SlicerAddMember
         NoItemSelectedForMove
         SelectedItemForMove
-        ItemMoveUpDown
         RefreshDataSource
         InitialiseDataSource
         NothingSpecial
         ClearAllItems
-        PropertyTag
         NewCPParralleMember
         Ev_CPMemberUpdate
         SelectedHierarchy
@@ -158,12 +156,15 @@ Partial Public Class QueryDesignerDataSource
         LeftAsInternal
         RightAsInternal
         ExpandMember
-        NodeIsChecked
         listRebind
         PropertyMeasureAdded
         PropertyDimensionFunctionsChanged
         RefreshQueryDimensionListProperty
         OlapClearAll = ItemClearAll
+        ' The list raises these for its delete and for its moves (menu, keys, dragging in the list).
+        NodeIsChecked = ItemDeleted
+        PropertyTag = ItemMoved
+        ItemMoveUpDown = ItemMoved
     End Enum
 
     Public Enum DataTypeEnum

@@ -40,52 +40,54 @@ Namespace Controls.MSOlap80.InteropAdomd
       InnerQueryGroupDelete = 25
       OlapEdit = 26
         ' Names the files of this part use that were not declared.
-        NamedSet_DeleteItem
-        NamedSetGroup_DeleteItem
-        KPI_ViewKPIs
-        AddMembersToFilter
-        AddToRows
-        AddToColumns
-        AddToFilters
-        AddToMeasures
-        AddToMemberProperties
-        MemberProperties
         IsAddinChanging
         AlteredCalculatedMember
         QueryDesignerEditorInnerQuery
-        GlobalMeasureToLocal
-        GlobalMeasureToMaster
-        ColumnsClear
-        FilterClear
-        MeasuresClear
-        MemberPropertiesClear
-        RowsClear
         AddToMeasuresDblClick
-        AddMembersToRows
-        AddMembersToColumns
-        DragDropOnRows
-        DragDropOnColumns
-        DragDropOnFilters
-        InsertMemberOnRows
-        InsertMemberOnColumns
-        InsertMeasureItem
-        InsertFilterItem
-        InsertMemberPropertyItem
-        ShowProperty
         SetDynamicTimeFunctions
-        ClearColumns
-        ClearMeasures
-        ClearCriteria
-        ClearRows
-        ClearMemberProperties
-        ShowKPIS
-        ExportToCatalog
-        ExportToMasterCatalog
-        ShowInnerQuery
-        ChangeInnerQuery
-        DeleteInnerQuery
-        DeleteInnerQueryGroup
         ClearAllItems
+        ' The names the tree raises (first) and the designer's handler answers (second) for the
+        ' members above.
+        AddToRows = OlapAddToRows
+        InsertMemberOnRows = OlapAddToRows
+        AddToColumns = OlapAddToColumns
+        InsertMemberOnColumns = OlapAddToColumns
+        AddToFilters = OlapAddToFilter
+        InsertFilterItem = OlapAddToFilter
+        AddToMeasures = OlapAddToData
+        InsertMeasureItem = OlapAddToData
+        AddToMemberProperties = OlapAddToMemberProperties
+        InsertMemberPropertyItem = OlapAddToMemberProperties
+        MemberProperties = Properties
+        ShowProperty = Properties
+        RowsClear = OlapClearRows
+        ClearRows = OlapClearRows
+        ColumnsClear = OlapClearColumns
+        ClearColumns = OlapClearColumns
+        MeasuresClear = OlapClearData
+        ClearMeasures = OlapClearData
+        FilterClear = OlapClearFilter
+        ClearCriteria = OlapClearFilter
+        MemberPropertiesClear = OlapClearMemberProperties
+        ClearMemberProperties = OlapClearMemberProperties
+        KPI_ViewKPIs = OlapViewKPIs
+        ShowKPIS = OlapViewKPIs
+        AddMembersToRows = OlapAddMembersToRows
+        DragDropOnRows = OlapAddMembersToRows
+        AddMembersToColumns = OlapAddMembersToColumns
+        DragDropOnColumns = OlapAddMembersToColumns
+        AddMembersToFilter = OlapAddMembersToFilter
+        DragDropOnFilters = OlapAddMembersToFilter
+        GlobalMeasureToLocal = OlapExportLocal
+        ExportToCatalog = OlapExportLocal
+        GlobalMeasureToMaster = OlapExportMaster
+        ExportToMasterCatalog = OlapExportMaster
+        ShowInnerQuery = InnerQueryMdx
+        ChangeInnerQuery = InnerQueryChanged
+        NamedSet_DeleteItem = InnerQueryDelete
+        DeleteInnerQuery = InnerQueryDelete
+        NamedSetGroup_DeleteItem = InnerQueryGroupDelete
+        DeleteInnerQueryGroup = InnerQueryGroupDelete
         ' The designer's clear commands name the data and filter areas these ways too.
         OlapClearMeasures = OlapClearData
         OlapClearFilters = OlapClearFilter

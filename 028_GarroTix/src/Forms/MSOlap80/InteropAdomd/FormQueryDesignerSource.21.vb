@@ -543,8 +543,9 @@ Partial Public Class FormQueryDesignerSource
 				Me.Cursor = Cursors.Default
 
 			' ClearDataArea's clear-all ends with ItemClearAll (OlapClearAll), a one-area clear raises
-			' ItemsCleared: the emptied layout is rebuilt too.
-			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted, QueryDesignerDataSource.PropertyEnum.ItemClearAll, QueryDesignerDataSource.PropertyEnum.ItemsCleared
+			' ItemsCleared, a list's move ItemMoved: the changed layout is rebuilt too. So is a
+			' layout loaded (HasChanged), undone or redone (InitialiseDataSource, RefreshDataSource).
+			Case QueryDesignerDataSource.PropertyEnum.ItemDeleted, QueryDesignerDataSource.PropertyEnum.ItemClearAll, QueryDesignerDataSource.PropertyEnum.ItemsCleared, QueryDesignerDataSource.PropertyEnum.ItemMoved, QueryDesignerDataSource.PropertyEnum.HasChanged, QueryDesignerDataSource.PropertyEnum.InitialiseDataSource, QueryDesignerDataSource.PropertyEnum.RefreshDataSource
 
 				If mvarQueryDesigner.UseDimensionMeasureCompatibility = True Then
 

@@ -76,7 +76,6 @@ Partial Public Class FormQueryDesignerSource
         CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
-        RunQuery
         SortAscending
         SortDescending
         Underline2000
@@ -100,6 +99,8 @@ Partial Public Class FormQueryDesignerSource
         Highlight
         Writable
         RemoveMemberProperies
+        ' Run (ExecuteManually) is what the handler answers as RunQuery.
+        RunQuery = ExecuteManually
     End Enum
 
 #End Region

@@ -207,6 +207,13 @@ Namespace Forms.MSOlap80.InteropAdomd
                         End If
                     End If
 
+                ' A changed setting or measure position (the Settings menu, the lists' Non Empty and
+                ' measure position buttons) rebuilds the layout's query with it, run where the
+                ' designer runs automatically.
+                Case GeneralPropertyEnum.DiscardEmptyRows, GeneralPropertyEnum.DiscardEmptyColumns, GeneralPropertyEnum.NonEmptyCrossJoin,
+                     GeneralPropertyEnum.AllowDistinctMembers, GeneralPropertyEnum.MeasureLocationRow, GeneralPropertyEnum.MeasureLocationColumn
+                    OnQueryDesignerDataSource(RowDataSource, QueryDesignerDataSource.PropertyEnum.SetNonEmpty)
+
                 Case GeneralPropertyEnum.SortAscending,
                      GeneralPropertyEnum.SortDescending
 
