@@ -14,7 +14,14 @@ namespace C1.Win.C1Ribbon
 {
     public class C1RibbonForm : Form
     {
-        public VisualStyle VisualStyle { get; set; } = VisualStyle.Office2007Blue;
+        private VisualStyle visualStyle = VisualStyle.Office2007Blue;
+
+        /// <summary>The style of the form's ribbons, which take its colours.</summary>
+        public VisualStyle VisualStyle
+        {
+            get => visualStyle;
+            set { visualStyle = value; foreach (C1Ribbon ribbon in Controls.OfType<C1Ribbon>()) ribbon.VisualStyle = value; }
+        }
         public VisualStyle VisualStyleHolder { get => VisualStyle; set => VisualStyle = value; }
         /// <summary>The form's background colour (the form's BackColor).</summary>
         public System.Drawing.Color BackgroundColor { get => BackColor; set => BackColor = value; }
@@ -141,6 +148,7 @@ namespace C1.Win.C1Ribbon
         private RibbonTab selectedTab;
         private int initializing;
         private bool minimized, popped;
+        private VisualStyle visualStyle = VisualStyle.Office2007Blue;
 
         public event EventHandler SelectedTabChanged;
         public event EventHandler MinimizedChanged;
@@ -154,6 +162,44 @@ namespace C1.Win.C1Ribbon
             Controls.Add(header);
             Controls.Add(qatTop);
             Rebuild();
+        }
+
+        /// <summary>Each style's own plain colours: the rows' back colour, the groups' back colour and the text colour.</summary>
+        public VisualStyle VisualStyle
+        {
+            get => visualStyle;
+            set
+            {
+                visualStyle = value;
+                Color[] colors = StyleColors(value);
+                foreach (ToolStrip row in new[] { qatTop, header, qatBelow })
+                {
+                    row.RenderMode = ToolStripRenderMode.System;
+                    row.BackColor = colors[0];
+                    row.ForeColor = colors[2];
+                }
+                BackColor = body.BackColor = colors[1];
+                ForeColor = colors[2];
+                RebuildBody();
+            }
+        }
+
+        internal static Color[] StyleColors(VisualStyle style)
+        {
+            switch (style)
+            {
+                case VisualStyle.Office2007Black: case VisualStyle.Office2010Black: return new[] { Color.FromArgb(45, 45, 48), Color.FromArgb(83, 83, 87), Color.White };
+                case VisualStyle.Office2007Blue: case VisualStyle.Office2010Blue: return new[] { Color.FromArgb(169, 202, 245), Color.FromArgb(219, 232, 249), Color.Black };
+                case VisualStyle.Office2007Silver: case VisualStyle.Office2010Silver: return new[] { Color.FromArgb(198, 202, 209), Color.FromArgb(234, 235, 238), Color.Black };
+                default: return new[] { SystemColors.Control, SystemColors.Control, SystemColors.ControlText };
+            }
+        }
+
+        /// <summary>A ribbon placed on a ribbon form takes the form's style.</summary>
+        protected override void OnParentChanged(EventArgs e)
+        {
+            base.OnParentChanged(e);
+            if (Parent is C1RibbonForm form) VisualStyle = form.VisualStyle;
         }
 
         public RibbonTabCollection Tabs { get; }
@@ -265,6 +311,9 @@ namespace C1.Win.C1Ribbon
                 {
                     group.Strip.ItemClicked -= OnGroupItemClicked;
                     group.Strip.ItemClicked += OnGroupItemClicked;
+                    group.Strip.RenderMode = ToolStripRenderMode.System;
+                    group.Strip.BackColor = body.BackColor;
+                    group.Strip.ForeColor = ForeColor;
                     body.Controls.Add(group.Panel);
                 }
             body.ResumeLayout();

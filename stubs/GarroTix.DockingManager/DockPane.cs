@@ -56,14 +56,18 @@ namespace GarroTix.DockingManager
             TabPages.Remove(page);
         }
 
-        /// <summary>Shows or takes away the content's tab as its hidden flag says.</summary>
+        /// <summary>Shows or takes away the content's tab as its hidden flag says. Mono's tab control
+        /// keeps the selected index when a tab is inserted before the selected one, and then shows
+        /// that page for the new tab: the selected page is selected again at its new index.</summary>
         internal void Sync(DockContent content)
         {
             bool shown = TabPages.Contains(content.Page);
             if (content.IsHidden && shown) RemovePage(content.Page);
             if (content.IsHidden || shown) return;
             int at = contents.TakeWhile(c => c != content).Count(c => !c.DockHandler.IsHidden);
+            TabPage selected = SelectedTab;
             TabPages.Insert(at, content.Page);
+            if (selected != null) SelectedTab = selected;
         }
 
         protected override void OnSelectedIndexChanged(EventArgs e)

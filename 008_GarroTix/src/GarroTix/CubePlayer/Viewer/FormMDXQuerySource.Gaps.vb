@@ -22,6 +22,7 @@ Partial Public Class FormMDXQuerySource
         InitialiseDimensionBrowser()
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.MouseUp, New MouseEventHandler(AddressOf OnActiveTextAreaMouseUp)
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.KeyUp, New KeyEventHandler(AddressOf OnActiveTextAreaKeyUp)
+        AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.KeyDown, New KeyEventHandler(AddressOf OnActiveTextAreaKeyDown)
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.Click, New EventHandler(AddressOf OnActiveTextAreaClick)
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.DragDrop, New DragEventHandler(AddressOf OnSecondaryTextAreaDragDrop)
         AddHandler MdxQueryEditor.ActiveTextAreaControl.TextArea.DragOver, New DragEventHandler(AddressOf OnSecondaryTextAreaDragOver)
@@ -259,7 +260,8 @@ Partial Public Class FormMDXQuerySource
 
     ''' <summary>
     ''' Counts the brackets of the query and lists each kind that does not pair up in the error
-    ''' list; MyShowResult also tells the user the outcome when everything pairs up. The batch
+    ''' list, with the line and column (from 1) of the bracket left without its partner;
+    ''' MyShowResult also tells the user the outcome when everything pairs up. The batch
     ''' statement at the caret is found first, for the WITH commands that follow a check.
     ''' </summary>
     Private Sub CheckSyntax(ByVal MyShowResult As Boolean)
@@ -273,8 +275,9 @@ Partial Public Class FormMDXQuerySource
             Dim CloseCount As Integer = Integer.Parse(Counts(Pair * 2 + 1))
             If OpenCount <> CloseCount Then
                 Dim Item As New ListViewItem(Names(Pair) & " " & OpenCount.ToString() & " / " & CloseCount.ToString())
-                Item.SubItems.Add("")
-                Item.SubItems.Add("")
+                Dim Where As Point = MdxQueryEditor.Document.OffsetToPosition(UnpairedBracketAt(MdxQueryEditor.Text, Names(Pair)(0), Names(Pair)(2)))
+                Item.SubItems.Add((Where.Y + 1).ToString())
+                Item.SubItems.Add((Where.X + 1).ToString())
                 If Pair = 2 Then
                     Item.SubItems.Add("Possible problem")
                 Else
@@ -291,6 +294,24 @@ Partial Public Class FormMDXQuerySource
             MessageBox.Show("OK", My.Resources.CubePlayerLocalization.Z00032_CHECK_SYNTAX, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The offset of the first closing bracket with no opening one before it, else of the last
+    ''' opening bracket left unclosed.
+    ''' </summary>
+    Private Shared Function UnpairedBracketAt(ByVal MyText As String, ByVal MyOpen As Char, ByVal MyClose As Char) As Integer
+        Dim Opened As New Stack(Of Integer)
+        For At As Integer = 0 To MyText.Length - 1
+            If MyText(At) = MyOpen Then
+                Opened.Push(At)
+            ElseIf MyText(At) = MyClose Then
+                If Opened.Count = 0 Then Return At
+                Opened.Pop()
+            End If
+        Next
+        If Opened.Count > 0 Then Return Opened.Peek()
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Splits the editor's text into the statements of its batch (the lines that hold only the
@@ -420,9 +441,27 @@ Partial Public Class FormMDXQuerySource
         If IntelliSenseForm Is Nothing Then Return False
         IntelliSenseForm.FunctionMode = MyMode
         IntelliSenseForm.TextBuffer = MyBuffer
+        IntelliSenseForm.ChooseTyped(MyBuffer)
         If Not MySilent Then IntelliSenseForm.IsProcessing = True
         Return True
     End Function
+
+    ''' <summary>
+    ''' The editor's keys for the suggestion list: Ctrl+Space opens it as the caret last set it
+    ''' up; while it is open, Up, Down, Enter, Tab and Escape go to the list, not the text.
+    ''' </summary>
+    Private Sub OnActiveTextAreaKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If IntelliSenseForm Is Nothing Then Exit Sub
+        If e.Control AndAlso e.KeyCode = Keys.Space Then
+            IntelliSenseForm.point = MdxQueryEditor.ActiveTextAreaControl.Caret.ScreenPosition
+            IntelliSenseForm.IsProcessing = True
+        ElseIf IntelliSenseForm.Visible AndAlso (e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab OrElse e.KeyCode = Keys.Escape) Then
+            IntelliSenseForm.OnEditorKey(e.KeyCode)
+        Else
+            Exit Sub
+        End If
+        e.SuppressKeyPress = True
+    End Sub
 
     Private Shared Function AnyStartsWith(ByVal MyNames As IEnumerable(Of String), ByVal MyBuffer As String) As Boolean
         If MyNames Is Nothing Then Return False

@@ -71,14 +71,14 @@ Partial Public Class FormMDXQuerySource
     End Sub
 
     ''' <summary>
-    ''' Puts the caret on the line of the error (the Row column counts from 1).
+    ''' Puts the caret on the line and column of the error (both count from 1).
     ''' </summary>
     Private Sub lvErrors_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvErrors.MouseDoubleClick
         If Me.lvErrors.SelectedItems.Count = 0 Then Exit Sub
         Dim MyItem As ListViewItem = Me.lvErrors.SelectedItems(0)
-        Dim MyRow As Integer
-        If MyItem.SubItems.Count > 1 AndAlso Integer.TryParse(MyItem.SubItems(1).Text, MyRow) Then
-            Me.MdxQueryEditor.SetLine(MyRow - 1)
+        Dim MyRow, MyColumn As Integer
+        If MyItem.SubItems.Count > 2 AndAlso Integer.TryParse(MyItem.SubItems(1).Text, MyRow) AndAlso Integer.TryParse(MyItem.SubItems(2).Text, MyColumn) Then
+            Me.MdxQueryEditor.ActiveTextAreaControl.JumpTo(MyRow - 1, MyColumn - 1)
         End If
         Me.MdxQueryEditor.Focus()
     End Sub

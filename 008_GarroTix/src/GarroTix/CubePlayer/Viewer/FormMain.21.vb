@@ -564,6 +564,8 @@ Namespace GarroTix.CubePlayer.Viewer
         Private Sub OnMenuViewMemberPropertyExplorer(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuViewMemberPropertyArea.Click
 
             If DCMemberPropertyExplorer Is Nothing Then Exit Sub
+            ' The panel shows the member properties of the active designer.
+            If TypeOf DockingManager.ActiveDocument Is FormQueryDesignerSource Then DCMemberPropertyExplorer.ViewItem(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).MemberPropertyDataSource)
             If DCMemberPropertyExplorer.IsHidden Then
                 DCMemberPropertyExplorer.Show()
             Else

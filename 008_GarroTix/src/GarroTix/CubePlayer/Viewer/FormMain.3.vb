@@ -64,7 +64,7 @@ Partial Public Class FormMain
 
 #Region " Windows Form Designer generated code "
 
-    Public RTExtensions As C1.Win.C1Ribbon.RibbonTab
+    Public RTExtensions As New C1.Win.C1Ribbon.RibbonTab With {.ID = "RTExtensions", .Text = "Extensions"}
 #End Region
 
     Private mvarCPConfiguration As CPConfiguration

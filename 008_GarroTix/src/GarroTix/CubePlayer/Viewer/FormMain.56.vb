@@ -61,7 +61,7 @@ Namespace GarroTix.CubePlayer.Viewer
         '------------------------------------------------------------------------------------------------------------
         'EVENT HANDLERS
         '------------------------------------------------------------------------------------------------------------
-        Private Sub FormMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        Private Sub FormMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
             ' Dispatches the main window's shortcuts. Checks run in order and the first match
             ' wins: Alt+W, Ctrl+F in the query designer, Ctrl+F or Ctrl+H in the MDX source,

@@ -21,7 +21,7 @@ Partial Public Class FormMain
 
 #Region " IApplication "
 
-    Private varExtensions As ApplicationExtensions
+    Private varExtensions As New ApplicationExtensions
 
     Public Property Extensions() As GarroTix.Orion.Applications.ApplicationExtensions Implements GarroTix.Orion.Applications.IApplication.Extensions
         Get

@@ -32,11 +32,13 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Builds the window's controls and the document manager and command dispatcher that
-    ''' StartUpSequence and the save commands use.
+    ''' StartUpSequence and the save commands use. The window sees its shortcut keys before the
+    ''' focused control (FormMain_KeyDown).
     ''' </summary>
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        KeyPreview = True
         docManager = New GarroTix.Utility.Management.DocumentManager()
         cmdDispatcher = New GarroTix.Utility.Management.CommandDispatcher()
     End Sub

@@ -25,6 +25,42 @@ Partial Public Class FormMdxIntelliSense
     End Sub
 
     ''' <summary>
+    ''' A key the editor hands on while the list is open: Up and Down move the choice, Enter, Tab
+    ''' and Escape act as they do in the list itself.
+    ''' </summary>
+    Friend Sub OnEditorKey(ByVal MyKey As Keys)
+        If MyKey <> Keys.Up AndAlso MyKey <> Keys.Down Then
+            ListViewControl_KeyUp(ListViewControl, New KeyEventArgs(MyKey))
+            Exit Sub
+        End If
+        If Me.ListViewControl.Items.Count = 0 Then Exit Sub
+        Dim At As Integer = If(Me.ListViewControl.SelectedIndices.Count > 0, Me.ListViewControl.SelectedIndices(0), -1) + If(MyKey = Keys.Down, 1, -1)
+        ChooseItem(Me.ListViewControl.Items(System.Math.Max(0, System.Math.Min(Me.ListViewControl.Items.Count - 1, At))))
+    End Sub
+
+    ''' <summary>
+    ''' The choice follows what is typed: the first entry that begins with the typed word (what
+    ''' follows its last dot or bracket) is chosen and brought into view.
+    ''' </summary>
+    Friend Sub ChooseTyped(ByVal MyBuffer As String)
+        Dim Word As String = If(MyBuffer, "")
+        Word = Word.Substring(Word.LastIndexOfAny(New Char() {"."c, "["c}) + 1).TrimEnd("]"c)
+        For Each Item As ListViewItem In Me.ListViewControl.Items
+            If Item.Text.StartsWith(Word, StringComparison.OrdinalIgnoreCase) Then
+                ChooseItem(Item)
+                Exit Sub
+            End If
+        Next
+    End Sub
+
+    Private Sub ChooseItem(ByVal MyItem As ListViewItem)
+        Me.ListViewControl.SelectedItems.Clear()
+        MyItem.Selected = True
+        MyItem.Focused = True
+        MyItem.EnsureVisible()
+    End Sub
+
+    ''' <summary>
     ''' The Members tab hands the keyboard to the element finder, the Functions tab to the list.
     ''' </summary>
     Private Sub TabMain_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabMain.SelectionChanged

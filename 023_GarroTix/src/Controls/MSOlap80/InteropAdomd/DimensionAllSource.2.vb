@@ -348,11 +348,10 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 					Case DimensionSource.DisplayModeEnum.KPIs
 						Try
-							' KPIs are added only when the server is none of MSOLAPServer_2005,
-							' MSOLAPServer_2000 or MONDRIAN. For those three, this mode leaves the cube
+							' KPIs are added only when the server is neither MSOLAPServer_2000 nor
+							' MONDRIAN, which have none. For those two, this mode leaves the cube
 							' node empty.
-							If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2005 AndAlso
-							   mvarCube.ServerType <> OlapServerType.MSOLAPServer_2000 AndAlso
+							If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2000 AndAlso
 							   mvarCube.ServerType <> OlapServerType.MONDRIAN Then
 								AddKPIs(MyCubeNode)
 							End If

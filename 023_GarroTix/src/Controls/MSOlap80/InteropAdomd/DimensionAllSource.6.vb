@@ -509,13 +509,13 @@ Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
                 MyNode.Nodes.Clear()
                 ' Every display mode lists dimensions. KPIs are added only in KPIs mode, and only
-                ' when the server type is not MSOLAPServer_2005.
+                ' when the server type is not MSOLAPServer_2000, which has none.
                 Select Case mvarDisplayMode
                     Case DisplayModeEnum.All
                         AddDimensions(MyNode)
                     Case DisplayModeEnum.KPIs
                         AddDimensions(MyNode)
-                        If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2005 Then
+                        If mvarCube.ServerType <> OlapServerType.MSOLAPServer_2000 Then
                             AddKPIs(MyNode)
                         End If
                     Case DisplayModeEnum.Standard

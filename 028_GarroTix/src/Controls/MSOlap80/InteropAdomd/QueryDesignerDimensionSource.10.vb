@@ -42,7 +42,6 @@ Namespace Controls.MSOlap80.InteropAdomd
         ' Names the files of this part use that were not declared.
         NamedSet_DeleteItem
         NamedSetGroup_DeleteItem
-        KPI_ViewKPIs
         AddMembersToFilter
         AddToRows
         AddToColumns
@@ -78,7 +77,6 @@ Namespace Controls.MSOlap80.InteropAdomd
         ClearCriteria
         ClearRows
         ClearMemberProperties
-        ShowKPIS
         ExportToCatalog
         ExportToMasterCatalog
         ShowInnerQuery
@@ -89,6 +87,9 @@ Namespace Controls.MSOlap80.InteropAdomd
         ' The designer's clear commands name the data and filter areas these ways too.
         OlapClearMeasures = OlapClearData
         OlapClearFilters = OlapClearFilter
+        ' The KPIs tab's View KPIs is raised and handled under these names.
+        KPI_ViewKPIs = OlapViewKPIs
+        ShowKPIS = OlapViewKPIs
     End Enum
 
     Public Enum PropertyImportLocal As Integer

@@ -1,0 +1,83 @@
+Imports System.IO
+Imports System.Reflection
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.CubePlayer.Viewer
+Imports ICSharpCode.TextEditor
+Imports Xunit
+
+''' <summary>
+''' The MDX editor as the user types in it: its syntax check lists an unpaired bracket where it
+''' stands, and its suggestion list follows the typed word and takes the keys.
+''' </summary>
+<Collection("Program")>
+Public Class MdxEditorTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarProgram = program
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    ''' <summary>The editor window of a query, shown on its own, and its text area.</summary>
+    Private Function OpenEditor(ByVal mdx As String, ByRef area As TextArea) As FormMDXQuerySource
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, mdx)
+        Dim source As New FormMDXQuerySource(editor)
+        source.Show()
+        area = CType(MainWindowTests.Member(source, "MdxQueryEditor"), TextEditorControl).ActiveTextAreaControl.TextArea
+        Return source
+    End Function
+
+    Private Shared Sub Press(ByVal area As TextArea, ByVal keys As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(area, {New KeyEventArgs(keys)})
+    End Sub
+
+    <Fact>
+    Public Sub SyntaxError_IsListedWithLineAndColumn_AndDoubleClickGoesThere()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {[Measures].[Amount]} ON 0" & vbLf & "FROM [Sales]", area)
+        ' The user types an unclosed "(" at the start of the second line; the check runs as the text changes.
+        area.Select(area.Text.IndexOf("FROM"), 0)
+        area.SelectedText = "("
+        Dim errors As ListView = CType(MainWindowTests.Member(source, "lvErrors"), ListView)
+        Assert.Equal({"( ) 1 / 0", "2", "1", "Not OK"}, errors.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))
+
+        area.Select(0, 0)
+        errors.Items(0).Selected = True
+        MainWindowTests.Invoke(errors, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.Equal({1, 0}, {area.Caret.Line, area.Caret.Column})
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub IntelliSense_FollowsTheTypedWord_MovesWithDown_InsertsWithEnter_OpensWithCtrlSpace()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {} ON 0 FROM [Sales]" & vbLf, area)
+        Dim list As ListView = CType(MainWindowTests.Member(source.IntelliSenseForm, "ListViewControl"), ListView)
+        area.Select(area.TextLength, 0)
+        area.SelectedText = "Cro"
+        Assert.True(source.IntelliSenseForm.Visible)
+        Assert.Equal("CrossJoin", list.SelectedItems(0).Text)
+
+        Press(area, Keys.Down)
+        Dim below As String = list.SelectedItems(0).Text
+        Assert.NotEqual("CrossJoin", below)
+        Press(area, Keys.Up)
+        Press(area, Keys.Enter)
+        Assert.EndsWith(vbLf & "CrossJoin", area.Text)
+        Assert.False(source.IntelliSenseForm.Visible)
+
+        Press(area, Keys.Control Or Keys.Space)
+        Assert.True(source.IntelliSenseForm.Visible)
+        Press(area, Keys.Escape)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+End Class
