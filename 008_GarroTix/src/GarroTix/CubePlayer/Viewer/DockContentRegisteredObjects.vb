@@ -150,7 +150,13 @@ Public Class DockContentRegisteredObjects
         Dim fi As FileInfo = AskForFile("Project (*.project-cfg)|*.project-cfg")
         If fi Is Nothing Then Return
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_PROJECT
-        ProjectExplorerControl.AddProject(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project(FormMain.MainForm.SolutionClient, fi.FullName))
+        ' Registered, as a workspace saved from the workspace panel is, so it is listed at the next
+        ' start and Delete can unregister it; one already registered is not listed twice.
+        Dim MyProject As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project(FormMain.MainForm.SolutionClient, fi.FullName)
+        Dim MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
+        If Not MyProject.IsValidDocument OrElse FormMain.MainForm.SolutionClient.Projects.CheckingExistingItem(MyProject.ItemName) Then Return
+        If Not FormMain.MainForm.SolutionClient.RegisterProject(MyProject, MyErrorInfo) Then Return
+        ProjectExplorerControl.AddProject(MyProject)
     End Sub
 
     Friend Sub OnLabelAddExistingRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingRepository.Click

@@ -222,6 +222,13 @@ Public Class DockContentWorkspaceExplorer
         HistoryExplorerControl.ClearHistory()
     End Sub
 
+    ''' <summary>
+    ''' Saves the workspace as a new registered workspace (project), as Clear Workspace's Yes does.
+    ''' </summary>
+    Private Sub OnLabelSaveWorkspace(ByVal sender As Object, ByVal e As EventArgs) Handles LabelSaveWorkspace.Click
+        FormMain.MainForm.DCProjectExplorer.ProjectExplorerControl.CreateProject()
+    End Sub
+
     Private Sub OnLabelClearWorkspace(ByVal sender As Object, ByVal e As EventArgs) Handles LabelClearWorkspace.Click
         ClearWorkspace()
     End Sub

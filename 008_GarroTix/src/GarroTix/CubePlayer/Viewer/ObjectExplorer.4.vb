@@ -129,6 +129,7 @@ Partial Public Class ObjectExplorer
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuRename)
                 PopupMenu.Items.Add(Me.MenuDelete)
+                PopupMenu.Items.Add(Me.MenuSaveAs)
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuProperties)
 
@@ -165,6 +166,7 @@ Partial Public Class ObjectExplorer
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuRename)
                 PopupMenu.Items.Add(Me.MenuDelete)
+                PopupMenu.Items.Add(Me.MenuSaveAs)
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuProperties)
 

@@ -182,6 +182,20 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
+    ''' New Solution of the workspace project's menu: a solution on the registered connection the
+    ''' user picks, made as Connect to Workspace makes one (no designer opened).
+    ''' </summary>
+    Friend Overrides Sub CreateSolution()
+        Dim MyDialog As New DialogPopupSelectConnection()
+        MyDialog.InitailiseConnectionsState()
+        MyDialog.ShowDialog(Me)
+        Dim MyConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection = Nothing
+        If MyDialog.DialogOk Then MyConnection = MyDialog.Connection
+        MyDialog.Close()
+        If MyConnection IsNot Nothing Then FormMain.MainForm.DCWorkspaceExplorer.ConnectToWorkspace(MyConnection, False, False)
+    End Sub
+
+    ''' <summary>
     ''' The solution of the selected node or of its nearest parent that holds one.
     ''' </summary>
     Private Function SelectedSolution() As Solution

@@ -1,4 +1,4 @@
-Imports Microsoft.VisualBasic
+﻿Imports Microsoft.VisualBasic
 Imports System
 Imports System.IO
 
@@ -23,6 +23,12 @@ Partial Public Class WorkspaceExplorer
     ''' </summary>
     Friend Overrides Sub InitailiseControlState(ByRef MyProject As Project)
         mvarProject = MyProject
+        ' The tree's pictures and its popup menu, as the project explorer sets them up, and the
+        ' workspace project's node, so its menu can create the first solution.
+        Me.TreeViewControl.ImageList = FormMain.MainForm.ImageList16
+        Me.PreparePopupMenu()
+        Me.TreeViewControl.Nodes.Clear()
+        If mvarProject IsNot Nothing Then AddProject(mvarProject)
     End Sub
 
     Friend ReadOnly Property Project() As Project
