@@ -595,8 +595,10 @@ Imports System.ComponentModel
                             ResultString(Counter) = ResultString(Counter).Replace(";", "")
                             If ResultString(Counter) <> "" Then
                                 ' CInt rounds to a whole number: 8.25 becomes 8, and 8.5 also
-                                ' becomes 8 under banker's rounding.
-                                FontSize = CInt(ResultString(Counter))
+                                ' becomes 8 under banker's rounding. BuildString writes the size
+                                ' in the writer's culture (8,25 or 8.25): either separator is the
+                                ' decimal point, whatever the reader's culture.
+                                FontSize = CInt(Double.Parse(ResultString(Counter).Replace(","c, "."c), Globalization.CultureInfo.InvariantCulture))
                             End If
 
                         Case ResultString(Counter).Contains("FontStyle:")

@@ -16,22 +16,24 @@ Public Enum SuperNodeTypeEnum
     SolutionGroup = 10
     NetworkingGridProjectItem = 11
     StaticReport = 12
-    SiteNode = 13
-    ServerNode = 14
-    SolutionNode = 15
-    ProjectNode = 16
-    DirectoryNode = 17
-    FileNode = 18
-    DimensionNode = 19
-    HierarchyNode = 20
-    LevelNode = 21
-    MemberNode = 22
-    NamedSetNode = 23
-    PropertyNode = 24
-    cpConnectionGroup = 25
-    cpConnection = 26
-    cpWorkspaceGroup = 27
-    cpWorkspace = 28
-    cpReportGroup = 29
-    cpReport = 30
+    ' The control panel's explorer and its styles name the six panel node types otherwise: the
+    ' same members, in the order group, item (connections, workspaces, reports).
+    SiteNode = ConnectionGroup
+    ServerNode = Connection
+    SolutionNode = WorkspaceGroup
+    ProjectNode = Workspace
+    DirectoryNode = ReportGroup
+    FileNode = Report
+    LevelNode = ConnectionGroup
+    MemberNode = Connection
+    PropertyNode = WorkspaceGroup
+    NamedSetNode = Workspace
+    HierarchyNode = ReportGroup
+    DimensionNode = Report
+    cpConnectionGroup = ConnectionGroup
+    cpConnection = Connection
+    cpWorkspaceGroup = WorkspaceGroup
+    cpWorkspace = Workspace
+    cpReportGroup = ReportGroup
+    cpReport = Report
 End Enum

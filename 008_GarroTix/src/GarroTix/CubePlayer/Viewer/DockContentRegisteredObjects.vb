@@ -147,17 +147,27 @@ Public Class DockContentRegisteredObjects
     End Sub
 
     Friend Sub OnLabelAddExistingProject(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingProject.Click
+        AddExistingProject()
+    End Sub
+
+    ''' <summary>
+    ''' Asks for a workspace file and registers its project, as a workspace saved from the
+    ''' workspace panel is, so it is listed at the next start and Delete can unregister it. Returns
+    ''' the registered project (the one already registered under its name is not listed twice), or
+    ''' Nothing.
+    ''' </summary>
+    Friend Function AddExistingProject() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project
         Dim fi As FileInfo = AskForFile("Project (*.project-cfg)|*.project-cfg")
-        If fi Is Nothing Then Return
+        If fi Is Nothing Then Return Nothing
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_PROJECT
-        ' Registered, as a workspace saved from the workspace panel is, so it is listed at the next
-        ' start and Delete can unregister it; one already registered is not listed twice.
         Dim MyProject As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project(FormMain.MainForm.SolutionClient, fi.FullName)
         Dim MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-        If Not MyProject.IsValidDocument OrElse FormMain.MainForm.SolutionClient.Projects.CheckingExistingItem(MyProject.ItemName) Then Return
-        If Not FormMain.MainForm.SolutionClient.RegisterProject(MyProject, MyErrorInfo) Then Return
+        If Not MyProject.IsValidDocument Then Return Nothing
+        If FormMain.MainForm.SolutionClient.Projects.CheckingExistingItem(MyProject.ItemName) Then Return FormMain.MainForm.SolutionClient.Projects(MyProject.ItemName)
+        If Not FormMain.MainForm.SolutionClient.RegisterProject(MyProject, MyErrorInfo) Then Return Nothing
         ProjectExplorerControl.AddProject(MyProject)
-    End Sub
+        Return MyProject
+    End Function
 
     Friend Sub OnLabelAddExistingRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingRepository.Click
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_LOCAL_REPOSITORY_FILES

@@ -38,7 +38,8 @@ Partial Public Class FormStartPage
         Dim NewNode As SuperNode = MyNode.Clone()
         Dim Caption As String
         Try
-            Caption = CStr(MyValue.DisplayName)
+            ' A workspace (project) has no display name: its node shows its name, as the save writes it.
+            If TypeOf MyValue Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project Then Caption = CStr(MyValue.ItemName) Else Caption = CStr(MyValue.DisplayName)
         Catch ex As Exception
             Caption = MyValue.ToString()
         End Try
@@ -108,8 +109,12 @@ Partial Public Class FormStartPage
             PopupMenu.Items.Add(MenuCopy)
             If mvarCopyObject IsNot Nothing Then PopupMenu.Items.Add(MenuPaste)
             PopupMenu.Items.Add(MenuDelete)
-            PopupMenu.Items.Add(MenuOpenWith)
-            PopupMenu.Items.Add(MenuBrowse)
+            PopupMenu.Items.Add(MenuRename)
+            ' Open With and Browse open a file of the entry: a connection or a workspace has none.
+            If Not TypeOf MyItem Is GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection AndAlso Not TypeOf MyItem Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project Then
+                PopupMenu.Items.Add(MenuOpenWith)
+                PopupMenu.Items.Add(MenuBrowse)
+            End If
             PopupMenu.Items.Add(MenuProperties)
         End If
         PopupMenu.Items.Add(New ToolStripSeparator)

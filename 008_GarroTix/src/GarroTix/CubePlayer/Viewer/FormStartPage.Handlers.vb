@@ -237,6 +237,10 @@ Partial Public Class FormStartPage
         End Select
     End Sub
 
+    ''' <summary>
+    ''' A connection or workspace node shows its object's name (the panel's saves set the caption
+    ''' from it), so the connection or workspace itself is renamed; any other node, its caption.
+    ''' </summary>
     Private Sub MenuRename_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuRename.Click
         If mvarSelectedNode Is Nothing OrElse mvarSelectedNode.SuperLevel Is Nothing OrElse Not CanChangePanel() Then Exit Sub
         Dim MyNames As New List(Of String)
@@ -246,8 +250,19 @@ Partial Public Class FormStartPage
         Dim MyDialog As New DialogRenameItem(mvarSelectedNode.Caption, MyNames)
         MyDialog.ShowDialog(Me)
         If MyDialog.DialogOk AndAlso MyDialog.NewName <> "" Then
-            mvarSelectedNode.Caption = MyDialog.NewName
-            SaveNodeSection(mvarSelectedNode)
+            Dim MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
+            Dim MyRenamed As Boolean = True
+            If TypeOf mvarSelectedNode.Tag Is Connection Then
+                MyRenamed = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(CType(mvarSelectedNode.Tag, Connection), MyDialog.NewName, MyErrorInfo)
+                If MyRenamed Then FormMain.MainForm.DCProjectExplorer.ConnectionsExplorerControl.InitailiseConnectionsState()
+            ElseIf TypeOf mvarSelectedNode.Tag Is Project Then
+                MyRenamed = FormMain.MainForm.SolutionClient.RenameProject(CType(mvarSelectedNode.Tag, Project), MyDialog.NewName, MyErrorInfo)
+                If MyRenamed Then FormMain.MainForm.DCProjectExplorer.ProjectExplorerControl.InitailiseControlState()
+            End If
+            If MyRenamed Then
+                mvarSelectedNode.Caption = MyDialog.NewName
+                SaveNodeSection(mvarSelectedNode)
+            End If
         End If
         Me.RemoveOwnedForm(MyDialog)
         MyDialog.Dispose()

@@ -40,21 +40,25 @@ Partial Public Class FormStartPage
     End Sub
 
     ''' <summary>
-    ''' As the main form's New Connection: the project explorer's add-connection label does the work.
+    ''' As the main form's New Connection (the connections explorer's dialog); the new connection
+    ''' also gets its node in the panel's connections.
     ''' </summary>
     Private Sub MenuNewConnection_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuNewConnection.Click, MenuAddNewConnection.Click
         If FormMain.MainForm.DCProjectExplorer Is Nothing Then Exit Sub
-        If FormMain.MainForm.DCProjectExplorer.LabelAddConnection Is Nothing Then Exit Sub
-        FormMain.MainForm.DCProjectExplorer.OnLabelAddConnection(Nothing, EventArgs.Empty)
+        If FormMain.MainForm.DCProjectExplorer.ConnectionsExplorerControl Is Nothing Then Exit Sub
+        FormMain.MainForm.DCProjectExplorer.TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_CONNECTION
+        Dim MyConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection = FormMain.MainForm.DCProjectExplorer.ConnectionsExplorerControl.GetNewConnection()
+        If MyConnection IsNot Nothing Then InvokeNodePropertyChanged(SNDefaultConnection, Cydalio.SuperLibrary.Controls.DimensionTree.SuperTree.PropertyEnum.UNDEFINED, MyConnection)
     End Sub
 
     ''' <summary>
-    ''' As the main form's Open Workspace: the project explorer's add-existing-project label does the work.
+    ''' As the main form's Open Workspace (the project explorer registers the chosen workspace);
+    ''' the workspace also gets its node in the panel's workspaces.
     ''' </summary>
     Private Sub MenuAddExistingWorkspace_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuAddExistingWorkspace.Click
         If FormMain.MainForm.DCProjectExplorer Is Nothing Then Exit Sub
-        If FormMain.MainForm.DCProjectExplorer.LabelAddExistingProject Is Nothing Then Exit Sub
-        FormMain.MainForm.DCProjectExplorer.OnLabelAddExistingProject(Nothing, EventArgs.Empty)
+        Dim MyProject As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project = FormMain.MainForm.DCProjectExplorer.AddExistingProject()
+        If MyProject IsNot Nothing Then InvokeNodePropertyChanged(SNDefaultWorkspace, Cydalio.SuperLibrary.Controls.DimensionTree.SuperTree.PropertyEnum.UNDEFINED, MyProject)
     End Sub
 
 End Class

@@ -537,6 +537,19 @@ Namespace GarroTix.CubePlayer.Viewer
             End With
         End Sub
 
+        ''' <summary>
+        ''' A press selects the node under the mouse (the tree raises SuperNodeMouseDown for it),
+        ''' and none on empty space, for the mouse-up below.
+        ''' </summary>
+        Protected Overrides Sub OnSuperTreeContainerMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            mvarSelectedNode = Nothing
+            MyBase.OnSuperTreeContainerMouseDown(sender, e)
+        End Sub
+
+        Private Sub OnSuperNodeMouseDown(ByVal MySender As Object, ByVal e As SuperNodeMouseEventArgs) Handles Me.SuperNodeMouseDown
+            mvarSelectedNode = e.SuperNode
+        End Sub
+
         Protected Overrides Sub OnSuperTreeContainerMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
             If mvarSelectedNode Is Nothing Then Exit Sub
             If Caller Is Nothing Then Exit Sub
