@@ -35,7 +35,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                 MessageBox.Show(My.Resources.CubePlayerLocalization.Z00128_APP & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z00128_APP_1 & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
-            Process.Start(strApplication, """" & strFile & """")
+            Process.Start(strApplication, """" & strFile.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
         Catch ex As Exception
             MessageBox.Show(My.Resources.CubePlayerLocalization.Z00128_APP_ERR & "." & vbCrLf & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
@@ -48,7 +48,13 @@ Partial Public Class LocalFilesRepostioryExplorer
         Dim strFile As String = "", strFolder As String = ""
         If Not GetSelectedFile(strFile, strFolder) Then Exit Sub
         Try
-            Process.Start("""" & strFolder & """")
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                ' Mono's shell open of a folder fails even where the desktop's opener is there, so
+                ' the folder goes to that opener, in this system's separators.
+                Process.Start("xdg-open", """" & strFolder.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
+            Else
+                Process.Start("""" & strFolder & """")
+            End If
         Catch ex As Exception
             MessageBox.Show(My.Resources.CubePlayerLocalization.Z00128_APP_ERR & "." & vbCrLf & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
