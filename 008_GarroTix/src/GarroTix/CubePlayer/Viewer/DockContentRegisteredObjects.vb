@@ -22,6 +22,7 @@ Public Class DockContentRegisteredObjects
     Friend WithEvents ConnectionsExplorerControl As ConnectionsExplorer
 
     Friend WithEvents LabelAddExistingRepository As Label
+    Friend WithEvents LabelAddLocalRepository As Label
     Friend WithEvents LabelAddExistingStaticReport As Label
     Friend WithEvents LabelAddExistingDynamicDocument As Label
     Friend WithEvents LabelSaveDynamicDocument As Label
@@ -46,6 +47,7 @@ Public Class DockContentRegisteredObjects
         ConnectionsExplorerControl = New ConnectionsExplorer()
 
         LabelAddExistingRepository = NewLabel("Add Repository...")
+        LabelAddLocalRepository = NewLabel("Add Repository...")
         LabelAddExistingStaticReport = NewLabel("Add Report...")
         LabelAddExistingDynamicDocument = NewLabel("Add Document...")
         LabelSaveDynamicDocument = NewLabel("Save")
@@ -56,9 +58,9 @@ Public Class DockContentRegisteredObjects
         LabelAddConnection = NewLabel("Add Connection...")
         LabelConnectConnection = NewLabel("Connect")
 
-        AddPage("Remote Files", tvRFRepository)
+        AddPage("Remote Files", tvRFRepository, LabelAddExistingRepository)
         AddPage("Reporting Services", RSExplorer)
-        AddPage("Local Repository", LFRepostioryExplorer, LabelAddExistingRepository)
+        AddPage("Local Repository", LFRepostioryExplorer, LabelAddLocalRepository)
         AddPage("Reports", StaticReportExplorerControl, LabelAddExistingStaticReport)
         AddPage("Documents", DynamicDocumentExplorerControl, LabelAddExistingDynamicDocument, LabelSaveDynamicDocument)
         AddPage("Dashboards", DashBoardExplorerControl, LabelAddExistingDashBoard, LabelCreateDashBoard, LabelSaveDashBoard)
@@ -169,7 +171,19 @@ Public Class DockContentRegisteredObjects
         Return MyProject
     End Function
 
+    ''' <summary>
+    ''' A remote (Manager4) repository on a folder the user picks, as File > Open > Repository
+    ''' (which looks for the remote files explorer) asks for it.
+    ''' </summary>
     Friend Sub OnLabelAddExistingRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingRepository.Click
+        Using dialog As New FolderBrowserDialog()
+            If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
+            TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_REMOTE_FILES
+            tvRFRepository.AddRepository(dialog.SelectedPath)
+        End Using
+    End Sub
+
+    Private Sub OnLabelAddLocalRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddLocalRepository.Click
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_LOCAL_REPOSITORY_FILES
         LFRepostioryExplorer.CreateLocalRepository()
     End Sub

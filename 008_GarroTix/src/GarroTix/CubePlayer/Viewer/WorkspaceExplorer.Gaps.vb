@@ -182,6 +182,45 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
+    ''' An editor from a repository or a document, as the designer overload loads a designer: its
+    ''' file is copied under its own name into the Editors folder of a new workspace solution on its
+    ''' cube, and with MyRunItem it runs (through its parameters with MyRunWithParameters when it
+    ''' has some).
+    ''' </summary>
+    Friend Overrides Sub LoadItemInWorkspace(ByVal MyItem As QueryEditor, Optional ByVal MyRunItem As Boolean = False, Optional ByVal MyRunWithParameters As Boolean = False, Optional ByVal MyDynamicDocument As Boolean = False)
+        If MyItem Is Nothing OrElse Project Is Nothing Then Exit Sub
+        Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
+        Dim MySolution As New Solution(Project)
+        MySolution.ItemName = GetSolutionName(1, 100000)
+        Dim MyDirectory As New DirectoryInfo(Project.ItemLocation & "\" & MySolution.ItemName)
+        If MyDirectory.Exists Then Exit Sub
+        MyDirectory.Create()
+        MyDirectory.CreateSubdirectory("Designers")
+        Dim MyEditors As DirectoryInfo = MyDirectory.CreateSubdirectory("Editors")
+        MyDirectory.CreateSubdirectory("Documents")
+        MySolution.ItemDescription = MyItem.ItemDescription
+        MySolution.DisplayName = MyItem.ItemName
+        MySolution.ServerName = MyItem.ServerName
+        MySolution.DatabaseName = MyItem.DatabaseName
+        MySolution.CubeName = MyItem.CubeName
+        If Not Project.RegisterSolution(MySolution, MyErrorInfo) Then Exit Sub
+        Dim MyFile As String = MyEditors.FullName & "\" & MyItem.ItemName & ".editor-cfg"
+        File.Copy(MyItem.ItemFile, MyFile)
+        Dim MyEditor As New QueryEditor(MySolution, MyFile)
+        If Not MyEditor.IsValidDocument OrElse Not MySolution.RegisterEditorQuery(MyEditor, MyErrorInfo) Then Exit Sub
+        AddSolution(MySolution, False, False)
+        mvarFindNode = Nothing
+        FindTreeNode(MyEditor, TreeViewControl.Nodes, True)
+        If mvarFindNode Is Nothing OrElse Not MyRunItem Then Exit Sub
+        MyEditor = CType(mvarFindNode.Tag, QueryEditor)
+        If MyRunWithParameters AndAlso MyEditor.QueryParameters.Count > 0 Then
+            ExecuteWithParameters(MyEditor, MyDynamicDocument, Nothing)
+        Else
+            ExecuteItem(MyEditor, mvarFindNode, False, MyDynamicDocument)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' New Solution of the workspace project's menu: a solution on the registered connection the
     ''' user picks, made as Connect to Workspace makes one (no designer opened).
     ''' </summary>
