@@ -22,6 +22,7 @@ Public Class DockContentRegisteredObjects
     Friend WithEvents ConnectionsExplorerControl As ConnectionsExplorer
 
     Friend WithEvents LabelAddExistingRepository As Label
+    Friend WithEvents LabelAddLocalRepository As Label
     Friend WithEvents LabelAddExistingStaticReport As Label
     Friend WithEvents LabelAddExistingDynamicDocument As Label
     Friend WithEvents LabelSaveDynamicDocument As Label
@@ -46,6 +47,7 @@ Public Class DockContentRegisteredObjects
         ConnectionsExplorerControl = New ConnectionsExplorer()
 
         LabelAddExistingRepository = NewLabel("Add Repository...")
+        LabelAddLocalRepository = NewLabel("Add Repository...")
         LabelAddExistingStaticReport = NewLabel("Add Report...")
         LabelAddExistingDynamicDocument = NewLabel("Add Document...")
         LabelSaveDynamicDocument = NewLabel("Save")
@@ -56,9 +58,9 @@ Public Class DockContentRegisteredObjects
         LabelAddConnection = NewLabel("Add Connection...")
         LabelConnectConnection = NewLabel("Connect")
 
-        AddPage("Remote Files", tvRFRepository)
+        AddPage("Remote Files", tvRFRepository, LabelAddExistingRepository)
         AddPage("Reporting Services", RSExplorer)
-        AddPage("Local Repository", LFRepostioryExplorer, LabelAddExistingRepository)
+        AddPage("Local Repository", LFRepostioryExplorer, LabelAddLocalRepository)
         AddPage("Reports", StaticReportExplorerControl, LabelAddExistingStaticReport)
         AddPage("Documents", DynamicDocumentExplorerControl, LabelAddExistingDynamicDocument, LabelSaveDynamicDocument)
         AddPage("Dashboards", DashBoardExplorerControl, LabelAddExistingDashBoard, LabelCreateDashBoard, LabelSaveDashBoard)
@@ -147,13 +149,41 @@ Public Class DockContentRegisteredObjects
     End Sub
 
     Friend Sub OnLabelAddExistingProject(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingProject.Click
-        Dim fi As FileInfo = AskForFile("Project (*.project-cfg)|*.project-cfg")
-        If fi Is Nothing Then Return
-        TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_PROJECT
-        ProjectExplorerControl.AddProject(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project(FormMain.MainForm.SolutionClient, fi.FullName))
+        AddExistingProject()
     End Sub
 
+    ''' <summary>
+    ''' Asks for a workspace file and registers its project, as a workspace saved from the
+    ''' workspace panel is, so it is listed at the next start and Delete can unregister it. Returns
+    ''' the registered project (the one already registered under its name is not listed twice), or
+    ''' Nothing.
+    ''' </summary>
+    Friend Function AddExistingProject() As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project
+        Dim fi As FileInfo = AskForFile("Project (*.project-cfg)|*.project-cfg")
+        If fi Is Nothing Then Return Nothing
+        TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_PROJECT
+        Dim MyProject As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Project(FormMain.MainForm.SolutionClient, fi.FullName)
+        Dim MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
+        If Not MyProject.IsValidDocument Then Return Nothing
+        If FormMain.MainForm.SolutionClient.Projects.CheckingExistingItem(MyProject.ItemName) Then Return FormMain.MainForm.SolutionClient.Projects(MyProject.ItemName)
+        If Not FormMain.MainForm.SolutionClient.RegisterProject(MyProject, MyErrorInfo) Then Return Nothing
+        ProjectExplorerControl.AddProject(MyProject)
+        Return MyProject
+    End Function
+
+    ''' <summary>
+    ''' A remote (Manager4) repository on a folder the user picks, as File > Open > Repository
+    ''' (which looks for the remote files explorer) asks for it.
+    ''' </summary>
     Friend Sub OnLabelAddExistingRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddExistingRepository.Click
+        Using dialog As New FolderBrowserDialog()
+            If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
+            TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_REMOTE_FILES
+            tvRFRepository.AddRepository(dialog.SelectedPath)
+        End Using
+    End Sub
+
+    Private Sub OnLabelAddLocalRepository(ByVal sender As Object, ByVal e As EventArgs) Handles LabelAddLocalRepository.Click
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_LOCAL_REPOSITORY_FILES
         LFRepostioryExplorer.CreateLocalRepository()
     End Sub
