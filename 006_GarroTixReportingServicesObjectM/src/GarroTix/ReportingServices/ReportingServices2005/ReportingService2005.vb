@@ -23,10 +23,6 @@ Namespace Global.GarroTix.ReportingServices.ReportingServices2005
         ''' </summary>
         Public BatchHeaderValue As BatchHeader
 
-        Public Sub New()
-            Me.Url = "http://localhost/ReportServer/ReportService2005.asmx"
-        End Sub
-
         <SoapDocumentMethod(ServiceNamespace & "/ListChildren", RequestNamespace:=ServiceNamespace, ResponseNamespace:=ServiceNamespace, Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=SoapParameterStyle.Wrapped)>
         Public Function ListChildren(ByVal Item As String, ByVal Recursive As Boolean) As <XmlArray("CatalogItems")> CatalogItem()
             Return CType(Me.Invoke("ListChildren", New Object() {Item, Recursive})(0), CatalogItem())

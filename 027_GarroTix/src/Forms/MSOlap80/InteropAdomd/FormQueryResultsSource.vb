@@ -435,6 +435,59 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Sub
 
         ''' <summary>
+        ''' Print Preview (and Page Setup): a print preview document of the result beside this
+        ''' window, as the static report window opens its own.
+        ''' </summary>
+        Public Overridable Sub OnPrintSetup(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            Dim MyForm As QueryContextPrintSource = Nothing
+            Try
+                MyForm = New QueryContextPrintSource(AddressOf GeneratePrintDocumentContents)
+                MyForm.Text = TabText
+                MyForm.TabText = TabText
+                MyForm.DockAreas = GarroTix.DockingManager.DockAreas.Document
+                MyForm.CloseButton = True
+                MyForm.HideOnClose = False
+                MyForm.Tag = Tag
+                MyForm.Show(DockPanel)
+                MyForm.DisplayDocument()
+            Catch ex As Exception
+                If Not MyForm Is Nothing Then MyForm.Close()
+                MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Print and Print Document: the result's pages sent to the printer.
+        ''' </summary>
+        Public Overridable Sub OnPrint(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            Try
+                Dim MyPrintDocument As New QueryContextPrintDocument
+                GeneratePrintDocumentContents(MyPrintDocument)
+                MyPrintDocument.Print(MyPrintDocument.PageLayout.PageSettings.ToPageSettings.PrinterSettings, True)
+            Catch ex As Exception
+                MessageBox.Show(My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_UNKNOWN & " " & ex.Message, My.Resources.CubePlayerLocalization.Z00001_PRINTING_ERROR_MESSAGE_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The title page, the table as shown and, when the graph panel is shown, the graph on a
+        ''' page of its own.
+        ''' </summary>
+        Protected Overridable Sub GeneratePrintDocumentContents(ByVal MyPrintDocument As QueryContextPrintDocument)
+            With MyPrintDocument
+                If TypeOf Tag Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject Then .DocumentInfo.Title = CType(Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.BaseObject).ItemName
+                .StartDoc()
+                .GenerateTitlePage(.DocumentInfo.Title)
+                .InsertC1FlexGrid(QueryTableSource.GridQueryControl)
+                If IsGraphPanelPresent() AndAlso Not QueryGraph2DSource Is Nothing Then
+                    .NewPage()
+                    .InsertC1Chart2D(CType(QueryGraph2DSource.Chart2DControl, C1.Win.C1Chart.C1Chart))
+                End If
+                .EndDoc()
+            End With
+        End Sub
+
+        ''' <summary>
         ''' Cancels a running query and closes the window.
         ''' </summary>
         Public Overridable Sub OnClose(ByVal MySender As Object, ByVal MyEvent As EventArgs)

@@ -1,0 +1,145 @@
+Imports System.IO
+Imports System.Text
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports Xunit
+Imports RS = GarroTix.ReportingServices.ObjectModel
+
+''' <summary>
+''' The Reporting Services explorer and publishing against the report server stand-in, registered
+''' at its own address: Connect lists its folder and report, View Report shows the report's
+''' definition, and a designer's query published with Export to Report Server is listed after.
+''' </summary>
+<Collection("Program")>
+Public Class ReportServerTests
+    Implements IClassFixture(Of OlapServerFixture), IClassFixture(Of ReportServerFixture), IDisposable
+
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarReports As ReportServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mvarName As String = "RS" & Guid.NewGuid().ToString("N").Substring(0, 8)
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture, ByVal reports As ReportServerFixture)
+        mvarProgram = program
+        mvarServer = server
+        mvarReports = reports
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Designers"))
+        ' Registered as the user registers a server: a name and the service address.
+        Dim MyServer As RS.Server = Nothing
+        Assert.True(program.MainWindow.ReportClient.RegisterCategory(MyServer, mvarName, reports.Url, Nothing))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(mvarRoot, True)
+        Dim MyServer As RS.Server = mvarProgram.MainWindow.ReportClient.Servers.Cast(Of RS.Server)().First(Function(s) s.Name = mvarName)
+        mvarProgram.MainWindow.ReportClient.UnRegisterCategory(MyServer, Nothing)
+    End Sub
+
+    Private Function Explorer() As Object
+        Dim panels As Object = mvarProgram.MainWindow.GetType().GetProperty("DCProjectExplorer", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow)
+        Return panels.GetType().GetProperty("RSExplorer", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(panels)
+    End Function
+
+    ''' <summary>The explorer's node of that caption under the node given, selected as a click selects it.</summary>
+    Private Shared Function SelectNode(ByVal explorer As Object, ByVal parent As TreeNodeCollection, ByVal caption As String) As TreeNode
+        Dim node As TreeNode = parent.Cast(Of TreeNode)().First(Function(n) n.Text = caption)
+        explorer.GetType().BaseType.GetField("mvarSelectedNode", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(explorer, node)
+        Return node
+    End Function
+
+    Private Shared Function AllText(ByVal parent As Control) As String
+        Return parent.Text & String.Concat(parent.Controls.Cast(Of Control)().Select(Function(c) AllText(c)))
+    End Function
+
+    <Fact>
+    Public Sub Explorer_ConnectsTheRegisteredAddress_ListsFolderAndReport_AndViewsTheReport()
+        Dim MyAdmin As New RS.Server("Admin", mvarReports.Url)
+        MyAdmin.Connect(Nothing, Nothing)
+        MyAdmin.CreateFolder("Sales", "/", Nothing)
+        MyAdmin.CreateReport("Monthly", "/Sales", False, Encoding.UTF8.GetBytes("<Report><Body><ReportItems/><Height>1cm</Height></Body></Report>"), Nothing)
+
+        Dim MyExplorer As Object = Explorer()
+        PrintTests.Run(MyExplorer, "InitialiseControlState")
+        Dim MyTree As TreeView = CType(MyExplorer.GetType().GetProperty("TreeViewControl", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(MyExplorer), TreeView)
+        Dim MyServerNode As TreeNode = SelectNode(MyExplorer, MyTree.Nodes(0).Nodes, mvarName)
+        PrintTests.Run(MyExplorer, "OnMenuConnect", Nothing, EventArgs.Empty)
+
+        Dim MyFolderNode As TreeNode = SelectNode(MyExplorer, MyServerNode.Nodes, "Sales")
+        MyFolderNode.Expand()
+        SelectNode(MyExplorer, MyFolderNode.Nodes, "Monthly")
+        PrintTests.Run(MyExplorer, "OnMenuViewReport", Nothing, EventArgs.Empty)
+        Dim MyViewer = Assert.IsType(Of GarroTix.CubePlayer.Viewer.FormReportViewer)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
+        Try
+            Assert.Contains("/Sales/Monthly", AllText(MyViewer))
+            Assert.Contains("<Height>1cm</Height>", AllText(MyViewer))
+        Finally
+            MyViewer.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Designer_ExportToReportServer_PublishesTheQueryAsAReport()
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MyClient As New Client(mvarRoot)
+        Dim MyProject As New Project(MyClient, MyProjectFile)
+        Assert.True(MyClient.RegisterProject(MyProject, MyError))
+        Dim MySolution As New Solution(MyProject) With {.ItemName = "Main", .ServerName = mvarServer.SalesConnection.ServerName, .DatabaseName = "Sales", .CubeName = "Sales"}
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+        MyClient.InteropAdomdServerClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
+        Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Amounts.designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Amounts"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
+        Dim MyDesigner As New QueryDesigner(MySolution, MyFile)
+        Assert.True(MySolution.RegisterDesignerQuery(MyDesigner, MyError))
+        Dim MyCube = OlapServerFixture.WithPasswordAnswered(Function() MyDesigner.Cube)
+
+        ' The designer opened as the workspace opens it, its query laid out and run.
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "ViewItem", MyDesigner)
+        Dim MyWindow = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDesignerSource)
+        Try
+            ' Each drop runs the query again, once the run before it has answered.
+            MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+            Dim waited As Integer = 0
+            While Not MyWindow.IsTableDisplayEnabled AndAlso waited < 200
+                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+            End While
+            MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+            While Not (MyWindow.IsTableDisplayEnabled AndAlso MyWindow.QueryTableResult.CellSet.Axes.Count = 2) AndAlso waited < 400
+                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+            End While
+
+            ' The publish dialog answered as the user fills it: the report's name, the registered server.
+            Dim answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If TypeOf f Is GarroTix.CubePlayer.Viewer.DialogExportToReportServer AndAlso f.Visible Then
+                                                answer.Stop()
+                                                Dim dialog = CType(f, GarroTix.CubePlayer.Viewer.DialogExportToReportServer)
+                                                dialog.ItemName = "Amounts by category"
+                                                AllControls(f).OfType(Of ComboBox)().First().SelectedItem = mvarName
+                                                AllControls(f).OfType(Of Button)().First(Function(b) b.Name = "ButtonOk").PerformClick()
+                                                Return
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            Assert.True(MyWindow.Save(GarroTix.Utility.Management.DocumentType.RDL))
+            answer.Stop()
+        Finally
+            MyWindow.Close()
+        End Try
+
+        Dim MyCheck As New RS.Server("Check", mvarReports.Url)
+        MyCheck.Connect(Nothing, Nothing)
+        Dim MyReport = Assert.IsType(Of RS.Report)(MyCheck.GetCatalogItemByName("Amounts by category"))
+        Dim MyRdl As String = Encoding.UTF8.GetString(MyCheck.GetReportDefinition(MyReport.CatalogItem.Path))
+        Assert.Contains("[Measures].[Amount]", MyRdl)
+    End Sub
+
+    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+End Class
