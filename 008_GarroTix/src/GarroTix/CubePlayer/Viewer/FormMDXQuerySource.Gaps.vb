@@ -37,6 +37,9 @@ Partial Public Class FormMDXQuerySource
         Catch ex As Exception
         End Try
         mvarIntelliSenseForm = New FormMdxIntelliSense(MdxQueryEditor, MyCube, BatchJobSeparator)
+        ' The editor's measure lists are the popup's, which a new calculated measure refills.
+        mjere = mvarIntelliSenseForm.measures
+        kalkuliraneMjere = mvarIntelliSenseForm.calculatedMeasures
         If FormMain.MainForm IsNot Nothing Then mvarIntelliSenseForm.ListViewControl.SmallImageList = FormMain.MainForm.ImageList16Olap
         AddHandler mvarIntelliSenseForm.ProcessingStarted, AddressOf OnIntellisenseStart
         InitialiseEditorMenu()
