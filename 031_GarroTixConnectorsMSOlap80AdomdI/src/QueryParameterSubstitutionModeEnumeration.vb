@@ -44,6 +44,8 @@ Public Enum QueryParameterSubstitutionModeEnumeration
   qpsm_list = MdxParameterSubstituteFromList
   qpsm_mdx = MdxParameterSubstituteFromMDX
   qpsm_none = MdxParameterSubstituteSingle
+  ' The select-parameter dialog's name of the single-instance mode ("Replace this instance only").
+  qpsmSingleAll = MdxParameterSubstituteSingle
   ' Names with no existing meaning: each takes the next value.
   Ascendant = 7
   DescendantsAtLevel = 8
@@ -69,7 +71,6 @@ Public Enum QueryParameterSubstitutionModeEnumeration
   mdx = 28
   qpsmDefinedList = 29
   qpsmQueryDefinedList = 30
-  qpsmSingleAll = 31
   qpsmUserDefinedList = 32
   simple_match = 33
   within = 34

@@ -452,6 +452,7 @@ Partial Public Class ObjectExplorer
 #Region " Query Parameters "
 
     Protected Overridable Sub OnMenuNewQueryParameter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuNewQueryParameter.Click
+        CreateNewParameter()
     End Sub
 
 #End Region

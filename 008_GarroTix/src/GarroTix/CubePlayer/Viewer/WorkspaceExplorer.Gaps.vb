@@ -221,6 +221,33 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
+    ''' New Parameter of a query's menu (a designer, an editor or its parameters group): part 029's
+    ''' dialog defines the parameter on that query, which registers it, and it gets its node in the
+    ''' query's parameters group.
+    ''' </summary>
+    Friend Overrides Sub CreateNewParameter()
+        If mvarSelectedNode Is Nothing Then Exit Sub
+        Dim MyQuery As QueryBase = TryCast(mvarSelectedNode.Tag, QueryBase)
+        If TypeOf mvarSelectedNode.Tag Is QueryParameters Then MyQuery = CType(mvarSelectedNode.Tag, QueryParameters).Parent
+        If MyQuery Is Nothing Then Exit Sub
+        Dim MyDialog As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCreateQueryParameter(MyQuery, GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCreateQueryParameter.EditModeEnum.EditModeAdd, FormMain.MainForm.SelectedLanguage)
+        MyDialog.ShowDialog(Me)
+        Dim MyParameter As QueryParameter = Nothing
+        If MyDialog.DialogOk Then MyParameter = MyQuery.RegisterQueryParameter(MyDialog.QueryParameter)
+        MyDialog.Close()
+        MyDialog.Dispose()
+        If MyParameter Is Nothing Then Exit Sub
+        ' The query's parameter collection may hold the copy it read back from the saved query:
+        ' the node shows that one, as the tree shows it after a restart.
+        If MyQuery.QueryParameters.Item(MyParameter.MdxParameterName) IsNot Nothing Then MyParameter = MyQuery.QueryParameters.Item(MyParameter.MdxParameterName)
+        mvarFindNode = Nothing
+        FindTreeNode(MyQuery.QueryParameters, Nothing, False)
+        If mvarFindNode Is Nothing Then Exit Sub
+        AddQueryParameter(mvarFindNode, MyParameter)
+        mvarFindNode.Expand()
+    End Sub
+
+    ''' <summary>
     ''' New Solution of the workspace project's menu: a solution on the registered connection the
     ''' user picks, made as Connect to Workspace makes one (no designer opened).
     ''' </summary>
@@ -259,7 +286,8 @@ Partial Public Class WorkspaceExplorer
         AddSolution(MySolution, False)
         mvarFindNode = Nothing
         FindTreeNode(MyDesigner, Nothing, True)
-        If MyOpenItem AndAlso mvarFindNode IsNot Nothing Then ViewItem(MyDesigner, mvarFindNode)
+        ' The designer registered in the solution is the node's one, not the local instance.
+        If MyOpenItem AndAlso mvarFindNode IsNot Nothing Then ViewItem(CType(mvarFindNode.Tag, QueryDesigner), mvarFindNode)
     End Sub
 
     ''' <summary>
@@ -276,6 +304,7 @@ Partial Public Class WorkspaceExplorer
         AddSolution(MySolution, False)
         mvarFindNode = Nothing
         FindTreeNode(MyQueryEditor, Nothing, True)
+        If mvarFindNode IsNot Nothing Then MyQueryEditor = CType(mvarFindNode.Tag, QueryEditor)
         If MyOpenItem Then EditItem(MyQueryEditor)
     End Sub
 

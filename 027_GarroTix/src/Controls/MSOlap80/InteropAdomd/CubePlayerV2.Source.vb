@@ -185,9 +185,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             mvarIQueryTableStyle = MyMdxItem
             mvarIQueryDisplayMode = MyMdxItem
 
-            ' Only the designer, editor, history and dashboard overloads run this step. The
-            ' QueryParameter overload skips it and also leaves the result's header lengths
-            ' untouched.
+            ' The style also sets the display mode the table is filled in.
             ParseTableStyle()
             ParseQuery(MyMdxItem)
 
@@ -208,8 +206,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         ' -------------------------------------------------------------------------------------------------------
         Public Overrides Sub ExecuteQuery(ByRef MyMdxItem As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryParameter)
 
-            ' Everything here is taken from the parameter's Parent. No table style is parsed and
-            ' the designer flag is not set.
+            ' Everything here is taken from the parameter's Parent, its table style (and display
+            ' mode) too; the designer flag is not set.
             OnPropertyChanged(CubePlayerBaseSource.PropertyEnum.QueryStatisticsNoResults)
 
             mvarQueryHistories = MyMdxItem.Parent.QueryHistories
@@ -217,8 +215,11 @@ Namespace Controls.MSOlap80.InteropAdomd
             mvarIQueryTableStyle = MyMdxItem.Parent
             mvarIQueryDisplayMode = MyMdxItem.Parent
 
+            ParseTableStyle()
             ParseQuery(MyMdxItem)
             If Me.QueryTableResult IsNot Nothing Then
+                Me.QueryTableResult.TableRowHeaderLength = mvarQueryTableRowHeaderLength
+                Me.QueryTableResult.TableColumnHeaderLength = mvarQueryTableColumnHeaderLength
                 ExecuteQuery()
             Else
                 GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
