@@ -1055,7 +1055,7 @@ Public Class ABCAnalysisParameter
             ' expect ABCMembers and ABCContributions as children, each holding one CDATA section.
             If mvarItemSimulation Is Nothing Then
                 mvarItemSimulation = mvarABCAnalysisClient.ABCDocument.CreateElement("ABCSimulation")
-                mvarItemSimulation.SetAttribute("value", SimulationType.Simulation_ABC.ToString)
+                mvarItemSimulation.SetAttribute("value", DeclaredName(SimulationType.Simulation_ABC))
                 mvarItemRoot.AppendChild(mvarItemSimulation)
 
 
@@ -1886,11 +1886,11 @@ Public Class ABCAnalysisParameter
         For Each exParserObject As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserObject In mvarMemberParserObjects
 
             Dim exElement As System.Xml.XmlElement = Me.ABCAnalysisClient.ABCDocument.CreateElement("ABCMember")
-            ' The "type" text is the enum name, and GetMemberMember accepts only "Member" or
-            ' "ChildMember". Renaming those enum values would make saved selections unreadable.
+            ' The "type" text is the enum's first declared name, and GetMemberMember accepts only
+            ' "Member" or "ChildMember". Renaming those enum values would make saved selections unreadable.
             ' Attribute names, including the spelling HeirarchyUniqueName, must match what the
             ' reader expects.
-            exElement.SetAttribute("type", exParserObject.ObjectType.ToString)
+            exElement.SetAttribute("type", DeclaredName(exParserObject.ObjectType))
             exElement.SetAttribute("DimensionUniqueName", exParserObject.DimensionUniqueName)
             exElement.SetAttribute("HeirarchyUniqueName", exParserObject.HierarchyUniqueName)
             exElement.SetAttribute("LevelUniqueName", exParserObject.LevelUniqueName)
@@ -1956,7 +1956,7 @@ Public Class ABCAnalysisParameter
 
             Dim exElement As System.Xml.XmlElement = Me.ABCAnalysisClient.ABCDocument.CreateElement("ABCMeasure")
             ' GetMeasure accepts only the type text "Measure".
-            exElement.SetAttribute("type", exParserObject.ObjectType.ToString)
+            exElement.SetAttribute("type", DeclaredName(exParserObject.ObjectType))
             exElement.SetAttribute("DimensionUniqueName", exParserObject.DimensionUniqueName)
             exElement.SetAttribute("HeirarchyUniqueName", exParserObject.HierarchyUniqueName)
             exElement.SetAttribute("LevelUniqueName", exParserObject.LevelUniqueName)
@@ -2021,7 +2021,7 @@ Public Class ABCAnalysisParameter
         For Each exParserObject As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserObject In mvarFilterParserObjects
 
             Dim exElement As System.Xml.XmlElement = Me.ABCAnalysisClient.ABCDocument.CreateElement("ABCFilterMember")
-            exElement.SetAttribute("type", exParserObject.ObjectType.ToString)
+            exElement.SetAttribute("type", DeclaredName(exParserObject.ObjectType))
             exElement.SetAttribute("DimensionUniqueName", exParserObject.DimensionUniqueName)
             exElement.SetAttribute("HeirarchyUniqueName", exParserObject.HierarchyUniqueName)
             exElement.SetAttribute("LevelUniqueName", exParserObject.LevelUniqueName)
@@ -2187,7 +2187,7 @@ Public Class ABCAnalysisParameter
         Try
             Dim exValueXML As String = String.Empty
 
-            mvarItemSimulation.SetAttribute("value", MyABCAnalysisSimulation.Simulation.ToString)
+            mvarItemSimulation.SetAttribute("value", DeclaredName(MyABCAnalysisSimulation.Simulation))
 
             exValueXML = "A:" & MyABCAnalysisSimulation.SegmentNumber_A.ToString & ";"
             exValueXML &= "B:" & MyABCAnalysisSimulation.SegmentNumber_B.ToString & ";"
@@ -2248,6 +2248,17 @@ Public Class ABCAnalysisParameter
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The first declared name of an enumeration value, which the readers test. The enumerations
+    ''' also hold other names for the same values, which ToString may return on Mono.
+    ''' </summary>
+    Private Shared Function DeclaredName(ByVal Value As [Enum]) As String
+        For Each f As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If f.GetValue(Nothing).Equals(Value) Then Return f.Name
+        Next
+        Return Value.ToString
+    End Function
 
     ''' <summary>
     ''' Points the saved parameter at another server, database or cube. An empty argument keeps that

@@ -1404,7 +1404,8 @@ Partial Public Class ABCAnalysisResultSource
 
 
     Public Overridable Sub OnSave(ByVal MySender As System.Object, ByVal MyEvent As System.EventArgs)
-
+        ' The analysis is kept in its client's document (the registered ABC analyses file).
+        If mvarABCAnalysisParameter IsNot Nothing Then mvarABCAnalysisParameter.ABCAnalysisClient.SaveDocument()
     End Sub
 #End Region
 

@@ -778,7 +778,7 @@ Public Class ABCAnalysisTable
                                 .Item(i, 1) = "B Segment"
                                 .Item(i, 2) = (MyABCAnalysisSimulation.SegmentNumber_B).ToString & " Members"
                             Case "Total C"
-                                .Item(i, 4) = MyABCAnalysisSimulation.Percentage
+                                .Item(i, 4) = MyABCAnalysisSimulation.PercentageC
                                 .Item(i, 1) = "C Segment"
                                 .Item(i, 2) = (MyABCAnalysisSimulation.SegmentNumber_C).ToString & " Members"
                             Case "Total D"
@@ -786,7 +786,7 @@ Public Class ABCAnalysisTable
                                 .Item(i, 1) = "D Segment"
                                 .Item(i, 2) = (MyABCAnalysisSimulation.SegmentNumber_D).ToString & " Members"
                             Case "Total E"
-                                .Item(i, 4) = MyABCAnalysisSimulation.Percentage
+                                .Item(i, 4) = MyABCAnalysisSimulation.PercentageE
                                 .Item(i, 1) = "E Segment"
                                 .Item(i, 2) = (MyABCAnalysisSimulation.SegmentNumber_E).ToString & " Members"
                             Case "Total F"

@@ -52,7 +52,6 @@ Public Enum ABCAnalysisProperty
     OnImportCube
     OnChangeChartFont
     OnToggleChartFont
-    OnMoveChart
     OnMoveDown
     OnMoveLeft
     OnSliceColumns
@@ -70,6 +69,8 @@ Public Enum ABCAnalysisProperty
     OnConnectABCAsDashboard = SwitchToABCAnalysisDashboard
     OnConnectABCExpectedAsDashboard = SwitchToABCExpectedDashboard
     OnConnectABCFoundAsDashboard = SwitchToABCFoundDashboard
+    ' The tree's data array reloaded for a drilled node: the result window redraws its tables and charts.
+    OnMoveChart = DoneReloadingDataCollection
     ' The names the designer window handles the same steps and switches under.
     Calculated = DoneExecutingAbcAnalysis
     Pareto2D = SwitchToParetoChart

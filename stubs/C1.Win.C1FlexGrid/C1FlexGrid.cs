@@ -298,8 +298,12 @@ namespace C1.Win.C1FlexGrid
         public CellRange GetCellRange(int row, int col) { return new CellRange(this, row, col, row, col); }
         public CellRange GetCellRange(int r1, int c1, int r2, int c2) { return new CellRange(this, r1, c1, r2, c2); }
 
-        /// <summary>Empties every cell's content, style and user data.</summary>
-        public void Clear() { Clear(ClearFlags.All); }
+        /// <summary>Empties every cell's content, style and user data, and makes every row a plain data row again.</summary>
+        public void Clear()
+        {
+            Clear(ClearFlags.All);
+            foreach (Row r in rows.items) { r.isNode = r.isSubtotal = r.collapsed = false; r.level = 0; r.subtotalKey = null; r.Visible = true; }
+        }
 
         internal void Clear(ClearFlags flags) { Clear(flags, GetCellRange(0, 0, rows.Count - 1, cols.Count - 1)); }
 

@@ -209,7 +209,8 @@ namespace C1.Win.C1FlexGrid
                         if (above) { first++; last++; }
                         object groupValue = groupFrom < 0 ? null : GetData(first, captionCol);
                         string text = string.Format(caption ?? "{0}", groupValue);
-                        SetData(node.Index, captionCol, text, false);
+                        // A caption given goes to the tree column, where the node's caption shows (Row.Caption).
+                        SetData(node.Index, caption != null && tree.Column >= 0 ? tree.Column : captionCol, text, false);
                     }
                     SetData(node.Index, totalOn, Aggregate(function, first, last, totalOn), false);
                 }

@@ -14,15 +14,12 @@ Public Class ControlABCAnalysisExplorer
 
     ' New parameter...
     Friend Sub NewAnalysis()
-        ' This proceeds only when at least one group is registered and the tree has been built.
-        ' The new analysis is still added under the root node with no group.
+        ' This proceeds once the tree has been built. The new analysis is added under the root
+        ' node with no group.
         If FormMain.MainForm.ABCAnalysisClient Is Nothing Then
             Exit Sub
         End If
         If FormMain.MainForm.ABCAnalysisClient.ABCAnalysisGroups Is Nothing Then
-            Exit Sub
-        End If
-        If FormMain.MainForm.ABCAnalysisClient.ABCAnalysisGroups.Count <= 0 Then
             Exit Sub
         End If
         If Me.TreeViewControl.GetNodeCount(True) = 0 Then

@@ -190,11 +190,11 @@ Partial Public Class FormABCAnalysisDesigner
     End Property
 
     ''' <summary>
-    ''' The analysis is kept in the workspace, so saving writes the workspace.
+    ''' The analysis is kept in the ABC analysis client's document, which the result source writes.
     ''' </summary>
-    Public Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements Utility.Documents.ISavableDocument.OnSave
+    Public Overrides Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements Utility.Documents.ISavableDocument.OnSave
         If Me.Tag Is Nothing Then Exit Sub
-        FormMain.MainForm.DCStartPage.StartPage.SaveWorkspace(True)
+        MyBase.OnSave(MySender, MyEvent)
     End Sub
 
 #End Region
