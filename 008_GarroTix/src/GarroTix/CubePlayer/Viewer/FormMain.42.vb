@@ -259,7 +259,7 @@ Partial Public Class FormMain
     ''' The panel is created once and reused. Later clicks only show and activate the existing
     ''' instance.
     ''' </summary>
-    Private Sub OnMenuAnalysisABC(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAnalysisABC.Click, RBAnalysisABC.Click
+    Private Sub OnMenuAnalysisABC(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAnalysisABC.Click
         If DCFormAnalysisExplorer Is Nothing Then
             DCFormAnalysisExplorer = New FormAnalysisExplorer
             ' Localization and control state are set up before the panel is attached to the

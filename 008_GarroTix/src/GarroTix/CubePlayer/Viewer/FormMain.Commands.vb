@@ -365,6 +365,20 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
+    ''' The ABC analysis of the active document's table, opened as the range analysis opens.
+    ''' </summary>
+    Private Sub OnRBAnalysisABC(ByVal sender As Object, ByVal e As EventArgs) Handles RBAnalysisABC.Click
+        Dim Doc As Object = If(Me.DockingManager.ActiveDocument Is Nothing, Nothing, Me.DockingManager.ActiveDocument.DockHandler.Form)
+        If TypeOf Doc Is FormQueryStaticReportSingleSource OrElse TypeOf Doc Is FormQueryStaticReportMultiSource Then
+            If Doc.Tag Is Nothing OrElse Doc.CubePlayerResultsTableSource Is Nothing Then Exit Sub
+            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.ABCAnalysis.StaticFormABCAnalysisView(CType(Doc.CubePlayerResultsTableSource, CubePlayerStaticReportTableSource))
+            MyView.Show(Me)
+        Else
+            ForwardToActiveDocument("OnTableShowAsABC")
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Lists the active graph's pair measures in the selected-measure menu.
     ''' </summary>
     Private Sub OnMenuGraph2DPairMeasures(ByVal sender As Object, ByVal e As EventArgs) Handles MenuGraph2DPairMeasures.Click
