@@ -118,7 +118,8 @@ namespace OlapServer
                         return t.EndsWith("string") || !double.TryParse(v.Value, NumberStyles.Float, CultureInfo.InvariantCulture, out var d) ? (object)v.Value : d; },
                     StringComparer.OrdinalIgnoreCase);
                 if (log) Console.WriteLine("Execute " + statement.Value);
-                root = statement.Value.Trim().Length == 0 ? "<root xmlns=\"urn:schemas-microsoft-com:xml-analysis:empty\"/>"
+                if (LocalCube.Is(statement.Value)) LocalCube.Create(Cube, statement.Value);
+                root = statement.Value.Trim().Length == 0 || LocalCube.Is(statement.Value) ? "<root xmlns=\"urn:schemas-microsoft-com:xml-analysis:empty\"/>"
                     : Results.Execute(Cube, new Parser(statement.Value, parameters).Statement(), props.TryGetValue("Format", out var f) ? f : "Multidimensional");
             }
             else throw new MdxException("Unknown XMLA method " + kind + ".");

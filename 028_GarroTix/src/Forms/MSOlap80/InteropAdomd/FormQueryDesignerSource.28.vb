@@ -71,8 +71,6 @@ Partial Public Class FormQueryDesignerSource
         FontItalic
         FontUnderline
         FontStrikeout
-        LocalCubeCreate
-        LocalCubeEdit
         CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
@@ -100,6 +98,9 @@ Partial Public Class FormQueryDesignerSource
         Highlight
         Writable
         RemoveMemberProperies
+        ' The names the handler tests for the create and edit commands the menu methods raise.
+        LocalCubeCreate = CreateLocalCube
+        LocalCubeEdit = EditLocalCubeStart
     End Enum
 
 #End Region

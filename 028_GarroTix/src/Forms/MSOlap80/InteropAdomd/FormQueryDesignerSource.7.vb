@@ -500,7 +500,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                         .ItemName = LOCAL_CUBE_FILE_NAME
                         .ItemLocation = LOCAL_CUBE_PATH
 
-                        .CubeName = LOCAL_CUBE_NAME
+                        .CubeName = Me.LOCAL_CUBE_NAME
 
                         .AllowReplacing = True
                         .ItemExtension = ".cub"
@@ -521,7 +521,7 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                         ' These are stored whether or not the dialog was confirmed, so a cancelled
                         ' dialog still changes the defaults for the next dialog and for edit mode.
-                        LOCAL_CUBE_NAME = .CubeName
+                        Me.LOCAL_CUBE_NAME = .CubeName
                         LOCAL_CUBE_FILE_NAME = .ItemName
                         LOCAL_CUBE_PATH = .ItemLocation
 
@@ -545,16 +545,16 @@ Namespace Forms.MSOlap80.InteropAdomd
                     If String.IsNullOrEmpty(LOCAL_CUBE_FILE_NAME) = True Then
                         LOCAL_CUBE_FILE_NAME = "File_Name"
                     End If
-                    If String.IsNullOrEmpty(LOCAL_CUBE_NAME) = True Then
-                        LOCAL_CUBE_NAME = "Cube_Name"
+                    If String.IsNullOrEmpty(Me.LOCAL_CUBE_NAME) = True Then
+                        Me.LOCAL_CUBE_NAME = "Cube_Name"
                     End If
                     ' A separator is added only when the path lacks one. For example, path
                     ' "C:\Cubes" with file "Sales" gives "C:\Cubes\Sales.cub", and "C:\Cubes\"
                     ' gives the same result.
                     If (LOCAL_CUBE_PATH.EndsWith("\")) Then
-                        LOCAL_CUBE_MDX = LOCAL_CUBE_PrepareMDX_With_Name(LOCAL_CUBE_PATH & LOCAL_CUBE_FILE_NAME & ".cub", LOCAL_CUBE_NAME)
+                        LOCAL_CUBE_MDX = LOCAL_CUBE_PrepareMDX_With_Name(LOCAL_CUBE_PATH & LOCAL_CUBE_FILE_NAME & ".cub", Me.LOCAL_CUBE_NAME)
                     Else
-                        LOCAL_CUBE_MDX = LOCAL_CUBE_PrepareMDX_With_Name(LOCAL_CUBE_PATH & "\" & LOCAL_CUBE_FILE_NAME & ".cub", LOCAL_CUBE_NAME)
+                        LOCAL_CUBE_MDX = LOCAL_CUBE_PrepareMDX_With_Name(LOCAL_CUBE_PATH & "\" & LOCAL_CUBE_FILE_NAME & ".cub", Me.LOCAL_CUBE_NAME)
                     End If
                     ' The Select in this method has no EditLocalCube case, so this call does
                     ' nothing here, and the prepared text takes effect only where an override
