@@ -74,7 +74,6 @@ Partial Public Class FormQueryDesignerSource
         CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
-        RunQuery
         SortAscending
         SortDescending
         Underline2000
@@ -101,6 +100,8 @@ Partial Public Class FormQueryDesignerSource
         ' The names the handler tests for the create and edit commands the menu methods raise.
         LocalCubeCreate = CreateLocalCube
         LocalCubeEdit = EditLocalCubeStart
+        ' Run (ExecuteManually) is what the handler answers as RunQuery.
+        RunQuery = ExecuteManually
     End Enum
 
 #End Region
