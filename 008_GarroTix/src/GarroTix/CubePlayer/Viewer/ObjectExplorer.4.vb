@@ -129,6 +129,7 @@ Partial Public Class ObjectExplorer
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuRename)
                 PopupMenu.Items.Add(Me.MenuDelete)
+                PopupMenu.Items.Add(Me.MenuSaveAs)
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuProperties)
 
@@ -165,6 +166,7 @@ Partial Public Class ObjectExplorer
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuRename)
                 PopupMenu.Items.Add(Me.MenuDelete)
+                PopupMenu.Items.Add(Me.MenuSaveAs)
                 PopupMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator)
                 PopupMenu.Items.Add(Me.MenuProperties)
 
@@ -450,6 +452,7 @@ Partial Public Class ObjectExplorer
 #Region " Query Parameters "
 
     Protected Overridable Sub OnMenuNewQueryParameter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuNewQueryParameter.Click
+        CreateNewParameter()
     End Sub
 
 #End Region

@@ -71,8 +71,6 @@ Partial Public Class FormQueryDesignerSource
         FontItalic
         FontUnderline
         FontStrikeout
-        LocalCubeCreate
-        LocalCubeEdit
         CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
@@ -99,6 +97,9 @@ Partial Public Class FormQueryDesignerSource
         Highlight
         Writable
         RemoveMemberProperies
+        ' The names the handler tests for the create and edit commands the menu methods raise.
+        LocalCubeCreate = CreateLocalCube
+        LocalCubeEdit = EditLocalCubeStart
         ' Run (ExecuteManually) is what the handler answers as RunQuery.
         RunQuery = ExecuteManually
     End Enum
