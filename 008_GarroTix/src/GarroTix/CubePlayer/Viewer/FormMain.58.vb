@@ -192,7 +192,11 @@ Partial Public Class FormMain
                         varValue = (CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource).Tag, QueryDesigner).AkString)
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
-                    If Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
+                    ' A results window holds the query editor it runs, or the history item or query
+                    ' parameter it was opened from; the editor and the history item keep an AK string.
+                    If TypeOf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is QueryHistory Then
+                        varValue = CType(Me.DockingManager.ActiveDocument.DockHandler.Form.Tag, QueryHistory).AkString
+                    ElseIf TypeOf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is QueryEditor AndAlso Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
                         varValue = (CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).Tag, QueryEditor).AkString)
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
@@ -239,7 +243,9 @@ Partial Public Class FormMain
                         CType(CType(Me.DockingManager.ActiveDocument, FormQueryDesignerSource).Tag, QueryDesigner).AkString = (value)
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
-                    If Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
+                    If TypeOf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is QueryHistory Then
+                        CType(Me.DockingManager.ActiveDocument.DockHandler.Form.Tag, QueryHistory).AkString = value
+                    ElseIf TypeOf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is QueryEditor AndAlso Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
                         CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).Tag, QueryEditor).AkString = value
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
