@@ -113,10 +113,11 @@ Public Class Server
     '   DESCRIPTION OF SOFTWARE PROPERTIES
     '**********************************************************************
     Public Sub Connect(ByVal dsn As String, ByVal cubeName As String, ByRef errInfo As VirtualErrorInfoBase)
-        ' Both are cleared first so an error from an earlier call never survives a successful
-        ' one.
+        ' errInfo is cleared first; LastError takes this call's result at the end, so an error
+        ' from an earlier call never survives a successful one. A connection string the library
+        ' refuses (ConnectTo=8.0 is no longer supported) throws before that, and LastError keeps
+        ' the earlier attempt's error for the caller's message.
         errInfo = Nothing
-        mvarLastError = Nothing
 
         ' mvarIsDisposed is set only by the connection's Disposed event. Once it is set,
         ' Connect reports ConnectionDisposed and never reopens.

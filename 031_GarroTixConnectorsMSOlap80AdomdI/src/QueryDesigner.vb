@@ -74,6 +74,10 @@ Partial Public Class QueryDesigner
     Protected Overrides Sub InitialiseDocument()
         Init()
         ReadQueryConfiguration()
+        ' ChangeConnection rewrites the connection elements of the document Init built.
+        mvarItemServer = CType(QueryDocument.DocumentElement.GetElementsByTagName("Server").Item(0), System.Xml.XmlElement)
+        mvarItemDatabase = CType(QueryDocument.DocumentElement.GetElementsByTagName("Database").Item(0), System.Xml.XmlElement)
+        mvarItemCube = CType(QueryDocument.DocumentElement.GetElementsByTagName("Cube").Item(0), System.Xml.XmlElement)
     End Sub
 
 #End Region

@@ -66,7 +66,9 @@ Public Class DirectorySearch
         If Identity.Name.Contains("\") Then
             Return Left(Identity.Name, Identity.Name.LastIndexOf("\"))
         Else
-            Return ""
+            ' Mono names the identity without its domain ("root"); the user's domain is then
+            ' the one Windows would put in front of the name (the machine's for a local account).
+            Return Environment.UserDomainName
         End If
     End Function
 
@@ -75,7 +77,7 @@ Public Class DirectorySearch
         If Identity.Name.Contains("\") Then
             Return Mid(Identity.Name, Identity.Name.LastIndexOf("\") + 2)
         Else
-            Return String.Empty
+            Return Identity.Name
         End If
     End Function
 

@@ -497,10 +497,11 @@ Partial Public Class CPConfiguration
                 Do While enumerator.MoveNext
                     catalogItem = CType(enumerator.Current, XmlElement)
                     ' The same rule as for repositories applies: the first child must be non-empty
-                    ' CDATA, or the entry is skipped.
+                    ' CDATA, or the entry is skipped. The current folder, already item 0, is not
+                    ' listed twice.
                     If (catalogItem.Name.Equals(CP_MASTER_CATALOG) AndAlso ((catalogItem.ChildNodes IsNot Nothing) AndAlso (catalogItem.ChildNodes.Count > 0))) AndAlso (catalogItem.ChildNodes.Item(0).GetType Is GetType(XmlCDataSection)) Then
                         cdata = CType(catalogItem.ChildNodes.Item(0), XmlCDataSection)
-                        If (Not cdata.Value.Equals(String.Empty)) Then
+                        If (Not cdata.Value.Equals(String.Empty)) AndAlso Not mvarMasterCatalogs.Contains(cdata.Value) Then
                             mvarMasterCatalogs.Add(cdata.Value)
                         End If
                     End If

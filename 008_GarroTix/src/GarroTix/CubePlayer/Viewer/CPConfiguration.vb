@@ -414,6 +414,16 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' empty when missing, so their setters have an element to write to.
         ''' </summary>
         Private Sub ReadConfigurationItems()
+            ' The catalog and schema code compares these with String.Empty, so unset ones read as
+            ' empty.
+            mvarCatalogFolder = ""
+            mvarMasterCatalogFolder = ""
+            mvarGraphDefaultColorSchemaName = ""
+            ' The configuration file dialog reads these settings from the first CDATA of their
+            ' element, so they are added empty when missing (an empty value reads as the default).
+            For Each MyName As String In New String() {CP_CONTROL_PANEL, CP_LOCALIZATION, CP_VISUAL_STYLE, CP_QAT_BELOW_RIBBON, CP_RIBBON_MINIMIZED, CP_EXCEL_FILE_PATH}
+                If mvarConfigurationRootNode.SelectSingleNode(MyName) Is Nothing Then GetOrAddElement(mvarConfigurationRootNode, MyName).AppendChild(mvarConfigurationDocument.CreateCDataSection(""))
+            Next
             For Each MyNode As XmlNode In mvarConfigurationRootNode.ChildNodes
                 Dim MyElement As XmlElement = TryCast(MyNode, XmlElement)
                 If MyElement Is Nothing Then Continue For
@@ -423,7 +433,6 @@ Namespace GarroTix.CubePlayer.Viewer
                     Case CP_CONFIGURTION_LOCATION : mvarItemRootFolder = MyElement : mvarRootFolder = MyText
                     Case CP_LOCALIZATION : mvarLocalization = MyElement : mvarIsLocalized = MyText <> ""
                     Case CP_GRAPH_DEFAULT_SCHEMA : mvarGraphDefaultColorSchema = MyElement : mvarGraphDefaultColorSchemaName = MyText
-                    Case CP_GRAPH_SCHEMAS : mvarGraphColorSchemas = MyElement
                     Case CP_EXCHANGE_SERVER : mvarItemExchangeServer = MyElement : mvarExchangeServer = MyText
                     Case CP_CONTROL_PANEL : mvarItemControlPanel = MyElement : mvarControlPanel = MyText
                     Case CP_RIBBON_MINIMIZED : mvarItemRibbonMinimized = MyElement : mvarRibbonMinimized = (MyText.ToUpper() = "TRUE")
@@ -440,10 +449,17 @@ Namespace GarroTix.CubePlayer.Viewer
                     Case CP_MASTER_CATALOGS : mvarItemMasterCatalogs = MyElement
                     Case CP_LOCAL_REPOSITORIES : mvarItemLocalRepositories = MyElement
                     Case CP_QAT_MENUS : mvarItemQatMenus = MyElement
-                    Case CP_TOOLTIPS : mvarItemToolTips = MyElement
                     Case "EditorFont" : mvarItemEditorFont = MyElement
                 End Select
             Next
+
+            ' The user's graph schemas are read from their element, and the tool tips setting
+            ' keeps its value in an attribute of its element.
+            mvarGraphColorSchemas = GetOrAddElement(mvarConfigurationRootNode, CP_GRAPH_SCHEMAS)
+            mvarItemToolTips = GetOrAddElement(mvarConfigurationRootNode, CP_TOOLTIPS)
+            ' The catalog folders' paths, as the two location dialogs set them.
+            InitailiseCatalogDirectories()
+            InitailiseMasterCatalogDirectories()
 
             Dim MyWindows As XmlElement = GetOrAddElement(mvarConfigurationRootNode, CP_DOCKING_WINDOWS)
             mvarItemDWWorkspace = GetOrAddElement(MyWindows, "Workspace")

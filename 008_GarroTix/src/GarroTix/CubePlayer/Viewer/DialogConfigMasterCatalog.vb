@@ -330,7 +330,7 @@ Public Class DialogConfigMasterCatalog
             FormMain.MainForm.CPConfiguration.InitailiseMasterCatalogDirectories(True, mvarCurrentFolder)
 
             If (FormMain.MainForm.CPConfiguration.IsMasterCatalogValid()) Then
-                FormMain.MainForm.CPConfiguration.MasterCatalogs.Add(FormMain.MainForm.CPConfiguration.MasterCatalogFolder)
+                If Not FormMain.MainForm.CPConfiguration.MasterCatalogs.Contains(FormMain.MainForm.CPConfiguration.MasterCatalogFolder) Then FormMain.MainForm.CPConfiguration.MasterCatalogs.Add(FormMain.MainForm.CPConfiguration.MasterCatalogFolder)
                 FormMain.MainForm.CPConfiguration.ResetMasterCatalogs()
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.InitialiseMasterCatalog(True)
             End If
@@ -405,7 +405,7 @@ Public Class DialogConfigMasterCatalog
 
             FormMain.MainForm.CPConfiguration.InitailiseMasterCatalogDirectories(True, mvarCurrentFolder)
             If (FormMain.MainForm.CPConfiguration.IsMasterCatalogValid()) Then
-                FormMain.MainForm.CPConfiguration.MasterCatalogs.Add(FormMain.MainForm.CPConfiguration.MasterCatalogFolder)
+                If Not FormMain.MainForm.CPConfiguration.MasterCatalogs.Contains(FormMain.MainForm.CPConfiguration.MasterCatalogFolder) Then FormMain.MainForm.CPConfiguration.MasterCatalogs.Add(FormMain.MainForm.CPConfiguration.MasterCatalogFolder)
                 FormMain.MainForm.CPConfiguration.ResetMasterCatalogs()
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.InitialiseMasterCatalog(True)
             End If

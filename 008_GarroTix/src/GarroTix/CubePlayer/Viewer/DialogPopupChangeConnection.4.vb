@@ -690,7 +690,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' Contents load only when the node's one child is the placeholder. A folder therefore
             ' loads once, on its first expansion, and later expansions reuse the nodes already
             ' built without reading the folder again.
-            If MyNode.GetNodeCount(False) <> 1 Or MyNode.Nodes.Item(0).Text <> DUMMY_NODE_CAPTION Then
+            If MyNode.GetNodeCount(False) <> 1 OrElse MyNode.Nodes.Item(0).Text <> DUMMY_NODE_CAPTION Then
                 Return
             End If
 
@@ -712,8 +712,9 @@ Namespace GarroTix.CubePlayer.Viewer
             End If
 
             ' If the placeholder is still the only child, nothing replaced it. The node is
-            ' collapsed again so the placeholder caption is never shown as an entry.
-            If MyNode.GetNodeCount(False) = 1 And MyNode.Nodes.Item(0).Text = DUMMY_NODE_CAPTION Then
+            ' collapsed again so the placeholder caption is never shown as an entry. An empty folder
+            ' has no child left, and Mono raises AfterExpand for it too (ExpandAll after a scan).
+            If MyNode.GetNodeCount(False) = 1 AndAlso MyNode.Nodes.Item(0).Text = DUMMY_NODE_CAPTION Then
                 MyNode.Collapse()
             End If
         End Sub

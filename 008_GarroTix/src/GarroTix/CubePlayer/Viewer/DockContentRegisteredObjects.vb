@@ -124,6 +124,7 @@ Public Class DockContentRegisteredObjects
         DashBoardExplorerControl.InitialiseControlState()
         ProjectExplorerControl.InitailiseControlState()
         ConnectionsExplorerControl.InitialiseControlState()
+        ConnectionsExplorerControl.InitailiseConnectionsState()
     End Sub
 
     ''' <summary>

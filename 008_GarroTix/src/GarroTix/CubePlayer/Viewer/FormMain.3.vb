@@ -338,6 +338,8 @@ Partial Public Class FormMain
 
         End If
 
+        ' The graph colour schema the user set as default is the client's default again.
+        mvarCPConfiguration.SetDefaultGraphColorSchema()
 
         mySplashScreen.InfoText = My.Resources.CubePlayerLocalization.Z00138_FLASH_6 + " ..."
         '#Region ".. SolutionClient.LocalRepositories.Register"

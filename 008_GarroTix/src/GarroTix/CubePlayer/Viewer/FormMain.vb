@@ -39,6 +39,9 @@ Partial Public Class FormMain
         InitializeComponent()
         docManager = New GarroTix.Utility.Management.DocumentManager()
         cmdDispatcher = New GarroTix.Utility.Management.CommandDispatcher()
+        ' Mono with no window manager never activates the window, so the first activation's
+        ' restore of the saved skin, language and ribbon state also runs when it is first shown.
+        AddHandler Shown, AddressOf OnMeActivated
     End Sub
 
 #Region "Menus and toolbars"

@@ -267,6 +267,9 @@ Namespace GarroTix.CubePlayer.Viewer
 
             ReadStartPageConfiguration()
             ValidateConfiguration()
+            ' The report groups are written once as the page shows them (a new default page holds
+            ' empty ones), so a later save of an unchanged page records no change to ask about.
+            If mvarDocument IsNot Nothing Then SaveReport(False)
 
             mvarFirstPass = False
 

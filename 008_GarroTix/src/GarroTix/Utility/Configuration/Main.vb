@@ -553,7 +553,9 @@ Dim i As Integer
 
     'Osetrenie aby sme nepadli.
     Try
-        sourceElement = sourceParent
+        ' An empty section (the export writes one when no docking layout was listed) imports
+        ' nothing, as an empty section of the others does.
+        sourceElement = If(sourceParent.HasChildNodes, sourceParent, Nothing)
     Catch ex As Exception
 
     End Try
