@@ -29,6 +29,7 @@ Public Class RestartFixture
     Public ToolTips As Boolean
     Public Skin As C1.Win.C1Ribbon.VisualStyle
     Public Language As LanguageEnum
+    Public KeptLanguage, KeptSkin As String
     Public ControlPanelHistory As Integer = -1
     Public FileConnections As String()
     Public Imported As String()
@@ -56,13 +57,19 @@ Public Class RestartFixture
                        MySettings.GraphDefaultColorSchemaName = "Metro"
                        MySettings.ShowToolTip = False
                        MySettings.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Silver
-                       MySettings.SelectedLanguage = LanguageEnum.German
+                       MySettings.SelectedLanguage = LanguageEnum.French
                        Dim MyClient As Server.Client = MyWindow.SolutionClient.InteropAdomdServerClient
                        Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
                        For Each MyName As String In {"Restart A", "Restart B"}
                            MyClient.RegisterConnection(New Server.Connection(MyClient, MyName, "", "http://127.0.0.1:1/xmla", "", "Sales", "Sales", Date.Now, "u"), MyError)
                        Next
                    End Sub)
+
+        ' The file keeps them under their first declared names.
+        Dim MyKept As New XmlDocument()
+        MyKept.Load(ConfigurationFile)
+        KeptLanguage = MyKept.SelectSingleNode("//Configuration/Localization").InnerText
+        KeptSkin = MyKept.SelectSingleNode("//Configuration/VisualStyle").InnerText
 
         Dim MyConfigurationFile As String = Path.Combine(Folder, "Configuration.xml")
         Dim MyImportFile As String = Path.Combine(Folder, "Import.xml")
@@ -186,7 +193,9 @@ Public Class RestartTests
     Public Sub ToolTipsSkinAndLanguage_AreInForceAfterAStart()
         Assert.False(mvarRun.ToolTips)
         Assert.Equal(C1.Win.C1Ribbon.VisualStyle.Office2007Silver, mvarRun.Skin)
-        Assert.Equal(LanguageEnum.German, mvarRun.Language)
+        Assert.Equal(LanguageEnum.French, mvarRun.Language)
+        Assert.Equal("French", mvarRun.KeptLanguage)
+        Assert.Equal("Office2007Silver", mvarRun.KeptSkin)
     End Sub
 
     ''' <summary>Saving a control panel nobody changed records no change, so closing asks nothing.</summary>

@@ -73,7 +73,7 @@ Namespace GarroTix.CubePlayer.Viewer
 					mvarItemVisualStyle = mvarConfigurationDocument.CreateElement(CP_VISUAL_STYLE)
 					mvarConfigurationRootNode.AppendChild(mvarItemVisualStyle)
 					Dim mvarXMLCDataSection As XmlCDataSection = _
-										mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+										mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
 					mvarItemVisualStyle.AppendChild(mvarXMLCDataSection)
 					mvarConfigurationDocument.Save(mvarConfigurationFileName)
 					mvarVisualStyle = Value
@@ -81,7 +81,7 @@ Namespace GarroTix.CubePlayer.Viewer
 						Or mvarItemVisualStyle.ChildNodes.Count <= 0 Then
 					'node exists but empty
 					Dim mvarXMLCDataSection As XmlCDataSection = _
-										mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+										mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
 					mvarItemVisualStyle.AppendChild(mvarXMLCDataSection)
 					mvarConfigurationDocument.Save(mvarConfigurationFileName)
 					mvarVisualStyle = Value
@@ -91,7 +91,7 @@ Namespace GarroTix.CubePlayer.Viewer
 						'value is stored as CDataSection
 						Dim mvarXMLCDataSection As XmlCDataSection = _
 										CType(mvarItemVisualStyle.ChildNodes(0), XmlCDataSection)
-						mvarXMLCDataSection.Value = Value.ToString
+						mvarXMLCDataSection.Value = DeclaredName(Value)
 						mvarConfigurationDocument.Save(mvarConfigurationFileName)
 					End If
 

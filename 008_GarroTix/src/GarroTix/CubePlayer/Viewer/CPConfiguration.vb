@@ -478,6 +478,17 @@ Namespace GarroTix.CubePlayer.Viewer
             mvarItemTableResultsDisplay = GetOrAddElement(MyDesigner, "TableResultsDisplay")
         End Sub
 
+        ''' <summary>
+        ''' The first declared name of an enumeration value, as the files keep it; the enumerations
+        ''' hold other names for the same values, which Mono's ToString may return.
+        ''' </summary>
+        Friend Shared Function DeclaredName(ByVal Value As [Enum]) As String
+            For Each MyField As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+                If MyField.GetValue(Nothing).Equals(Value) Then Return MyField.Name
+            Next
+            Return Value.ToString
+        End Function
+
         Private Function GetOrAddElement(ByVal MyParent As XmlElement, ByVal MyName As String) As XmlElement
             Dim MyElement As XmlElement = TryCast(MyParent.SelectSingleNode(MyName), XmlElement)
             If MyElement Is Nothing Then
@@ -590,21 +601,21 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
                 If MyReturn.Equals(String.Empty) Then Return LanguageEnum.[Default]
-                ' Stored text is compared case-insensitively with the enum names, which is what
-                ' the setter writes via ToString, so a stored value reads back as the same
-                ' language.
+                ' Stored text is compared case-insensitively with the languages' first declared
+                ' names, which the setter writes (Mono's ToString may give another name of the
+                ' value), so a stored value reads back as the same language.
                 Dim MyString As String = MyReturn.ToUpper()
-                If MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                If MyString = DeclaredName(LanguageEnum.[Default]).ToUpper() Then
                     Return LanguageEnum.[Default]
-                ElseIf MyString = LanguageEnum.English.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.English).ToUpper() Then
                     Return LanguageEnum.English
-                ElseIf MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.[Default]).ToUpper() Then
                     Return LanguageEnum.[Default]
-                ElseIf MyString = LanguageEnum.German.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.German).ToUpper() Then
                     Return LanguageEnum.German
-                ElseIf MyString = LanguageEnum.French.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.French).ToUpper() Then
                     Return LanguageEnum.French
-                ElseIf MyString = LanguageEnum.Spanish.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.Spanish).ToUpper() Then
                     Return LanguageEnum.Spanish
                 Else
                     Return LanguageEnum.[Default]
@@ -618,12 +629,12 @@ Namespace GarroTix.CubePlayer.Viewer
                 If mvarLocalization Is Nothing Then
                     mvarLocalization = mvarConfigurationDocument.CreateElement(CP_LOCALIZATION)
                     mvarConfigurationRootNode.AppendChild(mvarLocalization)
-                    MyCdata = mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+                    MyCdata = mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
                     mvarLocalization.AppendChild(MyCdata)
                     mvarConfigurationDocument.Save(mvarConfigurationFileName)
                 Else
                     If mvarLocalization.ChildNodes Is Nothing Or mvarLocalization.ChildNodes.Count <= 0 Then
-                        MyCdata = mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+                        MyCdata = mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
                         mvarLocalization.AppendChild(MyCdata)
                         mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     Else
@@ -631,7 +642,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' saved.
                         If mvarLocalization.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                             MyCdata = mvarLocalization.ChildNodes(0)
-                            MyCdata.Value = Value.ToString
+                            MyCdata.Value = DeclaredName(Value)
                             mvarConfigurationDocument.Save(mvarConfigurationFileName)
                         End If
                     End If
