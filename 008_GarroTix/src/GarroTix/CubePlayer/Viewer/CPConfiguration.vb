@@ -414,6 +414,16 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' empty when missing, so their setters have an element to write to.
         ''' </summary>
         Private Sub ReadConfigurationItems()
+            ' The catalog and schema code compares these with String.Empty, so unset ones read as
+            ' empty.
+            mvarCatalogFolder = ""
+            mvarMasterCatalogFolder = ""
+            mvarGraphDefaultColorSchemaName = ""
+            ' The configuration file dialog reads these settings from the first CDATA of their
+            ' element, so they are added empty when missing (an empty value reads as the default).
+            For Each MyName As String In New String() {CP_CONTROL_PANEL, CP_LOCALIZATION, CP_VISUAL_STYLE, CP_QAT_BELOW_RIBBON, CP_RIBBON_MINIMIZED, CP_EXCEL_FILE_PATH}
+                If mvarConfigurationRootNode.SelectSingleNode(MyName) Is Nothing Then GetOrAddElement(mvarConfigurationRootNode, MyName).AppendChild(mvarConfigurationDocument.CreateCDataSection(""))
+            Next
             For Each MyNode As XmlNode In mvarConfigurationRootNode.ChildNodes
                 Dim MyElement As XmlElement = TryCast(MyNode, XmlElement)
                 If MyElement Is Nothing Then Continue For
@@ -423,7 +433,6 @@ Namespace GarroTix.CubePlayer.Viewer
                     Case CP_CONFIGURTION_LOCATION : mvarItemRootFolder = MyElement : mvarRootFolder = MyText
                     Case CP_LOCALIZATION : mvarLocalization = MyElement : mvarIsLocalized = MyText <> ""
                     Case CP_GRAPH_DEFAULT_SCHEMA : mvarGraphDefaultColorSchema = MyElement : mvarGraphDefaultColorSchemaName = MyText
-                    Case CP_GRAPH_SCHEMAS : mvarGraphColorSchemas = MyElement
                     Case CP_EXCHANGE_SERVER : mvarItemExchangeServer = MyElement : mvarExchangeServer = MyText
                     Case CP_CONTROL_PANEL : mvarItemControlPanel = MyElement : mvarControlPanel = MyText
                     Case CP_RIBBON_MINIMIZED : mvarItemRibbonMinimized = MyElement : mvarRibbonMinimized = (MyText.ToUpper() = "TRUE")
@@ -440,10 +449,17 @@ Namespace GarroTix.CubePlayer.Viewer
                     Case CP_MASTER_CATALOGS : mvarItemMasterCatalogs = MyElement
                     Case CP_LOCAL_REPOSITORIES : mvarItemLocalRepositories = MyElement
                     Case CP_QAT_MENUS : mvarItemQatMenus = MyElement
-                    Case CP_TOOLTIPS : mvarItemToolTips = MyElement
                     Case "EditorFont" : mvarItemEditorFont = MyElement
                 End Select
             Next
+
+            ' The user's graph schemas are read from their element, and the tool tips setting
+            ' keeps its value in an attribute of its element.
+            mvarGraphColorSchemas = GetOrAddElement(mvarConfigurationRootNode, CP_GRAPH_SCHEMAS)
+            mvarItemToolTips = GetOrAddElement(mvarConfigurationRootNode, CP_TOOLTIPS)
+            ' The catalog folders' paths, as the two location dialogs set them.
+            InitailiseCatalogDirectories()
+            InitailiseMasterCatalogDirectories()
 
             Dim MyWindows As XmlElement = GetOrAddElement(mvarConfigurationRootNode, CP_DOCKING_WINDOWS)
             mvarItemDWWorkspace = GetOrAddElement(MyWindows, "Workspace")
@@ -461,6 +477,17 @@ Namespace GarroTix.CubePlayer.Viewer
             mvarItemTableDisplayMode = GetOrAddElement(MyDesigner, "TableDisplayMode")
             mvarItemTableResultsDisplay = GetOrAddElement(MyDesigner, "TableResultsDisplay")
         End Sub
+
+        ''' <summary>
+        ''' The first declared name of an enumeration value, as the files keep it; the enumerations
+        ''' hold other names for the same values, which Mono's ToString may return.
+        ''' </summary>
+        Friend Shared Function DeclaredName(ByVal Value As [Enum]) As String
+            For Each MyField As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+                If MyField.GetValue(Nothing).Equals(Value) Then Return MyField.Name
+            Next
+            Return Value.ToString
+        End Function
 
         Private Function GetOrAddElement(ByVal MyParent As XmlElement, ByVal MyName As String) As XmlElement
             Dim MyElement As XmlElement = TryCast(MyParent.SelectSingleNode(MyName), XmlElement)
@@ -574,21 +601,21 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
                 If MyReturn.Equals(String.Empty) Then Return LanguageEnum.[Default]
-                ' Stored text is compared case-insensitively with the enum names, which is what
-                ' the setter writes via ToString, so a stored value reads back as the same
-                ' language.
+                ' Stored text is compared case-insensitively with the languages' first declared
+                ' names, which the setter writes (Mono's ToString may give another name of the
+                ' value), so a stored value reads back as the same language.
                 Dim MyString As String = MyReturn.ToUpper()
-                If MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                If MyString = DeclaredName(LanguageEnum.[Default]).ToUpper() Then
                     Return LanguageEnum.[Default]
-                ElseIf MyString = LanguageEnum.English.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.English).ToUpper() Then
                     Return LanguageEnum.English
-                ElseIf MyString = LanguageEnum.[Default].ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.[Default]).ToUpper() Then
                     Return LanguageEnum.[Default]
-                ElseIf MyString = LanguageEnum.German.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.German).ToUpper() Then
                     Return LanguageEnum.German
-                ElseIf MyString = LanguageEnum.French.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.French).ToUpper() Then
                     Return LanguageEnum.French
-                ElseIf MyString = LanguageEnum.Spanish.ToString().ToUpper() Then
+                ElseIf MyString = DeclaredName(LanguageEnum.Spanish).ToUpper() Then
                     Return LanguageEnum.Spanish
                 Else
                     Return LanguageEnum.[Default]
@@ -602,12 +629,12 @@ Namespace GarroTix.CubePlayer.Viewer
                 If mvarLocalization Is Nothing Then
                     mvarLocalization = mvarConfigurationDocument.CreateElement(CP_LOCALIZATION)
                     mvarConfigurationRootNode.AppendChild(mvarLocalization)
-                    MyCdata = mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+                    MyCdata = mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
                     mvarLocalization.AppendChild(MyCdata)
                     mvarConfigurationDocument.Save(mvarConfigurationFileName)
                 Else
                     If mvarLocalization.ChildNodes Is Nothing Or mvarLocalization.ChildNodes.Count <= 0 Then
-                        MyCdata = mvarConfigurationDocument.CreateCDataSection(Value.ToString)
+                        MyCdata = mvarConfigurationDocument.CreateCDataSection(DeclaredName(Value))
                         mvarLocalization.AppendChild(MyCdata)
                         mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     Else
@@ -615,7 +642,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' saved.
                         If mvarLocalization.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                             MyCdata = mvarLocalization.ChildNodes(0)
-                            MyCdata.Value = Value.ToString
+                            MyCdata.Value = DeclaredName(Value)
                             mvarConfigurationDocument.Save(mvarConfigurationFileName)
                         End If
                     End If
