@@ -71,7 +71,6 @@ Partial Public Class FormQueryDesignerSource
         FontItalic
         FontUnderline
         FontStrikeout
-        CellProperties
         ResultsDataExecuteQuery
         ResultsDataRefresh
         SortAscending
@@ -102,6 +101,8 @@ Partial Public Class FormQueryDesignerSource
         LocalCubeEdit = EditLocalCubeStart
         ' Run (ExecuteManually) is what the handler answers as RunQuery.
         RunQuery = ExecuteManually
+        ' The cell properties command (CELL_PROPERTIES_Select) under the name its handler takes.
+        CellProperties = CELL_PROPERTIES_SELECT
     End Enum
 
 #End Region
