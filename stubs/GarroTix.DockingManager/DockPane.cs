@@ -84,7 +84,10 @@ namespace GarroTix.DockingManager
             if (content.IsHidden || shown) { ShowActive(); return; }
             int at = contents.TakeWhile(c => c != content).Count(c => !c.DockHandler.IsHidden);
             TabPage selected = strip.SelectedTab;
-            strip.TabPages.Insert(at, content.Page);
+            // The first tab inserted gets selected inside Insert: activating its content there lets
+            // the activation's handlers hide it again before Insert is done with it.
+            inserting = true;
+            try { strip.TabPages.Insert(at, content.Page); } finally { inserting = false; }
             if (selected != null) strip.SelectedTab = selected;
             ShowActive();
         }
@@ -100,8 +103,10 @@ namespace GarroTix.DockingManager
         protected virtual void OnSelectedIndexChanged(EventArgs e)
         {
             ShowActive();
-            if (ActiveContent != null && !DockPanel.Loading) DockPanel.SetActiveContent(ActiveContent);
+            if (ActiveContent != null && !DockPanel.Loading && !inserting) DockPanel.SetActiveContent(ActiveContent);
         }
+
+        bool inserting;
 
         /// <summary>A right click selects the tab and opens the content's tab menu; a middle click
         /// closes the content where it has a close button.</summary>
