@@ -63,10 +63,12 @@ Public Enum DisplayModeEnum
     dmFastMode = 24
     dmFullMode
     dmTableMode
-    dmPivot_AxisSet
-    dmPivot_AxisAttributeSet
-    dmPivot_manual
-    dmPivot_ResultSet
+    ' The names QueryResult's Extract...Dimensions read: the query result's hierarchies in the
+    ' two modes that build no table parsers, the parsers in the one that builds them (full).
+    dmPivot_AxisSet = dmFastMode
+    dmPivot_AxisAttributeSet = dmTableMode
+    dmPivot_manual = dmFullMode
+    dmPivot_ResultSet = 30
 
     ' Names the files of this part use for the same modes: the first two kinds read the cell
     ' set axes, the last the table parsers.
@@ -74,7 +76,8 @@ Public Enum DisplayModeEnum
     SimpleData = dmFastMode
     OptimizedSimpleData = dmFastMode
     DisplayOptimalData = dmFastMode
-    DisplayFilteredData = dmFastMode
+    ' Optimal, filtered and full data are the simple, partial and full grids of the result table.
+    DisplayFilteredData = dmTableMode
     DisplayModeStandard = dmFastMode
     CubeBrowser = dmFastMode
     MiniGraph = dmFastMode

@@ -394,7 +394,7 @@ Partial Public Class QueryResult
                     If Not mvarRowAxis Is Nothing Then
                         For Each MyPosition In mvarRowAxis.Positions
                             For Each MyMember In MyPosition.Members
-                                If mvarSelectedCube.GetParentHeirarchyUniqueName(MyMember).Equals(MyHierarchyUniqueName) Then
+                                If mvarSelectedCube.GetParentHeirarchyUniqueName(MyMember).Equals(MyHierarchyUniqueName) AndAlso Not MyLevels.Contains(MyMember.LevelName) Then
                                     If MyIncludeMeasureHirarchy Then
                                         MyLevels.Add(MyMember.LevelName)
                                     Else
@@ -496,7 +496,7 @@ Partial Public Class QueryResult
                     If Not mvarColumnAxis Is Nothing Then
                         For Each MyPosition In mvarColumnAxis.Positions
                             For Each MyMember In MyPosition.Members
-                                If mvarSelectedCube.GetParentHeirarchyUniqueName(MyMember).Equals(MyHierarchyUniqueName) Then
+                                If mvarSelectedCube.GetParentHeirarchyUniqueName(MyMember).Equals(MyHierarchyUniqueName) AndAlso Not MyLevels.Contains(MyMember.LevelName) Then
                                     If MyIncludeMeasureHirarchy Then
                                         MyLevels.Add(MyMember.LevelName)
                                     Else

@@ -95,6 +95,7 @@ namespace C1.Win.C1Preview
             Controls.Add(PreviewPane);
             ToolStrip strip = ToolBars.File.ToolStrip;
             strip.Dock = DockStyle.Top;
+            strip.Items.AddRange(new ToolStripItem[] { ToolBars.File.Open, ToolBars.File.Save, ToolBars.File.PageSetup, ToolBars.File.Print, ToolBars.File.Reflow });
             Controls.Add(strip);
             ToolBars.File.Print.Click += (s, e) => PrintDocument();
             ToolBars.File.Reflow.Click += (s, e) => Document = Document;
