@@ -133,17 +133,21 @@ Public Enum DisplayModeEnum
     NamePlusSize = 18
     Name = 19
     Caption = 20
-    DimensionInRows = 21
-    MeasureInRows = 22
-    GridWithCascadingCaptions = 23
+    ' A static report panel's modes (031) are the result table's partial (its default), simple
+    ' and full grids it was saved from.
+    DimensionInRows = PartialGrid
+    MeasureInRows = SimpleGrid
+    GridWithCascadingCaptions = FullGrid
     Unkown = Unknown
     ' Names part 027's files use for its result views.
     Table_B = 31
     Table_A
-    PartialMember
-    MembersOnly
-    FullMember
-    Full_FlatDrilled
+    ' The static report table's (027) simple, partial and full displays are the result table's
+    ' grids, whose mode its panels keep.
+    PartialMember = PartialGrid
+    MembersOnly = SimpleGrid
+    FullMember = FullGrid
+    Full_FlatDrilled = Table_A + 4
     WaterFall
     Total
     FormatedWithExcelColor
@@ -156,9 +160,11 @@ Public Enum DisplayModeEnum
     DataInColumns
     DataInPageColumns
     Table
-    SingleFlat
-    SingleTree
-    eMixedLayout
+    ' The result table's simple and partial grids, whose header cells hold their members (the
+    ' static report panel is copied from them).
+    SingleFlat = dmFastMode
+    SingleTree = dmTableMode
+    eMixedLayout = Table + 3
     eVariableLayout
     eFullLayout
     Standard
@@ -210,10 +216,11 @@ Public Enum DisplayModeEnum
     BasicMultiCube
     PivotGrid
     Designer
-    SimpleDisplay
-    PartialDisplay
-    FullDisplay
-    RowsAsSets
+    ' The static result's (027) displays of the same three grids.
+    SimpleDisplay = SimpleGrid
+    PartialDisplay = PartialGrid
+    FullDisplay = FullGrid
+    RowsAsSets = Designer + 4
     TableAndChart
     Chart
     BrowserControl

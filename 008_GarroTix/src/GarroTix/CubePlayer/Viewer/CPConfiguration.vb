@@ -75,6 +75,8 @@ Namespace GarroTix.CubePlayer.Viewer
             mvarUserName = System.Environment.UserName
             mvarAccountName = System.Environment.UserDomainName & "\" & System.Environment.UserName
             Designer = New DesignerConfiguration()
+            ' The save dialogs compare these folders with String.Empty: unset ones read as empty.
+            mvarDashBoardDirectory = "" : mvarDynamicDocumentDirectory = "" : mvarStaticReportDirectory = "" : mvarControlPanelDirectory = "" : mvarDesignersDirectory = ""
             ReadConfigurationFile()
         End Sub
 #End Region

@@ -7,6 +7,7 @@ Namespace GarroTix.CubePlayer.Viewer
 ''' </summary>
 Public Class FormQueryStaticReportMultiSource
     Inherits GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportMultiSource
+    Implements GarroTix.Utility.Documents.ISavableDocument
 
     Public Sub New(ByRef MyQueryStaticReport As QueryStaticReport)
         MyBase.New(MyQueryStaticReport)
@@ -15,7 +16,7 @@ Public Class FormQueryStaticReportMultiSource
     Private mvarLastTab As String = ""
 
     ''' <summary>The tab of the main form's ribbon that was shown with this window.</summary>
-    Public Property LastTab() As String
+    Public Property LastTab() As String Implements GarroTix.Utility.Documents.ISavableDocument.LastTab
         Get
             Return mvarLastTab
         End Get
@@ -23,6 +24,71 @@ Public Class FormQueryStaticReportMultiSource
             mvarLastTab = value
         End Set
     End Property
+
+    ''' <summary>The panel shown (the current one), whose query and connection the document gives.</summary>
+    Private ReadOnly Property CurrentPanel() As QueryStaticReportPanel
+        Get
+            If CurrentPanelSource Is Nothing Then Return Nothing
+            Return CurrentPanelSource.QueryStaticReportPanel
+        End Get
+    End Property
+
+    Public Property MultidimensionalExpression() As String Implements GarroTix.Utility.Documents.ISavableDocument.MultidimensionalExpression
+        Get
+            If CurrentPanel Is Nothing Then Return ""
+            Return CurrentPanel.MdxCommand
+        End Get
+        Set(ByVal value As String)
+            ' The queries are the report panels', as in the MDX editor's document.
+            Throw New Exception("set_MultidimensionalExpression() is not implemented")
+        End Set
+    End Property
+
+    Public ReadOnly Property ServerName() As String Implements GarroTix.Utility.Documents.ISavableDocument.ServerName
+        Get
+            If CurrentPanel Is Nothing Then Return ""
+            Return CurrentPanel.ServerName
+        End Get
+    End Property
+
+    Public ReadOnly Property DatabaseName() As String Implements GarroTix.Utility.Documents.ISavableDocument.DatabaseName
+        Get
+            If CurrentPanel Is Nothing Then Return ""
+            Return CurrentPanel.DatabaseName
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeName() As String Implements GarroTix.Utility.Documents.ISavableDocument.CubeName
+        Get
+            If CurrentPanel Is Nothing Then Return ""
+            Return CurrentPanel.CubeName
+        End Get
+    End Property
+
+    Public Overrides Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements GarroTix.Utility.Documents.ISavableDocument.OnSave
+        MyBase.OnSave(MySender, MyEvent)
+    End Sub
+
+    ''' <summary>
+    ''' The main form's save commands: the Excel buttons (MiniGraph) export the report's tables.
+    ''' Other types are not offered for static reports and return False.
+    ''' </summary>
+    Public Function Save(ByVal type As GarroTix.Utility.Management.DocumentType) As Boolean Implements GarroTix.Utility.Documents.ISavableDocument.Save
+        Select Case type
+            Case GarroTix.Utility.Management.DocumentType.MiniGraph, GarroTix.Utility.Management.DocumentType.ExportExcel, GarroTix.Utility.Management.DocumentType.XLSX
+                ExportToExcel()
+            Case Else
+                Return False
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>Every panel's table, a sheet each.</summary>
+    Public Overrides Sub ExportToExcel()
+        If QueryStaticReport Is Nothing OrElse Not IsPrintPreviewEnabled Then Exit Sub
+        Dim MySources As List(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource) = PanelSources()
+        StaticReportSourceCommon.ExportToExcel(Me, QueryStaticReport.ItemName, MySources.Select(Function(s) s.QueryStaticReportPanel), MySources.Select(Function(s) s.CubePlayerResultsTableSource.GridQueryControl))
+    End Sub
 
     Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)
         If CurrentPanelSource Is Nothing OrElse CurrentPanelSource.CubePlayerResultsTableSource Is Nothing Then Exit Sub

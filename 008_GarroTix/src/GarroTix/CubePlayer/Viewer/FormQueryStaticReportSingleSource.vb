@@ -8,16 +8,24 @@ Namespace GarroTix.CubePlayer.Viewer
 ''' </summary>
 Public Class FormQueryStaticReportSingleSource
     Inherits GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportSingleSource
+    Implements GarroTix.Utility.Documents.ISavableDocument
 
     Public Sub New(ByRef MyItem As QueryStaticReportPanel)
         MyBase.New()
+        ' The table panel and its source (with the main window's pictures) come before the
+        ' panel's layout, which sizes them, and before the query, which fills them.
+        ImageList16 = FormMain.MainForm.ImageList16
+        ImageList16Olap = FormMain.MainForm.ImageList16Olap
+        ImageList16KPI = FormMain.MainForm.ImageList16KPI
+        ImageList32KPI = FormMain.MainForm.ImageList32KPI
+        InitialiseControls()
         InitialiseControls(MyItem)
     End Sub
 
     Private mvarLastTab As String = ""
 
     ''' <summary>The tab of the main form's ribbon that was shown with this window.</summary>
-    Public Property LastTab() As String
+    Public Property LastTab() As String Implements GarroTix.Utility.Documents.ISavableDocument.LastTab
         Get
             Return mvarLastTab
         End Get
@@ -32,6 +40,61 @@ Public Class FormQueryStaticReportSingleSource
             Return TryCast(Me.Tag, QueryStaticReportPanel)
         End Get
     End Property
+
+    Public Property MultidimensionalExpression() As String Implements GarroTix.Utility.Documents.ISavableDocument.MultidimensionalExpression
+        Get
+            If ReportPanel Is Nothing Then Return ""
+            Return ReportPanel.MdxCommand
+        End Get
+        Set(ByVal value As String)
+            ' The query is the report panel's, as in the MDX editor's document.
+            Throw New Exception("set_MultidimensionalExpression() is not implemented")
+        End Set
+    End Property
+
+    Public ReadOnly Property ServerName() As String Implements GarroTix.Utility.Documents.ISavableDocument.ServerName
+        Get
+            If ReportPanel Is Nothing Then Return ""
+            Return ReportPanel.ServerName
+        End Get
+    End Property
+
+    Public ReadOnly Property DatabaseName() As String Implements GarroTix.Utility.Documents.ISavableDocument.DatabaseName
+        Get
+            If ReportPanel Is Nothing Then Return ""
+            Return ReportPanel.DatabaseName
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeName() As String Implements GarroTix.Utility.Documents.ISavableDocument.CubeName
+        Get
+            If ReportPanel Is Nothing Then Return ""
+            Return ReportPanel.CubeName
+        End Get
+    End Property
+
+    Public Overrides Sub OnSave(ByVal MySender As Object, ByVal MyEvent As EventArgs) Implements GarroTix.Utility.Documents.ISavableDocument.OnSave
+        MyBase.OnSave(MySender, MyEvent)
+    End Sub
+
+    ''' <summary>
+    ''' The main form's save commands: the Excel buttons (MiniGraph) export the table. Other types
+    ''' are not offered for static reports and return False.
+    ''' </summary>
+    Public Function Save(ByVal type As GarroTix.Utility.Management.DocumentType) As Boolean Implements GarroTix.Utility.Documents.ISavableDocument.Save
+        Select Case type
+            Case GarroTix.Utility.Management.DocumentType.MiniGraph, GarroTix.Utility.Management.DocumentType.ExportExcel, GarroTix.Utility.Management.DocumentType.XLSX
+                OnMenuExportToExcel(Nothing, EventArgs.Empty)
+            Case Else
+                Return False
+        End Select
+        Return True
+    End Function
+
+    Public Overrides Sub OnMenuExportToExcel(ByVal sender As Object, ByVal e As EventArgs)
+        If ReportPanel Is Nothing OrElse Not IsTableDisplayEnabled Then Exit Sub
+        StaticReportSourceCommon.ExportToExcel(Me, ReportPanel.ItemName, {ReportPanel}, {CubePlayerResultsTableSource.GridQueryControl})
+    End Sub
 
     Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)
         If CubePlayerResultsTableSource Is Nothing Then Exit Sub

@@ -57,6 +57,34 @@ Friend Module StaticReportSourceCommon
         FormMain.MainForm.DCWorkspaceExplorer.StaticReportGeneratorControl.AddStaticReport(MyReport, True)
     End Sub
 
+    ''' <summary>
+    ''' Export to Excel: the panels' tables as shown, a sheet each named after its panel, in the file
+    ''' the user names in the export dialog (as the dashboard's table export asks for it).
+    ''' </summary>
+    Friend Sub ExportToExcel(ByVal MyOwner As Form, ByVal MyItemName As String, ByVal MyPanels As IEnumerable(Of QueryStaticReportPanel), ByVal MyGrids As IEnumerable(Of C1.Win.C1FlexGrid.C1FlexGrid))
+        Dim MyDialog As New DialogFileLocation(DialogFileLocation.FileTypeEnum.Excel, Nothing)
+        MyDialog.AllowReplacing = True
+        If MyItemName <> "" Then MyDialog.txtItemName.Text = MyItemName
+        MyDialog.ShowDialog(MyOwner)
+        MyOwner.RemoveOwnedForm(MyDialog)
+        If Not MyDialog.DialogOk OrElse MyDialog.ItemFile = "" Then Exit Sub
+        Try
+            FormMain.MainForm.Cursor = Cursors.WaitCursor
+            FormMain.MainForm.SetPanelStatus(My.Resources.CubePlayerLocalization.STATUS_GENERATING_OBJECT)
+            Dim MyBook As New GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextExcelBook
+            For i As Integer = 0 To MyGrids.Count - 1
+                MyBook.SaveSheet(MyOwner, MyGrids(i), If(MyPanels(i).ItemName = "", "Mysheet" & (i + 1).ToString, MyPanels(i).ItemName))
+            Next
+            MyBook.Save(MyDialog.ItemFile)
+            If MyDialog.OpenDocument Then System.Diagnostics.Process.Start(MyDialog.ItemFile)
+        Catch ex As Exception
+            GarroTix.Utility.Ostalo.E(ex)
+        Finally
+            FormMain.MainForm.Cursor = Cursors.Default
+            FormMain.MainForm.SetPanelStatus("")
+        End Try
+    End Sub
+
 End Module
 
 End Namespace
