@@ -41,6 +41,9 @@ Public Class LocalCubeTests
         Dim MySolution As New Solution(MyProject) With {.ItemName = "Main", .ServerName = mvarServer.SalesConnection.ServerName, .DatabaseName = "Sales", .CubeName = "Sales"}
         Assert.True(MyProject.RegisterSolution(MySolution, MyError), "solution")
         MyClient.InteropAdomdServerClient.RegisterConnection(New Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
+        ' Edit opens the statement in a workspace editor: the program's own client needs the connection too.
+        Dim MyProgramClient As Server.Client = mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient
+        MyProgramClient.RegisterConnection(New Server.Connection(MyProgramClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
         Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Local.designer-cfg")
         File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Local"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
         Dim MyDesigner As New QueryDesigner(MySolution, MyFile)
@@ -50,8 +53,9 @@ Public Class LocalCubeTests
     End Function
 
     ''' <summary>
-    ''' Runs a call that shows the create dialog (answered with the folder, file and cube name) and
-    ''' message boxes (answered with their first button, OK or Yes); the texts of the boxes are kept.
+    ''' Runs a call that shows the create dialog (answered with the folder, file and cube name), the
+    ''' password dialog and message boxes (answered with their first button, OK or Yes); the texts
+    ''' of the boxes are kept.
     ''' </summary>
     Private Shared Sub WithDialogsAnswered(ByVal work As Action, ByVal folder As String, ByVal messages As List(Of String))
         Dim answer As New Timer With {.Interval = 100}
@@ -65,6 +69,9 @@ Public Class LocalCubeTests
                         MyDialog.Controls.Find("txtItemName", True)(0).Text = "Bikes"
                         MyDialog.Controls.Find("TxtBoxCubeName", True)(0).Text = "Local Sales"
                         CType(MyDialog.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                    ElseIf TypeOf f Is Server.DialogPassword Then
+                        f.Controls.Find("TextBoxPassword", True)(0).Text = "p"
+                        CType(f.Controls.Find("ButtonAccept", True)(0), Button).PerformClick()
                     ElseIf f.GetType().Name = "MessageBoxForm" Then
                         messages.Add(f.Text & ": " & String.Join(" ", f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
                         AllButtons(f).First().PerformClick()
@@ -114,7 +121,9 @@ Public Class LocalCubeTests
         Next
 
         ' Edit reopens the statement of the same cube and file in the MDX editor.
-        MyWindow.LOCAL_CUBE_EditLocalCube()
+        MyMessages.Clear()
+        WithDialogsAnswered(Sub() MyWindow.LOCAL_CUBE_EditLocalCube(), mvarRoot, MyMessages)
+        Assert.Empty(MyMessages)
         Dim MyEditor As FormMDXQuerySource = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormMDXQuerySource)().Last()
         Dim MyStatement As String = MyEditor.QueryEditor.MdxCommand
         Assert.StartsWith("CREATE GLOBAL CUBE [Local Sales]", MyStatement)

@@ -39,6 +39,8 @@ Public Class RestartFixture
     End Function
 
     Public Sub New()
+        ' Connections an earlier run left (a second import of them would ask copy or replace).
+        UnregisterRestartConnections()
         If File.Exists(ConfigurationFile) Then mvarSaved = File.ReadAllBytes(ConfigurationFile)
         Dim MyMaster As String = Path.Combine(Folder, "Master")
         For Each MySub As String In {"Calculated Objects\Measures", "Calculated Objects\Members", "Calculated Objects\LocalSets", "Calculated Objects\NamedSets",
@@ -104,6 +106,10 @@ Public Class RestartFixture
                        ' Its connections, under other names, imported: the import ends the program.
                        Dim MyImport As New XmlDocument()
                        MyImport.LoadXml("<Root>" & MyDocument.SelectSingleNode("/Root/Connections").OuterXml & "</Root>")
+                       ' Only these two: the connections other tests left registered stay out.
+                       For Each MyOther As XmlElement In MyImport.SelectNodes("//Connection[not(starts-with(@name, 'Restart '))]").Cast(Of XmlElement)().ToArray()
+                           MyOther.ParentNode.RemoveChild(MyOther)
+                       Next
                        For Each MyName As XmlElement In MyImport.SelectNodes("//Connection")
                            MyName.SetAttribute("name", "Imported " & MyName.GetAttribute("name"))
                            MyName.SelectSingleNode("RegisteredConnection/DisplayName").InnerText = MyName.GetAttribute("name")
@@ -150,12 +156,16 @@ Public Class RestartFixture
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If mvarSaved IsNot Nothing Then File.WriteAllBytes(ConfigurationFile, mvarSaved) Else File.Delete(ConfigurationFile)
+        UnregisterRestartConnections()
+        Directory.Delete(Folder, True)
+    End Sub
+
+    Private Shared Sub UnregisterRestartConnections()
         Dim MyClient As New Server.Client()
         Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
         For Each MyConnection As Server.Connection In MyClient.Connections.Cast(Of Server.Connection)().Where(Function(c) c.DisplayName.Contains("Restart ")).ToArray()
             MyClient.UnRegisterConnection(MyConnection, MyError)
         Next
-        Directory.Delete(Folder, True)
     End Sub
 End Class
 
