@@ -63,10 +63,12 @@ Public Enum DisplayModeEnum
     dmFastMode = 24
     dmFullMode
     dmTableMode
-    dmPivot_AxisSet
-    dmPivot_AxisAttributeSet
-    dmPivot_manual
-    dmPivot_ResultSet
+    ' The names QueryResult's Extract...Dimensions read: the query result's hierarchies in the
+    ' two modes that build no table parsers, the parsers in the one that builds them (full).
+    dmPivot_AxisSet = dmFastMode
+    dmPivot_AxisAttributeSet = dmTableMode
+    dmPivot_manual = dmFullMode
+    dmPivot_ResultSet = 30
 
     ' Names the files of this part use for the same modes: the first two kinds read the cell
     ' set axes, the last the table parsers.
@@ -74,7 +76,8 @@ Public Enum DisplayModeEnum
     SimpleData = dmFastMode
     OptimizedSimpleData = dmFastMode
     DisplayOptimalData = dmFastMode
-    DisplayFilteredData = dmFastMode
+    ' Optimal, filtered and full data are the simple, partial and full grids of the result table.
+    DisplayFilteredData = dmTableMode
     DisplayModeStandard = dmFastMode
     CubeBrowser = dmFastMode
     MiniGraph = dmFastMode
@@ -130,17 +133,21 @@ Public Enum DisplayModeEnum
     NamePlusSize = 18
     Name = 19
     Caption = 20
-    DimensionInRows = 21
-    MeasureInRows = 22
-    GridWithCascadingCaptions = 23
+    ' A static report panel's modes (031) are the result table's partial (its default), simple
+    ' and full grids it was saved from.
+    DimensionInRows = PartialGrid
+    MeasureInRows = SimpleGrid
+    GridWithCascadingCaptions = FullGrid
     Unkown = Unknown
     ' Names part 027's files use for its result views.
     Table_B = 31
     Table_A
-    PartialMember
-    MembersOnly
-    FullMember
-    Full_FlatDrilled
+    ' The static report table's (027) simple, partial and full displays are the result table's
+    ' grids, whose mode its panels keep.
+    PartialMember = PartialGrid
+    MembersOnly = SimpleGrid
+    FullMember = FullGrid
+    Full_FlatDrilled = Table_A + 4
     WaterFall
     Total
     FormatedWithExcelColor
@@ -152,9 +159,11 @@ Public Enum DisplayModeEnum
     DataInRows
     DataInColumns
     DataInPageColumns
-    SingleFlat = 49
-    SingleTree
-    eMixedLayout
+    ' The result table's simple and partial grids, whose header cells hold their members (the
+    ' static report panel is copied from them).
+    SingleFlat = dmFastMode
+    SingleTree = dmTableMode
+    eMixedLayout = 51
     eVariableLayout
     eFullLayout
     Standard
@@ -206,10 +215,11 @@ Public Enum DisplayModeEnum
     BasicMultiCube
     PivotGrid
     Designer
-    SimpleDisplay
-    PartialDisplay
-    FullDisplay
-    RowsAsSets
+    ' The static result's (027) displays of the same three grids.
+    SimpleDisplay = SimpleGrid
+    PartialDisplay = PartialGrid
+    FullDisplay = FullGrid
+    RowsAsSets = Designer + 4
     TableAndChart
     Chart
     BrowserControl

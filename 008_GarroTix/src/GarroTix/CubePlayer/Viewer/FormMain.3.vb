@@ -64,7 +64,7 @@ Partial Public Class FormMain
 
 #Region " Windows Form Designer generated code "
 
-    Public RTExtensions As C1.Win.C1Ribbon.RibbonTab
+    Public RTExtensions As New C1.Win.C1Ribbon.RibbonTab With {.ID = "RTExtensions", .Text = "Extensions"}
 #End Region
 
     Private mvarCPConfiguration As CPConfiguration
@@ -338,6 +338,8 @@ Partial Public Class FormMain
 
         End If
 
+        ' The graph colour schema the user set as default is the client's default again.
+        mvarCPConfiguration.SetDefaultGraphColorSchema()
 
         mySplashScreen.InfoText = My.Resources.CubePlayerLocalization.Z00138_FLASH_6 + " ..."
         '#Region ".. SolutionClient.LocalRepositories.Register"

@@ -32,13 +32,18 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Builds the window's controls and the document manager and command dispatcher that
-    ''' StartUpSequence and the save commands use.
+    ''' StartUpSequence and the save commands use. The window sees its shortcut keys before the
+    ''' focused control (FormMain_KeyDown).
     ''' </summary>
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        KeyPreview = True
         docManager = New GarroTix.Utility.Management.DocumentManager()
         cmdDispatcher = New GarroTix.Utility.Management.CommandDispatcher()
+        ' Mono with no window manager never activates the window, so the first activation's
+        ' restore of the saved skin, language and ribbon state also runs when it is first shown.
+        AddHandler Shown, AddressOf OnMeActivated
     End Sub
 
 #Region "Menus and toolbars"

@@ -182,6 +182,86 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
+    ''' An editor from a repository or a document, as the designer overload loads a designer: its
+    ''' file is copied under its own name into the Editors folder of a new workspace solution on its
+    ''' cube, and with MyRunItem it runs (through its parameters with MyRunWithParameters when it
+    ''' has some).
+    ''' </summary>
+    Friend Overrides Sub LoadItemInWorkspace(ByVal MyItem As QueryEditor, Optional ByVal MyRunItem As Boolean = False, Optional ByVal MyRunWithParameters As Boolean = False, Optional ByVal MyDynamicDocument As Boolean = False)
+        If MyItem Is Nothing OrElse Project Is Nothing Then Exit Sub
+        Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
+        Dim MySolution As New Solution(Project)
+        MySolution.ItemName = GetSolutionName(1, 100000)
+        Dim MyDirectory As New DirectoryInfo(Project.ItemLocation & "\" & MySolution.ItemName)
+        If MyDirectory.Exists Then Exit Sub
+        MyDirectory.Create()
+        MyDirectory.CreateSubdirectory("Designers")
+        Dim MyEditors As DirectoryInfo = MyDirectory.CreateSubdirectory("Editors")
+        MyDirectory.CreateSubdirectory("Documents")
+        MySolution.ItemDescription = MyItem.ItemDescription
+        MySolution.DisplayName = MyItem.ItemName
+        MySolution.ServerName = MyItem.ServerName
+        MySolution.DatabaseName = MyItem.DatabaseName
+        MySolution.CubeName = MyItem.CubeName
+        If Not Project.RegisterSolution(MySolution, MyErrorInfo) Then Exit Sub
+        Dim MyFile As String = MyEditors.FullName & "\" & MyItem.ItemName & ".editor-cfg"
+        File.Copy(MyItem.ItemFile, MyFile)
+        Dim MyEditor As New QueryEditor(MySolution, MyFile)
+        If Not MyEditor.IsValidDocument OrElse Not MySolution.RegisterEditorQuery(MyEditor, MyErrorInfo) Then Exit Sub
+        AddSolution(MySolution, False, False)
+        mvarFindNode = Nothing
+        FindTreeNode(MyEditor, TreeViewControl.Nodes, True)
+        If mvarFindNode Is Nothing OrElse Not MyRunItem Then Exit Sub
+        MyEditor = CType(mvarFindNode.Tag, QueryEditor)
+        If MyRunWithParameters AndAlso MyEditor.QueryParameters.Count > 0 Then
+            ExecuteWithParameters(MyEditor, MyDynamicDocument, Nothing)
+        Else
+            ExecuteItem(MyEditor, mvarFindNode, False, MyDynamicDocument)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' New Parameter of a query's menu (a designer, an editor or its parameters group): part 029's
+    ''' dialog defines the parameter on that query, which registers it, and it gets its node in the
+    ''' query's parameters group.
+    ''' </summary>
+    Friend Overrides Sub CreateNewParameter()
+        If mvarSelectedNode Is Nothing Then Exit Sub
+        Dim MyQuery As QueryBase = TryCast(mvarSelectedNode.Tag, QueryBase)
+        If TypeOf mvarSelectedNode.Tag Is QueryParameters Then MyQuery = CType(mvarSelectedNode.Tag, QueryParameters).Parent
+        If MyQuery Is Nothing Then Exit Sub
+        Dim MyDialog As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCreateQueryParameter(MyQuery, GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCreateQueryParameter.EditModeEnum.EditModeAdd, FormMain.MainForm.SelectedLanguage)
+        MyDialog.ShowDialog(Me)
+        Dim MyParameter As QueryParameter = Nothing
+        If MyDialog.DialogOk Then MyParameter = MyQuery.RegisterQueryParameter(MyDialog.QueryParameter)
+        MyDialog.Close()
+        MyDialog.Dispose()
+        If MyParameter Is Nothing Then Exit Sub
+        ' The query's parameter collection may hold the copy it read back from the saved query:
+        ' the node shows that one, as the tree shows it after a restart.
+        If MyQuery.QueryParameters.Item(MyParameter.MdxParameterName) IsNot Nothing Then MyParameter = MyQuery.QueryParameters.Item(MyParameter.MdxParameterName)
+        mvarFindNode = Nothing
+        FindTreeNode(MyQuery.QueryParameters, Nothing, False)
+        If mvarFindNode Is Nothing Then Exit Sub
+        AddQueryParameter(mvarFindNode, MyParameter)
+        mvarFindNode.Expand()
+    End Sub
+
+    ''' <summary>
+    ''' New Solution of the workspace project's menu: a solution on the registered connection the
+    ''' user picks, made as Connect to Workspace makes one (no designer opened).
+    ''' </summary>
+    Friend Overrides Sub CreateSolution()
+        Dim MyDialog As New DialogPopupSelectConnection()
+        MyDialog.InitailiseConnectionsState()
+        MyDialog.ShowDialog(Me)
+        Dim MyConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection = Nothing
+        If MyDialog.DialogOk Then MyConnection = MyDialog.Connection
+        MyDialog.Close()
+        If MyConnection IsNot Nothing Then FormMain.MainForm.DCWorkspaceExplorer.ConnectToWorkspace(MyConnection, False, False)
+    End Sub
+
+    ''' <summary>
     ''' The solution of the selected node or of its nearest parent that holds one.
     ''' </summary>
     Private Function SelectedSolution() As Solution
@@ -206,7 +286,8 @@ Partial Public Class WorkspaceExplorer
         AddSolution(MySolution, False)
         mvarFindNode = Nothing
         FindTreeNode(MyDesigner, Nothing, True)
-        If MyOpenItem AndAlso mvarFindNode IsNot Nothing Then ViewItem(MyDesigner, mvarFindNode)
+        ' The designer registered in the solution is the node's one, not the local instance.
+        If MyOpenItem AndAlso mvarFindNode IsNot Nothing Then ViewItem(CType(mvarFindNode.Tag, QueryDesigner), mvarFindNode)
     End Sub
 
     ''' <summary>
@@ -223,6 +304,7 @@ Partial Public Class WorkspaceExplorer
         AddSolution(MySolution, False)
         mvarFindNode = Nothing
         FindTreeNode(MyQueryEditor, Nothing, True)
+        If mvarFindNode IsNot Nothing Then MyQueryEditor = CType(mvarFindNode.Tag, QueryEditor)
         If MyOpenItem Then EditItem(MyQueryEditor)
     End Sub
 

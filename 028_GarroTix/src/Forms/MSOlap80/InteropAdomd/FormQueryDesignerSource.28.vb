@@ -71,11 +71,8 @@ Partial Public Class FormQueryDesignerSource
         FontItalic
         FontUnderline
         FontStrikeout
-        LocalCubeCreate
-        LocalCubeEdit
         ResultsDataExecuteQuery
         ResultsDataRefresh
-        RunQuery
         SortAscending
         SortDescending
         Underline2000
@@ -99,6 +96,11 @@ Partial Public Class FormQueryDesignerSource
         Highlight
         Writable
         RemoveMemberProperies
+        ' The names the handler tests for the create and edit commands the menu methods raise.
+        LocalCubeCreate = CreateLocalCube
+        LocalCubeEdit = EditLocalCubeStart
+        ' Run (ExecuteManually) is what the handler answers as RunQuery.
+        RunQuery = ExecuteManually
         ' The cell properties command (CELL_PROPERTIES_Select) under the name its handler takes.
         CellProperties = CELL_PROPERTIES_SELECT
     End Enum
