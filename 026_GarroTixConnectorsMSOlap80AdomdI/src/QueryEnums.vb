@@ -159,12 +159,11 @@ Public Enum DisplayModeEnum
     DataInRows
     DataInColumns
     DataInPageColumns
-    Table
     ' The result table's simple and partial grids, whose header cells hold their members (the
     ' static report panel is copied from them).
     SingleFlat = dmFastMode
     SingleTree = dmTableMode
-    eMixedLayout = Table + 3
+    eMixedLayout = 51
     eVariableLayout
     eFullLayout
     Standard
@@ -294,4 +293,7 @@ Public Enum DisplayModeEnum
     FastMode = Table_B
     Table_C = Full
     FullMode = Full
+    ' The full display lays its grid out as the table (parser) view: a hidden first column, the row
+    ' headers from the second.
+    Table = Full
 End Enum
