@@ -358,18 +358,6 @@ Namespace Forms.MSOlap80.InteropAdomd
             QueryTableResult.IsNormalPlusSubTotalView_PreviousView = False
         End Sub
 
-        ' The main window's Table > Display commands, which the static report windows answer too:
-        ' the table shows its result in that display (the analyses read the Simple and Full ones).
-        Public Overridable Sub OnTableDisplaySimple(ByVal MySender As Object, ByVal MyEvent As EventArgs)
-            If IsTableDisplayEnabled Then QueryTableSource.OnMenuTableDisplaySimple(MySender, MyEvent)
-        End Sub
-        Public Overridable Sub OnTableDisplayPartial(ByVal MySender As Object, ByVal MyEvent As EventArgs)
-            If IsTableDisplayEnabled Then QueryTableSource.OnMenuTableDisplayPartial(MySender, MyEvent)
-        End Sub
-        Public Overridable Sub OnTableDisplayFull(ByVal MySender As Object, ByVal MyEvent As EventArgs)
-            If IsTableDisplayEnabled Then QueryTableSource.OnMenuTableDisplayFull(MySender, MyEvent)
-        End Sub
-
         Public Overridable Sub OnTableShowAsABC()
         End Sub
         Public Overridable Sub OnTableShowAsDistribution()
