@@ -70,12 +70,14 @@ Partial Public Class FormQueryDesignerSource
     End Sub
 
     ''' <summary>
-    ''' The main form's save commands: report server buttons (RDL) publish to Reporting Services,
-    ''' Report adds a static report of the result and MDox saves the designer. Other types return
-    ''' False.
+    ''' The main form's save commands: Excel buttons (MiniGraph) export the table, report server
+    ''' buttons (RDL) publish to Reporting Services, Report adds a static report of the result and
+    ''' MDox saves the designer. Other types return False.
     ''' </summary>
     Public Function Save(ByVal type As GarroTix.Utility.Management.DocumentType) As Boolean Implements GarroTix.Utility.Documents.ISavableDocument.Save
         Select Case type
+            Case GarroTix.Utility.Management.DocumentType.MiniGraph, GarroTix.Utility.Management.DocumentType.ExportExcel, GarroTix.Utility.Management.DocumentType.XLSX
+                OnMenuExportToExcel(Nothing, EventArgs.Empty)
             Case GarroTix.Utility.Management.DocumentType.RDL
                 OnExportToReportingServices()
             Case GarroTix.Utility.Management.DocumentType.Report
@@ -87,6 +89,12 @@ Partial Public Class FormQueryDesignerSource
         End Select
         Return True
     End Function
+
+    ''' <summary>The result table as shown, in the Excel file the user names.</summary>
+    Public Overrides Sub OnMenuExportToExcel(ByVal sender As Object, ByVal e As EventArgs)
+        If Me.QueryDesigner Is Nothing OrElse Not IsTableDisplayEnabled Then Exit Sub
+        StaticReportSourceCommon.ExportToExcel(Me, Me.QueryDesigner.ItemName, {Me.QueryDesigner.ItemName}, {CubePlayerResultsTableSource.GridQueryControl})
+    End Sub
 
     ''' <summary>
     ''' Shows the notes of the result table, as the dashboard does for its panel.

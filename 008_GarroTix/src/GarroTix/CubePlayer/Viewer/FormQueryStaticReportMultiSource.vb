@@ -87,7 +87,7 @@ Public Class FormQueryStaticReportMultiSource
     Public Overrides Sub ExportToExcel()
         If QueryStaticReport Is Nothing OrElse Not IsPrintPreviewEnabled Then Exit Sub
         Dim MySources As List(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource) = PanelSources()
-        StaticReportSourceCommon.ExportToExcel(Me, QueryStaticReport.ItemName, MySources.Select(Function(s) s.QueryStaticReportPanel), MySources.Select(Function(s) s.CubePlayerResultsTableSource.GridQueryControl))
+        StaticReportSourceCommon.ExportToExcel(Me, QueryStaticReport.ItemName, MySources.Select(Function(s) s.QueryStaticReportPanel.ItemName), MySources.Select(Function(s) s.CubePlayerResultsTableSource.GridQueryControl))
     End Sub
 
     Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)

@@ -93,7 +93,7 @@ Public Class FormQueryStaticReportSingleSource
 
     Public Overrides Sub OnMenuExportToExcel(ByVal sender As Object, ByVal e As EventArgs)
         If ReportPanel Is Nothing OrElse Not IsTableDisplayEnabled Then Exit Sub
-        StaticReportSourceCommon.ExportToExcel(Me, ReportPanel.ItemName, {ReportPanel}, {CubePlayerResultsTableSource.GridQueryControl})
+        StaticReportSourceCommon.ExportToExcel(Me, ReportPanel.ItemName, {ReportPanel.ItemName}, {CubePlayerResultsTableSource.GridQueryControl})
     End Sub
 
     Public Overridable Sub OnNotes(ByVal sender As Object, ByVal e As EventArgs)

@@ -4,8 +4,8 @@ Namespace GarroTix.CubePlayer.Viewer
 
 ''' <summary>
 ''' What the two static report windows share: the report as a mail attachment, a report panel turned
-''' into a live query editor of the workspace, and the workspace's document and static report
-''' generators.
+''' into a live query editor of the workspace, the workspace's document and static report
+''' generators, and the export of their tables (which the designer's table uses too).
 ''' </summary>
 Friend Module StaticReportSourceCommon
 
@@ -58,10 +58,10 @@ Friend Module StaticReportSourceCommon
     End Sub
 
     ''' <summary>
-    ''' Export to Excel: the panels' tables as shown, a sheet each named after its panel, in the file
-    ''' the user names in the export dialog (as the dashboard's table export asks for it).
+    ''' Export to Excel: the tables as shown, a sheet each named after its panel, in the file the
+    ''' user names in the export dialog (as the dashboard's table export asks for it).
     ''' </summary>
-    Friend Sub ExportToExcel(ByVal MyOwner As Form, ByVal MyItemName As String, ByVal MyPanels As IEnumerable(Of QueryStaticReportPanel), ByVal MyGrids As IEnumerable(Of C1.Win.C1FlexGrid.C1FlexGrid))
+    Friend Sub ExportToExcel(ByVal MyOwner As Form, ByVal MyItemName As String, ByVal MySheetNames As IEnumerable(Of String), ByVal MyGrids As IEnumerable(Of C1.Win.C1FlexGrid.C1FlexGrid))
         Dim MyDialog As New DialogFileLocation(DialogFileLocation.FileTypeEnum.Excel, Nothing)
         MyDialog.AllowReplacing = True
         If MyItemName <> "" Then MyDialog.txtItemName.Text = MyItemName
@@ -73,7 +73,7 @@ Friend Module StaticReportSourceCommon
             FormMain.MainForm.SetPanelStatus(My.Resources.CubePlayerLocalization.STATUS_GENERATING_OBJECT)
             Dim MyBook As New GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextExcelBook
             For i As Integer = 0 To MyGrids.Count - 1
-                MyBook.SaveSheet(MyOwner, MyGrids(i), If(MyPanels(i).ItemName = "", "Mysheet" & (i + 1).ToString, MyPanels(i).ItemName))
+                MyBook.SaveSheet(MyOwner, MyGrids(i), If(MySheetNames(i) = "", "Mysheet" & (i + 1).ToString, MySheetNames(i)))
             Next
             MyBook.Save(MyDialog.ItemFile)
             If MyDialog.OpenDocument Then System.Diagnostics.Process.Start(MyDialog.ItemFile)

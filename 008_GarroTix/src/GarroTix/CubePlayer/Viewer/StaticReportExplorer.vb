@@ -173,6 +173,8 @@ Public Class StaticReportExplorer
     ''' <summary>Opens every report of the static report in the workspace.</summary>
     Friend Sub ExecuteItem(ByVal MyItem As StaticReport)
         If MyItem Is Nothing OrElse MyItem.QueryStaticReports Is Nothing Then Exit Sub
+        ' A report registered at start-up or from its file holds its reports once the file is read.
+        If MyItem.QueryStaticReports.Count = 0 Then MyItem = New StaticReport(Client, MyItem.ItemFile)
         Dim generator As StaticReportGenerator = FormMain.MainForm.DCWorkspaceExplorer.StaticReportGeneratorControl
         FormMain.MainForm.Cursor = Cursors.WaitCursor
         Try

@@ -410,10 +410,10 @@ Namespace Forms.MSOlap80.InteropAdomd
 
 
                                 ' The stored panel type decides whether the grid or the chart is
-                                ' printed; any other type prints nothing for this panel.
+                                ' printed; a panel of no chosen type shows, and prints, its grid.
                                 Select Case mySource.QueryDashBoardPanel.QueryDashBoardPanelType
 
-                                    Case QueryPanelTypeEnum.Grid
+                                    Case QueryPanelTypeEnum.Grid, QueryPanelTypeEnum.Unknown
                                         .InsertC1FlexGrid(mySource.CubePlayerResultsTableSource.GridQueryControl)
 
                                     Case QueryPanelTypeEnum.Graph2D

@@ -21,5 +21,25 @@ Namespace Forms.MSOlap80.InteropAdomd
             End Select
         End Sub
 
+        ''' <summary>
+        ''' Each dashboard panel shows its query in a dashboard data source, the only control of its
+        ''' smart panel (the dashboard's query run, group changes and exports read Controls(0)), as
+        ''' the static report's panels get theirs.
+        ''' </summary>
+        Protected Overrides Sub AddPanelSource(ByRef MySmartPanel As GarroTix.Controls.SmartPanel.SmartPanel)
+            If MySmartPanel Is Nothing OrElse MySmartPanel.Tag Is Nothing Then Exit Sub
+            If Not MySmartPanel.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoardPanel) Then Exit Sub
+            Dim myPanelSource As New GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource(CType(MySmartPanel.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoardPanel))
+            myPanelSource.Dock = DockStyle.Fill
+            myPanelSource.ImageList16 = Me.ImageList16
+            myPanelSource.ImageList16Olap = Me.ImageList16Olap
+            myPanelSource.ImageList16KPI = Me.ImageList16KPI
+            myPanelSource.ImageList32KPI = Me.ImageList32KPI
+            myPanelSource.SelectedLanguage = SelectedLanguage
+            myPanelSource.InitialiseControlState()
+            AddHandler myPanelSource.PropertyChanged, AddressOf OnQueryDocumentDataSource
+            MySmartPanel.Controls.Add(myPanelSource)
+        End Sub
+
     End Class
 End Namespace
