@@ -441,9 +441,9 @@ Partial Public Class Cube
                                 CurrentNamedSet.UniqueName = "[" & RegisteredNameSet.Name & "]"
                                 CurrentNamedSet.SetExpression = RegisteredNameSet.MdxCommand
                                 CurrentNamedSet.SetDimensions = RegisteredNameSet.SetDimensions
-                                ' User sets get no scope from the registry, so it is set to
-                                ' Undefined.
-                                CurrentNamedSet.SetScope = NamedSetScopeType.Undefined
+                                ' User sets are the client's own, declared in each query that uses them
+                                ' (the parser writes WITH SET only for this scope).
+                                CurrentNamedSet.SetScope = NamedSetScopeType.LocalCalculated
                                 NewNamedSetGroup.NamedSets.Add(CurrentNamedSet)
                             Next
                         End If

@@ -78,6 +78,8 @@ Partial Public Class QueryDesigner
             Return Nothing
           End If
           newNS = New NamedSet(gNSubNS)
+          ' A set read back from the file is local to this query: the parser declares it (WITH SET) only with that scope.
+          newNS.SetScope = NamedSetScopeType.LocalCalculated
           For Each xNode In myelement.Attributes
             Select Case xNode.Name
               Case "DimensionUniqueName"
