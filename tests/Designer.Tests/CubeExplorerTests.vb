@@ -95,6 +95,23 @@ Public Class CubeExplorerTests
         Return CType(GetType(QueryDesignerDimensionSource).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tree), ToolStripMenuItem)
     End Function
 
+    ''' <summary>
+    ''' A drag of the node onto the list: pressed first, then the tree's own drag data (the Tag's
+    ''' type holding a copy of it, as OnTreeViewItemDrag makes it) passed over and dropped below
+    ''' the list's items. Returns the effect the list offered while the node was over it.
+    ''' </summary>
+    Private Shared Function Drag(ByVal tree As QueryDesignerDimensionSource, ByVal node As TreeNode, ByVal list As QueryDesignerDataSource) As DragDropEffects
+        Press(tree, node)
+        Dim MyData As New DataObject()
+        MyData.SetData(node.Tag.GetType(), CallByName(node.Tag, "Clone", CallType.Method, node.Tag))
+        Dim MyPoint As Point = list.ListViewControl.PointToScreen(New Point(4, 1000))
+        Dim MyEvent As New DragEventArgs(MyData, 1, MyPoint.X, MyPoint.Y, DragDropEffects.Copy, DragDropEffects.None)
+        GetType(QueryDesignerDataSource).GetMethod("OnListViewDragOver", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {list.ListViewControl, MyEvent})
+        Dim MyEffect As DragDropEffects = MyEvent.Effect
+        GetType(QueryDesignerDataSource).GetMethod("OnListViewDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {list.ListViewControl, MyEvent})
+        Return MyEffect
+    End Function
+
     ''' <summary>Runs the action while a timer fills the editor dialog it opens (its text boxes in order) and accepts it.</summary>
     Private Shared Sub WithDialogAnswered(ByVal texts As String(), ByVal action As Action)
         Dim answer As New Windows.Forms.Timer With {.Interval = 200}
@@ -211,9 +228,35 @@ Public Class CubeExplorerTests
     End Sub
 
     ''' <summary>
+    ''' Drags of a Product level onto the rows and of two Region members onto the columns: each
+    ''' list takes the copy the tree hands on, and the query gives the stand-in's numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub Drag_OfProductAndRegionItems_PutsThemOnRowsAndColumns()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyWindow As New Window(MyDesigner)
+        Try
+            Dim MyStandard As QueryDesignerDimensionSource = MyWindow.StandardDimensionSource
+            Assert.Equal(DragDropEffects.Copy, Drag(MyStandard, Find(MyStandard.TreeViewControl.Nodes, GetType(Server.Level), "[Product].[Product].[Category]"), MyWindow.RowDataSource))
+            Dim MyRegions As TreeNode = Find(MyStandard.TreeViewControl.Nodes, GetType(Server.Level), "[Region].[Region].[Region]")
+            MyRegions.Expand()
+            For Each region As String In {"North", "South"}
+                Drag(MyStandard, Find(MyRegions.Nodes, GetType(Server.Member), "[Region].[Region].[Region].&[" & region & "]"), MyWindow.ColumnDataSource)
+            Next
+
+            Dim MyCellSet As Adomd.CellSet = Answer(MyDesigner)
+            Assert.Equal({"North", "South"}, MyCellSet.Axes(0).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
+            Assert.Equal({"Bikes", "Clothing", "Accessories"}, MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
+            Assert.Equal(Amount("Clothing", 1), Convert.ToDouble(MyCellSet.Cells(1, 1).Value))
+        Finally
+            MyWindow.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A calculated member made in the Standard tab's member definitions and a named set made in a
     ''' new group of the Named Sets tab, through their dialogs, go to rows and columns; the query
-    ''' declares both and the stand-in sums them.
+    ''' declares both and the stand-in sums them; so does the designer saved and opened again.
     ''' </summary>
     <Fact>
     Public Sub CalculatedMemberAndNamedSet_MadeInTheirDialogs_AreUsedInTheQuery()
@@ -248,6 +291,13 @@ Public Class CubeExplorerTests
             For r As Integer = 0 To 1
                 Assert.Equal(Amount("Bikes", r) + Amount("Clothing", r), Convert.ToDouble(MyCellSet.Cells(r, 3).Value))
             Next
+            ' Saved and opened again in a window, which builds the query from its lists, the designer declares its member and its set again.
+            MyDesigner.Save(MyDesigner.ItemFile, True, True)
+            Dim MyReopened As New QueryDesigner(MyDesigner.Solution, MyDesigner.ItemFile)
+            Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyReopened.Cube))
+            Dim MyWindowAgain As New Window(MyReopened)
+            Assert.Equal(Amount("Bikes", 1) + Amount("Clothing", 1), Convert.ToDouble(Answer(MyReopened).Cells(1, 3).Value))
+            MyWindowAgain.Close()
         Finally
             MyWindow.Close()
         End Try
