@@ -184,4 +184,24 @@ Public Class DesignerWindowTests
         Assert.Equal(MyMdx, MyWindow.QueryDesigner.MdxCommand)
         Assert.Contains(Amount("Bikes", 0), Numbers(MyWindow))
     End Sub
+
+    ''' <summary>
+    ''' Settings > Measures In Rows on a designer with rows, columns and two measures: the query
+    ''' it builds is valid, with each category's two measures on the rows and the stand-in's numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub MeasuresInRows_PutsTheMeasuresOnTheRowAxis()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Layout(MyWindow, "[Measures].[Amount]", "[Measures].[Quantity]")
+        mvarProgram.MainWindow.OnMenuTGSMeasureInRow(Nothing, EventArgs.Empty)
+
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet = MyWindow.QueryDesigner.Cube.ExecuteCellSet(MyWindow.QueryDesigner.MdxCommand, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyWindow.QueryDesigner.MdxCommand)
+        Assert.Equal(4, MyCellSet.Axes(0).Positions.Count)
+        Dim MyRows = MyCellSet.Axes(1).Positions.Cast(Of Microsoft.AnalysisServices.AdomdClient.Position).Select(Function(p) p.Members(0).Caption & "/" & p.Members(1).Caption)
+        Assert.Equal({"Bikes/Amount", "Bikes/Quantity", "Clothing/Amount", "Clothing/Quantity", "Accessories/Amount", "Accessories/Quantity"}, MyRows)
+        Assert.Equal(Amount("Clothing", 1), Convert.ToDouble(MyCellSet.Cells(1, 2).Value))
+    End Sub
 End Class
