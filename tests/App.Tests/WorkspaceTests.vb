@@ -56,15 +56,15 @@ Public Class WorkspaceTests
 
     ''' <summary>
     ''' Runs work while a timer offers each visible window to answer; message boxes are noted
-    ''' and answered with their first button (Yes, OK).
+    ''' and answered with their first button (Yes, OK), or the one of that text.
     ''' </summary>
-    Private Sub Answering(ByVal answer As System.Action(Of Form), ByVal work As System.Action)
+    Private Sub Answering(ByVal answer As System.Action(Of Form), ByVal work As System.Action, Optional ByVal MyMessageButton As String = "")
         Dim MyTimer As New Timer With {.Interval = 200}
         AddHandler MyTimer.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x IsNot mvarMain).ToList()
                                          If f.GetType().Name.Contains("MessageBox") Then
                                              mvarMessages.Add(f.Text)
-                                             Dim MyButton As Button = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).FirstOrDefault()
+                                             Dim MyButton As Button = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).FirstOrDefault(Function(b) MyMessageButton = "" OrElse b.Text.Replace("&", "") = MyMessageButton)
                                              If MyButton IsNot Nothing Then MyButton.PerformClick() Else f.Close()
                                          ElseIf TypeOf f Is DialogPassword Then
                                              CType(Find(f, "TextBoxPassword"), TextBox).Text = "p"
@@ -120,6 +120,181 @@ Public Class WorkspaceTests
         Loop While MyWait.Elapsed.TotalSeconds < 20
         Return Nothing
     End Function
+
+    ''' <summary>A press of that mouse button on the node, as the tree's MouseDown hands it to the explorer.</summary>
+    Friend Shared Sub Press(ByVal MyExplorer As Object, ByVal MyNode As TreeNode, Optional ByVal MyButton As MouseButtons = MouseButtons.Right)
+        Dim MyTree As TreeView = CType(Member(MyExplorer, "TreeViewControl"), TreeView)
+        MyNode.EnsureVisible()
+        Dim MyBounds As Rectangle = MyNode.Bounds
+        Run(MyExplorer, "OnTreeViewMouseDown", MyTree, New MouseEventArgs(MyButton, 1, MyBounds.X + MyBounds.Width \ 2, MyBounds.Y + MyBounds.Height \ 2, 0))
+    End Sub
+
+    ''' <summary>The menu item of the explorer's popup menu (as the last press built it), clicked.</summary>
+    Private Shared Sub Choose(ByVal MyExplorer As Object, ByVal MyItemName As String)
+        Dim MyItem As ToolStripMenuItem = CType(Member(MyExplorer, MyItemName), ToolStripMenuItem)
+        Dim MyMenu As ContextMenuStrip = CType(Member(MyExplorer, "PopupMenu"), ContextMenuStrip)
+        Assert.True(MyMenu.Items.Contains(MyItem) OrElse MyMenu.Items.OfType(Of ToolStripMenuItem)().Any(Function(m) m.DropDownItems.Contains(MyItem)), MyItemName & " is on the menu")
+        MyItem.PerformClick()
+    End Sub
+
+    Private Shared Function AllControls(ByVal MyParent As Control) As IEnumerable(Of Control)
+        Return MyParent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>
+    ''' The Workspace tree's menu: New Solution on a registered connection, two designers and a
+    ''' query added, a designer renamed and one deleted, one saved to the local repository.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkspaceTreeMenu_MakesASolution_AddsRenamesDeletesAndSavesItsItems()
+        Dim MyConnection As Connection = NewConnection()
+        Press(WorkspaceTree, SelectNode(WorkspaceTree, Workspace.Project))
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogPopupSelectConnection Then Return
+                      Dim MyList As ListView = CType(Find(f, "ListViewControl"), ListView)
+                      Dim MyBounds As Rectangle = MyList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Tag Is MyConnection).Bounds
+                      Run(f, "OnListViewControlMouseDown", MyList, New MouseEventArgs(MouseButtons.Left, 1, MyBounds.X + 5, MyBounds.Y + MyBounds.Height \ 2, 0))
+                      CType(Find(f, "ButtonOk"), Button).PerformClick()
+                  End Sub, Sub() Choose(WorkspaceTree, "MenuNewSolution"))
+        Dim MySolution As Solution = Workspace.Project.Solutions.Cast(Of Solution)().Last()
+        Assert.Equal(MyConnection.DisplayName, MySolution.DisplayName)
+
+        For Each MyItem As String In {"MenuNewDesignerItem", "MenuNewDesignerItem", "MenuNewEditorItem"}
+            Press(WorkspaceTree, SelectNode(WorkspaceTree, MySolution))
+            Answering(Sub(f) Return, Sub() Choose(WorkspaceTree, MyItem))
+        Next
+        Assert.Equal(2, MySolution.QueryDesigners.Count)
+        Assert.Equal(1, MySolution.QueryEditors.Count)
+
+        Dim MyDesigner As QueryDesigner = MySolution.QueryDesigners(0)
+        Dim MyNode As TreeNode = SelectNode(WorkspaceTree, MyDesigner)
+        Press(WorkspaceTree, MyNode)
+        Choose(WorkspaceTree, "MenuRename")
+        Run(WorkspaceTree, "OnTreeViewAfterLabelEdit", Member(WorkspaceTree, "TreeViewControl"), New NodeLabelEditEventArgs(MyNode, "Monthly"))
+        Assert.Equal("Monthly", MyDesigner.ItemName)
+        Assert.True(File.Exists(MyDesigner.ItemFile) AndAlso MyDesigner.ItemFile.EndsWith("Monthly.designer-cfg"), MyDesigner.ItemFile)
+
+        Dim MyOther As QueryDesigner = MySolution.QueryDesigners(1)
+        Press(WorkspaceTree, SelectNode(WorkspaceTree, MyOther))
+        Answering(Sub(f) Return, Sub() Choose(WorkspaceTree, "MenuDelete"), "Yes")
+        Assert.Equal(1, MySolution.QueryDesigners.Count)
+        Assert.Same(MyDesigner, MySolution.QueryDesigners(0))
+
+        Dim MySaved As String = ""
+        Press(WorkspaceTree, SelectNode(WorkspaceTree, MyDesigner))
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogExportToLocalRepository Then Return
+                      CType(Find(f, "txtItemName"), TextBox).Text = "Monthly" & Guid.NewGuid().ToString("N").Substring(0, 6)
+                      ' The first of the local repository's designer folders the dialog lists.
+                      Dim MyLocations As ComboBox = CType(Find(f, "cboLocation"), ComboBox)
+                      Assert.True(MyLocations.Items.Count > 0, "a local repository folder is listed")
+                      MyLocations.SelectedIndex = 0
+                      MySaved = CType(f, DialogExportToLocalRepository).ItemFile
+                      CType(Find(f, "ButtonOk"), Button).PerformClick()
+                  End Sub, Sub() Choose(WorkspaceTree, "MenuSaveAs"))
+        Assert.True(File.Exists(MySaved), MySaved)
+        Assert.Contains("Designers", MySaved)
+        File.Delete(MySaved)
+    End Sub
+
+    ''' <summary>
+    ''' Save Workspace registers the workspace as a project a new client (the next start) lists;
+    ''' Clear Workspace, answered No to saving, empties it; File > Open > Workspace registers the
+    ''' project file it opens.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveClearAndOpenWorkspace_TheWorkspaceIsListedAtTheNextStart()
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MyName As String = "Plan" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogCreateWorkspace Then Return
+                      CType(Find(f, "txtItemName"), TextBox).Text = MyName
+                      Run(f, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                  End Sub, Sub() Run(Workspace, "OnLabelSaveWorkspace", Nothing, EventArgs.Empty))
+        Dim MyProject As Project = mvarMain.SolutionClient.Projects(MyName)
+        Assert.NotNull(MyProject)
+        Assert.True(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition).Projects.CheckingExistingItem(MyName))
+
+        Answering(Sub(f) Return, Sub() Run(Workspace, "OnLabelClearWorkspace", Nothing, EventArgs.Empty), "No")
+        Assert.Equal(0, Workspace.SolutionCount)
+
+        ' Unregistered, then opened again from its file with File > Open > Workspace.
+        Dim MyFile As String = MyProject.ItemFile
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Assert.True(mvarMain.SolutionClient.UnRegisterProject(MyProject, MyError))
+        Assert.False(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition).Projects.CheckingExistingItem(MyName))
+        Answering(Sub(f)
+                      Dim MyOpen As Button = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+                      If MyOpen Is Nothing Then Return
+                      For Each c As ComboBox In AllControls(f).OfType(Of ComboBox)().Where(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                          c.Text = MyFile
+                      Next
+                      MyOpen.PerformClick()
+                  End Sub, Sub() Run(mvarMain, "OnMenuFileOpenWorkspace", Nothing, EventArgs.Empty))
+        Assert.True(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition).Projects.CheckingExistingItem(MyName))
+    End Sub
+
+    ''' <summary>A right press and release on the control panel's node, as its tree hands them on.</summary>
+    Private Shared Sub PressPanelNode(ByVal MyExplorer As Object, ByVal MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
+        CType(MyExplorer, Control).Refresh()
+        Application.DoEvents()
+        Dim MyBounds As Rectangle = MyNode.DrawBounds
+        Dim MyPress As New MouseEventArgs(MouseButtons.Right, 1, MyBounds.X + MyBounds.Width \ 2, MyBounds.Y + MyBounds.Height \ 2, 0)
+        Run(MyExplorer, "OnSuperTreeContainerMouseDown", Nothing, MyPress)
+        Run(MyExplorer, "OnSuperTreeContainerMouseUp", Nothing, MyPress)
+    End Sub
+
+    ''' <summary>
+    ''' The control panel's node menu: a connection's node (as New Connection adds it) opens its
+    ''' menu on a right click, is renamed with the connection, runs (a workspace solution on it) and
+    ''' is deleted; the Green style's "FontSize:8,25" is an 8 point font.
+    ''' </summary>
+    <Fact>
+    Public Sub ControlPanelNodeMenu_RenamesRunsAndDeletesAConnectionNode()
+        Dim MyPanel As FormStartPage = CType(Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyExplorer As Object = Member(MyPanel, "MainPanel")
+        Dim MyConnection As Connection = NewConnection()
+        Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(Member(MyPanel, "SNDefaultConnection"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
+        Run(MyPanel, "InvokeNodePropertyChanged", MyGroup, Cydalio.SuperLibrary.Controls.DimensionTree.SuperTree.PropertyEnum.UNDEFINED, MyConnection)
+        Dim MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyGroup.SuperLevel.SuperNodes.Cast(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)().Single(Function(n) n.Tag Is MyConnection)
+
+        PressPanelNode(MyExplorer, MyNode)
+        Assert.Same(MyNode, Member(MyPanel, "mvarSelectedNode"))
+        Dim MyMenu As ContextMenuStrip = CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip)
+        Assert.Contains(CType(Member(MyPanel, "MenuConnectToWorkspace"), ToolStripItem), MyMenu.Items.Cast(Of ToolStripItem)())
+        MyMenu.Close()
+
+        Dim MyName As String = "EastSide" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogRenameItem Then Return
+                      AllControls(f).OfType(Of TextBox)().Single(Function(t) t.Text = MyConnection.DisplayName).Text = MyName
+                      Run(f, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                  End Sub, Sub() CType(Member(MyPanel, "MenuRename"), ToolStripMenuItem).PerformClick())
+        Assert.Equal(MyName, MyNode.Caption)
+        Assert.Equal(MyName, MyConnection.DisplayName)
+
+        Dim MySolutions As Integer = Workspace.SolutionCount
+        PressPanelNode(MyExplorer, MyNode)
+        Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuExecuteItem"), ToolStripMenuItem).PerformClick())
+        Assert.Equal(MySolutions + 1, Workspace.SolutionCount)
+        Assert.Equal(MyName, Workspace.Project.Solutions.Cast(Of Solution)().Last().DisplayName)
+        ' Its designer's window closed unsaved, as the program's closing would ask.
+        Answering(Sub(f) Return, Sub() Run(mvarMain, "OnMenuWindowsCloseAll", Nothing, EventArgs.Empty), "No")
+
+        PressPanelNode(MyExplorer, MyNode)
+        Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuDelete"), ToolStripMenuItem).PerformClick(), "Yes")
+        Assert.DoesNotContain(MyNode, MyGroup.SuperLevel.SuperNodes.Cast(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)())
+        CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
+        ' The panel's changes undone, as No to the closing question does; the shared window's
+        ' close then asks nothing.
+        Answering(Sub(f) Return, Sub() Run(Member(MyPanel, "StartPage"), "SaveStartPage"), "No")
+        mvarMain.GetType().GetField("SkipSavingStartPage", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(mvarMain, True)
+
+        Dim MyStyled As New Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode()
+        MyStyled.ParseString("FontFamily:Tahoma;FontSize:8,25;")
+        Assert.Equal(8.0F, MyStyled.Font.Size)
+    End Sub
 
     ''' <summary>
     ''' A query parameter: New Parameter on a query of the workspace tree opens part 029's dialog,

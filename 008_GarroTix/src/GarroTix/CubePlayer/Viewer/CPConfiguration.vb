@@ -52,14 +52,16 @@ Namespace GarroTix.CubePlayer.Viewer
         Private mvarAccountName As String
         Private mvarIsValidDocument As Boolean
         Private mvarRootFolder As String
-        Private mvarWorkspaceDirectory As String
-        Private mvarDashBoardDirectory As String
-        Private mvarDynamicDocumentDirectory As String
-        Private mvarStaticReportDirectory As String
-        Private mvarEditorsDirectory As String
-        Private mvarDesignersDirectory As String
-        Private mvarABCAnalysisDirectory As String
-        Private mvarControlPanelDirectory As String
+        ' The working directories are empty, not Nothing, until a default local repository (the
+        ' Location) sets them: their users then fall back to the client's own folders.
+        Private mvarWorkspaceDirectory As String = String.Empty
+        Private mvarDashBoardDirectory As String = String.Empty
+        Private mvarDynamicDocumentDirectory As String = String.Empty
+        Private mvarStaticReportDirectory As String = String.Empty
+        Private mvarEditorsDirectory As String = String.Empty
+        Private mvarDesignersDirectory As String = String.Empty
+        Private mvarABCAnalysisDirectory As String = String.Empty
+        Private mvarControlPanelDirectory As String = String.Empty
         Private mvarGraphDefaultColorSchemaName As String
         Private mvarItemRootFolder As XmlElement
         Private mvarIsLocalized As Boolean
@@ -78,6 +80,8 @@ Namespace GarroTix.CubePlayer.Viewer
             ' The save dialogs compare these folders with String.Empty: unset ones read as empty.
             mvarDashBoardDirectory = "" : mvarDynamicDocumentDirectory = "" : mvarStaticReportDirectory = "" : mvarControlPanelDirectory = "" : mvarDesignersDirectory = ""
             ReadConfigurationFile()
+            ' The default local repository chosen earlier gives the working directories again.
+            If Not String.IsNullOrEmpty(mvarRootFolder) Then InitailiseWorkingDirectories()
         End Sub
 #End Region
 

@@ -1010,6 +1010,9 @@ Public Class DashBoardExplorer
             If System.IO.Directory.Exists(FormMain.MainForm.CPConfiguration.DashBoardDirectory) Then
                 myOpenFile.InitialDirectory = FormMain.MainForm.CPConfiguration.DashBoardDirectory
             End If
+        ElseIf System.IO.Directory.Exists(FormMain.MainForm.SolutionClient.DashBoardDirectory) Then
+            ' Else the folder dashboards are saved in by default (SaveDashBoard).
+            myOpenFile.InitialDirectory = FormMain.MainForm.SolutionClient.DashBoardDirectory
         End If
         If Not myOpenFile.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then Exit Sub
         MyReportFullFileName = myOpenFile.FileName

@@ -208,6 +208,17 @@ Public Class DockContentRegisteredObjects
         DashBoardExplorerControl.AddExistingDashBoard()
     End Sub
 
+    ''' <summary>
+    ''' Saves and registers the dashboard of the active dashboard window, or the one selected in
+    ''' the Workspace panel's dashboards.
+    ''' </summary>
+    Private Sub OnLabelCreateDashBoard(ByVal sender As Object, ByVal e As EventArgs) Handles LabelCreateDashBoard.Click
+        Dim MyDashBoard As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDashBoard = DashBoardExplorer.GetDashBoardToCreate()
+        If MyDashBoard Is Nothing Then Return
+        TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_DASH_BOARD
+        DashBoardExplorerControl.CreateQueryDashBoard(MyDashBoard)
+    End Sub
+
     Private Sub OnLabelSaveDashBoard(ByVal sender As Object, ByVal e As EventArgs) Handles LabelSaveDashBoard.Click
         DashBoardExplorerControl.SaveDashBoard()
     End Sub

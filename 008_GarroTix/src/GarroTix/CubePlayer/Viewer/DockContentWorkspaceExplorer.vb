@@ -205,9 +205,19 @@ Public Class DockContentWorkspaceExplorer
         WorkspaceExplorerControl.ClearWorkspace()
     End Sub
 
+    ''' <summary>
+    ''' With a dashboard window active (FormMain.IsSavedEnabled enables the label then) saves its
+    ''' dashboard as a registered dashboard, as the Registered Objects panel's Create... does;
+    ''' else (File > New > Dashboard) makes a new, empty workspace dashboard in its window.
+    ''' </summary>
     Friend Sub OnLabelCreateDashBoard(ByVal sender As Object, ByVal e As EventArgs) Handles LabelCreateDashBoard.Click
+        If TypeOf FormMain.MainForm.DockingManager.ActiveDocument Is FormQueryDashboardSource Then
+            Dim MyDashBoard As QueryDashBoard = DashBoardExplorer.GetDashBoardToCreate()
+            If MyDashBoard IsNot Nothing Then FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.CreateQueryDashBoard(MyDashBoard)
+            Return
+        End If
         TabMain.SelectedPageIndex = ApplicationConstants.TAB_PAGE_DASH_BOARD_GENERATOR
-        DashBoardGeneratorControl.OnMenuNewDashboardGroup(sender, e)
+        DashBoardGeneratorControl.CreateNewDashBoard()
     End Sub
 
     Private Sub OnLabelClearStaticReport(ByVal sender As Object, ByVal e As EventArgs) Handles LabelClearStaticReport.Click

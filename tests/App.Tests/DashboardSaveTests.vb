@@ -1,0 +1,137 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' A dashboard made as a user makes one: File > New > Dashboard, two workspace queries dropped on
+''' its panels, saved (registered), closed and opened again with File > Open > Dashboard's import.
+''' </summary>
+<Collection("Program")>
+Public Class DashboardSaveTests
+    Implements IClassFixture(Of OlapServerFixture)
+
+    Private ReadOnly mvarMain As FormMain
+    Private ReadOnly mvarServer As OlapServerFixture
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarMain = program.MainWindow
+        mvarServer = server
+    End Sub
+
+    Private Shared Function Find(ByVal MyForm As Control, ByVal MyName As String) As Object
+        Return MyForm.Controls.Find(MyName, True).Single()
+    End Function
+
+    ''' <summary>Runs work while a timer gives each visible window but the main one to answer; the password dialog gets "p".</summary>
+    Private Sub Answering(ByVal answer As System.Action(Of Form), ByVal work As System.Action)
+        Dim MyTimer As New Timer With {.Interval = 200}
+        AddHandler MyTimer.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x IsNot mvarMain).ToList()
+                                         If TypeOf f Is DialogPassword Then
+                                             CType(Find(f, "TextBoxPassword"), TextBox).Text = "p"
+                                             CType(Find(f, "ButtonAccept"), Button).PerformClick()
+                                         Else
+                                             answer(f)
+                                         End If
+                                     Next
+                                 End Sub
+        MyTimer.Start()
+        Try
+            work()
+        Finally
+            MyTimer.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>A workspace query on the stand-in with this MDX, in a solution of its own.</summary>
+    Private Function NewQuery(ByVal MyWorkspace As DockContentWorkspaceExplorer, ByVal MyMdx As String) As QueryEditor
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyConnection As New Connection(mvarMain.SolutionClient.InteropAdomdServerClient, "Sales " & Guid.NewGuid().ToString("N").Substring(0, 8), "", mvarServer.SalesConnection.ServerName, "", "Sales", "Sales", Date.Now, "u")
+        Assert.True(mvarMain.SolutionClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError))
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(WorkspaceTests.Run(MyWorkspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MyEditor As QueryEditor = MyWorkspace.Project.Solutions.Cast(Of Solution)().Last().QueryEditors(0)
+        MyEditor.MdxCommand = MyMdx
+        Return MyEditor
+    End Function
+
+    ''' <summary>Each panel's table, once every panel shows rows.</summary>
+    Private Function PanelGrids(ByVal MyForm As FormQueryDashboardSource) As C1.Win.C1FlexGrid.C1FlexGrid()
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = Panels(MyForm).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).CubePlayerResultsTableSource.GridQueryResults).ToArray()
+            If MyGrids.All(Function(g) g.Rows.Count > 1) Then Return MyGrids
+            Threading.Thread.Sleep(20)
+        Loop While MyWait.Elapsed.TotalSeconds < 20
+        Return Nothing
+    End Function
+
+    Private Shared Function Panels(ByVal MyForm As FormQueryDashboardSource) As GarroTix.Controls.SmartPanel.SmartPanel()
+        Dim MyGroups As GarroTix.Controls.SmartPanel.SmartPanelGrouper = CType(WorkspaceTests.Member(MyForm, "MainPanelGroup"), GarroTix.Controls.SmartPanel.SmartPanelGrouper)
+        Return MyGroups.SmartPanelGroups.Cast(Of GarroTix.Controls.SmartPanel.SmartPanelViewer)().SelectMany(Function(v) v.SmartPanels.Cast(Of GarroTix.Controls.SmartPanel.SmartPanel)()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub NewDashboard_WithTwoQueries_IsSavedClosedAndOpenedAgain()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
+        Dim MyWorkspace As DockContentWorkspaceExplorer = CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer)
+        Dim MyQueries As QueryEditor() = MyMdx.Select(Function(m) NewQuery(MyWorkspace, m)).ToArray()
+
+        ' File > New > Dashboard: the direction dialog, then a dashboard of two empty panels.
+        Answering(Sub(f)
+                      If TypeOf f Is DialogDocumentDirection Then CType(Find(f, "btnVertikalno"), Button).PerformClick()
+                  End Sub, Sub() WorkspaceTests.Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
+        Dim MyForm As FormQueryDashboardSource = mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Last()
+        Assert.Equal(2, Panels(MyForm).Length)
+
+        ' Each query dropped on its panel, as the workspace tree drags it.
+        Answering(Sub(f) Return,
+                  Sub()
+                      For i As Integer = 0 To 1
+                          Dim MyData As New DataObject()
+                          MyData.SetData(GetType(QueryEditor), MyQueries(i))
+                          Dim MyDrag As New DragEventArgs(MyData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+                          WorkspaceTests.Run(MyForm, "OnSmartDragOver", Panels(MyForm)(i), MyDrag)
+                          WorkspaceTests.Run(MyForm, "OnSmartDragDrop", Panels(MyForm)(i), MyDrag)
+                      Next
+                  End Sub)
+        Dim MyExpected As String()() = MyMdx.Select(Function(m) mvarServer.SalesCube.ExecuteCellSet(m).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()).ToArray()
+        Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyForm)
+        Assert.True(MyGrids IsNot Nothing, "the dropped queries' tables")
+        For i As Integer = 0 To 1
+            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
+        Next
+
+        ' Saved as a registered dashboard, closed, and opened again from its file.
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogCreateFile Then Return
+                      CType(Find(f, "txtItemName"), TextBox).Text = MyName
+                      ' As a click sets it (Mono's Checked raises no CheckStateChanged).
+                      CType(Find(f, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                      CType(Find(f, "ButtonOk"), Button).PerformClick()
+                  End Sub, Sub() Assert.True(MyForm.Save(GarroTix.Utility.Management.DocumentType.MDox)))
+        Dim MyFile As New FileInfo(Path.Combine(mvarMain.SolutionClient.DashBoardDirectory, MyName & ".dashboard-cfg"))
+        Assert.True(MyFile.Exists)
+        Assert.True(mvarMain.SolutionClient.QueryDashBoards.Item(MyName) IsNot Nothing, "registered")
+        ' File > Close on its window.
+        MyForm.Activate()
+        WorkspaceTests.Run(mvarMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
+        Assert.DoesNotContain(MyForm, mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)())
+
+        Dim MyRegistered As DockContentRegisteredObjects = CType(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), DockContentRegisteredObjects)
+        Answering(Sub(f) Return, Sub() WorkspaceTests.Run(WorkspaceTests.Member(MyRegistered, "DashBoardExplorerControl"), "AddExistingDashBoard", MyFile))
+        Dim MyOpened As FormQueryDashboardSource = mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Last()
+        Assert.NotSame(MyForm, MyOpened)
+        MyGrids = PanelGrids(MyOpened)
+        Assert.True(MyGrids IsNot Nothing, "the opened dashboard's tables")
+        For i As Integer = 0 To 1
+            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
+        Next
+        MyOpened.Close()
+    End Sub
+End Class
