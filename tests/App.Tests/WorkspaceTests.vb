@@ -253,6 +253,8 @@ Public Class WorkspaceTests
     <Fact>
     Public Sub ControlPanelNodeMenu_RenamesRunsAndDeletesAConnectionNode()
         Dim MyPanel As FormStartPage = CType(Member(mvarMain, "DCStartPage"), FormStartPage)
+        ' The control panel in front, as a user sees it to click its nodes.
+        MyPanel.Activate()
         Dim MyExplorer As Object = Member(MyPanel, "MainPanel")
         Dim MyConnection As Connection = NewConnection()
         Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(Member(MyPanel, "SNDefaultConnection"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
@@ -347,5 +349,93 @@ Public Class WorkspaceTests
             Assert.EndsWith(MyChoice, MyGrid(1, 0)?.ToString())
             Assert.Equal(MyExpected.Cells(0, 0).FormattedValue, MyGrid(1, 1)?.ToString())
         Next
+    End Sub
+
+    ''' <summary>
+    ''' A remote repository on a folder (server / database / cube / its list of files) added as Add
+    ''' Repository... adds the folder picked; its query's Run loads it into the workspace and shows
+    ''' the stand-in's numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub RemoteRepository_OnAFolder_RunsItsQuery()
+        Const Mdx As String = "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]"
+        Dim MyRoot As String = Path.Combine(Path.GetTempPath(), "Remote" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Dim MyFolder As String = Directory.CreateDirectory(Path.Combine(MyRoot, "StandIn", "Sales", "Sales", "CydalioOlapQueries")).FullName
+        ' Its result window draws on the shown main window.
+        mvarMain.Show()
+        ' A workspace query on the stand-in, its file put in the repository's queries folder.
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MyQuery As QueryEditor = Workspace.Project.Solutions.Cast(Of Solution)().Last().QueryEditors(0)
+        MyQuery.MdxCommand = Mdx
+        File.Copy(MyQuery.ItemFile, Path.Combine(MyFolder, "Monthly.editor-cfg"))
+        File.WriteAllText(Path.Combine(MyFolder, "Manager4FileList.xml"), "<?xml version=""1.0"" encoding=""utf-8""?><root><files><file filename=""Monthly.editor-cfg"" displayName=""Monthly""><permissions><groups /><users /></permissions></file></files></root>")
+        Dim MyExplorer As Object = Member(Member(mvarMain, "DCProjectExplorer"), "tvRFRepository")
+        Try
+            Answering(Sub(f) Return, Sub() Run(MyExplorer, "AddRepository", MyRoot))
+            Dim MyTree As TreeView = CType(Member(MyExplorer, "TreeViewControl"), TreeView)
+            Dim MyRepository As TreeNode = MyTree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = MyRoot)
+            ' Each level opened as the tree hands a click on its expander to the explorer.
+            Dim MyFiles As Func(Of TreeNode, IEnumerable(Of TreeNode)) = Nothing
+            MyFiles = Function(n)
+                          If n.Nodes.Count > 0 Then Run(MyExplorer, "OnTreeViewBeforeExpand", MyTree, New TreeViewCancelEventArgs(n, False, TreeViewAction.Expand))
+                          Return {n}.Concat(n.Nodes.Cast(Of TreeNode)().ToList().SelectMany(Function(c) MyFiles(c)))
+                      End Function
+            ' A press on the queries folder lists its files.
+            Dim MyFolderNode As TreeNode = MyFiles(MyRepository).ToList().Single(Function(n) TypeOf n.Tag Is GarroTix.Compatibility.RepositoryFolder)
+            Press(MyExplorer, MyFolderNode, MouseButtons.Left)
+            Dim MyFileNode As TreeNode = MyFolderNode.Nodes.Cast(Of TreeNode)().Single(Function(n) TypeOf n.Tag Is GarroTix.Compatibility.RepositoryFile)
+            MyTree.SelectedNode = MyFileNode
+            Press(MyExplorer, MyFileNode)
+            Answering(Sub(f) Return, Sub() Choose(MyExplorer, "MenuExecuteItem"))
+            Dim MyEditor As QueryEditor = Workspace.Project.Solutions.Cast(Of Solution)().Last().QueryEditors(0)
+            Assert.Equal(Mdx, MyEditor.MdxCommand)
+            Dim MyGrid As C1.Win.C1FlexGrid.C1FlexGrid = ResultGrid(MyEditor)
+            Assert.True(MyGrid IsNot Nothing, "the query's table")
+            Dim MyExpected As Microsoft.AnalysisServices.AdomdClient.CellSet = mvarServer.SalesCube.ExecuteCellSet(Mdx)
+            Assert.Equal(MyExpected.Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue), Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) MyGrid(r, 1)?.ToString()))
+        Finally
+            Directory.Delete(MyRoot, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The local repository's menu on a file (as Save As adds it): Browse hands the file's folder to
+    ''' the desktop's opener (Open With is hidden in this edition, as the first commit's rules hide it).
+    ''' </summary>
+    <Fact>
+    Public Sub LocalRepository_FileMenu_BrowsesItsFolder()
+        Dim MyExplorer As Object = Member(Member(mvarMain, "DCProjectExplorer"), "LFRepostioryExplorer")
+        Dim MyTree As TreeView = CType(Member(MyExplorer, "TreeViewControl"), TreeView)
+        Dim MyRepository As LocalRepository = MyTree.Nodes.Cast(Of TreeNode)().Select(Function(n) TryCast(n.Tag, LocalRepository)).First(Function(r) r IsNot Nothing)
+        Dim MyFolder As String = MyRepository.LocalRepositoryFolders.Cast(Of LocalRepositoryFolder)().Single(Function(f) f.FolderType = LocalRepositoryFileEnum.Designers).DisplayLocation.Replace("\"c, "/"c)
+        Dim MyFile As String = Path.Combine(MyFolder, "Browse" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".designer-cfg")
+        File.WriteAllText(MyFile, "<QueryDesigner />")
+        ' The desktop's opener: a script that notes what it was handed.
+        Dim MyBin As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "Opener" & Guid.NewGuid().ToString("N").Substring(0, 6))).FullName
+        Dim MyOpened As String = Path.Combine(MyBin, "opened.txt")
+        File.WriteAllText(Path.Combine(MyBin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > " & MyOpened & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(MyBin, "xdg-open")).WaitForExit()
+        Dim MyPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", MyBin & ":" & MyPath)
+        Try
+            ' The designers' folder opened as the tree hands a click on its expander to the explorer.
+            Dim MyFolderNode As TreeNode = MyTree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Tag Is MyRepository.LocalRepositoryFolders.Cast(Of LocalRepositoryFolder)().Single(Function(f) f.FolderType = LocalRepositoryFileEnum.Designers))
+            Run(MyExplorer, "OnTreeViewBeforeExpand", MyTree, New TreeViewCancelEventArgs(MyFolderNode, False, TreeViewAction.Expand))
+            Dim MyNode As TreeNode = MyFolderNode.Nodes.Cast(Of TreeNode)().Single(Function(n) TypeOf n.Tag Is LocalRepositoryFile AndAlso CType(n.Tag, LocalRepositoryFile).DisplayFile.Replace("\"c, "/"c) = MyFile.Replace("\"c, "/"c))
+            Press(MyExplorer, MyNode)
+            Answering(Sub(f) Return, Sub() Choose(MyExplorer, "MenuBrowse"))
+            Dim MyWait As Stopwatch = Stopwatch.StartNew()
+            While Not File.Exists(MyOpened) AndAlso MyWait.Elapsed.TotalSeconds < 10
+                Threading.Thread.Sleep(50)
+            End While
+            Threading.Thread.Sleep(100)
+            Assert.Empty(mvarMessages)
+            Assert.Equal(MyFolder.TrimEnd("/"c), File.ReadAllText(MyOpened).Trim().TrimEnd("/"c))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", MyPath)
+            Directory.Delete(MyBin, True)
+            File.Delete(MyFile)
+        End Try
     End Sub
 End Class
