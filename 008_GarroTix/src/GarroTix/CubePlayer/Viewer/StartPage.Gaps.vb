@@ -54,7 +54,8 @@ Partial Public Class StartPage
     End Function
 
     ''' <summary>
-    ''' Writes one Connection entry: its name, node style and cube.
+    ''' Writes one Connection entry: its name, node style and cube, and saves the panel, as the save
+    ''' of a single node does (the closing question then keeps or undoes the changes).
     ''' </summary>
     Private Sub AddConnection(ByVal MyConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection, ByRef MyErrorInfo As VirtualErrorInfoBase, ByVal MyProperty As String)
         Dim MyElement As XmlElement = mvarDocument.CreateElement(ELEMENT_CONNECTION)
@@ -64,6 +65,7 @@ Partial Public Class StartPage
         AddTextElement(MyElement, "ServerName", MyConnection.ServerName)
         AddTextElement(MyElement, "DatabaseName", MyConnection.DatabaseName)
         AddTextElement(MyElement, "CubeName", MyConnection.CubeName)
+        If TestingSave Then OnSaveDocument() Else mvarDocument.Save(mvarFileName)
     End Sub
 
     ''' <summary>
@@ -85,6 +87,7 @@ Partial Public Class StartPage
         mvarWorkspacesNode.AppendChild(MyElement)
         AddTextElement(MyElement, "DisplayName", MyProject.ItemName)
         AddTextElement(MyElement, "Property", MyProperty)
+        If TestingSave Then OnSaveDocument() Else mvarDocument.Save(mvarFileName)
     End Sub
 
     ''' <summary>
