@@ -90,14 +90,15 @@ Public Enum DisplayModeEnum
     GridBrowser = dmFullMode
     PreviewAll = dmFullMode
     ' Names the analysis views of part 008 use: the first of each pair reads the grid's cell set
-    ' cells (fast mode), the second its QueryTableCell objects (full mode).
+    ' cells (fast mode; Matrix the partial grid's indented rows), the second its QueryTableCell
+    ' objects (full mode).
     Personalized = dmFastMode
     DisplayModeNormalized = dmFastMode
     DisplayModeOriginal = dmFastMode
     DisplayModeNoFilters = dmFullMode
     TwoWay = dmFastMode
     Classic = dmFastMode
-    Matrix = dmFastMode
+    Matrix = dmTableMode
     Live = dmFullMode
     PivotTable = dmFastMode
     CrossJoin = dmFullMode
@@ -170,8 +171,10 @@ Public Enum DisplayModeEnum
     ModeGridAndGraph
     ModeNone
     ModeGraph
-    Fast
-    Fast_Teoriman
+    ' The analyses' (008) and the result's (027) fast readers read the cell set cells of the
+    ' partial grid (Fast) and of the simple one (Color).
+    Fast = dmTableMode
+    Fast_Teoriman = ModeGraph + 2
     FULL_VIEW
     DrillRowsMembersByIndex
     DrillRowsMembersUniqueName
@@ -240,8 +243,8 @@ Public Enum DisplayModeEnum
     ByMember
     ByMemberParser
     DisplayMode_None
-    Color
-    eCaptionName
+    Color = dmFastMode
+    eCaptionName = DisplayMode_None + 2
     eUniqueName
     eFriendlyName
     displayUndefined

@@ -79,8 +79,7 @@ Public Class RangeAnalysisTests
         Dim window As New Form
         window.Controls.Add(table)
         table.ExecuteQuery(editor, cellSet)
-        ' The full display, as the table menu's Full command sets it: the range analysis reads the measure's values through it.
-        table.OnMenuTableDisplayFull(Nothing, EventArgs.Empty)
+        ' The range analysis reads the measure's values from the table's default (partial) display.
 
         Dim view As New FormRangeAnalysisView(table)
         view.Show(mvarProgram.MainWindow)

@@ -31,7 +31,7 @@ Public Class ResultAnalysisTests
         Directory.Delete(mvarRoot, True)
     End Sub
 
-    ''' <summary>The results window's table over the query's cell set, in the Full display the analyses read.</summary>
+    ''' <summary>The results window's table over the query's cell set, in its default (partial) display.</summary>
     Private Function NewTable(ByVal window As Form) As CubePlayerResultsTableSource
         Dim editor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, QuantityByMonth)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
@@ -42,7 +42,6 @@ Public Class ResultAnalysisTests
         table.ImageList16KPI = mvarProgram.MainWindow.ImageList16 : table.ImageList32KPI = mvarProgram.MainWindow.ImageList16
         window.Controls.Add(table)
         table.ExecuteQuery(editor, cellSet)
-        table.OnMenuTableDisplayFull(Nothing, EventArgs.Empty)
         Return table
     End Function
 
