@@ -430,6 +430,9 @@ Partial Public Class FormMain
                 masterCatalogFolder = masterCatalogDialog.MasterCatalogFolder
             End If
             RemoveOwnedForm(masterCatalogDialog)
+            ' Disposed here: Mono's finalizer would dispose it on its own thread, whose layout of the
+            ' closed dialog ended the program.
+            masterCatalogDialog.Dispose()
         End Sub
 
         Friend Sub OnMenuConfigCatalogFolder(ByVal sender As Object, ByVal e As EventArgs) Handles MenuConfigLocalRepositoryFolder.Click
