@@ -67,7 +67,8 @@ Public Class ReportServerTests
 
         Dim MyFolderNode As TreeNode = SelectNode(MyExplorer, MyServerNode.Nodes, "Sales")
         MyFolderNode.Expand()
-        SelectNode(MyExplorer, MyFolderNode.Nodes, "Monthly")
+        ' A report of no data sets expands to nothing, and the explorer goes on.
+        SelectNode(MyExplorer, MyFolderNode.Nodes, "Monthly").Expand()
         PrintTests.Run(MyExplorer, "OnMenuViewReport", Nothing, EventArgs.Empty)
         Dim MyViewer = Assert.IsType(Of GarroTix.CubePlayer.Viewer.FormReportViewer)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
         Try

@@ -367,7 +367,7 @@ Cleanup:
 
         ' Content is loaded only when the node's single child is the placeholder. Nodes that are
         ' already loaded expand as they are.
-        If (ExpandingNode.GetNodeCount(False) <> 1) Or (ExpandingNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then
+        If (ExpandingNode.GetNodeCount(False) <> 1) OrElse (ExpandingNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then
 
             Exit Sub
 
@@ -390,7 +390,7 @@ Cleanup:
 
         ' If the placeholder is still the only child after expanding, the node is collapsed. It
         ' keeps its expander, and the next expand tries to load again.
-        If (ExpandedNode.GetNodeCount(False) = 1) And (ExpandedNode.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
+        If (ExpandedNode.GetNodeCount(False) = 1) AndAlso (ExpandedNode.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
             ExpandedNode.Collapse()
         End If
 
