@@ -11,6 +11,13 @@ Public Class FormQueryStaticReportMultiSource
 
     Public Sub New(ByRef MyQueryStaticReport As QueryStaticReport)
         MyBase.New(MyQueryStaticReport)
+        ' The report's groups and panels (with the main window's pictures) are laid out before its
+        ' queries run, as the dashboard lays out its own.
+        ImageList16 = FormMain.MainForm.ImageList16
+        ImageList16Olap = FormMain.MainForm.ImageList16Olap
+        ImageList16KPI = FormMain.MainForm.ImageList16KPI
+        ImageList32KPI = FormMain.MainForm.ImageList32KPI
+        InitailiseControlState()
     End Sub
 
     Private mvarLastTab As String = ""

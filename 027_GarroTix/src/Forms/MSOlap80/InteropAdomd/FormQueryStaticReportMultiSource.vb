@@ -700,7 +700,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                                                 .QueryStaticResult = Me.CubePlayerResultsTableSource.QueryStaticResult
                                             End If
                                             Select Case myCubePlayerPanelSource.QueryStaticReportPanel.QueryStaticReportType
-                                                Case GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.TABLE
+                                                Case GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.TABLE, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.NONE
                                                     .InsertC1FlexGrid(myCubePlayerPanelSource.QueryTableSource.GridQueryControl)
                                                 Case GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.GRAPH2D
                                                     .InsertC1Chart2D(myCubePlayerPanelSource.CubePlayerResultsGraph2DSource.Chart2DControl)
