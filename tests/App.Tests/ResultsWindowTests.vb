@@ -464,4 +464,26 @@ Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+    ''' <summary>
+    ''' Table Settings on a designer's result: the measures' style group chosen in the panel's tree,
+    ''' given a back colour in its editor and applied, colours the table's data cells.
+    ''' </summary>
+    <Fact>
+    Public Sub TableSettings_ApplyAStyleToTheTable()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Click("MenuViewTableSettings")
+            Dim panel As Object = Member(Member(mvarProgram.MainWindow, "DCQuerySettingsTableExplorer"), "QuerySettingsTable")
+            Dim tree As TreeView = CType(Member(panel, "TreeViewControl"), TreeView)
+            ' The measures' group: the data style and each measure's own style.
+            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().First(Function(n) CType(n.Tag, C1.Win.C1FlexGrid.CellStyle).Name = "DataStyle")
+            Assert.Contains("Amount", tree.SelectedNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            CType(Member(panel, "LabelPreviewHeader"), Label).BackColor = Color.Yellow
+            CType(Member(panel, "LabelApplyHeader"), ToolStripButton).PerformClick()
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(designer).GridQueryResults
+            Assert.Equal(Color.Yellow.ToArgb(), grid.GetCellStyleDisplay(1, 1).BackColor.ToArgb())
+        Finally
+            designer.Close()
+        End Try
+    End Sub
 End Class

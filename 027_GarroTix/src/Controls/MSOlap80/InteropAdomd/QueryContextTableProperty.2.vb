@@ -14,7 +14,7 @@ Partial Public Class QueryContextTableProperty
     ''' table style, parsed into the grid's named styles, and the grid is repainted and its columns
     ''' sized to fit.
     ''' </summary>
-    Private Sub OnLabelImportLocal(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnLabelImportLocal(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LabelImportLocal.Click
         Dim Obj As Object = Nothing
         RaiseEvent PropertyChanged(Me, PropertyEnum.ImportLocal, Obj)
         ' If Obj is still Nothing after the event, nothing is changed.

@@ -19,7 +19,7 @@ Partial Public Class QueryContextTableProperty
     ''' Imports a master table style: asks the PropertyChanged handler for a QueryTableSetting,
     ''' copies its style strings into the table style, then applies them to the results grid.
     ''' </summary>
-    Private Sub OnLabelImportMaster(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnLabelImportMaster(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelImportMaster.Click
         Dim Index As Integer
         Dim oArg As Object = Nothing
         ' The handler is expected to place the setting in oArg. If oArg stays Nothing, nothing is
@@ -130,7 +130,7 @@ Partial Public Class QueryContextTableProperty
     Private Sub OnRBShowFirst(ByVal sender As Object, ByVal e As System.EventArgs)
         If Me.RBShowFirst.Checked = True Then Me.numTrimChars.Enabled = True
     End Sub
-    Private Sub OnComboSelectTextAlignSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnComboSelectTextAlignSelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTextAlign.SelectedIndexChanged
         ' While mvarFirstPass is set, selection changes are ignored and the preview keeps its
         ' current alignment and text.
         If mvarFirstPass Then Exit Sub

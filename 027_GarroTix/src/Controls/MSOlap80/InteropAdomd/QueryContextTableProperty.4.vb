@@ -201,7 +201,7 @@ Partial Class QueryContextTableProperty
         End Get
     End Property
 
-    Private Sub TreeViewControl_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeViewControl_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewControl.AfterSelect
         InitialiseSelectedItem()
         ToggleToolState()
     End Sub
@@ -210,7 +210,7 @@ Partial Class QueryContextTableProperty
     ''' Items are compared by enum member name, so the combo must hold BorderStyleEnum names.
     ''' Direction is meaningless without a border, and only Flat and Double take a width.
     ''' </summary>
-    Private Sub cmbBorderStyle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbBorderStyle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbBorderStyle.SelectedIndexChanged
         Select Case Me.cmbBorderStyle.SelectedItem.ToString
             Case C1.Win.C1FlexGrid.BorderStyleEnum.None.ToString
                 Me.cmbBorderDirection.Enabled = False
@@ -228,7 +228,7 @@ Partial Class QueryContextTableProperty
     ''' <summary>
     ''' The trim count applies only when text is not shown in full.
     ''' </summary>
-    Private Sub RBShowAllText_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RBShowAllText_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBShowAllText.CheckedChanged
         If Me.RBShowAllText.Checked Then
             Me.numTrimChars.Enabled = False
         Else
@@ -236,11 +236,11 @@ Partial Class QueryContextTableProperty
         End If
     End Sub
 
-    Private Sub tbCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tbCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbCopy.Click
         CopyStyle()
     End Sub
 
-    Private Sub tbPaste_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tbPaste_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbPaste.Click
         PasteStyle()
     End Sub
 

@@ -4,7 +4,7 @@ Partial Class QueryContextTableProperty
 
     ''' <summary>
     ''' The style tree's groups: each root node stands for its first style, its children for every
-    ''' style of the group (the names ResetLocalization captions).
+    ''' style of the group (the names ResetLocalization captions); applying a root applies its children.
     ''' </summary>
     Private Shared ReadOnly StyleGroups As String()() = {
         New String() {"TableColumnHeaderStyle", "TableColumnHeaderStyle", "TableExtraColumnHeaderStyle"},
@@ -52,6 +52,12 @@ Partial Class QueryContextTableProperty
                     If myStyles(myGroup(i)) Is Nothing Then Continue For
                     myRoot.Nodes.Add(myGroup(i)).Tag = myStyles(myGroup(i))
                 Next
+                ' The measures' own styles (PrepareMeasureStyles) stand under the data style, by caption.
+                If myGroup(0) = "DataStyle" Then
+                    For Each myStyle As C1.Win.C1FlexGrid.CellStyle In myStyles
+                        If myStyle.Name.EndsWith("_MeasureStyle") Then myRoot.Nodes.Add(myStyle.Name.Replace("_MeasureStyle", "")).Tag = myStyle
+                    Next
+                End If
             Next
         End If
         Me.TreeViewControl.ExpandAll()

@@ -17,6 +17,10 @@ Partial Class QueryContextTableProperty
         Me.LabelPreviewHeader.ForeColor = style.ForeColor
         Me.LabelPreviewHeader.TextAlign = TextAlignEnumToContentAlignment(style.TextAlign)
         Me.TextBoxBorderColorHeader.BackColor = style.Border.Color
+        Me.TextBoxBackColorHeader.BackColor = style.BackColor
+        Me.TextBoxForeColorHeader.BackColor = style.ForeColor
+        If style.Font IsNot Nothing Then Me.lblFont.Text = style.Font.Name
+        Me.GBSelectedStyle.Caption = SelectedNode.Text
         Me.numBorderWidth.Value = System.Math.Max(Me.numBorderWidth.Minimum, System.Math.Min(Me.numBorderWidth.Maximum, style.Border.Width))
 
         SelectEnumName(Me.cmbBorderStyle, GetType(C1.Win.C1FlexGrid.BorderStyleEnum), style.Border.Style)
