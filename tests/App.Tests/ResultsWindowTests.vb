@@ -486,4 +486,35 @@ Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+    ''' <summary>
+    ''' Extended Table Settings on an editor's result: its own format (override, non-formatted
+    ''' values) chosen and accepted redraws the table with the cells' raw values (numbers, which the
+    ''' measure's format string shows), under the same headers.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_ApplyTheirFormatToTheTable()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is DialogTableSettingsExtended AndAlso f.Visible Then
+                                            answer.Stop()
+                                            CType(Member(f, "ChkOverrideCpSettings"), CheckBox).Checked = True
+                                            CType(Member(f, "ChkUseNonFormatedValues"), CheckBox).Checked = True
+                                            CType(Member(f, "btnOk"), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Try
+            answer.Start()
+            Click("rbtTableSettingsExtended")
+            answer.Stop()
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(TableOf(results)))
+            Assert.IsNotType(Of String)(TableOf(results).GridQueryResults(1, 1))
+        Finally
+            answer.Dispose()
+            results.Close()
+        End Try
+    End Sub
 End Class

@@ -379,7 +379,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' MyResultsMode argument takes no part in the choice. A mode with no Case adds no
             ' view, but the grid is still auto-sized.
             Select Case mvarResultsMode
-                Case GridResultsModeEnum.GridModeGrid
+                ' The plain result: a new result's mode (ModeFlat, as its query's display reads) and Show As > Normal's.
+                Case GridResultsModeEnum.GridModeGrid, GridResultsModeEnum.ModeFlat, GridResultsModeEnum.QueryResults
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)
                 Case GridResultsModeEnum.GridModeNormalPlusSubTotals
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)
