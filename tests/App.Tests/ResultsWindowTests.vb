@@ -466,7 +466,8 @@ Public Class ResultsWindowTests
     End Sub
     ''' <summary>
     ''' Table Settings on a designer's result: the measures' style group chosen in the panel's tree,
-    ''' given a back colour in its editor and applied, colours the table's data cells.
+    ''' given a back colour in its editor and applied, colours the table's data cells; saved as a
+    ''' named style, the style holds it.
     ''' </summary>
     <Fact>
     Public Sub TableSettings_ApplyAStyleToTheTable()
@@ -482,6 +483,25 @@ Public Class ResultsWindowTests
             CType(Member(panel, "LabelApplyHeader"), ToolStripButton).PerformClick()
             Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(designer).GridQueryResults
             Assert.Equal(Color.Yellow.ToArgb(), grid.GetCellStyleDisplay(1, 1).BackColor.ToArgb())
+            ' Options > Save style As, named in its dialog: the registered style holds the applied data style.
+            Dim MyName As String = "Style" & Guid.NewGuid().ToString("N")
+            Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If TypeOf f Is DialogCreateTableStyle AndAlso f.Visible Then
+                                                answer.Stop()
+                                                CType(Member(f, "txtItemName"), TextBox).Text = MyName
+                                                f.GetType().GetMethod("OnButtonOkClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f, EventArgs.Empty})
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            CType(Member(panel, "LabelSave"), ToolStripMenuItem).PerformClick()
+            answer.Dispose()
+            Dim MySaved As QueryTableSetting = CType(Member(mvarProgram.MainWindow, "SolutionClient"), Client).TableStyles(MyName)
+            Assert.Equal(TableOf(designer).IQueryTableStyle.QueryTableDataStyle, MySaved.QueryTableDataStyle)
+            Assert.Contains("BackColor:Yellow", MySaved.QueryTableDataStyle)
         Finally
             designer.Close()
         End Try

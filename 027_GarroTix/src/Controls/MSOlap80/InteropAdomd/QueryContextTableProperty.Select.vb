@@ -31,6 +31,57 @@ Partial Class QueryContextTableProperty
         InitialiseSelectedItem()
     End Sub
 
+    ''' <summary>
+    ''' Options: Save (as a named style) and Set as default ask the handler for the table style to
+    ''' write, which takes the result's styles; Load applies the chosen style as Load Existing does.
+    ''' </summary>
+    Private Sub OnLabelSave(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelSave.Click, TSSave.Click, LabelDefault.Click
+        Dim MyData As Object = Nothing
+        RaiseEvent PropertyChanged(Me, If(sender Is LabelDefault, PropertyEnum.DefaultStyle, PropertyEnum.SaveStyle), MyData)
+        Dim MySetting As Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = TryCast(MyData, Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting)
+        If MySetting Is Nothing Then Exit Sub
+        With mvarIQueryGridSyle.IQueryTableStyle
+            MySetting.QueryStyleType_Table = .QueryStyleType_Table
+            MySetting.QueryAverageBottomStyle = .QueryAverageBottomStyle
+            MySetting.QueryAverageRightBottomStyle = .QueryAverageRightBottomStyle
+            MySetting.QueryAverageRightStyle = .QueryAverageRightStyle
+            MySetting.QueryDifferenceBottomStyle = .QueryDifferenceBottomStyle
+            MySetting.QueryDifferenceRightBottomStyle = .QueryDifferenceRightBottomStyle
+            MySetting.QueryDifferenceRightStyle = .QueryDifferenceRightStyle
+            MySetting.QueryMaxStyle = .QueryMaxStyle
+            MySetting.QueryMinStyle = .QueryMinStyle
+            MySetting.QueryPercentInSeriesBottomStyle = .QueryPercentInSeriesBottomStyle
+            MySetting.QueryPercentInSeriesRightBottomStyle = .QueryPercentInSeriesRightBottomStyle
+            MySetting.QueryPercentInSeriesRightStyle = .QueryPercentInSeriesRightStyle
+            MySetting.QueryPercentInSetBottomStyle = .QueryPercentInSetBottomStyle
+            MySetting.QueryPercentInSetRightBottomStyle = .QueryPercentInSetRightBottomStyle
+            MySetting.QueryPercentInSetRightStyle = .QueryPercentInSetRightStyle
+            MySetting.QueryRankBottomStyle = .QueryRankBottomStyle
+            MySetting.QueryRankRightBottomStyle = .QueryRankRightBottomStyle
+            MySetting.QueryRankRightStyle = .QueryRankRightStyle
+            MySetting.QuerySumsBottomStyle = .QuerySumsBottomStyle
+            MySetting.QuerySumsRightBottomStyle = .QuerySumsRightBottomStyle
+            MySetting.QuerySumsRightStyle = .QuerySumsRightStyle
+            MySetting.QueryTableColumnHeaderStyle = .QueryTableColumnHeaderStyle
+            MySetting.QueryTableDataStyle = .QueryTableDataStyle
+            MySetting.QueryTableEmptyAreaStyle = .QueryTableEmptyAreaStyle
+            MySetting.QueryTableExtraColumnHeaderStyle = .QueryTableExtraColumnHeaderStyle
+            MySetting.QueryTableExtraRowHeaderStyle = .QueryTableExtraRowHeaderStyle
+            MySetting.QueryTableRowHeaderStyle = .QueryTableRowHeaderStyle
+            MySetting.QuerySubtotalStyle = .QuerySubtotalStyle
+            MySetting.QueryTableRowHeaderLength = .QueryTableRowHeaderLength
+            MySetting.QueryTableColumnHeaderLength = .QueryTableColumnHeaderLength
+        End With
+    End Sub
+
+    Private Sub OnLabelLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelLoad.Click
+        Dim MyData As Object = Nothing
+        RaiseEvent PropertyChanged(Me, PropertyEnum.LoadStyle, MyData)
+        If Not TypeOf MyData Is Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting Then Exit Sub
+        mvarIQueryGridSyle.SetTableStyle(CType(MyData, Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting), True)
+        InitialiseControlState(mvarIQueryGridSyle)
+    End Sub
+
 End Class
 
 End Namespace
