@@ -59,7 +59,7 @@ Public Class StaticReportTests
 
     <Fact>
     Public Sub SavedFromResults_ShowsPrintsAndExportsTheResult()
-        Dim editor As QueryEditor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
         mvarProgram.MainWindow.Show()
         PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
@@ -114,7 +114,7 @@ Public Class StaticReportTests
 
     <Fact>
     Public Sub OfTwoPanels_ShowsPrintsAndExportsEachPanel()
-        Dim editor As QueryEditor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
         mvarProgram.MainWindow.Show()
         PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
