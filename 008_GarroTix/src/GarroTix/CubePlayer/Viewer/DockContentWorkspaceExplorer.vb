@@ -224,6 +224,14 @@ Public Class DockContentWorkspaceExplorer
         StaticReportGeneratorControl.ClearStaticReports()
     End Sub
 
+    ''' <summary>
+    ''' Enabled while the document generator lists queries or dashboards: saves them as one dynamic
+    ''' document, as the Registered Objects panel's documents explorer builds it from the generator.
+    ''' </summary>
+    Private Sub OnLabelCreateDynamicDocument(ByVal sender As Object, ByVal e As EventArgs) Handles LabelCreateDynamicDocument.Click
+        FormMain.MainForm.DCProjectExplorer.DynamicDocumentExplorerControl.CreateDynamicDocument(DocumentGeneratorControl.Solution)
+    End Sub
+
     Private Sub OnLabelClearDynamicDocument(ByVal sender As Object, ByVal e As EventArgs) Handles LabelClearDynamicDocument.Click
         DocumentGeneratorControl.ClearDocuments()
     End Sub
