@@ -72,12 +72,12 @@ Public Class StaticReportTests
                 Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
             End While
 
-            ' Save As > Static Report, registered under a name of its own.
+            ' The Workspace panel's Create Report... (Save As > Static Report), registered under a name of its own.
             Answering(Of GarroTix.CubePlayer.Viewer.DialogCreateFile)(Sub(d)
                                                                            CType(Member(d, "txtItemName"), TextBox).Text = mvarName
                                                                            CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
                                                                            CType(Member(d, "ButtonOk"), Button).PerformClick()
-                                                                       End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
+                                                                       End Sub, Sub() PrintTests.Run(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
             ' Run from the Reports explorer.
             Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName))

@@ -220,6 +220,14 @@ Public Class DockContentWorkspaceExplorer
         DashBoardGeneratorControl.CreateNewDashBoard()
     End Sub
 
+    ''' <summary>
+    ''' Saves the active document as a static report of the Reports page, as File > Save As >
+    ''' Static Report does.
+    ''' </summary>
+    Private Sub OnLabelCreateStaticReport(ByVal sender As Object, ByVal e As EventArgs) Handles LabelCreateStaticReport.Click
+        FormMain.MainForm.Save(FormMain.MainForm.ActiveDocument, GarroTix.Utility.Management.DocumentType.Report)
+    End Sub
+
     Private Sub OnLabelClearStaticReport(ByVal sender As Object, ByVal e As EventArgs) Handles LabelClearStaticReport.Click
         StaticReportGeneratorControl.ClearStaticReports()
     End Sub
