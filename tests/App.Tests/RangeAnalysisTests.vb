@@ -9,7 +9,8 @@ Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 ''' <summary>
 ''' The range analysis of a query's result, opened as a results window opens it over its table:
 ''' the view splits the measure's values into ranges around their mean, and a run counts the rows
-''' of the result in each range. The values are worked out here from the stand-in's fact rule.
+''' of the result in each range; ranges are added, deleted and made again by Auto. The values are
+''' worked out here from the stand-in's fact rule.
 ''' </summary>
 <Collection("Program")>
 Public Class RangeAnalysisTests
@@ -99,6 +100,19 @@ Public Class RangeAnalysisTests
             Dim expected As Integer() = ranges.Select(Function(r, i) values.Count(Function(v) (v >= r.LowValue AndAlso v < r.HighValue AndAlso Not ranges.Take(i).Any(Function(e) v >= e.LowValue AndAlso v < e.HighValue)) OrElse (v = values.Max() AndAlso i = ranges.Length - 1))).ToArray()
             Assert.Equal(24, expected.Sum())
             Assert.Equal(expected, ranges.Select(Function(r) r.RangeRows.Count).ToArray())
+
+            ' Add puts a range from the last one's end to the largest value and selects it; Delete
+            ' takes the selected range away; Auto makes the ten ranges again, which run as before.
+            Dim button As Func(Of String, ToolStripItem) = Function(id) AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = id)
+            button("RBAddRange").PerformClick()
+            Assert.Equal(11, view.RangeMeasure.Ranges.Count)
+            Assert.Equal(values.Max(), CType(view.RangeMeasure.Ranges(10), Range).LowValue, 6)
+            button("RBDeleteRange").PerformClick()
+            Assert.Equal(ranges, view.RangeMeasure.Ranges.Cast(Of Range)().ToArray())
+            button("RBAutoRange").PerformClick()
+            run.PerformClick()
+            Assert.Equal(ranges.Select(Function(r) r.HighValue).ToArray(), view.RangeMeasure.Ranges.Cast(Of Range)().Select(Function(r) r.HighValue).ToArray())
+            Assert.Equal(expected, view.RangeMeasure.Ranges.Cast(Of Range)().Select(Function(r) r.RangeRows.Count).ToArray())
         Finally
             view.Close()
             window.Dispose()
