@@ -57,7 +57,10 @@ Public Class RangeAnalysisTests
         Dim MySolution As New Solution(MyProject) With {.ItemName = "Main", .ServerName = mvarServer.SalesConnection.ServerName, .DatabaseName = "Sales", .CubeName = "Sales"}
         Assert.True(MyProject.RegisterSolution(MySolution, MyError), "solution")
         Dim MyConnection As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u")
-        Assert.True(MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError), "connection")
+        ' The client reads the connections registered under HOME: another test of the class may have registered it.
+        If Not MyClient.InteropAdomdServerClient.Connections.Cast(Of GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection)().Any(Function(c) c.DisplayName = MyConnection.DisplayName) Then
+            Assert.True(MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError), "connection")
+        End If
         Dim MyMdxFile As String = Path.Combine(mvarRoot, "Query.mdx")
         File.WriteAllText(MyMdxFile, mdx, Text.Encoding.Unicode)
         Dim MyTemp As QueryTempEditor = MySolution.ParseManager4Query(MyMdxFile)(0)
