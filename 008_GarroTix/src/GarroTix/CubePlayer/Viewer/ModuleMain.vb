@@ -53,6 +53,9 @@ Public Module ModuleMain
             Next
             disabled.Clear()
             dialogs.RemoveAt(i)
+            ' Out of Mono's list nothing held it; a dialog its caller never disposes would be
+            ' disposed on the finalizer thread, where Mono's layout of it throws and ends the program.
+            GC.SuppressFinalize(dialog)
         Next
     End Sub
 
