@@ -383,6 +383,7 @@ namespace C1.C1Preview
             if (rows != null && cols != null)
             {
                 var t = new RenderTable(Document) { GridLines = true };
+                if (Get(Object, "Font") is Font) t.Style.Font = (Font)Get(Object, "Font"); // the grid prints in its own font
                 int nr = Int(Get(rows, "Count"), 0), nc = Int(Get(cols, "Count"), 0), ti = 0;
                 var visibleCols = new List<int>();
                 for (int c = 0; c < nc; c++)
