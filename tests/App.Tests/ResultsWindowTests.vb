@@ -464,4 +464,77 @@ Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+    ''' <summary>
+    ''' Table Settings on a designer's result: the measures' style group chosen in the panel's tree,
+    ''' given a back colour in its editor and applied, colours the table's data cells; saved as a
+    ''' named style, the style holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub TableSettings_ApplyAStyleToTheTable()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Click("MenuViewTableSettings")
+            Dim panel As Object = Member(Member(mvarProgram.MainWindow, "DCQuerySettingsTableExplorer"), "QuerySettingsTable")
+            Dim tree As TreeView = CType(Member(panel, "TreeViewControl"), TreeView)
+            ' The measures' group: the data style and each measure's own style.
+            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().First(Function(n) CType(n.Tag, C1.Win.C1FlexGrid.CellStyle).Name = "DataStyle")
+            Assert.Contains("Amount", tree.SelectedNode.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            CType(Member(panel, "LabelPreviewHeader"), Label).BackColor = Color.Yellow
+            CType(Member(panel, "LabelApplyHeader"), ToolStripButton).PerformClick()
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(designer).GridQueryResults
+            Assert.Equal(Color.Yellow.ToArgb(), grid.GetCellStyleDisplay(1, 1).BackColor.ToArgb())
+            ' Options > Save style As, named in its dialog: the registered style holds the applied data style.
+            Dim MyName As String = "Style" & Guid.NewGuid().ToString("N")
+            Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If TypeOf f Is DialogCreateTableStyle AndAlso f.Visible Then
+                                                answer.Stop()
+                                                CType(Member(f, "txtItemName"), TextBox).Text = MyName
+                                                f.GetType().GetMethod("OnButtonOkClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f, EventArgs.Empty})
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            CType(Member(panel, "LabelSave"), ToolStripMenuItem).PerformClick()
+            answer.Dispose()
+            Dim MySaved As QueryTableSetting = CType(Member(mvarProgram.MainWindow, "SolutionClient"), Client).TableStyles(MyName)
+            Assert.Equal(TableOf(designer).IQueryTableStyle.QueryTableDataStyle, MySaved.QueryTableDataStyle)
+            Assert.Contains("BackColor:Yellow", MySaved.QueryTableDataStyle)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Extended Table Settings on an editor's result: its own format (override, non-formatted
+    ''' values) chosen and accepted redraws the table with the cells' raw values (numbers, which the
+    ''' measure's format string shows), under the same headers.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_ApplyTheirFormatToTheTable()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is DialogTableSettingsExtended AndAlso f.Visible Then
+                                            answer.Stop()
+                                            CType(Member(f, "ChkOverrideCpSettings"), CheckBox).Checked = True
+                                            CType(Member(f, "ChkUseNonFormatedValues"), CheckBox).Checked = True
+                                            CType(Member(f, "btnOk"), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Try
+            answer.Start()
+            Click("rbtTableSettingsExtended")
+            answer.Stop()
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(TableOf(results)))
+            Assert.IsNotType(Of String)(TableOf(results).GridQueryResults(1, 1))
+        Finally
+            answer.Dispose()
+            results.Close()
+        End Try
+    End Sub
 End Class
