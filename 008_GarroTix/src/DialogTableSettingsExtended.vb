@@ -235,27 +235,27 @@ Partial Public Class DialogTableSettingsExtended
     Private sPswd As String
 
     ''' <summary>
-    ''' Like the settings above, these flags are all False until set, so before loading every one of
-    ''' them reads as cleared.
+    ''' Every action is allowed until stored restrictions are loaded (InitRestrictions): a table
+    ''' without restrictions allows everything.
     ''' </summary>
-    Private bAddDimension As Boolean
-    Private bRemoveDimension As Boolean
-    Private bRemove As Boolean
-    Private bIsolate As Boolean
-    Private bDrillDown As Boolean
-    Private bDrillUp As Boolean
-    Private bFilter As Boolean
-    Private bMoveToAxis As Boolean
-    Private bPushToFilter As Boolean
-    Private bPushAndReplace As Boolean
-    Private bReplaceDimension As Boolean
-    Private bDrillThrough As Boolean
-    Private bOrganizeMembers As Boolean
-    Private bCreateMeasure As Boolean
-    Private bAddRemoveMembers As Boolean
-    Private bAddFunction As Boolean
-    Private bShowMe As Boolean
-    Private bHowMany As Boolean
+    Private bAddDimension As Boolean = True
+    Private bRemoveDimension As Boolean = True
+    Private bRemove As Boolean = True
+    Private bIsolate As Boolean = True
+    Private bDrillDown As Boolean = True
+    Private bDrillUp As Boolean = True
+    Private bFilter As Boolean = True
+    Private bMoveToAxis As Boolean = True
+    Private bPushToFilter As Boolean = True
+    Private bPushAndReplace As Boolean = True
+    Private bReplaceDimension As Boolean = True
+    Private bDrillThrough As Boolean = True
+    Private bOrganizeMembers As Boolean = True
+    Private bCreateMeasure As Boolean = True
+    Private bAddRemoveMembers As Boolean = True
+    Private bAddFunction As Boolean = True
+    Private bShowMe As Boolean = True
+    Private bHowMany As Boolean = True
     Private bAllowPrint As Boolean
     Private bSaveAsStatic As Boolean
     Private bSaveAsExcel As Boolean

@@ -537,4 +537,67 @@ Public Class ResultsWindowTests
             results.Close()
         End Try
     End Sub
+    ''' <summary>The Extended Table Settings dialog opened from the Table tab, set by the given step and accepted.</summary>
+    Private Sub AcceptExtendedSettings(ByVal settings As Action(Of Form))
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is DialogTableSettingsExtended AndAlso f.Visible Then
+                                            answer.Stop()
+                                            settings(f)
+                                            CType(Member(f, "btnOk"), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Click("rbtTableSettingsExtended")
+        answer.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
+    ''' display a right click on a cell still offers drill down and drill through.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_AcceptedUnchanged_KeepTheCellsDrillMenu()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Click("MenuTableDisplayFull")
+            AcceptExtendedSettings(Sub(f) Exit Sub)
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+            Dim MyRow As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(r) Convert.ToString(grid(r, 1)) = "Bikes")
+            Dim MyCell As Rectangle = grid.GetCellRect(MyRow, 2)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            Dim MyMenu As ContextMenuStrip = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+            MyMenu.Close()
+            Assert.True(MyMenu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Name = "Drill Through...").Enabled)
+            Assert.True(CType(Member(table, "menuDrillDownMember"), ToolStripMenuItem).Enabled)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Extended Table Settings accepted over a Show As view redraw that view with the new settings:
+    ''' the hierarchy's own caption heads the rows and the average row stays.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_RedrawAShowAsView()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Try
+            Click("MenuTableResultsDisplayAverage")
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCPHierarchyName"), CheckBox).Checked = True
+                                       CType(Member(f, "CheckBoxUseHierarchyCaption"), CheckBox).Checked = True
+                                   End Sub)
+            Assert.StartsWith("Product|", Shown(TableOf(results))(0))
+            Assert.StartsWith("Menu table results display average|301831.66", Shown(TableOf(results)).Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
 End Class

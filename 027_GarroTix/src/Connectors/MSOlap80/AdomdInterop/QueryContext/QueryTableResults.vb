@@ -380,9 +380,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' view, but the grid is still auto-sized.
             Select Case mvarResultsMode
                 ' The plain result: a new result's mode (ModeFlat, as its query's display reads) and Show As > Normal's.
+                ' Each view also takes the name the Show As commands set it by (SetTableResultsMode's).
                 Case GridResultsModeEnum.GridModeGrid, GridResultsModeEnum.ModeFlat, GridResultsModeEnum.QueryResults
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)
-                Case GridResultsModeEnum.GridModeNormalPlusSubTotals
+                Case GridResultsModeEnum.GridModeNormalPlusSubTotals, GridResultsModeEnum.NormalPlusSubTotals
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, False)
 
                     ' Both arms make the same call; the flag is only raised on the first pass.
@@ -392,36 +393,36 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         ShowQueryResultsSubTotals_test(MyGridControl, MyGridControl, 0, 0)
                         IsNormalPlusSubTotalView = True
                     End If
-                Case GridResultsModeEnum.GridModeSummaryRight
+                Case GridResultsModeEnum.GridModeSummaryRight, GridResultsModeEnum.SummaryInRows
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowSummaryRightData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModeSummaryBottom
+                Case GridResultsModeEnum.GridModeSummaryBottom, GridResultsModeEnum.SummaryInColumns
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowSummaryBottomData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModeSummaryBoth
+                Case GridResultsModeEnum.GridModeSummaryBoth, GridResultsModeEnum.SummaryInRowsAndColumns
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowSummaryBothData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModePercentInSet
+                Case GridResultsModeEnum.GridModePercentInSet, GridResultsModeEnum.PercentageInSet
                     ' The two percentage views pass False as the second argument, where every
                     ' other view passes True.
                     ShowQueryResultsData(MyGridControl, False, MyImageList16Olap, MyImageList32Olap, True)
                     ShowPercentInSetData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModePercentInSeries
+                Case GridResultsModeEnum.GridModePercentInSeries, GridResultsModeEnum.PercentInSeries
                     ShowQueryResultsData(MyGridControl, False, MyImageList16Olap, MyImageList32Olap, True)
                     ShowPercentInSeriesData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModeMaxMin
+                Case GridResultsModeEnum.GridModeMaxMin, GridResultsModeEnum.Max_Min
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowMaxMinData(MyGridControl)
-                Case GridResultsModeEnum.GridModeDifference
+                Case GridResultsModeEnum.GridModeDifference, GridResultsModeEnum.Difference
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowDifferenceData(MyGridControl)
-                Case GridResultsModeEnum.GridModeAverage
+                Case GridResultsModeEnum.GridModeAverage, GridResultsModeEnum.Average
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowAverageData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModeRank
+                Case GridResultsModeEnum.GridModeRank, GridResultsModeEnum.Rank
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowRankData(MyGridControl, Nothing)
-                Case GridResultsModeEnum.GridModeDissipation
+                Case GridResultsModeEnum.GridModeDissipation, GridResultsModeEnum.Dissipation
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap, True)
                     ShowDissipationInSet(MyGridControl, Nothing)
             End Select
