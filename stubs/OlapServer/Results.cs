@@ -62,7 +62,8 @@ namespace OlapServer
                 }
                 sb.Append("</AxisInfo>");
             }
-            var cellProps = (q.CellProps ?? new List<string> { "VALUE", "FORMATTED_VALUE", "FORMAT_STRING" }).Where(p => CellElems.ContainsKey(p)).ToList();
+            // A query without CELL PROPERTIES gets the server's default ones: value, formatted value and ordinal (no format string).
+            var cellProps = (q.CellProps ?? new List<string> { "VALUE", "FORMATTED_VALUE", "CELL_ORDINAL" }).Where(p => CellElems.ContainsKey(p)).ToList();
             sb.Append("</AxesInfo><CellInfo>");
             foreach (var p in cellProps) sb.Append("<" + CellElems[p] + " name=\"" + p + "\"/>");
             sb.Append("</CellInfo></OlapInfo><Axes>");

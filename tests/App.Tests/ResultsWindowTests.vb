@@ -205,7 +205,7 @@ Public Class ResultsWindowTests
             Assert.Equal(MyValues, Shown(table))
             ' Full: each hierarchy's caption above its level and members.
             Click("MenuTableDisplayFull")
-            Assert.Equal({"Product|Measures|Measures", "Category|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(table))
+            Assert.Equal({"Product|Measures|Measures", "Category|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(table))
             Click("MenuTableDisplayPartial")
             Assert.Equal(MyValues, Shown(table))
 
@@ -219,7 +219,7 @@ Public Class ResultsWindowTests
             Assert.EndsWith("|905495|2318", Shown(table).Last())
             Assert.False(CBool(CObj(Ribbon("MenuTableResultsDisplayAverage")).Pressed))
             Click("MenuTableResultsDisplayQueryResults")
-            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863600|785", "Clothing|26450|760", "Accessories|15445|773"}, Shown(table))
+            Assert.Equal(MyValues, Shown(table))
         Finally
             results.Close()
         End Try
@@ -596,6 +596,26 @@ Public Class ResultsWindowTests
                                    End Sub)
             Assert.StartsWith("Product|", Shown(TableOf(results))(0))
             Assert.StartsWith("Menu table results display average|301831.66", Shown(TableOf(results)).Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Use short format (with non-formatted values) in the default display draws each measure in
+    ''' its scale: Amount, up to 863,600, in thousands.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_ShortFormatInThePartialDisplay()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Try
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCpSettings"), CheckBox).Checked = True
+                                       CType(Member(f, "ChkUseNonFormatedValues"), CheckBox).Checked = True
+                                       CType(Member(f, "ChkUseShortFormat"), CheckBox).Checked = True
+                                   End Sub)
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(results).GridQueryResults
+            Assert.Equal("863.60 K", grid.GetDataDisplay(1, 1).Replace(",", "."))
         Finally
             results.Close()
         End Try

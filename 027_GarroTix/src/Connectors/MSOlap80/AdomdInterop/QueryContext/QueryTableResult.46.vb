@@ -64,6 +64,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 mvarSumRowCount = 0
                 mvarSumColumnCount = 0
+                ' The formats the cells are drawn in (short, non-formatted, user) chosen from the current flags, as ShowQueryResultsData does.
+                If Me.QueryMeasures IsNot Nothing AndAlso Me.QueryMeasures.Count > 0 Then MeasuresPrepare()
 
                 With MyGridControl
                     ' The grid size is the data size plus the header rows and columns. For
