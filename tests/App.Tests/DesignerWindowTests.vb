@@ -186,6 +186,29 @@ Public Class DesignerWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer opened in a main window of 1600 x 1000: the rows' and columns' start captions leave
+    ''' room for their Non Empty button (a longer caption put it in the toolbar's overflow until a change).
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedDesigner_ShowsNonEmptyBesideTheListCaptions()
+        Dim MySize As Size = mvarProgram.MainWindow.Size
+        mvarProgram.MainWindow.Size = New Size(1600, 1000)
+        Try
+            Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+            For Each MyList As QueryDesignerDataSource In {MyWindow.RowDataSource, MyWindow.ColumnDataSource}
+                Dim MyButton As ToolStripButton = CType(GetType(QueryDesignerDataSource).GetProperty("ToolButtonNonEmpty", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyList, Nothing), ToolStripButton)
+                Dim MyNeeded As Integer = MyButton.Owner.OverflowButton.GetPreferredSize(Size.Empty).Width
+                For Each MyItem As ToolStripItem In MyButton.Owner.Items.Cast(Of ToolStripItem)().TakeWhile(Function(i) i IsNot MyButton).Concat({MyButton})
+                    MyNeeded += MyItem.GetPreferredSize(Size.Empty).Width + MyItem.Margin.Horizontal
+                Next
+                Assert.True(MyNeeded <= MyButton.Owner.DisplayRectangle.Width, MyList.Caption & MyNeeded & " " & MyButton.Owner.DisplayRectangle.Width)
+            Next
+        Finally
+            mvarProgram.MainWindow.Size = MySize
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Settings > Measures In Rows on a designer with rows, columns and two measures: the query
     ''' it builds is valid, with each category's two measures on the rows and the stand-in's numbers.
     ''' </summary>
