@@ -535,9 +535,10 @@ Dim i As Integer
 
                 Dim xmlLastUsedNode As System.Xml.XmlNode = GetNode(configurationNode, "ToolTips")
 
-                ' Only the first attribute is compared and copied.
-                If xmlLastUsedNode.Attributes(0).Value <> sourceParent.Attributes(0).Value AndAlso Not String.IsNullOrEmpty(sourceParent.Attributes(0).Value) Then
-                    xmlLastUsedNode.Attributes(0).Value = sourceParent.Attributes(0).Value
+                ' The source's first attribute is compared with and copied to the value attribute that
+                ' CPConfiguration reads (made here when the setting was never stored).
+                If GetAttribute(xmlLastUsedNode, "value").Value <> sourceParent.Attributes(0).Value AndAlso Not String.IsNullOrEmpty(sourceParent.Attributes(0).Value) Then
+                    GetAttribute(xmlLastUsedNode, "value").Value = sourceParent.Attributes(0).Value
                     liChanged = True
                     configChanged = True
                 End If

@@ -838,8 +838,7 @@ Public Class Configuration
         mainNode = Main.GetNode(root, "ToolTips")
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.ToolTips) Then
-                Dim node = Main.GetNode(mainNode, "ToolTips", "name", "ToolTips")
-                node.InnerXml = CType(data.Text, String)
+                Main.GetAttribute(mainNode, "value").Value = CType(data.Text, String)
                 Exit For
             End If
         Next

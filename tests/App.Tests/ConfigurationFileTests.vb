@@ -1,0 +1,59 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml
+Imports GarroTix.CubePlayer.Viewer
+Imports GarroTix.Utility.Configuration
+Imports Xunit
+
+''' <summary>
+''' A configuration file made with Tools > Configuration > Create Configuration File and gathered
+''' by Import Configuration into another configuration. The settings file is put back and read
+''' again afterwards, as the program does after an import.
+''' </summary>
+<Collection("Program")>
+Public Class ConfigurationFileTests
+    Implements IDisposable
+
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "CPConfiguration.spm-cfg")
+    Private ReadOnly mvarSaved As Byte()
+    Private ReadOnly mvarExport As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N") & ".xml")
+
+    Public Sub New(ByVal program As ProgramFixture)
+        mvarProgram = program
+        If File.Exists(mvarFile) Then mvarSaved = File.ReadAllBytes(mvarFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mvarSaved IsNot Nothing Then File.WriteAllBytes(mvarFile, mvarSaved) Else File.Delete(mvarFile)
+        File.Delete(mvarExport)
+        mvarProgram.MainWindow.ResetConfiguration()
+    End Sub
+
+    ''' <summary>
+    ''' Tooltips off, written to a configuration file with every setting listed, and gathered into
+    ''' a configuration that never stored the setting: the import turns tooltips off there too.
+    ''' </summary>
+    <Fact>
+    Public Sub TooltipsOff_AreImportedFromAConfigurationFile()
+        mvarProgram.MainWindow.CPConfiguration.ShowToolTip = False
+        Dim MyForm As New Forms.Configuration()
+        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
+        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
+        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
+        MyForm.Dispose()
+
+        Dim MyFresh As New XmlDocument()
+        MyFresh.Load(mvarFile)
+        For Each MyNode As XmlNode In MyFresh.SelectNodes("//Configuration/ToolTips").Cast(Of XmlNode)().ToArray()
+            MyNode.ParentNode.RemoveChild(MyNode)
+        Next
+        MyFresh.Save(mvarFile)
+        Dim MySource As New XmlDocument()
+        MySource.Load(mvarExport)
+        GetType(Main).GetMethod("m_GatherConfiguration", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(New Main(), {MySource})
+
+        Dim MyValue As XmlNode = mvarProgram.MainWindow.CPConfiguration.ConfigurationDocument.SelectSingleNode("//Configuration/ToolTips/@value")
+        Assert.Equal("false", If(MyValue Is Nothing, "", MyValue.Value))
+    End Sub
+End Class
