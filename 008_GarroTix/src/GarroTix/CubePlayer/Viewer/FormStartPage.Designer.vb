@@ -81,6 +81,10 @@ Partial Class FormStartPage
         Me.SNDefaultConnection.SuperNodeType = Cydalio.SuperLibrary.Controls.DimensionTree.SuperNodeTypeEnum.ConnectionGroup
         Me.SNDefaultWorkspace.Caption = "Workspaces"
         Me.SNDefaultWorkspace.SuperNodeType = Cydalio.SuperLibrary.Controls.DimensionTree.SuperNodeTypeEnum.WorkspaceGroup
+        ' The group nodes' border is the active caption colour, as a new report group's; left empty it was
+        ' drawn so but saved as black.
+        Me.SNDefaultConnection.BorderColor = SystemColors.ActiveCaption
+        Me.SNDefaultWorkspace.BorderColor = SystemColors.ActiveCaption
         Me.MainPanel.SuperLevels.Add(Me.SLConnection)
         Me.SLConnection.SuperNodes.Add(Me.SNDefaultConnection)
         Me.MainPanel.SuperLevels.Add(Me.SLWorkspace)
@@ -91,6 +95,7 @@ Partial Class FormStartPage
             MyReportLevels(i).LevelType = Cydalio.SuperLibrary.Controls.DimensionTree.SuperLevelTypeEnum.Report
             MyReportNodes(i).Caption = "Reports"
             MyReportNodes(i).SuperNodeType = Cydalio.SuperLibrary.Controls.DimensionTree.SuperNodeTypeEnum.ReportGroup
+            MyReportNodes(i).BorderColor = SystemColors.ActiveCaption
             Me.MainPanel.SuperLevels.Add(MyReportLevels(i))
             MyReportLevels(i).SuperNodes.Add(MyReportNodes(i))
         Next
