@@ -186,26 +186,21 @@ Public Class DesignerWindowTests
     End Sub
 
     ''' <summary>
-    ''' A designer opened in a main window of 1600 x 1000: the rows' and columns' start captions leave
-    ''' room for their Non Empty button (a longer caption put it in the toolbar's overflow until a change).
+    ''' A designer opened in the main window: the rows' and columns' start captions leave room for
+    ''' their Non Empty button in the list's toolbar as wide as a 1600 x 1000 main window makes it
+    ''' (211 pixels); a longer caption put the button in the toolbar's overflow until a change.
     ''' </summary>
     <Fact>
     Public Sub OpenedDesigner_ShowsNonEmptyBesideTheListCaptions()
-        Dim MySize As Size = mvarProgram.MainWindow.Size
-        mvarProgram.MainWindow.Size = New Size(1600, 1000)
-        Try
-            Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
-            For Each MyList As QueryDesignerDataSource In {MyWindow.RowDataSource, MyWindow.ColumnDataSource}
-                Dim MyButton As ToolStripButton = CType(GetType(QueryDesignerDataSource).GetProperty("ToolButtonNonEmpty", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyList, Nothing), ToolStripButton)
-                Dim MyNeeded As Integer = MyButton.Owner.OverflowButton.GetPreferredSize(Size.Empty).Width
-                For Each MyItem As ToolStripItem In MyButton.Owner.Items.Cast(Of ToolStripItem)().TakeWhile(Function(i) i IsNot MyButton).Concat({MyButton})
-                    MyNeeded += MyItem.GetPreferredSize(Size.Empty).Width + MyItem.Margin.Horizontal
-                Next
-                Assert.True(MyNeeded <= MyButton.Owner.DisplayRectangle.Width, MyList.Caption & MyNeeded & " " & MyButton.Owner.DisplayRectangle.Width)
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        For Each MyList As QueryDesignerDataSource In {MyWindow.RowDataSource, MyWindow.ColumnDataSource}
+            Dim MyButton As ToolStripButton = CType(GetType(QueryDesignerDataSource).GetProperty("ToolButtonNonEmpty", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyList, Nothing), ToolStripButton)
+            Dim MyNeeded As Integer = MyButton.Owner.OverflowButton.GetPreferredSize(Size.Empty).Width + MyButton.Owner.Padding.Horizontal
+            For Each MyItem As ToolStripItem In MyButton.Owner.Items.Cast(Of ToolStripItem)().TakeWhile(Function(i) i IsNot MyButton).Concat({MyButton})
+                MyNeeded += MyItem.GetPreferredSize(Size.Empty).Width + MyItem.Margin.Horizontal
             Next
-        Finally
-            mvarProgram.MainWindow.Size = MySize
-        End Try
+            Assert.True(MyNeeded <= 211, MyList.Caption & " " & MyNeeded)
+        Next
     End Sub
 
     ''' <summary>
