@@ -186,6 +186,24 @@ Public Class DesignerWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer opened in the main window: the rows' and columns' start captions leave room for
+    ''' their Non Empty button in the list's toolbar as wide as a 1600 x 1000 main window makes it
+    ''' (211 pixels); a longer caption put the button in the toolbar's overflow until a change.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedDesigner_ShowsNonEmptyBesideTheListCaptions()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        For Each MyList As QueryDesignerDataSource In {MyWindow.RowDataSource, MyWindow.ColumnDataSource}
+            Dim MyButton As ToolStripButton = CType(GetType(QueryDesignerDataSource).GetProperty("ToolButtonNonEmpty", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyList, Nothing), ToolStripButton)
+            Dim MyNeeded As Integer = MyButton.Owner.OverflowButton.GetPreferredSize(Size.Empty).Width + MyButton.Owner.Padding.Horizontal
+            For Each MyItem As ToolStripItem In MyButton.Owner.Items.Cast(Of ToolStripItem)().TakeWhile(Function(i) i IsNot MyButton).Concat({MyButton})
+                MyNeeded += MyItem.GetPreferredSize(Size.Empty).Width + MyItem.Margin.Horizontal
+            Next
+            Assert.True(MyNeeded <= 211, MyList.Caption & " " & MyNeeded)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Settings > Measures In Rows on a designer with rows, columns and two measures: the query
     ''' it builds is valid, with each category's two measures on the rows and the stand-in's numbers.
     ''' </summary>
