@@ -46,7 +46,11 @@ Partial Public Class ReportingServicesExplorer
             Case MyParentNode.Tag.GetType() Is GetType(ReportingServices.ObjectModel.Folder)
                 MyItems = DirectCast(MyParentNode.Tag, ReportingServices.ObjectModel.Folder).CatalogItems
             Case MyParentNode.Tag.GetType() Is GetType(ReportingServices.ObjectModel.Report)
-                For Each MyDataSet As ReportingServices.ObjectModel.ReportDataSet In DirectCast(MyParentNode.Tag, ReportingServices.ObjectModel.Report).ReportDataSets
+                ' The report's data sources and parameters are read first: its data sets' queries
+                ' find their data source and parameters among them when run.
+                DirectCast(MyParentNode.Tag, ReportingServices.ObjectModel.Report).GetReportDataSources()
+                DirectCast(MyParentNode.Tag, ReportingServices.ObjectModel.Report).GetReportParameters()
+                For Each MyDataSet As ReportingServices.ObjectModel.ReportDataSet In DirectCast(MyParentNode.Tag, ReportingServices.ObjectModel.Report).GetReportDataSets()
                     Dim MyDataSetNode As New TreeNode(MyDataSet.Name, 102, 102)
                     MyDataSetNode.Tag = MyDataSet
                     MyParentNode.Nodes.Add(MyDataSetNode)
