@@ -357,6 +357,9 @@ Public Class StaticReportGenerator
                     FormMain.MainForm.Cursor = Cursors.WaitCursor
                     mvarFormSingle.ExecuteQuery(mvarPanel)
                     FormMain.MainForm.Cursor = Cursors.Default
+                    ' The menus follow the report's table (its window was shown while IsTabChecking
+                    ' kept them from refreshing), so Print and the graph's menu below are enabled.
+                    FormMain.MainForm.InitialiseMenuState()
                     ' Exceptions from the optional 2D graph step are ignored, so the results table
                     ' still stays open.
                     Try
@@ -426,7 +429,7 @@ Public Class StaticReportGenerator
                     End If
                 End If
 
-                ' Menus and toolbars are reinitialised only on the multi-source path.
+                ' Menus and toolbars follow the window shown, as for a single-panel report.
                 FormMain.MainForm.InitialiseMenuState()
                 FormMain.MainForm.InitialiseGeneralToolbar()
                 FormMain.MainForm.InitialiseApplicationToolbar()
