@@ -72,7 +72,9 @@ Public Class StaticReportTests
                 Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
             End While
 
-            ' The Workspace panel's Create Report... (Save As > Static Report), registered under a name of its own.
+            ' The Workspace panel's Create Report... with no reports listed on its page (Save As >
+            ' Static Report), registered under a name of its own.
+            CType(Member(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
             Answering(Of GarroTix.CubePlayer.Viewer.DialogCreateFile)(Sub(d)
                                                                            CType(Member(d, "txtItemName"), TextBox).Text = mvarName
                                                                            CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked

@@ -221,10 +221,15 @@ Public Class DockContentWorkspaceExplorer
     End Sub
 
     ''' <summary>
-    ''' Saves the active document as a static report of the Reports page, as File > Save As >
-    ''' Static Report does.
+    ''' Saves the reports the Reports page lists (Document Generator > Static adds them) as one
+    ''' static report, which the registered objects panel's Reports page then runs; with none
+    ''' listed, saves the active document as a static report, as File > Save As > Static Report does.
     ''' </summary>
     Private Sub OnLabelCreateStaticReport(ByVal sender As Object, ByVal e As EventArgs) Handles LabelCreateStaticReport.Click
+        If StaticReportGeneratorControl.DataItems.Count > 0 Then
+            FormMain.MainForm.DCProjectExplorer.StaticReportExplorerControl.CreateStaticReport(StaticReportGeneratorControl.DataItems.Cast(Of ListViewItem)().Select(Function(i) CType(i.Tag, QueryStaticReport)).ToList())
+            Return
+        End If
         FormMain.MainForm.Save(FormMain.MainForm.ActiveDocument, GarroTix.Utility.Management.DocumentType.Report)
     End Sub
 

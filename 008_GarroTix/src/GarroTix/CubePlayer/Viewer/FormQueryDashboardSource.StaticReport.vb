@@ -80,5 +80,26 @@ Partial Public Class FormQueryDashboardSource
         Return MyReport
     End Function
 
+    ''' <summary>
+    ''' Document Generator > Static > Document: the whole dashboard goes to the static report
+    ''' generator as one report of all its panels, saved in the generator's folder.
+    ''' </summary>
+    Public Overloads Sub AddtoStaticReportGenerator()
+        If FormMain.MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Standard Then
+            FormMain.MainForm.EditionRestrictionMessasge("DBAsStatic")
+            Exit Sub
+        End If
+        If QueryDashBoard Is Nothing Then Exit Sub
+        Dim MyGenerator As StaticReportGenerator = FormMain.MainForm.DCWorkspaceExplorer.StaticReportGeneratorControl
+        Dim MyFile As String = ""
+        Dim MyName As String = MyGenerator.GetStaticReportName(MyFile, If(CheckItemName(QueryDashBoard.ItemName), QueryDashBoard.ItemName, "StaticReport"))
+        Dim MyReport As QueryStaticReport = GetStaticReport(MyName, QueryDashBoard.ItemComments)
+        If MyReport Is Nothing Then Exit Sub
+        MyReport.ItemFile = MyFile
+        MyReport.ItemLocation = MyGenerator.StaticReportDirectoryInfo.FullName
+        MyReport.SaveDocument()
+        MyGenerator.AddStaticReport(MyReport, True)
+    End Sub
+
 End Class
 End Namespace

@@ -129,5 +129,27 @@ Partial Public Class FormQueryResultsSource
         MyReport.SaveReport = True
     End Sub
 
+    ''' <summary>
+    ''' Document Generator > Static: the result shown goes to the static report generator as a
+    ''' report of its own in the generator's folder, as the designer adds its result.
+    ''' </summary>
+    Protected Overrides Sub AddtoStaticReportGenerator()
+        Dim MyGenerator As StaticReportGenerator = FormMain.MainForm.DCWorkspaceExplorer.StaticReportGeneratorControl
+        Dim MyItem As QueryBase = TryCast(Me.Tag, QueryBase)
+        Dim MyFile As String = ""
+        Dim MyName As String = MyGenerator.GetStaticReportName(MyFile, If(MyItem Is Nothing OrElse MyItem.ItemName = "", "StaticReport", MyItem.ItemName))
+        Dim MyReport As QueryStaticReport = GetStaticReport(MyName, If(MyItem Is Nothing, "", MyItem.ItemComments))
+        If MyReport Is Nothing Then Exit Sub
+        MyReport.ItemFile = MyFile
+        MyReport.ItemLocation = MyGenerator.StaticReportDirectoryInfo.FullName
+        MyReport.SaveDocument()
+        MyGenerator.AddStaticReport(MyReport, True)
+    End Sub
+
+    ''' <summary>Document Generator > Dynamic: the editor of the result shown goes to the document generator.</summary>
+    Public Overrides Sub OnMenuAddtoDocumentGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        If TypeOf Me.Tag Is QueryEditor Then FormMain.MainForm.DCWorkspaceExplorer.DocumentGeneratorControl.AddDocument(CType(Me.Tag, QueryEditor))
+    End Sub
+
 End Class
 End Namespace

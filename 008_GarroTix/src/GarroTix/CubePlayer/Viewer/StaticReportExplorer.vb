@@ -126,6 +126,37 @@ Public Class StaticReportExplorer
         Return report
     End Function
 
+    ''' <summary>
+    ''' The Workspace panel's Create Report...: the reports of the static report generator in one
+    ''' static report file named in the dialog (as Save As > Static Report asks for it), registered
+    ''' and run, or listed in the local repository.
+    ''' </summary>
+    Friend Sub CreateStaticReport(ByVal MyReports As IEnumerable(Of QueryStaticReport))
+        If Client Is Nothing OrElse Not MyReports.Any() Then Exit Sub
+        Dim MyDialog As New DialogCreateFile
+        DialogCreateFile.LocationList.Source1 = "SR"
+        MyDialog.ItemExtension = STATIC_REPORT_EXTENSION
+        MyDialog.ItemName = MyReports.First().ItemName
+        MyDialog.RegisteredLocation = Client.StaticReportDirectory
+        MyDialog.ItemLocation = If(FormMain.MainForm.CPConfiguration.StaticReportDirectory = "", Client.StaticReportDirectory, FormMain.MainForm.CPConfiguration.StaticReportDirectory)
+        MyDialog.ShowDialog(FormMain.MainForm)
+        Dim MyFile As String = MyDialog.ItemFile
+        Dim MyRegister As Boolean = MyDialog.Register
+        Dim MyOk As Boolean = MyDialog.DialogOk AndAlso MyDialog.ItemName <> ""
+        MyDialog.Close()
+        MyDialog.Dispose()
+        If Not MyOk Then Exit Sub
+        Dim MyXmlDoc As New GarroTix.Orion.Core.CubePlayerXmlDocument
+        Dim MyRoot As System.Xml.XmlElement = MyXmlDoc.CreateElement("StaticReport")
+        MyRoot.SetAttribute("name", Path.GetFileNameWithoutExtension(MyFile))
+        MyRoot.SetAttribute("description", "")
+        MyXmlDoc.AppendChild(MyRoot)
+        MyXmlDoc.InsertBefore(MyXmlDoc.CreateXmlDeclaration("1.0", "UTF-16", ""), MyRoot)
+        MyRoot.AppendChild(MyXmlDoc.CreateElement("QueryStaticReports")).InnerXml = String.Concat(MyReports.Select(Function(r) r.GetOuterXML()))
+        MyXmlDoc.Save(MyFile)
+        If MyRegister Then AddExistingStaticReport(New FileInfo(MyFile)) Else FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(MyFile)
+    End Sub
+
     ''' <summary>Shows a registered report at MyIndex (at the end when out of range).</summary>
     Friend Sub AddStaticReport_StartUp(ByVal MyItem As StaticReport, Optional ByVal MyOpenItem As Boolean = False, Optional ByVal MyIndex As Integer = -1)
         If MyItem Is Nothing Then Exit Sub
