@@ -86,6 +86,13 @@ Public Class DashboardTests
             For Each amount As String In {"221655", "227470", "227145", "229225"}
                 Assert.Contains(amount, text.Replace(",", ""))
             Next
+
+            ' Document Generator > Static > Active Panel lists the panel on the Workspace panel's Reports page.
+            Dim items = CType(Member(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection)
+            items.Clear()
+            dashboard.Activate()
+            PrintTests.Run(mvarProgram.MainWindow, "OnMenuAddDocumenttoStaticReportGenerator", Nothing, EventArgs.Empty)
+            Assert.Equal(1, items.Count)
         Finally
             If dashboard IsNot Nothing Then dashboard.Close()
             results.Close()

@@ -81,24 +81,11 @@ Partial Public Class FormQueryDashboardSource
     End Function
 
     ''' <summary>
-    ''' Document Generator > Static > Document: the whole dashboard goes to the static report
-    ''' generator as one report of all its panels, saved in the generator's folder.
+    ''' Document Generator > Static > Active Panel: the active panel goes to the static report
+    ''' generator, as the panel's own Add to static report Generator does.
     ''' </summary>
     Public Overloads Sub AddtoStaticReportGenerator()
-        If FormMain.MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Standard Then
-            FormMain.MainForm.EditionRestrictionMessasge("DBAsStatic")
-            Exit Sub
-        End If
-        If QueryDashBoard Is Nothing Then Exit Sub
-        Dim MyGenerator As StaticReportGenerator = FormMain.MainForm.DCWorkspaceExplorer.StaticReportGeneratorControl
-        Dim MyFile As String = ""
-        Dim MyName As String = MyGenerator.GetStaticReportName(MyFile, If(CheckItemName(QueryDashBoard.ItemName), QueryDashBoard.ItemName, "StaticReport"))
-        Dim MyReport As QueryStaticReport = GetStaticReport(MyName, QueryDashBoard.ItemComments)
-        If MyReport Is Nothing Then Exit Sub
-        MyReport.ItemFile = MyFile
-        MyReport.ItemLocation = MyGenerator.StaticReportDirectoryInfo.FullName
-        MyReport.SaveDocument()
-        MyGenerator.AddStaticReport(MyReport, True)
+        AddtoStaticReportGenerator(CurrentPanelSource)
     End Sub
 
 End Class
