@@ -80,5 +80,13 @@ Partial Public Class FormQueryDashboardSource
         Return MyReport
     End Function
 
+    ''' <summary>
+    ''' Document Generator > Static > Active Panel: the active panel goes to the static report
+    ''' generator, as the panel's own Add to static report Generator does.
+    ''' </summary>
+    Public Overloads Sub AddtoStaticReportGenerator()
+        AddtoStaticReportGenerator(CurrentPanelSource)
+    End Sub
+
 End Class
 End Namespace
