@@ -209,16 +209,20 @@ Partial Public Class FormStartPage
     End Sub
 
     ''' <summary>
-    ''' Removes the node of MenuDelete's tag: a connection or workspace through StartPage, a
+    ''' Removes the node of MenuDelete's tag: a connection or workspace node, saving its section, a
     ''' deletable report group with its level, any other entry from its group.
     ''' </summary>
     Private Sub MenuDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuDelete.Click
         If MenuDelete.Tag Is Nothing OrElse mvarSelectedNode Is Nothing OrElse Not CanChangePanel() Then Exit Sub
         Select Case True
-            Case TypeOf MenuDelete.Tag Is Connection
-                If QuestionDelete(mvarSelectedNode.Caption) = DialogResult.Yes Then mvarStartPage.RemoveConnection(CType(MenuDelete.Tag, Connection))
-            Case TypeOf MenuDelete.Tag Is Project
-                If QuestionDelete(mvarSelectedNode.Caption) = DialogResult.Yes Then mvarStartPage.RemoveWorkspace(CType(MenuDelete.Tag, Project))
+            Case TypeOf MenuDelete.Tag Is Connection OrElse TypeOf MenuDelete.Tag Is Project
+                ' The node pressed, not the first of its copies (StartPage.RemoveConnection takes the
+                ' first node of an equal connection, for a connection deleted from its explorer).
+                If QuestionDelete(mvarSelectedNode.Caption) = DialogResult.Yes Then
+                    Dim MyLevel As SuperLevel = mvarSelectedNode.SuperLevel
+                    MyLevel.SuperNodes.Remove(mvarSelectedNode)
+                    SaveNodeSection(MyLevel.SuperNodes(0))
+                End If
             Case TypeOf MenuDelete.Tag Is SuperNode
                 Dim MyNode As SuperNode = CType(MenuDelete.Tag, SuperNode)
                 If MyNode.SuperLevel Is Nothing OrElse Not MyNode.SuperLevel.CanBeDeleted Then Exit Sub
