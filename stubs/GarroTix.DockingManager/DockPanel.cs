@@ -199,10 +199,11 @@ namespace GarroTix.DockingManager
         }
 
         /// <summary>Called when a content is hidden or leaves: the shown tab of its pane, else the
-        /// active document, becomes active.</summary>
+        /// active document, becomes active; a document leaving while a tool pane is active still
+        /// changes the active document.</summary>
         internal void ContentLeft(DockContent content, DockPane pane)
         {
-            if (activeContent != content) return;
+            if (activeContent != content) { CheckActiveDocument(); return; }
             activeContent = null;
             var next = (pane != null ? pane.ActiveContent : null) ?? (DockContent)ActiveDocument;
             if (next != null && next != content) SetActiveContent(next);

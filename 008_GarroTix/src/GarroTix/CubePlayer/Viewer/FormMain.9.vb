@@ -102,7 +102,8 @@ Namespace GarroTix.CubePlayer.Viewer
             If IsTabChecking Then Exit Sub
             InitialiseMenuState()
             Dim Designer As FormQueryDesignerSource = TryCast(DockingManager.ActiveForm, FormQueryDesignerSource)
-            If Designer Is Nothing Then Exit Sub
+            ' Any other document (or none, e.g. after Clear Workspace) hides the panes its menu state disables.
+            If Designer Is Nothing Then OnContentDockStateChanged() : Exit Sub
             If Not DCCubeExplorer Is Nothing Then
                 If DCCubeExplorer.IsHidden Then DCCubeExplorer.Show()
                 DCCubeExplorer.ViewItem(Designer.TabDimensionBrowser)
