@@ -129,6 +129,14 @@ Public Class LocalCubeTests
         Assert.StartsWith("CREATE GLOBAL CUBE [Local Sales]", MyStatement)
         Assert.Contains("'" & mvarRoot & "\Bikes.cub'", MyStatement)
         Assert.Contains("MEASURE [Sales].[Amount]", MyStatement)
+
+        ' Run (File > Run) carries the statement out as F5 in the editor does: the cube file again,
+        ' and the message that it was made (not a results window that finds no cellset).
+        File.Delete(MyFile)
+        MyEditor.Activate()
+        WithDialogsAnswered(Sub() GetType(FormMain).GetMethod("OnMenuFileRun", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(mvarProgram.MainWindow, {Nothing, EventArgs.Empty}), mvarRoot, MyMessages)
+        Assert.True(File.Exists(MyFile), String.Join(" | ", MyMessages))
+        Assert.Contains(MyMessages, Function(m) m.Contains("Bikes.cub"))
         MyEditor.Close()
         MyWindow.Dispose()
     End Sub

@@ -183,7 +183,8 @@ Partial Public Class FormMain
             Case TypeOf Doc Is FormQueryDesignerSource
                 CType(Doc, FormQueryDesignerSource).ExecuteManually()
             Case TypeOf Doc Is FormMDXQuerySource
-                CType(Doc, FormMDXQuerySource).Execute(Nothing)
+                ' As F5 in the MDX source: its result tabs, or a CREATE GLOBAL CUBE's local cube.
+                PreviewResult()
             Case TypeOf Doc Is FormReportViewer
                 CType(Doc, FormReportViewer).Execute()
         End Select
