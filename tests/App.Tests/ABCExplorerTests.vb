@@ -104,6 +104,10 @@ Public Class ABCExplorerTests
         Dim MyImported As ABCAnalysisParameter = MyDesigner.ABCAnalysisParameter
         Assert.Equal("[Region].[Region].[All]", CType(CallFriend(MyImported, "GetMemberMembers"), ParserObjects).Cast(Of ParserObject)().Single().UniqueName)
         Assert.Equal("[Measures].[Quantity]", CType(CallFriend(MyImported, "GetMeasureMembers"), ParserObjects).Cast(Of ParserObject)().Single().UniqueName)
+        ' The Business Analysis tree lists it, under its new group.
+        Dim MyTree As TreeView = CType(WorkspaceTests.Member(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCFormAnalysisExplorer"), "ABCAnalysisExplorer"), "TreeViewControl"), TreeView)
+        Dim MyGroupNode As TreeNode = MyTree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Tag Is MyImported.ABCAnalysisGroup)
+        Assert.Same(MyImported.ABCAnalysisGroup.ABCAnalysisParameters(0), MyGroupNode.Nodes.Cast(Of TreeNode)().Single().Tag)
         MyDesigner.Close()
     End Sub
 End Class

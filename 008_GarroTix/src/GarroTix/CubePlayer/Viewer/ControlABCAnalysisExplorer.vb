@@ -59,6 +59,15 @@ Public Class ControlABCAnalysisExplorer
             Call Me.ExecuteItem(MyABCAnalysisParameter)
         End If
     End Sub
+    ''' <summary>
+    ''' Lists a group registered outside the tree (an analysis imported from a catalog) under the
+    ''' root with its analyses; a tree not built yet lists it when it is built.
+    ''' </summary>
+    Friend Sub AddABCAnalysisGroupNode(ByVal MyGroup As GarroTix.BIAnalysis.ABC.ABCAnalysisGroup)
+        If Me.TreeViewControl.GetNodeCount(False) = 0 Then Exit Sub
+        Call AddABCAnalysisGroup(Me.TreeViewControl.Nodes(0), MyGroup)
+        Call AddABCAnalysisParameters(Me.TreeViewControl.Nodes(0).LastNode, MyGroup)
+    End Sub
     Friend Sub InitialiseControlState()
         If FormMain.MainForm.SolutionClient Is Nothing Then
             Exit Sub

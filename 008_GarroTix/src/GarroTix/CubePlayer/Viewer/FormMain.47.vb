@@ -570,6 +570,7 @@ Partial Public Class FormMain
             abcgroup = Me.ABCAnalysisClient.RegisterABCAnalyisisGroup(Nothing)
             abcanalysis = Nothing
             If Not (abcgroup Is Nothing) Then abcanalysis = Me.ABCAnalysisClient.RegisterABCAnalysisParameter(abcgroup, DaAprire.InnerXml)
+            If Not (abcanalysis Is Nothing) AndAlso DCFormAnalysisExplorer IsNot Nothing Then DCFormAnalysisExplorer.ABCAnalysisExplorer.AddABCAnalysisGroupNode(abcgroup)
             If Not (abcanalysis Is Nothing) Then Call ExecuteItem(abcanalysis)
 
         Catch exC As Exception
