@@ -440,4 +440,48 @@ Public Class WorkspaceTests
             File.Delete(MyFile)
         End Try
     End Sub
+    ''' <summary>
+    ''' Clear Workspace closes the workspace's designer, and the Cube Explorer and Member Data panes
+    ''' its menu state no longer enables are hidden, not left showing empty.
+    ''' </summary>
+    <Fact>
+    Public Sub ClearWorkspace_HidesTheClosedDesignersPanes()
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, True, False))))
+        Dim MyCubeExplorer As GarroTix.DockingManager.DockContent = CType(Member(mvarMain, "DCCubeExplorer"), GarroTix.DockingManager.DockContent)
+        Dim MyMemberData As GarroTix.DockingManager.DockContent = CType(Member(mvarMain, "DCDesignerDataSource"), GarroTix.DockingManager.DockContent)
+        Assert.False(MyCubeExplorer.IsHidden)
+        Answering(Sub(f) Return, Sub() Run(Workspace, "OnLabelClearWorkspace", Nothing, EventArgs.Empty), "No")
+        Assert.Equal(0, Workspace.SolutionCount)
+        Assert.True(MyCubeExplorer.IsHidden)
+        Assert.True(MyMemberData.IsHidden)
+    End Sub
+
+    ''' <summary>
+    ''' Of two nodes of one connection (Copy, Paste), Delete on the second removes that node and
+    ''' keeps the first.
+    ''' </summary>
+    <Fact>
+    Public Sub ControlPanelDelete_RemovesThePressedCopyOfAConnectionNode()
+        Dim MyPanel As FormStartPage = CType(Member(mvarMain, "DCStartPage"), FormStartPage)
+        MyPanel.Activate()
+        Dim MyExplorer As Object = Member(MyPanel, "MainPanel")
+        Dim MyConnection As Connection = NewConnection()
+        Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(Member(MyPanel, "SNDefaultConnection"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
+        Run(MyPanel, "InvokeNodePropertyChanged", MyGroup, Cydalio.SuperLibrary.Controls.DimensionTree.SuperTree.PropertyEnum.UNDEFINED, MyConnection)
+        Dim MyNodes As Func(Of List(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)) = Function() MyGroup.SuperLevel.SuperNodes.Cast(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)().Where(Function(n) n.Tag Is MyConnection).ToList()
+        Dim MyFirst As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyNodes().Single()
+        PressPanelNode(MyExplorer, MyFirst)
+        CType(Member(MyPanel, "MenuCopy"), ToolStripMenuItem).PerformClick()
+        CType(Member(MyPanel, "MenuPaste"), ToolStripMenuItem).PerformClick()
+        CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
+        Dim MySecond As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyNodes().Single(Function(n) n IsNot MyFirst)
+
+        PressPanelNode(MyExplorer, MySecond)
+        Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuDelete"), ToolStripMenuItem).PerformClick(), "Yes")
+        CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
+        Assert.Same(MyFirst, MyNodes().Single())
+        Answering(Sub(f) Return, Sub() Run(Member(MyPanel, "StartPage"), "SaveStartPage"), "No")
+        mvarMain.GetType().GetField("SkipSavingStartPage", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(mvarMain, True)
+    End Sub
 End Class
