@@ -481,7 +481,7 @@ Public Class WorkspaceTests
         Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuDelete"), ToolStripMenuItem).PerformClick(), "Yes")
         CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
         Assert.Same(MyFirst, MyNodes().Single())
-        Answering(Sub(f) Return, Sub() Run(Member(MyPanel, "StartPage"), "SaveStartPage"), "No")
+        ' The shared window's close asks nothing about the panel.
         mvarMain.GetType().GetField("SkipSavingStartPage", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(mvarMain, True)
     End Sub
 End Class
