@@ -147,7 +147,6 @@ Partial Public Class QueryDesignerDataSource
         SpecialFunctionRemovedFromObject_MEASURE
         SpecialFunctionEdit
         SpecialFunctionEdit_MEASURE
-        HierarchiesInDesignerColumnList
         IS_AddPeriods
         IS_RemovePeriods
         None
@@ -165,6 +164,8 @@ Partial Public Class QueryDesignerDataSource
         NodeIsChecked = ItemDeleted
         PropertyTag = ItemMoved
         ItemMoveUpDown = ItemMoved
+        ' A paste or a direct drop raises this once its items are in the list.
+        HierarchiesInDesignerColumnList = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
