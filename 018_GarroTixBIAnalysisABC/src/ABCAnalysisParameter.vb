@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports Microsoft.AnalysisServices
 Imports Microsoft.AnalysisServices.AdomdClient
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
@@ -2248,17 +2249,6 @@ Public Class ABCAnalysisParameter
         End Try
 
     End Sub
-
-    ''' <summary>
-    ''' The first declared name of an enumeration value, which the readers test. The enumerations
-    ''' also hold other names for the same values, which ToString may return on Mono.
-    ''' </summary>
-    Private Shared Function DeclaredName(ByVal Value As [Enum]) As String
-        For Each f As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-            If f.GetValue(Nothing).Equals(Value) Then Return f.Name
-        Next
-        Return Value.ToString
-    End Function
 
     ''' <summary>
     ''' Points the saved parameter at another server, database or cube. An empty argument keeps that

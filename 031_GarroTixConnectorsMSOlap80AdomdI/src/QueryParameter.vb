@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 ''' <summary>
 ''' One parameter of a saved MDX query. It keeps simple values in fields and the display and
@@ -1393,17 +1394,6 @@ Public Class QueryParameter
         mvarMdxQP = CType(Parent.QueryDocument, XmlDocument).CreateElement("QueryParameter")
         Parent.MdxParametersNode.AppendChild(mvarMdxQP)
         Return DoXmlStuff(mvarMdxQP)
-    End Function
-
-    ''' <summary>
-    ''' The first declared name of an enumeration value. The enumerations also hold other names
-    ''' for the same values, which ToString may return and the loader does not read.
-    ''' </summary>
-    Private Shared Function DeclaredName(ByVal Value As [Enum]) As String
-        For Each f As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-            If f.GetValue(Nothing).Equals(Value) Then Return f.Name
-        Next
-        Return Value.ToString
     End Function
 
     ''' <summary>

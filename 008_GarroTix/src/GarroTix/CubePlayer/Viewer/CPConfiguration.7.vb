@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports C1.Win.C1Ribbon
 
 Namespace GarroTix.CubePlayer.Viewer

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.Connectors.MSOlap80
 Imports GarroTix.Connectors.MSOlap80.Constants
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
@@ -483,17 +484,6 @@ Namespace GarroTix.CubePlayer.Viewer
             mvarItemTableDisplayMode = GetOrAddElement(MyDesigner, "TableDisplayMode")
             mvarItemTableResultsDisplay = GetOrAddElement(MyDesigner, "TableResultsDisplay")
         End Sub
-
-        ''' <summary>
-        ''' The first declared name of an enumeration value, as the files keep it; the enumerations
-        ''' hold other names for the same values, which Mono's ToString may return.
-        ''' </summary>
-        Friend Shared Function DeclaredName(ByVal Value As [Enum]) As String
-            For Each MyField As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-                If MyField.GetValue(Nothing).Equals(Value) Then Return MyField.Name
-            Next
-            Return Value.ToString
-        End Function
 
         Private Function GetOrAddElement(ByVal MyParent As XmlElement, ByVal MyName As String) As XmlElement
             Dim MyElement As XmlElement = TryCast(MyParent.SelectSingleNode(MyName), XmlElement)
