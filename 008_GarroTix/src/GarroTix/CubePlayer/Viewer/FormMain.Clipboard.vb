@@ -25,7 +25,7 @@ Partial Public Class FormMain
             Exit Sub
         End If
 
-        Dim MySource As String = IIf(MyCommand.StartsWith("CHECKCLIPBOARD"), "CHECK", "").ToString
+        Dim MySource As String = If(MyCommand.StartsWith("CHECKCLIPBOARD"), "CHECK", "")
         If MyCommand = "CHECKCLIPBOARD" OrElse MyCommand = "PASTECP" Then
             ' The check comes from the table itself; a paste from its menu item.
             Dim MyTable As CubePlayerTableSource = TryCast(sender, CubePlayerTableSource)

@@ -355,27 +355,27 @@ Partial Public Class FormMain
     ''' opens for them; other documents run their own handler.
     ''' </summary>
     Private Sub OnRBAnalysisRange(ByVal sender As Object, ByVal e As EventArgs) Handles RBAnalysisRange.Click
-        Dim Doc As Object = If(Me.DockingManager.ActiveDocument Is Nothing, Nothing, Me.DockingManager.ActiveDocument.DockHandler.Form)
-        If TypeOf Doc Is FormQueryStaticReportSingleSource OrElse TypeOf Doc Is FormQueryStaticReportMultiSource Then
-            If Doc.Tag Is Nothing OrElse Doc.CubePlayerResultsTableSource Is Nothing Then Exit Sub
-            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.RangeAnalysis.FormRangeAnalysisViewStatic(CType(Doc.CubePlayerResultsTableSource, CubePlayerStaticReportTableSource))
-            MyView.Show(Me)
-        Else
-            ForwardToActiveDocument("OnTableShowAsRangeAnalysis")
-        End If
+        ShowAnalysisOfActiveTable(Function(t) New Global.CubePlayer.BIAnalysis.Viewer.RangeAnalysis.FormRangeAnalysisViewStatic(t), "OnTableShowAsRangeAnalysis")
     End Sub
 
     ''' <summary>
     ''' The ABC analysis of the active document's table, opened as the range analysis opens.
     ''' </summary>
     Private Sub OnRBAnalysisABC(ByVal sender As Object, ByVal e As EventArgs) Handles RBAnalysisABC.Click
+        ShowAnalysisOfActiveTable(Function(t) New Global.CubePlayer.BIAnalysis.Viewer.ABCAnalysis.StaticFormABCAnalysisView(t), "OnTableShowAsABC")
+    End Sub
+
+    ''' <summary>
+    ''' A static report's analysis view of its table, shown here; other documents run their own
+    ''' handler of that name.
+    ''' </summary>
+    Private Sub ShowAnalysisOfActiveTable(ByVal MakeStaticView As Func(Of CubePlayerStaticReportTableSource, Form), ByVal MyHandler As String)
         Dim Doc As Object = If(Me.DockingManager.ActiveDocument Is Nothing, Nothing, Me.DockingManager.ActiveDocument.DockHandler.Form)
         If TypeOf Doc Is FormQueryStaticReportSingleSource OrElse TypeOf Doc Is FormQueryStaticReportMultiSource Then
             If Doc.Tag Is Nothing OrElse Doc.CubePlayerResultsTableSource Is Nothing Then Exit Sub
-            Dim MyView As New Global.CubePlayer.BIAnalysis.Viewer.ABCAnalysis.StaticFormABCAnalysisView(CType(Doc.CubePlayerResultsTableSource, CubePlayerStaticReportTableSource))
-            MyView.Show(Me)
+            MakeStaticView(CType(Doc.CubePlayerResultsTableSource, CubePlayerStaticReportTableSource)).Show(Me)
         Else
-            ForwardToActiveDocument("OnTableShowAsABC")
+            ForwardToActiveDocument(MyHandler)
         End If
     End Sub
 
