@@ -356,7 +356,10 @@ Public Class Project
         Dim MyChildNnode As System.Xml.XmlElement
 
         If mvarSolutions Is Nothing = False Then
-            If mvarSolutions.Count > 0 Then
+            ' Read through the property, which loads the file's solutions while none are loaded, so
+            ' they are loaded before the new element is added; MySolution then joins them below
+            ' (through the property, an empty list took the file's copy in its place).
+            If Me.Solutions.Count > 0 Then
 
                 Try
                     MyEnumerator = mvarSolutions.GetEnumerator()
@@ -429,7 +432,7 @@ Public Class Project
 
             MySolution.SolutionElement = MyElement
 
-            Me.Solutions.Add(MySolution)
+            mvarSolutions.Add(MySolution)
 
             Return True
 

@@ -44,6 +44,8 @@ Public Class SolutionFileTests
         MySolution.DatabaseName = "SalesDb"
         MySolution.CubeName = "Sales"
         Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+        ' The first solution of a project is the one its list holds, not a copy read from the file.
+        Assert.Same(MySolution, MyProject.Solutions("Main"))
 
         ' A plain MDX file, in the program's Unicode encoding, is imported as one query named
         ' after the file.

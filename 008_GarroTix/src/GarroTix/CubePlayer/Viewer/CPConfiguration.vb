@@ -428,7 +428,7 @@ Namespace GarroTix.CubePlayer.Viewer
             mvarGraphDefaultColorSchemaName = ""
             ' The configuration file dialog reads these settings from the first CDATA of their
             ' element, so they are added empty when missing (an empty value reads as the default).
-            For Each MyName As String In New String() {CP_CONTROL_PANEL, CP_LOCALIZATION, CP_VISUAL_STYLE, CP_QAT_BELOW_RIBBON, CP_RIBBON_MINIMIZED, CP_EXCEL_FILE_PATH}
+            For Each MyName As String In New String() {CP_CONTROL_PANEL, CP_LOCALIZATION, CP_VISUAL_STYLE, CP_QAT_BELOW_RIBBON, CP_QAT_MENUS, CP_RIBBON_MINIMIZED, CP_EXCEL_FILE_PATH}
                 If mvarConfigurationRootNode.SelectSingleNode(MyName) Is Nothing Then GetOrAddElement(mvarConfigurationRootNode, MyName).AppendChild(mvarConfigurationDocument.CreateCDataSection(""))
             Next
             For Each MyNode As XmlNode In mvarConfigurationRootNode.ChildNodes
