@@ -89,6 +89,11 @@ Public Class StaticReportTests
             Assert.Equal({"North", "South", "East", "West"}, Enumerable.Range(1, 4).Select(Function(r) CStr(grid(r, 0)).TrimStart("·"c, " "c)))
             Assert.Equal({221655.0, 227470.0, 227145.0, 229225.0}, Enumerable.Range(1, 4).Select(Function(r) CDbl(grid(r, 1))))
 
+            ' Extended Table Settings accepted unchanged restrict no table action of the report.
+            report.Activate()
+            Answering(Of Global.DialogTableSettingsExtendedStatic)(Sub(d) CType(Member(d, "btnOk"), Button).PerformClick(), Sub() PrintTests.Run(mvarProgram.MainWindow, "rbtTableSettingsExtended_Click", Nothing, EventArgs.Empty))
+            Assert.NotEqual("1", mvarProgram.MainWindow.ActiveQueryTableStyle.GetValue(Of String)("sDoWeHaveRestrictions"))
+
             ' Print Preview through the main window's command lays the table out.
             report.Activate()
             PrintTests.Run(mvarProgram.MainWindow, "OnMenuFilePrintSetup", Nothing, EventArgs.Empty)

@@ -30,24 +30,28 @@ Partial Public Class DialogTableSettingsExtendedStatic
     Private sDoWeHaveRestrictions As String
 
 
-    Private bAddDimension As Boolean
-    Private bRemoveDimension As Boolean
-    Private bRemove As Boolean
-    Private bIsolate As Boolean
-    Private bDrillDown As Boolean
-    Private bDrillUp As Boolean
-    Private bFilter As Boolean
-    Private bMoveToAxis As Boolean
-    Private bPushToFilter As Boolean
-    Private bPushAndReplace As Boolean
-    Private bReplaceDimension As Boolean
-    Private bDrillThrough As Boolean
-    Private bOrganizeMembers As Boolean
-    Private bCreateMeasure As Boolean
-    Private bAddRemoveMembers As Boolean
-    Private bAddFunction As Boolean
-    Private bShowMe As Boolean
-    Private bHowMany As Boolean
+    ''' <summary>
+    ''' Every action is allowed until stored restrictions are loaded: a table without restrictions
+    ''' allows everything.
+    ''' </summary>
+    Private bAddDimension As Boolean = True
+    Private bRemoveDimension As Boolean = True
+    Private bRemove As Boolean = True
+    Private bIsolate As Boolean = True
+    Private bDrillDown As Boolean = True
+    Private bDrillUp As Boolean = True
+    Private bFilter As Boolean = True
+    Private bMoveToAxis As Boolean = True
+    Private bPushToFilter As Boolean = True
+    Private bPushAndReplace As Boolean = True
+    Private bReplaceDimension As Boolean = True
+    Private bDrillThrough As Boolean = True
+    Private bOrganizeMembers As Boolean = True
+    Private bCreateMeasure As Boolean = True
+    Private bAddRemoveMembers As Boolean = True
+    Private bAddFunction As Boolean = True
+    Private bShowMe As Boolean = True
+    Private bHowMany As Boolean = True
 
 
     '//Tooltip && Additional Info (for Dimension Functions)
