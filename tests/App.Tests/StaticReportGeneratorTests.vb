@@ -63,6 +63,8 @@ Public Class StaticReportGeneratorTests
                                                                                      End Sub, Sub() PrintTests.Run(workspace, "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
         Dim reports = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource)().ToList()
         Try
+            ' Running the registered report lists nothing again on the Reports page.
+            Assert.Equal(2, items.Count)
             Assert.Equal(2, New StaticReport(mvarProgram.MainWindow.SolutionClient, mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName).ItemFile).QueryStaticReports.Count)
             Assert.Equal(2, reports.Count)
             For Each report In reports

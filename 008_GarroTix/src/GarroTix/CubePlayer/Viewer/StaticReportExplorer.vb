@@ -201,7 +201,7 @@ Public Class StaticReportExplorer
         End Get
     End Property
 
-    ''' <summary>Opens every report of the static report in the workspace.</summary>
+    ''' <summary>Opens every report of the static report in its window (the Reports page is left as it is).</summary>
     Friend Sub ExecuteItem(ByVal MyItem As StaticReport)
         If MyItem Is Nothing OrElse MyItem.QueryStaticReports Is Nothing Then Exit Sub
         ' A report registered at start-up or from its file holds its reports once the file is read.
@@ -210,7 +210,6 @@ Public Class StaticReportExplorer
         FormMain.MainForm.Cursor = Cursors.WaitCursor
         Try
             For Each report As QueryStaticReport In MyItem.QueryStaticReports
-                generator.AddStaticReport(report, False)
                 generator.ExecuteItem(report)
             Next
         Finally
