@@ -6,8 +6,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The program as Sub Main sets it going, without its message loop: the idle handler that gives
-''' back the forms of hidden dialogs joined, the main window created and its start-up sequence run, so the classes under test find the main window they read. Closed,
-''' as the start test closes it, when the tests that share it are done.
+''' back the forms of hidden dialogs joined, the main window created and its start-up sequence
+''' run, so the classes under test find the main window they read. Closed, as the start test
+''' closes it, when the tests that share it are done.
 ''' </summary>
 Public Class ProgramFixture
     Implements IDisposable
