@@ -554,13 +554,14 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        /// <summary>Reads what WriteXml wrote.</summary>
+        /// <summary>Reads what WriteXml wrote, or a grid in the library's own XML layout (C1FlexGrid root).</summary>
         public void ReadXml(Stream stream)
         {
             if (stream.CanSeek && stream.Position == stream.Length) stream.Position = 0;
             var doc = new XmlDocument();
             doc.Load(stream);
             XmlElement root = doc.DocumentElement;
+            if (root.Name == "C1FlexGrid") { ReadGridLayout(root); return; }
             BeginUpdate();
             try
             {
@@ -595,6 +596,41 @@ namespace C1.Win.C1FlexGrid
                             catch (Exception) { cell.Data = ce.InnerText; }
                         }
                     }
+                }
+            }
+            finally { EndUpdate(); }
+        }
+
+        /// <summary>
+        /// The library's layout: column and row counts with their fixed parts, the merging of the grid,
+        /// its columns and rows, and cells by their "row,col" index with their data and user data.
+        /// </summary>
+        void ReadGridLayout(XmlElement root)
+        {
+            Func<string, int> number = path => int.Parse(root.SelectSingleNode(path).InnerText, CultureInfo.InvariantCulture);
+            BeginUpdate();
+            try
+            {
+                Clear();
+                cols.Count = number("ColumnInfo/Count");
+                cols.Fixed = number("ColumnInfo/Fixed");
+                rows.Count = number("RowInfo/Count");
+                rows.Fixed = number("RowInfo/Fixed");
+                XmlNode merging = root.SelectSingleNode("Control/AllowMerging");
+                if (merging != null) AllowMerging = (AllowMergingEnum)Enum.Parse(typeof(AllowMergingEnum), merging.InnerText);
+                foreach (XmlElement e in root.SelectNodes("Columns/Column|Rows/Row"))
+                {
+                    int i = int.Parse(e.GetAttribute("index"), CultureInfo.InvariantCulture);
+                    RowCol rc = e.Name == "Column" ? (RowCol)cols[i] : rows[i];
+                    rc.AllowMerging = e.SelectSingleNode("AllowMerging")?.InnerText == "True";
+                }
+                foreach (XmlElement e in root.SelectNodes("Cells/Cell"))
+                {
+                    string[] at = e.GetAttribute("index").Split(',');
+                    int r = int.Parse(at[0], CultureInfo.InvariantCulture), c = int.Parse(at[1], CultureInfo.InvariantCulture);
+                    this[r, c] = e.SelectSingleNode("Data")?.InnerText;
+                    XmlNode user = e.SelectSingleNode("UserData");
+                    if (user != null) SetUserData(r, c, user.InnerText);
                 }
             }
             finally { EndUpdate(); }

@@ -1,5 +1,5 @@
 // Stand-in for Analysis Services (not the real server): runs a parsed MDX statement against the cube and
-// writes the answer as a cell set (Format=Multidimensional) or a flattened rowset (Format=Tabular / Native).
+// writes the answer as a cell set (Format=Multidimensional, or Native: a SELECT's own format) or a flattened rowset (Format=Tabular).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -26,7 +26,7 @@ namespace OlapServer
                     axes[i] = SetV.Of(axes[i].T.Where(t => Combos(others).Any(o => ev.AxisCell(Coord(ev, o.Prepend(t))) != null)), axes[i].H);
                 }
             if (q.Drillthrough) return Drillthrough(cube, ev, axes, q.MaxRows);
-            return format.Equals("Multidimensional", StringComparison.OrdinalIgnoreCase) ? CellSet(cube, q, ev, axes) : Tabular(ev, axes);
+            return format.Equals("Tabular", StringComparison.OrdinalIgnoreCase) ? Tabular(ev, axes) : CellSet(cube, q, ev, axes);
         }
 
         static Member[] Coord(Evaluator ev, IEnumerable<Member[]> tuples) { var c = (Member[])ev.Base.Clone(); foreach (var t in tuples) foreach (var m in t) c[m.Hier.Index] = m; return c; }

@@ -77,7 +77,9 @@ namespace GarroTix.WinForms
             MethodInfo m;
             try
             {
-                if (p.Query.ServerType == "ORACLE")
+                // A query that carries its connection's string (the user it was connected with)
+                // is run on it as it is, as an Oracle server's always is.
+                if (p.Query.ServerType == "ORACLE" || !string.IsNullOrEmpty(p.Query.ConnectionString))
                     connString = p.Query.ConnectionString;
                 else
                     connString = "Provider=MSOLAP; Data Source=" + p.Query.Server + ";Initial Catalog=" + p.Query.Database + ";Persist Security Info=False;";

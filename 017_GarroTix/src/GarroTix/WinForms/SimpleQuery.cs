@@ -12,7 +12,7 @@ namespace GarroTix.WinForms
 		string Database { get; }
 		string Cube { get; }
 		string MDX { get; }
-		/// <summary>"ORACLE" makes FastLoader use ConnectionString as it is.</summary>
+		/// <summary>"ORACLE", or a ConnectionString set, makes FastLoader use ConnectionString as it is.</summary>
 		string ServerType { get; set; }
 		string ConnectionString { get; set; }
 		MemoryStream Result { get; set; }

@@ -291,7 +291,11 @@ Partial Public Class FormMDXQuerySource
             End If
         Next
         If lvErrors.Items.Count > 0 Then
+            ' Mono's tab control takes the focus when its page changes; the check runs as the user
+            ' types, so the text area keeps the keyboard.
+            Dim Typing As Boolean = MdxQueryEditor.ActiveTextAreaControl.TextArea.Focused
             tabResults.SelectedTab = tpErrors
+            If Typing Then MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
             If MyShowResult Then MessageBox.Show(Problems, My.Resources.CubePlayerLocalization.Z00032_CHECK_SYNTAX, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         ElseIf MyShowResult Then
             MessageBox.Show("OK", My.Resources.CubePlayerLocalization.Z00032_CHECK_SYNTAX, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -336,6 +336,9 @@ Partial Public Class FormMain
                 cubeName = f.QueryEditor.CubeName
 
                 Dim SQ As GarroTix.WinForms.ISimpleQuery = New GarroTix.WinForms.SimpleQuery(srvName, dbsName, cubeName, MyMDXentry)
+                ' The query reaches the server as the editor's cube is connected, with the user the
+                ' connection was made with, on the editor's database.
+                If f.QueryEditor.Cube IsNot Nothing Then SQ.ConnectionString = f.QueryEditor.Cube.Server.ConnectionString & ";Initial Catalog=" & dbsName
                 ' The load runs asynchronously, so this method returns before the grid is filled.
                 GarroTix.WinForms.FastLoader.LoadDataAsync(f, id, cM, SQ)
 
