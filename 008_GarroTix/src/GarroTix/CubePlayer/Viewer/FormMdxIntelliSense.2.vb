@@ -664,6 +664,8 @@ Partial Public Class FormMdxIntelliSense
         'izabran element
         If Me.FunctionMode = FunctionMode.Elements Then
 
+            ' Row 0, "_fn", is no element: it is not taken.
+            If Not TypeOf ListViewControl.SelectedItems.Item(0).Tag Is VezanaLista Then Exit Sub
             lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
             Try
@@ -822,6 +824,8 @@ Partial Public Class FormMdxIntelliSense
         'izabran element
         If Me.FunctionMode = FunctionMode.Elements Then
 
+            ' Row 0, "_fn", is no element: it is not taken.
+            If Not TypeOf ListViewControl.SelectedItems.Item(0).Tag Is VezanaLista Then Exit Sub
             lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
             Try

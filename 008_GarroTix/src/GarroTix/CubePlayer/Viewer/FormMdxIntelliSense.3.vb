@@ -77,6 +77,8 @@ Partial Public Class FormMdxIntelliSense
 
         ' 2 - ELEMENTS 
         ElseIf (Me.FunctionMode = FunctionMode.Elements) Then
+            ' Row 0, "_fn", is no element: it is not taken.
+            If Not TypeOf Me.ListViewControl.SelectedItems(0).Tag Is VezanaLista Then Exit Sub
             Me.lastElement = CType(Me.ListViewControl.SelectedItems(0).Tag, VezanaLista)
 
             Try
@@ -204,6 +206,8 @@ Partial Public Class FormMdxIntelliSense
 
         ' 2 - ELEMENTS 
         ElseIf (Me.FunctionMode = FunctionMode.Elements) Then
+            ' Row 0, "_fn", is no element: it is not taken.
+            If Not TypeOf Me.ListViewControl.SelectedItems(0).Tag Is VezanaLista Then Exit Sub
             Me.lastElement = CType(Me.ListViewControl.SelectedItems(0).Tag, VezanaLista)
 
             Try

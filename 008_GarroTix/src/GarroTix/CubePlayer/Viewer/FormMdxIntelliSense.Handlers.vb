@@ -2,6 +2,27 @@
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormMdxIntelliSense
 
+    ''' <summary>
+    ''' The list is a pop-up window without a caption, as a suggestion list is: a window manager
+    ''' does not take it for a window of its own (on X it is override-redirect), so showing it
+    ''' leaves the activation, and the keyboard, with the editor.
+    ''' </summary>
+    Protected Overrides ReadOnly Property CreateParams As CreateParams
+        Get
+            Dim MyParams As CreateParams = MyBase.CreateParams
+            MyParams.Style = (MyParams.Style Or &H80000000) And Not &HC00000
+            Return MyParams
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The list takes the keyboard only when it is clicked: Mono gives a shown form's first control
+    ''' the focus, and the editor's text area keeps it, handing the list its keys.
+    ''' </summary>
+    Private Sub ListViewControl_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles ListViewControl.GotFocus
+        If Control.MouseButtons = MouseButtons.None Then mvarMdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
+    End Sub
+
     Private Sub ListViewControl_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewControl.DoubleClick
         If Me.ListViewControl.SelectedItems.Count < 1 Then Exit Sub
         DoDoubleClick()

@@ -1,0 +1,60 @@
+Imports System.IO
+Imports System.Reflection
+Imports GarroTix.CubePlayer.Viewer
+Imports ICSharpCode.TextEditor
+Imports Xunit
+
+''' <summary>
+''' The MDX editor's suggestion list after "[Measures]": the measures are listed, the one chosen
+''' with Down and Enter is put in once, and the text area keeps the keyboard, also for an Enter on
+''' the cube's dimensions, listed under their "_fn" row.
+''' </summary>
+<Collection("Program")>
+Public Class IntelliSenseKeyboardTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    Private Shared Sub Press(ByVal area As TextArea, ByVal keys As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(area, {New KeyEventArgs(keys)})
+    End Sub
+
+    <Fact>
+    Public Sub MeasureChosenWithEnter_IsPutInOnce_AndTheTextAreaKeepsTheKeyboard()
+        Dim source As New FormMDXQuerySource(MainWindowTests.NewEditor(mvarRoot, mvarServer, "SELECT {} ON 0 FROM [Sales]" & vbLf))
+        source.Show()
+        Dim area As TextArea = CType(MainWindowTests.Member(source, "MdxQueryEditor"), TextEditorControl).ActiveTextAreaControl.TextArea
+        Dim list As ListView = CType(MainWindowTests.Member(source.IntelliSenseForm, "ListViewControl"), ListView)
+        area.Focus()
+        area.Select(area.TextLength, 0)
+        area.SelectedText = "[Measures]"
+        Assert.True(source.IntelliSenseForm.Visible)
+        Assert.Equal({"Amount", "Average Price", "Quantity"}, list.Items.Cast(Of ListViewItem)().Take(3).Select(Function(i) i.Text))
+
+        Press(area, Keys.Down)
+        Press(area, Keys.Enter)
+        Assert.EndsWith(vbLf & "[Measures].[Average Price]", area.Text)
+        Assert.True(area.Focused)
+
+        ' On a new line "D" offers the cube's dimensions; Enter lists them under their "_fn" row,
+        ' which the next Enter does not take.
+        area.Select(area.TextLength, 0)
+        area.SelectedText = vbLf & "D"
+        Press(area, Keys.Enter)
+        Assert.Equal({"_fn", "Measures", "Product"}, list.Items.Cast(Of ListViewItem)().Take(3).Select(Function(i) i.Text))
+        Press(area, Keys.Enter)
+        Assert.EndsWith("[Measures].[Average Price]" & vbLf, area.Text)
+        Assert.True(area.Focused)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+End Class
