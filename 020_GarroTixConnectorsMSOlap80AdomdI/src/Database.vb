@@ -499,12 +499,14 @@ Public Class Database
 		' Keys are compared case-insensitively, so any spelling of Initial Catalog from the
 		' server is dropped. The other pairs come out in Hashtable order, not source order.
 		' For example, "Data Source=srv;Initial Catalog=Other" becomes "Data
-		' Source=srv;Initial Catalog=Sales;" for a database named Sales.
+		' Source=srv;Initial Catalog=Sales;" for a database named Sales. An opened connection
+		' gives its values in single quotes (Data Source='srv'); they are written without them,
+		' as the program's readers of connection strings take them.
 		For Each de As DictionaryEntry In TempConnectionParams
 			' we ignore initial catalog
 			If UCase(de.Key.ToString) = UCase(INITIAL_CATALOG) Then Continue For
 
-			Result = Result + de.Key.ToString + "=" + de.Value.ToString + ";"
+			Result = Result + de.Key.ToString + "=" + de.Value.ToString.Trim("'"c) + ";"
 		Next
 
 		' assign initial catalog
