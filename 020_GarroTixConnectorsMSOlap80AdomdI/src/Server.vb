@@ -434,13 +434,14 @@ Public Class Server
                 mvarDatabases.PostaviKonekciju(mvarConnection)
 
                 Try
-                    ' A connection with no current Database is rebuilt from the same
-                    ' connection string and reopened, and the new object is handed to
-                    ' PostaviKonekciju again. The Catch block does the same rebuild, so an
-                    ' exception from its Open escapes this getter.
+                    ' A connection with no current Database is rebuilt from the string it was
+                    ' connected with (an opened connection's own string has lost its password)
+                    ' and reopened, and the new object is handed to PostaviKonekciju again. The
+                    ' Catch block does the same rebuild, so an exception from its Open escapes
+                    ' this getter.
                     If mvarConnection.Database Is Nothing Then
                         Dim Myconn As New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
-                        Myconn.ConnectionString = mvarConnection.ConnectionString
+                        Myconn.ConnectionString = mvarConnectionString
                         ' Replacing mvarConnection rebinds its WithEvents Disposed handler to
                         ' the new object. Any caller still holding the old object from
                         ' ActiveConnection keeps a stale connection.
@@ -454,7 +455,7 @@ Public Class Server
 
                 Catch ex As Exception
                     Dim Myconn As New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
-                    Myconn.ConnectionString = mvarConnection.ConnectionString
+                    Myconn.ConnectionString = mvarConnectionString
                     mvarConnection = New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
                     mvarConnection.ConnectionString = Myconn.ConnectionString
 
@@ -469,7 +470,7 @@ Public Class Server
                 Try
                     If mvarConnection.Database Is Nothing Then
                         Dim Myconn As New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
-                        Myconn.ConnectionString = mvarConnection.ConnectionString
+                        Myconn.ConnectionString = mvarConnectionString
                         mvarConnection = New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
                         mvarConnection.ConnectionString = Myconn.ConnectionString
 
@@ -480,7 +481,7 @@ Public Class Server
 
                 Catch ex As Exception
                     Dim Myconn As New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
-                    Myconn.ConnectionString = mvarConnection.ConnectionString
+                    Myconn.ConnectionString = mvarConnectionString
                     mvarConnection = New Microsoft.AnalysisServices.AdomdClient.AdomdConnection
                     mvarConnection.ConnectionString = Myconn.ConnectionString
 

@@ -13,7 +13,7 @@ Public Class OlapServerFixture
 
     Public ReadOnly Port As Integer
     Public ReadOnly AdomdClient As New Client()
-    Private ReadOnly mvarProcess As Process
+    Private mvarProcess As Process
     Private mvarConnection As Connection
     Private mvarCube As Cube
 
@@ -22,6 +22,17 @@ Public Class OlapServerFixture
         probe.Start()
         Port = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
+        Start()
+    End Sub
+
+    ''' <summary>Stops the server and starts it again on its port, as its administrator restarts it.</summary>
+    Public Sub Restart()
+        Dispose()
+        mvarProcess.WaitForExit()
+        Start()
+    End Sub
+
+    Private Sub Start()
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         While Not Directory.Exists(Path.Combine(root, "stubs", "OlapServer"))
             root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
