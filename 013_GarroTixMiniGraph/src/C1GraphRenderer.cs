@@ -7,7 +7,7 @@ namespace GarroTix.MiniGraph
     /// <summary>
     /// Renderer that draws the configuration's values with a chart laid out by the saved graph
     /// (the chart's own text form, see LoadGraphFromString). It draws the bar, line and area
-    /// kinds itself, whose chart type the saved graph holds.
+    /// kinds itself.
     /// </summary>
     public class C1GraphRenderer : MiniGraphRendererBase, IGraphRenderer
     {
@@ -23,6 +23,19 @@ namespace GarroTix.MiniGraph
         {
             base.LoadGraphFromString(cfg);
             c1Chart.LoadChartFromString(cfg);
+            // The saved graph holds the layout only; the kind picked for the measure gives the
+            // chart type (the line kinds keep the chart's own XY plot).
+            switch (configuration.MiniGraphType)
+            {
+                case MiniGraphType.Bar:
+                case MiniGraphType.GRAPH_BAR:
+                    c1Chart.ChartGroups[0].ChartType = Chart2DTypeEnum.Bar;
+                    break;
+                case MiniGraphType.Area:
+                case MiniGraphType.GRAPH_AREA:
+                    c1Chart.ChartGroups[0].ChartType = Chart2DTypeEnum.Area;
+                    break;
+            }
         }
 
         /// <summary>

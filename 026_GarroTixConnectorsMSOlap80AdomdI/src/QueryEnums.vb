@@ -239,10 +239,7 @@ Public Enum DisplayModeEnum
     ADMS_FULL
     ADMS_FAST
     ADMS_FASTDIM
-    BySelection
-    ByMember
-    ByMemberParser
-    DisplayMode_None
+    DisplayMode_None = ADMS_FASTDIM + 4
     Color = dmFastMode
     eCaptionName = DisplayMode_None + 2
     eUniqueName

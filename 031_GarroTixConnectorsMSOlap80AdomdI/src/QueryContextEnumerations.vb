@@ -139,8 +139,7 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         Data = 143
         KPIvalue
         General
-        QUERY_TABLE_RESULTS
-        ResultsTotals
+        ResultsTotals = 147
         ResultsDifferences
         ResultsMaxMin
         ResultsPercentages

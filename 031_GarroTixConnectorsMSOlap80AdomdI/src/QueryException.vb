@@ -17,8 +17,6 @@ Public Class QueryException
         MINIMUM = 1
         Between = 2
         MAXIMUM = 3
-        MinType = MINIMUM
-        MaxType = MAXIMUM
     End Enum
 
     Private emptyCells As Boolean

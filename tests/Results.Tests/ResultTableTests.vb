@@ -10,7 +10,7 @@ Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 ''' Part 027's result table over a query editor of a solution whose connection is the stand-in
 ''' server: the table source parses the editor's query and fills its grid from the cell set.
 ''' </summary>
-Public Class ResultTableTests
+Partial Public Class ResultTableTests
     Implements IClassFixture(Of OlapServerFixture)
 
     Private Const CategoriesByMeasures As String = "SELECT {[Measures].[Amount], [Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]"

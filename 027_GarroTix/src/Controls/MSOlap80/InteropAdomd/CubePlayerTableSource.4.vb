@@ -49,7 +49,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     ' In any other results mode the method returns with the renderers cleared and
                     ' nothing rebuilt.
-                    If mvarResultsMode <> GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridResultsModeEnum.QUERY_TABLE_RESULTS Then Exit Sub
+                    If mvarResultsMode <> GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridResultsModeEnum.QueryResults Then Exit Sub
 
                     Call PrepareMeasureStyles()
                     If QueryTableResult.MeasuresAxisPosition = QueryTableResult.enumMeasureAxisPosition.Column Then bIsMeasCol = True
@@ -59,7 +59,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             graphProps.Add(measName, md)
                             highestuniqueMeasureColNumber += 1
                             ' Column-name-to-measure entries are kept only when measures lie on
-                            ' rows. They are read in the measures-on-rows merge below.
+                            ' columns. They are read in the measures-on-columns merge below.
                             If Not MeasureMap.ContainsKey(measName) Or QueryTableResult.MeasuresAxisPosition <> QueryTableResult.enumMeasureAxisPosition.Row Then Continue For
                             Dim members As List(Of String) = MeasureMap(measName)
                             For Each bindingFieldName As String In members
@@ -1128,7 +1128,7 @@ izlezi:
                                         Continue For
                                     End If
                                     For currentRow As Integer = grd.Rows.Fixed To finalRow
-                                        ' With measures on columns, data rows are matched by the
+                                        ' With measures on rows, data rows are matched by the
                                         ' measure name kept in the row's UserData.
                                         If grd.Rows(currentRow).UserData.ToString <> measName Then
 

@@ -647,11 +647,11 @@ Namespace Controls.MSOlap80.InteropAdomd
       ' exits below.
       Select Case DisplayMode
 
-        Case Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.BySelection, Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ByMember
+        Case Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.DisplayMode_Simple, Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.DisplayMode_Partial
 
           QueryTableResult.ExtractDimensionMembers(MyHeirarchy, MyMembers, MyHeirarchyAxisIndex, True)
 
-        Case Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.ByMemberParser
+        Case Connectors.MSOlap80.AdomdInterop.QueryContext.DisplayModeEnum.Full
 
           QueryTableResult.ExtractDimensionMembers(MyHeirarchy, MyMembersP, MyHeirarchyAxisIndex, True)
 

@@ -106,9 +106,9 @@ Partial Public Class QueryContextTableProperty
 					If Not exc Is Nothing And Not hasMeasureStyles Then
 						Dim exceptionStyle As QueryException.ExceptionStyleType
 						If c.Name.Contains("_MAXIMUM") Then
-							exceptionStyle = QueryException.ExceptionStyleType.MaxType
+							exceptionStyle = QueryException.ExceptionStyleType.MAXIMUM
 						ElseIf c.Name.Contains("_MINIMUM") Then
-							exceptionStyle = QueryException.ExceptionStyleType.MinType
+							exceptionStyle = QueryException.ExceptionStyleType.MINIMUM
 						End If
 						exc.Style(exceptionStyle).Style = c.BuildString
 					End If

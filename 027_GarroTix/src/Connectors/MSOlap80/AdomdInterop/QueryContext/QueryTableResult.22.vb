@@ -54,7 +54,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End If
 
             ' The name is built from the caption and the enum member name. For example, caption
-            ' Sales above its maximum looks up "Sales_Maximum".
+            ' Sales above its maximum looks up "Sales_MAXIMUM".
             Dim styleName As String = String.Format("{0}_{1}", measure.MeasureCaption, exceptionType.ToString())
             Dim AddAdom As CellStyle = grid.Styles(styleName)
             ' This writes into the grid's named style itself. Every cell using it gets the font
