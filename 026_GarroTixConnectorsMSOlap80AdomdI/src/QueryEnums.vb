@@ -241,10 +241,7 @@ Public Enum DisplayModeEnum
     ADMS_FASTDIM
     DisplayMode_None = ADMS_FASTDIM + 4
     Color = dmFastMode
-    eCaptionName = DisplayMode_None + 2
-    eUniqueName
-    eFriendlyName
-    displayUndefined
+    displayUndefined = DisplayMode_None + 5
     displayTABLE
     RelationalTable
     StandardReportView

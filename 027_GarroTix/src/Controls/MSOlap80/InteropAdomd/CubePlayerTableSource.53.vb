@@ -58,10 +58,10 @@ Partial Public Class CubePlayerTableSource
         Dim pAxisIndex As TableAxisIndexEnum = -1
 
         Select Case DisplayMode
-            Case DisplayModeEnum.eCaptionName, DisplayModeEnum.eUniqueName
+            Case DisplayModeEnum.DisplayMode_Simple, DisplayModeEnum.DisplayMode_Partial
                 'select from AdomdCellMembers
                 QueryTableResult.ExtractDimensionMembers(MyHeirarchy, wAdomdCellMembers, pAxisIndex, True)
-            Case DisplayModeEnum.eFriendlyName
+            Case DisplayModeEnum.Full
                 'select from ParserMembers
                 QueryTableResult.ExtractDimensionMembers(MyHeirarchy, wParserMembers, pAxisIndex, True)
         End Select
