@@ -239,15 +239,9 @@ Public Enum DisplayModeEnum
     ADMS_FULL
     ADMS_FAST
     ADMS_FASTDIM
-    BySelection
-    ByMember
-    ByMemberParser
-    DisplayMode_None
+    DisplayMode_None = ADMS_FASTDIM + 4
     Color = dmFastMode
-    eCaptionName = DisplayMode_None + 2
-    eUniqueName
-    eFriendlyName
-    displayUndefined
+    displayUndefined = DisplayMode_None + 5
     displayTABLE
     RelationalTable
     StandardReportView
