@@ -178,18 +178,18 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                             'new:
                             'PREPARE THE GROUPS LIST 
-                            '(the index is the same as in the group setters list):
+                            '(in the order of the group setters list):
                             Dim MyGroups As New GarroTix.Strings.CPStrings
 
-                            ' One group is added per group setter, not per grid column, so the
-                            ' array gets one column for each measure and grid column pair that had
-                            ' data. Example: two numeric measures, each with data in three grid
-                            ' columns, give six setters, six groups and a 2 x 6 array. A measure's
-                            ' row gets a value only where the lookup finds a setter with that
-                            ' group and its measure name; other cells keep 0.
+                            ' One group per grid column's members, however many measures have a
+                            ' setter there: the setters are looked up by group and measure name.
+                            ' Example: two numeric measures, each with data in three grid columns,
+                            ' give six setters, three groups and a 2 x 3 array. A measure's row
+                            ' gets a value only where the lookup finds a setter with that group and
+                            ' its measure name; other cells keep 0.
                             If MyGroupSetters.Count > 0 Then
                                 For Each MySumGroupSetter In MyGroupSetters
-                                    MyGroups.Add(MySumGroupSetter.UniqueName)
+                                    If Not MyGroups.Contains(MySumGroupSetter.UniqueName) Then MyGroups.Add(MySumGroupSetter.UniqueName)
                                 Next
                             End If
 
@@ -365,13 +365,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                             'new:
                             'PREPARE THE GROUPS LIST 
-                            '(the index is the same as in the group setters list):
+                            '(in the order of the group setters list):
                             Dim MyGroups As New GarroTix.Strings.CPStrings
 
-                            ' Same one-group-per-setter rule as in the Columns branch.
+                            ' Same one-group-per-column rule as in the Columns branch.
                             If MyGroupSetters.Count > 0 Then
                                 For Each MySumGroupSetter In MyGroupSetters
-                                    MyGroups.Add(MySumGroupSetter.UniqueName)
+                                    If Not MyGroups.Contains(MySumGroupSetter.UniqueName) Then MyGroups.Add(MySumGroupSetter.UniqueName)
                                 Next
                             End If
 
@@ -591,13 +591,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         'new:
                         'PREPARE THE GROUPS LIST 
-                        '(the index is the same as in the group setters list):
+                        '(in the order of the group setters list):
                         Dim MyGroups As New GarroTix.Strings.CPStrings
 
-                        ' Same one-group-per-setter rule as in the other branches.
+                        ' Same one-group-per-column rule as in the other branches.
                         If MyGroupSetters.Count > 0 Then
                             For Each MySumGroupSetter In MyGroupSetters
-                                MyGroups.Add(MySumGroupSetter.UniqueName)
+                                If Not MyGroups.Contains(MySumGroupSetter.UniqueName) Then MyGroups.Add(MySumGroupSetter.UniqueName)
                             Next
                         End If
 
@@ -797,13 +797,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         'new:
                         'PREPARE THE GROUPS LIST 
-                        '(the index is the same as in the group setters list):
+                        '(in the order of the group setters list):
                         Dim MyGroups As New GarroTix.Strings.CPStrings
 
-                        ' Same one-group-per-setter rule as in the Columns branch.
+                        ' Same one-group-per-column rule as in the Columns branch.
                         If MyGroupSetters.Count > 0 Then
                             For Each MySumGroupSetter In MyGroupSetters
-                                MyGroups.Add(MySumGroupSetter.UniqueName)
+                                If Not MyGroups.Contains(MySumGroupSetter.UniqueName) Then MyGroups.Add(MySumGroupSetter.UniqueName)
                             Next
                         End If
 

@@ -1,0 +1,108 @@
+Imports System.IO
+Imports System.Reflection
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' Graph > Pair on a designer's result (Amount and Quantity by category), the pair chosen in the
+''' ribbon's measure menu as a user chooses it: Amount is drawn on the first axis and Quantity on
+''' the second, each summed over the rows for each member of the columns.
+''' </summary>
+<Collection("Program")>
+Public Class PairGraphTests
+    Implements IClassFixture(Of OlapServerFixture)
+
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarProgram = program
+        mvarServer = server
+    End Sub
+
+    ''' <summary>A ribbon button clicked, as the ribbon's view of it raises its Click.</summary>
+    Private Shared Sub Click(ByVal item As C1.Win.C1Ribbon.RibbonItem)
+        CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(item), [Delegate]).DynamicInvoke(item, EventArgs.Empty)
+    End Sub
+
+    Private Function Ribbon(ByVal name As String) As C1.Win.C1Ribbon.RibbonItem
+        Return CType(GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing), C1.Win.C1Ribbon.RibbonItem)
+    End Function
+
+    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do Until condition() OrElse MyWait.Elapsed.TotalSeconds > 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The two series of the shown chart: its first group's Y values, then its second's.</summary>
+    Private Shared Function Plotted(ByVal designer As FormQueryDesignerSource) As Double()()
+        Dim MyGroups As C1.Win.C1Chart.ChartGroups = designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups
+        Return {0, 1}.Select(Function(g) MyGroups(g).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().SelectMany(Function(s) Enumerable.Range(0, s.Length).Select(Function(p) CDbl(s.Y(p)))).ToArray()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Pair_PlotsAmountAgainstQuantityForEachMember()
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Designers"))
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim MySolution As Solution = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, ResultsWindowTests.CategoriesByMeasures).Solution
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Pair.designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Pair"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
+        Dim MyDesigner As New QueryDesigner(MySolution, MyFile)
+        Assert.True(MySolution.RegisterDesignerQuery(MyDesigner, MyError), "designer")
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyDesigner.Cube))
+
+        mvarProgram.MainWindow.Show()
+        GetType(FormMain).GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).First(Function(m) m.Name = "ViewItem" AndAlso m.GetParameters().Length = 1 AndAlso m.GetParameters()(0).ParameterType.GetElementType() Is GetType(QueryDesigner)).Invoke(mvarProgram.MainWindow, {MyDesigner})
+        Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Dim MyBoxes As New List(Of String)
+        ' A message box the graph shows (on the click, modal) is noted and closed.
+        Dim MyAnswer As New Timer With {.Interval = 100}
+        AddHandler MyAnswer.Tick, Sub()
+                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToArray()
+                                          MyBoxes.Add(f.Text)
+                                          f.Close()
+                                      Next
+                                  End Sub
+        MyAnswer.Start()
+        Try
+            Dim table As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerResultsTableSource = designer.CubePlayerResultsTableSource
+            For Each MyMeasure As String In {"[Measures].[Amount]", "[Measures].[Quantity]"}
+                designer.MeasureDataSource.DropItemOnListView(MyDesigner.Cube.Measures.ItemByUniqueName(MyMeasure))
+                WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy)
+            Next
+            designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
+            WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 4)
+            Click(Ribbon("MenuGraph2DDisplay"))
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+
+            Dim choosePair As Action = Sub()
+                                           Click(Ribbon("MenuGraph2DPairMeasures"))
+                                           Click(CType(Ribbon("MenuGraph2DSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().Single(Function(b) b.Text = "P - Amount,Quantity"))
+                                           Application.DoEvents()
+                                       End Sub
+            ' Categories on rows: one point, the rows' totals (Amount 905,495 and Quantity 2,318).
+            choosePair()
+            Assert.Empty(MyBoxes)
+            Assert.Equal({New Double() {905495.0}, New Double() {2318.0}}, Plotted(designer))
+
+            ' Categories on columns: a point for each of them.
+            Click(Ribbon("MenuTableChangeAxis"))
+            WaitUntil(Function() Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 3)
+            choosePair()
+            Assert.Empty(MyBoxes)
+            Assert.Equal({New Double() {863600.0, 26450.0, 15445.0}, New Double() {785.0, 760.0, 773.0}}, Plotted(designer))
+        Finally
+            MyAnswer.Stop()
+            designer.Close()
+            Directory.Delete(mvarRoot, True)
+        End Try
+    End Sub
+End Class
