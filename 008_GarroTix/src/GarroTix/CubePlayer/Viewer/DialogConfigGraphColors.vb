@@ -265,9 +265,9 @@ Public Class DialogConfigGraphColors
             .AllowMerging = C1.Win.C1FlexGrid.AllowMergingEnum.Free
 
             ' Indices 0 to 5 are the six fixed schemes named in the case comments, and each is
-            ' read from the collection by index. Above 5, only the last stored scheme at index
-            ' Count - 1 is read from the collection. Any other index, including the user-defined
-            ' entry at index Count, shows mvarUserDefinedSchema.
+            ' read from the collection by index. Above 5, every stored scheme, below index Count,
+            ' is read from the collection too. Only the user-defined entry at index Count shows
+            ' mvarUserDefinedSchema.
             Select Case cboColorSchema.SelectedIndex
 
                 ' Default schema
@@ -297,9 +297,9 @@ Public Class DialogConfigGraphColors
                     ' User defined schema
                 Case Is > 5
 
-                    ' Example: with 8 stored schemes, index 7 is read from the collection, while
-                    ' index 8, the user-defined entry, shows the working scheme.
-                    If cboColorSchema.SelectedIndex = FormMain.MainForm.SolutionClient.QueryGraphColorSchemas.Count - 1 Then
+                    ' Example: with 10 stored schemes, indexes 6 to 9 are read from the
+                    ' collection, while index 10, the user-defined entry, shows the working scheme.
+                    If cboColorSchema.SelectedIndex < FormMain.MainForm.SolutionClient.QueryGraphColorSchemas.Count Then
                         PrepareGrid(cboColorSchema.SelectedIndex)
                     Else
                         PrepareGrid(mvarUserDefinedSchema)
