@@ -204,18 +204,20 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 ' Reached only when no range claimed the value. In mode 1 a value equal to the
                 ' high bound of the last range fails "< High". In mode 2 a value equal to the low
                 ' bound of the first range fails "> Low". Comparing with the measure's Max and Min
-                ' puts those values in the last or first range. For example, with ranges 0-10 and
-                ' 10-20, Max 20 and mode 1, a cell of 20 matches nothing in the loop and lands
-                ' here in range 2. If DescriptiveStatistics is Nothing, this access throws into
-                ' the empty catch.
+                ' puts those values in the range of the highest upper or the lowest lower bound,
+                ' wherever it stands in the list. For example, with ranges 0-10 and 10-20, Max 20
+                ' and mode 1, a cell of 20 matches nothing in the loop and lands here in range 2.
+                ' If DescriptiveStatistics is Nothing, this access throws into the empty catch.
                 Select Case True
                     Case nCellValue = DescriptiveStatistics.Max
-                        ' nCount still holds what the loop left, which equals the number of ranges
-                        ' when the loop ran to the end, matching the position of the last range.
-                        _Range = Me.Ranges.Item(Me.Ranges.Count - 1)
+                        ' A range added after it, or one narrowed, may stand after the range that
+                        ' reaches the maximum; nCount is that range's position, for its label.
+                        _Range = Me.Ranges.OrderByDescending(Function(r) r.HighValue).First()
+                        nCount = Me.Ranges.IndexOf(_Range) + 1
                         ' Unlike the main loop, an unselected first or last range here records
-                        ' nothing and leaves the value unclassified.
-                        If _Range.IsSelected Then
+                        ' nothing and leaves the value unclassified; so does a top range that ends
+                        ' below the maximum (deleted or narrowed), short of a rounding of its bound.
+                        If _Range.IsSelected AndAlso nCellValue - _Range.HighValue <= System.Math.Abs(nCellValue) * 0.000000001 Then
                             If Not MySourceGrid.Styles(_Range.Style.Name) Is Nothing Then
                                 MySourceGrid.SetCellStyle(MyRow, MyColumn, MySourceGrid.Styles(_Range.Style.Name))
                                 _Range.IsFound = True
@@ -270,11 +272,11 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                         End If
 
                     Case nCellValue = DescriptiveStatistics.Min
-                        _Range = Me.Ranges.Item(0)
-                        ' Reset so the label shows position 1 for the first range, since the loop
-                        ' has left nCount at its end value.
-                        nCount = 1
-                        If _Range.IsSelected Then
+                        _Range = Me.Ranges.OrderBy(Function(r) r.LowValue).First()
+                        ' Reset so the label shows that range's position, since the loop has left
+                        ' nCount at its end value.
+                        nCount = Me.Ranges.IndexOf(_Range) + 1
+                        If _Range.IsSelected AndAlso _Range.LowValue - nCellValue <= System.Math.Abs(nCellValue) * 0.000000001 Then
                             If Not MySourceGrid.Styles(_Range.Style.Name) Is Nothing Then
                                 MySourceGrid.SetCellStyle(MyRow, MyColumn, MySourceGrid.Styles(_Range.Style.Name))
                                 _Range.IsFound = True
