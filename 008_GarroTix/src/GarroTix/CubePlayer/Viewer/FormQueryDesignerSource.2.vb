@@ -369,6 +369,13 @@ Namespace GarroTix.CubePlayer.Viewer
                     If mvarQueryDesigner Is Nothing Then Exit Sub
                     OnQueryDesignerDataSource(RowDataSource, GarroTix.Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource.PropertyEnum.RefreshQueryDimensionListProperty, Nothing)
 
+                Case CubePlayerBaseSource.PropertyEnum.Designer, CubePlayerBaseSource.PropertyEnum.Designer_Exceptions
+
+                    ' A query the results table builds itself (How Many, a pasted member, an
+                    ' added dimension) is handed back here and runs as this designer's query.
+                    If Not TypeOf MyData Is String OrElse mvarQueryDesigner Is Nothing Then Exit Sub
+                    CubePlayerResultsTableSource.ExecuteQuery(mvarQueryDesigner, CStr(MyData))
+
                 Case CubePlayerBaseSource.PropertyEnum.CreateExceptionDashboard
 
                     If MyData Is Nothing Then Exit Sub
