@@ -310,6 +310,14 @@ Namespace Forms.MSOlap80.InteropAdomd
         Public Overridable Sub OnTableDisplayFull(ByVal MySender As Object, ByVal MyEvent As EventArgs)
             RunDisplay(AddressOf QueryTableSource.OnMenuTableDisplayFull)
         End Sub
+        ''' <summary>
+        ''' Table > Add Cube Dimensions: the table's dialog adds the chosen dimension and re-runs,
+        ''' as the multi-results window's command does.
+        ''' </summary>
+        Public Overridable Sub OnAddCubeDimensions(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+            If Not IsTableDisplayEnabled Then Exit Sub
+            QueryTableSource.AddDimension(Nothing, EventArgs.Empty)
+        End Sub
         Private Sub RunDisplay(ByVal MyCommand As Action(Of Object, EventArgs))
             If Not IsTableDisplayEnabled Then Exit Sub
             QueryTableSource.IsItChangedView = True
