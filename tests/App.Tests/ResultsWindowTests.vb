@@ -260,8 +260,8 @@ Public Class ResultsWindowTests
 
     ''' <summary>
     ''' A right click on a row member of the shown result opens the table's menu; its drill down on
-    ''' the member (keeping the others) runs the query again with the member's children in its place,
-    ''' and a drill up on one of the children brings their parent back.
+    ''' the member (removing it, keeping the others) runs the query again with the member's
+    ''' children in its place, and a drill up on one of the children brings their parent back.
     ''' </summary>
     <Fact>
     Public Sub RightClickOnAMember_DrillsDownAndUp()
@@ -278,7 +278,7 @@ Public Class ResultsWindowTests
                                                        CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
                                                    End Sub
             RightClick(1)
-            ' Drill down member, keeping the other members: "(+) - Bikes".
+            ' Drill down member, removing the parent: "(-) - Bikes".
             Dim MyItems As New List(Of ToolStripItem)
             Dim MyAdd As Action(Of ToolStripItemCollection) = Nothing
             MyAdd = Sub(items)
@@ -288,7 +288,7 @@ Public Class ResultsWindowTests
                         Next
                     End Sub
             MyAdd(CType(Member(table, "menuInternalDrillDownMember"), ToolStripMenuItem).DropDownItems)
-            MyItems.First(Function(i) i.Text = "(+) - Bikes").PerformClick()
+            MyItems.First(Function(i) i.Text = "(-) - Bikes").PerformClick()
             WaitUntil(Function() Shown(table).Contains("Mountain Bike|392,000.00|392"))
             Assert.Equal({"Mountain Bike|392,000.00|392", "Road Bike|471,600.00|393", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(table).Skip(1).Where(Function(r) Not r.StartsWith("Kids Bike")))
             ' Drill up on Mountain Bike: Bikes in place of its products.

@@ -286,8 +286,8 @@ Partial Public Class CubePlayerTableSource
 
 
     ''' <summary>
-    ''' In designer mode the click is forwarded as the "DDMember" designer command, and no query is
-    ''' run.
+    ''' In designer mode the click is forwarded as the "DDMember" designer command, extended for a
+    ''' "(+)" item (the parent kept), and no query is run.
     ''' </summary>
     Protected Overloads Overrides Sub DrillDownMemberMenuClicked(ByVal sender As Object, ByVal e As System.EventArgs)
         CheckForDesigner()
@@ -296,7 +296,7 @@ Partial Public Class CubePlayerTableSource
                 ' The flag is cleared before forwarding, so it is already reset even if the
                 ' designer command throws.
                 IsItDesigner = False
-                DesignerCommandClick(sender, Nothing, "DDMember", False, "", Nothing, "", "", Nothing, Nothing)
+                DesignerCommandClick(sender, Nothing, "DDMember", TypeOf sender Is ToolStripMenuItem AndAlso CType(sender, ToolStripMenuItem).Text.StartsWith("(+)"), "", Nothing, "", "", Nothing, Nothing)
             Catch ex As Exception
                 GarroTix.Orion.Utility.E(ex)
             End Try
@@ -315,7 +315,7 @@ Partial Public Class CubePlayerTableSource
         End If
         Dim MoreOptions As Boolean = False
         Dim sSign As String = "(-) "
-        ' Menu text starting with "(+)" selects the extended member drill for parser members. The
+        ' Menu text starting with "(+)" selects the extended member drill (the parent kept). The
         ' sign also goes into the history name, e.g. "DD (+) <member>(Bikes)".
         If mnuItem.Text.StartsWith("(+)") = True Then
             MoreOptions = True
@@ -379,7 +379,7 @@ Partial Public Class CubePlayerTableSource
             If GetTableAxisIndex(mvarTag) = -1 Then Return
 
             If MoreOptions = True Then
-                VMDX = mvarTempQueryTableResult.QueryDrillDown.GetDrillDownMemberMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(mvarTag, Me.mvarCurrentCube.GetParentLevel(mvarTag), GetTableAxisIndex(mvarTag)))
+                VMDX = mvarTempQueryTableResult.QueryDrillDown.GetDrillDownMemberExtendedMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(mvarTag, Me.mvarCurrentCube.GetParentLevel(mvarTag), GetTableAxisIndex(mvarTag)))
             Else
                 VMDX = mvarTempQueryTableResult.QueryDrillDown.GetDrillDownMemberMDX(New GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableMember(mvarTag, Me.mvarCurrentCube.GetParentLevel(mvarTag), GetTableAxisIndex(mvarTag)))
             End If
