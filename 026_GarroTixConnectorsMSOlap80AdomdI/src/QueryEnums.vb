@@ -84,7 +84,7 @@ Public Enum DisplayModeEnum
     Preview = dmFastMode
     FullGrid = dmFullMode
     Full = dmFullMode
-    FullCellSet = dmFullMode
+    TableFlat = dmFullMode
     DisplayFullData = dmFullMode
     DisplayModePivotTable = dmFullMode
     GridBrowser = dmFullMode
@@ -114,10 +114,12 @@ Public Enum DisplayModeEnum
     DisplayValuesPercentInColumnHierarchy = dmFastMode
     DisplayPercentValues = dmFullMode
     PartialGrid = dmTableMode
+    ' GetDimensionMembers reads the cell set's members for FullCellSet and MiniGraph, and the table
+    ' parsers for TableFlat: the partial grid builds no parsers, the full one does.
+    FullCellSet = dmTableMode
     ComplexData = dmTableMode
     DisplayModeTable = dmTableMode
     QueryTable = dmTableMode
-    TableFlat = dmTableMode
     Rendering = dmTableMode
     ' How the solutions part (031) shows members in a query's table; its query files store the
     ' member name, so each mode has a value of its own.
