@@ -353,7 +353,6 @@ Partial Public Class CPMember
             CPOption_MemberYYQQMM = 46
             CPOption_Order_Ascendants_Asc = 47
             ' Options the upper parts set that had no value here; each gets its own.
-            ADD_Member = 48
             AddCalculatedMember = 49
             AGO = 50
             All = 51
@@ -396,7 +395,6 @@ Partial Public Class CPMember
             CP_SET_DRILL_DOWN_LEVEL = 88
             CP_SET_EXCEPT = 89
             cpFormatiraj_kao = 90
-            cpPBWithMemberSet = 91
             cpPeriodDefined = 92
             CreatePropertyFilter = 93
             Cube = 94
@@ -476,6 +474,8 @@ Partial Public Class CPMember
             CP_MEMBER_NONE = CPOption_None
             Nothing_to_Write_Here = CPOption_None
             CP_Simple = CPOption_None
+            ' A member added to a designer list as it is (Create Set wraps it in a CPMember of no option).
+            ADD_Member = CPOption_None
             AllChildrenMembers = CPOption_Children
             CP_SET_DRILL_DOWN_MEMBER = CPOption_Children
             AllDescendantsMembers = CPOption_Descendants
@@ -492,7 +492,10 @@ Partial Public Class CPMember
             MCP_LastPeriod = CPOption_LastPeriods
             LastChildChecked = CPOption_LastChild
             InnerValueFunction = CPOption_InnerFunction
-            cpPBAggFunction = CPOption_Aggregate
+            ' Create Set marks the set it makes with cpPBWithMemberSet (a member set, Or cpPBAggFunction):
+            ' the set with its WITH text; these options are no flags, so the Or adds nothing to it.
+            cpPBWithMemberSet = CPOption_Set
+            cpPBAggFunction = CPOption_None
             Member = CPOption_ServerMember
             Tuple = CPOption_Tuple
             CP_MEMBER_TUPLE = CPOption_Tuple

@@ -13,7 +13,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         Inherits GarroTix.Controls.MSOlap80.AdomdControlBase.BaseToolBarListView
 
         ''' <summary>
-        ''' Returns True when the selection maps to at most one hierarchy entry in ns. An empty
+        ''' Returns True when the selection maps to at most one hierarchy name in ns. An empty
         ''' selection also returns True. Any exception, such as a null Tag, returns False.
         ''' </summary>
         Private Function LvCheckHierarchies(ByVal lvs As ListView.SelectedListViewItemCollection) As Boolean
@@ -73,9 +73,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End Select
                     Next
                 End If
-                ' Two or more entries mean the selection spans hierarchies; the caller decides
-                ' whether to show Err_Messg_Hierarchies.
-                If ns.Count > 1 Then
+                ' Two or more different names mean the selection spans hierarchies (two members
+                ' of one hierarchy add its name twice); the caller decides whether to show
+                ' Err_Messg_Hierarchies.
+                If ns.Cast(Of String)().Distinct().Count() > 1 Then
                     Return (False)
                 Else
                     Return (True)

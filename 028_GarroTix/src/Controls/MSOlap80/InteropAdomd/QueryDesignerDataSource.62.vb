@@ -134,7 +134,6 @@ Partial Public Class QueryDesignerDataSource
         NothingSpecial
         ClearAllItems
         NewCPParralleMember
-        Ev_CPMemberUpdate
         SelectedHierarchy
         ToolStripButtonEnable
         [Default]
@@ -166,6 +165,8 @@ Partial Public Class QueryDesignerDataSource
         ItemMoveUpDown = ItemMoved
         ' A paste or a direct drop raises this once its items are in the list.
         HierarchiesInDesignerColumnList = ItemAdded
+        ' Create Set raises this once the new set stands in the list in place of its members.
+        Ev_CPMemberUpdate = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
