@@ -78,6 +78,9 @@ Partial Public Class QueryDesigner
         mvarItemServer = CType(QueryDocument.DocumentElement.GetElementsByTagName("Server").Item(0), System.Xml.XmlElement)
         mvarItemDatabase = CType(QueryDocument.DocumentElement.GetElementsByTagName("Database").Item(0), System.Xml.XmlElement)
         mvarItemCube = CType(QueryDocument.DocumentElement.GetElementsByTagName("Cube").Item(0), System.Xml.XmlElement)
+        ' MdxCommand writes its query into the document's QueryCommand section (Init read it into
+        ' a section of its own, so the file kept the query it was opened with).
+        mvarItemMdxCommandCData = CType(QueryDocument.DocumentElement.GetElementsByTagName("QueryCommand").Item(0).FirstChild, System.Xml.XmlCDataSection)
     End Sub
 
 #End Region

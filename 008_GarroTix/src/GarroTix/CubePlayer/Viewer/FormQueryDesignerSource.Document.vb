@@ -14,7 +14,22 @@ Partial Public Class FormQueryDesignerSource
         ImageList16 = FormMain.MainForm.ImageList16
         ImageList16Olap = FormMain.MainForm.ImageList16Olap
         InitialiseControls()
+        ' Auto Run starts as the designer item keeps it.
+        mvarIsAutoExecution = MyQueryDesigner.IsAutoExecution
     End Sub
+
+    ''' <summary>
+    ''' Auto Run is kept by the designer item too, so its file (which Save Workspace copies) holds it.
+    ''' </summary>
+    Public Overrides Property IsAutoExecution() As Boolean
+        Get
+            Return MyBase.IsAutoExecution
+        End Get
+        Set(ByVal value As Boolean)
+            MyBase.IsAutoExecution = value
+            If Not Me.QueryDesigner Is Nothing Then Me.QueryDesigner.IsAutoExecution = value
+        End Set
+    End Property
 
     Public Shadows Property LastTab() As String Implements GarroTix.Utility.Documents.ISavableDocument.LastTab
         Get
@@ -156,6 +171,17 @@ Partial Public Class FormQueryDesignerSource
     ''' </summary>
     Private Sub CreateQueryEditor(ByVal MyMdx As String, ByVal MyIsSet As Boolean)
         FormQueryResultsSource.CreateItemEditor(Me, Me.QueryDesigner, MyMdx, "")
+    End Sub
+
+    ''' <summary>
+    ''' Document Generator > Dynamic: the designer's query goes to the document generator as a query
+    ''' editor of the generator's solution, as a dashboard's panel goes.
+    ''' </summary>
+    Public Overrides Sub OnMenuAddtoDocumentGenerator(ByVal sender As Object, ByVal e As EventArgs)
+        Dim MyGenerator As DocumentGenerator = FormMain.MainForm.DCWorkspaceExplorer.DocumentGeneratorControl
+        If Me.QueryDesigner Is Nothing OrElse MultidimensionalExpression = "" OrElse MyGenerator.Solution Is Nothing Then Exit Sub
+        Dim MyEditor As QueryEditor = FormQueryResultsSource.CreateItemEditor(Me, Me.QueryDesigner, MultidimensionalExpression, "", MyGenerator.Solution)
+        If Not MyEditor Is Nothing Then MyGenerator.AddDocument(MyEditor)
     End Sub
 
     Private Sub MenuNewWindowQuery_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuNewWindowQuery.Click

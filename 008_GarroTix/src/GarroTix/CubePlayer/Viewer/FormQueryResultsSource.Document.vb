@@ -184,9 +184,11 @@ Partial Public Class FormQueryResultsSource
     ''' Writes a query editor holding MyMdx and the server, database and cube of the form's result
     ''' into the Editors folder of the item's solution, named after the item and MySuffix, registers
     ''' it with the solution, copies the item's settings into it and runs it in a results window of
-    ''' its own. Nothing happens without an item of a solution, a result, or a writable folder.
+    ''' its own. Given MyGeneratorSolution, the editor is written there instead and returned without
+    ''' being run (the document generator lists it). Nothing happens without an item of a solution, a
+    ''' result, or a writable folder.
     ''' </summary>
-    Friend Shared Sub CreateItemEditor(ByVal MyForm As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal MyItem As Object, ByVal MyMdx As String, ByVal MySuffix As String)
+    Friend Shared Function CreateItemEditor(ByVal MyForm As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal MyItem As Object, ByVal MyMdx As String, ByVal MySuffix As String, Optional ByVal MyGeneratorSolution As Solution = Nothing) As QueryEditor
         Dim MySolution As Solution = Nothing
         Dim MyName As String = ""
         If TypeOf MyItem Is QueryBase Then
@@ -196,11 +198,12 @@ Partial Public Class FormQueryResultsSource
             MySolution = CType(MyItem, QueryHistory).Solution
             MyName = CType(MyItem, QueryHistory).ItemName
         End If
-        If MySolution Is Nothing OrElse MyForm.QueryTableResult Is Nothing OrElse MyForm.QueryTableResult.SelectedCube Is Nothing Then Exit Sub
+        If Not MyGeneratorSolution Is Nothing Then MySolution = MyGeneratorSolution
+        If MySolution Is Nothing OrElse MyForm.QueryTableResult Is Nothing OrElse MyForm.QueryTableResult.SelectedCube Is Nothing Then Return Nothing
         If MyName = "" Then MyName = "Query"
         MyName &= MySuffix
         Dim MyPath As String = MySolution.Project.ItemLocation & "\" & MySolution.ItemName & "\Editors"
-        If Not FormMain.MainForm.CheckFolderExists(MyPath) Then Exit Sub
+        If Not FormMain.MainForm.CheckFolderExists(MyPath) Then Return Nothing
         Dim MyFile As String = FormMain.MainForm.CheckFileExists(MyPath, MyName)
         Try
             Dim MyDocument As New Garrotix.Orion.Core.CubePlayerXmlDocument
@@ -224,14 +227,16 @@ Partial Public Class FormQueryResultsSource
                 MyDocument.Save(MyWriter)
             End Using
             Dim MyEditor As New QueryEditor(MySolution, MyFile)
-            If Not MyEditor.IsValidDocument Then Exit Sub
-            If Not MySolution.RegisterEditorQuery(MyEditor, Nothing) Then Exit Sub
+            If Not MyEditor.IsValidDocument Then Return Nothing
+            If Not MySolution.RegisterEditorQuery(MyEditor, Nothing) Then Return Nothing
             MyEditor.Paste(MyItem)
-            FormMain.MainForm.RunItem(MyEditor)
+            If MyGeneratorSolution Is Nothing Then FormMain.MainForm.RunItem(MyEditor)
+            Return MyEditor
         Catch ex As Exception
             GarroTix.Utility.Ostalo.E(ex)
         End Try
-    End Sub
+        Return Nothing
+    End Function
 
 End Class
 End Namespace

@@ -1,0 +1,87 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
+
+''' <summary>
+''' A designer laid out in its window (categories on rows, regions on columns): Document Generator >
+''' Dynamic > Document lists its query, and its file keeps its query and Auto Run (Save Workspace
+''' copies the file).
+''' </summary>
+<Collection("Program")>
+Public Class DesignerItemTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarProgram = program
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Designers"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each document In mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryDesignerSource)().ToList()
+            document.Close()
+        Next
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    ''' <summary>A designer of a solution on the stand-in, opened and laid out by the main window, its result back.</summary>
+    Private Function LaidOutDesigner() As FormQueryDesignerSource
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MyClient As New Client(mvarRoot)
+        Dim MyProject As New Project(MyClient, MyProjectFile)
+        Assert.True(MyClient.RegisterProject(MyProject, MyError))
+        Dim MySolution As New Solution(MyProject) With {.ItemName = "Main", .ServerName = mvarServer.SalesConnection.ServerName, .DatabaseName = "Sales", .CubeName = "Sales"}
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+        MyClient.InteropAdomdServerClient.RegisterConnection(New Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
+        Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Layout.designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Layout"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
+        Dim MyDesigner As New QueryDesigner(MySolution, MyFile)
+        Assert.True(MySolution.RegisterDesignerQuery(MyDesigner, MyError))
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyDesigner.Cube))
+        WorkspaceTests.Run(mvarProgram.MainWindow, "ViewItem", MyDesigner)
+        Dim MyWindow As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Assert.NotEqual(IntPtr.Zero, MyWindow.CubePlayerResultsTableSource.Handle)
+        MyWindow.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        MyWindow.ColumnDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do While Not MyWindow.IsTableDisplayEnabled AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Application.DoEvents() : Threading.Thread.Sleep(50)
+        Loop
+        Assert.Contains("[Region].[Region].[Region]", MyDesigner.MdxCommand)
+        Return MyWindow
+    End Function
+
+    <Fact>
+    Public Sub DynamicDocument_ListsTheDesignersQueryOnTheDocumentsPage()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyGenerator As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "DocumentGeneratorControl")
+        Dim MyItems = CType(WorkspaceTests.Member(MyGenerator, "DataItems"), ListView.ListViewItemCollection)
+        Dim MyCount As Integer = MyItems.Count
+        WorkspaceTests.Run(mvarProgram.MainWindow, "OnMenuAddtoDocumentGenerator", Nothing, EventArgs.Empty)
+        Assert.Equal(MyCount + 1, MyItems.Count)
+        ' A query of the generator's solution (which Create Document... writes) holding the designer's query.
+        Dim MyEditor As QueryEditor = Assert.IsType(Of QueryEditor)(MyItems(MyCount).Tag)
+        Assert.Same(WorkspaceTests.Member(MyGenerator, "Solution"), MyEditor.Solution)
+        Assert.Equal(MyWindow.QueryDesigner.MdxCommand, MyEditor.MdxCommand)
+        Assert.Equal("Layout", MyEditor.ItemName)
+    End Sub
+
+    <Fact>
+    Public Sub DesignerFile_KeepsTheQueryAndAutoRunOfItsWindow()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        ' Auto Run off, as the ribbon's toggle sets it.
+        MyWindow.IsAutoExecution = False
+        Dim MyRead As New QueryDesigner(MyWindow.QueryDesigner.Solution, MyWindow.QueryDesigner.ItemFile)
+        Assert.Equal(MyWindow.QueryDesigner.MdxCommand, MyRead.MdxCommand)
+        Assert.False(MyRead.IsAutoExecution)
+    End Sub
+End Class
