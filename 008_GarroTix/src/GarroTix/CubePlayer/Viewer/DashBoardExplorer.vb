@@ -1279,6 +1279,11 @@ Public Class DashBoardExplorer
             FormMain.MainForm.HideAllDockingContents()
             FormMain.MainForm.IsTabChecking = False
         End If
+        ' The ribbon follows the dashboard shown (its window was shown while IsTabChecking kept the
+        ' active-document change from refreshing it, so its Dashboard tab stayed greyed).
+        FormMain.MainForm.InitialiseMenuState()
+        FormMain.MainForm.InitialiseGeneralToolbar()
+        FormMain.MainForm.InitialiseApplicationToolbar()
     End Sub
 
     ''' <summary>

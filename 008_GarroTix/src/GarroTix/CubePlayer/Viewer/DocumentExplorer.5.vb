@@ -392,7 +392,7 @@ Partial Public Class DocumentExplorer
 
 #Region "Public Methods"
 
-    Public Sub OnMenuDelete(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub OnMenuDelete(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuDelete.Click
         Dim DynamicDocument As QueryDynamicDocument
         Dim ErrorInfo As VirtualErrorInfoBase
         Dim DynDir As System.IO.DirectoryInfo

@@ -10,7 +10,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' explorer. A solution opens one of its queries. A query editor node opens directly once
         ''' its cube connects.
         ''' </summary>
-        Public Sub OnMenuEdit(ByVal sender As Object, ByVal e As EventArgs)
+        Public Sub OnMenuEdit(ByVal sender As Object, ByVal e As EventArgs) Handles MenuEdit.Click
             If TreeViewControl.SelectedNode Is Nothing Then
                 ErrorTreeViewSelection()
             Else
@@ -144,7 +144,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Starts in-place renaming of the selected node. Only Solution and QueryEditor nodes may
         ''' be renamed.
         ''' </summary>
-        Public Sub OnMenuRename(ByVal sender As Object, ByVal e As System.EventArgs)
+        Public Sub OnMenuRename(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRename.Click
             If TreeViewControl.SelectedNode Is Nothing Then
                 ErrorTreeViewSelection()
             Else
@@ -173,7 +173,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Shows properties for Solution and QueryEditor nodes. With no selection it does nothing
         ''' and, unlike the other handlers, reports no error.
         ''' </summary>
-        Private Sub OnMenuProperties(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub OnMenuProperties(ByVal sender As Object, ByVal e As EventArgs) Handles MenuProperties.Click
             If TreeViewControl.SelectedNode Is Nothing Then
             Else
                 If TreeViewControl.SelectedNode.Tag Is Nothing Then Exit Sub
@@ -212,7 +212,7 @@ Namespace GarroTix.CubePlayer.Viewer
             End If
         End Sub
 
-        Public Sub OnMenuExecuteItem(ByVal sender As Object, ByVal e As EventArgs)
+        Public Sub OnMenuExecuteItem(ByVal sender As Object, ByVal e As EventArgs) Handles MenuExecuteItem.Click
             If TreeViewControl.SelectedNode Is Nothing Then
                 ErrorTreeViewSelection()
             Else
@@ -240,7 +240,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' removes the solution from the start page, the solution client and this tree, and deletes
         ''' its folder.
         ''' </summary>
-        Private Sub OnMenuMoveToLR(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub OnMenuMoveToLR(ByVal sender As Object, ByVal e As EventArgs) Handles MenuMoveToLR.Click
             Try
                 If FormMain.MainForm.CPConfiguration Is Nothing Then
                     Exit Sub
@@ -364,7 +364,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Exports the selected solution's dynamic document to the personal catalog. Unlike the
         ''' move, this leaves the source file, the registration and the tree node in place.
         ''' </summary>
-        Private Sub OnMenuExport(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub OnMenuExport(ByVal sender As Object, ByVal e As EventArgs) Handles MenuExport.Click
             Try
                 If FormMain.MainForm.CPConfiguration Is Nothing Then
                     Exit Sub
@@ -443,7 +443,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Exports the selected solution's dynamic document to the master catalog. It follows the
         ''' same steps as the personal catalog export, but against the master catalog settings.
         ''' </summary>
-        Private Sub OnMenuExporttoMaster(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub OnMenuExporttoMaster(ByVal sender As Object, ByVal e As EventArgs) Handles MenuExportToMaster.Click
             Try
                 If FormMain.MainForm.CPConfiguration Is Nothing Then
                     Exit Sub

@@ -1,3 +1,4 @@
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 ' The document tab menu of the dashboard: its items and the commands they run.
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormQueryDashboardSource
@@ -39,16 +40,41 @@ Partial Public Class FormQueryDashboardSource
     End Sub
 
     ''' <summary>
-    ''' The dashboard is renamed in the workspace's dashboard tree, where its node is found and edited.
+    ''' The dashboard shown gets the name typed in the rename dialog: a registered one through the
+    ''' client (its entry and file follow), any other, new or opened from a file, in its own document;
+    ''' its nodes and this tab show the new name.
     ''' </summary>
     Private Sub MenuRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRename.Click
-        If Me.QueryDashBoard Is Nothing OrElse FormMain.MainForm.DCWorkspaceExplorer Is Nothing Then Exit Sub
-        Dim MyExplorer As DashBoardExplorer = FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl
-        MyExplorer.FindNode = Nothing
-        MyExplorer.FindTreeNode(Me.QueryDashBoard, Nothing, True)
-        If MyExplorer.FindNode Is Nothing Then Exit Sub
-        MyExplorer.TreeViewControl.SelectedNode = MyExplorer.FindNode
-        MyExplorer.OnMenuRename(sender, e)
+        Dim MyDashBoard As QueryDashBoard = Me.QueryDashBoard
+        If MyDashBoard Is Nothing Then Exit Sub
+        Dim MyClient As Client = FormMain.MainForm.SolutionClient
+        Dim MyNames As New ArrayList
+        For Each MyOther As QueryDashBoard In MyClient.QueryDashBoards
+            MyNames.Add(MyOther.ItemName)
+        Next
+        Dim MyDialog As New DialogRenameItem(MyDashBoard.ItemName, MyNames)
+        MyDialog.ShowDialog(Me)
+        Dim MyName As String = If(MyDialog.DialogOk, MyDialog.NewName, "")
+        MyDialog.Dispose()
+        If MyName = "" OrElse MyName = MyDashBoard.ItemName Then Exit Sub
+        ' Its nodes are found by its file, which a registered dashboard's rename changes.
+        Dim MyNodes As New List(Of TreeNode)
+        For Each MyExplorer As DashBoardExplorer In {FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl, FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl}
+            MyExplorer.FindNode = Nothing
+            MyExplorer.FindTreeNode(MyDashBoard, Nothing, False)
+            If Not MyExplorer.FindNode Is Nothing Then MyNodes.Add(MyExplorer.FindNode)
+        Next
+        If MyNames.Contains(MyDashBoard.ItemName) Then
+            If Not MyClient.RenameDashBoard(MyDashBoard, MyName, Nothing) Then Exit Sub
+        Else
+            MyDashBoard.ChangeDashboardName(MyName)
+            MyDashBoard.SaveDocument()
+        End If
+        For Each MyNode As TreeNode In MyNodes
+            MyNode.Text = MyName
+        Next
+        Me.Text = MyName
+        Me.TabText = MyName
     End Sub
 
 End Class

@@ -155,6 +155,18 @@ Partial Public Class WorkspaceExplorer
     End Function
 
     ''' <summary>
+    ''' Add > Existing Item...: the designer or query file the user picks joins the workspace.
+    ''' </summary>
+    Protected Overrides Sub OnMenuNewExistingItem(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim MyDialog As New OpenFileDialog()
+        MyDialog.Filter = "CubePlayer Designer, Query (.designer-cfg, .editor-cfg)|*.designer-cfg;*.editor-cfg"
+        MyDialog.Multiselect = False
+        If Directory.Exists(FormMain.MainForm.CPConfiguration.DesignersDirectory) Then MyDialog.InitialDirectory = FormMain.MainForm.CPConfiguration.DesignersDirectory
+        If MyDialog.ShowDialog(Me) = DialogResult.OK Then AddExistingItem(MyDialog.FileName)
+        MyDialog.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' Adds an existing file from the file system to the Workspace Explorer.
     ''' </summary>
     Friend Sub AddExistingItem(ByVal MyFileName As String)

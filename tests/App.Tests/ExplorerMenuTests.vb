@@ -1,0 +1,131 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' Menu commands of the explorers and documents, clicked as a user clicks them: Registered
+''' Objects > Documents > Run, the Workspace tree's Add > Existing Item... and a dashboard's tab
+''' menu > Rename....
+''' </summary>
+<Collection("Program")>
+Public Class ExplorerMenuTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private Const AmountByRegion As String = "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarMain As FormMain
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarMain = program.MainWindow
+        mvarServer = server
+        mvarMain.Show()
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Closed as File > Close closes them, the closing questions answered No.
+        Dim MyTimer As New Timer With {.Interval = 200}
+        AddHandler MyTimer.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                         Dim MyNo As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
+                                         If MyNo IsNot Nothing Then MyNo.PerformClick() Else f.Close()
+                                     Next
+                                 End Sub
+        MyTimer.Start()
+        Try
+            For Each document In mvarMain.DockingManager.Documents.OfType(Of Form)().Where(Function(d) TypeOf d Is FormQueryResultsSource OrElse TypeOf d Is FormQueryDesignerSource OrElse TypeOf d Is FormQueryDashboardSource).ToList()
+                document.Activate()
+                WorkspaceTests.Run(mvarMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
+            Next
+        Finally
+            MyTimer.Stop()
+        End Try
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    ''' <summary>A query of a solution on the stand-in, whose connection the user registered (the workspace connects through it).</summary>
+    Private Function NewEditor() As QueryEditor
+        Dim MyEditor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyEditor.Cube))
+        Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
+        mvarMain.SolutionClient.InteropAdomdServerClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(mvarMain.SolutionClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MyEditor.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
+        Return MyEditor
+    End Function
+
+    Private Function Results(ByVal MyEditorName As String) As List(Of FormQueryResultsSource)
+        Return mvarMain.DockingManager.Documents.OfType(Of FormQueryResultsSource)().Where(Function(r) TypeOf r.Tag Is QueryEditor AndAlso CType(r.Tag, QueryEditor).ItemName = MyEditorName).ToList()
+    End Function
+
+    <Fact>
+    Public Sub DocumentsRun_RunsTheSelectedQuery()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyExplorer As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DynamicDocumentExplorerControl")
+        Dim MyTree As TreeView = CType(WorkspaceTests.Member(MyExplorer, "TreeViewControl"), TreeView)
+        Dim MyNode As New TreeNode(MyEditor.ItemName) With {.Tag = MyEditor}
+        MyTree.Nodes.Add(MyNode)
+        Try
+            MyTree.SelectedNode = MyNode
+            Dim MyCount As Integer = Results(MyEditor.ItemName).Count
+            OlapServerFixture.WithPasswordAnswered(Function()
+                                                       CType(WorkspaceTests.Member(MyExplorer, "MenuExecuteItem"), ToolStripMenuItem).PerformClick()
+                                                       Return True
+                                                   End Function)
+            Assert.Equal(MyCount + 1, Results(MyEditor.ItemName).Count)
+        Finally
+            MyNode.Remove()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AddExistingItem_AddsTheChosenQueryToTheWorkspace()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyWorkspace As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), "WorkspaceExplorerControl")
+        Dim MyCount As Integer = CType(WorkspaceTests.Member(MyWorkspace, "Project"), Project).Solutions.Count
+        ' The file chosen in Mono's Open dialog.
+        Dim MyTimer As New Timer With {.Interval = 200}
+        AddHandler MyTimer.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x IsNot mvarMain).ToList()
+                                         Dim MyOpen As Button = MainWindowTests.AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+                                         If MyOpen Is Nothing Then Continue For
+                                         For Each c As ComboBox In MainWindowTests.AllControls(f).OfType(Of ComboBox)().Where(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                                             c.Text = MyEditor.ItemFile
+                                         Next
+                                         MyTimer.Stop()
+                                         MyOpen.PerformClick()
+                                         Return
+                                     Next
+                                 End Sub
+        MyTimer.Start()
+        Try
+            OlapServerFixture.WithPasswordAnswered(Function()
+                                                       CType(WorkspaceTests.Member(MyWorkspace, "MenuNewExistingItem"), ToolStripMenuItem).PerformClick()
+                                                       Return True
+                                                   End Function)
+        Finally
+            MyTimer.Stop()
+        End Try
+        Dim MySolutions = CType(WorkspaceTests.Member(MyWorkspace, "Project"), Project).Solutions
+        Assert.Equal(MyCount + 1, MySolutions.Count)
+        Assert.Equal(MyEditor.MdxCommand, MySolutions(MySolutions.Count - 1).QueryEditors(0).MdxCommand)
+    End Sub
+
+    <Fact>
+    Public Sub DashboardRename_RenamesTheNewDashboardShown()
+        StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
+                                                                 Sub() WorkspaceTests.Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
+        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+        ' The ribbon's Dashboard commands follow it at once.
+        Assert.True(CType(WorkspaceTests.Member(mvarMain, "ToolButtonDashBoardChange"), C1.Win.C1Ribbon.RibbonItem).Enabled)
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
+        StaticReportTests.Answering(Of DialogRenameItem)(Sub(d)
+                                                              MainWindowTests.AllControls(d).OfType(Of TextBox)().Single(Function(t) t.Text = MyOld).Text = MyName
+                                                              WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                                                          End Sub, Sub() CType(WorkspaceTests.Member(MyWindow, "MenuRename"), ToolStripMenuItem).PerformClick())
+        Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
+        Assert.Equal(MyName, MyWindow.TabText)
+        Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyWindow.QueryDashBoard.ItemFile))
+    End Sub
+End Class
