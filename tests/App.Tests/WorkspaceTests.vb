@@ -261,7 +261,7 @@ Public Class WorkspaceTests
         Run(MyPanel, "InvokeNodePropertyChanged", MyGroup, Cydalio.SuperLibrary.Controls.DimensionTree.SuperTree.PropertyEnum.UNDEFINED, MyConnection)
         Dim MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyGroup.SuperLevel.SuperNodes.Cast(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)().Single(Function(n) n.Tag Is MyConnection)
         ' Kept in the panel's file at once (the closing question keeps or undoes it).
-        Assert.Contains(MyConnection.DisplayName, File.ReadAllText(Path.Combine(mvarMain.SolutionClient.RootFolder, "RegisteredSuperNodes.spm-cfg")))
+        Assert.Contains(MyConnection.DisplayName, File.ReadAllText(CStr(Member(Member(MyPanel, "StartPage"), "mvarFileName"))))
 
         PressPanelNode(MyExplorer, MyNode)
         Assert.Same(MyNode, Member(MyPanel, "mvarSelectedNode"))

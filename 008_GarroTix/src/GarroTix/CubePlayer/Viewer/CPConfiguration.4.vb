@@ -279,9 +279,10 @@ Namespace GarroTix.CubePlayer.Viewer
 
                 vNewDirectoryInfo = New System.IO.DirectoryInfo(MyLocation)
 
-                ' A new location gets all seven subfolders. For an existing location, only
-                ' QueryDashBoards, QueryDynamicDocuments, QueryStaticReports, Designers and
-                ' ControlPanel are checked and created. QueryWorkspaces and Editors are not.
+                ' A new location gets all seven subfolders, and the starter control panel when asked
+                ' for. For an existing location, only QueryDashBoards, QueryDynamicDocuments,
+                ' QueryStaticReports, Designers and ControlPanel are checked and created.
+                ' QueryWorkspaces and Editors are not.
                 If Not vNewDirectoryInfo.Exists Then
                     vNewDirectoryInfo.Create()
                     ' The subfolders are created relative to the new location. Each call reuses
@@ -293,6 +294,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     vDirectoryInfo = vNewDirectoryInfo.CreateSubdirectory("Editors")
                     vDirectoryInfo = vNewDirectoryInfo.CreateSubdirectory("Designers")
                     vDirectoryInfo = vNewDirectoryInfo.CreateSubdirectory(CP_CONTROL_PANEL)
+                    If MyCreateControlPanel Then CreateStartPageConfigurationFile(vDirectoryInfo.FullName & "\" & mvarUserName & ".controlPanel-cfg")
 
                 Else
                     vNewDirectoryInfo = New System.IO.DirectoryInfo(MyLocation & "\QueryDashBoards")

@@ -343,6 +343,7 @@ Partial Public Class FormMain
 
         mySplashScreen.InfoText = My.Resources.CubePlayerLocalization.Z00138_FLASH_6 + " ..."
         '#Region ".. SolutionClient.LocalRepositories.Register"
+        Dim MadeRootPanel As Boolean = False
         Try
             ' Repositories whose location contains the client root folder are dropped. The match
             ' ignores case and is a substring test, so "C:\X" also matches "C:\X\Sub". If the
@@ -380,6 +381,11 @@ Partial Public Class FormMain
                     Dim locRep As String = String.Concat(System.Environment.GetFolderPath(Environment.SpecialFolder.Personal), "\GarroTix.CubePlayer\LocalRepository")
 
                     mvarCPConfiguration.AddLocalRepository(locRep, True)
+                    ' It is the default one, the root folder of the working folders, whose control
+                    ' panels (the user's own one first) the control panel list offers.
+                    mvarCPConfiguration.RootFolder = locRep
+                    mvarCPConfiguration.InitailiseWorkingDirectories()
+                    MadeRootPanel = True
 
                 End If
 
@@ -512,6 +518,13 @@ Partial Public Class FormMain
         mySplashScreen.InfoText = My.Resources.CubePlayerLocalization.Z00138_FLASH_19 + " ..."
         '#Region ".. Initialise Startpage"
         InitialiseStartpage()
+        ' The user's own panel made above is written as the panel writes itself, its first state
+        ' the one it keeps: saving it unchanged records no change (closing asks nothing).
+        If MadeRootPanel Then
+            DCStartPage.StartPage.SaveReport(False)
+            DCStartPage.StartPage.CPInternalQueries.Clear()
+            DCStartPage.StartPage.RecordChanges(True)
+        End If
         mySplashScreen.InfoText = My.Resources.CubePlayerLocalization.Z00138_FLASH_20 + " ..."
         '#Region ".. InitialiseMenuState"
         InitialiseMenuState()

@@ -112,14 +112,18 @@ Partial Public Class FormStartPage
     Private Sub MenuOptionsMore_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuOptionsMore.Click
         If mvarSelectedNode Is Nothing OrElse Not CanChangePanel() Then Exit Sub
         Dim MyDialog As New DialogSuperNodeOption(mvarSelectedNode)
+        ' A colour box shows an unset colour as its own background, and the gradient list shows no
+        ' None: only what is chosen anew is taken back, so what is unchanged stays as it was.
+        Dim MyShown() As Color = {MyDialog.TextBoxBackColor1.BackColor, MyDialog.TextBoxBackColor2.BackColor, MyDialog.TextBoxForeColor.BackColor, MyDialog.TextBoxBorderColor.BackColor}
+        Dim MyGradient As SuperLinearGradientMode = MyDialog.Gradient
         MyDialog.ShowDialog(Me)
         If MyDialog.DialogOk Then
             mvarSelectedNode.Font = MyDialog.TextBoxFont.Font
-            mvarSelectedNode.BackColor1 = MyDialog.TextBoxBackColor1.BackColor
-            mvarSelectedNode.BackColor2 = MyDialog.TextBoxBackColor2.BackColor
-            mvarSelectedNode.ForeColor = MyDialog.TextBoxForeColor.BackColor
-            mvarSelectedNode.BorderColor = MyDialog.TextBoxBorderColor.BackColor
-            mvarSelectedNode.GradientMode = MyDialog.Gradient
+            If MyDialog.TextBoxBackColor1.BackColor <> MyShown(0) Then mvarSelectedNode.BackColor1 = MyDialog.TextBoxBackColor1.BackColor
+            If MyDialog.TextBoxBackColor2.BackColor <> MyShown(1) Then mvarSelectedNode.BackColor2 = MyDialog.TextBoxBackColor2.BackColor
+            If MyDialog.TextBoxForeColor.BackColor <> MyShown(2) Then mvarSelectedNode.ForeColor = MyDialog.TextBoxForeColor.BackColor
+            If MyDialog.TextBoxBorderColor.BackColor <> MyShown(3) Then mvarSelectedNode.BorderColor = MyDialog.TextBoxBorderColor.BackColor
+            If MyDialog.Gradient <> MyGradient Then mvarSelectedNode.GradientMode = MyDialog.Gradient
             SaveNodeSection(mvarSelectedNode)
         End If
         Me.RemoveOwnedForm(MyDialog)

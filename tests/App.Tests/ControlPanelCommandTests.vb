@@ -1,0 +1,45 @@
+Imports System.IO
+Imports System.Reflection
+Imports Cydalio.SuperLibrary.Controls.DimensionTree
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' The control panel's commands on a new user's files: the ribbon's list of control panels and a
+''' tile's Options > More....
+''' </summary>
+<Collection("Program")>
+Public Class ControlPanelCommandTests
+
+    Private ReadOnly mvarMain As FormMain
+
+    Public Sub New(ByVal program As ProgramFixture)
+        mvarMain = program.MainWindow
+        mvarMain.Show()
+    End Sub
+
+    ''' <summary>
+    ''' The default repository made at the first start is the root folder, whose control panels,
+    ''' the user's own one first made there, the list offers.
+    ''' </summary>
+    <Fact>
+    Public Sub ControlPanelList_OffersTheUsersOwnPanel()
+        Assert.False(String.IsNullOrEmpty(CType(WorkspaceTests.Member(mvarMain, "CPConfiguration"), CPConfiguration).RootFolder))
+        WorkspaceTests.Run(mvarMain, "PrepareControlPanelMenus")
+        Dim MyList As C1.Win.C1Ribbon.RibbonSplitButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonStartPage"), C1.Win.C1Ribbon.RibbonSplitButton)
+        Dim MyOwn As C1.Win.C1Ribbon.RibbonButton = MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = Environment.UserName)
+        Assert.True(File.Exists(CType(MyOwn.Tag, LocalRepositoryFile).DisplayFile))
+    End Sub
+
+    ''' <summary>A default tile's options accepted unchanged leave its style (unset colours, no gradient) as it was.</summary>
+    <Fact>
+    Public Sub TileOptionsAcceptedUnchanged_LeaveTheTileAsItWas()
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyTile As SuperNode = CType(WorkspaceTests.Member(MyPanel, "SNDefaultReport2"), SuperNode)
+        GetType(FormStartPage).GetField("mvarSelectedNode", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyPanel, MyTile)
+        Dim MyStyle As String = MyTile.BuildString()
+        StaticReportTests.Answering(Of DialogSuperNodeOption)(Sub(d) WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty),
+                                                               Sub() CType(WorkspaceTests.Member(MyPanel, "MenuOptionsMore"), ToolStripMenuItem).PerformClick())
+        Assert.Equal(MyStyle, MyTile.BuildString())
+    End Sub
+End Class
