@@ -236,9 +236,9 @@ Public Class DialogOpenedDocuments
     End Sub
 
     Protected Overrides Sub OnButtonCancelClick(ByVal MySender As Object, ByVal e As EventArgs)
-        ' Hide leaves the form instance undisposed after mvarDialogOk is set to False.
+        ' Closed, not hidden: on Mono only a closed dialog gives its owner the keys back at once.
         MyBase.mvarDialogOk = False
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Protected Overrides Sub OnButtonHelpClick(ByVal MySender As Object, ByVal e As EventArgs)
@@ -256,13 +256,13 @@ Public Class DialogOpenedDocuments
 
         Dim myDockContent As DockContent = DirectCast(mvarSelectedListItem.Tag, DockContent)
         If myDockContent Is Nothing Then Exit Sub
-        ' The document is brought to front before being shown, then the dialog hides with
+        ' The document is brought to front before being shown, then the dialog closes with
         ' mvarDialogOk set to True.
         myDockContent.BringToFront()
         myDockContent.Show()
 
         MyBase.mvarDialogOk = True
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub ListViewControl_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewControl.DoubleClick

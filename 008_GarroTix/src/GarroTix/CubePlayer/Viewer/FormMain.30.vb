@@ -392,7 +392,9 @@ Namespace GarroTix.CubePlayer.Viewer
             Else
                 Dim dialog As New DialogOpenedDocuments
                 dialog.InitialiseControlState()
-                dialog.ShowDialog()
+                ' Owned by the main window, which takes the keys back once the list closes (Mono
+                ' gives them back only to a dialog's owner; without one no key reached the window).
+                dialog.ShowDialog(Me)
                 If dialog.DialogOk Then
                     'nothing
                 End If
