@@ -84,7 +84,9 @@ Partial Public Class FormMain
                     ' The group Tag names the measure, one group per measure.
                     varGroupMenuTag = CType(GColor, RibbonItem).Group.Tag.ToString ' because of number measures
 
-                    If Not CType(ActiveCubePlayerResultsTableSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).ResultsMode = GridResultsModeEnum.MiniGraph Then
+                    ' Mini graphs are drawn on the plain results (QueryResults, as SetMiniGraph
+                    ' asks): only another view is reset to them, which drops every measure's graph.
+                    If Not CType(ActiveCubePlayerResultsTableSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).ResultsMode = GridResultsModeEnum.QueryResults Then
                         OnMenuTableResultsDisplayQueryResults(Me, New System.EventArgs())
                     End If
                     MiniGraph_Reconfigure(varGroupMenuTag, , varTag)
@@ -95,7 +97,7 @@ Partial Public Class FormMain
 
                 End If
 
-                If Not CType(ActiveCubePlayerResultsTableSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).ResultsMode = GridResultsModeEnum.MiniGraph Then
+                If Not CType(ActiveCubePlayerResultsTableSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).ResultsMode = GridResultsModeEnum.QueryResults Then
                     OnMenuTableResultsDisplayQueryResults(Me, New System.EventArgs())
                 End If
 
