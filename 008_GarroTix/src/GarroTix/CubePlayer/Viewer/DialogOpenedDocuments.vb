@@ -57,6 +57,20 @@ Public Class DialogOpenedDocuments
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The list is a pop-up window without a caption, as the MDX suggestion list is: a window
+    ''' manager does not activate it, so the main window keeps the keyboard and the Alt held since
+    ''' Alt+W stays held while W moves the choice (on Mono an activated list lost the held Alt, and
+    ''' the release of the next W chose the current document).
+    ''' </summary>
+    Protected Overrides ReadOnly Property CreateParams As CreateParams
+        Get
+            Dim MyParams As CreateParams = MyBase.CreateParams
+            MyParams.Style = (MyParams.Style Or &H80000000) And Not &HC00000
+            Return MyParams
+        End Get
+    End Property
+
 #End Region
 
 #Region " Controller members "
@@ -236,7 +250,7 @@ Public Class DialogOpenedDocuments
     End Sub
 
     Protected Overrides Sub OnButtonCancelClick(ByVal MySender As Object, ByVal e As EventArgs)
-        ' Closed, not hidden: on Mono only a closed dialog gives its owner the keys back at once.
+        ' Closed, not hidden, so ShowDialog returns and the owner hands the keys on.
         MyBase.mvarDialogOk = False
         Me.Close()
     End Sub

@@ -392,9 +392,10 @@ Namespace GarroTix.CubePlayer.Viewer
             Else
                 Dim dialog As New DialogOpenedDocuments
                 dialog.InitialiseControlState()
-                ' Owned by the main window, which takes the keys back once the list closes (Mono
-                ' gives them back only to a dialog's owner; without one no key reached the window).
+                ' Owned by the main window. The list is never activated, so no window takes the
+                ' keys back when it closes: the document now active (chosen, or left) takes them.
                 dialog.ShowDialog(Me)
+                DockingManager.ActiveDocument.DockHandler.Form.Focus()
                 If dialog.DialogOk Then
                     'nothing
                 End If
