@@ -31,6 +31,27 @@ Public Class ControlPanelCommandTests
         Assert.True(File.Exists(CType(MyOwn.Tag, LocalRepositoryFile).DisplayFile))
     End Sub
 
+    ''' <summary>
+    ''' Two panels made with New Control Panel... are listed at once (on Mono the repository's
+    ''' location has backslashes and the new file's folder slashes, so the file was not taken in).
+    ''' </summary>
+    <Fact>
+    Public Sub NewControlPanels_AreListedAtOnce()
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyList As C1.Win.C1Ribbon.RibbonSplitButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonStartPage"), C1.Win.C1Ribbon.RibbonSplitButton)
+        Dim MyNames As String() = {"P" & Guid.NewGuid().ToString("N").Substring(0, 6), "Q" & Guid.NewGuid().ToString("N").Substring(0, 6)}
+        For Each MyName As String In MyNames
+            StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                                  CType(WorkspaceTests.Member(d, "txtItemName"), TextBox).Text = MyName
+                                                                  CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                              End Sub, Sub() CType(WorkspaceTests.Member(MyPanel, "MenuAddNewControlP"), ToolStripMenuItem).PerformClick())
+        Next
+        Dim MyListed As List(Of String) = MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Select(Function(b) b.Text).ToList()
+        Assert.Contains(MyNames(0), MyListed)
+        Assert.Contains(MyNames(1), MyListed)
+        WorkspaceTests.Run(mvarMain, "OnControlPanelChanged", MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = Environment.UserName), EventArgs.Empty)
+    End Sub
+
     ''' <summary>A default tile's options accepted unchanged leave its style (unset colours, no gradient) as it was.</summary>
     <Fact>
     Public Sub TileOptionsAcceptedUnchanged_LeaveTheTileAsItWas()

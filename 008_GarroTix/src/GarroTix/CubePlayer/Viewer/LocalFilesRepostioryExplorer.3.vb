@@ -72,8 +72,9 @@ Namespace GarroTix.CubePlayer.Viewer
                     For Each mvarLocalRepository In FormMain.MainForm.CPConfiguration.LocalRepositories
                         ' The match is a case-insensitive substring test on the file's directory,
                         ' so a file in any subfolder of a repository location matches. The first
-                        ' repository in configuration order that matches wins.
-                        If (mvarMyFile.DirectoryName.ToUpper.Contains(mvarLocalRepository.DisplayLocation.ToUpper)) Then
+                        ' repository in configuration order that matches wins. Locations are
+                        ' compared as full paths (on Mono a location's backslashes are slashes).
+                        If (mvarMyFile.DirectoryName.ToUpper.Contains(New DirectoryInfo(mvarLocalRepository.DisplayLocation).FullName.ToUpper)) Then
                             mvarIsLocalRepositoryLocation = True
                             Exit For
                         End If
@@ -188,7 +189,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 mvarIsLocalRepositoryLocation = False
                 ' Case-insensitive equality means the file sits directly in the folder. A file in
                 ' a deeper subfolder takes the Else branch.
-                If (mvarMyFile.DirectoryName.ToUpper.Equals(mvarLocalRepositoryFolder.DisplayLocation.ToUpper)) Then
+                If (mvarMyFile.DirectoryName.ToUpper.Equals(New DirectoryInfo(mvarLocalRepositoryFolder.DisplayLocation).FullName.ToUpper)) Then
                     mvarIsLocalRepositoryLocation = True
                 End If 'If (mvarMyFile.DirectoryName.ToUpper.Equals(mvarLocalRepositoryFolder.DisplayLocation.ToUpper)) Then
 
@@ -240,7 +241,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' C:\Repo\Designers\A\B, C:\Repo\Designers\A. The last entry is the
                             ' subfolder directly under the folder.
                             Do While mvarDirectoryInfo IsNot Nothing
-                                If (mvarDirectoryInfo.FullName.ToUpper.Equals(mvarLocalRepositoryFolder.DisplayLocation.ToUpper)) Then
+                                If (mvarDirectoryInfo.FullName.ToUpper.Equals(New DirectoryInfo(mvarLocalRepositoryFolder.DisplayLocation).FullName.ToUpper)) Then
                                     mvarIsLocalRepositoryLocation = True
                                     Exit Do
                                 End If
