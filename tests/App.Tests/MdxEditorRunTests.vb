@@ -45,11 +45,15 @@ Public Class MdxEditorRunTests
         window.Show()
         source.Show(window.DockingManager)
         Dim area As ICSharpCode.TextEditor.TextArea = CType(MainWindowTests.Member(source, "MdxQueryEditor"), ICSharpCode.TextEditor.TextEditorControl).ActiveTextAreaControl.TextArea
+        area.Focus()
         Dim key As Message = Message.Create(area.Handle, &H100, New IntPtr(Keys.F5), IntPtr.Zero)
         GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(area, {key})
+        ' The user goes on typing: the new result tab, and then its cells, leave the keyboard in the text area.
+        Assert.True(area.Focused)
 
         ' Quantity = 1 + (3p + 5m + 7r) mod 9 and Amount = Quantity x list price over the stand-in's fact rows.
         Assert.Equal({"Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Cells(source, 3, 3))
+        Assert.True(area.Focused)
 
         ' A second query typed over it: its unpaired bracket on the way is listed with the keyboard
         ' left in the text area; File > Run shows the query in a tab of its own.
@@ -60,6 +64,7 @@ Public Class MdxEditorRunTests
         area.SelectedText = "[Measures].[Quantity]} ON COLUMNS, [Region].[Region].Members ON ROWS FROM [Sales] WHERE ([Product].[Category].[Bikes])"
         MainWindowTests.Invoke(window, "OnMenuFileRun", Nothing, EventArgs.Empty)
         Assert.Equal({"All|785", "North|192", "South|198", "East|197", "West|198"}, Cells(source, 5, 2))
+        Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
 End Class

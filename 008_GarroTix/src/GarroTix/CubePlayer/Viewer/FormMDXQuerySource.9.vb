@@ -180,10 +180,9 @@ Namespace GarroTix.CubePlayer.Viewer
 
                 End If
 
-                ' Focus returns to the editor after each result or error, so the user can keep
-                ' editing the query.
-                MdxQueryEditor.Focus()
-                MdxQueryEditor.Select()
+                ' Focus returns to the editor's text area after each result or error, so the user
+                ' can keep editing the query (on Mono the editor itself does not hand it on).
+                MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
             End If
         End Sub
 #End Region 'Executing Query

@@ -314,6 +314,8 @@ Partial Public Class FormMain
                 tcResults.TabPages.Add(newTabpage)
 
                 tcResults.SelectedIndex = tcResults.TabCount - 1
+                ' Mono's tab control takes the focus with its page; the user goes on typing the query.
+                f.MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
 
                 Dim NewMdxName As String = ""
 
