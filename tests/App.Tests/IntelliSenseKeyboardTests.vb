@@ -57,4 +57,44 @@ Public Class IntelliSenseKeyboardTests
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
+
+    ''' <summary>
+    ''' A dot typed after "[Measures]" lists the measures; after an element, its hierarchies, levels
+    ''' or members, chosen with Down and Enter one dot after another.
+    ''' </summary>
+    <Fact>
+    Public Sub AfterADot_TheListGoesOnFromWhatStandsBeforeIt()
+        Dim source As New FormMDXQuerySource(MainWindowTests.NewEditor(mvarRoot, mvarServer, "SELECT {} ON 0 FROM [Sales]" & vbLf))
+        source.Show()
+        Dim area As TextArea = CType(MainWindowTests.Member(source, "MdxQueryEditor"), TextEditorControl).ActiveTextAreaControl.TextArea
+        Dim list As ListView = CType(MainWindowTests.Member(source.IntelliSenseForm, "ListViewControl"), ListView)
+        Dim Listed = Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+        area.Focus()
+        area.Select(area.TextLength, 0)
+        area.SelectedText = "[Measures]"
+        area.SelectedText = "."
+        Assert.Equal({"Amount", "Average Price", "Quantity"}, Listed().Take(3))
+        Press(area, Keys.Down)
+        Press(area, Keys.Down)
+        Press(area, Keys.Enter)
+        Assert.EndsWith(vbLf & "[Measures].[Quantity]", area.Text)
+
+        area.SelectedText = vbLf & "[Product]"
+        area.SelectedText = "."
+        Assert.Equal({"_fn", "Product"}, Listed())
+        Press(area, Keys.Down)
+        Press(area, Keys.Enter)
+        area.SelectedText = "."
+        Assert.Equal({"_fn", "(All)", "Category", "Product"}, Listed())
+        Press(area, Keys.Down)
+        Press(area, Keys.Down)
+        Press(area, Keys.Enter)
+        area.SelectedText = "."
+        Assert.Equal({"_fn", "Bikes", "Clothing", "Accessories"}, Listed())
+        Press(area, Keys.Down)
+        Press(area, Keys.Enter)
+        Assert.EndsWith(vbLf & "[Product].[Product].[Category].[Bikes]", area.Text)
+        Assert.True(area.Focused)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
 End Class

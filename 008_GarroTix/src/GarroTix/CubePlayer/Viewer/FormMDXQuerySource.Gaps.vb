@@ -533,9 +533,20 @@ Partial Public Class FormMDXQuerySource
         IntelliSenseForm.TextBackBuffer = MyTyped
     End Sub
 
-    ''' <summary>After a dot the list offers the element functions.</summary>
+    ''' <summary>
+    ''' After a dot the list goes on from what stands before it: after "[Measures]" the measures,
+    ''' which replace the "[Measures]." typed; after the element last found or chosen, its children,
+    ''' which the lookup and the choice have listed; else the element functions.
+    ''' </summary>
     Private Function PostaviElementF(ByVal MyBuffer As String) As Boolean
         If MyBuffer = "." Then MyBuffer = ""
+        If TekstLijevo.EndsWith("[Measures].", StringComparison.OrdinalIgnoreCase) Then Return SamoMEASURE("[Measures].")
+        Dim Element As VezanaLista = IntelliSenseForm.lastElement
+        If Element IsNot Nothing AndAlso TekstLijevo.EndsWith(Element.Kljuè & ".", StringComparison.OrdinalIgnoreCase) Then
+            IntelliSenseForm.FunctionMode = FunctionMode.Elements
+            IntelliSenseForm.PopulateElements(Element)
+            Return OfferList(FunctionMode.Elements, MyBuffer, False)
+        End If
         Return OfferList(FunctionMode.ElementFunctions, MyBuffer, False)
     End Function
 

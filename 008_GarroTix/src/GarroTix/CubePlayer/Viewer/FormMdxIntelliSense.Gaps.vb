@@ -42,7 +42,12 @@ Partial Public Class FormMdxIntelliSense
                     DimensionNode.Children(MyHierarchy.UniqueName) = HierarchyNode
                     ' A level's key starts with its depth, which picks its icon (Level0, Level1...).
                     For Each MyLevel As Server.Level In MyHierarchy.Levels
-                        HierarchyNode.Children(MyLevel.Depth.ToString("00") & "-" & MyLevel.UniqueName) = New VezanaLista(MyLevel.Caption, MyLevel.UniqueName, TipElementa.Level)
+                        Dim LevelNode As New VezanaLista(MyLevel.Caption, MyLevel.UniqueName, TipElementa.Level)
+                        HierarchyNode.Children(MyLevel.Depth.ToString("00") & "-" & MyLevel.UniqueName) = LevelNode
+                        ' A member is named under its level, so choosing it after the level's dot puts in "[Name]".
+                        For Each MyMember As Server.Member In MyLevel.Members
+                            LevelNode.Children(MyMember.UniqueName) = New VezanaLista(MyMember.Caption, MyLevel.UniqueName & ".[" & MyMember.Caption & "]", TipElementa.Member)
+                        Next
                     Next
                 Next
             Next
