@@ -65,9 +65,7 @@ Public Class DialogOpenedDocuments
     ''' </summary>
     Protected Overrides ReadOnly Property CreateParams As CreateParams
         Get
-            Dim MyParams As CreateParams = MyBase.CreateParams
-            MyParams.Style = (MyParams.Style Or &H80000000) And Not &HC00000
-            Return MyParams
+            Return FormMdxIntelliSense.AsPopup(MyBase.CreateParams)
         End Get
     End Property
 

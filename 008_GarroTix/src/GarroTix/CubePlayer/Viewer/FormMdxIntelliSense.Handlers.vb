@@ -9,11 +9,15 @@ Partial Public Class FormMdxIntelliSense
     ''' </summary>
     Protected Overrides ReadOnly Property CreateParams As CreateParams
         Get
-            Dim MyParams As CreateParams = MyBase.CreateParams
-            MyParams.Style = (MyParams.Style Or &H80000000) And Not &HC00000
-            Return MyParams
+            Return AsPopup(MyBase.CreateParams)
         End Get
     End Property
+
+    ''' <summary>A window's parameters made those of a pop-up without a caption (WS_POPUP, no WS_CAPTION).</summary>
+    Friend Shared Function AsPopup(ByVal MyParams As CreateParams) As CreateParams
+        MyParams.Style = (MyParams.Style Or &H80000000) And Not &HC00000
+        Return MyParams
+    End Function
 
     ''' <summary>
     ''' The list takes the keyboard only when it is clicked: Mono gives a shown form's first control
