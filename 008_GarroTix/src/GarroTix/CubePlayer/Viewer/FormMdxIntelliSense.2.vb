@@ -278,6 +278,7 @@ Partial Public Class FormMdxIntelliSense
             startingPoint = Me.sveDimenzije
 
         End If
+        FillLevelMembers(startingPoint)
 
         Me.ListViewControl.BeginUpdate()
         Me.ListViewControl.SuspendLayout()

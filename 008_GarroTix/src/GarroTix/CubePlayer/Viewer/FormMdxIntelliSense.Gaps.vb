@@ -42,14 +42,27 @@ Partial Public Class FormMdxIntelliSense
                     DimensionNode.Children(MyHierarchy.UniqueName) = HierarchyNode
                     ' A level's key starts with its depth, which picks its icon (Level0, Level1...).
                     For Each MyLevel As Server.Level In MyHierarchy.Levels
-                        Dim LevelNode As New VezanaLista(MyLevel.Caption, MyLevel.UniqueName, TipElementa.Level)
-                        HierarchyNode.Children(MyLevel.Depth.ToString("00") & "-" & MyLevel.UniqueName) = LevelNode
-                        ' A member is named under its level, so choosing it after the level's dot puts in "[Name]".
-                        For Each MyMember As Server.Member In MyLevel.Members
-                            LevelNode.Children(MyMember.UniqueName) = New VezanaLista(MyMember.Caption, MyLevel.UniqueName & ".[" & MyMember.Caption & "]", TipElementa.Member)
-                        Next
+                        HierarchyNode.Children(MyLevel.Depth.ToString("00") & "-" & MyLevel.UniqueName) = New VezanaLista(MyLevel.Caption, MyLevel.UniqueName, TipElementa.Level)
                     Next
                 Next
+            Next
+        Catch ex As Exception
+            GarroTix.Utility.Ostalo.E(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A level's members join the tree when the list first goes to that level (not every level's
+    ''' at the editor's opening), each named under its level, so choosing it after the level's dot
+    ''' puts in "[Name]".
+    ''' </summary>
+    Private Sub FillLevelMembers(ByVal LevelNode As VezanaLista)
+        If LevelNode.Tip <> TipElementa.Level OrElse LevelNode.Children.Count > 0 OrElse workingCube Is Nothing Then Exit Sub
+        Try
+            Dim MyLevel As Server.Level = workingCube.LevelFromUniqueName(LevelNode.Kljuè)
+            If MyLevel Is Nothing Then Exit Sub
+            For Each MyMember As Server.Member In MyLevel.Members
+                LevelNode.Children(MyMember.UniqueName) = New VezanaLista(MyMember.Caption, MyLevel.UniqueName & ".[" & MyMember.Caption & "]", TipElementa.Member)
             Next
         Catch ex As Exception
             GarroTix.Utility.Ostalo.E(ex)
