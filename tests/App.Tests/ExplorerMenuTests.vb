@@ -128,4 +128,41 @@ Public Class ExplorerMenuTests
         Assert.Equal(MyName, MyWindow.TabText)
         Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyWindow.QueryDashBoard.ItemFile))
     End Sub
+
+    <Fact>
+    Public Sub DashboardRename_OfARegisteredDashboard_KeepsItOnTheControlPanel()
+        StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
+                                                                 Sub() WorkspaceTests.Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
+        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+        Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' Saved and registered under the name it shows.
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                              CType(d.Controls.Find("ChkRegister", True).Single(), CheckBox).CheckState = CheckState.Checked
+                                                              CType(d.Controls.Find("ButtonOk", True).Single(), Button).PerformClick()
+                                                          End Sub, Sub() Assert.True(MyWindow.Save(GarroTix.Utility.Management.DocumentType.MDox)))
+        Dim MyRegistered As QueryDashBoard = mvarMain.SolutionClient.QueryDashBoards.Item(MyOld)
+        ' On the control panel, whose file keeps it by name.
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(WorkspaceTests.Member(MyPanel, "SNDefaultReport1"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
+        WorkspaceTests.Run(MyPanel.StartPage, "AddItemNode", MyGroup, MyOld, "", MyRegistered)
+        Dim MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyGroup.SuperLevel.SuperNodes(MyGroup.SuperLevel.SuperNodes.Count - 1)
+        Dim MyPanelFile As String = CStr(WorkspaceTests.Member(MyPanel.StartPage, "mvarFileName"))
+        Try
+            WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
+            Assert.Contains("[" & MyOld & "]", File.ReadAllText(MyPanelFile))
+            StaticReportTests.Answering(Of DialogRenameItem)(Sub(d)
+                                                                  MainWindowTests.AllControls(d).OfType(Of TextBox)().Single(Function(t) t.Text = MyOld).Text = MyName
+                                                                  WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                                                              End Sub, Sub() CType(WorkspaceTests.Member(MyWindow, "MenuRename"), ToolStripMenuItem).PerformClick())
+            Assert.Equal(MyName, MyWindow.TabText)
+            Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
+            Assert.Same(MyRegistered, mvarMain.SolutionClient.QueryDashBoards.Item(MyName))
+            Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyRegistered.ItemFile))
+            Assert.Contains("[" & MyName & "]", File.ReadAllText(MyPanelFile))
+        Finally
+            MyGroup.SuperLevel.SuperNodes.Remove(MyNode)
+            WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
+        End Try
+    End Sub
 End Class

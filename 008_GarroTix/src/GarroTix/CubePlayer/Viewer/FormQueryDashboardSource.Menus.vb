@@ -40,9 +40,10 @@ Partial Public Class FormQueryDashboardSource
     End Sub
 
     ''' <summary>
-    ''' The dashboard shown gets the name typed in the rename dialog: a registered one through the
-    ''' client (its entry and file follow), any other, new or opened from a file, in its own document;
-    ''' its nodes and this tab show the new name.
+    ''' The dashboard shown gets the name typed in the rename dialog, in its own document (new or
+    ''' opened from a file, a working copy); one registered under the name it shows (saved so) is
+    ''' renamed through the client too (its entry and file follow); their nodes and this tab show the
+    ''' new name.
     ''' </summary>
     Private Sub MenuRename_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRename.Click
         Dim MyDashBoard As QueryDashBoard = Me.QueryDashBoard
@@ -57,19 +58,24 @@ Partial Public Class FormQueryDashboardSource
         Dim MyName As String = If(MyDialog.DialogOk, MyDialog.NewName, "")
         MyDialog.Dispose()
         If MyName = "" OrElse MyName = MyDashBoard.ItemName Then Exit Sub
-        ' Its nodes are found by its file, which a registered dashboard's rename changes.
+        Dim MyRegistered As QueryDashBoard = MyClient.QueryDashBoards.Item(MyDashBoard.ItemName)
+        ' The nodes are found by their files, which the client's rename changes.
         Dim MyNodes As New List(Of TreeNode)
-        For Each MyExplorer As DashBoardExplorer In {FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl, FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl}
-            MyExplorer.FindNode = Nothing
-            MyExplorer.FindTreeNode(MyDashBoard, Nothing, False)
-            If Not MyExplorer.FindNode Is Nothing Then MyNodes.Add(MyExplorer.FindNode)
+        For Each MyItem As QueryDashBoard In {MyDashBoard, MyRegistered}
+            If MyItem Is Nothing Then Continue For
+            For Each MyExplorer As DashBoardExplorer In {FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl, FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl}
+                MyExplorer.FindNode = Nothing
+                MyExplorer.FindTreeNode(MyItem, Nothing, False)
+                If Not MyExplorer.FindNode Is Nothing Then MyNodes.Add(MyExplorer.FindNode)
+            Next
         Next
-        If MyNames.Contains(MyDashBoard.ItemName) Then
-            If Not MyClient.RenameDashBoard(MyDashBoard, MyName, Nothing) Then Exit Sub
-        Else
-            MyDashBoard.ChangeDashboardName(MyName)
-            MyDashBoard.SaveDocument()
+        If Not MyRegistered Is Nothing Then
+            If Not MyClient.RenameDashBoard(MyRegistered, MyName, Nothing) Then Exit Sub
+            ' The control panel keeps a registered dashboard by its name, as the explorer's rename saves it.
+            FormMain.MainForm.DCStartPage.StartPage.SaveReport(True)
         End If
+        MyDashBoard.ChangeDashboardName(MyName)
+        MyDashBoard.SaveDocument()
         For Each MyNode As TreeNode In MyNodes
             MyNode.Text = MyName
         Next
