@@ -12,8 +12,7 @@ Partial Public Class DesignerWindowTests
     Public Sub AddCubeDimensions_OnADesigner_OpensTheDimensionDialog()
         RunLayout()
         Dim MyShown As Boolean = False
-        Answering(GetType(GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension),
-                  Sub(f)
+        StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension)(Sub(f)
                       MyShown = True
                       CType(f.Controls.Find("ButtonCancel", True)(0), Button).PerformClick()
                   End Sub,

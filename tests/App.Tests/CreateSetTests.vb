@@ -27,9 +27,8 @@ Partial Public Class DesignerWindowTests
         GetType(QueryDesignerDataSource).GetMethod("OnListViewMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyRows, {MyRows.ListViewControl, New MouseEventArgs(MouseButtons.Right, 1, MyPoint.X, MyPoint.Y, 0)})
 
         Dim MyCreateSet As Action = Sub() GetType(QueryDesignerDataSource).GetMethod("OnMenuCreateSet1", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyRows, {Nothing, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
-        Answering(GetType(FormSelectOperator_New), Sub(f) f.AcceptButton.PerformClick(),
-                  Sub() Answering(GetType(GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor),
-                                  Sub(f)
+        StaticReportTests.Answering(Of FormSelectOperator_New)(Sub(f) f.AcceptButton.PerformClick(),
+                  Sub() StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor)(Sub(f)
                                       CType(GetType(GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefinitionEditorBase).GetProperty("txtItemName", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), TextBox).Text = "BikesClothing"
                                       CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                                   End Sub, MyCreateSet))

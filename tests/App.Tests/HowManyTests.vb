@@ -19,8 +19,7 @@ Partial Public Class DesignerWindowTests
         Dim MyWindow As FormQueryDesignerSource = RunLayout()
         Dim MyButton As New C1.Win.C1Ribbon.RibbonButton With {.Tag = MyWindow.QueryDesigner.Cube.HeirarchyFromUniqueName("[Region].[Region]")}
         ' The dialog takes its first measure when it is activated, which a window manager does.
-        Answering(GetType(GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogAnalysisHowManyMembers),
-                  Sub(f)
+        StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogAnalysisHowManyMembers)(Sub(f)
                       f.GetType().GetMethod("OnMeActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
                       CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                   End Sub,
@@ -40,23 +39,6 @@ Partial Public Class DesignerWindowTests
         Assert.Contains(Amount("Bikes", 0), Numbers(MyWindow))
         Return MyWindow
     End Function
-
-    ''' <summary>Runs the work while a timer answers the first shown dialog of the type.</summary>
-    Private Shared Sub Answering(ByVal type As Type, ByVal answer As Action(Of Form), ByVal work As Action)
-        Dim MyTimer As New Timer With {.Interval = 200}
-        AddHandler MyTimer.Tick, Sub()
-                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType() Is type).ToArray()
-                                         MyTimer.Stop()
-                                         answer(f)
-                                     Next
-                                 End Sub
-        MyTimer.Start()
-        Try
-            work()
-        Finally
-            MyTimer.Stop()
-        End Try
-    End Sub
 
     ''' <summary>The table's numbers once they meet the condition (the table's query runs on a worker), or after 20 seconds.</summary>
     Private Shared Function NumbersUntil(ByVal MyWindow As FormQueryDesignerSource, ByVal done As Func(Of List(Of Double), Boolean)) As List(Of Double)

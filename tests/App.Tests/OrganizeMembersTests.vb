@@ -13,8 +13,7 @@ Partial Public Class DesignerWindowTests
     Public Sub OrganizeMembers_InADesigner_ListsAndRunsTheMembers()
         Dim MyWindow As FormQueryDesignerSource = RunLayout()
         Dim MyListed As New List(Of String)
-        Answering(GetType(GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembers),
-                  Sub(f)
+        StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembers)(Sub(f)
                       For Each MyTree As TreeView In {"tvRowMembers", "tvColumnMembers"}.Select(Function(n) CType(f.Controls.Find(n, True)(0), TreeView))
                           For Each MyNode As TreeNode In MyTree.Nodes(0).Nodes.Cast(Of TreeNode)().SelectMany(Function(h) h.Nodes.Cast(Of TreeNode)())
                               MyListed.Add(MyNode.Text)

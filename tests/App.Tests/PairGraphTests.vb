@@ -32,15 +32,6 @@ Public Class PairGraphTests
         Return CType(GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing), C1.Win.C1Ribbon.RibbonItem)
     End Function
 
-    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
-        Dim MyWait As Stopwatch = Stopwatch.StartNew()
-        Do Until condition() OrElse MyWait.Elapsed.TotalSeconds > 20
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>The two series of the shown chart: its first group's Y values, then its second's.</summary>
     Private Shared Function Plotted(ByVal designer As FormQueryDesignerSource) As Double()()
         Dim MyGroups As C1.Win.C1Chart.ChartGroups = designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups
@@ -76,12 +67,12 @@ Public Class PairGraphTests
             Dim table As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerResultsTableSource = designer.CubePlayerResultsTableSource
             For Each MyMeasure As String In {"[Measures].[Amount]", "[Measures].[Quantity]"}
                 designer.MeasureDataSource.DropItemOnListView(MyDesigner.Cube.Measures.ItemByUniqueName(MyMeasure))
-                WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy)
+                ResultsWindowTests.WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy)
             Next
             designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
-            WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 4)
+            ResultsWindowTests.WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 4)
             Click(Ribbon("MenuGraph2DDisplay"))
-            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            ResultsWindowTests.WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
 
             Dim choosePair As Action = Sub()
                                            Click(Ribbon("MenuGraph2DPairMeasures"))
@@ -95,7 +86,7 @@ Public Class PairGraphTests
 
             ' Categories on columns: a point for each of them.
             Click(Ribbon("MenuTableChangeAxis"))
-            WaitUntil(Function() Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 3)
+            ResultsWindowTests.WaitUntil(Function() Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 3)
             choosePair()
             Assert.Empty(MyBoxes)
             Assert.Equal({New Double() {863600.0, 26450.0, 15445.0}, New Double() {785.0, 760.0, 773.0}}, Plotted(designer))

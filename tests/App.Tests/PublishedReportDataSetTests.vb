@@ -30,13 +30,6 @@ Public Class PublishedReportDataSetTests
         mvarProgram.MainWindow.ReportClient.UnRegisterCategory(mvarProgram.MainWindow.ReportClient.Servers.Cast(Of RS.Server)().First(Function(s) s.Name = mvarName), Nothing)
     End Sub
 
-    Private Shared Sub WaitFor(ByVal done As Func(Of Boolean))
-        Dim waited As Integer = 0
-        While Not done() AndAlso waited < 200
-            Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
-        End While
-    End Sub
-
     <Fact>
     Public Sub PublishedDesigner_ItsDataSetRuns_WithTheDesignersCells()
         Dim MyDesigner As QueryDesigner = MainWindowTests.NewDesigner(mvarRoot, mvarServer)
@@ -45,9 +38,9 @@ Public Class PublishedReportDataSetTests
         Dim MyWindow = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDesignerSource)
         Try
             MyWindow.MeasureDataSource.DropItemOnListView(MyDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Amount]"))
-            WaitFor(Function() MyWindow.IsTableDisplayEnabled)
+            ResultsWindowTests.WaitUntil(Function() MyWindow.IsTableDisplayEnabled)
             MyWindow.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
-            WaitFor(Function() MyWindow.IsTableDisplayEnabled AndAlso MyWindow.QueryTableResult.CellSet.Axes.Count = 2)
+            ResultsWindowTests.WaitUntil(Function() MyWindow.IsTableDisplayEnabled AndAlso MyWindow.QueryTableResult.CellSet.Axes.Count = 2)
             ' The publish dialog filled in as the user does: the report's name, the registered server.
             Dim answer As New Timer With {.Interval = 200}
             AddHandler answer.Tick, Sub()
@@ -84,7 +77,7 @@ Public Class PublishedReportDataSetTests
         OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(MyExplorer, "OnMenuExecute", Nothing, EventArgs.Empty))
         Dim results = Assert.IsType(Of GarroTix.CubePlayer.Viewer.FormQueryResultsSource)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
         Try
-            WaitFor(Function() results.IsTableDisplayEnabled)
+            ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
             Dim grid = results.CubePlayerResultsTableSource.GridQueryControl
             Assert.Equal({863600.0, 26450.0, 15445.0}, Enumerable.Range(1, 3).Select(Function(r) CDbl(grid(r, 1))))
         Finally

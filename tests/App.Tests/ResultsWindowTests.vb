@@ -160,7 +160,7 @@ Public Class ResultsWindowTests
         End Try
     End Sub
     ''' <summary>The window's message loop until the condition holds (at most 20 s).</summary>
-    Private Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
+    Friend Shared Sub WaitUntil(ByVal condition As Func(Of Boolean))
         Dim MyWait As Stopwatch = Stopwatch.StartNew()
         Do Until condition() OrElse MyWait.Elapsed.TotalSeconds > 20
             Application.DoEvents()
