@@ -111,19 +111,29 @@ Public Class ExplorerMenuTests
         Assert.Equal(MyEditor.MdxCommand, MySolutions(MySolutions.Count - 1).QueryEditors(0).MdxCommand)
     End Sub
 
-    <Fact>
-    Public Sub DashboardRename_RenamesTheNewDashboardShown()
+    ''' <summary>File > New > Dashboard, laid out vertically: its window.</summary>
+    Private Function NewDashboard() As FormQueryDashboardSource
         StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
                                                                  Sub() WorkspaceTests.Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
-        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
-        ' The ribbon's Dashboard commands follow it at once.
-        Assert.True(CType(WorkspaceTests.Member(mvarMain, "ToolButtonDashBoardChange"), C1.Win.C1Ribbon.RibbonItem).Enabled)
-        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
+        Return CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+    End Function
+
+    ''' <summary>The dashboard tab menu's Rename..., the new name typed in its dialog.</summary>
+    Private Shared Sub Rename(ByVal MyWindow As FormQueryDashboardSource, ByVal MyOld As String, ByVal MyName As String)
         StaticReportTests.Answering(Of DialogRenameItem)(Sub(d)
                                                               MainWindowTests.AllControls(d).OfType(Of TextBox)().Single(Function(t) t.Text = MyOld).Text = MyName
                                                               WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty)
                                                           End Sub, Sub() CType(WorkspaceTests.Member(MyWindow, "MenuRename"), ToolStripMenuItem).PerformClick())
+    End Sub
+
+    <Fact>
+    Public Sub DashboardRename_RenamesTheNewDashboardShown()
+        Dim MyWindow As FormQueryDashboardSource = NewDashboard()
+        ' The ribbon's Dashboard commands follow it at once.
+        Assert.True(CType(WorkspaceTests.Member(mvarMain, "ToolButtonDashBoardChange"), C1.Win.C1Ribbon.RibbonItem).Enabled)
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
+        Rename(MyWindow, MyOld, MyName)
         Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
         Assert.Equal(MyName, MyWindow.TabText)
         Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyWindow.QueryDashBoard.ItemFile))
@@ -131,9 +141,7 @@ Public Class ExplorerMenuTests
 
     <Fact>
     Public Sub DashboardRename_OfARegisteredDashboard_KeepsItOnTheControlPanel()
-        StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
-                                                                 Sub() WorkspaceTests.Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
-        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+        Dim MyWindow As FormQueryDashboardSource = NewDashboard()
         Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
         Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
         ' Saved and registered under the name it shows.
@@ -151,10 +159,7 @@ Public Class ExplorerMenuTests
         Try
             WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
             Assert.Contains("[" & MyOld & "]", File.ReadAllText(MyPanelFile))
-            StaticReportTests.Answering(Of DialogRenameItem)(Sub(d)
-                                                                  MainWindowTests.AllControls(d).OfType(Of TextBox)().Single(Function(t) t.Text = MyOld).Text = MyName
-                                                                  WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty)
-                                                              End Sub, Sub() CType(WorkspaceTests.Member(MyWindow, "MenuRename"), ToolStripMenuItem).PerformClick())
+            Rename(MyWindow, MyOld, MyName)
             Assert.Equal(MyName, MyWindow.TabText)
             Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
             Assert.Same(MyRegistered, mvarMain.SolutionClient.QueryDashBoards.Item(MyName))

@@ -122,7 +122,7 @@ Public Class RangeAnalysisTests
         End Try
     End Sub
 
-    Private Shared Function AllToolStripItems(ByVal parent As Control) As IEnumerable(Of ToolStripItem)
+    Friend Shared Function AllToolStripItems(ByVal parent As Control) As IEnumerable(Of ToolStripItem)
         Dim found As New List(Of ToolStripItem)
         If TypeOf parent Is ToolStrip Then
             For Each item As ToolStripItem In CType(parent, ToolStrip).Items

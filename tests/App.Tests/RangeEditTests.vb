@@ -43,7 +43,7 @@ Public Class RangeEditTests
         Try
             GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
             Application.DoEvents()
-            Dim button As Func(Of String, ToolStripItem) = Function(id) AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = id)
+            Dim button As Func(Of String, ToolStripItem) = Function(id) RangeAnalysisTests.AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = id)
             Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CType(view.Controls.Find("GridRange", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
             ' A range chosen in the list, its bounds typed and applied, as the settings panel does.
             Dim setRange As Action(Of Integer, Double, Double) = Sub(row, low, high)
@@ -78,18 +78,4 @@ Public Class RangeEditTests
             Directory.Delete(MyRoot, True)
         End Try
     End Sub
-
-    Private Shared Function AllToolStripItems(ByVal parent As Control) As IEnumerable(Of ToolStripItem)
-        Dim found As New List(Of ToolStripItem)
-        If TypeOf parent Is ToolStrip Then
-            For Each item As ToolStripItem In CType(parent, ToolStrip).Items
-                found.Add(item)
-                If TypeOf item Is ToolStripDropDownItem Then found.AddRange(CType(item, ToolStripDropDownItem).DropDownItems.Cast(Of ToolStripItem)())
-            Next
-        End If
-        For Each child As Control In parent.Controls
-            found.AddRange(AllToolStripItems(child))
-        Next
-        Return found
-    End Function
 End Class
