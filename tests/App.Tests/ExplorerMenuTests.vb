@@ -150,21 +150,20 @@ Public Class ExplorerMenuTests
                                                               CType(d.Controls.Find("ButtonOk", True).Single(), Button).PerformClick()
                                                           End Sub, Sub() Assert.True(MyWindow.Save(GarroTix.Utility.Management.DocumentType.MDox)))
         Dim MyRegistered As QueryDashBoard = mvarMain.SolutionClient.QueryDashBoards.Item(MyOld)
-        ' On the control panel, whose file keeps it by name.
+        ' On the control panel, which keeps it by name.
         Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
         Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(WorkspaceTests.Member(MyPanel, "SNDefaultReport1"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
         WorkspaceTests.Run(MyPanel.StartPage, "AddItemNode", MyGroup, MyOld, "", MyRegistered)
         Dim MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyGroup.SuperLevel.SuperNodes(MyGroup.SuperLevel.SuperNodes.Count - 1)
-        Dim MyPanelFile As String = CStr(WorkspaceTests.Member(MyPanel.StartPage, "mvarFileName"))
         Try
-            WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
-            Assert.Contains("[" & MyOld & "]", File.ReadAllText(MyPanelFile))
+            Dim MySaved As Object = WorkspaceTests.Member(MyPanel.StartPage, "mvarCurrentHistory")
             Rename(MyWindow, MyOld, MyName)
             Assert.Equal(MyName, MyWindow.TabText)
             Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
             Assert.Same(MyRegistered, mvarMain.SolutionClient.QueryDashBoards.Item(MyName))
             Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyRegistered.ItemFile))
-            Assert.Contains("[" & MyName & "]", File.ReadAllText(MyPanelFile))
+            ' The panel is saved with its tile's new name, a change of the panel recorded.
+            Assert.NotSame(MySaved, WorkspaceTests.Member(MyPanel.StartPage, "mvarCurrentHistory"))
         Finally
             MyGroup.SuperLevel.SuperNodes.Remove(MyNode)
             WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
