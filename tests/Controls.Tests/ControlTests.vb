@@ -3,10 +3,6 @@ Imports GarroTix.Controls.ControlBase
 Imports GarroTix.Controls.MSOlap80.AdomdControlBase
 Imports Xunit
 
-' Mono's runtime can crash (SIGSEGV in its own string hashing) when two test classes first load
-' and compile their code on two threads at once: one test at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' 011 and 019: the tab control of the dialogs, the dimension trees and the main window's icons.
 Public Class ControlTests
     <Fact>

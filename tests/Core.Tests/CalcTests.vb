@@ -1,9 +1,5 @@
 Imports Xunit
 
-' Mono's runtime can crash (SIGSEGV in its own string hashing) when two test classes first load
-' and compile their code on two threads at once: one test at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' 017: formulas of the calculation engine and of the result grid's Excel mode.
 Public Class CalcTests
     <Fact>

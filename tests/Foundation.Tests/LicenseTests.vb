@@ -1,10 +1,6 @@
 Imports Xunit
 Imports GarroTix.Common.Licensing
 
-' Mono's runtime can crash (SIGSEGV in its own string hashing) when two test classes first load
-' and compile their code on two threads at once: one test at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class LicenseTests
     Private Shared Function Make(userMode As License.LicenseUserModeEnum, customer As String, registered As Date) As License
         Return New License("CP-1", New String("K"c, 24), License.LicenseModeEnum.Standard, License.LicensePlatformEnum.Platform64Bit,

@@ -3,10 +3,6 @@ Imports GarroTix.ReportingServices.ObjectModel
 Imports GarroTix.ReportingServices.ReportingServices2005
 Imports Xunit
 
-' Mono's runtime can crash (SIGSEGV in its own string hashing) when two test classes first load
-' and compile their code on two threads at once: one test at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The report object model against the report server stand-in: folders list their children, and a
 ''' report published from an RDL gives back its data sources and parameters and can be deleted.

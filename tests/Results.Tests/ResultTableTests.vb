@@ -6,10 +6,6 @@ Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Imports Xunit
 Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 
-' Mono's runtime can crash (SIGSEGV in its own string hashing) when two test classes first load
-' and compile their code on two threads at once: one test at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' Part 027's result table over a query editor of a solution whose connection is the stand-in
 ''' server: the table source parses the editor's query and fills its grid from the cell set.
