@@ -185,13 +185,15 @@ Namespace GarroTix.CubePlayer.Viewer
                 If (mvarLocalRepositoryFolder Is Nothing) Then
                     Return
                 End If 'If (mvarLocalRepositoryFolder Is Nothing) Then
+                ' The folder's location as a full path (on Mono a location's backslashes are slashes).
+                Dim mvarFolderPath As String = New DirectoryInfo(mvarLocalRepositoryFolder.DisplayLocation).FullName.ToUpper
 
                 mvarIsLocalRepositoryLocation = False
                 ' Case-insensitive equality means the file sits directly in the folder. A file in
                 ' a deeper subfolder takes the Else branch.
-                If (mvarMyFile.DirectoryName.ToUpper.Equals(New DirectoryInfo(mvarLocalRepositoryFolder.DisplayLocation).FullName.ToUpper)) Then
+                If (mvarMyFile.DirectoryName.ToUpper.Equals(mvarFolderPath)) Then
                     mvarIsLocalRepositoryLocation = True
-                End If 'If (mvarMyFile.DirectoryName.ToUpper.Equals(mvarLocalRepositoryFolder.DisplayLocation.ToUpper)) Then
+                End If 'If (mvarMyFile.DirectoryName.ToUpper.Equals(mvarFolderPath)) Then
 
                 If mvarIsLocalRepositoryLocation Then
                     If (mvarRootNode.Nodes.Count <= 0) Then
@@ -241,7 +243,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' C:\Repo\Designers\A\B, C:\Repo\Designers\A. The last entry is the
                             ' subfolder directly under the folder.
                             Do While mvarDirectoryInfo IsNot Nothing
-                                If (mvarDirectoryInfo.FullName.ToUpper.Equals(New DirectoryInfo(mvarLocalRepositoryFolder.DisplayLocation).FullName.ToUpper)) Then
+                                If (mvarDirectoryInfo.FullName.ToUpper.Equals(mvarFolderPath)) Then
                                     mvarIsLocalRepositoryLocation = True
                                     Exit Do
                                 End If
