@@ -432,6 +432,28 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Display 2D Graph pressed twice more (hidden, then shown again): the new graph keeps its series,
+    ''' amounts, chart type and colours.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_HiddenAndShownAgain_KeepsItsSeriesAndStyle()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Dim Drawn As Func(Of IEnumerable(Of String)) = Function() designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(s) String.Join("|", s.Label, CDbl(s.Y(0)), s.LineStyle.Color.ToArgb(), s.FillStyle.Color1.ToArgb(), designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType)).ToList()
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Dim First As IEnumerable(Of String) = Drawn()
+            Dim FirstSource As Object = designer.CubePlayerResultsGraph2DSource
+            Click("MenuGraph2DDisplay")
+            Click("MenuGraph2DDisplay")
+            Assert.NotSame(FirstSource, designer.CubePlayerResultsGraph2DSource)
+            Assert.Equal(First, Drawn())
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
     ''' </summary>

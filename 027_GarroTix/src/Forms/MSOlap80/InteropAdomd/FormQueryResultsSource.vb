@@ -85,6 +85,7 @@ Namespace Forms.MSOlap80.InteropAdomd
             QueryGraph2DSource.SelectedLanguage = SelectedLanguage
             GraphPanel.Controls.Add(QueryGraph2DSource)
 
+            If QueryTableResult IsNot Nothing Then QueryTableResult.GraphExecutionFirstPass = False
             QueryGraph2DSource.ExecuteQuery(QueryTableSource)
         End Sub
 
