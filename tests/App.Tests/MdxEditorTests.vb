@@ -80,4 +80,31 @@ Public Class MdxEditorTests
         Press(area, Keys.Escape)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
+
+    ''' <summary>
+    ''' Insert > WITH MEMBER... with its hierarchy picker cancelled (a dialog that closes with Me.Hide())
+    ''' leaves the keyboard in the text area, so the user types on.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertWithMember_Cancelled_LeavesTheKeyboardInTheText()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {[Measures].[Amount]} ON 0 FROM [Sales]", area)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() source.QueryEditor.Cube))
+        area.Focus()
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogPopupCubeDimensions AndAlso f.Visible Then
+                                            answer.Stop()
+                                            CType(MainWindowTests.Member(f, "ButtonCancel"), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        MainWindowTests.Invoke(source, "MenuInsertWithMember_Click", Nothing, EventArgs.Empty)
+        answer.Dispose()
+        Assert.True(area.Focused)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
 End Class

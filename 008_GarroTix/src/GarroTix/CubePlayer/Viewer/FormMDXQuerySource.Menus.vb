@@ -118,6 +118,8 @@ Partial Public Class FormMDXQuerySource
             MenuCreateMember_Control_M(sender, e)
         Finally
             IntelliSenseForm.ControlMember = False
+            ModuleMain.GiveBackFormsOfHiddenDialogs(Me, EventArgs.Empty)
+            MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
         End Try
     End Sub
 
@@ -131,6 +133,8 @@ Partial Public Class FormMDXQuerySource
             MenuCreateSet_Control_S(sender, e)
         Finally
             IntelliSenseForm.ControlSet = False
+            ModuleMain.GiveBackFormsOfHiddenDialogs(Me, EventArgs.Empty)
+            MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
         End Try
     End Sub
 

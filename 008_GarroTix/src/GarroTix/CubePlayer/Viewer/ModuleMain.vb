@@ -41,7 +41,7 @@ Public Module ModuleMain
     ''' dialog gives them back here as Mono's close does, once no dialog opened after it is still
     ''' shown. Non-modal forms are not in Mono's list of dialogs; on .NET the fields do not exist.
     ''' </summary>
-    Private Sub GiveBackFormsOfHiddenDialogs(ByVal sender As Object, ByVal e As EventArgs)
+    Friend Sub GiveBackFormsOfHiddenDialogs(ByVal sender As Object, ByVal e As EventArgs)
         If ModalDialogsField Is Nothing OrElse DisabledByDialogField Is Nothing Then Return
         Dim dialogs As ArrayList = CType(ModalDialogsField.GetValue(Nothing), ArrayList)
         For i As Integer = dialogs.Count - 1 To 0 Step -1
