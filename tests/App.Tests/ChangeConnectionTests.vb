@@ -81,4 +81,41 @@ Public Class ChangeConnectionTests
         MyDocument.Load(MyFile)
         Assert.Equal(ToServer, MyDocument.SelectSingleNode("/QueryDesigner/Server/@name").Value)
     End Sub
+
+    ''' <summary>
+    ''' A designer of the local repository, ticked in the dialog's local repository tree, moves to
+    ''' the replacing server in its file.
+    ''' </summary>
+    <Fact>
+    Public Sub Accept_MovesALocalRepositoryDesignerToTheReplacingServer()
+        Const FromServer As String = "http://127.0.0.1:2/xmla"
+        Const ToServer As String = "http://localhost:2/xmla"
+        Dim MyRepository As LocalRepository = mvarProgram.MainWindow.CPConfiguration.LocalRepositories.Cast(Of LocalRepository)().First()
+        Dim MyName As String = "Local" & Guid.NewGuid().ToString("N")
+        Dim MyFile As String = Path.Combine(MyRepository.DisplayLocation, "Designers", MyName & ".designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Local"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", FromServer))
+        Try
+            Using MyDialog As New DialogPopupChangeConnection()
+                CType(Friendly(MyDialog, "TextBoxFindServer"), TextBox).Text = FromServer
+                CType(Friendly(MyDialog, "TextBoxReplaceServer"), TextBox).Text = ToServer
+                For Each MyBox As String In {"TextBoxFindDatabase", "TextBoxReplaceDatabase", "TextBoxFindCube", "TextBoxReplaceCube"}
+                    CType(Friendly(MyDialog, MyBox), TextBox).Text = "Sales"
+                Next
+                CType(Friendly(MyDialog, "CheckBoxUserdefined"), CheckBox).Checked = False
+                Click(MyDialog, "ButtonScan_Click")
+                Dim MyNode As TreeNode = AllNodes(CType(Friendly(MyDialog, "TreeViewLocal"), TreeView).Nodes).Single(Function(n) TypeOf n.Tag Is LocalRepositoryFile AndAlso CType(n.Tag, LocalRepositoryFile).DisplayName = MyName)
+                MyNode.Checked = True
+                Click(MyDialog, "ButtonOk_Click")
+            End Using
+            Dim MyDocument As New XmlDocument()
+            MyDocument.Load(MyFile)
+            Assert.Equal(ToServer, MyDocument.SelectSingleNode("/QueryDesigner/Server/@name").Value)
+        Finally
+            File.Delete(MyFile)
+        End Try
+    End Sub
+
+    Private Shared Function AllNodes(ByVal nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
 End Class

@@ -298,7 +298,7 @@ Partial Public Class DialogPopupChangeConnection
             If Not mynode.Attributes.Item(0).Name.Equals("name") Then
                 Return False
             End If
-            If mynode.Attributes.Item("name").Value = "" Then
+            If mynode.Attributes("name").Value = "" Then
                 Return False
             End If
             If mynode.ChildNodes.Count <= 0 Then
