@@ -102,8 +102,10 @@ Public Enum DisplayModeEnum
     Live = dmFullMode
     PivotTable = dmFastMode
     CrossJoin = dmFullMode
-    PropertiesOnColumns = dmFastMode
-    PropertiesOnColumnsAndProperties = dmFullMode
+    ' The static range analysis (008) reads the rows of the static table's partial grid (indented,
+    ' as Matrix) and simple one (as Classic).
+    PropertiesOnColumns = dmTableMode
+    PropertiesOnColumnsAndProperties = dmFastMode
     Standart = dmFastMode
     NoTopNII = dmFullMode
     AdomdValues = dmFastMode
@@ -215,8 +217,9 @@ Public Enum DisplayModeEnum
     UniqueNames
     MembersAndUniqueNames
     TotalOnly
-    FastOnDemand
-    FastDisplay
+    ' The static result's (027) measure reader reads the simple grid's cells under this name.
+    FastOnDemand = dmFastMode
+    FastDisplay = TotalOnly + 2
     BasicMultiCube
     PivotGrid
     Designer
@@ -256,13 +259,14 @@ Public Enum DisplayModeEnum
     ModernMode2
     ModernMode3
     ' The main window's modes (part 008): a line-wise OLAP view, a result with its pivot hidden, and
-    ' the two views that show the measures tab.
+    ' the two views that show the measures tab: a static table's partial (its default) and simple
+    ' grids, whose cells its mini graphs are drawn over.
     ModeLineOLAP
     DoNotShowPivot
-    DisplayMeasures
-    DisplayMeasuresMembers
+    DisplayMeasures = PartialGrid
+    DisplayMeasuresMembers = SimpleGrid
     ' The result grid's kinds the application's results window (part 008) sizes report columns for.
-    ResultsGridCubes
+    ResultsGridCubes = DoNotShowPivot + 3
     ResultsGridDimensions
     ResultsGridParameters
     ' The configuration's table layouts (008 CPConfiguration): the corners the row and column headers take.

@@ -175,8 +175,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         PlanView
         GridSubtotalsNormal
         CelDocument
-        GridQueryResults
-        GridSumsRight
+        ' The static table's plain view (Show As > Normal), the mode its mini graphs are drawn in.
+        GridQueryResults = Data
+        GridSumsRight = CelDocument + 2
         GridSumsBottom
         GridSumsBoth
         GridPercentSet
@@ -221,12 +222,13 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         ExcelMode
         ResultsActiveXMSChart
         gremGraphic
-        ' The main window's result modes (part 008).
+        ' The main window's result modes (part 008); QueryResult, which the static report's mini
+        ' graph handler compares, is the mode the static table puts its result in for its plain view.
         DrillMembers
         Array
-        QueryResult
+        QueryResult = normal
         ' The modes the Excel export (part 008) reads.
-        Cube
+        Cube = Array + 2
         LogicalResultsView
         Banding
         MeasuresWorkflow

@@ -572,13 +572,13 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Covers both single and multi source static reports; these route the gallery handler to the
-    ''' _Static methods.
+    ''' _Static methods. The main window opens them as its own windows derived from these.
     ''' </summary>
     Private ReadOnly Property IsItStatic() As Boolean
         Get
-            If ActiveDocumentType Is GetType(GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportSingleSource) Then
+            If TypeOf ActiveDocument Is GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportSingleSource Then
                 Return True
-            ElseIf ActiveDocumentType Is GetType(GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportMultiSource) Then
+            ElseIf TypeOf ActiveDocument Is GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryStaticReportMultiSource Then
                 Return True
             Else
                 Return False

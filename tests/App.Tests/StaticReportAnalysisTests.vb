@@ -1,0 +1,123 @@
+Imports System.IO
+Imports System.Reflection
+Imports CubePlayer.BIAnalysis.Viewer.RangeAnalysis
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' A static report of Quantity and Amount by region (Save As > Static Report, registered, run from
+''' the Reports explorer), in its default display: the Minigraph tab and the range analysis.
+''' </summary>
+<Collection("Program")>
+Public Class StaticReportAnalysisTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private Const QuantityAndAmountByRegion As String = "SELECT {[Measures].[Quantity], [Measures].[Amount]} ON COLUMNS, {[Region].[Region].Members} ON ROWS FROM [Sales]"
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+    Private mvarReport As FormQueryStaticReportSingleSource
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarProgram = program
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mvarReport IsNot Nothing Then mvarReport.Close()
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    Private Shared Function Member(ByVal owner As Object, ByVal name As String) As Object
+        Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(owner)
+    End Function
+
+    ''' <summary>The query's results saved as a static report and opened from the Reports explorer.</summary>
+    Private Function OpenReport() As FormQueryStaticReportSingleSource
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, QuantityAndAmountByRegion)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Dim name As String = "SR" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Try
+            ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
+            CType(Member(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
+            StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                                 CType(Member(d, "txtItemName"), TextBox).Text = name
+                                                                 CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                 CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                             End Sub, Sub() PrintTests.Run(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
+        Finally
+            results.Close()
+        End Try
+        PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
+        mvarReport = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
+        mvarReport.Activate()
+        Application.DoEvents()
+        Return mvarReport
+    End Function
+
+    ''' <summary>
+    ''' The Minigraph tab is offered on the report, and its galleries draw Amount as bars and
+    ''' Quantity as a line merged over each row, from the report's saved values.
+    ''' </summary>
+    <Fact>
+    Public Sub MiniGraphs_OnAStaticReport_AreOfferedAndDrawnFromItsValues()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu_Static()
+        Assert.True(CType(Member(MyMain, "RTMeasures"), C1.Win.C1Ribbon.RibbonTab).Visible, "Minigraph tab")
+        CType(MyMain.MiniGraph_FindGroup("[Measures].[Amount]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 1
+        CType(MyMain.MiniGraph_FindGroup("[Measures].[Quantity]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 4
+        Application.DoEvents()
+
+        Dim table = report.CubePlayerResultsTableSource
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryControl
+        Dim graphs As List(Of GarroTix.MiniGraph.IGraphRenderer) = (From r In Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed)
+                                                                   From c In Enumerable.Range(0, grid.Cols.Count)
+                                                                   Select table.MiniGraph.GetRenderer(r, c)).Where(Function(g) g IsNot Nothing).Distinct().ToList()
+        Dim bars = graphs.Where(Function(g) g.Configuration.GetValue(Of String)("measure") = "[Measures].[Amount]").ToList()
+        Dim lines = graphs.Where(Function(g) g.Configuration.GetValue(Of String)("measure") = "[Measures].[Quantity]").ToList()
+        ' All and the four regions, one bar and one line each, of the row's own values.
+        Assert.Equal(5, bars.Count)
+        Assert.Equal(5, lines.Count)
+        Assert.All(bars, Sub(g) Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, Chart(g)))
+        Assert.All(lines, Sub(g) Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.XYPlot, Chart(g)))
+        Assert.Equal({2318.0, 576, 589, 577, 576}, lines.Select(Function(g) g.Configuration.ValuesY(0, 0)).OrderByDescending(Function(v) v = 2318.0).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Range Analysis... of the report counts its rows in the default ranges (North, South, East
+    ''' and West in the first, All in the fourth), and in a range the user adds.
+    ''' </summary>
+    <Fact>
+    Public Sub RangeAnalysis_OfAStaticReport_CountsItsRowsInEachRange()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim view As New FormRangeAnalysisViewStatic(report.CubePlayerResultsTableSource)
+        view.Show(mvarProgram.MainWindow)
+        Try
+            GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
+            Application.DoEvents()
+            Dim button As Func(Of String, ToolStripItem) = Function(id) RangeAnalysisTests.AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = id)
+            Dim counts As Func(Of Integer()) = Function()
+                                                   button("RBRun").PerformClick()
+                                                   Return view.RangeMeasureStatic.RangesStatic.Cast(Of RangeStatic)().Select(Function(r) r.RangeRowsStatic.Count).ToArray()
+                                               End Function
+            Assert.Equal({4, 0, 0, 1}, counts())
+            ' A fifth range from the last one's end to the largest value takes no row: All stays in the fourth.
+            button("RBAddRange").PerformClick()
+            Assert.Equal({4, 0, 0, 1, 0}, counts())
+        Finally
+            view.Close()
+        End Try
+    End Sub
+
+    ''' <summary>The kind of chart a mini graph draws in its cell.</summary>
+    Private Shared Function Chart(ByVal MyGraph As GarroTix.MiniGraph.IGraphRenderer) As C1.Win.C1Chart.Chart2DTypeEnum
+        Return CType(MyGraph.GetGraphControl(New Rectangle(0, 0, 80, 20)), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartType
+    End Function
+
+End Class
