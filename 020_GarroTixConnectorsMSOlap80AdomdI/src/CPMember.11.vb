@@ -338,7 +338,9 @@ Partial Public Class CPMember
             CPOption_Ascendants = 32
             ' Options the member code handles that had no value here; each gets its own.
             CPOption_CurrentMember = 33
-            CPOption_MathMemberInFirstColumn = 34
+            ' The calculated member that ReturnCPmember and the designer lists build (CPOption_Math):
+            ' UniqueName names it under its hierarchy by the user's caption for its WITH MEMBER.
+            CPOption_MathMemberInFirstColumn = CPOption_Math
             CPOption_Firts_N = 35
             CPOption_Order = 36
             CPOption_Item = 37

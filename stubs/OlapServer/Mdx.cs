@@ -484,10 +484,13 @@ namespace OlapServer
                 case "XOR": return Truth(l, c) ^ Truth(r, c);
                 case "IS": return (l is Member || l == null) && (r is Member || r == null) ? ReferenceEquals(ToMember(l, c), ToMember(r, c)) : ReferenceEquals(l, r);
                 case ":":
+                    // A NULL end runs from the level's first member, or to its last.
                     var a = ToMember(l, c); var b = ToMember(r, c);
-                    if (a.Level != b.Level) throw new MdxException("The range operator needs two members of one level.");
-                    int i = a.Level.Members.IndexOf(a), j = a.Level.Members.IndexOf(b);
-                    return SetV.Of(a.Level.Members.Skip(Math.Min(i, j)).Take(Math.Abs(j - i) + 1).Select(x => new[] { x }), new[] { a.Hier });
+                    if (a == null && b == null) throw new MdxException("The range operator needs a member at one end.");
+                    var lm = (a ?? b).Level.Members;
+                    if (a != null && b != null && a.Level != b.Level) throw new MdxException("The range operator needs two members of one level.");
+                    int i = a == null ? 0 : lm.IndexOf(a), j = b == null ? lm.Count - 1 : lm.IndexOf(b);
+                    return SetV.Of(lm.Skip(Math.Min(i, j)).Take(Math.Abs(j - i) + 1).Select(x => new[] { x }), new[] { (a ?? b).Hier });
             }
             if (l is SetV || r is SetV)
             {

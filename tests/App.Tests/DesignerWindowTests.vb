@@ -75,7 +75,7 @@ Public Class DesignerWindowTests
     End Sub
 
     ''' <summary>The results table's numbers once the query it runs on a worker thread has come back.</summary>
-    Private Shared Function Numbers(ByVal MyWindow As FormQueryDesignerSource) As List(Of Double)
+    Private Shared Function Numbers(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As List(Of Double)
         Dim MyTable As CubePlayerTableSource = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource)
         Dim MyWait As Stopwatch = Stopwatch.StartNew()
         Do While (MyTable.CPAsynQuery Is Nothing OrElse MyTable.CPAsynQuery.IsBusy OrElse MyTable.GridQueryResults.Rows.Count = 0) AndAlso MyWait.Elapsed.TotalSeconds < 20

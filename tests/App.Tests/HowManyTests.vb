@@ -41,7 +41,7 @@ Partial Public Class DesignerWindowTests
     End Function
 
     ''' <summary>The table's numbers once they meet the condition (the table's query runs on a worker), or after 20 seconds.</summary>
-    Private Shared Function NumbersUntil(ByVal MyWindow As FormQueryDesignerSource, ByVal done As Func(Of List(Of Double), Boolean)) As List(Of Double)
+    Private Shared Function NumbersUntil(ByVal MyWindow As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource, ByVal done As Func(Of List(Of Double), Boolean)) As List(Of Double)
         Dim MyWait As Stopwatch = Stopwatch.StartNew()
         Dim MyNumbers As List(Of Double) = Numbers(MyWindow)
         Do Until done(MyNumbers) OrElse MyWait.Elapsed.TotalSeconds > 20

@@ -622,6 +622,14 @@ Namespace GarroTix.CubePlayer.Viewer
 
                 Case CubePlayerBaseSource.PropertyEnum.OnSortingOnColumnCanceled
 
+                Case CubePlayerBaseSource.PropertyEnum.Designer, CubePlayerBaseSource.PropertyEnum.Designer_Exceptions
+
+                    ' A designer's New Window (Query): a query the results table builds itself
+                    ' (Show Me, How Many, a pasted member) runs as that designer's query, as in
+                    ' the designer window.
+                    If Not TypeOf MyData Is String OrElse Not TypeOf Me.Tag Is QueryDesigner Then Exit Sub
+                    CubePlayerResultsTableSource.ExecuteQuery(CType(Me.Tag, QueryDesigner), CStr(MyData))
+
                 Case CubePlayerBaseSource.PropertyEnum.OnStatusbarSetCellValues
                     ' The cell values go to the status bar as text in the first slot, with the
                     ' other two slots empty.

@@ -120,11 +120,9 @@ Partial Public Class QueryDesignerDataSource
         MoveDimensionToFilter
         PropertyPostBack
         RefreshDesigner
-        Member
         MemberAdded
         HasChanged
         ShowColumns
-        PropListView
         ListViewControl
         SlicerAddMember
         NoItemSelectedForMove
@@ -167,6 +165,10 @@ Partial Public Class QueryDesignerDataSource
         HierarchiesInDesignerColumnList = ItemAdded
         ' Create Set raises this once the new set stands in the list in place of its members.
         Ev_CPMemberUpdate = ItemAdded
+        ' A member made in a list (Create Member: the simple calculation, the MDX expression, a
+        ' time member's lag) raises these once it stands in the list.
+        Member = ItemAdded
+        PropListView = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
