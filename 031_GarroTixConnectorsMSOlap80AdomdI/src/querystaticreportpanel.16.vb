@@ -401,15 +401,20 @@ Partial Public Class QueryStaticReportPanel
             If mvarItemTableDisplayMode.Attributes(0).Value Is Nothing Then Return DisplayModeEnum.DimensionInRows
             If mvarItemTableDisplayMode.Attributes(0).Value.Trim = "" Then Return DisplayModeEnum.DimensionInRows
             Dim MyType As String = mvarItemTableDisplayMode.Attributes(0).Value
-            If MyType = DisplayModeEnum.[MeasureInRows].ToString Then Return DisplayModeEnum.[MeasureInRows]
-            If MyType = DisplayModeEnum.[DimensionInRows].ToString Then Return DisplayModeEnum.[DimensionInRows]
-            If MyType = DisplayModeEnum.GridWithCascadingCaptions.ToString Then Return DisplayModeEnum.GridWithCascadingCaptions
-            If MyType = DisplayModeEnum.[Unknown].ToString Then Return DisplayModeEnum.[DimensionInRows]
+            If MyType = NameOf(DisplayModeEnum.[MeasureInRows]) Then Return DisplayModeEnum.[MeasureInRows]
+            If MyType = NameOf(DisplayModeEnum.[DimensionInRows]) Then Return DisplayModeEnum.[DimensionInRows]
+            If MyType = NameOf(DisplayModeEnum.GridWithCascadingCaptions) Then Return DisplayModeEnum.GridWithCascadingCaptions
+            If MyType = NameOf(DisplayModeEnum.[Unknown]) Then Return DisplayModeEnum.[DimensionInRows]
             Return DisplayModeEnum.[DimensionInRows]
         End Get
         Set
-            ' The element must already exist. Each assignment saves the whole document.
-            mvarItemTableDisplayMode.SetAttribute("value", Value.ToString)
+            ' The element must already exist. Each assignment saves the whole document. The file
+            ' keeps the names the getter reads: Mono's ToString may give any name of a value.
+            Dim MyName As String = Value.ToString
+            If Value = DisplayModeEnum.[MeasureInRows] Then MyName = NameOf(DisplayModeEnum.[MeasureInRows])
+            If Value = DisplayModeEnum.[DimensionInRows] Then MyName = NameOf(DisplayModeEnum.[DimensionInRows])
+            If Value = DisplayModeEnum.GridWithCascadingCaptions Then MyName = NameOf(DisplayModeEnum.GridWithCascadingCaptions)
+            mvarItemTableDisplayMode.SetAttribute("value", MyName)
             Me.QueryStaticReport.SaveDocument()
         End Set
     End Property
