@@ -11,7 +11,7 @@ Public Class QueryDynamicDocuments
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(ByVal Mykey As String) As QueryDynamicDocument
+    Default Public Overloads ReadOnly Property Item(ByVal Mykey As String) As QueryDynamicDocument
         Get
             With Me
                 If .Count <= 0 Then Return Nothing

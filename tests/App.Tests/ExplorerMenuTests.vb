@@ -140,6 +140,22 @@ Public Class ExplorerMenuTests
     End Sub
 
     <Fact>
+    Public Sub DashboardRename_OfAnOpenedFile_MovesTheFileItsNodeOpens()
+        Dim MyNew As FormQueryDashboardSource = NewDashboard()
+        Dim MyOld As String = "Opened" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim MySaved As String = Path.Combine(mvarRoot, MyOld & ".dashboard-cfg")
+        File.Copy(MyNew.QueryDashBoard.ItemFile, MySaved)
+        ' File > Open > Dashboard, the file chosen.
+        WorkspaceTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DashBoardExplorerControl"), "AddExistingDashBoard", New FileInfo(MySaved))
+        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Rename(MyWindow, MyOld, MyName)
+        ' Its node's item is the window's: a double-click opens the file it names.
+        Assert.Equal(MyName & ".dashboard-cfg", Path.GetFileName(MyWindow.QueryDashBoard.ItemFile.Replace("\", "/")))
+        Assert.True(File.Exists(MyWindow.QueryDashBoard.ItemFile))
+    End Sub
+
+    <Fact>
     Public Sub DashboardRename_OfARegisteredDashboard_KeepsItOnTheControlPanel()
         Dim MyWindow As FormQueryDashboardSource = NewDashboard()
         Dim MyOld As String = MyWindow.QueryDashBoard.ItemName

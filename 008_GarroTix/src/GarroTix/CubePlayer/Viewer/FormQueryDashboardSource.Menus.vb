@@ -75,6 +75,12 @@ Partial Public Class FormQueryDashboardSource
             FormMain.MainForm.DCStartPage.StartPage.SaveReport(True)
         End If
         MyDashBoard.ChangeDashboardName(MyName)
+        ' Its own file follows as the client's rename moves a registered one: the nodes open it by its file.
+        Dim MyFile As String = MyDashBoard.ItemLocation & "\" & MyName & ".dashboard-cfg"
+        If MyRegistered Is Nothing AndAlso System.IO.File.Exists(MyDashBoard.ItemFile) AndAlso Not System.IO.File.Exists(MyFile) Then
+            System.IO.File.Move(MyDashBoard.ItemFile, MyFile)
+            MyDashBoard.ItemFile = MyFile
+        End If
         MyDashBoard.SaveDocument()
         For Each MyNode As TreeNode In MyNodes
             MyNode.Text = MyName
