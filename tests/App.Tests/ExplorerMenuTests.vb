@@ -5,8 +5,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Menu commands of the explorers and documents, clicked as a user clicks them: Registered
-''' Objects > Documents > Run, the Workspace tree's Add > Existing Item... and a dashboard's tab
-''' menu > Rename....
+''' Objects > Documents > Run, the Workspace tree's Add > Existing Item... and a query's Save As...
+''' (registered), and a dashboard's tab menu > Rename....
 ''' </summary>
 <Collection("Program")>
 Public Class ExplorerMenuTests
@@ -109,6 +109,25 @@ Public Class ExplorerMenuTests
         Dim MySolutions = CType(WorkspaceTests.Member(MyWorkspace, "Project"), Project).Solutions
         Assert.Equal(MyCount + 1, MySolutions.Count)
         Assert.Equal(MyEditor.MdxCommand, MySolutions(MySolutions.Count - 1).QueryEditors(0).MdxCommand)
+    End Sub
+
+    <Fact>
+    Public Sub QuerySaveAs_RegistersADynamicDocumentThatKeepsTheQuery()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyName As String = "Doc" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' The Workspace tree's Save As... on a query (WorkspaceExplorer.OnMenuSaveAs), Register ticked.
+        Dim MyExplorer As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DynamicDocumentExplorerControl")
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                              CType(d.Controls.Find("txtItemName", True).Single(), TextBox).Text = MyName
+                                                              CType(d.Controls.Find("ChkRegister", True).Single(), CheckBox).CheckState = CheckState.Checked
+                                                              CType(d.Controls.Find("ButtonOk", True).Single(), Button).PerformClick()
+                                                          End Sub, Sub() WorkspaceTests.Run(MyExplorer, "CreateDynamicDocument", MyEditor))
+        Dim MyDocument As QueryDynamicDocument = mvarMain.SolutionClient.QueryDynamicDocuments(MyName)
+        Try
+            Assert.Equal(MyEditor.MdxCommand, MyDocument.Solution.QueryEditors(0).MdxCommand)
+        Finally
+            mvarMain.SolutionClient.UnRegisterQueryDynamicDocument(MyDocument, Nothing)
+        End Try
     End Sub
 
     ''' <summary>File > New > Dashboard, laid out vertically: its window.</summary>

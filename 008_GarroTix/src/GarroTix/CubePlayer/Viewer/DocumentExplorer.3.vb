@@ -294,12 +294,13 @@ Partial Public Class DocumentExplorer
 
                     'Se elimina la Historia del Editor
                     For Each childInnerXMLNode In element_editors
-                        ' Relies on position: the fifth child node of every editor element holds
-                        ' the query history. RemoveAll clears that node's children and attributes
-                        ' but keeps the node, so the file keeps its shape without the history. An
-                        ' editor element with fewer than five child nodes throws here, after any
-                        ' old file or registration has already been removed.
-                        childInnerXMLNode.ChildNodes(4).RemoveAll()
+                        ' Relies on position: the sixth child node of every editor element
+                        ' (QueryInternalQueries, after Server, datasourceinfo, Database, Cube and
+                        ' QueryCommand) holds the query history. RemoveAll clears that node's
+                        ' children and attributes but keeps the node, so the file keeps its shape
+                        ' without the history. An editor element with fewer than six child nodes
+                        ' throws here, after any old file or registration has already been removed.
+                        childInnerXMLNode.ChildNodes(5).RemoveAll()
                     Next
 
                 End If
@@ -544,10 +545,11 @@ Partial Public Class DocumentExplorer
 
             element_editors.InnerXml = OuterXML
 
-            ' This has its own guard so an editor element with fewer than five child nodes is
-            ' still saved, history included.
+            ' The history is the sixth child (QueryInternalQueries), as above. This has its own
+            ' guard so an editor element with fewer than six child nodes is still saved, history
+            ' included.
             Try
-                element_editors.ChildNodes(0).ChildNodes(4).RemoveAll()
+                element_editors.ChildNodes(0).ChildNodes(5).RemoveAll()
             Catch ex As Exception
 
             End Try
