@@ -5,8 +5,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Menu commands of the explorers and documents, clicked as a user clicks them: Registered
-''' Objects > Documents > Run, the Workspace tree's Add > Existing Item... and a dashboard's tab
-''' menu > Rename....
+''' Objects > Documents > Run, the Workspace tree's Add > Existing Item... and a query's Save As...
+''' (registered), and a dashboard's tab menu > Rename....
 ''' </summary>
 <Collection("Program")>
 Public Class ExplorerMenuTests
@@ -111,6 +111,25 @@ Public Class ExplorerMenuTests
         Assert.Equal(MyEditor.MdxCommand, MySolutions(MySolutions.Count - 1).QueryEditors(0).MdxCommand)
     End Sub
 
+    <Fact>
+    Public Sub QuerySaveAs_RegistersADynamicDocumentThatKeepsTheQuery()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyName As String = "Doc" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' The Workspace tree's Save As... on a query (WorkspaceExplorer.OnMenuSaveAs), Register ticked.
+        Dim MyExplorer As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DynamicDocumentExplorerControl")
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                              CType(d.Controls.Find("txtItemName", True).Single(), TextBox).Text = MyName
+                                                              CType(d.Controls.Find("ChkRegister", True).Single(), CheckBox).CheckState = CheckState.Checked
+                                                              CType(d.Controls.Find("ButtonOk", True).Single(), Button).PerformClick()
+                                                          End Sub, Sub() WorkspaceTests.Run(MyExplorer, "CreateDynamicDocument", MyEditor))
+        Dim MyDocument As QueryDynamicDocument = mvarMain.SolutionClient.QueryDynamicDocuments(MyName)
+        Try
+            Assert.Equal(MyEditor.MdxCommand, MyDocument.Solution.QueryEditors(0).MdxCommand)
+        Finally
+            mvarMain.SolutionClient.UnRegisterQueryDynamicDocument(MyDocument, Nothing)
+        End Try
+    End Sub
+
     ''' <summary>File > New > Dashboard, laid out vertically: its window.</summary>
     Private Function NewDashboard() As FormQueryDashboardSource
         StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
@@ -137,6 +156,22 @@ Public Class ExplorerMenuTests
         Assert.Equal(MyName, MyWindow.QueryDashBoard.ItemName)
         Assert.Equal(MyName, MyWindow.TabText)
         Assert.Contains("name=""" & MyName & """", File.ReadAllText(MyWindow.QueryDashBoard.ItemFile))
+    End Sub
+
+    <Fact>
+    Public Sub DashboardRename_OfAnOpenedFile_MovesTheFileItsNodeOpens()
+        Dim MyNew As FormQueryDashboardSource = NewDashboard()
+        Dim MyOld As String = "Opened" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim MySaved As String = Path.Combine(mvarRoot, MyOld & ".dashboard-cfg")
+        File.Copy(MyNew.QueryDashBoard.ItemFile, MySaved)
+        ' File > Open > Dashboard, the file chosen.
+        WorkspaceTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DashBoardExplorerControl"), "AddExistingDashBoard", New FileInfo(MySaved))
+        Dim MyWindow As FormQueryDashboardSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryDashboardSource)
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Rename(MyWindow, MyOld, MyName)
+        ' Its node's item is the window's: a double-click opens the file it names.
+        Assert.Equal(MyName & ".dashboard-cfg", Path.GetFileName(MyWindow.QueryDashBoard.ItemFile.Replace("\", "/")))
+        Assert.True(File.Exists(MyWindow.QueryDashBoard.ItemFile))
     End Sub
 
     <Fact>
