@@ -1,6 +1,7 @@
 Option Strict On
 
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.Utility
 Imports System.Runtime.InteropServices
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
@@ -592,7 +593,7 @@ Partial Public Class QueryDesigner
                     ' attributes. They are followed by the same parent-chain walk as above,
                     ' but without an InnerFunctions element.
                     If Not item.ServerObject Is Nothing AndAlso item.ServerObject.GetType Is GetType(CPMember) Then
-                        mvarItemAxisMember.SetAttribute("Direction", CType(item.ServerObject, CPMember).CPMemberOption.ToString)
+                        mvarItemAxisMember.SetAttribute("Direction", DeclaredName(CType(item.ServerObject, CPMember).CPMemberOption))
 
                         If Not CType(item.ServerObject, CPMember).DescendantLevel Is Nothing Then
                             Dim mvarDescendantLevel As XmlElement = QueryDocument.CreateElement("DescendantLevel")
@@ -624,9 +625,10 @@ Partial Public Class QueryDesigner
                             mvarItemAxisMember.SetAttribute("MathSolveOrder", CType(item.ServerObject, CPMember).MathSolveOrder)
                             mvarItemAxisMember.SetAttribute("MathOperationType", CType(item.ServerObject, CPMember).MathOperationType)
                         Else
-                            ' Assumptions writes the same tuple and math attributes as Tuple;
-                            ' only the source of UniqueName differs.
-                            If CType(item.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.Assumptions Then
+                            ' Assumptions and Math (a calculated member made in a list) write the
+                            ' same tuple and math attributes as Tuple; only the source of UniqueName
+                            ' differs.
+                            If CType(item.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.Assumptions OrElse CType(item.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.CPOption_Math Then
                                 ' SET ASSUMPTIONS ATTRIBUTES
                                 mvarItemAxisMember.SetAttribute("UniqueName", CType(item.ServerObject, CPMember).UniqueName)
 

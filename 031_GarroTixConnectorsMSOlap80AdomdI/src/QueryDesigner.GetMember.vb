@@ -1,5 +1,7 @@
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 
 Partial Public Class QueryDesigner
 
@@ -23,6 +25,20 @@ Partial Public Class QueryDesigner
                     If MyMember Is Nothing Then Return Nothing
                     If MyIncluded <> "" Then MyMember.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
                     MyObject = New ParserObject(MyMember)
+
+                Case ParserObjectEnum.CPMember.ToString
+                    ' A calculated member made in a list (AddRowMembers writes its Math fields): on
+                    ' its base member, after the parent chain, with the fields its WITH MEMBER reads.
+                    Dim MyBaseMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute("MathBaseMemberUniqueName"))
+                    If MyBaseMember Is Nothing OrElse MyElement.GetAttribute("Direction") <> DeclaredName(CPMember.CPOption.CPOption_Math) Then Return Nothing
+                    Dim MyCPMember As CPMember = GetParentCPMember(MyBaseMember, MyElement(CP_PARENT_MEMBERS))
+                    MyCPMember = If(MyCPMember Is Nothing, New CPMember(MyBaseMember), New CPMember(MyBaseMember, MyCPMember))
+                    MyCPMember.CPMemberOption = CPMember.CPOption.CPOption_Math
+                    For Each MyAttribute As XmlAttribute In MyElement.Attributes
+                        If MyAttribute.Name.StartsWith("Math") Then CallByName(MyCPMember, MyAttribute.Name, CallType.Let, MyAttribute.Value)
+                    Next
+                    If MyIncluded <> "" Then MyCPMember.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                    MyObject = New ParserObject(MyCPMember)
 
                 Case ParserObjectEnum.Measure.ToString
                     For Each MyMeasure As Server.Measure In Cube.Measures

@@ -54,5 +54,12 @@ Partial Public Class DesignerWindowTests
         Assert.Matches("MEMBER\s+\[Product\]\.\[Product\]\.\[BikesClothingMdx\]", MyWindow.QueryDesigner.MdxCommand)
         Dim MySums As IEnumerable(Of Double) = Enumerable.Range(0, 4).Select(Function(r) Amount("Bikes", r) + Amount("Clothing", r))
         Assert.Equal(MySums.Concat(MySums), Numbers(MyWindow))
+
+        ' Saved, closed and opened again from its file: both members come back and run the same.
+        MyWindow.OnSave(Nothing, EventArgs.Empty)
+        MyWindow.DockHandler.Close()
+        MyWindow = Open(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner(mvarSolution, MyWindow.QueryDesigner.ItemFile))
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", Hidden).Invoke(mvarProgram.MainWindow, Nothing)
+        Assert.Equal(MySums.Concat(MySums), Numbers(MyWindow).Skip(8))
     End Sub
 End Class

@@ -782,7 +782,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' comes from the designer's name, and its base caption and unique name come from
                 ' `CPmemb` as it stands.
                 If Not CPmemb Is Nothing Then
-                    CPmemb.CPMemberOption = CPMember.CPOption.Math
                     CPmemb.MathFormatStringByUser = MojFormatstring.ToString
                     ' The format string and solve order are stored as text.
                     CPmemb.MathSolveOrder = MojSolveOrder.ToString
@@ -794,6 +793,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     CPmemb.MathOperationType = "7|||" + LCM.Expression
                     CPmemb.MathBaseMemberCaption = CPmemb.Caption
                     CPmemb.MathBaseMemberUniqueName = CPmemb.UniqueName
+                    CPmemb.CPMemberOption = CPMember.CPOption.Math
 
                     ' A leading `" | "` separates this with-expression from the base one. In the
                     ' measure case, each collected expression already ends in `" |"`.
