@@ -12,10 +12,12 @@ Partial Public Class DesignerWindowTests
 
     ''' <summary>
     ''' Find on the Rows list's level while the Cube Explorer shows the measures: the explorer goes
-    ''' to the standard dimensions and its finder lists that level.
+    ''' to the standard dimensions and its finder lists that level; a double-click on it there
+    ''' selects its node, painted as selected.
     ''' </summary>
     <Fact>
     Public Sub ListMenus_FindShowsTheItemInTheCubeExplorer()
+        mvarProgram.MainWindow.Show()
         Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
         MyWindow.IsAutoExecution = False
         MyWindow.RowDataSource.DropItemOnListView(MyWindow.QueryDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
@@ -30,6 +32,15 @@ Partial Public Class DesignerWindowTests
         Assert.True(MySource.finder IsNot Nothing AndAlso MySource.finder.Visible)
         Dim MyResults As ListView = CType(GetType(FrmFind).GetProperty("lstResult", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MySource.finder), ListView)
         Assert.Equal({"[Product].[Product].[Category]"}, MyResults.Items.Cast(Of ListViewItem).Select(Function(i) CType(CType(i.Tag, TreeNode).Tag, Server.Level).UniqueName))
+
+        ' A double-click on the result: its node is the tree's selection, drawn in the colours
+        ' that Mono shows (the focused tree's; it draws no BackColor on an unfocused selection).
+        MyResults.Items(0).Selected = True
+        GetType(FrmFind).GetMethod("lstResult_ItemActivate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MySource.finder, {MyResults, EventArgs.Empty})
+        Dim MyNode As TreeNode = CType(MyResults.Items(0).Tag, TreeNode)
+        Assert.Same(MyNode, MySource.TreeViewControl.SelectedNode)
+        Assert.Same(MyNode, MySource.SelectedNode)
+        Assert.Equal(MySource.ActiveNodeBackColor, MyNode.BackColor)
         MySource.finder.Close()
     End Sub
 

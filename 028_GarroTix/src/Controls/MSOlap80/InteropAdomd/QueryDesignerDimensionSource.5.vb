@@ -197,6 +197,9 @@ Partial Public Class QueryDesignerDimensionSource
             ' kept in step here.
             mvarSelectedNode = t
             t.EnsureVisible()
+            ' Mono draws an unfocused tree's selected node in the tree's own BackColor, never in
+            ' the node's, so the inactive colours would not show: the tree takes the focus.
+            Me.TreeViewControl.Focus()
         End If
         ' Runs even when t is Nothing, after the previous node's colours were reset.
         PaintSelectedNode()
