@@ -52,7 +52,7 @@ Public Class DashboardTests
             Dim report = CType(PrintTests.Run(results, "GetStaticReport", "DB" & Guid.NewGuid().ToString("N").Substring(0, 8), ""), QueryStaticReport)
             Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "DashBoardExplorerControl")
             OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(explorer, "AddExistingDashBoard", report, False))
-            dashboard = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDashboardSource)().Single()
+            dashboard = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDashboardSource)().Last()
 
             ' The panel's table (its query answers on another thread): a header row and a row a
             ' region, with the stand-in's amounts.

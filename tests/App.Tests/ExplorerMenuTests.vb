@@ -24,8 +24,8 @@ Public Class ExplorerMenuTests
         Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        ' Closed as File > Close closes them, the closing questions answered No.
+    ''' <summary>Closed as File > Close closes them, the closing questions answered No.</summary>
+    Friend Shared Sub CloseDocuments(ByVal MyMain As FormMain, ByVal MyDocuments As IEnumerable(Of Form))
         Dim MyTimer As New Timer With {.Interval = 200}
         AddHandler MyTimer.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
@@ -35,13 +35,17 @@ Public Class ExplorerMenuTests
                                  End Sub
         MyTimer.Start()
         Try
-            For Each document In mvarMain.DockingManager.Documents.OfType(Of Form)().Where(Function(d) TypeOf d Is FormQueryResultsSource OrElse TypeOf d Is FormQueryDesignerSource OrElse TypeOf d Is FormQueryDashboardSource).ToList()
+            For Each document In MyDocuments.ToList()
                 document.Activate()
-                WorkspaceTests.Run(mvarMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
+                WorkspaceTests.Run(MyMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
             Next
         Finally
             MyTimer.Stop()
         End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseDocuments(mvarMain, mvarMain.DockingManager.Documents.OfType(Of Form)().Where(Function(d) TypeOf d Is FormQueryResultsSource OrElse TypeOf d Is FormQueryDesignerSource OrElse TypeOf d Is FormQueryDashboardSource))
         Directory.Delete(mvarRoot, True)
     End Sub
 

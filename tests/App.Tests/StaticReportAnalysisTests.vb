@@ -18,15 +18,18 @@ Public Class StaticReportAnalysisTests
     Private ReadOnly mvarProgram As ProgramFixture
     Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
     Private mvarReport As FormQueryStaticReportSingleSource
+    ' The documents open before the test: the ones it opens are closed after it.
+    Private ReadOnly mvarOpen As List(Of Form)
 
     Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
         mvarProgram = program
         mvarServer = server
+        mvarOpen = program.MainWindow.DockingManager.Documents.OfType(Of Form)().ToList()
         Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If mvarReport IsNot Nothing Then mvarReport.Close()
+        ExplorerMenuTests.CloseDocuments(mvarProgram.MainWindow, mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().Except(mvarOpen))
         Directory.Delete(mvarRoot, True)
     End Sub
 
@@ -54,7 +57,7 @@ Public Class StaticReportAnalysisTests
             results.Close()
         End Try
         PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
-        mvarReport = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
+        mvarReport = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().Except(mvarOpen).OfType(Of FormQueryStaticReportSingleSource)().Last()
         mvarReport.Activate()
         Application.DoEvents()
         Return mvarReport
