@@ -37,17 +37,7 @@ Partial Public Class FormMain
 
         Dim MyDesigner As FormQueryDesignerSource = TryCast(Me.DockingManager.ActiveDocument, FormQueryDesignerSource)
         If MyDesigner Is Nothing Then Exit Sub
-        Dim MyList As QueryDesignerDataSource = Nothing
-        Select Case MyCommand.Replace("CHECKCLIPBOARD", "").Replace("PASTE", "")
-            Case "ROW"
-                MyList = MyDesigner.RowDataSource
-            Case "COLUMN"
-                MyList = MyDesigner.ColumnDataSource
-            Case "FILTER"
-                MyList = MyDesigner.FilterDataSource
-            Case "MEASURE"
-                MyList = MyDesigner.MeasureDataSource
-        End Select
+        Dim MyList As QueryDesignerDataSource = DesignerList(MyDesigner, MyCommand.Replace("CHECKCLIPBOARD", "").Replace("PASTE", ""))
         If MyList Is Nothing Then Exit Sub
         MyList.OnMenuExternal_DesignerClipboardPaste(sender, e, mvarDesignerClipboard, MySource)
     End Sub

@@ -24,6 +24,24 @@ Partial Public Class FormMain
         MySource.ShowFind(MyName, MyUniqueName, MyHierarchyUniqueName, MyText)
     End Sub
 
+    ''' <summary>
+    ''' A designer's list of an axis as the lists name it when they call the main window: "ROW",
+    ''' "COLUMN", "FILTER" or "MEASURE"; Nothing for any other name.
+    ''' </summary>
+    Private Shared Function DesignerList(ByVal MyDesigner As FormQueryDesignerSource, ByVal MyAxis As String) As QueryDesignerDataSource
+        Select Case MyAxis
+            Case "ROW"
+                Return MyDesigner.RowDataSource
+            Case "COLUMN"
+                Return MyDesigner.ColumnDataSource
+            Case "FILTER"
+                Return MyDesigner.FilterDataSource
+            Case "MEASURE"
+                Return MyDesigner.MeasureDataSource
+        End Select
+        Return Nothing
+    End Function
+
     ''' <summary>The elements offered by a designer list's Parameter: one menu, filled again each time.</summary>
     Private mvarDesignerParameterMenu As New ContextMenuStrip
 
@@ -38,10 +56,7 @@ Partial Public Class FormMain
     Public Sub DesignerIntelliSenseFormDispatcher(ByVal sender As Object, ByVal e As System.EventArgs, ByVal MyListItem As ListViewItem, ByVal MyPosition As System.Drawing.Point, ByVal MyElementClass As String, ByVal MyContainerUniqueName As String, ByVal MyAppliesTo As String, ByVal MyDimensionUniqueName As String, ByVal MyAxis As String)
         Dim MyDesigner As FormQueryDesignerSource = TryCast(Me.DockingManager.ActiveDocument, FormQueryDesignerSource)
         If MyDesigner Is Nothing OrElse MyDesigner.SelectedCube Is Nothing Then Exit Sub
-        Dim MyList As QueryDesignerDataSource = MyDesigner.RowDataSource
-        If MyAxis = "COLUMN" Then MyList = MyDesigner.ColumnDataSource
-        If MyAxis = "FILTER" Then MyList = MyDesigner.FilterDataSource
-        If MyAxis = "MEASURE" Then MyList = MyDesigner.MeasureDataSource
+        Dim MyList As QueryDesignerDataSource = DesignerList(MyDesigner, MyAxis)
         If MyList Is Nothing Then Exit Sub
 
         Dim MyCube As Server.Cube = MyDesigner.SelectedCube
