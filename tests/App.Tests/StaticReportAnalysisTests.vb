@@ -33,10 +33,6 @@ Public Class StaticReportAnalysisTests
         Directory.Delete(mvarRoot, True)
     End Sub
 
-    Private Shared Function Member(ByVal owner As Object, ByVal name As String) As Object
-        Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(owner)
-    End Function
-
     ''' <summary>The query's results saved as a static report and opened from the Reports explorer.</summary>
     Private Function OpenReport() As FormQueryStaticReportSingleSource
         Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, QuantityAndAmountByRegion)
@@ -47,16 +43,16 @@ Public Class StaticReportAnalysisTests
         Dim name As String = "SR" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try
             ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
-            CType(Member(Member(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
+            CType(WorkspaceTests.Member(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
             StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
-                                                                 CType(Member(d, "txtItemName"), TextBox).Text = name
-                                                                 CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
-                                                                 CType(Member(d, "ButtonOk"), Button).PerformClick()
-                                                             End Sub, Sub() PrintTests.Run(Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
+                                                                 CType(WorkspaceTests.Member(d, "txtItemName"), TextBox).Text = name
+                                                                 CType(WorkspaceTests.Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                 CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                             End Sub, Sub() PrintTests.Run(WorkspaceTests.Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
         Finally
             results.Close()
         End Try
-        PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
+        PrintTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
         mvarReport = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().Except(mvarOpen).OfType(Of FormQueryStaticReportSingleSource)().Last()
         mvarReport.Activate()
         Application.DoEvents()
@@ -72,7 +68,7 @@ Public Class StaticReportAnalysisTests
         Dim report As FormQueryStaticReportSingleSource = OpenReport()
         Dim MyMain As FormMain = mvarProgram.MainWindow
         MyMain.MiniGraph_InitializeMenu_Static()
-        Assert.True(CType(Member(MyMain, "RTMeasures"), C1.Win.C1Ribbon.RibbonTab).Visible, "Minigraph tab")
+        Assert.True(CType(WorkspaceTests.Member(MyMain, "RTMeasures"), C1.Win.C1Ribbon.RibbonTab).Visible, "Minigraph tab")
         CType(MyMain.MiniGraph_FindGroup("[Measures].[Amount]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 1
         CType(MyMain.MiniGraph_FindGroup("[Measures].[Quantity]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 4
         Application.DoEvents()
