@@ -27,11 +27,12 @@ Public Class MdxEditorTests
         Directory.Delete(mvarRoot, True)
     End Sub
 
-    ''' <summary>The editor window of a query, shown on its own, and its text area.</summary>
+    ''' <summary>The editor window of a query, docked in the main window as the program opens it, and its text area.</summary>
     Private Function OpenEditor(ByVal mdx As String, ByRef area As TextArea) As FormMDXQuerySource
         Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, mdx)
         Dim source As New FormMDXQuerySource(editor)
-        source.Show()
+        mvarProgram.MainWindow.Show()
+        source.Show(mvarProgram.MainWindow.DockingManager)
         area = CType(MainWindowTests.Member(source, "MdxQueryEditor"), TextEditorControl).ActiveTextAreaControl.TextArea
         Return source
     End Function
@@ -104,6 +105,21 @@ Public Class MdxEditorTests
         answer.Start()
         MainWindowTests.Invoke(source, "MenuInsertWithMember_Click", Nothing, EventArgs.Empty)
         answer.Dispose()
+        Assert.True(area.Focused)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' Insert > Format... (F2) cancelled, a dialog that closes with Me.Hide(), leaves the keyboard in
+    ''' the text area: the forms it disabled, and the keyboard, are given back as soon as it hides.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertFormat_Cancelled_LeavesTheKeyboardInTheText()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {[Measures].[Amount]} ON 0 FROM [Sales]", area)
+        area.Focus()
+        StaticReportTests.Answering(Of DialogMDXReplaceNewLine)(Sub(d) CType(MainWindowTests.Member(d, "cmdCancel"), Button).PerformClick(),
+                                                                Sub() MainWindowTests.Invoke(source, "MenuInsertFormat_Click", Nothing, EventArgs.Empty))
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub

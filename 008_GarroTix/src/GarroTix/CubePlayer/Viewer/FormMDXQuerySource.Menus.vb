@@ -118,8 +118,6 @@ Partial Public Class FormMDXQuerySource
             MenuCreateMember_Control_M(sender, e)
         Finally
             IntelliSenseForm.ControlMember = False
-            ModuleMain.GiveBackFormsOfHiddenDialogs(Me, EventArgs.Empty)
-            MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
         End Try
     End Sub
 
@@ -133,8 +131,6 @@ Partial Public Class FormMDXQuerySource
             MenuCreateSet_Control_S(sender, e)
         Finally
             IntelliSenseForm.ControlSet = False
-            ModuleMain.GiveBackFormsOfHiddenDialogs(Me, EventArgs.Empty)
-            MdxQueryEditor.ActiveTextAreaControl.TextArea.Focus()
         End Try
     End Sub
 
