@@ -121,9 +121,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             'ver 6.0.7 clean the add cube (additional) dimensions menu 
             If menuAddDimension IsNot Nothing Then
                 If QueryTableResult.ClearedAfterExecution OrElse menuAddDimension.DropDownItems Is Nothing OrElse menuAddDimension.DropDownItems.Count < 0 Then
-                Else
-                    ' When the results were not cleared after execution, Add Cube Dimensions
-                    ' becomes a new item with no sub items.
+                    ' After an execution, Add Cube Dimensions becomes a new item with no sub
+                    ' items, which OnMenuAddDimension fills when it is clicked.
                     menuAddDimension = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.MENU_TABLE_ADD_CUBE_DIMENSIONS, ImageList16.Images(125), New System.EventHandler(AddressOf OnMenuAddDimension))
                     menuAddDimension.Name = "Add Cube Dimensions" 'DO NOT TRANSLATE
                 End If
