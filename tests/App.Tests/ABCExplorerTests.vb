@@ -74,7 +74,9 @@ Public Class ABCExplorerTests
         Assert.Equal(mvarConnection.ServerName, MyNew.ServerName)
         Dim MyDesigner As FormABCAnalysisDesigner = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormABCAnalysisDesigner)().FirstOrDefault(Function(d) d.ABCAnalysisParameter.ObjectID = MyNew.ObjectID)
         Assert.NotNull(MyDesigner)
-        MyDesigner.Close()
+        ' File > Close closes it, as it closes the other documents.
+        ExplorerMenuTests.CloseDocuments(mvarProgram.MainWindow, {MyDesigner})
+        Assert.DoesNotContain(MyDesigner, mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormABCAnalysisDesigner)())
 
         ' A Region by Quantity analysis as the ABC client writes it, copied into a catalog file.
         Dim MySaved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")

@@ -208,4 +208,40 @@ Public Class ExplorerMenuTests
             WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
         End Try
     End Sub
+
+    ''' <summary>The control panel's Rename on a registered dashboard's tile: the dashboard itself is renamed, so the panel keeps the new name.</summary>
+    <Fact>
+    Public Sub DashboardTileRename_RenamesTheRegisteredDashboard()
+        Dim MyWindow As FormQueryDashboardSource = NewDashboard()
+        Dim MyOld As String = MyWindow.QueryDashBoard.ItemName
+        Dim MyName As String = "Tile" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                              CType(d.Controls.Find("ChkRegister", True).Single(), CheckBox).CheckState = CheckState.Checked
+                                                              CType(d.Controls.Find("ButtonOk", True).Single(), Button).PerformClick()
+                                                          End Sub, Sub() Assert.True(MyWindow.Save(GarroTix.Utility.Management.DocumentType.MDox)))
+        Dim MyRegistered As QueryDashBoard = mvarMain.SolutionClient.QueryDashBoards.Item(MyOld)
+        ' The tile holds what Registered Objects > Dashboards drags onto the panel: its node's dashboard.
+        Dim MyExplorer As DashBoardExplorer = CType(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DashBoardExplorerControl"), DashBoardExplorer)
+        MyExplorer.FindNode = Nothing
+        WorkspaceTests.Run(MyExplorer, "FindTreeNode", MyRegistered, Nothing, False)
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyGroup As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = CType(WorkspaceTests.Member(MyPanel, "SNDefaultReport1"), Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)
+        WorkspaceTests.Run(MyPanel.StartPage, "AddItemNode", MyGroup, MyOld, "", MyExplorer.FindNode.Tag)
+        Dim MyNode As Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode = MyGroup.SuperLevel.SuperNodes(MyGroup.SuperLevel.SuperNodes.Count - 1)
+        Try
+            GetType(FormStartPage).GetField("mvarSelectedNode", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(MyPanel, MyNode)
+            StaticReportTests.Answering(Of DialogRenameItem)(Sub(d)
+                                                                  MainWindowTests.AllControls(d).OfType(Of TextBox)().Single(Function(t) t.Text = MyOld).Text = MyName
+                                                                  WorkspaceTests.Run(d, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                                                              End Sub, Sub() CType(WorkspaceTests.Member(MyPanel, "MenuRename"), ToolStripMenuItem).PerformClick())
+            ' The panel's save sets the caption to the name it writes, the tile's dashboard's: the
+            ' registered one, which its reader finds by that name at the next start.
+            Assert.Equal(MyName, MyNode.Caption)
+            Assert.Same(MyRegistered, MyNode.Tag)
+            Assert.Same(MyRegistered, mvarMain.SolutionClient.QueryDashBoards.Item(MyName))
+        Finally
+            MyGroup.SuperLevel.SuperNodes.Remove(MyNode)
+            WorkspaceTests.Run(MyPanel.StartPage, "SaveReport", False)
+        End Try
+    End Sub
 End Class

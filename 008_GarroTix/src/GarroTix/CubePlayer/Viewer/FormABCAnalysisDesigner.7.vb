@@ -51,6 +51,21 @@ Partial Public Class FormABCAnalysisDesigner
             'do nothing
         End Try
     End Sub
+
+    ''' <summary>
+    ''' As the other documents close (File > Close, the tab menu, close all documents): the window
+    ''' leaves its pane, and the pane's next document is activated unless the pane auto-hides.
+    ''' </summary>
+    Public Overrides Sub OnClose(ByVal MySender As Object, ByVal MyEvent As System.EventArgs)
+        Try
+            Dim p As GarroTix.DockingManager.DockPane = Me.DockHandler.PanelPane
+            Me.DockHandler.Hide()
+            If Not Me.IsDisposed Then Me.DockHandler.Close()
+            If p Is Nothing Then Exit Sub
+            If Not FormMain.MainForm.IsDockStateAutoHide(p.DockState) AndAlso p.ActiveContent IsNot Nothing Then p.ActiveContent.DockHandler.Activate()
+        Catch ex As Exception
+        End Try
+    End Sub
 #End Region
 
 #Region "popup menu"

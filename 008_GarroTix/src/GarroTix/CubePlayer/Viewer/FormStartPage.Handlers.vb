@@ -246,8 +246,8 @@ Partial Public Class FormStartPage
     End Sub
 
     ''' <summary>
-    ''' A connection or workspace node shows its object's name (the panel's saves set the caption
-    ''' from it), so the connection or workspace itself is renamed; any other node, its caption.
+    ''' A connection, workspace or document node shows its object's name (the panel's saves set the
+    ''' caption from it), so that object itself is renamed; a group or unknown node, its caption.
     ''' </summary>
     Private Sub MenuRename_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuRename.Click
         If mvarSelectedNode Is Nothing OrElse mvarSelectedNode.SuperLevel Is Nothing OrElse Not CanChangePanel() Then Exit Sub
@@ -266,6 +266,8 @@ Partial Public Class FormStartPage
             ElseIf TypeOf mvarSelectedNode.Tag Is Project Then
                 MyRenamed = FormMain.MainForm.SolutionClient.RenameProject(CType(mvarSelectedNode.Tag, Project), MyDialog.NewName, MyErrorInfo)
                 If MyRenamed Then FormMain.MainForm.DCProjectExplorer.ProjectExplorerControl.InitailiseControlState()
+            ElseIf mvarSelectedNode.Tag IsNot Nothing AndAlso Not TypeOf mvarSelectedNode.Tag Is CPUnknownObject Then
+                MyRenamed = RenameDocument(mvarSelectedNode.Tag, MyDialog.NewName, MyErrorInfo)
             End If
             If MyRenamed Then
                 mvarSelectedNode.Caption = MyDialog.NewName
@@ -275,6 +277,54 @@ Partial Public Class FormStartPage
         Me.RemoveOwnedForm(MyDialog)
         MyDialog.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' A document's node shows the name of the object it holds (SaveReport writes that name, and the
+    ''' panel's reader finds the object by it), so the object itself is renamed, as Registered
+    ''' Objects' Rename does; the client hands back its registered object, which this node and the
+    ''' one there then hold. False for an object without a rename there.
+    ''' </summary>
+    Private Function RenameDocument(ByRef MyItem As Object, ByVal MyName As String, ByRef MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase) As Boolean
+        Dim MyClient As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client = FormMain.MainForm.SolutionClient
+        Dim MyExplorers As DockContentRegisteredObjects = FormMain.MainForm.DCProjectExplorer
+        Dim MyNode As TreeNode = Nothing
+        Select Case True
+            Case TypeOf MyItem Is QueryDashBoard
+                Dim MyDashBoard As QueryDashBoard = CType(MyItem, QueryDashBoard)
+                ' Its node is found by its file, which the rename moves.
+                MyExplorers.DashBoardExplorerControl.FindNode = Nothing
+                MyExplorers.DashBoardExplorerControl.FindTreeNode(MyDashBoard, Nothing, False)
+                MyNode = MyExplorers.DashBoardExplorerControl.FindNode
+                If Not MyClient.RenameDashBoard(MyDashBoard, MyName, MyErrorInfo) Then Return False
+                MyItem = MyDashBoard
+            Case TypeOf MyItem Is StaticReport
+                Dim MyReport As StaticReport = CType(MyItem, StaticReport)
+                MyExplorers.StaticReportExplorerControl.FindNode = Nothing
+                MyExplorers.StaticReportExplorerControl.FindTreeNode(MyReport, Nothing, False)
+                MyNode = MyExplorers.StaticReportExplorerControl.FindNode
+                If Not MyClient.RenameStaticReport(MyReport, MyName, MyErrorInfo) Then Return False
+                MyItem = MyReport
+            Case TypeOf MyItem Is Solution
+                Dim MySolution As Solution = CType(MyItem, Solution)
+                MyExplorers.DynamicDocumentExplorerControl.FindNode = Nothing
+                MyExplorers.DynamicDocumentExplorerControl.FindTreeNode(MySolution, Nothing, False)
+                MyNode = MyExplorers.DynamicDocumentExplorerControl.FindNode
+                Dim MyDocument As QueryDynamicDocument = MyClient.QueryDynamicDocuments(MySolution.ItemName)
+                If MyDocument IsNot Nothing Then MyClient.RenameQueryDynamicDocument(MyDocument, MyName, MyErrorInfo)
+                If Not MySolution.Project.RenameSolution(MySolution, MyName, MyErrorInfo) Then Return False
+            Case TypeOf MyItem Is LocalRepositoryFile
+                Return CType(MyItem, LocalRepositoryFile).RenameItem(MyName)
+            Case TypeOf MyItem Is CPCatalogFile
+                Return CType(MyItem, CPCatalogFile).RenameItem(MyName)
+            Case Else
+                Return False
+        End Select
+        If MyNode IsNot Nothing Then
+            MyNode.Text = MyName
+            MyNode.Tag = MyItem
+        End If
+        Return True
+    End Function
 
     Private Sub MenuProperties_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuProperties.Click
         If mvarSelectedNode Is Nothing OrElse mvarSelectedNode.Tag Is Nothing Then Exit Sub
