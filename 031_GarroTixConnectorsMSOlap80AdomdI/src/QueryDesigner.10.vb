@@ -1,3 +1,4 @@
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 
@@ -836,7 +837,7 @@ Partial Public Class QueryDesigner
 
                     ' Reached for a CPMember without an inner function, and also for a CPLevel
                     ' without one.
-                    ChildNode.SetAttribute("Direction", CType(PO.ServerObject, Server.CPMember).CPMemberOption.ToString)
+                    ChildNode.SetAttribute("Direction", DeclaredName(CType(PO.ServerObject, Server.CPMember).CPMemberOption))
 
                     If Not CType(PO.ServerObject, Server.CPMember).DescendantLevel Is Nothing Then
                         Dim ParentElement As System.Xml.XmlElement
@@ -868,9 +869,10 @@ Partial Public Class QueryDesigner
                         ChildNode.SetAttribute("MathCaptionByUser", CType(PO.ServerObject, Server.CPMember).MathCaptionByUser)
                         ChildNode.SetAttribute("MathSolveOrder", CType(PO.ServerObject, Server.CPMember).MathSolveOrder)
                         ChildNode.SetAttribute("MathOperationType", CType(PO.ServerObject, Server.CPMember).MathOperationType)
-                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CROSSJOIN Then
-                        ' CROSSJOIN keeps the member's own UniqueName, unlike TUPLE, and
-                        ' writes both the tuple and the math operand attributes.
+                    ElseIf CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CROSSJOIN OrElse CType(PO.ServerObject, Server.CPMember).CPMemberOption = AdomdInterop.Server.CPMember.CPOption.CPOption_Math Then
+                        ' CROSSJOIN and Math (a calculated member made in a list) keep the
+                        ' member's own UniqueName, unlike TUPLE, and write both the tuple and the
+                        ' math operand attributes.
                         ChildNode.SetAttribute("UniqueName", CType(PO.ServerObject, Server.CPMember).UniqueName)
                         ChildNode.SetAttribute("TUPLE_CAPTION", CType(PO.ServerObject, Server.CPMember).TupleCaption)
                         ChildNode.SetAttribute("TUPLE_UN", CType(PO.ServerObject, Server.CPMember).TupleMembersUN)

@@ -4,6 +4,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports GarroTix.Utility
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.MDXWriter
 Imports GarroTix.Common.Licensing
 Imports GarroTix.Common.Security
@@ -826,7 +827,7 @@ Partial Public Class QueryDesigner
                 ' option-specific set of attributes. Any other object, including a CPLevel
                 ' without an inner function, stores only the parser object's UniqueName.
                 If Not mtmc.ServerObject Is Nothing AndAlso mtmc.ServerObject.GetType() Is GetType(CPMember) Then
-                    elmQueryAxisMember.SetAttribute("Direction", CType(mtmc.ServerObject, CPMember).CPMemberOption.ToString())
+                    elmQueryAxisMember.SetAttribute("Direction", DeclaredName(CType(mtmc.ServerObject, CPMember).CPMemberOption))
                     If Not CType(mtmc.ServerObject, CPMember).DescendantLevel Is Nothing Then
                         Dim elmDescendantLevel As Xml.XmlElement = QueryDocument.CreateElement("DescendantLevel")
                         elmDescendantLevel.SetAttribute("name", CType(mtmc.ServerObject, CPMember).DescendantLevel.UniqueName)
@@ -855,9 +856,10 @@ Partial Public Class QueryDesigner
                         elmQueryAxisMember.SetAttribute("MathSolveOrder", CType(mtmc.ServerObject, CPMember).MathSolveOrder)
 
                         elmQueryAxisMember.SetAttribute("MathOperationType", CType(mtmc.ServerObject, CPMember).MathOperationType)
-                    ElseIf CType(mtmc.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.ts_Math_Operation Then
-                        ' ts_Math_Operation differs from ts_Tuple only in taking UniqueName
-                        ' from the member's own UniqueName rather than from TupleMembersUN.
+                    ElseIf CType(mtmc.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.ts_Math_Operation OrElse CType(mtmc.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.CPOption_Math Then
+                        ' ts_Math_Operation and Math (a calculated member made in a list) differ
+                        ' from ts_Tuple only in taking UniqueName from the member's own UniqueName
+                        ' rather than from TupleMembersUN.
                         elmQueryAxisMember.SetAttribute("UniqueName", CType(mtmc.ServerObject, CPMember).UniqueName)
                         elmQueryAxisMember.SetAttribute("TUPLE_CAPTION", CType(mtmc.ServerObject, CPMember).TupleCaption)
                         elmQueryAxisMember.SetAttribute("TUPLE_UN", CType(mtmc.ServerObject, CPMember).TupleMembersUN)

@@ -93,14 +93,14 @@ Public Class DesignerWindowTests
         Return found
     End Function
 
-    ''' <summary>Amount of a category in a region, from the stand-in's fact rule.</summary>
-    Private Shared Function Amount(ByVal category As String, ByVal region As Integer) As Double
+    ''' <summary>Amount of a category in a region (in one year: 0 for 2023, 1 for 2024), from the stand-in's fact rule.</summary>
+    Private Shared Function Amount(ByVal category As String, ByVal region As Integer, Optional ByVal year As Integer = -1) As Double
         Dim products As String()() = {New String() {"Bikes", "1000"}, New String() {"Bikes", "1200"}, New String() {"Bikes", "300"}, New String() {"Clothing", "50"}, New String() {"Clothing", "20"}, New String() {"Accessories", "35"}, New String() {"Accessories", "5"}}
         Dim sum As Double = 0
         For p As Integer = 0 To products.Length - 1
             If p = 2 OrElse products(p)(0) <> category Then Continue For
             For m As Integer = 0 To 23
-                If (p + m + region) Mod 5 <> 0 Then sum += (1 + (3 * p + 5 * m + 7 * region) Mod 9) * CDbl(products(p)(1))
+                If (p + m + region) Mod 5 <> 0 AndAlso (year < 0 OrElse m \ 12 = year) Then sum += (1 + (3 * p + 5 * m + 7 * region) Mod 9) * CDbl(products(p)(1))
             Next
         Next
         Return sum

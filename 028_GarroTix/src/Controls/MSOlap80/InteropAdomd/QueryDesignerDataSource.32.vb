@@ -608,7 +608,9 @@ Namespace Controls.MSOlap80.InteropAdomd
             If lCPMember IsNot Nothing Then
 
                 ' The flag is held only while the source items are unchecked and is reset right
-                ' after the loop, so later check changes are handled as usual.
+                ' after the loop, so later check changes are handled as usual. As the flag keeps
+                ' the check handler from clearing the items' IsIncluded, it is cleared here (the
+                ' designer's file keeps it, so the items stay out of the query when reopened).
                 BlocCheckedChange = True
 
                 Dim item1 As ListViewItem
@@ -616,6 +618,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 For Each item1 In Me.ListViewControl.SelectedItems
 
                     item1.Checked = False
+                    CallByName(item1.Tag, "IsIncluded", CallType.Let, False)
 
                 Next
 
