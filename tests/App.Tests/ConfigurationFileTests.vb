@@ -56,4 +56,31 @@ Public Class ConfigurationFileTests
         Dim MyValue As XmlNode = mvarProgram.MainWindow.CPConfiguration.ConfigurationDocument.SelectSingleNode("//Configuration/ToolTips/@value")
         Assert.Equal("false", If(MyValue Is Nothing, "", MyValue.Value))
     End Sub
+
+    ''' <summary>
+    ''' Short hierarchy names saved by Tools > Configuration > Designer... are written to a created
+    ''' configuration file; gathered into a configuration that has them off, and read again as at a
+    ''' start, they are on there too.
+    ''' </summary>
+    <Fact>
+    Public Sub DesignerSettings_AreWrittenToAndImportedFromAConfigurationFile()
+        Dim MySave As MethodInfo = GetType(CPConfiguration).GetMethod("SAVE", BindingFlags.Instance Or BindingFlags.NonPublic)
+        mvarProgram.MainWindow.CPConfiguration.Designer.UseHeirarchyShortName = True
+        MySave.Invoke(mvarProgram.MainWindow.CPConfiguration, Nothing)
+        Dim MyForm As New Forms.Configuration()
+        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
+        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
+        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
+        MyForm.Dispose()
+        Dim MySource As New XmlDocument()
+        MySource.Load(mvarExport)
+        Assert.NotEqual("", MySource.DocumentElement("Designer").InnerText)
+
+        mvarProgram.MainWindow.CPConfiguration.Designer.UseHeirarchyShortName = False
+        MySave.Invoke(mvarProgram.MainWindow.CPConfiguration, Nothing)
+        GetType(Main).GetMethod("m_GatherConfiguration", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(New Main(), {MySource})
+        mvarProgram.MainWindow.CPConfiguration.ConfigurationDocument.Save(mvarFile)
+        mvarProgram.MainWindow.ResetConfiguration()
+        Assert.True(mvarProgram.MainWindow.CPConfiguration.Designer.UseHeirarchyShortName)
+    End Sub
 End Class

@@ -578,6 +578,30 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Extended Table Settings on a query parameter's results window (the parameter's Run) opens
+    ''' on the style of the parameter's query, which its table runs with: the short hierarchy name
+    ''' chosen shows in that window's header and is kept by the query.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_OnAParametersResults_UseItsQuerysStyle()
+        Dim editor As QueryEditor = NewEditor(CategoriesByMeasures)
+        mvarProgram.MainWindow.Show()
+        Run("RunItem", New QueryParameter(editor) With {.ItemName = "Category", .MdxCommand = CategoriesByMeasures})
+        Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Try
+            WaitForResult(TableOf(results), 4)
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCPHierarchyName"), CheckBox).Checked = True
+                                       CType(Member(f, "CheckBoxUseHierarchyCaption"), CheckBox).Checked = True
+                                   End Sub)
+            Assert.Equal("Product|Amount|Quantity", Shown(TableOf(results))(0))
+            Assert.True(editor.GetValue(Of Boolean)("bIsShortHierarchyName"))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
     ''' display a right click on a cell still offers drill down and drill through.
     ''' </summary>

@@ -462,8 +462,8 @@ Partial Public Class CPConfiguration
   End Sub
 
   ''' <summary>
-  ''' Writes the designer settings the way ReadConfigurationXML reads them back (Base64 text in a
-  ''' Designer element under the user node) and saves the file.
+  ''' Writes the designer settings the way ReadConfigurationXML and the configuration file read them
+  ''' back (Base64 text in a CDATA section of a Designer element under the user node) and saves the file.
   ''' </summary>
   Friend Sub SAVE()
     Dim MyNode As XmlNode = mvarConfigurationUserNode.SelectSingleNode("Designer")
@@ -472,7 +472,7 @@ Partial Public Class CPConfiguration
       mvarConfigurationUserNode.AppendChild(MyNode)
     End If
     MyNode.RemoveAll()
-    MyNode.AppendChild(mvarConfigurationDocument.CreateTextNode(System.Convert.ToBase64String(GarroTix.Orion.Poly.SerializeObject(Designer))))
+    MyNode.AppendChild(mvarConfigurationDocument.CreateCDataSection(System.Convert.ToBase64String(GarroTix.Orion.Poly.SerializeObject(Designer))))
     mvarConfigurationDocument.Save(mvarConfigurationFileName)
   End Sub
 

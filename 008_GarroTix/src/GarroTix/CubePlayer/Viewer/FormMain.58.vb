@@ -353,7 +353,8 @@ Partial Public Class FormMain
 
                 Case "GarroTix.CubePlayer.Viewer.FormQueryResultsSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource Is Nothing) Then
-                        varQueryTableStyle = CType(CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle)
+                        ' The style the window's query ran with: its editor or history item, or a parameter's query.
+                        varQueryTableStyle = CType(Me.DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource.IQueryTableStyle
                     End If
                 Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
                     If Not (CType(Me.DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource Is Nothing) Then
