@@ -476,9 +476,9 @@ Partial Public Class QueryHistory
 
     Public Overridable Property QueryDocument As Garrotix.Orion.Core.CubePlayerXmlDocument Implements IQueryTableStyle.QueryDocument
         Get
-            ' This base implementation always returns Nothing and ignores assignments. The class
-            ' itself reads and saves through Parent.QueryDocument instead.
-            Return Nothing
+            ' A history item is kept, and saves itself, in its parent query's document; an
+            ' assignment is ignored.
+            Return Parent.QueryDocument
         End Get
         Set(ByVal value As Garrotix.Orion.Core.CubePlayerXmlDocument)
 

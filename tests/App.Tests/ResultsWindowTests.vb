@@ -602,6 +602,40 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A history item's results window (the item's Run in the workspace) reads the measure styles of
+    ''' the document the item is kept in, its query's: no error box.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryItemsResults_ReadItsQuerysDocument()
+        Dim first As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim editor As QueryEditor = CType(first.Tag, QueryEditor)
+        first.Close()
+        Dim MyMessages As New List(Of String)
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                        MyMessages.Add(String.Join(" ", Descendants(f).Select(Function(c) c.Text)))
+                                        f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Run("RunItem", editor.QueryHistories(0))
+        Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Try
+            Dim MyWait As Stopwatch = Stopwatch.StartNew()
+            Do
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop While (TableOf(results).CPAsynQuery Is Nothing OrElse TableOf(results).CPAsynQuery.IsBusy OrElse MyWait.Elapsed.TotalSeconds < 2) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Assert.IsType(Of QueryHistory)(results.Tag)
+            Assert.Empty(MyMessages)
+        Finally
+            answer.Dispose()
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
     ''' display a right click on a cell still offers drill down and drill through.
     ''' </summary>
