@@ -46,6 +46,10 @@ Public Module ModuleMain
         Dim dialogs As ArrayList = CType(ModalDialogsField.GetValue(Nothing), ArrayList)
         For i As Integer = dialogs.Count - 1 To 0 Step -1
             Dim dialog As Form = CType(dialogs(i), Form)
+            ' A dialog its caller never disposes (a hidden one, or the form of the FolderBrowserDialog
+            ' a Browse... button shows) would be disposed on the finalizer thread, where Mono lays out
+            ' its owner, throws and ends the program: each one is kept from it while it is shown.
+            GC.SuppressFinalize(dialog)
             If dialog.Visible Then Return
             Dim disabled As ArrayList = CType(DisabledByDialogField.GetValue(dialog), ArrayList)
             For Each f As Form In disabled
@@ -53,9 +57,6 @@ Public Module ModuleMain
             Next
             disabled.Clear()
             dialogs.RemoveAt(i)
-            ' Out of Mono's list nothing held it; a dialog its caller never disposes would be
-            ' disposed on the finalizer thread, where Mono's layout of it throws and ends the program.
-            GC.SuppressFinalize(dialog)
         Next
     End Sub
 
