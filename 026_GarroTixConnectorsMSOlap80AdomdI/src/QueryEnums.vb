@@ -124,8 +124,9 @@ Public Enum DisplayModeEnum
     QueryTable = dmTableMode
     Rendering = dmTableMode
     ' How the solutions part (031) shows members in a query's table; its query files store the
-    ' member name, so each mode has a value of its own.
-    Mixed = 7
+    ' member name. A history item's default (Mixed, 031 QueryHistory) is the mode its query had by
+    ' default, Dynamic: the result table's partial grid. The other modes have a value of their own.
+    Mixed = Dynamic
     [Static] = 9
     Transpose = 10
     Unknown = 11

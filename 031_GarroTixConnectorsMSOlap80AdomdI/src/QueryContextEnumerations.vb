@@ -55,8 +55,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         GridExceptionMeasureAllSetOnBottom
         GridExceptionMeasureAllSetOnRight
         GridMeasuresOnColumns
-        ResultsMatrix
-        ResultsOnlyMatrixWithTotals
+        ' A history item's default (ResultsMatrix) is the mode its query had by default, ModeFlat.
+        ResultsMatrix = ModeFlat
+        ResultsOnlyMatrixWithTotals = GridMeasuresOnColumns + 2
         ResultsFilteringQuery
         ResultsDrillDown
         ResultsFlattened
@@ -299,6 +300,7 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         Public Function WrittenName(ByVal Value As GridResultsModeEnum) As String
             Select Case Value
                 Case GridResultsModeEnum.QueryResults : Return "QueryResults"
+                Case GridResultsModeEnum.ModeFlat : Return "ModeFlat"
                 Case GridResultsModeEnum.Sums_Right : Return "Sums_Right"
                 Case GridResultsModeEnum.Sums_Both : Return "Sums_Both"
                 Case GridResultsModeEnum.Sums_Bottom : Return "Sums_Bottom"

@@ -492,14 +492,18 @@ Partial Public Class QueryHistory
 #End Region
 
 #Region "Slider"
+    ' A history item keeps no extended settings of its own: they are its query's, kept in the
+    ' query's document as the item itself is.
     Public Sub SetValue(ByVal key As String, ByVal value As Object) Implements IQueryTableStyle.SetValue
+        Parent.SetValue(key, value)
     End Sub
 
     Public Function GetValue(Of T)(ByVal key As String) As T Implements IQueryTableStyle.GetValue
-        Return Nothing
+        Return Parent.GetValue(Of T)(key)
     End Function
 
     Public Sub RemoveValue(ByVal key As String) Implements IQueryTableStyle.RemoveValue
+        Parent.RemoveValue(key)
     End Sub
 #End Region
 

@@ -603,7 +603,8 @@ Public Class ResultsWindowTests
 
     ''' <summary>
     ''' A history item's results window (the item's Run in the workspace) reads the measure styles of
-    ''' the document the item is kept in, its query's: no error box.
+    ''' the document the item is kept in, its query's: no error box. It draws its table in the mode its
+    ''' query had, and Extended Table Settings there change that table (the settings are its query's).
     ''' </summary>
     <Fact>
     Public Sub HistoryItemsResults_ReadItsQuerysDocument()
@@ -629,6 +630,12 @@ Public Class ResultsWindowTests
             Loop While (TableOf(results).CPAsynQuery Is Nothing OrElse TableOf(results).CPAsynQuery.IsBusy OrElse MyWait.Elapsed.TotalSeconds < 2) AndAlso MyWait.Elapsed.TotalSeconds < 20
             Assert.IsType(Of QueryHistory)(results.Tag)
             Assert.Empty(MyMessages)
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(TableOf(results)))
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCPHierarchyName"), CheckBox).Checked = True
+                                       CType(Member(f, "CheckBoxUseHierarchyCaption"), CheckBox).Checked = True
+                                   End Sub)
+            Assert.Equal("Product|Amount|Quantity", Shown(TableOf(results))(0))
         Finally
             answer.Dispose()
             results.Close()
