@@ -205,9 +205,11 @@ Public Enum DisplayModeEnum
     CompactPivot
     ecdsmNONE
     ecdsmGrid
-    Flattened
-    Columns
-    DisplayMemberWithParents
+    ' The result table's (027) row colours paint the full grid (its parser members, Flattened) and
+    ' the partial one (its cell set members, Columns).
+    Flattened = dmFullMode
+    Columns = dmTableMode
+    DisplayMemberWithParents = ecdsmGrid + 3
     Flattened2D
     DisplayFull
     Display_Topdown

@@ -5,7 +5,8 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 ''' The result-table version of DialogOrganizeAllDimensionMembersColorsStatic. It shows the row and
 ''' column members of a QueryTableResult as check-box trees (as DialogOrganizeAllDimensionMembers
 ''' does) and on Accept exposes, per hierarchy, the checked members as colour entries in
-''' RowArrayListSet / ColArrayListSet, in the entry layout of the static dialog.
+''' RowArrayListSet / ColArrayListSet, whose member field the settings dialog saves as the member's
+''' unique name and the table's colour painters compare with it.
 ''' Opened with a grid and a column (IntialiseControlStateTuples), it lists the data columns of the
 ''' grid by their header members instead; MdxCommand then holds the checked column's tuple as
 ''' "hierarchy||member unique name" entries joined by "||||".
@@ -146,8 +147,8 @@ Public Class DialogOrganizeAllDimensionMembersColors
     End Sub
 
     ''' <summary>
-    ''' One CPStrings per hierarchy node with checked members, each entry laid out as in
-    ''' DialogOrganizeAllDimensionMembersColorsStatic.
+    ''' One CPStrings per hierarchy node with checked members, each entry laid out as
+    ''' "hierarchy||member unique name||caption||fore||back||font".
     ''' </summary>
     Private Function GetColorEntries(ByVal MyTreeView As TreeView) As ArrayList
         Dim myList As New ArrayList
@@ -159,22 +160,18 @@ Public Class DialogOrganizeAllDimensionMembersColors
             For Each myNode As TreeNode In myHierarchyNode.Nodes
                 If Not myNode.Checked Then Continue For
                 Dim myUniqueName As String = Nothing
-                Dim myLevel As String = ""
                 Dim myCaption As String = ""
                 If TypeOf myNode.Tag Is QueryTableParserMember Then
                     Dim myMember As QueryTableParserMember = myNode.Tag
                     myUniqueName = myMember.UniqueName
-                    myLevel = myMember.Level.UniqueName
                     myCaption = myMember.Caption
                 ElseIf TypeOf myNode.Tag Is Microsoft.AnalysisServices.AdomdClient.Member Then
                     Dim myMember As Microsoft.AnalysisServices.AdomdClient.Member = myNode.Tag
                     myUniqueName = myMember.UniqueName
-                    myLevel = myMember.LevelName
                     myCaption = myMember.Caption
                 End If
                 If myUniqueName Is Nothing Then Continue For
-                myEntries.Add(String.Format("{0}||{1}|<>|{3}||{2}||0||16777215||Tahoma", _
-                                            myHierarchy.UniqueName, myUniqueName, myCaption, myLevel))
+                myEntries.Add(String.Format("{0}||{1}||{2}||0||16777215||Tahoma", myHierarchy.UniqueName, myUniqueName, myCaption))
             Next
             If myEntries.Count > 0 Then
                 myList.Add(myEntries)

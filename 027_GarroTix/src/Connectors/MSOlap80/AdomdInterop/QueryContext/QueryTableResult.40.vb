@@ -124,8 +124,12 @@ Partial Public Class QueryTableResult
                             ' for A gives 0 to 1, and a rule for B gives 2 to 3.
                             For kRow = MyGridControl.Rows.Fixed - 2 To 0 Step -1
                                 For kCol = 0 To mvarFixedColumnCount - 1
-                                    If TypeOf MyGridControl.GetUserData(kRow, kCol) Is Heirarchy Then
-                                        Hierarchy = MyGridControl.GetUserData(kRow, kCol)
+                                    Dim HeaderObject As Object = MyGridControl.GetUserData(kRow, kCol)
+                                    ' The full grid heads a hierarchy that bears its dimension's name
+                                    ' with the dimension.
+                                    If TypeOf HeaderObject Is Server.Dimension Then HeaderObject = CType(HeaderObject, Server.Dimension).Heirarchies(CType(HeaderObject, Server.Dimension).Name)
+                                    If TypeOf HeaderObject Is Heirarchy Then
+                                        Hierarchy = HeaderObject
 
                                         If ColorFound = False Then
                                             If Not Hierarchy Is Nothing AndAlso Not RowColorsHierarchy Is Nothing AndAlso RowColorsHierarchy.ToUpper = Hierarchy.UniqueName.ToUpper Then
