@@ -578,6 +578,71 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Extended Table Settings on a query parameter's results window (the parameter's Run) opens
+    ''' on the style of the parameter's query, which its table runs with: the short hierarchy name
+    ''' chosen shows in that window's header and is kept by the query.
+    ''' </summary>
+    <Fact>
+    Public Sub ExtendedTableSettings_OnAParametersResults_UseItsQuerysStyle()
+        Dim editor As QueryEditor = NewEditor(CategoriesByMeasures)
+        mvarProgram.MainWindow.Show()
+        Run("RunItem", New QueryParameter(editor) With {.ItemName = "Category", .MdxCommand = CategoriesByMeasures})
+        Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Try
+            WaitForResult(TableOf(results), 4)
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCPHierarchyName"), CheckBox).Checked = True
+                                       CType(Member(f, "CheckBoxUseHierarchyCaption"), CheckBox).Checked = True
+                                   End Sub)
+            Assert.Equal("Product|Amount|Quantity", Shown(TableOf(results))(0))
+            Assert.True(editor.GetValue(Of Boolean)("bIsShortHierarchyName"))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A history item's results window (the item's Run in the workspace) reads the measure styles of
+    ''' the document the item is kept in, its query's: no error box. It draws its table in the mode its
+    ''' query had, and Extended Table Settings there change that table (the settings are its query's).
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryItemsResults_ReadItsQuerysDocument()
+        Dim first As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim editor As QueryEditor = CType(first.Tag, QueryEditor)
+        first.Close()
+        Dim MyMessages As New List(Of String)
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                        MyMessages.Add(String.Join(" ", Descendants(f).Select(Function(c) c.Text)))
+                                        f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Run("RunItem", editor.QueryHistories(0))
+        Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Try
+            Dim MyWait As Stopwatch = Stopwatch.StartNew()
+            Do
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop While (TableOf(results).CPAsynQuery Is Nothing OrElse TableOf(results).CPAsynQuery.IsBusy OrElse MyWait.Elapsed.TotalSeconds < 2) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Assert.IsType(Of QueryHistory)(results.Tag)
+            Assert.Empty(MyMessages)
+            Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(TableOf(results)))
+            AcceptExtendedSettings(Sub(f)
+                                       CType(Member(f, "ChkOverrideCPHierarchyName"), CheckBox).Checked = True
+                                       CType(Member(f, "CheckBoxUseHierarchyCaption"), CheckBox).Checked = True
+                                   End Sub)
+            Assert.Equal("Product|Amount|Quantity", Shown(TableOf(results))(0))
+        Finally
+            answer.Dispose()
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
     ''' display a right click on a cell still offers drill down and drill through.
     ''' </summary>
