@@ -24,7 +24,11 @@ Public Class ExplorerMenuTests
         Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
     End Sub
 
-    ''' <summary>Closed as File > Close closes them, the closing questions answered No.</summary>
+    ''' <summary>
+    ''' Closed as File > Close closes them, each first made the active document as its tab's click
+    ''' makes it (Form.Activate does not: on Mono it only asks a window manager), the closing
+    ''' questions answered No.
+    ''' </summary>
     Friend Shared Sub CloseDocuments(ByVal MyMain As FormMain, ByVal MyDocuments As IEnumerable(Of Form))
         Dim MyTimer As New Timer With {.Interval = 200}
         AddHandler MyTimer.Tick, Sub()
@@ -36,7 +40,7 @@ Public Class ExplorerMenuTests
         MyTimer.Start()
         Try
             For Each document In MyDocuments.ToList()
-                document.Activate()
+                CType(document, GarroTix.DockingManager.IDockContent).DockHandler.Activate()
                 WorkspaceTests.Run(MyMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
             Next
         Finally
