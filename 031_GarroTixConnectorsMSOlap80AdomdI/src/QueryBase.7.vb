@@ -529,7 +529,7 @@ Partial Public Class QueryBase
             Select Case mvarItemTableDisplayMode.Attributes(0).Value
                 Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Static)
                     Return DisplayModeEnum.Static
-                Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Dynamic)
+                Case DisplayModeNames.WrittenName(DisplayModeEnum.Dynamic)
                     Return DisplayModeEnum.Dynamic
                 Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Transpose)
                     Return DisplayModeEnum.Transpose
@@ -545,7 +545,7 @@ Partial Public Class QueryBase
                 mvarItemTableDisplayMode = QueryDocument.CreateElement("TableDisplayMode")
             End If
             ' Stores the enum member name, for example "Transpose", which the getter matches.
-            mvarItemTableDisplayMode.SetAttribute("value", [Enum].GetName(GetType(DisplayModeEnum), Value))
+            mvarItemTableDisplayMode.SetAttribute("value", DisplayModeNames.WrittenName(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
     End Property

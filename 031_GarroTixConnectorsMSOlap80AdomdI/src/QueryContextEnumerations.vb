@@ -317,4 +317,16 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         End Function
     End Module
 
+    ''' <summary>
+    ''' The name a query file is given for a table display mode. Dynamic shares its number with the
+    ''' result table's partial grid (and a history item's Mixed), and Mono may name that number by
+    ''' any of its names, so it is written under the name the query sets it by.
+    ''' </summary>
+    Public Module DisplayModeNames
+        Public Function WrittenName(ByVal Value As DisplayModeEnum) As String
+            If Value = DisplayModeEnum.Dynamic Then Return NameOf(DisplayModeEnum.Dynamic)
+            Return [Enum].GetName(GetType(DisplayModeEnum), Value)
+        End Function
+    End Module
+
 End Namespace

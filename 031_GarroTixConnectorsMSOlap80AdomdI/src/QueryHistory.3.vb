@@ -20,13 +20,13 @@ Partial Public Class QueryHistory
 				' The default is copied from the parent's current mode when the element is
 				' created. Later changes on the parent do not reach entries that already have
 				' the element.
-				Me.mvarItemTableDisplayMode.SetAttribute("value", Parent.QueryDisplayMode.ToString())
+				Me.mvarItemTableDisplayMode.SetAttribute("value", QueryContext.DisplayModeNames.WrittenName(Parent.QueryDisplayMode))
 				Me.mvarItemRoot.AppendChild(Me.mvarItemTableDisplayMode)
 			End If
 
 			If Me.mvarItemTableResultsDisplay Is Nothing Then
 				Me.mvarItemTableResultsDisplay = Parent.QueryDocument.CreateElement("TableResultsDisplay")
-				Me.mvarItemTableResultsDisplay.SetAttribute("value", Parent.QueryTableResultsMode.ToString())
+				Me.mvarItemTableResultsDisplay.SetAttribute("value", QueryContext.GridResultsModeNames.WrittenName(Parent.QueryTableResultsMode))
 				Me.mvarItemRoot.AppendChild(Me.mvarItemTableResultsDisplay)
 			End If
 

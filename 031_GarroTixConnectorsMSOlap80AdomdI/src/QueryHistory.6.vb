@@ -200,7 +200,7 @@ Partial Public Class QueryHistory
         Set(ByVal Value As QueryContext.DisplayModeEnum)
             ' The setter needs the display mode element to exist. Every change rewrites the whole
             ' query file at once.
-            mvarItemTableDisplayMode.SetAttribute("value", Value.ToString)
+            mvarItemTableDisplayMode.SetAttribute("value", QueryContext.DisplayModeNames.WrittenName(Value))
             Me.Parent.QueryDocument.Save(Me.Parent.ItemFile)
         End Set
     End Property
