@@ -37,9 +37,16 @@ Partial Public Class ResultsWindowTests
                         Sub() CType(f.Controls.Find("ButtonColors", True)(0), Button).PerformClick())
                     MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
                     MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
-                    ' The member dialog's closing is handled before the settings are accepted.
-                    WaitUntil(Function() f.Controls.Find("btnOk", True)(0).CanSelect)
-                    CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
+                    ' The member dialog hides; the settings dialog takes clicks again once its own loop is
+                    ' idle (the program gives back the forms of hidden dialogs then), so it is accepted
+                    ' from a timer of that loop rather than by waiting here.
+                    Dim accept As New Timer With {.Interval = 100}
+                    AddHandler accept.Tick, Sub()
+                                                If Not f.Controls.Find("btnOk", True)(0).CanSelect Then Return
+                                                accept.Stop()
+                                                CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
+                                            End Sub
+                    accept.Start()
                 End Sub,
                 Sub() Click("rbtTableSettingsExtended"))
             Dim Painted As Func(Of String, Boolean) = Function(caption)
