@@ -624,10 +624,7 @@ Public Class ResultsWindowTests
         Dim results As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
         Try
             Dim MyWait As Stopwatch = Stopwatch.StartNew()
-            Do
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Loop While (TableOf(results).CPAsynQuery Is Nothing OrElse TableOf(results).CPAsynQuery.IsBusy OrElse MyWait.Elapsed.TotalSeconds < 2) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            WaitUntil(Function() TableOf(results).CPAsynQuery IsNot Nothing AndAlso Not TableOf(results).CPAsynQuery.IsBusy AndAlso MyWait.Elapsed.TotalSeconds >= 2)
             Assert.IsType(Of QueryHistory)(results.Tag)
             Assert.Empty(MyMessages)
             Assert.Equal({"Product.Product|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(TableOf(results)))
