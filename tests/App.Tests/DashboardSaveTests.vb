@@ -74,10 +74,8 @@ Public Class DashboardSaveTests
         Return MyGroups.SmartPanelGroups.Cast(Of GarroTix.Controls.SmartPanel.SmartPanelViewer)().SelectMany(Function(v) v.SmartPanels.Cast(Of GarroTix.Controls.SmartPanel.SmartPanel)()).ToArray()
     End Function
 
-    <Fact>
-    Public Sub NewDashboard_WithTwoQueries_IsSavedClosedAndOpenedAgain()
-        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
-                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
+    ''' <summary>File > New > Dashboard, with a workspace query of each MDX dropped on its panel.</summary>
+    Private Function NewDashboard(ByVal MyMdx As String()) As FormQueryDashboardSource
         Dim MyWorkspace As DockContentWorkspaceExplorer = CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer)
         Dim MyQueries As QueryEditor() = MyMdx.Select(Function(m) NewQuery(MyWorkspace, m)).ToArray()
 
@@ -99,6 +97,14 @@ Public Class DashboardSaveTests
                           WorkspaceTests.Run(MyForm, "OnSmartDragDrop", Panels(MyForm)(i), MyDrag)
                       Next
                   End Sub)
+        Return MyForm
+    End Function
+
+    <Fact>
+    Public Sub NewDashboard_WithTwoQueries_IsSavedClosedAndOpenedAgain()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
+        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
         Dim MyExpected As String()() = MyMdx.Select(Function(m) mvarServer.SalesCube.ExecuteCellSet(m).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()).ToArray()
         Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyForm)
         Assert.True(MyGrids IsNot Nothing, "the dropped queries' tables")
@@ -133,5 +139,22 @@ Public Class DashboardSaveTests
             Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
         Next
         MyOpened.Close()
+    End Sub
+
+    <Fact>
+    Public Sub StaticAllPanels_GivesEachReportItsOwnPanelsQuery()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"}
+        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Dim MyItems As ListView.ListViewItemCollection = CType(WorkspaceTests.Member(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection)
+        MyItems.Clear()
+        ' Document Generator > Static > All Panels: a report a panel, each with its panel's query and rows.
+        MyForm.Activate()
+        WorkspaceTests.Run(mvarMain, "OnMenuAddPanelstoStaticGenerator", Nothing, EventArgs.Empty)
+        Dim MyPanels As QueryStaticReportPanel() = MyItems.Cast(Of ListViewItem)().Select(Function(i) CType(i.Tag, QueryStaticReport).QueryStaticReportGroups(0).QueryStaticReportPanels(0)).ToArray()
+        Assert.Equal(MyMdx, MyPanels.Select(Function(p) p.MdxCommand))
+        Assert.Equal({3, 4}, MyPanels.Select(Function(p) p.RowCount))
+        MyForm.Close()
     End Sub
 End Class

@@ -44,6 +44,9 @@ Namespace GarroTix.CubePlayer.Viewer
 
                 Dim myGroup As GarroTix.Controls.SmartPanel.SmartPanelViewer
                 Dim myPanel As GarroTix.Controls.SmartPanel.SmartPanel
+                ' Each report is filled from the dashboard's table source, the current panel's: each
+                ' panel is made current while its report is made, and the active one is put back.
+                Dim myActivePanelSource As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource = mvarCurrentPanelSource
                 ' An error escaping the inner Try ends the walk silently, so panels after it are
                 ' not added.
                 Try
@@ -72,6 +75,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                                 ' is skipped.
                                                                 If myDataSource.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count = 0 Then Exit Try
                                                                 If myDataSource.CubePlayerResultsTableSource.QueryTableResult.CellSet.Axes.Count > 2 Then Exit Try
+                                                                mvarCurrentPanelSource = myDataSource
                                                                 AddtoStaticReportGenerator(myDataSource)
                                                           Catch ex As Exception
 
@@ -89,6 +93,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 Catch ex As Exception
 
                 End Try
+                mvarCurrentPanelSource = myActivePanelSource
 
           End Sub
 
