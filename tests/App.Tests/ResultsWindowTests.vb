@@ -487,6 +487,34 @@ Public Class ResultsWindowTests
         End Try
     End Sub
     ''' <summary>
+    ''' A right click on a row header of the designer's result offers Cell properties; it runs the
+    ''' ribbon's Designer > Cell Properties: its dialog, whose choice the designer then uses.
+    ''' </summary>
+    <Fact>
+    Public Sub RowHeaderCellProperties_RunsTheDesignersCellPropertiesDialog()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim table As CubePlayerResultsTableSource = TableOf(designer)
+        Try
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+            Dim MyCell As Rectangle = grid.GetCellRect(1, 0)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+            Dim MyMenu As ContextMenuStrip = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+            MyMenu.Close()
+            Dim MyItem As ToolStripItem = CType(Member(table, "MenuCellProperties"), ToolStripItem)
+            Assert.Contains(MyItem, MyMenu.Items.Cast(Of ToolStripItem)())
+            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCellProperties)(
+                Sub(f)
+                    CType(Member(f, "CheckBoxActive"), CheckBox).Checked = True
+                    CType(Member(f, "ButtonOk"), Button).PerformClick()
+                End Sub, Sub() MyItem.PerformClick())
+            Assert.True(designer.IsUseCell_Properties)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+    ''' <summary>
     ''' Table Settings on a designer's result: the measures' style group chosen in the panel's tree,
     ''' given a back colour in its editor and applied, colours the table's data cells; saved as a
     ''' named style, the style holds it.

@@ -194,6 +194,12 @@ Namespace GarroTix.CubePlayer.Viewer
                     OnMenuTGSMeasureInColumn(Me, Nothing)
                     Return
 
+                ElseIf MyCommand.StartsWith("CellProperties") Then
+
+                    ' The result table's Cell properties runs the ribbon's Designer > Cell Properties.
+                    OnMenuCellProperties(Me, Nothing)
+                    Return
+
                 ElseIf MyCommand.StartsWith("MoveH") Then
 
                     If MySource = "Row" Then
