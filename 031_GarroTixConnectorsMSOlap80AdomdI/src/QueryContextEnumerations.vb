@@ -320,11 +320,14 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
     ''' <summary>
     ''' The name a query file is given for a table display mode. Dynamic shares its number with the
     ''' result table's partial grid (and a history item's Mixed), and Mono may name that number by
-    ''' any of its names, so it is written under the name the query sets it by.
+    ''' any of its names, so it is written under the name the query sets it by; a history item's
+    ''' None and MemberIdMemberCaption (the simple and full grids) under the names its reader reads.
     ''' </summary>
     Public Module DisplayModeNames
         Public Function WrittenName(ByVal Value As DisplayModeEnum) As String
             If Value = DisplayModeEnum.Dynamic Then Return NameOf(DisplayModeEnum.Dynamic)
+            If Value = DisplayModeEnum.None Then Return NameOf(DisplayModeEnum.None)
+            If Value = DisplayModeEnum.MemberIdMemberCaption Then Return NameOf(DisplayModeEnum.MemberIdMemberCaption)
             Return [Enum].GetName(GetType(DisplayModeEnum), Value)
         End Function
     End Module

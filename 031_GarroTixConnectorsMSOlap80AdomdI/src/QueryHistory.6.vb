@@ -187,9 +187,9 @@ Partial Public Class QueryHistory
             If mvarItemTableDisplayMode.Attributes(0).Value Is Nothing Then Return QueryContext.DisplayModeEnum.Mixed
             If mvarItemTableDisplayMode.Attributes(0).Value.Trim = "" Then Return QueryContext.DisplayModeEnum.Mixed
             Dim myStr As String = mvarItemTableDisplayMode.Attributes(0).Value
-            If myStr = QueryContext.DisplayModeEnum.None.ToString Then Return QueryContext.DisplayModeEnum.None
+            If myStr = QueryContext.DisplayModeNames.WrittenName(QueryContext.DisplayModeEnum.None) Then Return QueryContext.DisplayModeEnum.None
             If myStr = QueryContext.DisplayModeEnum.Mixed.ToString Then Return QueryContext.DisplayModeEnum.Mixed
-            If myStr = QueryContext.DisplayModeEnum.MemberIdMemberCaption.ToString Then Return QueryContext.DisplayModeEnum.MemberIdMemberCaption
+            If myStr = QueryContext.DisplayModeNames.WrittenName(QueryContext.DisplayModeEnum.MemberIdMemberCaption) Then Return QueryContext.DisplayModeEnum.MemberIdMemberCaption
             ' Automatic is stored but read back as Mixed. A setter call with Automatic therefore
             ' does not round-trip.
             If myStr = QueryContext.DisplayModeEnum.Automatic.ToString Then Return QueryContext.DisplayModeEnum.Mixed

@@ -640,6 +640,36 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A history item's results window, opened again, shows the display chosen there (Table >
+    ''' Display Simple, then Full): the item keeps it under the name its reader reads.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryItemsResults_ReopenInTheDisplayChosenThere()
+        Dim first As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim item As QueryHistory = CType(first.Tag, QueryEditor).QueryHistories(0)
+        first.Close()
+        Dim Reopen As Func(Of FormQueryResultsSource) = Function()
+                                                            Run("RunItem", item)
+                                                            Dim MyWindow As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+                                                            WaitUntil(Function() TableOf(MyWindow).CPAsynQuery IsNot Nothing AndAlso Not TableOf(MyWindow).CPAsynQuery.IsBusy AndAlso TableOf(MyWindow).GridQueryResults.Rows.Count >= 4)
+                                                            Return MyWindow
+                                                        End Function
+        Dim results As FormQueryResultsSource = Reopen()
+        Try
+            Click("MenuTableDisplaySimple")
+            results.Close()
+            results = Reopen()
+            Assert.Equal("Bikes", TableOf(results).GridQueryResults(1, 0))
+            Click("MenuTableDisplayFull")
+            results.Close()
+            results = Reopen()
+            Assert.Equal({"Product|Measures|Measures", "Category|Amount|Quantity", "Bikes|863,600.00|785", "Clothing|26,450.00|760", "Accessories|15,445.00|773"}, Shown(TableOf(results)))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
     ''' display a right click on a cell still offers drill down and drill through.
     ''' </summary>
