@@ -434,14 +434,24 @@ namespace C1.Win.C1FlexGrid
                 boundList = value == null ? null : ListBindingHelper.GetList(value) as IList;
                 var bl = boundList as IBindingList;
                 if (bl != null) bl.ListChanged += BoundListChanged;
-                LoadBoundData();
+                LoadBoundData(true);
             }
         }
 
-        void BoundListChanged(object sender, ListChangedEventArgs e) { if (!loadingBound) LoadBoundData(); }
+        // Rows follow their items: a deleted item takes its row (and the row's styles) along, an added
+        // one gets a row of its own. Columns and their captions are made again only when the source is
+        // set, reset or its fields change.
+        void BoundListChanged(object sender, ListChangedEventArgs e)
+        {
+            if (loadingBound) return;
+            int row = rows.Fixed + e.NewIndex;
+            if (e.ListChangedType == ListChangedType.ItemDeleted && row < rows.Count) rows.Remove(row);
+            if (e.ListChangedType == ListChangedType.ItemAdded && row <= rows.Count) rows.Insert(row);
+            LoadBoundData(e.ListChangedType == ListChangedType.Reset || e.ListChangedType >= ListChangedType.PropertyDescriptorAdded);
+        }
         bool loadingBound;
 
-        void LoadBoundData()
+        void LoadBoundData(bool columns)
         {
             if (boundList == null) return;
             loadingBound = true;
@@ -449,7 +459,7 @@ namespace C1.Win.C1FlexGrid
             try
             {
                 boundProps = ListBindingHelper.GetListItemProperties(dataSource);
-                if (AutoGenerateColumns)
+                if (AutoGenerateColumns && columns)
                 {
                     cols.Count = cols.Fixed + boundProps.Count;
                     for (int i = 0; i < boundProps.Count; i++)
@@ -462,6 +472,7 @@ namespace C1.Win.C1FlexGrid
                 }
                 // AllowAddNew keeps an empty row at the end; a value typed in it adds an item
                 rows.Count = rows.Fixed + boundList.Count + (AllowAddNew && boundList is IBindingList && ((IBindingList)boundList).AllowNew ? 1 : 0);
+                if (rows.Count > rows.Fixed + boundList.Count) rows[rows.Count - 1].cells.Clear();
                 for (int r = 0; r < boundList.Count; r++)
                     for (int c = cols.Fixed; c < cols.Count; c++)
                     {
@@ -483,7 +494,7 @@ namespace C1.Win.C1FlexGrid
 
         void BeginInvokeReload()
         {
-            if (IsHandleCreated) BeginInvoke(new MethodInvoker(LoadBoundData)); else LoadBoundData();
+            if (IsHandleCreated) BeginInvoke(new MethodInvoker(() => LoadBoundData(false))); else LoadBoundData(false);
         }
 
         /// <summary>Writes an edited value back to the bound item.</summary>

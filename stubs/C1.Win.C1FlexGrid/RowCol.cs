@@ -144,7 +144,7 @@ namespace C1.Win.C1FlexGrid
         public string Caption
         {
             get { return grid.Rows.Count > 0 ? Convert.ToString(grid.GetData(0, index)) : ""; }
-            set { if (grid.Rows.Count > 0) grid.SetData(0, index, value); }
+            set { if (grid.Rows.Count > 0) grid.SetData(0, index, value, false); }
         }
 
         /// <summary>The filter applied to this column, Nothing when none.</summary>

@@ -61,4 +61,52 @@ Partial Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Row colors with a rule for each category: Delete of the first rule leaves the other two under
+    ''' the grid's captions, with an empty last row, and Accept saves those two (the grid stand-in
+    ''' made its columns again on each change of the table, kept the deleted rule's row and put no
+    ''' header text in a Color column).
+    ''' </summary>
+    <Fact>
+    Public Sub RowColors_DeleteLeavesTheOtherRulesShownAndSaved()
+        mvarProgram.MainWindow.Show()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Run("ViewItem", MyDesigner)
+        Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Dim table As CubePlayerResultsTableSource = TableOf(designer)
+        Dim MyShown As String = "", MyCaptions As String = ""
+        Try
+            designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
+            WaitForResult(table, 4)
+            designer.ColumnDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitUntil(Function() table.GridQueryResults.Cols.Count = 5)
+            StaticReportTests.Answering(Of DialogTableSettingsExtended)(
+                Sub(f)
+                    Dim MyRules As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("gridColors", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                    CType(MyRules.Parent.Parent, TabControl).SelectedTab = CType(MyRules.Parent, TabPage)
+                    StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
+                        Sub(d) CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick(),
+                        Sub() CType(f.Controls.Find("ButtonColors", True)(0), Button).PerformClick())
+                    Dim accept As New Timer With {.Interval = 100}
+                    AddHandler accept.Tick, Sub()
+                                                If Not f.Controls.Find("btnOk", True)(0).CanSelect Then Return
+                                                accept.Stop()
+                                                MyRules.Select(1, 1)
+                                                CType(f.Controls.Find("ButtonClear", True)(0), Button).PerformClick()
+                                                MyShown = String.Join(",", Enumerable.Range(1, MyRules.Rows.Count - 1).Select(Function(r) MyRules.GetDataDisplay(r, MyRules.Cols("mcaption").Index)))
+                                                MyCaptions = String.Join(",", Enumerable.Range(1, 8).Select(Function(c) MyRules.Cols(c).Caption))
+                                                CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
+                                            End Sub
+                    accept.Start()
+                End Sub,
+                Sub() Click("rbtTableSettingsExtended"))
+            Assert.Equal("Clothing,Accessories,", MyShown)
+            Assert.DoesNotContain(MyCaptions.Split(","c), Function(caption) {"hierarchy", "member", "mcaption", "fore", "back"}.Contains(caption))
+            Dim MySaved As String = table.IQueryTableStyle.GetValue(Of String)("RowColors")
+            Assert.Equal({False, True, True}, {"Bikes", "Clothing", "Accessories"}.Select(Function(m) MySaved.Contains(".&[" & m & "]||")))
+        Finally
+            designer.Close()
+        End Try
+    End Sub
 End Class
