@@ -181,9 +181,11 @@ Public Enum DisplayModeEnum
     Fast = dmTableMode
     Fast_Teoriman = ModeGraph + 2
     FULL_VIEW
-    DrillRowsMembersByIndex
-    DrillRowsMembersUniqueName
-    Datatable
+    ' The static result's (027) column colours paint the static table's simple and partial
+    ' displays, as its row colours (TopLevelRowsLandscape, CompactPivot) do.
+    DrillRowsMembersByIndex = SimpleGrid
+    DrillRowsMembersUniqueName = PartialGrid
+    Datatable = FULL_VIEW + 3
     StripesCross
     StripesCurrentAndHierarchy
     StripesCurrentOnly
@@ -202,9 +204,11 @@ Public Enum DisplayModeEnum
     [Text]
     ChartAndNormal
     DMProgressiv
-    TopLevelRowsLandscape
-    CompactPivot
-    ecdsmNONE
+    ' The static result's (027) row colours paint the static table's simple and partial displays,
+    ' whose header cells hold the row hierarchies and their members.
+    TopLevelRowsLandscape = SimpleGrid
+    CompactPivot = PartialGrid
+    ecdsmNONE = DMProgressiv + 3
     ecdsmGrid
     ' The result table's (027) row colours paint the full grid (its parser members, Flattened) and
     ' the partial one (its cell set members, Columns).

@@ -7,7 +7,8 @@ Imports Xunit
 
 ''' <summary>
 ''' A static report of Quantity and Amount by region (Save As > Static Report, registered, run from
-''' the Reports explorer), in its default display: the Minigraph tab and the range analysis.
+''' the Reports explorer), in its default display: the Minigraph tab, the range analysis and its
+''' header menu's Colors.
 ''' </summary>
 <Collection("Program")>
 Public Class StaticReportAnalysisTests
@@ -112,6 +113,30 @@ Public Class StaticReportAnalysisTests
         Finally
             view.Close()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Format > Colors on a row header of the report (its own header menu), condition 1 and a
+    ''' yellow back colour: the row's cells are painted yellow, the others not, and the grid is
+    ''' drawn again after the dialog's Accept.
+    ''' </summary>
+    <Fact>
+    Public Sub FormatColors_OnARowHeader_PaintsTheRowAndKeepsTheGridDrawn()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim table = report.CubePlayerResultsTableSource
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryControl
+        Dim rowOf As Func(Of String, Integer) = Function(caption) Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) TypeOf grid.GetUserData(r, 0) Is QueryStaticReportMember AndAlso CType(grid.GetUserData(r, 0), QueryStaticReportMember).MemberCaption = caption)
+        Dim north As Integer = rowOf("North")
+        Dim colors = CType(PrintTests.Run(table, "menuColorsMenuItem", grid.GetUserData(north, 0), True, True, True), ToolStripMenuItem)
+        StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectColor)(Sub(d)
+                                                                                                 d.CellBackColor = Color.Yellow
+                                                                                                 CType(WorkspaceTests.Member(d, "TextBoxCondition"), ComboBox).SelectedIndex = 0
+                                                                                                 CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                                                             End Sub, Sub() colors.DropDownItems(0).PerformClick())
+        Assert.True(grid.Redraw, "grid drawn")
+        Dim back As Func(Of Integer, Color) = Function(r) grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor
+        Assert.Equal(Color.Yellow.ToArgb(), back(north).ToArgb())
+        Assert.NotEqual(Color.Yellow.ToArgb(), back(rowOf("South")).ToArgb())
     End Sub
 
     ''' <summary>The kind of chart a mini graph draws in its cell.</summary>

@@ -21,8 +21,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         Private Sub SetTableExtendedTableProperties_SetColumnColors(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid)
 
             Try
-                ' Drawing is suspended while many cells are restyled. It is turned back on only in
-                ' the drill-rows branch.
+                ' Drawing is suspended while many cells are restyled. It is turned back on when the
+                ' method ends, whatever the display and however it leaves (Finally below).
                 MyGridControl.Redraw = False
                 Dim Row As Integer
 
@@ -93,7 +93,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 HurowUnique = 0
 
                 TempHuname = Replace(ColumnColorsHierarchy, "Huname:", "")
-                ' Column colour rules are applied only in the two drill-rows display modes.
+                ' Column colour rules are applied only in the static table's simple and partial displays.
                 Select Case DisplayMode
                     Case DisplayModeEnum.DrillRowsMembersByIndex, DisplayModeEnum.DrillRowsMembersUniqueName
 
@@ -315,14 +315,15 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Catch ex As Exception
                             '   empty this is fail safe
                         End Try
-                        ' Drawing is switched back on once after all rules have run, including
-                        ' when a rule threw inside the inner Try.
-                        MyGridControl.Redraw = True
 
                 End Select
 
             Catch ex As Exception
                 MessageBox.Show("SetExtendedTableProperties_ColumnColore - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                ' Drawing is switched back on once after all rules have run, including when a rule
+                ' threw inside the inner Try or a rule's hierarchy was not found (Exit Sub above).
+                MyGridControl.Redraw = True
             End Try
 
 

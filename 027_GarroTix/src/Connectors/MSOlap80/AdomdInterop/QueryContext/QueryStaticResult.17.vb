@@ -53,8 +53,8 @@ Partial Public Class QueryStaticResult
 
             whatHierarchy = Replace(RowColorsHierarchy, "Huname:", "")
 
-            ' Row colours are applied only in these two display modes. Every other mode leaves the
-            ' grid unchanged.
+            ' Row colours are applied only in the static table's simple and partial displays. The
+            ' full display leaves the grid unchanged.
             Select Case DisplayMode
                 Case DisplayModeEnum.TopLevelRowsLandscape, DisplayModeEnum.CompactPivot 'set row colors
                     For i As Integer = 0 To lookhere.Length - 1
@@ -302,13 +302,14 @@ Partial Public Class QueryStaticResult
                         End Try
                     Next i
 
-                    MyGridControl.Redraw = True
-
                 Case Else
 
             End Select
         Catch ex As Exception
             MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            ' Every way out, other displays and the Exit Subs above included, draws the grid again.
+            MyGridControl.Redraw = True
         End Try
     End Sub
 
