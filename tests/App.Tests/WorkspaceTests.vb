@@ -141,6 +141,27 @@ Public Class WorkspaceTests
         Return MyParent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
+    ''' <summary>Save Workspace... with a new name: the project the workspace was saved as, as the Projects page lists it.</summary>
+    Private Function SaveWorkspace() As Project
+        Dim MyName As String = "Plan" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogCreateWorkspace Then Return
+                      CType(Find(f, "txtItemName"), TextBox).Text = MyName
+                      Run(f, "OnButtonOkClick", Nothing, EventArgs.Empty)
+                  End Sub, Sub() Run(Workspace, "OnLabelSaveWorkspace", Nothing, EventArgs.Empty))
+        Dim MyProjects As TreeView = CType(Member(Member(Member(mvarMain, "DCProjectExplorer"), "ProjectExplorerControl"), "TreeViewControl"), TreeView)
+        Return MyProjects.Nodes.Cast(Of TreeNode)().Select(Function(n) TryCast(n.Tag, Project)).Single(Function(p) p IsNot Nothing AndAlso p.ItemName = MyName)
+    End Function
+
+    ''' <summary>The Dashboards page emptied, then File > New > Dashboard: the new dashboard's window.</summary>
+    Private Function NewWorkspaceDashboard() As FormQueryDashboardSource
+        Run(Member(Workspace, "DashBoardGeneratorControl"), "ClearDashBoard")
+        Answering(Sub(f)
+                      If TypeOf f Is DialogDocumentDirection Then CType(Find(f, "btnVertikalno"), Button).PerformClick()
+                  End Sub, Sub() Run(mvarMain, "OnMenuFileNewDashBoard", Nothing, EventArgs.Empty))
+        Return mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Last()
+    End Function
+
     ''' <summary>
     ''' The Workspace tree's menu: New Solution on a registered connection, two designers and a
     ''' query added, a designer renamed and one deleted, one saved to the local repository.
@@ -298,6 +319,57 @@ Public Class WorkspaceTests
         Dim MyStyled As New Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode()
         MyStyled.ParseString("FontFamily:Tahoma;FontSize:8,25;")
         Assert.Equal(8.0F, MyStyled.Font.Size)
+    End Sub
+
+    ''' <summary>
+    ''' Save Workspace while the Dashboards page lists a dashboard: no error, and the saved
+    ''' workspace's solution holds a copy of the dashboard's file.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveWorkspace_WithADashboard_CopiesTheDashboardIntoTheWorkspace()
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MyForm As FormQueryDashboardSource = NewWorkspaceDashboard()
+        Try
+            mvarMessages.Clear()
+            Dim MyProject As Project = SaveWorkspace()
+            Assert.Empty(mvarMessages)
+            Dim MyDashBoard As QueryDashBoard = MyProject.Solutions.Cast(Of Solution)().Last().QueryDashboards.Cast(Of QueryDashBoard)().Single()
+            Assert.True(File.Exists(MyDashBoard.ItemFile), MyDashBoard.ItemFile)
+            Assert.StartsWith(MyProject.ItemLocation.Replace("\"c, "/"c), MyDashBoard.ItemFile.Replace("\"c, "/"c))
+        Finally
+            Answering(Sub(f) Return, Sub() MyForm.Close(), "No")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A saved workspace holding an empty solution (New Solution, nothing in it) before a solution
+    ''' with a query: Load in workspace skips the empty one and loads the others.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadInWorkspace_AProjectWithAnEmptySolution_LoadsItsOtherSolutions()
+        Dim MyConnection As Connection = NewConnection()
+        Press(WorkspaceTree, SelectNode(WorkspaceTree, Workspace.Project))
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogPopupSelectConnection Then Return
+                      Dim MyList As ListView = CType(Find(f, "ListViewControl"), ListView)
+                      Dim MyBounds As Rectangle = MyList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Tag Is MyConnection).Bounds
+                      Run(f, "OnListViewControlMouseDown", MyList, New MouseEventArgs(MouseButtons.Left, 1, MyBounds.X + 5, MyBounds.Y + MyBounds.Height \ 2, 0))
+                      CType(Find(f, "ButtonOk"), Button).PerformClick()
+                  End Sub, Sub() Choose(WorkspaceTree, "MenuNewSolution"))
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        ' A dashboard listed makes Save Workspace keep the empty solution too.
+        Dim MyForm As FormQueryDashboardSource = NewWorkspaceDashboard()
+        Dim MyProject As Project = SaveWorkspace()
+        Answering(Sub(f) Return, Sub() MyForm.Close(), "No")
+        Dim MyFilled As List(Of Solution) = MyProject.Solutions.Cast(Of Solution)().Where(Function(s) s.QueryDesigners.Count + s.QueryEditors.Count + s.QueryDashboards.Count > 0).ToList()
+        Assert.True(MyFilled.Count < MyProject.Solutions.Count, "an empty solution is saved")
+        Answering(Sub(f) Return, Sub() Run(Workspace, "OnLabelClearWorkspace", Nothing, EventArgs.Empty), "No")
+
+        Dim MyProjects As ObjectExplorer = CType(Member(Member(mvarMain, "DCProjectExplorer"), "ProjectExplorerControl"), ObjectExplorer)
+        Press(MyProjects, SelectNode(MyProjects, MyProject))
+        Answering(Sub(f) Return, Sub() Choose(MyProjects, "MenuLoadItem"))
+        Assert.Equal(MyFilled.Select(Function(s) s.ItemName), Workspace.Project.Solutions.Cast(Of Solution)().Where(Function(s) Not s.IsDynamicDocumentSolution).Select(Function(s) s.DisplayName))
     End Sub
 
     ''' <summary>

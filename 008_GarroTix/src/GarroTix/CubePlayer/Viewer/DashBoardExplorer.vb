@@ -2755,13 +2755,13 @@ Public Class DashBoardExplorer
     End Sub
 
     ''' <summary>
-    ''' The name and folder of each dashboard in the workspace, by name.
+    ''' The name and file of each dashboard in the workspace, by name.
     ''' </summary>
     Friend Function GetDashboardNamesAndPaths() As Dictionary(Of String, String)
         Dim MyResult As New Dictionary(Of String, String)
         For Each MyNode As TreeNode In Me.TreeViewControl.Nodes
             Dim MyDashBoard As QueryDashBoard = TryCast(MyNode.Tag, QueryDashBoard)
-            If MyDashBoard IsNot Nothing AndAlso Not MyResult.ContainsKey(MyDashBoard.ItemName) Then MyResult.Add(MyDashBoard.ItemName, MyDashBoard.ItemLocation)
+            If MyDashBoard IsNot Nothing AndAlso Not MyResult.ContainsKey(MyDashBoard.ItemName) Then MyResult.Add(MyDashBoard.ItemName, MyDashBoard.ItemFile)
         Next
         Return MyResult
     End Function

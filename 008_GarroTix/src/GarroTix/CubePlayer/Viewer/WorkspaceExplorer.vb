@@ -383,12 +383,12 @@ Partial Public Class WorkspaceExplorer
             Dim MySolution As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Solution
             Dim SolutionName As String = Me.GetSolutionName(1, 100000)
 
-            ' The clone receives a new solution name, but it keeps the source item name as its
-            ' display name.
             MySolution = MyItem.Clone(Project, MyItem, SolutionName, "", False)
-            MySolution.DisplayName = MyItem.ItemName
 
             If Not MySolution Is Nothing Then
+                ' The clone receives a new solution name, but it keeps the source item name as its
+                ' display name.
+                MySolution.DisplayName = MyItem.ItemName
 
                 'add in the workspace explorer!
                 AddSolution(MySolution, MyCreateDesigner, MyCheckEditorInclude)
