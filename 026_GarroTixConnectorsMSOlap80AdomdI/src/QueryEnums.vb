@@ -206,8 +206,8 @@ Public Enum DisplayModeEnum
     CompactPivot
     ecdsmNONE
     ecdsmGrid
-    ' The result table's (027) row colours paint the full grid (its parser members, Flattened) and
-    ' the partial one (its cell set members, Columns).
+    ' The result table's (027) row and column colours paint the full grid (its parser members,
+    ' Flattened), the partial and the simple one (their header cells' members, Columns and Classic).
     Flattened = dmFullMode
     Columns = dmTableMode
     DisplayMemberWithParents = ecdsmGrid + 3

@@ -23,8 +23,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         HorizontalBars = 9
         ' Use this enumeration for SELECT statement transformation
         Generic = 16
-        ModeFlat = 17
-        ModeMDXFlat
+        ' A new result's mode (a query's default) is the plain view, normal.
+        ModeFlat = 1
+        ModeMDXFlat = Generic + 2
         ModeMDXGrid
         ModeHierarchical
         ModeTree
@@ -82,8 +83,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         IndikatorTrending
         ' Names part 027's files use for its result views.
         GridResultsMode_Table
-        normal
-        From_Query
+        ' The plain view: QueryTableResult.SetTableResultsModeFast draws it (and its colours) for 1.
+        normal = ModeFlat
+        From_Query = GridResultsMode_Table + 2
         LargeNumbers
         OlapResult
         Value
@@ -214,8 +216,8 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         adomdResultsRowSets
         eCompactReport
         InterpretAsCube
-        NormalResults
-        Original
+        NormalResults = normal
+        Original = InterpretAsCube + 2
         TableView
         NormalPlusSubTotal = 14
         ShowALL = 234

@@ -8,11 +8,53 @@ Partial Public Class ResultsWindowTests
     ''' <summary>
     ''' Table > Extended Table Settings > Row colors: Bikes picked in the member dialog, given a
     ''' yellow back and the first condition, colours the Bikes row of a designer's categories by
-    ''' regions in its default (partial) display and in the full one; the other rows stay plain (the
-    ''' painter compared modes no display held, and the member dialog added the level to the name).
+    ''' regions in its default (partial) display, in the full one, again in the partial one and after
+    ''' Run (a new result's plain mode drew no colours when shown again) and in the simple one; the
+    ''' other rows stay plain.
     ''' </summary>
     <Fact>
-    Public Sub RowColors_PaintTheRuleRowInPartialAndFull()
+    Public Sub RowColors_PaintTheRuleRowInEachDisplayAndAfterRun()
+        ColorRule("gridColors", "ButtonColors", "tvRowMembers", "Bikes",
+                  Sub(table)
+                      Dim Painted As Func(Of String, Boolean) = Function(caption)
+                                                                    Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+                                                                    Dim r As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(i) {0, 1}.Any(Function(c) Convert.ToString(grid(i, c)).TrimStart("·"c, " "c) = caption))
+                                                                    Return grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor.ToArgb() = Color.Yellow.ToArgb()
+                                                                End Function
+                      For Each MyCommand As String In {"", "MenuTableDisplayFull", "MenuTableDisplayPartial", "MenuFileRun", "MenuTableDisplaySimple"}
+                          If MyCommand <> "" Then Click(MyCommand)
+                          If MyCommand = "MenuFileRun" Then WaitForResult(table, 4)
+                          Assert.True({True, False, False}.SequenceEqual({"Bikes", "Clothing", "Accessories"}.Select(Painted)), MyCommand)
+                      Next
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Table > Extended Table Settings > column colors: North picked in the member dialog, given a
+    ''' yellow back and the first condition, colours the North column in the partial, full and simple
+    ''' displays (the painter compared modes no display held); South stays plain.
+    ''' </summary>
+    <Fact>
+    Public Sub ColumnColors_PaintTheRuleColumnInEachDisplay()
+        ColorRule("GridColorsColumns", "ButtonColorsColumn", "tvColumnMembers", "North",
+                  Sub(table)
+                      Dim Painted As Func(Of String, Boolean) = Function(caption)
+                                                                    Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+                                                                    Dim c As Integer = Enumerable.Range(0, grid.Cols.Count).First(Function(i) Convert.ToString(grid(grid.Rows.Fixed - 1, i)).TrimStart("·"c, " "c) = caption)
+                                                                    Return Enumerable.Range(grid.Rows.Fixed, 3).All(Function(r) grid.GetCellStyle(r, c).BackColor.ToArgb() = Color.Yellow.ToArgb())
+                                                                End Function
+                      For Each MyCommand As String In {"", "MenuTableDisplayFull", "MenuTableDisplaySimple"}
+                          If MyCommand <> "" Then Click(MyCommand)
+                          Assert.True({True, False}.SequenceEqual({"North", "South"}.Select(Painted)), MyCommand)
+                      Next
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A designer of categories by regions, with one rule of the settings dialog's grid (row or
+    ''' column colours) for the member picked in the member dialog's tree, then the checks.
+    ''' </summary>
+    Private Sub ColorRule(ByVal rules As String, ByVal add As String, ByVal tree As String, ByVal caption As String, ByVal check As Action(Of CubePlayerResultsTableSource))
         mvarProgram.MainWindow.Show()
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Run("ViewItem", MyDesigner)
@@ -25,16 +67,16 @@ Partial Public Class ResultsWindowTests
             WaitUntil(Function() table.GridQueryResults.Cols.Count = 5)
             StaticReportTests.Answering(Of DialogTableSettingsExtended)(
                 Sub(f)
-                    Dim MyRules As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("gridColors", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                    Dim MyRules As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find(rules, True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
                     CType(MyRules.Parent.Parent, TabControl).SelectedTab = CType(MyRules.Parent, TabPage)
                     StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
                         Sub(d)
-                            For Each MyNode As TreeNode In CType(d.Controls.Find("tvRowMembers", True)(0), TreeView).Nodes(0).Nodes(0).Nodes
-                                MyNode.Checked = MyNode.Text = "Bikes"
+                            For Each MyNode As TreeNode In CType(d.Controls.Find(tree, True)(0), TreeView).Nodes(0).Nodes(0).Nodes
+                                MyNode.Checked = MyNode.Text = caption
                             Next
                             CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                         End Sub,
-                        Sub() CType(f.Controls.Find("ButtonColors", True)(0), Button).PerformClick())
+                        Sub() CType(f.Controls.Find(add, True)(0), Button).PerformClick())
                     MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
                     MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
                     ' The member dialog hides; the settings dialog takes clicks again once its own loop is
@@ -49,14 +91,7 @@ Partial Public Class ResultsWindowTests
                     accept.Start()
                 End Sub,
                 Sub() Click("rbtTableSettingsExtended"))
-            Dim Painted As Func(Of String, Boolean) = Function(caption)
-                                                          Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
-                                                          Dim r As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(i) {0, 1}.Any(Function(c) Convert.ToString(grid(i, c)).TrimStart("·"c, " "c) = caption))
-                                                          Return grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor.ToArgb() = Color.Yellow.ToArgb()
-                                                      End Function
-            Assert.Equal({True, False, False}, {"Bikes", "Clothing", "Accessories"}.Select(Painted))
-            Click("MenuTableDisplayFull")
-            Assert.Equal({True, False, False}, {"Bikes", "Clothing", "Accessories"}.Select(Painted))
+            check(table)
         Finally
             designer.Close()
         End Try

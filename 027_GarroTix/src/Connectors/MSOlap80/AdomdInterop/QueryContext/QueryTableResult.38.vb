@@ -83,10 +83,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ' This is only a starting value. Each rule overwrites it with its own first
                 ' section before any matching is done.
                 currentHierarchy = Replace(ColumnColorsHierarchy, "Huname:", "")
-                ' Only the cross mode and the two current modes are handled. Any other DisplayMode
-                ' returns without colouring anything.
+                ' Only the full grid (the cross mode) and the partial and simple grids (the two current
+                ' modes) are handled. Any other DisplayMode returns without colouring anything.
                 Select Case DisplayMode
-                    Case DisplayModeEnum.StripesCross
+                    Case DisplayModeEnum.Flattened
 
                         ' An exception anywhere in this Try ends all remaining rules in cross
                         ' mode. An example is a colour section that CInt cannot convert.
@@ -150,7 +150,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ElseIf TypeOf MyGridControl.GetUserData(searchRow, searchColumn) Is Server.Dimension Then
                                                 Dim currentDimensionObject As Server.Dimension = Nothing
                                                 currentDimensionObject = MyGridControl.GetUserData(searchRow, searchColumn)
-                                                If Not currentDimensionObject Is Nothing AndAlso Not currentHierarchy Is Nothing AndAlso currentHierarchy.ToUpper = currentDimensionObject.UniqueName.ToUpper Then
+                                                ' The full grid heads a hierarchy that bears its dimension's name with the dimension.
+                                                Dim sameNamedHierarchy As Server.Heirarchy = If(currentDimensionObject Is Nothing, Nothing, currentDimensionObject.Heirarchies(currentDimensionObject.Name))
+                                                If Not currentDimensionObject Is Nothing AndAlso Not currentHierarchy Is Nothing AndAlso (currentHierarchy.ToUpper = currentDimensionObject.UniqueName.ToUpper OrElse (Not sameNamedHierarchy Is Nothing AndAlso currentHierarchy.ToUpper = sameNamedHierarchy.UniqueName.ToUpper)) Then
                                                     HierarchyPass = True
                                                     hierarchyRowIndex = searchRow
                                                 Else
@@ -461,7 +463,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Exit Sub
                     ' Both current modes use the same rule handling. Matching uses ADOMD Member
                     ' objects stored in the header cells, not parser members.
-                    Case DisplayModeEnum.StripesCurrentAndHierarchy, DisplayModeEnum.StripesCurrentOnly
+                    Case DisplayModeEnum.Columns, DisplayModeEnum.Classic
 
                         Dim myCurrentMember As Server.Member = Nothing
                         Dim myCurrentSelectedMembers As Microsoft.AnalysisServices.AdomdClient.Member = Nothing

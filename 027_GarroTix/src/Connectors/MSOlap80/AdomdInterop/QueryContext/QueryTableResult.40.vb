@@ -392,7 +392,7 @@ Partial Public Class QueryTableResult
                     Catch ex As Exception
                     End Try
 
-                Case DisplayModeEnum.Table, DisplayModeEnum.Columns ' Classic
+                Case DisplayModeEnum.Classic, DisplayModeEnum.Columns ' Classic
 
                     For i = 0 To Row.Length - 1
                         DimensionFound = False
