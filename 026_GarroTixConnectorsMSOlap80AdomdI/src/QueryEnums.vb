@@ -125,15 +125,16 @@ Public Enum DisplayModeEnum
     Rendering = dmTableMode
     ' How the solutions part (031) shows members in a query's table; its query files store the
     ' member name. A history item's default (Mixed, 031 QueryHistory) is the mode its query had by
-    ' default, Dynamic: the result table's partial grid. The other modes have a value of their own.
+    ' default, Dynamic: the result table's partial grid. Its reader reads None and MemberIdMemberCaption
+    ' too: the simple and full grids its window is set to (Display > Simple / Full).
     Mixed = Dynamic
     [Static] = 9
     Transpose = 10
     Unknown = 11
-    None = 12
+    None = DisplayMode_Simple
     DISPLAY_TABLE = 13
     TableCellProperty = 14
-    MemberIdMemberCaption = 15
+    MemberIdMemberCaption = Full
     Automatic = 16
     GraphColumns = 17
     NamePlusSize = 18
