@@ -64,5 +64,18 @@ Partial Public Class LocalFilesRepostioryExplorer
         OnMenuExecute(sender, e)
     End Sub
 
+    ''' <summary>
+    ''' A repository file node is dragged with the left button as a copy, its file stored under its
+    ''' exact Type, as the dashboard explorer drags a dashboard (the control panel takes it as a tile).
+    ''' </summary>
+    Protected Overrides Sub OnTreeViewItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
+        If e.Button <> MouseButtons.Left OrElse Not TypeOf e.Item Is TreeNode Then Exit Sub
+        Dim MyFile As Object = CType(e.Item, TreeNode).Tag
+        If MyFile Is Nothing OrElse MyFile.GetType IsNot GetType(LocalRepositoryFile) Then Exit Sub
+        Dim MyData As New DataObject
+        MyData.SetData(GetType(LocalRepositoryFile), MyFile)
+        TreeViewControl.DoDragDrop(MyData, DragDropEffects.Copy)
+    End Sub
+
 End Class
 End Namespace

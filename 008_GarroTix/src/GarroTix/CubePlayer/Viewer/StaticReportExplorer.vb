@@ -275,6 +275,19 @@ Public Class StaticReportExplorer
         ExecuteItem(SelectedReport)
     End Sub
 
+    ''' <summary>
+    ''' A report node is dragged with the left button as a copy, its report stored under its exact
+    ''' Type, as the dashboard explorer drags a dashboard (the control panel takes it as a tile).
+    ''' </summary>
+    Protected Overrides Sub OnTreeViewItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
+        If e.Button <> MouseButtons.Left OrElse Not TypeOf e.Item Is TreeNode Then Exit Sub
+        Dim MyReport As Object = CType(e.Item, TreeNode).Tag
+        If MyReport Is Nothing OrElse MyReport.GetType IsNot GetType(StaticReport) Then Exit Sub
+        Dim MyData As New DataObject
+        MyData.SetData(GetType(StaticReport), MyReport)
+        TreeViewControl.DoDragDrop(MyData, DragDropEffects.Copy)
+    End Sub
+
 #End Region
 
 End Class
