@@ -139,8 +139,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         sumbottom = 10
         ' QueryTableResult.SetTableResultsModeFast shows the subtotal view for 14.
         normalplussubtotals = 14
-        Data = 143
-        KPIvalue
+        ' Show As > Normal's plain view (QueryResults): SetTableResultsMode draws it as DATA, SetTableResultsModeFast for 1.
+        Data = normal
+        KPIvalue = 144
         General
         ResultsTotals = 147
         ResultsDifferences
@@ -154,8 +155,9 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         SummaryInColumns = 10
         None = 162
         DatatableMode
-        _RegularSets
-        _RegularSumRow
+        ' The static report's plain view: its panel reads the mode back as Classic, and its displays pass that on.
+        _RegularSets = Classic
+        _RegularSumRow = DatatableMode + 2
         _RegularSumColumn
         Both
         _PercentInSet
@@ -301,7 +303,6 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
     Public Module GridResultsModeNames
         Public Function WrittenName(ByVal Value As GridResultsModeEnum) As String
             Select Case Value
-                Case GridResultsModeEnum.QueryResults : Return "QueryResults"
                 Case GridResultsModeEnum.ModeFlat : Return "ModeFlat"
                 Case GridResultsModeEnum.Sums_Right : Return "Sums_Right"
                 Case GridResultsModeEnum.Sums_Both : Return "Sums_Both"

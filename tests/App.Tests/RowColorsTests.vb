@@ -16,18 +16,36 @@ Partial Public Class ResultsWindowTests
     Public Sub RowColors_PaintTheRuleRowInEachDisplayAndAfterRun()
         ColorRule("gridColors", "ButtonColors", "tvRowMembers", "Bikes",
                   Sub(table)
-                      Dim Painted As Func(Of String, Boolean) = Function(caption)
-                                                                    Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
-                                                                    Dim r As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(i) {0, 1}.Any(Function(c) Convert.ToString(grid(i, c)).TrimStart("·"c, " "c) = caption))
-                                                                    Return grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor.ToArgb() = Color.Yellow.ToArgb()
-                                                                End Function
                       For Each MyCommand As String In {"", "MenuTableDisplayFull", "MenuTableDisplayPartial", "MenuFileRun", "MenuTableDisplaySimple"}
                           If MyCommand <> "" Then Click(MyCommand)
                           If MyCommand = "MenuFileRun" Then WaitForResult(table, 4)
-                          Assert.True({True, False, False}.SequenceEqual({"Bikes", "Clothing", "Accessories"}.Select(Painted)), MyCommand)
+                          Assert.True({True, False, False}.SequenceEqual({"Bikes", "Clothing", "Accessories"}.Select(Function(m) RowPainted(table, m))), MyCommand)
                       Next
                   End Sub)
     End Sub
+
+    ''' <summary>
+    ''' The same rule keeps the Bikes row painted after Show As > Normal, then Run and Display >
+    ''' Partial (Show As > Normal's mode was a number the plain view's redraw had no case for).
+    ''' </summary>
+    <Fact>
+    Public Sub RowColors_KeepTheRuleRowAfterShowAsNormal()
+        ColorRule("gridColors", "ButtonColors", "tvRowMembers", "Bikes",
+                  Sub(table)
+                      For Each MyCommand As String In {"MenuTableResultsDisplayQueryResults", "MenuTableDisplayFull", "MenuTableDisplayPartial", "MenuFileRun"}
+                          Click(MyCommand)
+                          If MyCommand = "MenuFileRun" Then WaitForResult(table, 4)
+                          Assert.True(RowPainted(table, "Bikes") AndAlso Not RowPainted(table, "Clothing"), MyCommand)
+                      Next
+                  End Sub)
+    End Sub
+
+    ''' <summary>Whether the row of the member's caption is painted yellow.</summary>
+    Private Shared Function RowPainted(ByVal table As CubePlayerResultsTableSource, ByVal caption As String) As Boolean
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+        Dim r As Integer = Enumerable.Range(0, grid.Rows.Count).First(Function(i) {0, 1}.Any(Function(c) Convert.ToString(grid(i, c)).TrimStart("·"c, " "c) = caption))
+        Return grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor.ToArgb() = Color.Yellow.ToArgb()
+    End Function
 
     ''' <summary>
     ''' Table > Extended Table Settings > column colors: North picked in the member dialog, given a

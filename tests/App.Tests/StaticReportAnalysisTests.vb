@@ -19,6 +19,7 @@ Public Class StaticReportAnalysisTests
     Private ReadOnly mvarProgram As ProgramFixture
     Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
     Private mvarReport As FormQueryStaticReportSingleSource
+    Private mvarName As String
     ' The documents open before the test: the ones it opens are closed after it.
     Private ReadOnly mvarOpen As List(Of Form)
 
@@ -53,7 +54,13 @@ Public Class StaticReportAnalysisTests
         Finally
             results.Close()
         End Try
-        PrintTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
+        mvarName = name
+        Return Execute()
+    End Function
+
+    ''' <summary>The report run from the Reports explorer.</summary>
+    Private Function Execute() As FormQueryStaticReportSingleSource
+        PrintTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName))
         mvarReport = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().Except(mvarOpen).OfType(Of FormQueryStaticReportSingleSource)().Last()
         mvarReport.Activate()
         Application.DoEvents()
@@ -122,22 +129,47 @@ Public Class StaticReportAnalysisTests
     ''' </summary>
     <Fact>
     Public Sub FormatColors_OnARowHeader_PaintsTheRowAndKeepsTheGridDrawn()
-        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = ColorNorth(OpenReport()).CubePlayerResultsTableSource.GridQueryControl
+        Assert.True(grid.Redraw, "grid drawn")
+        Assert.Equal({True, False}, {"North", "South"}.Select(Function(m) RowPainted(grid, m)))
+    End Sub
+
+    ''' <summary>
+    ''' The colour is painted again after Display > Simple, and when the report is closed and opened
+    ''' from the Reports explorer (its displays passed the report's plain mode, which the results mode
+    ''' switch had no case for, so nothing finalized the grid).
+    ''' </summary>
+    <Fact>
+    Public Sub FormatColors_OnARowHeader_ArePaintedAgainAfterADisplaySwitchAndReopening()
+        Dim report As FormQueryStaticReportSingleSource = ColorNorth(OpenReport())
+        Dim grid As Func(Of C1.Win.C1FlexGrid.C1FlexGrid) = Function() report.CubePlayerResultsTableSource.GridQueryControl
+        PrintTests.Run(mvarProgram.MainWindow, "OnMenuTableDisplaySimple", Nothing, EventArgs.Empty)
+        Assert.True(RowPainted(grid(), "North") AndAlso Not RowPainted(grid(), "South"), "Simple")
+        report.Close()
+        report = Execute()
+        Assert.True(RowPainted(grid(), "North") AndAlso Not RowPainted(grid(), "South"), "reopened")
+    End Sub
+
+    ''' <summary>The report's North row given a yellow back by its header menu's Format > Colors, condition 1.</summary>
+    Private Function ColorNorth(ByVal report As FormQueryStaticReportSingleSource) As FormQueryStaticReportSingleSource
         Dim table = report.CubePlayerResultsTableSource
-        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryControl
-        Dim rowOf As Func(Of String, Integer) = Function(caption) Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) TypeOf grid.GetUserData(r, 0) Is QueryStaticReportMember AndAlso CType(grid.GetUserData(r, 0), QueryStaticReportMember).MemberCaption = caption)
-        Dim north As Integer = rowOf("North")
-        Dim colors = CType(PrintTests.Run(table, "menuColorsMenuItem", grid.GetUserData(north, 0), True, True, True), ToolStripMenuItem)
+        Dim north As Object = table.GridQueryControl.GetUserData(RowOf(table.GridQueryControl, "North"), 0)
+        Dim colors = CType(PrintTests.Run(table, "menuColorsMenuItem", north, True, True, True), ToolStripMenuItem)
         StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectColor)(Sub(d)
                                                                                                  d.CellBackColor = Color.Yellow
                                                                                                  CType(WorkspaceTests.Member(d, "TextBoxCondition"), ComboBox).SelectedIndex = 0
                                                                                                  CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
                                                                                              End Sub, Sub() colors.DropDownItems(0).PerformClick())
-        Assert.True(grid.Redraw, "grid drawn")
-        Dim back As Func(Of Integer, Color) = Function(r) grid.GetCellStyle(r, grid.Cols.Count - 1).BackColor
-        Assert.Equal(Color.Yellow.ToArgb(), back(north).ToArgb())
-        Assert.NotEqual(Color.Yellow.ToArgb(), back(rowOf("South")).ToArgb())
-    End Sub
+        Return report
+    End Function
+
+    Private Shared Function RowOf(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal caption As String) As Integer
+        Return Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) TypeOf grid.GetUserData(r, 0) Is QueryStaticReportMember AndAlso CType(grid.GetUserData(r, 0), QueryStaticReportMember).MemberCaption = caption)
+    End Function
+
+    Private Shared Function RowPainted(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal caption As String) As Boolean
+        Return grid.GetCellStyle(RowOf(grid, caption), grid.Cols.Count - 1).BackColor.ToArgb() = Color.Yellow.ToArgb()
+    End Function
 
     ''' <summary>The kind of chart a mini graph draws in its cell.</summary>
     Private Shared Function Chart(ByVal MyGraph As GarroTix.MiniGraph.IGraphRenderer) As C1.Win.C1Chart.Chart2DTypeEnum
