@@ -51,10 +51,20 @@ Partial Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Row colors > Menu add with Bikes the only member ticked, none of the columns: the member
+    ''' dialog's OK takes it (it was enabled by a ticked column member only) and the rule is kept.
+    ''' </summary>
+    <Fact>
+    Public Sub RowColors_MemberDialogTakesARowMemberAlone()
+        ColorRule("gridColors", "ButtonColors", "tvRowMembers", "Bikes",
+                  Sub(table) Assert.Contains(".&[Bikes]||", table.IQueryTableStyle.GetValue(Of String)("RowColors")), alone:=True)
+    End Sub
+
+    ''' <summary>
     ''' A designer of categories by regions, with one rule of the settings dialog's grid (row or
     ''' column colours) for the member picked in the member dialog's tree, then the checks.
     ''' </summary>
-    Private Sub ColorRule(ByVal rules As String, ByVal add As String, ByVal tree As String, ByVal caption As String, ByVal check As Action(Of CubePlayerResultsTableSource))
+    Private Sub ColorRule(ByVal rules As String, ByVal add As String, ByVal tree As String, ByVal caption As String, ByVal check As Action(Of CubePlayerResultsTableSource), Optional ByVal alone As Boolean = False)
         mvarProgram.MainWindow.Show()
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Run("ViewItem", MyDesigner)
@@ -74,11 +84,22 @@ Partial Public Class ResultsWindowTests
                             For Each MyNode As TreeNode In CType(d.Controls.Find(tree, True)(0), TreeView).Nodes(0).Nodes(0).Nodes
                                 MyNode.Checked = MyNode.Text = caption
                             Next
-                            CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                            If alone Then
+                                For Each MyNode As TreeNode In CType(d.Controls.Find(If(tree = "tvRowMembers", "tvColumnMembers", "tvRowMembers"), True)(0), TreeView).Nodes(0).Nodes(0).Nodes
+                                    MyNode.Checked = False
+                                Next
+                                ' A click in the tree has the dialog weigh its OK button again.
+                                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d.Controls.Find(tree, True)(0), {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                            End If
+                            Dim MyOk As Button = CType(d.Controls.Find("ButtonOk", True)(0), Button)
+                            CType(If(MyOk.Enabled, MyOk, d.Controls.Find("ButtonCancel", True)(0)), Button).PerformClick()
                         End Sub,
                         Sub() CType(f.Controls.Find(add, True)(0), Button).PerformClick())
-                    MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
-                    MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
+                    ' The rule's row, above the grid's empty last one (none if the member dialog was cancelled).
+                    If MyRules.Rows.Count > 2 Then
+                        MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
+                        MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
+                    End If
                     ' The member dialog hides; the settings dialog takes clicks again once its own loop is
                     ' idle (the program gives back the forms of hidden dialogs then), so it is accepted
                     ' from a timer of that loop rather than by waiting here.

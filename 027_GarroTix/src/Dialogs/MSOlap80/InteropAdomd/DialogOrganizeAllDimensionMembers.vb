@@ -315,7 +315,7 @@ Public Class DialogOrganizeAllDimensionMembers
     ''' Only the column tree decides whether Accept is enabled, because the query cannot be built
     ''' without axis 0. Row members may all be unchecked.
     ''' </summary>
-    Private Function GetButtonStatus() As Boolean
+    Protected Overridable Function GetButtonStatus() As Boolean
         If tvColumnMembers.GetNodeCount(False) = 0 Then Return False
 
         Dim MyTreeNode As TreeNode = tvColumnMembers.Nodes.Item(0)

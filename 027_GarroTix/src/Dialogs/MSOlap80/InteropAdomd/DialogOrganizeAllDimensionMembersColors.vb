@@ -20,6 +20,7 @@ Public Class DialogOrganizeAllDimensionMembersColors
     Private mvarTupleCommand As String = ""
     Private mvarRowArrayList As New ArrayList
     Private mvarColArrayList As New ArrayList
+    Private mvarColorsOk As Boolean
     ''' <summary>The hierarchy of the last colour entries taken on Accept, as in the static dialog.</summary>
     Public Huname As String = ""
 
@@ -129,6 +130,20 @@ Public Class DialogOrganizeAllDimensionMembersColors
         Next
     End Sub
 
+    ' The colours of one axis are picked (the rows' or the columns', as the settings dialog asks):
+    ' OK needs, and takes, a member of that axis's tree, as in the static report's colour dialog.
+    ' The base dialog's rule (a column member, for the query it builds) holds for the tuple list.
+    Protected Overrides Function GetButtonStatus() As Boolean
+        If mvarColumnNumber >= 0 Then Return MyBase.GetButtonStatus()
+        Return GetColorEntries(If(mvarIsItColumns, tvColumnMembers, tvRowMembers)).Count > 0
+    End Function
+    Public Shadows ReadOnly Property DialogOk() As Boolean
+        Get
+            If mvarColumnNumber >= 0 Then Return MyBase.DialogOk
+            Return mvarColorsOk
+        End Get
+    End Property
+
     Private Sub OnButtonOkColors(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOk.Click
         If mvarColumnNumber >= 0 Then
             mvarTupleCommand = ""
@@ -144,6 +159,8 @@ Public Class DialogOrganizeAllDimensionMembersColors
         End If
         mvarRowArrayList = GetColorEntries(tvRowMembers)
         mvarColArrayList = GetColorEntries(tvColumnMembers)
+        mvarColorsOk = If(mvarIsItColumns, mvarColArrayList, mvarRowArrayList).Count > 0
+        If mvarColorsOk Then Me.Hide()
     End Sub
 
     ''' <summary>
