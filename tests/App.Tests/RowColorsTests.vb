@@ -83,6 +83,40 @@ Partial Public Class ResultsWindowTests
     ''' column colours) for the member picked in the member dialog's tree, then the checks.
     ''' </summary>
     Private Sub ColorRule(ByVal rules As String, ByVal add As String, ByVal tree As String, ByVal caption As String, ByVal check As Action(Of CubePlayerResultsTableSource), Optional ByVal alone As Boolean = False)
+        InExtendedSettings(rules,
+            Sub(f, MyRules)
+                StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
+                    Sub(d)
+                        For Each MyNode As TreeNode In CType(d.Controls.Find(tree, True)(0), TreeView).Nodes(0).Nodes(0).Nodes
+                            MyNode.Checked = MyNode.Text = caption
+                        Next
+                        If alone Then
+                            For Each MyNode As TreeNode In CType(d.Controls.Find(If(tree = "tvRowMembers", "tvColumnMembers", "tvRowMembers"), True)(0), TreeView).Nodes(0).Nodes(0).Nodes
+                                MyNode.Checked = False
+                            Next
+                            ' A click in the tree has the dialog weigh its OK button again.
+                            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d.Controls.Find(tree, True)(0), {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                        End If
+                        Dim MyOk As Button = CType(d.Controls.Find("ButtonOk", True)(0), Button)
+                        CType(If(MyOk.Enabled, MyOk, d.Controls.Find("ButtonCancel", True)(0)), Button).PerformClick()
+                    End Sub,
+                    Sub() CType(f.Controls.Find(add, True)(0), Button).PerformClick())
+                ' The rule's row, above the grid's empty last one (none if the member dialog was cancelled).
+                If MyRules.Rows.Count > 2 Then
+                    MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
+                    MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
+                End If
+            End Sub, Nothing, check)
+    End Sub
+
+    ''' <summary>
+    ''' A designer of categories by regions; Table > Extended Table Settings on the tab of the rules
+    ''' grid, filled; then, once the settings dialog takes clicks again, the last steps and Accept;
+    ''' then the checks. The member dialog hides, and the settings dialog takes clicks again once its
+    ''' own loop is idle (the program gives back the forms of hidden dialogs then), so it is accepted
+    ''' from a timer of that loop rather than by waiting here.
+    ''' </summary>
+    Private Sub InExtendedSettings(ByVal rules As String, ByVal fill As Action(Of Form, C1.Win.C1FlexGrid.C1FlexGrid), ByVal beforeAccept As Action(Of Form, C1.Win.C1FlexGrid.C1FlexGrid), ByVal check As Action(Of CubePlayerResultsTableSource))
         mvarProgram.MainWindow.Show()
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Run("ViewItem", MyDesigner)
@@ -97,34 +131,12 @@ Partial Public Class ResultsWindowTests
                 Sub(f)
                     Dim MyRules As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find(rules, True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
                     CType(MyRules.Parent.Parent, TabControl).SelectedTab = CType(MyRules.Parent, TabPage)
-                    StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
-                        Sub(d)
-                            For Each MyNode As TreeNode In CType(d.Controls.Find(tree, True)(0), TreeView).Nodes(0).Nodes(0).Nodes
-                                MyNode.Checked = MyNode.Text = caption
-                            Next
-                            If alone Then
-                                For Each MyNode As TreeNode In CType(d.Controls.Find(If(tree = "tvRowMembers", "tvColumnMembers", "tvRowMembers"), True)(0), TreeView).Nodes(0).Nodes(0).Nodes
-                                    MyNode.Checked = False
-                                Next
-                                ' A click in the tree has the dialog weigh its OK button again.
-                                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d.Controls.Find(tree, True)(0), {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
-                            End If
-                            Dim MyOk As Button = CType(d.Controls.Find("ButtonOk", True)(0), Button)
-                            CType(If(MyOk.Enabled, MyOk, d.Controls.Find("ButtonCancel", True)(0)), Button).PerformClick()
-                        End Sub,
-                        Sub() CType(f.Controls.Find(add, True)(0), Button).PerformClick())
-                    ' The rule's row, above the grid's empty last one (none if the member dialog was cancelled).
-                    If MyRules.Rows.Count > 2 Then
-                        MyRules(1, MyRules.Cols("back").Index) = Color.Yellow
-                        MyRules(1, MyRules.Cols("conditions").Index) = "1 - none ..."
-                    End If
-                    ' The member dialog hides; the settings dialog takes clicks again once its own loop is
-                    ' idle (the program gives back the forms of hidden dialogs then), so it is accepted
-                    ' from a timer of that loop rather than by waiting here.
+                    fill(f, MyRules)
                     Dim accept As New Timer With {.Interval = 100}
                     AddHandler accept.Tick, Sub()
                                                 If Not f.Controls.Find("btnOk", True)(0).CanSelect Then Return
                                                 accept.Stop()
+                                                If beforeAccept IsNot Nothing Then beforeAccept(f, MyRules)
                                                 CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
                                             End Sub
                     accept.Start()
@@ -144,43 +156,22 @@ Partial Public Class ResultsWindowTests
     ''' </summary>
     <Fact>
     Public Sub RowColors_DeleteLeavesTheOtherRulesShownAndSaved()
-        mvarProgram.MainWindow.Show()
-        Dim MyDesigner As QueryDesigner = NewDesigner()
-        Run("ViewItem", MyDesigner)
-        Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
-        Dim table As CubePlayerResultsTableSource = TableOf(designer)
         Dim MyShown As String = "", MyCaptions As String = ""
-        Try
-            designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
-            WaitForResult(table, 4)
-            designer.ColumnDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
-            WaitUntil(Function() table.GridQueryResults.Cols.Count = 5)
-            StaticReportTests.Answering(Of DialogTableSettingsExtended)(
-                Sub(f)
-                    Dim MyRules As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("gridColors", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
-                    CType(MyRules.Parent.Parent, TabControl).SelectedTab = CType(MyRules.Parent, TabPage)
-                    StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
-                        Sub(d) CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick(),
-                        Sub() CType(f.Controls.Find("ButtonColors", True)(0), Button).PerformClick())
-                    Dim accept As New Timer With {.Interval = 100}
-                    AddHandler accept.Tick, Sub()
-                                                If Not f.Controls.Find("btnOk", True)(0).CanSelect Then Return
-                                                accept.Stop()
-                                                MyRules.Select(1, 1)
-                                                CType(f.Controls.Find("ButtonClear", True)(0), Button).PerformClick()
-                                                MyShown = String.Join(",", Enumerable.Range(1, MyRules.Rows.Count - 1).Select(Function(r) MyRules.GetDataDisplay(r, MyRules.Cols("mcaption").Index)))
-                                                MyCaptions = String.Join(",", Enumerable.Range(1, 8).Select(Function(c) MyRules.Cols(c).Caption))
-                                                CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
-                                            End Sub
-                    accept.Start()
-                End Sub,
-                Sub() Click("rbtTableSettingsExtended"))
-            Assert.Equal("Clothing,Accessories,", MyShown)
-            Assert.DoesNotContain(MyCaptions.Split(","c), Function(caption) {"hierarchy", "member", "mcaption", "fore", "back"}.Contains(caption))
-            Dim MySaved As String = table.IQueryTableStyle.GetValue(Of String)("RowColors")
-            Assert.Equal({False, True, True}, {"Bikes", "Clothing", "Accessories"}.Select(Function(m) MySaved.Contains(".&[" & m & "]||")))
-        Finally
-            designer.Close()
-        End Try
+        InExtendedSettings("gridColors",
+            Sub(f, MyRules) StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
+                                Sub(d) CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick(),
+                                Sub() CType(f.Controls.Find("ButtonColors", True)(0), Button).PerformClick()),
+            Sub(f, MyRules)
+                MyRules.Select(1, 1)
+                CType(f.Controls.Find("ButtonClear", True)(0), Button).PerformClick()
+                MyShown = String.Join(",", Enumerable.Range(1, MyRules.Rows.Count - 1).Select(Function(r) MyRules.GetDataDisplay(r, MyRules.Cols("mcaption").Index)))
+                MyCaptions = String.Join(",", Enumerable.Range(1, 8).Select(Function(c) MyRules.Cols(c).Caption))
+            End Sub,
+            Sub(table)
+                Assert.Equal("Clothing,Accessories,", MyShown)
+                Assert.DoesNotContain(MyCaptions.Split(","c), Function(caption) {"hierarchy", "member", "mcaption", "fore", "back"}.Contains(caption))
+                Dim MySaved As String = table.IQueryTableStyle.GetValue(Of String)("RowColors")
+                Assert.Equal({False, True, True}, {"Bikes", "Clothing", "Accessories"}.Select(Function(m) MySaved.Contains(".&[" & m & "]||")))
+            End Sub)
     End Sub
 End Class
