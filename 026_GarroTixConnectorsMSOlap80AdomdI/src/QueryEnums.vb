@@ -242,11 +242,12 @@ Public Enum DisplayModeEnum
     GraphModeTable
     Value
     Current_Level
-    ' The subtotal view (027's QueryTableResult) lays out the result tables' simple and partial grids.
+    ' The subtotal view (027's QueryTableResult) lays out the result tables' simple and partial grids,
+    ' and the full one (its tree in the first column, the row headers from the second).
     ShowHierarchicalMeasureRows = dmFastMode
     ShowAllMeasureRows = dmTableMode
-    ShowColumnMeasuresAsDataColumns = 119
-    RelationalMode
+    ShowColumnMeasuresAsDataColumns = Full
+    RelationalMode = 120
     NormalMode
     UsingQueryTableParserMemberExcVListChange
     ADMS_FULL

@@ -259,6 +259,37 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' Show As > Sums > Right in the partial display, the measures on columns beside the regions: one
+    ''' sum column per measure, each category's total over the regions, as the full display adds them.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAs_SumsRight_InThePartialDisplay_AddEachMeasuresTotal()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} * {[Measures].[Quantity], [Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]", 5)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(results).GridQueryResults
+        Try
+            Click("MenuTableResultsDisplaySumsRight")
+            Assert.Equal(11, grid.Cols.Count)
+            Assert.Equal({785.0, 863600.0}, {CDbl(grid(2, 9)), CDbl(grid(2, 10))})
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Show As > SubTotals in the full display adds the total row, as in the partial one.</summary>
+    <Fact>
+    Public Sub FullDisplay_SubTotals_AddTheTotalRow()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Click("MenuTableDisplayFull")
+            Click("MenuTableResultsDisplayNormalSubTotal")
+            Assert.EndsWith("|905495|2318", Shown(table).Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A right click on a row member of the shown result opens the table's menu; its drill down on
     ''' the member (removing it, keeping the others) runs the query again with the member's
     ''' children in its place, and a drill up on one of the children brings their parent back.

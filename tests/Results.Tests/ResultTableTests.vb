@@ -211,8 +211,8 @@ Partial Public Class ResultTableTests
     End Sub
 
     ''' <summary>
-    ''' The table's sums-at-the-bottom command adds a sum row per measure below the categories,
-    ''' holding the sum of the categories' values of that measure.
+    ''' The table's sums-at-the-bottom command, the measures on columns, adds one sum row below the
+    ''' categories (as the full display does), holding under each measure the sum of its values.
     ''' </summary>
     <Fact>
     Public Sub SumsBottomCommand_SumRowIsTheSumOfTheRowsAbove()
@@ -222,11 +222,11 @@ Partial Public Class ResultTableTests
         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
         Dim MyRows As List(Of Integer) = Enumerable.Range(grid.Rows.Fixed, MyCellSet.Axes(1).Positions.Count).ToList()
         Dim MySum As Integer = grid.Rows.Fixed + MyRows.Count
-        Assert.Equal(MySum + MyCellSet.Axes(0).Positions.Count, grid.Rows.Count)
+        Assert.Equal(MySum + 1, grid.Rows.Count)
         For c As Integer = 0 To MyCellSet.Axes(0).Positions.Count - 1
             Dim MyColumn As Integer = grid.Cols.Count - MyCellSet.Axes(0).Positions.Count + c
-            Assert.Equal(Enumerable.Range(0, MyRows.Count).Sum(Function(r) CDbl(MyCellSet.Cells(c, r).Value)), CDbl(grid(MySum + c, MyColumn)), 2)
-            Assert.Equal(MyRows.Sum(Function(r) Double.Parse(Text(grid, r, MyColumn), Globalization.CultureInfo.InvariantCulture)), CDbl(grid(MySum + c, MyColumn)), 2)
+            Assert.Equal(Enumerable.Range(0, MyRows.Count).Sum(Function(r) CDbl(MyCellSet.Cells(c, r).Value)), CDbl(grid(MySum, MyColumn)), 2)
+            Assert.Equal(MyRows.Sum(Function(r) Double.Parse(Text(grid, r, MyColumn), Globalization.CultureInfo.InvariantCulture)), CDbl(grid(MySum, MyColumn)), 2)
         Next
     End Sub
 
