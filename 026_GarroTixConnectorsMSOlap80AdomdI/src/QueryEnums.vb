@@ -126,10 +126,11 @@ Public Enum DisplayModeEnum
     ' How the solutions part (031) shows members in a query's table; its query files store the
     ' member name. A history item's default (Mixed, 031 QueryHistory) is the mode its query had by
     ' default, Dynamic: the result table's partial grid. Its reader reads None and MemberIdMemberCaption
-    ' too: the simple and full grids its window is set to (Display > Simple / Full).
+    ' too: the simple and full grids its window is set to (Display > Simple / Full). A designer's
+    ' reader (031 QueryBase) reads Static and Transpose for the same two grids.
     Mixed = Dynamic
-    [Static] = 9
-    Transpose = 10
+    [Static] = DisplayMode_Simple
+    Transpose = Full
     Unknown = 11
     None = DisplayMode_Simple
     DISPLAY_TABLE = 13

@@ -527,11 +527,11 @@ Partial Public Class QueryBase
             ' Names are compared case-sensitively with the enum member names that the setter
             ' writes.
             Select Case mvarItemTableDisplayMode.Attributes(0).Value
-                Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Static)
+                Case DisplayModeNames.DesignerName(DisplayModeEnum.Static)
                     Return DisplayModeEnum.Static
                 Case DisplayModeNames.WrittenName(DisplayModeEnum.Dynamic)
                     Return DisplayModeEnum.Dynamic
-                Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Transpose)
+                Case DisplayModeNames.DesignerName(DisplayModeEnum.Transpose)
                     Return DisplayModeEnum.Transpose
                 Case [Enum].GetName(GetType(DisplayModeEnum), DisplayModeEnum.Undefined)
                     'This should not happen, the value is treated as Static
@@ -545,7 +545,7 @@ Partial Public Class QueryBase
                 mvarItemTableDisplayMode = QueryDocument.CreateElement("TableDisplayMode")
             End If
             ' Stores the enum member name, for example "Transpose", which the getter matches.
-            mvarItemTableDisplayMode.SetAttribute("value", DisplayModeNames.WrittenName(Value))
+            mvarItemTableDisplayMode.SetAttribute("value", DisplayModeNames.DesignerName(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
     End Property

@@ -333,6 +333,13 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
             If Value = DisplayModeEnum.MemberIdMemberCaption Then Return NameOf(DisplayModeEnum.MemberIdMemberCaption)
             Return [Enum].GetName(GetType(DisplayModeEnum), Value)
         End Function
+        ' A designer's file (031 QueryBase) keeps the simple and full grids under the names its
+        ' reader reads, Static and Transpose.
+        Public Function DesignerName(ByVal Value As DisplayModeEnum) As String
+            If Value = DisplayModeEnum.Static Then Return NameOf(DisplayModeEnum.Static)
+            If Value = DisplayModeEnum.Transpose Then Return NameOf(DisplayModeEnum.Transpose)
+            Return WrittenName(Value)
+        End Function
     End Module
 
 End Namespace

@@ -698,6 +698,39 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer set to Table > Display Full, then Simple, shows that display after Run and once
+    ''' saved, closed and opened again: its file keeps it under the names its reader reads
+    ''' (Transpose, Static), which no display was joined to.
+    ''' </summary>
+    <Fact>
+    Public Sub DesignerDisplay_StaysAfterRunAndReopening()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim MyFile As String = designer.QueryDesigner.ItemFile
+        Dim Cells As Func(Of String()) = Function()
+                                             Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = TableOf(designer).GridQueryResults
+                                             Return Enumerable.Range(0, grid.Rows.Count).Select(Function(r) String.Join("|", Enumerable.Range(0, grid.Cols.Count).Select(Function(c) Convert.ToString(grid(r, c))))).ToArray()
+                                         End Function
+        Try
+            For Each MyDisplay As String() In {New String() {"Full", "Transpose"}, New String() {"Simple", "Static"}}
+                Click("MenuTableDisplay" & MyDisplay(0))
+                Dim MyCells As String() = Cells()
+                Click("MenuFileRun")
+                WaitForResult(TableOf(designer), MyCells.Length)
+                Assert.Equal(MyCells, Cells())
+                designer.OnSave(Nothing, EventArgs.Empty)
+                designer.Close()
+                Assert.Contains("<TableDisplayMode value=""" & MyDisplay(1) & """ />", File.ReadAllText(MyFile))
+                Run("ViewItem", New QueryDesigner(mvarSolution, MyFile))
+                designer = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+                WaitForResult(TableOf(designer), MyCells.Length)
+                Assert.Equal(MyCells, Cells())
+            Next
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Extended Table Settings accepted with no option changed restrict no table action: in the full
     ''' display a right click on a cell still offers drill down and drill through.
     ''' </summary>
