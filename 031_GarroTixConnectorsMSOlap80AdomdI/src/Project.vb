@@ -696,13 +696,13 @@ Public Class Project
 
     ''' <summary>
     ''' Keys are dashboard names and values are source file paths. Each file is copied to
-    ''' location\DisplayName\Dashboards\key.dashboard-cfg, for example
-    ''' "C:\Work\Sales\Dashboards\Q1.dashboard-cfg".
+    ''' location\ItemName\Dashboards\key.dashboard-cfg, the folder Solution.Clone made for the
+    ''' solution, for example "C:\Work\Sales\Dashboards\Q1.dashboard-cfg".
     ''' </summary>
     Private Sub AddLoadedDashboardsToSolution(ByRef solution As Solution, ByRef dashboardNamesAndPaths As Dictionary(Of String, String))
 
         Dim newDashboardPath As String
-        Dim dashboardsFolder As String = Me.ItemLocation & IO.Path.DirectorySeparatorChar & solution.DisplayName & IO.Path.DirectorySeparatorChar & "Dashboards"
+        Dim dashboardsFolder As String = Me.ItemLocation & IO.Path.DirectorySeparatorChar & solution.ItemName & IO.Path.DirectorySeparatorChar & "Dashboards"
         Dim cpsqbd As QueryDashBoard
 
         Try

@@ -343,6 +343,28 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
+    ''' Two solutions of one connection (the first's folder takes the display name, the second's
+    ''' its item name) and a dashboard listed: Save Workspace copies the dashboard into the second
+    ''' solution's folder, where the next start's client reads it.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveWorkspace_TwoSolutionsOfOneConnection_TheNextStartListsTheDashboard()
+        Dim MyConnection As Connection = NewConnection()
+        For i As Integer = 1 To 2
+            Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Next
+        Dim MyForm As FormQueryDashboardSource = NewWorkspaceDashboard()
+        Try
+            Dim MyName As String = SaveWorkspace().ItemName
+            Dim MySaved As Solution = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition).Projects(MyName).Solutions.Cast(Of Solution)().Last()
+            Assert.NotEqual(MyConnection.DisplayName, MySaved.ItemName)
+            Assert.True(File.Exists(MySaved.QueryDashboards.Cast(Of QueryDashBoard)().Single().ItemFile))
+        Finally
+            Answering(Sub(f) Return, Sub() MyForm.Close(), "No")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A saved workspace holding an empty solution (New Solution, nothing in it) before a solution
     ''' with a query: Load in workspace skips the empty one and loads the others.
     ''' </summary>
