@@ -1571,20 +1571,11 @@ nextItem:
 		OperatorGreaterOrEqual = OperatorMoreOrEqual
 		INLINE_OPERATOR_GREATER_THAN_OR_EQUAL = OperatorMoreOrEqual
 		IsNotNullOrEmpty = OperatorNotIsEmpty
-		IsFalse = OperatorNot
 		' Operators 031 sets that had no value here; each gets its own.
 		IsNullOrEmpty = 12
 		Containing = 13
 		[Like] = 14
-		NotLike = 15
-		OperatorIn = 16
-		INLINE_OPERATOR_NOTIN = 17
-		OperatorBetween = 18
-		[Null] = IsNullOrEmpty
-		OperatorLike = [Like]
 		INLINE_OPERATOR_LIKE = [Like]
-		INLINE_OPERATOR_NOTLIKE = NotLike
-		INLINE_OPERATOR_IN = OperatorIn
 	End Enum
 
 	''' <summary>

@@ -357,32 +357,31 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             ' An operator is accepted either as its numeric code
-                                                                            ' "0" to "9" or as a ParserParameterOperator member
-                                                                            ' name. Names are only matched for None through
-                                                                            ' LessOrEqual. Between, In and Like are recognised
-                                                                            ' only by the codes "7", "8" and "9", and their
-                                                                            ' names fall to Case Else and become OperatorNone.
+                                                                            ' "0" to "9" (the number the writer stores) or as a
+                                                                            ' ParserParameterOperator member name. Names are only
+                                                                            ' matched for None through LessOrEqual; other names
+                                                                            ' fall to Case Else and become OperatorNone.
                                                                             Select Case xmlcds.Value
                                                                                 Case "0"
                                                                                     FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNone
                                                                                 Case "1"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorEqual
-                                                                                Case "2"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNotEqual
-                                                                                Case "3"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorGreater
-                                                                                Case "4"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorGreaterOrEqual
-                                                                                Case "5"
                                                                                     FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorLess
-                                                                                Case "6"
+                                                                                Case "2"
                                                                                     FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorLessOrEqual
+                                                                                Case "3"
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorEqual
+                                                                                Case "4"
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorMoreOrEqual
+                                                                                Case "5"
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorMore
+                                                                                Case "6"
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorDifferent
                                                                                 Case "7"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorBetween
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNot
                                                                                 Case "8"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorIn
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNotIsEmpty
                                                                                 Case "9"
-                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorLike
+                                                                                    FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNotNull
                                                                                 Case ParserParameterOperator.OperatorNone.ToString()
                                                                                     FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNone
                                                                                 Case ParserParameterOperator.OperatorEqual.ToString()

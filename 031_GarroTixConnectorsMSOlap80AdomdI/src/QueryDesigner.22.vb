@@ -263,31 +263,30 @@ Partial Public Class QueryDesigner
                                                                     ElseIf ItemChild.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                         Dim ItemXmlCDataSection As XmlCDataSection = ItemChild.ChildNodes(0)
                                                                         Dim ParameterOperator As String = ItemXmlCDataSection.Value
-                                                                        ' Operator codes "0" to "9" reach every operator.
-                                                                        ' The name branches below only cover _none through
-                                                                        ' GreaterAndEqual. So Null, NotLike and IsFalse load
-                                                                        ' only from the codes "7", "8" and "9". A stored
-                                                                        ' name such as "Null" falls through to _none.
+                                                                        ' Operator codes "0" to "9" are the numbers the writer
+                                                                        ' stores and reach every operator. The name branches
+                                                                        ' below only cover _none through GreaterAndEqual; a
+                                                                        ' stored name such as "Null" falls through to _none.
                                                                         If ParameterOperator = "0" Then
                                                                             FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator._none
                                                                         ElseIf ParameterOperator = "1" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.equal
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorLess
                                                                         ElseIf ParameterOperator = "2" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.NotEqual
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorLessOrEqual
                                                                         ElseIf ParameterOperator = "3" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.Less
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorEqual
                                                                         ElseIf ParameterOperator = "4" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.LessAndEqual
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOrEqual
                                                                         ElseIf ParameterOperator = "5" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.Greater
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorMore
                                                                         ElseIf ParameterOperator = "6" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.GreaterAndEqual
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorDifferent
                                                                         ElseIf ParameterOperator = "7" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.Null
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNot
                                                                         ElseIf ParameterOperator = "8" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.NotLike
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNotIsEmpty
                                                                         ElseIf ParameterOperator = "9" Then
-                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.IsFalse
+                                                                            FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNotNull
                                                                         ElseIf ParameterOperator = ParserParameterOperator._none.ToString Then
                                                                             FunctionParameter.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator._none
                                                                         ElseIf ParameterOperator = ParserParameterOperator.equal.ToString Then

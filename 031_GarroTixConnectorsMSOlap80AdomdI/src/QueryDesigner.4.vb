@@ -778,30 +778,30 @@ Partial Public Class QueryDesigner
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     Dim pomValue As String = pomXmlCdataSection.Value
 
-                                                                    ' Operators use the codes "0" to "9". By name, only
-                                                                    ' EQUAL through NOTEQUAL are recognised. NOTLIKE, IN
-                                                                    ' and NOTIN are read only from their codes 7, 8 and
-                                                                    ' 9. Any other text becomes EQUAL.
+                                                                    ' Operators use the codes "0" to "9", the numbers the
+                                                                    ' writer stores (CPInnerFunctionOperator). By name, only
+                                                                    ' EQUAL through NOTEQUAL are recognised. Any other text
+                                                                    ' becomes EQUAL.
                                                                     If pomValue = "0" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_EQUAL
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNone
                                                                     ElseIf pomValue = "1" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_GREATER_THAN
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorLess
                                                                     ElseIf pomValue = "2" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_GREATER_THAN_OR_EQUAL
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorLessOrEqual
                                                                     ElseIf pomValue = "3" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_LIKE
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorEqual
                                                                     ElseIf pomValue = "4" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_LESS_THAN
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorMoreOrEqual
                                                                     ElseIf pomValue = "5" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_LESS_THAN_OR_EQUAL
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorMore
                                                                     ElseIf pomValue = "6" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_NOTEQUAL
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorDifferent
                                                                     ElseIf pomValue = "7" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_NOTLIKE
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNot
                                                                     ElseIf pomValue = "8" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_IN
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNotIsEmpty
                                                                     ElseIf pomValue = "9" Then
-                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_NOTIN
+                                                                        MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorNotNull
                                                                     ElseIf pomValue = ParserParameterOperator.INLINE_OPERATOR_EQUAL.ToString() Then
                                                                         MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_EQUAL
                                                                     ElseIf pomValue = ParserParameterOperator.INLINE_OPERATOR_GREATER_THAN.ToString() Then
