@@ -86,6 +86,9 @@ namespace C1.Win.C1Input
 
         public bool ValueIsDbNull => value == null || value is DBNull;
 
+        /// <summary>Whether empty text is the null value (DBNull); when False (the default) empty text does not parse.</summary>
+        public bool EmptyAsNull { get; set; }
+
         public object Value
         {
             get => value;
@@ -98,7 +101,8 @@ namespace C1.Win.C1Input
 
         private object Coerce(object v)
         {
-            if (v == null || v is DBNull || (v is string s && s.Length == 0 && dataType != typeof(string))) return DBNull.Value;
+            if (v == null || v is DBNull) return DBNull.Value;
+            if (v is string s && s.Length == 0 && dataType != typeof(string)) return EmptyAsNull ? DBNull.Value : value;
             try { return Convert.ChangeType(v, dataType, CultureInfo); }
             catch (Exception ex) when (ex is InvalidCastException || ex is FormatException || ex is OverflowException) { return v; }
         }
@@ -118,7 +122,8 @@ namespace C1.Win.C1Input
             showing = false;
         }
 
-        /// <summary>Reads typed text into the value; text that does not parse leaves the value as it was.</summary>
+        /// <summary>Reads typed text into the value; text that does not parse (empty text too, unless
+        /// EmptyAsNull) leaves the value as it was. The display format's NullText only shows a null value.</summary>
         protected override void OnTextChanged(EventArgs e)
         {
             if (!showing && TryParse(Text, out object parsed)) SetValue(parsed);
@@ -129,7 +134,7 @@ namespace C1.Win.C1Input
         {
             parsed = DBNull.Value;
             text = text.Trim();
-            if (text.Length == 0 || text == DisplayFormat.NullText) return true;
+            if (text.Length == 0 && EmptyAsNull) return true;
             if (dataType == typeof(string)) { parsed = text; return true; }
             if (dataType == typeof(DateTime))
             {

@@ -6,9 +6,10 @@ Imports Xunit
 Partial Public Class DesignerWindowTests
 
     ''' <summary>
-    ''' A region's Add To Rows > ">>> : South" and "East : &lt;&lt;&lt;" (a range with a NULL end) with Bikes
-    ''' on the columns: the rows are the level's members from its start to South and from East to
-    ''' its end, with Bikes' amounts (the OLAP stand-in refused a range with a NULL end).
+    ''' A region's Add To Rows > ">>> : South" and "East : &lt;&lt;&lt;" (a range with a NULL end) added after
+    ''' Bikes on the columns: the rows are the level's members from its start to South and from East
+    ''' to its end, with Bikes' amounts (the OLAP stand-in refused a range with a NULL end; an added
+    ''' range did not rebuild the query, and Run ran the one without it).
     ''' </summary>
     <Fact>
     Public Sub RangeFromTheStartAndToTheEnd_GiveTheLevelsMembers()
@@ -16,11 +17,11 @@ Partial Public Class DesignerWindowTests
         MyWindow.IsAutoExecution = False
         Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = MyWindow.QueryDesigner.Cube
         Dim MyRows As QueryDesignerDataSource = MyWindow.RowDataSource
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
         For Each MyRange As String() In {New String() {"FromStartMenuClicked", "South"}, New String() {"UpToEndMenuClicked", "East"}}
             Dim MyItem As New ToolStripMenuItem With {.Tag = MyCube.MemberFromUniqueName("[Region].[Region].[Region].&[" & MyRange(1) & "]")}
             GetType(QueryDesignerDataSource).GetMethod(MyRange(0), BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyRows, {MyItem, EventArgs.Empty})
         Next
-        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
 
         GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
         Assert.Equal(Enumerable.Range(0, 4).Select(Function(r) Amount("Bikes", r)), Numbers(MyWindow))

@@ -141,4 +141,30 @@ Partial Public Class ResultTableTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Emptying the exceptions dialog's Maximum box raises no error and keeps the last maximum:
+    ''' empty text is no number, and a null value only where EmptyAsNull is set, which no form sets
+    ''' (the box's handler read the null value as a number and threw).
+    ''' </summary>
+    <Fact>
+    Public Sub ExceptionRule_EmptiedMaximumKeepsTheLastMaximum()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(ProductsByRegion), MyCellSet)
+        Dim MyError As Exception = Nothing
+        Dim MyMaximum As C1.Win.C1Input.C1NumericEdit = Nothing
+        Answering(Sub(f)
+                      If Not TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions Then f.Close() : Return
+                      MyMaximum = CType(f.Controls.Find("C1MaximumValue", True)(0), C1.Win.C1Input.C1NumericEdit)
+                      Try
+                          MyMaximum.Text = "100000"
+                          MyMaximum.Text = ""
+                      Catch ex As InvalidCastException
+                          MyError = ex
+                      End Try
+                      CType(f.Controls.Find("ButtonCancel", True)(0), Button).PerformClick()
+                  End Sub, Sub() MyTable.ExecuteExceptions())
+        Assert.Null(MyError)
+        Assert.Equal(100000.0, CDbl(MyMaximum.Value))
+    End Sub
+
 End Class

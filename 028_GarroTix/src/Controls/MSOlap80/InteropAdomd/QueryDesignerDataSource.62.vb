@@ -66,7 +66,6 @@ Partial Public Class QueryDesignerDataSource
         RepaintRows = 32
         ' Names the files of this part use that were not declared.
         ListViewItems
-        ItemsChanged
         ItemModified
         BlocCheckedChangeProperty
         InnerQueries
@@ -129,7 +128,6 @@ Partial Public Class QueryDesignerDataSource
         SelectedItemForMove
         RefreshDataSource
         InitialiseDataSource
-        NothingSpecial
         ClearAllItems
         NewCPParralleMember
         SelectedHierarchy
@@ -169,6 +167,10 @@ Partial Public Class QueryDesignerDataSource
         ' time member's lag) raises these once it stands in the list.
         Member = ItemAdded
         PropListView = ItemAdded
+        ' The list item menu's ranges (">>> : member", "member : <<<"), parallel period, first
+        ' child and ascendants raise these once their entry stands in the list.
+        ItemsChanged = ItemAdded
+        NothingSpecial = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
