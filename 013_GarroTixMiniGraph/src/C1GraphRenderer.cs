@@ -6,8 +6,8 @@ namespace GarroTix.MiniGraph
 {
     /// <summary>
     /// Renderer that draws the configuration's values with a chart laid out by the saved graph
-    /// (the chart's own text form, see LoadGraphFromString). It draws the bar, line and area
-    /// kinds itself.
+    /// (the chart's own text form, see LoadGraphFromString). It draws the bar, line, area and
+    /// data bar kinds itself.
     /// </summary>
     public class C1GraphRenderer : MiniGraphRendererBase, IGraphRenderer
     {
@@ -24,11 +24,15 @@ namespace GarroTix.MiniGraph
             base.LoadGraphFromString(cfg);
             c1Chart.LoadChartFromString(cfg);
             // The saved graph holds the layout only; the kind picked for the measure gives the
-            // chart type (the line kinds keep the chart's own XY plot).
+            // chart type (the line kinds keep the chart's own XY plot). A data bar is one bar beside
+            // its label.
             switch (configuration.MiniGraphType)
             {
                 case MiniGraphType.Bar:
                 case MiniGraphType.GRAPH_BAR:
+                case MiniGraphType.DataBar:
+                case MiniGraphType.DATA_BAR:
+                case MiniGraphType.GRAPH_DATABAR:
                     c1Chart.ChartGroups[0].ChartType = Chart2DTypeEnum.Bar;
                     break;
                 case MiniGraphType.Area:
@@ -41,7 +45,7 @@ namespace GarroTix.MiniGraph
         /// <summary>
         /// Sizes the chart to the cell and puts one series per row of ValuesY into the first
         /// group; with min_max_y the Y axis runs from min_value to max_value, so the cells of a
-        /// column share one scale.
+        /// column share one scale. Data bars always share it (Min / max Y is locked on for them).
         /// </summary>
         internal virtual void PrepareGraph(Rectangle cellBounds)
         {
@@ -58,7 +62,7 @@ namespace GarroTix.MiniGraph
                     chartData.SeriesList.AddNewSeries().Y.CopyDataIn(row);
                 }
             }
-            if (configuration.GetValue<bool>("min_max_y"))
+            if (configuration.GetValue<bool>("min_max_y") || this is DataBarGraphRenderer)
             {
                 c1Chart.ChartArea.AxisY.Min = configuration.GetValue<double>("min_value");
                 c1Chart.ChartArea.AxisY.Max = configuration.GetValue<double>("max_value");

@@ -46,13 +46,14 @@ namespace C1.Win.C1Chart
             using (var back = new SolidBrush(chart.BackColor)) g.FillRectangle(back, b);
             FillBox(g, chart.Style, b);
             FillBox(g, chart.ChartArea.Style, b);
+            // The chart area fills the bounds less its margins, so a cell-sized chart still draws.
             var m = chart.ChartArea.Margins;
-            Rectangle r = Rectangle.FromLTRB(b.Left + 4 + m.Left, b.Top + 4 + m.Top, b.Right - 4 - m.Right, b.Bottom - 4 - m.Bottom);
+            Rectangle r = Rectangle.FromLTRB(b.Left + m.Left, b.Top + m.Top, b.Right - m.Right, b.Bottom - m.Bottom);
             headerBox = DrawTitle(g, chart.Header, ref r);
             footerBox = DrawTitle(g, chart.Footer, ref r);
             legendBox = DrawLegend(g, ref r);
             plot = r;
-            if (r.Width < 10 || r.Height < 10) return;
+            if (r.Width < 1 || r.Height < 1) return;
             var groups = Groups.ToList();
             if (groups.Count == 0) { DrawAxes(g, false); return; }
             if (groups[0].ChartType == Chart2DTypeEnum.Pie) DrawPies(g, groups[0]);
@@ -288,14 +289,15 @@ namespace C1.Win.C1Chart
             var area = chart.ChartArea;
             if (!scaled) { xMin = yMin[0] = yMin[1] = 0; xMax = yMax[0] = yMax[1] = 1; }
             int h = (int)Math.Ceiling(font.GetHeight(g));
-            // Room for the annotations: left for the value axis, below for the category axis.
+            // Room for the annotations of the visible axes only: left for the value axis, below for
+            // the category axis, half a label above and a little to the right where labels stick out.
             Axis vertical = area.Inverted ? area.AxisX : area.AxisY, horizontal = area.Inverted ? area.AxisY : area.AxisX;
-            int left = vertical.Visible ? Labels(g, vertical, area.Inverted ? xMin : yMin[0], area.Inverted ? xMax : yMax[0]).Select(l => (int)g.MeasureString(l.Item2, font).Width).DefaultIfEmpty(0).Max() + 8 : 4;
+            int left = vertical.Visible ? Labels(g, vertical, area.Inverted ? xMin : yMin[0], area.Inverted ? xMax : yMax[0]).Select(l => (int)g.MeasureString(l.Item2, font).Width).DefaultIfEmpty(0).Max() + 8 : 0;
             int bottom = horizontal.Visible ? (Math.Abs(horizontal.AnnotationRotation) >= 45
-                ? Labels(g, horizontal, area.Inverted ? yMin[0] : xMin, area.Inverted ? yMax[0] : xMax).Select(l => (int)g.MeasureString(l.Item2, font).Width).DefaultIfEmpty(0).Max() : h) + 8 : 4;
-            int right = area.AxisY2.Visible ? 40 : 8;
-            plot = Rectangle.FromLTRB(plot.Left + left, plot.Top + h / 2, plot.Right - right, plot.Bottom - bottom);
-            if (plot.Width < 4 || plot.Height < 4) return;
+                ? Labels(g, horizontal, area.Inverted ? yMin[0] : xMin, area.Inverted ? yMax[0] : xMax).Select(l => (int)g.MeasureString(l.Item2, font).Width).DefaultIfEmpty(0).Max() : h) + 8 : 0;
+            int right = area.AxisY2.Visible ? 40 : horizontal.Visible ? 8 : 0;
+            plot = Rectangle.FromLTRB(plot.Left + left, plot.Top + (vertical.Visible ? h / 2 : 0), plot.Right - right, plot.Bottom - bottom);
+            if (plot.Width < 1 || plot.Height < 1) return;
             var pa = area.PlotArea;
             var box = new Style { BackColor = pa.BackColor, BackColor2 = pa.BackColor2, ForeColor = pa.ForeColor, GradientStyle = pa.GradientStyle, HatchStyle = pa.HatchStyle };
             box.Border.BorderStyle = pa.Boxed ? BorderStyleEnum.Solid : BorderStyleEnum.None;

@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Imports GarroTix.CubePlayer.Viewer
 Imports Xunit
@@ -39,6 +40,87 @@ Partial Public Class DesignerWindowTests
             Assert.Equal(MyValues, Enumerable.Range(0, MyDrawn.GetLength(1)).Select(Function(c) MyDrawn(0, c)).ToArray())
         Next
     End Sub
+
+    ''' <summary>
+    ''' Mg type data bar percent for Amount: each cell draws its share of the total and, beside it
+    ''' in the 20 px row, a bar on the column's scale, far longer for Bikes than for Clothing.
+    ''' </summary>
+    <Fact>
+    Public Sub MiniGraphs_DataBars_DrawTheirBarBesideTheLabel()
+        Dim MyWindow As FormQueryDesignerSource = RunLayout()
+        Dim MyTable As CubePlayerTableSource = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource)
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu()
+        CType(MyMain.MiniGraph_FindGroup("[Measures].[Amount]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 7
+        Application.DoEvents()
+        ' Bikes and Clothing in North, the first rows and column below the headers.
+        Dim MyBikes As Integer = CellBar(MyTable, MyTable.GridQueryResults.Rows.Fixed)
+        Dim MyClothing As Integer = CellBar(MyTable, MyTable.GridQueryResults.Rows.Fixed + 1)
+        Assert.True(MyBikes > 50 AndAlso MyBikes > 5 * MyClothing, String.Format("bar pixels: Bikes {0}, Clothing {1}", MyBikes, MyClothing))
+    End Sub
+
+    ''' <summary>
+    ''' Mg type bar after a data bar: the configuration takes the kind picked (Stack is offered
+    ''' again) and each cell draws its bar.
+    ''' </summary>
+    <Fact>
+    Public Sub MiniGraphs_ABarPickedAfterADataBar_DrawsItsBars()
+        Dim MyWindow As FormQueryDesignerSource = RunLayout()
+        Dim MyTable As CubePlayerTableSource = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource)
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu()
+        Dim MyGroup As C1.Win.C1Ribbon.RibbonGroup = MyMain.MiniGraph_FindGroup("[Measures].[Amount]")
+        CType(MyGroup.Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 6
+        Application.DoEvents()
+        CType(MyGroup.Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 1
+        Application.DoEvents()
+        Dim MyRow As Integer = MyTable.GridQueryResults.Rows.Fixed
+        Assert.Equal("bar", MyTable.MiniGraph.GetRenderer(MyRow, 1).Configuration.GetValue(Of String)("cp_graph_type"))
+        Assert.True(MyGroup.Items(5).Enabled, "Stack")
+        Assert.True(CellBar(MyTable, MyRow) > 200, "bar pixels: " & CellBar(MyTable, MyRow))
+    End Sub
+
+    ''' <summary>Mg type data bar for Amount, then its Settings: the dialog's Preview draws the bar.</summary>
+    <Fact>
+    Public Sub MiniGraphs_TheSettingsPreviewOfADataBar_ShowsTheBar()
+        RunLayout()
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu()
+        Dim MyGroup As C1.Win.C1Ribbon.RibbonGroup = MyMain.MiniGraph_FindGroup("[Measures].[Amount]")
+        CType(MyGroup.Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 6
+        Application.DoEvents()
+        Dim MyPreview As Bitmap = Nothing
+        StaticReportTests.Answering(Of FrmMiniGraphConfiguration)(
+            Sub(f)
+                CType(f.Controls.Find("Button1", True)(0), Button).PerformClick()
+                MyPreview = New Bitmap(CType(f.Controls.Find("picPreview", True)(0), PictureBox).Image)
+                CType(f.Controls.Find("btnCancel", True)(0), Button).PerformClick()
+            End Sub,
+            Sub() GetType(FormMain).GetMethod("MiniGraph_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyMain, {MyGroup.Items(8), EventArgs.Empty}))
+        Assert.True(Bar(MyPreview) > MyPreview.Width * MyPreview.Height \ 10, "bar pixels: " & Bar(MyPreview))
+    End Sub
+
+    ''' <summary>The bar pixels of Amount's North cell in a row, drawn at the cell's size as the grid draws it.</summary>
+    Private Shared Function CellBar(ByVal MyTable As CubePlayerTableSource, ByVal MyRow As Integer) As Integer
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Using MyCell As New Bitmap(grid.Cols(1).WidthDisplay, grid.Rows(MyRow).HeightDisplay), g As Graphics = Graphics.FromImage(MyCell)
+            g.Clear(Color.White)
+            MyTable.MiniGraph.GetRenderer(MyRow, 1).Render(g, New Rectangle(0, 0, MyCell.Width, MyCell.Height))
+            Return Bar(MyCell)
+        End Using
+    End Function
+
+    ''' <summary>Pixels of a picture in the chart's bar colour (blue, where the label is grey to black).</summary>
+    Private Shared Function Bar(ByVal MyPicture As Bitmap) As Integer
+        Dim MyCount As Integer = 0
+        For x As Integer = 0 To MyPicture.Width - 1
+            For y As Integer = 0 To MyPicture.Height - 1
+                Dim MyColor As Color = MyPicture.GetPixel(x, y)
+                If MyColor.B > MyColor.R + 60 Then MyCount += 1
+            Next
+        Next
+        Return MyCount
+    End Function
 
     ''' <summary>The kind of chart a mini graph draws in its cell.</summary>
     Private Shared Function Chart(ByVal MyGraph As GarroTix.MiniGraph.IGraphRenderer) As C1.Win.C1Chart.Chart2DTypeEnum

@@ -514,6 +514,9 @@ Partial Public Class FormMain
         ' Key takes the type name, e.g. "Bar" for "bar_horizontal", so Key does not tell the bar
         ' variants apart.
         OldCfg.Key = varMiniGraphType.ToString
+        ' The kind picked names the configuration, as CreateDefault names it: the menu state, the
+        ' settings dialog and the data bar's percent label read it.
+        OldCfg.SetValue("cp_graph_type", cmd_graphType)
         OldCfg.SetValue("version", 1)
         If Not savedGraphSettings Is Nothing Then
             Dim temp As New C1.Win.C1Chart.C1Chart
