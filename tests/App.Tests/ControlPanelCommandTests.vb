@@ -52,6 +52,54 @@ Public Class ControlPanelCommandTests
         WorkspaceTests.Run(mvarMain, "OnControlPanelChanged", MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = Environment.UserName), EventArgs.Empty)
     End Sub
 
+    ''' <summary>
+    ''' Yes to the question a switch asks about a changed panel keeps what the panel holds now: a new
+    ''' panel (saved as a copy of the user's own, then cleared) stays empty, and a group added on the
+    ''' user's own panel stays in its file (both were written back as the panel was loaded).
+    ''' </summary>
+    <Fact>
+    Public Sub SwitchingPanelsWithYes_KeepsWhatEachPanelHoldsNow()
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyList As C1.Win.C1Ribbon.RibbonSplitButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonStartPage"), C1.Win.C1Ribbon.RibbonSplitButton)
+        Dim MyName As String = "Y" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim Groups As Func(Of String, Integer) = Function(f) File.ReadAllText(f).Split({"<ReportGroup>"}, StringSplitOptions.None).Length - 1
+        Dim SwitchWithYes As Action(Of String) = Sub(MyTo)
+                                                     Dim MyTimer As New Timer With {.Interval = 200}
+                                                     AddHandler MyTimer.Tick, Sub()
+                                                                                  For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                                                                      Dim MyYes As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                                                                      If MyYes IsNot Nothing Then MyYes.PerformClick() Else f.Close()
+                                                                                  Next
+                                                                              End Sub
+                                                     MyTimer.Start()
+                                                     WorkspaceTests.Run(mvarMain, "OnControlPanelChanged", MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = MyTo), EventArgs.Empty)
+                                                     MyTimer.Stop()
+                                                 End Sub
+        Dim MyNewGroup As ToolStripMenuItem = CType(WorkspaceTests.Member(MyPanel, "MenuNewGroup"), ToolStripMenuItem)
+        Dim MyOwn As String = CStr(WorkspaceTests.Member(MyPanel.StartPage, "mvarFileName"))
+        MyNewGroup.PerformClick()
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                              CType(WorkspaceTests.Member(d, "txtItemName"), TextBox).Text = MyName
+                                                              CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                          End Sub, Sub() CType(WorkspaceTests.Member(MyPanel, "MenuAddNewControlP"), ToolStripMenuItem).PerformClick())
+        Dim MyNew As String = CStr(WorkspaceTests.Member(MyPanel.StartPage, "mvarFileName"))
+        Dim MyEmpty As Integer = Groups(MyNew)
+        Assert.True(MyEmpty < Groups(MyOwn))
+
+        SwitchWithYes(Environment.UserName)
+        Assert.Equal(MyEmpty, Groups(MyNew))
+        MyNewGroup.PerformClick()
+        ' Undo and Redo show the panel they put back in the file.
+        Dim MyLevels As Integer = CType(WorkspaceTests.Member(MyPanel, "MainPanel"), SuperTree).SuperLevels.Count
+        WorkspaceTests.Run(MyPanel.StartPage, "MovePrevious")
+        WorkspaceTests.Run(MyPanel.StartPage, "MoveNext")
+        Assert.Equal(MyLevels, CType(WorkspaceTests.Member(MyPanel, "MainPanel"), SuperTree).SuperLevels.Count)
+        Dim MyGroups As Integer = Groups(MyOwn)
+        SwitchWithYes(MyName)
+        Assert.Equal(MyGroups, Groups(MyOwn))
+        SwitchWithYes(Environment.UserName)
+    End Sub
+
     ''' <summary>A default tile's options accepted unchanged leave its style (unset colours, no gradient) as it was.</summary>
     <Fact>
     Public Sub TileOptionsAcceptedUnchanged_LeaveTheTileAsItWas()

@@ -109,9 +109,9 @@ Namespace GarroTix.CubePlayer.Viewer
                                 Try
                                     Dim InnerXmlFile As String = ""
 
-                                    ' Entry 0 of the history is the XML written back into the user
-                                    ' node.
-                                    InnerXmlFile = CPInternalQueries(0).InnerXML
+                                    ' The current history entry (what the panel holds now) is the
+                                    ' XML written back into the user node.
+                                    InnerXmlFile = mvarCurrentHistory.InnerXML
 
                                     ' An empty XML string or a missing user node skips the write,
                                     ' and the switch still proceeds.
@@ -312,9 +312,9 @@ Namespace GarroTix.CubePlayer.Viewer
                         Case DialogResult.Yes
                             Dim InnerXmlFile As String = ""
 
-                            ' A Yes answer writes history entry 0 back into the user node and
-                            ' saves to the current file.
-                            InnerXmlFile = CPInternalQueries(0).InnerXML
+                            ' A Yes answer writes the current history entry back into the user
+                            ' node and saves to the current file.
+                            InnerXmlFile = mvarCurrentHistory.InnerXML
 
                             If InnerXmlFile <> "" AndAlso Not mvarUserNode Is Nothing Then
                                 mvarUserNode.InnerXml = InnerXmlFile
@@ -418,7 +418,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         Case DialogResult.Yes
                             Dim InnerXmlFile As String = ""
 
-                            InnerXmlFile = CPInternalQueries(0).InnerXML
+                            InnerXmlFile = mvarCurrentHistory.InnerXML
 
                             If InnerXmlFile <> "" AndAlso Not mvarUserNode Is Nothing Then
                                 mvarUserNode.InnerXml = InnerXmlFile

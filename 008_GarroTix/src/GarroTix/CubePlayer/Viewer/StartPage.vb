@@ -217,6 +217,7 @@ Namespace GarroTix.CubePlayer.Viewer
             OnSaveDocument()
             ClearPage()
             ReadStartPageConfiguration(mvarFileName)
+            ValidateConfiguration()
             UpdateHistoryMenus()
         End Sub
 
