@@ -150,6 +150,26 @@ Public Class StaticReportAnalysisTests
         Assert.True(RowPainted(grid(), "North") AndAlso Not RowPainted(grid(), "South"), "reopened")
     End Sub
 
+    ''' <summary>
+    ''' Show As > Normal, clicked in the ribbon, draws the report's values formatted as when it was
+    ''' opened (221,655.00, not the bare cellset's 221655), also chosen again, after Percent In
+    ''' Series (which the report draws as Normal) and after Display > Simple; Normal alone is checked,
+    ''' also when the report opens.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAsNormal_DrawsTheFormattedValues_AndIsCheckedAlone()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        CType(WorkspaceTests.Member(mvarProgram.MainWindow, "RTTable"), C1.Win.C1Ribbon.RibbonTab).Selected = True
+        Dim views As List(Of ToolStripItem) = RangeAnalysisTests.AllToolStripItems(mvarProgram.MainWindow).Where(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem).ToList()
+        Dim ShowAs As C1.Win.C1Ribbon.RibbonMenu = CType(WorkspaceTests.Member(mvarProgram.MainWindow, "ToolButtonTableShowAs"), C1.Win.C1Ribbon.RibbonMenu)
+        For Each MyCommand As String In {"", "MenuTableResultsDisplayQueryResults", "MenuTableResultsDisplayQueryResults", "MenuTableResultsDisplayPercentSeries", "MenuTableDisplaySimple"}
+            If MyCommand <> "" Then views.First(Function(t) CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = MyCommand).PerformClick()
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = report.CubePlayerResultsTableSource.GridQueryControl
+            Assert.Equal("221,655.00", grid.GetDataDisplay(RowOf(grid, "North"), grid.Cols.Count - 1))
+            Assert.Equal({"MenuTableResultsDisplayQueryResults"}, ShowAs.Items.OfType(Of C1.Win.C1Ribbon.RibbonToggleButton)().Where(Function(b) b.Pressed).Select(Function(b) b.ID))
+        Next
+    End Sub
+
     ''' <summary>The report's North row given a yellow back by its header menu's Format > Colors, condition 1.</summary>
     Private Function ColorNorth(ByVal report As FormQueryStaticReportSingleSource) As FormQueryStaticReportSingleSource
         Dim table = report.CubePlayerResultsTableSource

@@ -100,7 +100,8 @@ Partial Public Class FormMain
         End If
         If MyGridResultsMode <> GridResultsModeEnum.gridresModeUnknown Then
             Me.ToolButtonTableShowAs.Enabled = True
-            Me.MenuTableResultsDisplayQueryResults.Pressed = (MyGridResultsMode = GridResultsModeEnum.QueryResults)
+            ' A static report's plain view (_RegularSets, as it opens) is the view Normal draws.
+            Me.MenuTableResultsDisplayQueryResults.Pressed = (MyGridResultsMode = GridResultsModeEnum.QueryResults OrElse MyGridResultsMode = GridResultsModeEnum._RegularSets)
             Me.MenuTableResultsDisplaySumsRight.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Right)
             Me.MenuTableResultsDisplaySumsBottom.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Bottom)
             Me.MenuTableResultsDisplaySumsBoth.Pressed = (MyGridResultsMode = GridResultsModeEnum.Sums_Both)

@@ -128,6 +128,11 @@ Public Class FormQueryStaticReportSingleSource
         StaticReportSourceCommon.AddReportToStaticReportGenerator(ReportPanel.QueryStaticReport)
     End Sub
 
+    ''' <summary>The table's Show As switched: the ribbon's Show As shows the view drawn, as a designer's window does.</summary>
+    Protected Overrides Sub OnQueryResultsTableSource(ByRef MySender As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum, ByRef MyData As Object)
+        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum.StaticResultsModeTable Then FormMain.MainForm.SetCheckedStateForTable()
+    End Sub
+
 End Class
 
 End Namespace

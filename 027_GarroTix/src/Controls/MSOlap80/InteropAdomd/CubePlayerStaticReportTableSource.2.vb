@@ -193,12 +193,19 @@ Partial Public Class CubePlayerStaticReportTableSource
 					Case GridResultsModeEnum.AssociationChart
 						Me.IQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.AssociationChart
 
-					' Any other value, Normal included, switches the grid to Normal;
-					' mvarResultsMode keeps the assigned value while the table style stores
-					' Normal.
+					' None (Normal chosen again) only clears the result's mode: Normal, assigned next, draws once.
+					Case GridResultsModeEnum.None
+						QueryStaticResult.SetTableResultsMode(GridQueryControl, GridResultsModeEnum.None)
+
+					' Any other value, Normal included, switches the grid to Normal, which the
+					' table style stores and mvarResultsMode keeps for the displays to pass on.
+					' The result goes through None first, as the displays go through General, so
+					' that Normal draws again over the cellset the window has redrawn.
 					Case Else
+						QueryStaticResult.SetTableResultsMode(GridQueryControl, GridResultsModeEnum.None)
 						QueryStaticResult.SetTableResultsMode(GridQueryControl, GridResultsModeEnum.Normal, ImageList16KPI, ImageList32KPI)
 						Me.IQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Normal
+						mvarResultsMode = GridResultsModeEnum.Normal
 				End Select
 				OnPropertyChanged(PropertyEnum.StaticResultsModeTable, Nothing)
 			End If

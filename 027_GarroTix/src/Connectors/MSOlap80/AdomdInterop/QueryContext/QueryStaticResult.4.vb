@@ -56,8 +56,9 @@ Partial Public Class QueryStaticResult
             'Check Provided Mode
             Select Case mvarResultsMode
 
-                ' Plain sets always reload, even when IsFullUpdateDone is set.
-                Case GridResultsModeEnum._RegularSets
+                ' Plain sets always reload, even when IsFullUpdateDone is set. Normal (Show As > Normal,
+                ' and the table's fallback) is the same plain view.
+                Case GridResultsModeEnum._RegularSets, GridResultsModeEnum.Normal
                     ShowQueryResultsData(MyGridControl, True, MyImageList16Olap, MyImageList32Olap)
 
                 Case GridResultsModeEnum._RegularSumRow
