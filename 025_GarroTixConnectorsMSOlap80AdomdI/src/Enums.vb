@@ -97,8 +97,6 @@ Public Enum ParserParameterOperator
     [Equals] = OperatorEqual
     ' Operators 031 uses that had no value here; each gets its own.
     Containing = 17
-    NotLike = 18
-    ParameterNotValue = 19
     Contains = Containing
     ConsistsOf = Containing
 End Enum

@@ -354,23 +354,23 @@ Partial Public Class QueryDesigner
                                                                                 Case "0"
                                                                                     mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.NoOperator
                                                                                 Case "1"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.Equal
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorLess
                                                                                 Case "2"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.Bigger
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorLessOrEqual
                                                                                 Case "3"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.Lower
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorEqual
                                                                                 Case "4"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.BiggerEqual
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorMoreOrEqual
                                                                                 Case "5"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.LowerEqual
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorMore
                                                                                 Case "6"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.ParameterValue
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorDifferent
                                                                                 Case "7"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.ParameterNotValue
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNot
                                                                                 Case "8"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.LIKE
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNotIsEmpty
                                                                                 Case "9"
-                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.NOTLIKE
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNotNull
                                                                                 Case ParserParameterOperator.NoOperator.ToString
                                                                                     mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.NoOperator
                                                                                 Case ParserParameterOperator.Equal.ToString

@@ -364,15 +364,15 @@ Partial Public Class QueryDesigner
                                                                             ' gives None.
                                                                             Select Case CData.Value
                                                                                 Case "0" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.None
-                                                                                Case "1" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.Contains
-                                                                                Case "2" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.ConsistsOf
-                                                                                Case "3" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.Equals
-                                                                                Case "4" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.GreaterThan
-                                                                                Case "5" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.GreaterThanOrEqual
-                                                                                Case "6" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.LowerThan
-                                                                                Case "7" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.LowerThanOrEqual
-                                                                                Case "8" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.NotEquals
-                                                                                Case "9" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.NotLike
+                                                                                Case "1" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorLess
+                                                                                Case "2" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorLessOrEqual
+                                                                                Case "3" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorEqual
+                                                                                Case "4" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorMoreOrEqual
+                                                                                Case "5" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorMore
+                                                                                Case "6" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorDifferent
+                                                                                Case "7" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNot
+                                                                                Case "8" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNotIsEmpty
+                                                                                Case "9" : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.OperatorNotNull
                                                                                 ' As with the connector, these matches depend on the
                                                                                 ' exact ToString text of each enum member.
                                                                                 Case ParserParameterOperator.None.ToString : mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.None

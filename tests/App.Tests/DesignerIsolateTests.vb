@@ -1,6 +1,8 @@
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports Xunit
+Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
+Imports Parser = GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 
 Partial Public Class DesignerWindowTests
 
@@ -25,5 +27,29 @@ Partial Public Class DesignerWindowTests
         Dim MyFunction As Server.CPInnerFunction = MyReopened.GetRowCPHeirarchies()(0).CPInnerFunctions(0)
         Assert.Equal(Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNot, MyFunction.FunctionParameters(0).ParameterOperator)
         Assert.DoesNotContain("CAPTIONS", MyFunction.GetFunctionMdx("[Product].[Product].[Category].Members"))
+    End Sub
+
+    ''' <summary>
+    ''' A row filter (Amount less than 20000) saved with the designer and read again by the row set
+    ''' function list as the designer opens it (after the row list): the list holds the filter with its operator (the list
+    ''' looked for its kind under another name and loaded nothing, and the reader took the stored 1,
+    ''' Less, for Equal).
+    ''' </summary>
+    <Fact>
+    Public Sub RowFilter_SavedAndReopened_KeepsItsCondition()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyFilter As New Parser.ParserFunction With {.FunctionName = "Filter", .FunctionItemName = "Filter"}
+        MyFilter.FunctionParameters.Add(New Parser.ParserFunctionParameter With {.ParameterExpression = "[Measures].[Amount]",
+            .ParameterOperator = Parser.ParserParameterOperator.OperatorLess, .ParameterValueNumeric = 20000})
+        MyDesigner.AddRowMembers(New Parser.ParserObjects(True, True) From {New Parser.ParserObject(MyDesigner.Cube.HeirarchyFromUniqueName("[Product].[Product]").Levels(1))})
+        MyDesigner.AddRowFunctions(New Parser.ParserFunctions From {MyFilter})
+
+        Dim MyReopened As New QueryDesigner(mvarSolution, MyDesigner.ItemFile)
+        MyReopened.GetRowMembers()
+        Dim MyList As New QueryDesignerFunctionSelector(MyReopened, QueryDesignerDataSource.DataTypeEnum.RowData) With {.ImageList16 = New System.Windows.Forms.ImageList}
+        For Index As Integer = 0 To 161 : MyList.ImageList16.Images.Add(New System.Drawing.Bitmap(16, 16)) : Next
+        MyList.InitialiseControlState()
+        Assert.Equal(Parser.ParserParameterOperator.OperatorLess, MyList.ParserFunctions(0).FunctionParameters(0).ParameterOperator)
+        Assert.Contains("< 20000", MyList.ParserFunctions(0).GetFunctionMdx("[Product].[Product].[Category].Members"))
     End Sub
 End Class

@@ -183,8 +183,6 @@ Partial Public Class QueryDesignerDataSource
         MeasureData = 2
         FilterData = 3
         ' Names the files of this part use that were not declared.
-        Columns
-        Rows
         RowsData
         ColumnsData
         Column
@@ -192,6 +190,9 @@ Partial Public Class QueryDesignerDataSource
         PageData
         Dimension
         Measure
+        ' The names the set function lists read their own kind under.
+        Columns = ColumnData
+        Rows = RowData
     End Enum
 
 

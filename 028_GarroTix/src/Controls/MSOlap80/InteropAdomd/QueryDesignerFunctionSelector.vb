@@ -11,11 +11,11 @@ Public Class QueryDesignerFunctionSelector
         ItemDeleted = 1
         ItemMoved = 2
         ItemSelected = 3
-        ' Names the files of this part use that were not declared.
-        Add
-        Delete
-        First
-        Edit
+        ' The names the designer's handler uses for the events raised above.
+        Add = ItemAdded
+        Delete = ItemDeleted
+        First = ItemMoved
+        Edit = ItemSelected
     End Enum
     ''' <summary>
     ''' ItemSelected carries the selected ParserFunction in MyData; the other events raised here
