@@ -409,7 +409,6 @@ Partial Public Class CPMember
             Empty_Cell = 101
             Excluded = 102
             ExcludeThisMember = 103
-            FirstChild = 104
             FunctionOnMember = 105
             FundamentalWAvg = 106
             HideAndDrill = 107
@@ -419,7 +418,6 @@ Partial Public Class CPMember
             IncomeIfNegative = 111
             IncomeIfNegativePlusDueIfPositive = 112
             IsTupleByNameNotInCube = 113
-            LastChild = 114
             LastNLeaves = 115
             LastPeriods = 116
             LastSiblingCopy = 117
@@ -492,6 +490,8 @@ Partial Public Class CPMember
             RelativeMemberNext = CPOption_NextMember
             LastPeriod = CPOption_LastPeriods
             MCP_LastPeriod = CPOption_LastPeriods
+            FirstChild = CPOption_FirstChild
+            LastChild = CPOption_LastChild
             LastChildChecked = CPOption_LastChild
             InnerValueFunction = CPOption_InnerFunction
             ' Create Set marks the set it makes with cpPBWithMemberSet (a member set, Or cpPBAggFunction):

@@ -26,4 +26,22 @@ Partial Public Class DesignerWindowTests
         GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
         Assert.Equal(Enumerable.Range(0, 4).Select(Function(r) Amount("Bikes", r)), Numbers(MyWindow))
     End Sub
+
+    ''' <summary>
+    ''' Add To Rows > First Child of the Region hierarchy's All member with Bikes on the columns: the row
+    ''' is North, with Bikes' amount there (the designer set an option that the member's name never
+    ''' read, so the row was All, with the amount of every region).
+    ''' </summary>
+    <Fact>
+    Public Sub FirstChild_GivesTheMembersFirstChild()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
+        Dim MyItem As New ToolStripMenuItem With {.Tag = MyCube.MemberFromUniqueName("[Region].[Region].[All]")}
+        GetType(QueryDesignerDataSource).GetMethod("FirstChildMenuClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyWindow.RowDataSource, {MyItem, EventArgs.Empty})
+
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
+        Assert.Equal({Amount("Bikes", 0)}, Numbers(MyWindow))
+    End Sub
 End Class
