@@ -490,8 +490,6 @@ Partial Public Class CPMember
             RelativeMemberNext = CPOption_NextMember
             LastPeriod = CPOption_LastPeriods
             MCP_LastPeriod = CPOption_LastPeriods
-            FirstChild = CPOption_FirstChild
-            LastChild = CPOption_LastChild
             LastChildChecked = CPOption_LastChild
             InnerValueFunction = CPOption_InnerFunction
             ' Create Set marks the set it makes with cpPBWithMemberSet (a member set, Or cpPBAggFunction):

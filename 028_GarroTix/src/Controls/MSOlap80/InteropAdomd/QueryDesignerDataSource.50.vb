@@ -123,8 +123,8 @@ Partial Public Class QueryDesignerDataSource
                 ' only as the base element of the FirstChild entry that is added to the list.
                 Dim oCPMember As New CPMember(CType(tStripItem.Tag, Member), True, True)
                 Dim oCPMemberBor As New CPMember(CType(tStripItem.Tag, Member), True, True)
-                oCPMemberBor.CPMemberOption = CPMember.CPOption.LastChild
-                oCPMember.CPMemberOption = CPMember.CPOption.FirstChild
+                oCPMemberBor.CPMemberOption = CPMember.CPOption.CPOption_LastChild
+                oCPMember.CPMemberOption = CPMember.CPOption.CPOption_FirstChild
                 ListViewControl.BeginUpdate()
                 oCPMember.MCPBaseElement = oCPMemberBor
                 For Each iItem In ListViewControl.Items
@@ -156,7 +156,7 @@ Partial Public Class QueryDesignerDataSource
                     ' For a CPMember tag, the clicked CPMember itself is the base element, and no
                     ' LastChild companion is built.
                     Dim oCPMember As New CPMember(oTmp.Parent, oTmp, True, True)
-                    oCPMember.CPMemberOption = CPMember.CPOption.FirstChild
+                    oCPMember.CPMemberOption = CPMember.CPOption.CPOption_FirstChild
                     oCPMember.MCPBaseElement = oTmp
                     ListViewControl.BeginUpdate()
                     For Each iItem In ListViewControl.Items
@@ -206,7 +206,7 @@ Partial Public Class QueryDesignerDataSource
             Try
                 Dim oCPMember As New CPMember(CType(tStripItem.Tag, Member), True, True)
                 Dim oCPMemberBor As New CPMember(CType(tStripItem.Tag, Member), True, True)
-                oCPMemberBor.CPMemberOption = CPMember.CPOption.LastChild
+                oCPMemberBor.CPMemberOption = CPMember.CPOption.CPOption_LastChild
                 oCPMember.CPMemberOption = CPMember.CPOption.Ancestors
                 oCPMember.MCPBaseElement = oCPMemberBor
                 ListViewControl.BeginUpdate()
