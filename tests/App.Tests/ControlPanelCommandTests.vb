@@ -63,18 +63,7 @@ Public Class ControlPanelCommandTests
         Dim MyList As C1.Win.C1Ribbon.RibbonSplitButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonStartPage"), C1.Win.C1Ribbon.RibbonSplitButton)
         Dim MyName As String = "Y" & Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim Groups As Func(Of String, Integer) = Function(f) File.ReadAllText(f).Split({"<ReportGroup>"}, StringSplitOptions.None).Length - 1
-        Dim SwitchWithYes As Action(Of String) = Sub(MyTo)
-                                                     Dim MyTimer As New Timer With {.Interval = 200}
-                                                     AddHandler MyTimer.Tick, Sub()
-                                                                                  For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                                                                      Dim MyYes As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
-                                                                                      If MyYes IsNot Nothing Then MyYes.PerformClick() Else f.Close()
-                                                                                  Next
-                                                                              End Sub
-                                                     MyTimer.Start()
-                                                     WorkspaceTests.Run(mvarMain, "OnControlPanelChanged", MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = MyTo), EventArgs.Empty)
-                                                     MyTimer.Stop()
-                                                 End Sub
+        Dim SwitchWithYes As Action(Of String) = Sub(MyTo) ExplorerMenuTests.AnsweringMessageBoxes("Yes", Sub() WorkspaceTests.Run(mvarMain, "OnControlPanelChanged", MyList.Items.OfType(Of C1.Win.C1Ribbon.RibbonButton)().Single(Function(b) b.Text = MyTo), EventArgs.Empty))
         Dim MyNewGroup As ToolStripMenuItem = CType(WorkspaceTests.Member(MyPanel, "MenuNewGroup"), ToolStripMenuItem)
         Dim MyOwn As String = CStr(WorkspaceTests.Member(MyPanel.StartPage, "mvarFileName"))
         MyNewGroup.PerformClick()

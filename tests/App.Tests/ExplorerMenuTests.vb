@@ -30,19 +30,26 @@ Public Class ExplorerMenuTests
     ''' questions answered No.
     ''' </summary>
     Friend Shared Sub CloseDocuments(ByVal MyMain As FormMain, ByVal MyDocuments As IEnumerable(Of Form))
+        AnsweringMessageBoxes("No", Sub()
+                                        For Each document In MyDocuments.ToList()
+                                            CType(document, GarroTix.DockingManager.IDockContent).DockHandler.Activate()
+                                            WorkspaceTests.Run(MyMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
+                                        Next
+                                    End Sub)
+    End Sub
+
+    ''' <summary>Runs work while each message box shown is answered with the button of that text (closed when it has none).</summary>
+    Friend Shared Sub AnsweringMessageBoxes(ByVal MyAnswer As String, ByVal work As Action)
         Dim MyTimer As New Timer With {.Interval = 200}
         AddHandler MyTimer.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
-                                         Dim MyNo As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
-                                         If MyNo IsNot Nothing Then MyNo.PerformClick() Else f.Close()
+                                         Dim MyButton As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = MyAnswer)
+                                         If MyButton IsNot Nothing Then MyButton.PerformClick() Else f.Close()
                                      Next
                                  End Sub
         MyTimer.Start()
         Try
-            For Each document In MyDocuments.ToList()
-                CType(document, GarroTix.DockingManager.IDockContent).DockHandler.Activate()
-                WorkspaceTests.Run(MyMain, "OnMenuFileClose", Nothing, EventArgs.Empty)
-            Next
+            work()
         Finally
             MyTimer.Stop()
         End Try
