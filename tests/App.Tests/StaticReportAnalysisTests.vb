@@ -170,6 +170,23 @@ Public Class StaticReportAnalysisTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Show As > SubTotals, clicked in the ribbon, draws the values formatted (the Normal view the
+    ''' report draws it as, not the 221655.00 it drew over the grid without redrawing the cellset),
+    ''' in the simple and partial displays, and again after Normal.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAsSubTotals_DrawsTheFormattedValues()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        CType(WorkspaceTests.Member(mvarProgram.MainWindow, "RTTable"), C1.Win.C1Ribbon.RibbonTab).Selected = True
+        Dim views As List(Of ToolStripItem) = RangeAnalysisTests.AllToolStripItems(mvarProgram.MainWindow).Where(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem).ToList()
+        For Each MyCommand As String In {"MenuTableDisplaySimple", "MenuTableResultsDisplayNormalSubTotal", "MenuTableDisplayPartial", "MenuTableResultsDisplayNormalSubTotal", "MenuTableResultsDisplayQueryResults", "MenuTableResultsDisplayNormalSubTotal"}
+            views.First(Function(t) CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = MyCommand).PerformClick()
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = report.CubePlayerResultsTableSource.GridQueryControl
+            Assert.Equal("221,655.00", grid.GetDataDisplay(RowOf(grid, "North"), grid.Cols.Count - 1))
+        Next
+    End Sub
+
     ''' <summary>The report's North row given a yellow back by its header menu's Format > Colors, condition 1.</summary>
     Private Function ColorNorth(ByVal report As FormQueryStaticReportSingleSource) As FormQueryStaticReportSingleSource
         Dim table = report.CubePlayerResultsTableSource

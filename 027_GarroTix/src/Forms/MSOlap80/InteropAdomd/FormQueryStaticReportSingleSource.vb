@@ -888,8 +888,8 @@ Public Class FormQueryStaticReportSingleSource
     End Sub
 
     ''' <summary>
-    ''' The subtotal view does not redraw the cellset first. Row numbers are removed before the
-    ''' subtotals are built.
+    ''' Row numbers are removed before the subtotals are built. The cellset is redrawn first, as for
+    ''' the other views: the table draws this view as Normal, which needs a freshly drawn grid.
     ''' </summary>
     Public Overridable Sub OnTableShowNormalSubtotal(ByVal sender As Object, ByVal e As System.EventArgs)
         If CubePlayerResultsTableSource Is Nothing Then Return
@@ -908,6 +908,9 @@ Public Class FormQueryStaticReportSingleSource
         End If
 
         CheckForColapsExpandColumns()
+        With QueryTableSource
+            CubePlayerResultsTableSource.QueryStaticResult.DisplayCellset(CubePlayerResultsTableSource.GridQueryControl, .ImageList16Olap)
+        End With
         CubePlayerResultsTableSource.OnTableShowAsSubTotals(Nothing, EventArgs.Empty)
 
         ClearMiniGraph()
