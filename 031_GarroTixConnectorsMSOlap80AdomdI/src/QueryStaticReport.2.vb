@@ -363,6 +363,7 @@ TheEnd:
         ' "]]>" and the CDATA wrapper stays well-formed. Each call re-encodes the whole
         ' configuration and replaces the element's previous content.
         ssnConf.InnerXml = String.Format("<![CDATA[{0}]]>", txtConfiguration)
+        Call QueryStaticReport.SaveDocument()
 
     End Sub
     Public Sub RemoveValue(ByVal key As String) Implements IQueryTableStyle.RemoveValue

@@ -135,14 +135,18 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>
-    ''' The colour is painted again after Display > Simple, and when the report is closed and opened
-    ''' from the Reports explorer (its displays passed the report's plain mode, which the results mode
-    ''' switch had no case for, so nothing finalized the grid).
+    ''' The colour is painted again when the report is closed at once and opened from the Reports
+    ''' explorer (the report's SetValue kept the rule in memory only, and the reopened report read its
+    ''' file), after Display > Simple, and when it is closed and opened again (its displays passed the
+    ''' report's plain mode, which the results mode switch had no case for, so nothing finalized the grid).
     ''' </summary>
     <Fact>
     Public Sub FormatColors_OnARowHeader_ArePaintedAgainAfterADisplaySwitchAndReopening()
         Dim report As FormQueryStaticReportSingleSource = ColorNorth(OpenReport())
         Dim grid As Func(Of C1.Win.C1FlexGrid.C1FlexGrid) = Function() report.CubePlayerResultsTableSource.GridQueryControl
+        report.Close()
+        report = Execute()
+        Assert.True(RowPainted(grid(), "North") AndAlso Not RowPainted(grid(), "South"), "closed at once and reopened")
         PrintTests.Run(mvarProgram.MainWindow, "OnMenuTableDisplaySimple", Nothing, EventArgs.Empty)
         Assert.True(RowPainted(grid(), "North") AndAlso Not RowPainted(grid(), "South"), "Simple")
         report.Close()
