@@ -353,7 +353,8 @@ Partial Public Class CPMember
             CPOption_SelfAndSiblings = 44
             CPOption_NextPeriods = 45
             CPOption_MemberYYQQMM = 46
-            CPOption_Order_Ascendants_Asc = 47
+            ' The name UniqueName builds for Ascendants (the designer's Parent item sets CPOption_Ascendants).
+            CPOption_Order_Ascendants_Asc = CPOption_Ascendants
             ' Options the upper parts set that had no value here; each gets its own.
             AddCalculatedMember = 49
             AGO = 50

@@ -232,9 +232,10 @@ Partial Public Class CPMember
 
                     ElseIf mvarCPOption = CPMember.CPOption.CPOption_Children Then
                         CPmemberUniqueName = CPmemberUniqueName & ".CHILDREN"
-                    ElseIf mvarCPOption = CPMember.CPOption.CPOption_Tuple Then
+                    ElseIf mvarCPOption = CPMember.CPOption.CPOption_Tuple OrElse mvarCPOption = CPMember.CPOption.CPOption_Parallel_Member Then
                         ' TupleMembersUN stores its items joined by "|,|", and these options turn
-                        ' that into plain commas. For example, "A|,|B" becomes "A,B".
+                        ' that into plain commas. For example, "A|,|B" becomes "A,B". A parallel
+                        ' member's is its ParallelPeriod(...) expression (CreateCPParallelMember).
                         CPmemberUniqueName = Replace(TupleMembersUN, "|,|", ",")
                     ElseIf mvarCPOption = CPMember.CPOption.CPOption_Set Then
                         CPmemberUniqueName = Replace(TupleMembersUN, "|,|", ",")
@@ -360,7 +361,7 @@ Partial Public Class CPMember
 
                         CPmemberUniqueName = Heirarchy.UniqueName & ".[" & MathCaptionByUser & "]"
 
-                    ElseIf mvarCPOption = CPMember.CPOption.CPOption_Tuple Then
+                    ElseIf mvarCPOption = CPMember.CPOption.CPOption_Tuple OrElse mvarCPOption = CPMember.CPOption.CPOption_Parallel_Member Then
                         CPmemberUniqueName = Replace(TupleMembersUN, "|,|", ",")
                     ElseIf mvarCPOption = CPMember.CPOption.CPOption_Set Then
                         CPmemberUniqueName = Replace(TupleMembersUN, "|,|", ",")

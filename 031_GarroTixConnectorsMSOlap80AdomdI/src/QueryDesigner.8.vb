@@ -696,6 +696,11 @@ Partial Public Class QueryDesigner
                                             Else
                                                 ' Any other option needs a non-Nothing Parent.
                                                 mvarItemAxisMember.SetAttribute("UniqueName", CType(item.ServerObject, CPMember).Parent.UniqueName)
+                                                ' A parallel member keeps the level it was made for (GetMember rebuilds it from these).
+                                                If CType(item.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.CPOption_Parallel_Member Then
+                                                    mvarItemAxisMember.SetAttribute("MathBaseMemberUniqueName", CType(item.ServerObject, CPMember).MathBaseMemberUniqueName)
+                                                    mvarItemAxisMember.SetAttribute("MathBaseMemberCaption", CType(item.ServerObject, CPMember).MathBaseMemberCaption)
+                                                End If
                                             End If
                                         End If
                                     End If

@@ -922,6 +922,11 @@ Partial Public Class QueryDesigner
                         ' uses the parent's unique name. Parent must therefore be set for
                         ' those options.
                         elmQueryAxisMember.SetAttribute("UniqueName", CType(mtmc.ServerObject, CPMember).Parent.UniqueName)
+                        ' A parallel member keeps the level it was made for (GetMember rebuilds it from these).
+                        If CType(mtmc.ServerObject, CPMember).CPMemberOption = CPMember.CPOption.CPOption_Parallel_Member Then
+                            elmQueryAxisMember.SetAttribute("MathBaseMemberUniqueName", CType(mtmc.ServerObject, CPMember).MathBaseMemberUniqueName)
+                            elmQueryAxisMember.SetAttribute("MathBaseMemberCaption", CType(mtmc.ServerObject, CPMember).MathBaseMemberCaption)
+                        End If
                     End If
                     ' This is the same ancestor walk and null-member rule as in the
                     ' function-member branch, including the zero-value comparison when there

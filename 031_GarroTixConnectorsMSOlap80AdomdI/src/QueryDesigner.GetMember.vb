@@ -27,10 +27,29 @@ Partial Public Class QueryDesigner
                     MyObject = New ParserObject(MyMember)
 
                 Case ParserObjectEnum.CPMember.ToString
+                    Dim MyDirection As String = MyElement.GetAttribute("Direction")
+                    If MyDirection <> DeclaredName(CPMember.CPOption.CPOption_Math) Then
+                        ' A member's list entry without a parent chain (Parent, Parallel Member...): the
+                        ' writers keep its member's UniqueName, its option, a DescendantLevel element and,
+                        ' for a parallel member, the level it was made for.
+                        Dim MyMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute("UniqueName"))
+                        If MyMember Is Nothing OrElse MyElement(CP_PARENT_MEMBERS) IsNot Nothing OrElse MyElement("InnerFunctions") IsNot Nothing OrElse Not [Enum].IsDefined(GetType(CPMember.CPOption), MyDirection) Then Return Nothing
+                        Dim MyOption As CPMember.CPOption = CType([Enum].Parse(GetType(CPMember.CPOption), MyDirection), CPMember.CPOption)
+                        Dim MyEntry As CPMember
+                        If MyOption = CPMember.CPOption.CPOption_Parallel_Member Then
+                            MyEntry = CPMember.CreateCPParallelMember(MyMember, MyElement.GetAttribute("MathBaseMemberUniqueName"), MyElement.GetAttribute("MathBaseMemberCaption"))
+                        Else
+                            MyEntry = New CPMember(MyMember, True, True)
+                            MyEntry.CPMemberOption = MyOption
+                        End If
+                        If MyElement("DescendantLevel") IsNot Nothing Then MyEntry.DescendantLevel = Cube.LevelFromUniqueName(MyElement("DescendantLevel").GetAttribute("name"))
+                        If MyIncluded <> "" Then MyEntry.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                        Return New ParserObject(MyEntry)
+                    End If
                     ' A calculated member made in a list (AddRowMembers writes its Math fields): on
                     ' its base member, after the parent chain, with the fields its WITH MEMBER reads.
                     Dim MyBaseMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute("MathBaseMemberUniqueName"))
-                    If MyBaseMember Is Nothing OrElse MyElement.GetAttribute("Direction") <> DeclaredName(CPMember.CPOption.CPOption_Math) Then Return Nothing
+                    If MyBaseMember Is Nothing Then Return Nothing
                     Dim MyCPMember As CPMember = GetParentCPMember(MyBaseMember, MyElement(CP_PARENT_MEMBERS))
                     MyCPMember = If(MyCPMember Is Nothing, New CPMember(MyBaseMember), New CPMember(MyBaseMember, MyCPMember))
                     MyCPMember.CPMemberOption = CPMember.CPOption.CPOption_Math

@@ -566,8 +566,10 @@ namespace OlapServer
                     {
                         // ASC/DESC keep the hierarchy: a tuple's key is the value of each ancestor of its first member,
                         // from the top down, so members sort among their siblings and stay under their parents.
-                        var s = S(0); string f = Flag(a, 2) ?? "ASC"; bool desc = f.Contains("DESC"), brk = f.StartsWith("B");
-                        object V(Member[] t) => ToVal(Eval(a[1], With(c, t)), With(c, t));
+                        // Order(set, ASC) (a flag and no expression) keeps the hierarchy's order, as Order(Ascendants(m), DESC).
+                        var s = S(0); bool noExpr = a.Count == 2 && new[] { "ASC", "DESC", "BASC", "BDESC" }.Contains(Flag(a, 1));
+                        string f = Flag(a, noExpr ? 1 : 2) ?? "ASC"; bool desc = f.Contains("DESC"), brk = f.StartsWith("B");
+                        object V(Member[] t) => noExpr ? null : ToVal(Eval(a[1], With(c, t)), With(c, t));
                         var keys = s.T.Select((t, i) =>
                         {
                             var chain = new List<Member>(); for (var m = t.Length > 0 && !brk ? t[0] : null; m != null; m = m.Parent) chain.Insert(0, m);
