@@ -377,7 +377,6 @@ Partial Public Class CPMember
             CERParentUpMember_Object = 68
             ChildrenAvg = 69
             ChildrenAvgGrowth = 70
-            ChildrenCopy = 71
             ChildrenCount = 72
             ChildrenMax = 73
             ChildrenMaxGrowth = 74
@@ -420,7 +419,6 @@ Partial Public Class CPMember
             IsTupleByNameNotInCube = 113
             LastNLeaves = 115
             LastPeriods = 116
-            LastSiblingCopy = 117
             LeafChecked = 118
             LevelLcm = 119
             ListFunction = 120

@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 
@@ -29,11 +28,16 @@ Partial Public Class QueryDesigner
                 Case ParserObjectEnum.CPMember.ToString
                     ' A calculated member made in a list (AddRowMembers writes its Math fields): on
                     ' its base member, after the parent chain, with the fields its WITH MEMBER reads.
-                    Dim MyBaseMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute("MathBaseMemberUniqueName"))
-                    If MyBaseMember Is Nothing OrElse MyElement.GetAttribute("Direction") <> DeclaredName(CPMember.CPOption.CPOption_Math) Then Return Nothing
+                    ' An entry of another option (a member's Last Child, Children, Descendants from
+                    ' the list menus) stands on the member its UniqueName names, with the option its
+                    ' Direction names and the level of its DescendantLevel element.
+                    Dim MyCPOption As CPMember.CPOption = CType([Enum].Parse(GetType(CPMember.CPOption), MyElement.GetAttribute("Direction")), CPMember.CPOption)
+                    Dim MyBaseMember As Server.Member = Cube.MemberFromUniqueName(MyElement.GetAttribute(If(MyCPOption = CPMember.CPOption.CPOption_Math, "MathBaseMemberUniqueName", "UniqueName")))
+                    If MyBaseMember Is Nothing Then Return Nothing
                     Dim MyCPMember As CPMember = GetParentCPMember(MyBaseMember, MyElement(CP_PARENT_MEMBERS))
                     MyCPMember = If(MyCPMember Is Nothing, New CPMember(MyBaseMember), New CPMember(MyBaseMember, MyCPMember))
-                    MyCPMember.CPMemberOption = CPMember.CPOption.CPOption_Math
+                    MyCPMember.CPMemberOption = MyCPOption
+                    If MyElement("DescendantLevel") IsNot Nothing Then MyCPMember.DescendantLevel = Cube.LevelFromUniqueName(MyElement("DescendantLevel").GetAttribute("name"))
                     For Each MyAttribute As XmlAttribute In MyElement.Attributes
                         If MyAttribute.Name.StartsWith("Math") Then CallByName(MyCPMember, MyAttribute.Name, CallType.Let, MyAttribute.Value)
                     Next

@@ -44,4 +44,52 @@ Partial Public Class DesignerWindowTests
         GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
         Assert.Equal({Amount("Bikes", 0)}, Numbers(MyWindow))
     End Sub
+
+    ''' <summary>
+    ''' Add To Rows > Last Child and Children of the Region hierarchy's All member with Bikes on the
+    ''' columns, run at once and again after the designer is saved, closed and opened from its file:
+    ''' the rows are West, then North to West, with Bikes' amounts (the entries took options that no
+    ''' name builder read, so both rows were All; the file's reader knew no such entry).
+    ''' </summary>
+    <Fact>
+    Public Sub LastChildAndChildren_GiveTheMembersChildren()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
+        For Each MyHandler As String In {"LasttChildMenuClicked", "ChildrenMenuClicked"}
+            Dim MyItem As New ToolStripMenuItem With {.Tag = MyCube.MemberFromUniqueName("[Region].[Region].[All]")}
+            GetType(QueryDesignerDataSource).GetMethod(MyHandler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyWindow.RowDataSource, {MyItem, EventArgs.Empty})
+        Next
+        Dim MyAmounts As IEnumerable(Of Double) = {3, 0, 1, 2, 3}.Select(Function(r) Amount("Bikes", r))
+
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
+        Assert.Equal(MyAmounts, Numbers(MyWindow))
+        MyWindow.OnSave(Nothing, EventArgs.Empty)
+        MyWindow.DockHandler.Close()
+        ' Opened again from its file (a missing-member box is closed; the entries are then gone).
+        ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() MyWindow = Open(New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner(mvarSolution, MyWindow.QueryDesigner.ItemFile)))
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
+        Assert.Equal(MyAmounts, Numbers(MyWindow))
+    End Sub
+
+    ''' <summary>
+    ''' Add To Rows > Descendants of the Region hierarchy's All member at the Region level with Bikes on
+    ''' the columns, then Run: the rows are the four regions (the list raised a name the designer did
+    ''' not handle, so Run ran the query without them).
+    ''' </summary>
+    <Fact>
+    Public Sub Descendants_ChangeTheQueryAtOnce()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
+        Dim MyLevel As New ToolStripMenuItem With {.Tag = MyCube.LevelFromUniqueName("[Region].[Region].[Region]")}
+        Dim MyMember As New ToolStripMenuItem With {.Tag = MyCube.MemberFromUniqueName("[Region].[Region].[All]")}
+        MyMember.DropDownItems.Add(MyLevel)
+        GetType(QueryDesignerDataSource).GetMethod("DrillDownMemberDescendantLevel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyWindow.RowDataSource, {MyLevel, EventArgs.Empty})
+
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
+        Assert.Equal(Enumerable.Range(0, 4).Select(Function(r) Amount("Bikes", r)), Numbers(MyWindow))
+    End Sub
 End Class

@@ -47,7 +47,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             Dim mcpSource As New CPMember(orgCPmember, True, True)
 
                             mcpSource.CPMemberOption = CPMember.CPOption.LastChildChecked
-                            cpm.CPMemberOption = CPMember.CPOption.LastSiblingCopy
+                            cpm.CPMemberOption = CPMember.CPOption.CPOption_LastChild
                             cpm.MCPBaseElement = mcpSource
 
                             'Unselects the item if it already exists--> repositionning
@@ -105,7 +105,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 ' with the CPMember itself. The CPMember from the Tag then becomes
                                 ' the base element.
                                 Dim mcpSource As New CPMember(orgCPmember, cpm, True, True)
-                                mcpSource.CPMemberOption = CPMember.CPOption.LastSiblingCopy
+                                mcpSource.CPMemberOption = CPMember.CPOption.CPOption_LastChild
                                 mcpSource.MCPBaseElement = cpm
 
                                 'Unselects the item if it already exists--> repositionning
@@ -170,7 +170,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         ''' <summary>
         ''' Handles the children menu command with the same steps as the last-child handler. The
-        ''' entry uses ChildrenCopy and its source uses LeafChecked. Unlike the last-child handler,
+        ''' entry uses CPOption_Children and its source uses LeafChecked. Unlike the last-child handler,
         ''' it leaves IsIncluded unchanged and does not select the new item.
         ''' </summary>
         Private Sub ChildrenMenuClicked(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -194,7 +194,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             Dim cpm As New CPMember(CType(mi.Tag, Member), True, True)
                             Dim mcpSource As New CPMember(CType(mi.Tag, Member), True, True)
                             mcpSource.CPMemberOption = CPMember.CPOption.LeafChecked
-                            cpm.CPMemberOption = CPMember.CPOption.ChildrenCopy
+                            cpm.CPMemberOption = CPMember.CPOption.CPOption_Children
                             cpm.MCPBaseElement = mcpSource
 
                             'Unselects the item if it already exists--> repositionning
@@ -235,7 +235,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 ' Built from the CPMember's Parent and the CPMember. The CPMember
                                 ' from the Tag is then set as the base element.
                                 Dim mcpSource As New CPMember(cpm.Parent, cpm, True, True)
-                                mcpSource.CPMemberOption = CPMember.CPOption.ChildrenCopy
+                                mcpSource.CPMemberOption = CPMember.CPOption.CPOption_Children
                                 mcpSource.MCPBaseElement = cpm
 
                                 'Unselects the item if it already exists--> repositionning

@@ -67,7 +67,6 @@ Partial Public Class QueryDesignerDataSource
         ' Names the files of this part use that were not declared.
         ListViewItems
         ItemModified
-        BlocCheckedChangeProperty
         InnerQueries
         FontBold
         FontItalic
@@ -171,6 +170,9 @@ Partial Public Class QueryDesignerDataSource
         ' child and ascendants raise these once their entry stands in the list.
         ItemsChanged = ItemAdded
         NothingSpecial = ItemAdded
+        ' The list item menu's last child, children and descendants (a level) raise this once
+        ' their entry stands in the list.
+        BlocCheckedChangeProperty = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
