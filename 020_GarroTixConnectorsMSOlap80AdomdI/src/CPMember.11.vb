@@ -378,7 +378,6 @@ Partial Public Class CPMember
             CERParentUpMember_Object = 68
             ChildrenAvg = 69
             ChildrenAvgGrowth = 70
-            ChildrenCopy = 71
             ChildrenCount = 72
             ChildrenMax = 73
             ChildrenMaxGrowth = 74
@@ -421,7 +420,6 @@ Partial Public Class CPMember
             IsTupleByNameNotInCube = 113
             LastNLeaves = 115
             LastPeriods = 116
-            LastSiblingCopy = 117
             LeafChecked = 118
             LevelLcm = 119
             ListFunction = 120
