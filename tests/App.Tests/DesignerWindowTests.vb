@@ -157,6 +157,22 @@ Public Class DesignerWindowTests
     End Sub
 
     ''' <summary>
+    ''' Run on categories crossjoined with a quarter on rows keeps the quarter's header column, as
+    ''' a list change draws it (Run drew a pivot table with no pivot levels, which hides it).
+    ''' </summary>
+    <Fact>
+    Public Sub Run_ShowsEachRowHierarchysHeaderColumn()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Layout(MyWindow, "[Measures].[Amount]")
+        MyWindow.RowDataSource.DropItemOnListView(MyWindow.QueryDesigner.Cube.MemberFromUniqueName("[Date].[Date].[Quarter].&[20241]"))
+        GetType(FormMain).GetMethod("ExecuteCurrentObject", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mvarProgram.MainWindow, Nothing)
+        Numbers(MyWindow)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource).GridQueryResults
+        Assert.Contains(Enumerable.Range(0, grid.Cols.Count).Where(Function(c) grid.Cols(c).Visible), Function(c) Convert.ToString(grid(grid.Rows.Fixed, c)).EndsWith("Q1 2024"))
+    End Sub
+
+    ''' <summary>
     ''' A designer saved, closed and opened again shows the same rows, columns and measures (one
     ''' list of each in its file) and runs the same query.
     ''' </summary>

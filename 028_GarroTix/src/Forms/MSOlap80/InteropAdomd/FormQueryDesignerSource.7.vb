@@ -193,12 +193,12 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                                 If CType(QueryDesigner, QueryBase).HasParameters = True Then
                                     ' Modify with parameters query and execute
-                                    CType(CubePlayerResultsTableSource, CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsMeasureInColumn, Me.IsMixedTable)
+                                    CType(CubePlayerResultsTableSource, CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsPivotTable, Me.IsMixedTable)
 
                                     CType(CubePlayerResultsTableSource, CubePlayerTableSource).ExecuteQuery(mvarQueryDesigner)
                                 Else
                                     'or simply execute
-                                    CType(CubePlayerResultsTableSource, CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsMeasureInColumn, Me.IsMixedTable)
+                                    CType(CubePlayerResultsTableSource, CubePlayerTableSource).SetTableModFromDesigner(PivotHrows, PivotHcolumns, Me.IsPivotTable, Me.IsMixedTable)
 
                                     CType(CubePlayerResultsTableSource, CubePlayerTableSource).ExecuteQuery(mvarQueryDesigner)
                                 End If
