@@ -4,14 +4,14 @@
 ''' </summary>
 Public Enum QueryGraph2DEnum
     Line = 0
-    Bar = 1
-    Pie = 2
+    Pie = 1
+    Bar = 2
     Area = 3
-    Radar = 4
-    Polar = 5
-    Bubble = 6
-    Candle = 7
-    HiLoOpenClose = 8
-    HiLo = 9
+    Polar = 4
+    Radar = 5
+    HiLo = 6
+    HiLoOpenClose = 7
+    Candle = 8
+    Bubble = 9
     Gant = 10
 End Enum

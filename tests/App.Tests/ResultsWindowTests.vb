@@ -485,6 +485,41 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer's graph as stacked bars, saved as a static report (Save As > Static Report, then
+    ''' Create Report... on the Workspace panel's Reports page) and opened again from the Reports explorer: the report's
+    ''' graph draws bars too (a graph type is kept as a number that both graphs read).
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_StackedBar_IsABarGraphInItsStaticReport()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim MyName As String = "SR" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim MyReports As Func(Of FormQueryStaticReportSingleSource()) = Function() mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().ToArray()
+        Try
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphStackedBar")
+            Dim MyWorkspace As Object = Member(mvarProgram.MainWindow, "DCWorkspaceExplorer")
+            CType(Member(Member(MyWorkspace, "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
+            Click("MenuFileSaveAsStaticReport")
+            StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                                 CType(Member(d, "txtItemName"), TextBox).Text = MyName
+                                                                 CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                 CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                             End Sub, Sub() PrintTests.Run(MyWorkspace, "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
+            For Each MyReport As FormQueryStaticReportSingleSource In MyReports()
+                MyReport.Close()
+            Next
+            PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(MyName))
+            Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, MyReports().Single().CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType)
+        Finally
+            For Each MyReport As FormQueryStaticReportSingleSource In MyReports()
+                MyReport.Close()
+            Next
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
     ''' </summary>
