@@ -73,6 +73,8 @@ Public Class PairGraphTests
             ResultsWindowTests.WaitUntil(Function() table.CPAsynQuery IsNot Nothing AndAlso Not table.CPAsynQuery.IsBusy AndAlso table.GridQueryResults.Rows.Count = 4)
             Click(Ribbon("MenuGraph2DDisplay"))
             ResultsWindowTests.WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            ' As bars (a new designer's graph starts as pies, whose ring the pair would keep).
+            Click(Ribbon("ToolButtonGraphBar"))
 
             Dim choosePair As Action = Sub()
                                            Click(Ribbon("MenuGraph2DPairMeasures"))
