@@ -100,19 +100,8 @@ Public Class DashboardSaveTests
         Return MyForm
     End Function
 
-    <Fact>
-    Public Sub NewDashboard_WithTwoQueries_IsSavedClosedAndOpenedAgain()
-        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
-                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
-        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
-        Dim MyExpected As String()() = MyMdx.Select(Function(m) mvarServer.SalesCube.ExecuteCellSet(m).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()).ToArray()
-        Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyForm)
-        Assert.True(MyGrids IsNot Nothing, "the dropped queries' tables")
-        For i As Integer = 0 To 1
-            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
-        Next
-
-        ' Saved as a registered dashboard, closed, and opened again from its file.
+    ''' <summary>Saved as a registered dashboard, closed with File > Close, and opened again from its file.</summary>
+    Private Function SavedClosedAndOpened(ByVal MyForm As FormQueryDashboardSource) As FormQueryDashboardSource
         Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
         Answering(Sub(f)
                       If Not TypeOf f Is DialogCreateFile Then Return
@@ -133,6 +122,22 @@ Public Class DashboardSaveTests
         Answering(Sub(f) Return, Sub() WorkspaceTests.Run(WorkspaceTests.Member(MyRegistered, "DashBoardExplorerControl"), "AddExistingDashBoard", MyFile))
         Dim MyOpened As FormQueryDashboardSource = mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Last()
         Assert.NotSame(MyForm, MyOpened)
+        Return MyOpened
+    End Function
+
+    <Fact>
+    Public Sub NewDashboard_WithTwoQueries_IsSavedClosedAndOpenedAgain()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
+        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
+        Dim MyExpected As String()() = MyMdx.Select(Function(m) mvarServer.SalesCube.ExecuteCellSet(m).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()).ToArray()
+        Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyForm)
+        Assert.True(MyGrids IsNot Nothing, "the dropped queries' tables")
+        For i As Integer = 0 To 1
+            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
+        Next
+
+        Dim MyOpened As FormQueryDashboardSource = SavedClosedAndOpened(MyForm)
         MyGrids = PanelGrids(MyOpened)
         Assert.True(MyGrids IsNot Nothing, "the opened dashboard's tables")
         For i As Integer = 0 To 1
@@ -156,5 +161,38 @@ Public Class DashboardSaveTests
         Assert.Equal(MyMdx, MyPanels.Select(Function(p) p.MdxCommand))
         Assert.Equal({3, 4}, MyPanels.Select(Function(p) p.RowCount))
         MyForm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub GraphPanels_TakeTheRibbonsGraphType_GiveTheirReportsTheirGraph_AndReopenDrawn()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"}
+        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Dim Sources As Func(Of FormQueryDashboardSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource()) = Function(f) Panels(f).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)).ToArray()
+        Dim Charts As Func(Of FormQueryDashboardSource, C1.Win.C1Chart.ChartGroup()) = Function(f) Sources(f).Select(Function(d) d.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0)).ToArray()
+
+        ' Display 2D Graph > Apply to all panels, the first panel current: the ribbon's graph types are
+        ' on, and Area changes that panel's graph only.
+        MyForm.AllPanels_Graph(True)
+        WorkspaceTests.Run(MyForm, "OnQueryDocumentDataSource", Sources(MyForm)(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerMultiResultsDataSource.PropertyEnum.Header, 0, Nothing)
+        MyForm.Activate()
+        WorkspaceTests.Run(mvarMain, "InitialiseMenuState")
+        Assert.True(CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton).Enabled)
+        WorkspaceTests.Run(mvarMain, "OnMenuGraphTypeArea", Nothing, EventArgs.Empty)
+        Assert.Equal({"Area", "Bar"}, Charts(MyForm).Select(Function(g) g.ChartType.ToString()).ToArray())
+
+        ' Document Generator > Static > All Panels: each report shows its panel's graph.
+        Dim MyItems As ListView.ListViewItemCollection = CType(WorkspaceTests.Member(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection)
+        MyItems.Clear()
+        WorkspaceTests.Run(mvarMain, "OnMenuAddPanelstoStaticGenerator", Nothing, EventArgs.Empty)
+        Assert.Equal({True, True}, MyItems.Cast(Of ListViewItem)().Select(Function(i) CType(i.Tag, QueryStaticReport).QueryStaticReportGroups(0).QueryStaticReportPanels(0).Show2DGraph))
+
+        ' Saved, closed and opened again: each panel draws its graph in its type, with its numbers.
+        Dim MyOpened As FormQueryDashboardSource = SavedClosedAndOpened(MyForm)
+        ResultsWindowTests.WaitUntil(Function() Charts(MyOpened).All(Function(g) g.ChartData.SeriesList.Count > 0))
+        Assert.Equal({"Area", "Bar"}, Charts(MyOpened).Select(Function(g) g.ChartType.ToString()).ToArray())
+        Assert.Equal({"863600|26450|15445", "221655|227470|227145|229225"}, Charts(MyOpened).Select(Function(g) String.Join("|", g.ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(c) CDbl(c.Y(0))))))
+        MyOpened.Close()
     End Sub
 End Class

@@ -87,8 +87,7 @@ Partial Public Class CubePlayerBaseSource
         ExecuteCancel
         CBPClear
         CBPRefresh
-        Rebind
-        CBPStartGetData
+        CBPStartGetData = 64
         CBPEndGetData
         Notes
         Caption
@@ -236,6 +235,8 @@ Partial Public Class CubePlayerBaseSource
         ' A drill-through chosen on a cell: the windows run the action.
         OnDrillThrough = DrillThrough
         ShortcutActionDrillThrough = DrillThrough
+        ' The grid just filled with a new result: a dashboard's graph panel draws its graph from it.
+        Rebind = Repaint
     End Enum
 
     ''' <summary>

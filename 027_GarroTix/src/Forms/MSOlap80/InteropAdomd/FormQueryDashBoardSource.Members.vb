@@ -22,6 +22,13 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Property
 
         ''' <summary>
+        ''' True when the current panel shows its 2D graph (its graph page is selected).
+        ''' </summary>
+        Public Overrides Function IsGraphPanelPresent() As Boolean
+            Return IsGraph2DEnabled AndAlso mvarCurrentPanelSource.SelectedDisplay = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerMultiResultsDataSource.TAB_PAGE_GRAPH2D
+        End Function
+
+        ''' <summary>
         ''' Runs the dashboard under its linked parameters. The base runs every panel; the viewer's
         ''' dashboard overrides it to apply the parameter named paramName first.
         ''' </summary>
