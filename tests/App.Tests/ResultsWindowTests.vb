@@ -484,35 +484,109 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
+    ''' <summary>The static reports open in the main window.</summary>
+    Private Function StaticReports() As FormQueryStaticReportSingleSource()
+        Return mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().ToArray()
+    End Function
+
     ''' <summary>
-    ''' A designer's graph as stacked bars, saved as a static report (Save As > Static Report, then
-    ''' Create Report... on the Workspace panel's Reports page) and opened again from the Reports explorer: the report's
+    ''' The active designer saved as a static report (Save As > Static Report, then Create Report... on the
+    ''' Workspace panel's Reports page), closed, and opened again from the Reports explorer.
+    ''' </summary>
+    Private Function ReopenedAsStaticReport() As FormQueryStaticReportSingleSource
+        Dim MyName As String = "SR" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim MyWorkspace As Object = Member(mvarProgram.MainWindow, "DCWorkspaceExplorer")
+        CType(Member(Member(MyWorkspace, "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
+        Click("MenuFileSaveAsStaticReport")
+        StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                             CType(Member(d, "txtItemName"), TextBox).Text = MyName
+                                                             CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                             CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                         End Sub, Sub() PrintTests.Run(MyWorkspace, "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
+        For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
+            MyReport.Close()
+        Next
+        PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(MyName))
+        Return StaticReports().Single()
+    End Function
+
+    ''' <summary>The texts under the points of a graph.</summary>
+    Private Shared Function Labels(ByVal MyChart As C1.Win.C1Chart.C1Chart) As String()
+        Return MyChart.ChartArea.AxisX.ValueLabels.Cast(Of C1.Win.C1Chart.ValueLabel)().Select(Function(l) l.Text).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A designer's graph as stacked bars, saved as a static report and opened again: the report's
     ''' graph draws bars too (a graph type is kept as a number that both graphs read).
     ''' </summary>
     <Fact>
     Public Sub Graph2D_StackedBar_IsABarGraphInItsStaticReport()
         Dim designer As FormQueryDesignerSource = ShowDesigner()
-        Dim MyName As String = "SR" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Dim MyReports As Func(Of FormQueryStaticReportSingleSource()) = Function() mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().ToArray()
         Try
             Click("MenuGraph2DDisplay")
             WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
             Click("ToolButtonGraphStackedBar")
-            Dim MyWorkspace As Object = Member(mvarProgram.MainWindow, "DCWorkspaceExplorer")
-            CType(Member(Member(MyWorkspace, "StaticReportGeneratorControl"), "DataItems"), ListView.ListViewItemCollection).Clear()
-            Click("MenuFileSaveAsStaticReport")
-            StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
-                                                                 CType(Member(d, "txtItemName"), TextBox).Text = MyName
-                                                                 CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
-                                                                 CType(Member(d, "ButtonOk"), Button).PerformClick()
-                                                             End Sub, Sub() PrintTests.Run(MyWorkspace, "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
-            For Each MyReport As FormQueryStaticReportSingleSource In MyReports()
+            Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, ReopenedAsStaticReport().CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType)
+        Finally
+            For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
                 MyReport.Close()
             Next
-            PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(MyName))
-            Assert.Equal(C1.Win.C1Chart.Chart2DTypeEnum.Bar, MyReports().Single().CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType)
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A static report's graph names its points as its designer's graph does (North ... West under
+    ''' the bars, each report cell handed the members of its row and column), also drawn as lines.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_StaticReport_ShowsTheDesignersCategoryLabels()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitForResult(TableOf(designer), 5)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso Labels(designer.CubePlayerResultsGraph2DSource.Chart2DControl).Length = 4)
+            Click("ToolButtonGraphBar")
+            Dim MyLabels As String() = Labels(designer.CubePlayerResultsGraph2DSource.Chart2DControl)
+            Assert.Equal({"North", "South", "East", "West"}, MyLabels)
+            Dim MyReport As FormQueryStaticReportSingleSource = ReopenedAsStaticReport()
+            Assert.Equal(MyLabels, Labels(MyReport.CubePlayerResultsGraph2DSource.Chart2DControl))
+            Click("ToolButtonGraphLine")
+            Assert.Equal(MyLabels, Labels(MyReport.CubePlayerResultsGraph2DSource.Chart2DControl))
         Finally
-            For Each MyReport As FormQueryStaticReportSingleSource In MyReports()
+            For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
+                MyReport.Close()
+            Next
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A static report of a designer with no measure in its data (the cube's default measure, kept on
+    ''' the report's measure axis) draws its graph with the designer's values.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_StaticReportOfTheDefaultMeasure_DrawsItsValues()
+        mvarProgram.MainWindow.Show()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Run("ViewItem", MyDesigner)
+        Dim designer As FormQueryDesignerSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Dim Values As Func(Of C1.Win.C1Chart.C1Chart, Double()) = Function(c) c.ChartGroups(0).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().SelectMany(Function(s) Enumerable.Range(0, s.Length).Select(Function(i) CDbl(s.Y(i)))).ToArray()
+        Try
+            designer.RowDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]"))
+            WaitForResult(TableOf(designer), 4)
+            designer.ColumnDataSource.DropItemOnListView(MyDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 5)
+            WaitForResult(TableOf(designer), 4)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Dim MyValues As Double() = Values(designer.CubePlayerResultsGraph2DSource.Chart2DControl)
+            Assert.Contains(211200.0, MyValues)
+            Assert.Equal(MyValues, Values(ReopenedAsStaticReport().CubePlayerResultsGraph2DSource.Chart2DControl))
+        Finally
+            For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
                 MyReport.Close()
             Next
             designer.Close()

@@ -1034,6 +1034,16 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Dim rCount As Integer
             Dim mvarQueryStaticReportMembers As QueryStaticReportMembers
 
+            ' Each cell is handed the row and column members of its place, as the table result
+            ' hands its cells theirs; the graph's labels and the tooltips read them.
+            ColC = mvarQueryStaticReportPanel.FixedColumnCount
+            For rCount = 0 To DataArray.GetLength(0) - 1
+                For mColCount = 0 To DataArray.GetLength(1) - 1
+                    objStaticReportCell = CType(DataArray.GetValue(RowC + rCount, ColC + mColCount), QueryStaticReportCell)
+                    mvarQueryStaticReportMembers = GetDrillElementsForDisplay(rCount, mColCount)
+                    If Not objStaticReportCell Is Nothing Then objStaticReportCell.UpdateCellMembers(mvarQueryStaticReportMembers)
+                Next
+            Next
         End Sub
 
         ''' <summary>

@@ -114,7 +114,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         ''' <summary>
         ''' Fills the measures from the members of the measure hierarchy, looked for on the
-        ''' columns, then the rows, then the filter, as the table result finds them on its axes.
+        ''' columns, then the rows, then the filter, as the table result finds them on its axes;
+        ''' with none there, the cube's default measure that the report keeps on its measure axis.
         ''' </summary>
         Private Sub FindMeasureNames()
             For Each myHierarchies As QueryStaticReportHeirarchies In New QueryStaticReportHeirarchies() {mvarColumnHeirarchies, mvarRowHeirarchies, mvarFilterHeirarchies}
@@ -131,6 +132,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Next
                 If mvarQueryMeasures.Count > 0 Then Return
             Next
+            If mvarQueryMeasures.Count = 0 AndAlso Not mvarQueryStaticReportPanel.DefaultQueryMeasure Is Nothing Then mvarQueryMeasures.Add(mvarQueryStaticReportPanel.DefaultQueryMeasure)
         End Sub
     End Class
 End Namespace
