@@ -123,8 +123,16 @@ namespace C1.Win.C1Chart
             {
                 sf.Alignment = align == AlignHorzEnum.Near || align == AlignHorzEnum.Left || align == AlignHorzEnum.TopLeft ? StringAlignment.Near
                     : align == AlignHorzEnum.Far || align == AlignHorzEnum.Right || align == AlignHorzEnum.BottomRight ? StringAlignment.Far : StringAlignment.Center;
-                if (IsVertical(s.Rotation)) sf.FormatFlags = StringFormatFlags.DirectionVertical;
-                g.DrawString(text, f, b, box, sf);
+                // Turned text is drawn through a rotation about the box's centre (GDI+ on Mono draws no vertical format).
+                float angle = s.Rotation == RotationEnum.Rotate180 || s.Rotation == RotationEnum.Angle180 || s.Rotation == RotationEnum.Rotation180 ? 180
+                    : !IsVertical(s.Rotation) ? 0 : s.Rotation == RotationEnum.Rotate270 || s.Rotation == RotationEnum.Rotation270 || s.Rotation == RotationEnum.Rotated270 ? 90 : -90;
+                if (angle == 0) { g.DrawString(text, f, b, box, sf); return; }
+                var state = g.Save();
+                g.TranslateTransform(box.X + box.Width / 2, box.Y + box.Height / 2);
+                g.RotateTransform(angle);
+                float w = angle == 180 ? box.Width : box.Height, h = angle == 180 ? box.Height : box.Width;
+                g.DrawString(text, f, b, new RectangleF(-w / 2, -h / 2, w, h), sf);
+                g.Restore(state);
             }
         }
 

@@ -520,6 +520,41 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A right click on a bar of a designer's graph opens the graph's menu (Graph Type, Exclude,
+    ''' Graph Style, Selected Measure); its Exclude > one series leaves the clicked bar's series out.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_RightClickOnABar_OpensTheGraphMenu()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
+            Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
+            chart.Refresh()
+            ' A place on the second series' bar, found as the chart's own hit test finds it.
+            Dim MyPlace As Point = Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, 1))
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.Right, 1, MyPlace.X, MyPlace.Y, 0)})
+            Dim MyMenu As ContextMenuStrip = CType(Member(graph, "PopupMenu"), ContextMenuStrip)
+            Assert.True(MyMenu.Visible)
+            MyMenu.Close()
+            Assert.Contains(CType(Member(graph, "menuGraphType"), ToolStripItem), MyMenu.Items.Cast(Of ToolStripItem)())
+            Assert.Contains(CType(Member(graph, "menuSelectedMeasure"), ToolStripItem), MyMenu.Items.Cast(Of ToolStripItem)())
+            CType(Member(graph, "menuGraphExcludeSerie_OneSerie"), ToolStripMenuItem).PerformClick()
+            Assert.Equal(C1.Win.C1Chart.SeriesDisplayEnum.Exclude, chart.ChartGroups(0).ChartData.SeriesList(1).Display)
+            Assert.Equal(C1.Win.C1Chart.SeriesDisplayEnum.Show, chart.ChartGroups(0).ChartData.SeriesList(0).Display)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    Private Shared Function OnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal place As Point, ByVal series As Integer) As Boolean
+        Dim MySeries As Integer = -1, MyPoint As Integer = -1, MyDistance As Integer = -1
+        Return chart.ChartGroups(0).CoordToDataIndex(place.X, place.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, MySeries, MyPoint, MyDistance) AndAlso MyDistance = 0 AndAlso MySeries = series
+    End Function
+
+    ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
     ''' </summary>
