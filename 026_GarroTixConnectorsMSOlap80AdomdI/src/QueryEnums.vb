@@ -175,13 +175,15 @@ Public Enum DisplayModeEnum
     eVariableLayout
     eFullLayout
     Standard
-    ModeGridAndGraph
-    ModeNone
-    ModeGraph
+    ' The result graph's (027) tooltip reads the grid's cell set cells in the partial and simple
+    ' grids, and the QueryTableCell objects of the data array in the full one.
+    ModeGridAndGraph = PartialGrid
+    ModeNone = SimpleGrid
+    ModeGraph = FullGrid
     ' The analyses' (008) and the result's (027) fast readers read the cell set cells of the
     ' partial grid (Fast) and of the simple one (Color).
     Fast = dmTableMode
-    Fast_Teoriman = ModeGraph + 2
+    Fast_Teoriman = Standard + 5
     FULL_VIEW
     ' The static result's (027) column colours paint the static table's simple and partial
     ' displays, as its row colours (TopLevelRowsLandscape, CompactPivot) do.

@@ -623,6 +623,29 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Moving the mouse over a bar of a designer's graph builds its tooltip from the grid cell behind
+    ''' the bar (the default, partial, grid): the tooltip names the bar's value.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_HoverOnABar_ShowsItsValueInTheTooltip()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
+            Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
+            chart.Refresh()
+            Dim MyPlace As Point = Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, 1))
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.None, 0, MyPlace.X, MyPlace.Y, 0)})
+            Dim MyTip As String = CType(Member(graph, "mvarTooltip"), GarroTix.Common.Tooltips).ToolTipText
+            Assert.Contains("26,450.00", MyTip)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
     Private Shared Function OnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal place As Point, ByVal series As Integer) As Boolean
         Dim MySeries As Integer = -1, MyPoint As Integer = -1, MyDistance As Integer = -1
         Return chart.ChartGroups(0).CoordToDataIndex(place.X, place.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, MySeries, MyPoint, MyDistance) AndAlso MyDistance = 0 AndAlso MySeries = series
