@@ -503,11 +503,12 @@ Public Class ResultsWindowTests
                                                              CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
                                                              CType(Member(d, "ButtonOk"), Button).PerformClick()
                                                          End Sub, Sub() PrintTests.Run(MyWorkspace, "OnLabelCreateStaticReport", Nothing, EventArgs.Empty))
-        For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
+        Dim MyClosed As FormQueryStaticReportSingleSource() = StaticReports()
+        For Each MyReport As FormQueryStaticReportSingleSource In MyClosed
             MyReport.Close()
         Next
         PrintTests.Run(Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(MyName))
-        Return StaticReports().Single()
+        Return StaticReports().Except(MyClosed).Single()
     End Function
 
     ''' <summary>The texts under the points of a graph.</summary>
