@@ -608,8 +608,7 @@ Public Class ResultsWindowTests
             Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
             Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
             chart.Refresh()
-            ' A place on the second series' bar, found as the chart's own hit test finds it.
-            Dim MyPlace As Point = Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, 1))
+            Dim MyPlace As Point = PlaceOnSeries(chart, 1)
             GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.Right, 1, MyPlace.X, MyPlace.Y, 0)})
             Dim MyMenu As ContextMenuStrip = CType(Member(graph, "PopupMenu"), ContextMenuStrip)
             Assert.True(MyMenu.Visible)
@@ -638,7 +637,7 @@ Public Class ResultsWindowTests
             Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
             Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
             chart.Refresh()
-            Dim MyPlace As Point = Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, 1))
+            Dim MyPlace As Point = PlaceOnSeries(chart, 1)
             GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.None, 0, MyPlace.X, MyPlace.Y, 0)})
             Dim MyTip As String = CType(Member(graph, "mvarTooltip"), GarroTix.Common.Tooltips).ToolTipText
             Assert.Contains("26,450.00", MyTip)
@@ -646,6 +645,11 @@ Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+
+    ''' <summary>A place on the series' bar, found as the chart's own hit test finds it.</summary>
+    Private Shared Function PlaceOnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal series As Integer) As Point
+        Return Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, series))
+    End Function
 
     Private Shared Function OnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal place As Point, ByVal series As Integer) As Boolean
         Dim MySeries As Integer = -1, MyPoint As Integer = -1, MyDistance As Integer = -1
