@@ -670,7 +670,7 @@ Partial Public Class Client
 
             ' CreateLastProject has already written the folder and file, so if Clone or
             ' RegisterProject fails they remain on disk without being registered.
-            If myProject.Clone(newRegisteredProject, Nothing, False) Then
+            If newRegisteredProject.Clone(myProject, Nothing, False) Then
                 If RegisterProject(newRegisteredProject, Nothing) Then
                     myRegistered = True
                 End If

@@ -395,6 +395,32 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
+    ''' The last session's workspace (a solution with two designers and a query, no Save
+    ''' Workspace): the next start's client registers it from the workspace folder, as the start
+    ''' does, as a new project CPRec... that holds the solution with its items.
+    ''' </summary>
+    <Fact>
+    Public Sub LastWorkspace_RegisteredAtTheNextStart_HoldsItsSolution()
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MySolution As Solution = Workspace.Project.Solutions.Cast(Of Solution)().Last()
+        For i As Integer = 1 To 2
+            Press(WorkspaceTree, SelectNode(WorkspaceTree, MySolution))
+            Answering(Sub(f) Return, Sub() Choose(WorkspaceTree, "MenuNewDesignerItem"))
+        Next
+
+        Dim MyNextStart As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition)
+        mvarMessages.Clear()
+        Answering(Sub(f) Return, Sub() Assert.True(MyNextStart.RegisterLastWorkspace(Workspace.Project.ItemLocation)))
+        Assert.Empty(mvarMessages)
+        Dim MyName As String = MyNextStart.Projects.Cast(Of Project)().Last().ItemName
+        Assert.StartsWith("CPRec", MyName)
+        Dim MyRecovered As Solution = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client(mvarMain.ProductEdition).Projects(MyName).Solutions.Cast(Of Solution)().Single(Function(s) s.ItemName = MySolution.ItemName)
+        Assert.Equal(2, MyRecovered.QueryDesigners.Count)
+        Assert.Equal(1, MyRecovered.QueryEditors.Count)
+    End Sub
+
+    ''' <summary>
     ''' A query parameter: New Parameter on a query of the workspace tree opens part 029's dialog,
     ''' which refuses an empty name; the parameter defined on the query's category member gets its
     ''' node, and run from it with two values the query shows each value's numbers.
