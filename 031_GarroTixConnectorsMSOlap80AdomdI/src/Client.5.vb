@@ -640,12 +640,11 @@ Partial Public Class Client
             Dim myProjectName As String = "CPRec"
             Dim sNumValString As String = String.Empty
 
-            If Not mvarProjects Is Nothing AndAlso mvarProjects.Count > 0 Then
+            If Not mvarProjects Is Nothing Then
 
                 ' Tries CPRec, then CPRec1, CPRec2 and so on, skipping names of registered
                 ' projects (ordinal, case-sensitive match) and folders already in
                 ' WorkspaceDirectory. With CPRec and CPRec1 taken, I=3 tests CPRec2 and exits.
-                ' When no projects are loaded, the search is skipped and CPRec is used as is.
                 For I As Integer = 1 To 10000
                     Dim myExistenceFlag As Boolean = False
                     For Each mp As Project In mvarProjects

@@ -69,6 +69,39 @@ Public Class SolutionFileTests
         Assert.Equal(Mdx, MyReadSolution.QueryEditors(0).MdxCommand)
     End Sub
 
+    ' The last session's workspace, registered at the next start with no project registered: a
+    ' CPRec folder left by an unregistered project keeps its file, and the query goes to CPRec1.
+    <Fact>
+    Public Sub LastWorkspaceSkipsTheFolderOfAnUnregisteredProject()
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyLast As String = Path.Combine(mvarRoot, "Workspace")
+        Directory.CreateDirectory(Path.Combine(MyLast, "Main", "Editors"))
+        Dim MyProjectFile As String = Path.Combine(MyLast, "Workspace.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Workspace"" location=""{0}"" description=""""><Solutions /></Project>", MyLast))
+        Dim MyProject As New Project(New Client(mvarRoot), MyProjectFile)
+        Assert.True(MyProject.IsValidDocument)
+        Dim MySolution As New Solution(MyProject)
+        MySolution.ItemName = "Main"
+        MySolution.ServerName = "localhost"
+        MySolution.DatabaseName = "SalesDb"
+        MySolution.CubeName = "Sales"
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "Amounts.mdx")
+        File.WriteAllText(MyMdxFile, "SELECT [Measures].[Amount] ON 0 FROM [Sales]", System.Text.Encoding.Unicode)
+        Dim MyTemp As QueryTempEditor = MySolution.ParseManager4Query(MyMdxFile)(0)
+        MyTemp.ServerName = "localhost"
+        MyTemp.DatabaseName = "SalesDb"
+        MyTemp.CubeName = "Sales"
+        Assert.True(MySolution.RegisterEditorQuery(MySolution.AddManager4Query(MyTemp), MyError))
+
+        Dim MyOld As String = Path.Combine(mvarRoot, "QueryWorkspaces", "CPRec", "CPRec.project-cfg")
+        Directory.CreateDirectory(Path.GetDirectoryName(MyOld))
+        File.WriteAllText(MyOld, "kept")
+        Assert.True(New Client(mvarRoot).RegisterLastWorkspace(MyLast))
+        Assert.Equal("kept", File.ReadAllText(MyOld))
+        Assert.Equal(1, New Client(mvarRoot).Projects("CPRec1").Solutions("Main").QueryEditors.Count)
+    End Sub
+
     ' A briefing-book file (.bbk) is imported through the converter as one query holding the
     ' page's MDX command.
     <Fact>
