@@ -95,10 +95,25 @@ namespace C1.Win.C1Chart
         {
             if (!t.Visible || string.IsNullOrEmpty(t.Text)) return Rectangle.Empty;
             Font f = StyleFont(t.Style);
-            Size sz = Size.Ceiling(g.MeasureString(t.Text, f, r.Width));
+            // A turned title reads as one line across its box's length: a side title along the chart's
+            // height, a top or bottom one in a strip as high as its text is long.
+            bool turned = IsVertical(t.Style.Rotation);
+            Size one = Size.Ceiling(g.MeasureString(t.Text, f));
             Rectangle box;
-            if (t.Compass == CompassEnum.South) { box = new Rectangle(r.Left, r.Bottom - sz.Height, r.Width, sz.Height); r.Height -= sz.Height + 4; }
-            else { box = new Rectangle(r.Left, r.Top, r.Width, sz.Height); r.Y += sz.Height + 4; r.Height -= sz.Height + 4; }
+            if (t.Compass == CompassEnum.West || t.Compass == CompassEnum.East)
+            {
+                int w = turned ? one.Height : Math.Min(one.Width, r.Width / 3);
+                box = new Rectangle(t.Compass == CompassEnum.West ? r.Left : r.Right - w, r.Top, w, r.Height);
+                if (t.Compass == CompassEnum.West) r.X += w + 4;
+                r.Width -= w + 4;
+            }
+            else
+            {
+                int h = turned ? Math.Min(one.Width, r.Height / 3) : Size.Ceiling(g.MeasureString(t.Text, f, r.Width)).Height;
+                box = new Rectangle(r.Left, t.Compass == CompassEnum.South ? r.Bottom - h : r.Top, r.Width, h);
+                if (t.Compass != CompassEnum.South) r.Y += h + 4;
+                r.Height -= h + 4;
+            }
             DrawText(g, t.Text, f, t.Style, box, t.Style.HorizontalAlignment);
             return box;
         }

@@ -84,7 +84,10 @@ Public Class ResultsWindowTests
 
     ''' <summary>The main window's ribbon command clicked, as its button in the ribbon is.</summary>
     Private Sub Click(ByVal name As String)
-        Dim MyItem As C1.Win.C1Ribbon.RibbonItem = Ribbon(name)
+        Click(Ribbon(name), name)
+    End Sub
+
+    Private Shared Sub Click(ByVal MyItem As C1.Win.C1Ribbon.RibbonItem, ByVal name As String)
         Dim MyClick As [Delegate] = CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate])
         Assert.True(MyItem.Enabled AndAlso MyClick IsNot Nothing, name)
         MyClick.DynamicInvoke(MyItem, EventArgs.Empty)
@@ -641,6 +644,32 @@ Public Class ResultsWindowTests
             GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.None, 0, MyPlace.X, MyPlace.Y, 0)})
             Dim MyTip As String = CType(Member(graph, "mvarTooltip"), GarroTix.Common.Tooltips).ToolTipText
             Assert.Contains("26,450.00", MyTip)
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Graph > Pair of Amount and Quantity: the two measure titles, turned, each read as one line, the
+    ''' second (Quantity) down the chart's right side beside its axis, the first (Amount) at the bottom.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_Pair_DrawsItsTurnedTitlesAsOneLine()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.MeasureDataSource.DropItemOnListView(designer.QueryDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 3)
+            WaitForResult(TableOf(designer), 4)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Click("MenuGraph2DPairMeasures")
+            Click(CType(Ribbon("MenuGraph2DSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().Single(Function(b) b.Text = "P - Amount,Quantity"), "pair")
+            Dim chart As C1.Win.C1Chart.C1Chart = designer.CubePlayerResultsGraph2DSource.Chart2DControl
+            chart.Refresh()
+            Assert.Equal({"Amount", "Quantity"}, {chart.Header.Text, chart.Footer.Text})
+            Assert.Contains(C1.Win.C1Chart.ChartRegionEnum.Footer, Enumerable.Range(0, chart.Width).Select(Function(x) chart.ChartRegionFromCoord(x, chart.Height \ 2)))
+            Assert.True(Enumerable.Range(0, chart.Height).Count(Function(y) chart.ChartRegionFromCoord(chart.Width \ 2, y) = C1.Win.C1Chart.ChartRegionEnum.Header) > 2 * chart.Font.Height)
         Finally
             designer.Close()
         End Try
