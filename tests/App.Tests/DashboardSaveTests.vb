@@ -195,4 +195,29 @@ Public Class DashboardSaveTests
         Assert.Equal({"863600|26450|15445", "221655|227470|227145|229225"}, Charts(MyOpened).Select(Function(g) String.Join("|", g.ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(c) CDbl(c.Y(0))))))
         MyOpened.Close()
     End Sub
+
+    ''' <summary>
+    ''' A click on a panel makes it current and the ribbon follows its view at once: the graph types
+    ''' are on for the graph panel (Area changes it only) and greyed for the table panel.
+    ''' </summary>
+    <Fact>
+    Public Sub PanelClicked_TheRibbonsGraphTypesFollowItsView()
+        Dim MyForm As FormQueryDashboardSource = NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                                               "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"})
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Dim Sources As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource() = Panels(MyForm).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)).ToArray()
+        Dim Bar As C1.Win.C1Ribbon.RibbonButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton)
+        MyForm.Activate()
+        ' The second panel clicked and shown as its graph, then each panel clicked in turn.
+        Sources(1).OnPanelChanged(True)
+        MyForm.OnMenuGraph(Nothing, EventArgs.Empty)
+        Sources(0).OnPanelChanged(True)
+        Assert.False(Bar.Enabled, "Bar on the table panel")
+        Sources(1).OnPanelChanged(True)
+        Assert.True(Bar.Enabled, "Bar on the graph panel")
+        WorkspaceTests.Run(mvarMain, "OnMenuGraphTypeArea", Nothing, EventArgs.Empty)
+        Assert.Equal("Area", Sources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType.ToString())
+        Assert.NotEqual(QueryPanelTypeEnum.Graph2D, Sources(0).QueryDashBoardPanel.QueryDashBoardPanelType)
+        MyForm.Close()
+    End Sub
 End Class

@@ -84,7 +84,10 @@ Public Class ResultsWindowTests
 
     ''' <summary>The main window's ribbon command clicked, as its button in the ribbon is.</summary>
     Private Sub Click(ByVal name As String)
-        Dim MyItem As C1.Win.C1Ribbon.RibbonItem = Ribbon(name)
+        Click(Ribbon(name), name)
+    End Sub
+
+    Private Shared Sub Click(ByVal MyItem As C1.Win.C1Ribbon.RibbonItem, ByVal name As String)
         Dim MyClick As [Delegate] = CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate])
         Assert.True(MyItem.Enabled AndAlso MyClick IsNot Nothing, name)
         MyClick.DynamicInvoke(MyItem, EventArgs.Empty)
@@ -586,6 +589,35 @@ Public Class ResultsWindowTests
             Dim MyValues As Double() = Values(designer.CubePlayerResultsGraph2DSource.Chart2DControl)
             Assert.Contains(211200.0, MyValues)
             Assert.Equal(MyValues, Values(ReopenedAsStaticReport().CubePlayerResultsGraph2DSource.Chart2DControl))
+        Finally
+            For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
+                MyReport.Close()
+            Next
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A static report of a designer's graph of two measures lists them in the ribbon's Selected
+    ''' Measure as it opens (each, All and the pair), and Quantity there draws the Quantity values.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_StaticReport_ListsItsMeasuresInTheRibbon()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.MeasureDataSource.DropItemOnListView(designer.QueryDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 3)
+            WaitForResult(TableOf(designer), 4)
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 9)
+            WaitForResult(TableOf(designer), 5)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Dim MyReport As FormQueryStaticReportSingleSource = ReopenedAsStaticReport()
+            Dim MyMeasures As C1.Win.C1Ribbon.RibbonItem() = CType(Ribbon("MenuGraph2DSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().ToArray()
+            Assert.Equal({"Amount", "Quantity", "All", "P - Amount,Quantity"}, MyMeasures.Select(Function(m) m.Text))
+            Click(MyMeasures(1), "Quantity")
+            Assert.Equal({192.0, 183.0, 201.0}, MyReport.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(c) CDbl(c.Y(0))))
         Finally
             For Each MyReport As FormQueryStaticReportSingleSource In StaticReports()
                 MyReport.Close()

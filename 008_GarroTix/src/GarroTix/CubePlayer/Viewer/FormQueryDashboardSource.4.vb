@@ -418,6 +418,22 @@ Namespace GarroTix.CubePlayer.Viewer
         End Sub
 
         ''' <summary>
+        ''' A panel made the current one (activated, or its panel or header clicked): the menus and
+        ''' toolbars follow its view, as after OnMenuGraph and OnMenuGrid.
+        ''' </summary>
+        Protected Overrides Sub OnQueryDocumentDataSource(ByRef MySender As Object, ByVal MyProperty As CubePlayerMultiResultsDataSource.PropertyEnum, ByVal MyChildProperty As Integer, ByRef MyData As Object)
+            MyBase.OnQueryDocumentDataSource(MySender, MyProperty, MyChildProperty, MyData)
+            Select Case MyProperty
+                Case CubePlayerMultiResultsDataSource.PropertyEnum.Activated, CubePlayerMultiResultsDataSource.PropertyEnum.Panel, CubePlayerMultiResultsDataSource.PropertyEnum.Header
+                    If (Not FormMain.MainForm.IsTabChecking) Then
+                        FormMain.MainForm.InitialiseMenuState()
+                        FormMain.MainForm.InitialiseGeneralToolbar()
+                        FormMain.MainForm.InitialiseApplicationToolbar()
+                    End If
+            End Select
+        End Sub
+
+        ''' <summary>
         ''' Same behaviour as OnMenuGrid, but not an override. It calls the base switch directly, so
         ''' any further override of OnMenuGrid is not run from here.
         ''' </summary>

@@ -133,6 +133,19 @@ Public Class FormQueryStaticReportSingleSource
         If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum.StaticResultsModeTable Then FormMain.MainForm.SetCheckedStateForTable()
     End Sub
 
+    ''' <summary>
+    ''' The graph panel shown or removed: the graph commands (its Selected Measure among them) follow
+    ''' it, as in the results window.
+    ''' </summary>
+    Public Overrides Sub OnShowGraph2D(ByVal MySender As Object, ByVal MyEvent As EventArgs)
+        MyBase.OnShowGraph2D(MySender, MyEvent)
+        If FormMain.MainForm.IsTabChecking = False Then
+            FormMain.MainForm.InitialiseMenuState()
+            FormMain.MainForm.InitialiseGeneralToolbar()
+            FormMain.MainForm.InitialiseApplicationToolbar()
+        End If
+    End Sub
+
 End Class
 
 End Namespace
