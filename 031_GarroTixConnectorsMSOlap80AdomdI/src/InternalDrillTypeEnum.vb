@@ -111,7 +111,6 @@ Public Enum InternalDrillTypeEnum
     InternalDrillDownLevelSpecificMeasures
     InternalDrillDownMemberDefaultMeasure
     InternalDrillDownMemberSpecificMeasures
-    InternalDrillFilterPushDimension
     InternalDrillFilterRemoveMember
     InternalDrillIsolateRemoveMember
     InternalDrillTypeMeasureSumAllCalculation
@@ -192,6 +191,7 @@ Public Enum InternalDrillTypeEnum
     InternalDrillDownSetMoreOptions = DrillDownSetMore
     InternalDrillFilterFastMember = FilterFastMember
     InternalDrillFilterMember = FilterMember
+    InternalDrillFilterPushDimension = PushToFilter
     InternalDrillIsolateFastMember = IsolateFastMember
     InternalDrillIsolateMember = IsolateMember
     InternalDrillNone = UnKnown

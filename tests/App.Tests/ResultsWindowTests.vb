@@ -646,15 +646,79 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
-    ''' <summary>A place on the series' bar, found as the chart's own hit test finds it.</summary>
-    Private Shared Function PlaceOnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal series As Integer) As Point
-        Return Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, series))
+    ''' <summary>A place on the series' bar (on its given point's bar, if one is given), found as the chart's own hit test finds it.</summary>
+    Private Shared Function PlaceOnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal series As Integer, Optional ByVal point As Integer = -1) As Point
+        Return Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, series, point))
     End Function
 
-    Private Shared Function OnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal place As Point, ByVal series As Integer) As Boolean
+    Private Shared Function OnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal place As Point, ByVal series As Integer, ByVal point As Integer) As Boolean
         Dim MySeries As Integer = -1, MyPoint As Integer = -1, MyDistance As Integer = -1
-        Return chart.ChartGroups(0).CoordToDataIndex(place.X, place.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, MySeries, MyPoint, MyDistance) AndAlso MyDistance = 0 AndAlso MySeries = series
+        Return chart.ChartGroups(0).CoordToDataIndex(place.X, place.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, MySeries, MyPoint, MyDistance) AndAlso MyDistance = 0 AndAlso MySeries = series AndAlso (point < 0 OrElse MyPoint = point)
     End Function
+
+    ''' <summary>
+    ''' The items of a drop-down (Isolate, Push to filter...) of the graph's menu, opened by a right click
+    ''' on the series' bar over the point.
+    ''' </summary>
+    Private Shared Function BarMenu(ByVal graph As CubePlayerResultsGraph2DSource, ByVal series As Integer, ByVal point As Integer, ByVal name As String) As ToolStripItem()
+        graph.Chart2DControl.Refresh()
+        Dim MyPlace As Point = PlaceOnSeries(graph.Chart2DControl, series, point)
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(graph.Chart2DControl, {New MouseEventArgs(MouseButtons.Right, 1, MyPlace.X, MyPlace.Y, 0)})
+        CType(Member(graph, "PopupMenu"), ContextMenuStrip).Close()
+        Return CType(Member(graph, name), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A right click on the Clothing / East bar of a designer's graph (categories on rows, regions on
+    ''' columns) offers that bar's members: Isolate > Clothing leaves the Clothing row in the table and
+    ''' the graph, then Push to filter > South on its South bar leaves its South amount.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_BarMenu_IsolatesAndPushesToFilterTheBarsMembers()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitForResult(TableOf(designer), 5)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso Labels(designer.CubePlayerResultsGraph2DSource.Chart2DControl).Length = 4)
+            Click("ToolButtonGraphBar")
+            Dim MyItems As ToolStripItem() = BarMenu(designer.CubePlayerResultsGraph2DSource, 1, 2, "menuIsolate")
+            Assert.Equal({"East", "Clothing"}, MyItems.Take(2).Select(Function(i) i.Text))
+            MyItems(1).PerformClick()
+            WaitForResult(TableOf(designer), 3)
+            Assert.Equal("Clothing|6,390.00|6,740.00|6,540.00|6,780.00", Shown(TableOf(designer)).Last())
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 1)
+            Assert.Equal(6740.0, CDbl(designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList(0).Y(1)))
+            MyItems = BarMenu(designer.CubePlayerResultsGraph2DSource, 0, 1, "menuPushToFilter")
+            Assert.Equal({"South", "Clothing"}, MyItems.Select(Function(i) i.Text))
+            MyItems(0).PerformClick()
+            WaitForResult(TableOf(designer), 2)
+            Assert.Equal("Clothing|6,740.00", Shown(TableOf(designer)).Last())
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' In a query's results window (no designer: the isolate is the table's own query) the graph's
+    ''' Isolate > Clothing on the Clothing / East bar leaves the Clothing row.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_BarMenuIsolate_InAQuerysResults_LeavesTheRow()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]", 4)
+        Try
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() results.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso results.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Dim MyItems As ToolStripItem() = BarMenu(results.CubePlayerResultsGraph2DSource, 1, 2, "menuIsolate")
+            Assert.Equal({"East", "Clothing"}, MyItems.Take(2).Select(Function(i) i.Text))
+            MyItems(1).PerformClick()
+            WaitForResult(TableOf(results), 2)
+            Assert.Equal("Clothing|6,390.00|6,740.00|6,540.00|6,780.00", Shown(TableOf(results)).Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
 
     ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are

@@ -230,7 +230,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             CubePlayerResultsTableSource.ExecuteInternalQuery(InternalDrillTypeEnum.IsolateMember, sender, e)
         End Sub
         Protected Sub OnIsolateFastMember(ByVal sender As Object, ByVal e As System.EventArgs)
-            CubePlayerResultsTableSource.ExecuteInternalQuery(InternalDrillTypeEnum.IsolateMember, sender, e)
+            CubePlayerResultsTableSource.ExecuteInternalQuery(InternalDrillTypeEnum.IsolateFastMember, sender, e)
         End Sub
 
         Public Overrides Sub OnMenuPushToFilter(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -304,11 +304,11 @@ Partial Public Class CubePlayerResultsGraph2DSource
                   If ((Not Me.QueryGraph2DAllMember Is Nothing) AndAlso (Me.QueryGraph2DAllMember.IsPairMeasure)) Then Exit Select
                   If ((Not Me.QueryGraph2DAllMember Is Nothing) AndAlso (Me.QueryGraph2DAllMember.IfStacked)) Then Exit Select
 
-                  ' In Fast mode the point index picks the grid row and the series index picks the
-                  ' column, both offset past the fixed cells. For example, cIndex 2 with
-                  ' FixedRowCount 1 gives row 3.
-                  Dim AxisRow As Integer = cIndex + Me.QueryTableResult.FixedRowCount
-                  Dim AxisCol As Integer = lIndex + Me.QueryTableResult.FixedColumnCount
+                  ' In Fast mode the series index picks the grid row (one series per data row) and
+                  ' the point index picks the column, both offset past the fixed cells. For example,
+                  ' lIndex 2 with FixedRowCount 1 gives row 3.
+                  Dim AxisRow As Integer = lIndex + Me.QueryTableResult.FixedRowCount
+                  Dim AxisCol As Integer = cIndex + Me.QueryTableResult.FixedColumnCount
 
                   Select Case (Me.QueryTableResult.MeasuresAxisPosition)
 
@@ -349,8 +349,8 @@ Partial Public Class CubePlayerResultsGraph2DSource
 
                         ' The counter starts at one minus the number of axis objects and goes up
                         ' once per matching measure header before it is compared. With two axis
-                        ' objects it starts at -1, so series 0 is the first matching header and
-                        ' series 1 is the second.
+                        ' objects it starts at -1, so point 0 is the first matching header and
+                        ' point 1 is the second.
                         Index = (1 - Me.QueryTableResult.QueryAxisObjects.Count)
 
                         Dim GridQueryControl As C1FlexGrid = Me.QueryTableSource.GridQueryControl
@@ -365,12 +365,12 @@ Partial Public Class CubePlayerResultsGraph2DSource
                               ' A header cell matches only when its user data is an ADOMD Member
                               ' on level "[Measures].[MeasuresLevel]" whose caption equals the
                               ' selected measure's GraphName. If no column matches, AxisCol keeps
-                              ' lIndex + FixedColumnCount.
+                              ' cIndex + FixedColumnCount.
                               If (Not GridQueryControl.GetUserData(rowIDx, cellIndex) Is Nothing) AndAlso (GridQueryControl.GetUserData(rowIDx, cellIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member)) Then
                                 If (CType(GridQueryControl.GetUserData(rowIDx, cellIndex), Microsoft.AnalysisServices.AdomdClient.Member).LevelName.Equals("[Measures].[MeasuresLevel]")) _
                                 AndAlso (CType(GridQueryControl.GetUserData(rowIDx, cellIndex), Microsoft.AnalysisServices.AdomdClient.Member).Caption.Equals(sMeasurecaption)) Then
                                   Index = Index + 1
-                                  If (Index = lIndex) Then
+                                  If (Index = cIndex) Then
                                     AxisCol = cellIndex
                                     bTest = True
                                     Exit For

@@ -132,9 +132,9 @@ Partial Public Class CubePlayerTableSource
             myColumnAxisObjectsProperty = myColumnAxisObjectsProperty & QueryTableResult.QueryAxisObjects.Item(1).DimensionPropertiesString(True)
         End If
         Select Case MyMdxTableCellMember.TableAxisIndex
-            Case TableAxisIndexEnum.Rows
-                ' A row isolate needs only the row set. AXIS(1) is written only when a column set
-                ' exists.
+            Case TableAxisIndexEnum.Columns
+                ' A column isolate needs only the column set (axis object 0). AXIS(1) is written
+                ' only when a row set exists.
                 If myRowAxisObjects <> "" Then
                     ' The WITH clause is carried over so that calculated members or sets named in
                     ' the axis text stay defined.
@@ -149,7 +149,7 @@ Partial Public Class CubePlayerTableSource
                     myCustomDescribeMdx = myCustomDescribeMdx & "(|"
                     myCustomDescribeMdx = myCustomDescribeMdx & myRowAxisObjects
                     myCustomDescribeMdx = myCustomDescribeMdx & ", |"
-                    ' With a row set {[Geo].[Country].Members} and member [Geo].[Country].&[CA],
+                    ' With a column set {[Geo].[Country].Members} and member [Geo].[Country].&[CA],
                     ' this yields "Filter(|{[Geo].[Country].Members},
                     ' |[Geo].[Country].CurrentMember IS [Geo].[Country].&[CA]|)|". Only tuples
                     ' whose current member on that hierarchy is CA remain.
@@ -183,10 +183,10 @@ Partial Public Class CubePlayerTableSource
                     myCustomDescribeMdx = CommonRoutines.OptimizeMdxCommand(myCustomDescribeMdx)
                 End If
 
-            ' For a column member, the row set is written unfiltered on AXIS(0) and the Filter is
-            ' applied to the column set on AXIS(1).
-            Case TableAxisIndexEnum.Columns
-                ' Isolating a column member still needs the row axis, because an MDX query cannot
+            ' For a row member, the column set is written unfiltered on AXIS(0) and the Filter is
+            ' applied to the row set on AXIS(1).
+            Case TableAxisIndexEnum.Rows
+                ' Isolating a row member still needs the column axis, because an MDX query cannot
                 ' name AXIS(1) without AXIS(0). If either axis set is empty, the result is an
                 ' empty string and the caller runs nothing.
                 If myRowAxisObjects <> "" AndAlso myColumnAxisObjects <> "" Then
@@ -265,7 +265,7 @@ Partial Public Class CubePlayerTableSource
         End If
         ' Rows and columns produce a query; any other axis value leaves the result "".
         Select Case MyMember.TableAxisIndex
-            Case TableAxisIndexEnum.Rows
+            Case TableAxisIndexEnum.Columns
                 If myRowAxisObjects <> "" Then
                     If Not QueryTableResult.WithClause = "" Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "WITH|" & QueryTableResult.WithClause & "|"
@@ -309,7 +309,7 @@ Partial Public Class CubePlayerTableSource
                     myCustomDescribeMdx = CommonRoutines.OptimizeMdxCommand(myCustomDescribeMdx)
                 End If
 
-            Case TableAxisIndexEnum.Columns
+            Case TableAxisIndexEnum.Rows
                 If myRowAxisObjects <> "" AndAlso myColumnAxisObjects <> "" Then
                     If Not QueryTableResult.WithClause = "" Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "WITH|" & QueryTableResult.WithClause & "|"
@@ -388,7 +388,7 @@ Partial Public Class CubePlayerTableSource
         ' Each handled axis returns from inside its branch. Reaching the end of the Select means
         ' the axis was not handled or an axis set was empty, so String.Empty is returned.
         Select Case GetTableAxisIndex(MyMember)
-            Case TableAxisIndexEnum.Rows
+            Case TableAxisIndexEnum.Columns
                 If myRowAxisObjects <> "" Then
                     If Not QueryTableResult.WithClause = "" Then
                         myCustomDescribeMdx.Append("WITH|" & QueryTableResult.WithClause & "|")
@@ -400,7 +400,7 @@ Partial Public Class CubePlayerTableSource
                     myCustomDescribeMdx.Append("Filter|")
                     myCustomDescribeMdx.Append("(|")
                     myCustomDescribeMdx.Append(myRowAxisObjects)
-                    ' The separator here also opens with "|", so the row set is closed off before
+                    ' The separator here also opens with "|", so the column set is closed off before
                     ' the comma even if its text does not end in one.
                     myCustomDescribeMdx.Append("|, |")
                     myCustomDescribeMdx.Append(mvarCurrentCube.GetParentHeirarchyUniqueName(MyMember) & ".CurrentMember IS " & MyMember.UniqueName & "|")
@@ -430,7 +430,7 @@ Partial Public Class CubePlayerTableSource
                     Return CommonRoutines.OptimizeMdxCommand(myCustomDescribeMdx.ToString)
                 End If
 
-            Case TableAxisIndexEnum.Columns
+            Case TableAxisIndexEnum.Rows
                 If myRowAxisObjects <> "" AndAlso myColumnAxisObjects <> "" Then
                     If Not QueryTableResult.WithClause = "" Then
                         myCustomDescribeMdx.Append("WITH|" & QueryTableResult.WithClause & "|")
@@ -506,7 +506,7 @@ Partial Public Class CubePlayerTableSource
         ' The axis still comes from GetTableAxisIndex, not from qtr, so the member is placed by
         ' where it sits in the current table.
         Select Case GetTableAxisIndex(MyMember)
-            Case TableAxisIndexEnum.Rows
+            Case TableAxisIndexEnum.Columns
                 If myRowAxisObjects <> "" Then
                     If Not qtr.WithClause = "" Then
                         myCustomDescribeMdx.Append("WITH|" & qtr.WithClause & "|")
@@ -546,7 +546,7 @@ Partial Public Class CubePlayerTableSource
                     Return CommonRoutines.OptimizeMdxCommand(myCustomDescribeMdx.ToString)
                 End If
 
-            Case TableAxisIndexEnum.Columns
+            Case TableAxisIndexEnum.Rows
                 ' Both axis sets of qtr must be present, because AXIS(1) cannot be sent without
                 ' AXIS(0).
                 If myRowAxisObjects <> "" AndAlso myColumnAxisObjects <> "" Then

@@ -115,7 +115,6 @@ Partial Public Class QueryDesignerDataSource
         ClearDataArea
         MoveDimensionToRows
         MoveDimensionToColumns
-        MoveDimensionToFilter
         PropertyPostBack
         RefreshDesigner
         MemberAdded
@@ -173,6 +172,9 @@ Partial Public Class QueryDesignerDataSource
         ' The list item menu's last child, children and descendants (a level) raise this once
         ' their entry stands in the list.
         BlocCheckedChangeProperty = ItemAdded
+        ' A list's Push to filter (the table's and the graph's menus) and a drag into the filter list
+        ' raise this once the dimension's member is to move to the filter.
+        MoveDimensionToFilter = DimensionMoveToFilter
     End Enum
 
     Public Enum DataTypeEnum
