@@ -727,6 +727,25 @@ Public Class ResultsWindowTests
     End Function
 
     ''' <summary>
+    ''' A designer's row header menu, Organize Dimensions > Move dimension to columns: the categories
+    ''' leave the designer's rows for its columns, and its query runs with them there.
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_RowHeaderMoveDimensionToColumns_MovesTheCategoriesToTheColumns()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            Dim table As CubePlayerResultsTableSource = TableOf(designer)
+            Dim MyItem As New ToolStripMenuItem With {.Tag = table.GridQueryResults.GetUserData(1, 0)}
+            GetType(CubePlayerTableSource).GetMethod("OnMenuMoveToAnotherAxis", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table, {MyItem, EventArgs.Empty})
+            WaitUntil(Function() designer.RowDataSource.ListViewControl.Items.Count = 0 AndAlso table.GridQueryResults.Cols.Count = 3)
+            Assert.Equal({"Category"}, designer.ColumnDataSource.ListViewControl.Items.Cast(Of ListViewItem).Select(Function(i) CType(i.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level).Name))
+            Assert.Equal({"Bikes|Clothing|Accessories", "Amount|Amount|Amount", "863,600.00|26,450.00|15,445.00"}, Shown(table))
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A right click on the Clothing / East bar of a designer's graph (categories on rows, regions on
     ''' columns) offers that bar's members: Isolate > Clothing leaves the Clothing row in the table and
     ''' the graph, then Push to filter > South on its South bar leaves its South amount.

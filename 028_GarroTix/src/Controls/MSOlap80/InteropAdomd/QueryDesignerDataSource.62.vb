@@ -113,8 +113,6 @@ Partial Public Class QueryDesignerDataSource
         SwapAxes
         ItemSelectedExecuteProperty
         ClearDataArea
-        MoveDimensionToRows
-        MoveDimensionToColumns
         PropertyPostBack
         RefreshDesigner
         MemberAdded
@@ -175,6 +173,10 @@ Partial Public Class QueryDesignerDataSource
         ' A list's Push to filter (the table's and the graph's menus) and a drag into the filter list
         ' raise this once the dimension's member is to move to the filter.
         MoveDimensionToFilter = DimensionMoveToFilter
+        ' A list's Move to rows / to columns (its item menu, the table's and the graph's menus, a drag
+        ' between the lists) raise these once the hierarchy's items are to move.
+        MoveDimensionToRows = DimensionMoveToRow
+        MoveDimensionToColumns = DimensionMoveToColumn
     End Enum
 
     Public Enum DataTypeEnum
