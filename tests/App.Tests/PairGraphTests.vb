@@ -85,6 +85,13 @@ Public Class PairGraphTests
             choosePair()
             Assert.Empty(MyBoxes)
             Assert.Equal({New Double() {905495.0}, New Double() {2318.0}}, Plotted(designer))
+            ' Its measure titles, turned, each read as one line: the second (Quantity) down the chart's right
+            ' side beside its axis, the first (Amount) at the bottom.
+            Dim chart As C1.Win.C1Chart.C1Chart = designer.CubePlayerResultsGraph2DSource.Chart2DControl
+            chart.Refresh()
+            Assert.Equal({"Amount", "Quantity"}, {chart.Header.Text, chart.Footer.Text})
+            Assert.Contains(C1.Win.C1Chart.ChartRegionEnum.Footer, Enumerable.Range(0, chart.Width).Select(Function(x) chart.ChartRegionFromCoord(x, chart.Height \ 2)))
+            Assert.True(Enumerable.Range(0, chart.Height).Count(Function(y) chart.ChartRegionFromCoord(chart.Width \ 2, y) = C1.Win.C1Chart.ChartRegionEnum.Header) > 2 * chart.Font.Height)
 
             ' Categories on columns: a point for each of them.
             Click(Ribbon("MenuTableChangeAxis"))

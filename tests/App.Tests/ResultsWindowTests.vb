@@ -678,32 +678,6 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Graph > Pair of Amount and Quantity: the two measure titles, turned, each read as one line, the
-    ''' second (Quantity) down the chart's right side beside its axis, the first (Amount) at the bottom.
-    ''' </summary>
-    <Fact>
-    Public Sub Graph2D_Pair_DrawsItsTurnedTitlesAsOneLine()
-        Dim designer As FormQueryDesignerSource = ShowDesigner()
-        Try
-            designer.MeasureDataSource.DropItemOnListView(designer.QueryDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
-            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 3)
-            WaitForResult(TableOf(designer), 4)
-            Click("MenuGraph2DDisplay")
-            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
-            Click("ToolButtonGraphBar")
-            Click("MenuGraph2DPairMeasures")
-            Click(CType(Ribbon("MenuGraph2DSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().Single(Function(b) b.Text = "P - Amount,Quantity"), "pair")
-            Dim chart As C1.Win.C1Chart.C1Chart = designer.CubePlayerResultsGraph2DSource.Chart2DControl
-            chart.Refresh()
-            Assert.Equal({"Amount", "Quantity"}, {chart.Header.Text, chart.Footer.Text})
-            Assert.Contains(C1.Win.C1Chart.ChartRegionEnum.Footer, Enumerable.Range(0, chart.Width).Select(Function(x) chart.ChartRegionFromCoord(x, chart.Height \ 2)))
-            Assert.True(Enumerable.Range(0, chart.Height).Count(Function(y) chart.ChartRegionFromCoord(chart.Width \ 2, y) = C1.Win.C1Chart.ChartRegionEnum.Header) > 2 * chart.Font.Height)
-        Finally
-            designer.Close()
-        End Try
-    End Sub
-
     ''' <summary>A place on the series' bar (on its given point's bar, if one is given), found as the chart's own hit test finds it.</summary>
     Private Shared Function PlaceOnSeries(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal series As Integer, Optional ByVal point As Integer = -1) As Point
         Return Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) OnSeries(chart, p, series, point))
