@@ -17,12 +17,21 @@ Public Class OlapServerFixture
     Private mvarConnection As Connection
     Private mvarCube As Cube
 
+    ''' <summary>
+    ''' A server that does not answer within its wait (gone at its start, or slower than the
+    ''' wait) is stopped, and one is started on another port, three times at most.
+    ''' </summary>
     Public Sub New()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Start()
+        For attempt As Integer = 1 To 3
+            Dim probe As New TcpListener(IPAddress.Loopback, 0)
+            probe.Start()
+            Port = CType(probe.LocalEndpoint, IPEndPoint).Port
+            probe.Stop()
+            If Start() Then Return
+            Console.Error.WriteLine("The OLAP stand-in on port {0} did not answer (exited: {1}).", Port, mvarProcess.HasExited)
+            If Not mvarProcess.HasExited Then mvarProcess.Kill()
+        Next
+        Throw New InvalidOperationException("The OLAP stand-in did not answer.")
     End Sub
 
     ''' <summary>Stops the server and starts it again on its port, as its administrator restarts it.</summary>
@@ -32,23 +41,29 @@ Public Class OlapServerFixture
         Start()
     End Sub
 
-    Private Sub Start()
+    ''' <summary>Starts the server on Port; True once it answers an HTTP request (30 seconds at most).</summary>
+    Private Function Start() As Boolean
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         While Not Directory.Exists(Path.Combine(root, "stubs", "OlapServer"))
             root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
         End While
         Dim exe As String = Directory.GetFiles(Path.Combine(root, "stubs", "OlapServer", "bin"), "OlapServer.exe", SearchOption.AllDirectories).OrderByDescending(Function(f) File.GetLastWriteTimeUtc(f)).First()
         mvarProcess = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & Port) With {.UseShellExecute = False})
-        For i As Integer = 1 To 100
+        For i As Integer = 1 To 300
+            If mvarProcess.HasExited Then Return False
             Try
-                Using c As New TcpClient("127.0.0.1", Port)
-                    Exit For
-                End Using
-            Catch ex As SocketException
+                WebRequest.Create("http://127.0.0.1:" & Port & "/xmla").GetResponse().Close()
+                Return True
+            Catch ex As WebException When ex.Response IsNot Nothing
+                ' Its answer to a request without a user: 401.
+                ex.Response.Close()
+                Return True
+            Catch ex As WebException
                 Threading.Thread.Sleep(100)
             End Try
         Next
-    End Sub
+        Return False
+    End Function
 
     ''' <summary>
     ''' A connection registered with a user name, its cube opened: the program asks for the
