@@ -52,7 +52,9 @@ Public Class OlapServerFixture
         For i As Integer = 1 To 300
             If mvarProcess.HasExited Then Return False
             Try
-                WebRequest.Create("http://127.0.0.1:" & Port & "/xmla").GetResponse().Close()
+                Dim request As WebRequest = WebRequest.Create("http://127.0.0.1:" & Port & "/xmla")
+                request.Timeout = 5000
+                request.GetResponse().Close()
                 Return True
             Catch ex As WebException When ex.Response IsNot Nothing
                 ' Its answer to a request without a user: 401.
