@@ -49,7 +49,8 @@ Public Class OlapServerFixture
         End While
         Dim exe As String = Directory.GetFiles(Path.Combine(root, "stubs", "OlapServer", "bin"), "OlapServer.exe", SearchOption.AllDirectories).OrderByDescending(Function(f) File.GetLastWriteTimeUtc(f)).First()
         mvarProcess = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & Port) With {.UseShellExecute = False})
-        For i As Integer = 1 To 300
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        While waited.ElapsedMilliseconds < 30000
             If mvarProcess.HasExited Then Return False
             Try
                 Dim request As WebRequest = WebRequest.Create("http://127.0.0.1:" & Port & "/xmla")
@@ -63,7 +64,7 @@ Public Class OlapServerFixture
             Catch ex As WebException
                 Threading.Thread.Sleep(100)
             End Try
-        Next
+        End While
         Return False
     End Function
 
