@@ -219,6 +219,30 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
+    ''' View Editor on a saved query of the workspace tree, its tab closed, opens it in the MDX
+    ''' editor with its text; again, with another tab in front, it brings that same tab forward.
+    ''' </summary>
+    <Fact>
+    Public Sub ViewEditor_OpensTheSavedQuery_AndBringsItsOpenTabToTheFront()
+        Const Mdx As String = "SELECT {[Measures].[Amount]} ON COLUMNS, {[Date].[Year].Members} ON ROWS FROM [Sales]"
+        Dim MyConnection As Connection = NewConnection()
+        Answering(Sub(f) Return, Sub() Assert.True(CBool(Run(Workspace, "ConnectToWorkspace", MyConnection, False, True))))
+        Dim MyEditor As QueryEditor = Workspace.Project.Solutions.Cast(Of Solution)().Last().QueryEditors(0)
+        MyEditor.MdxCommand = Mdx
+        Dim MyTabs As Func(Of FormMDXQuerySource()) = Function() mvarMain.DockingManager.Documents.OfType(Of FormMDXQuerySource)().Where(Function(d) d.Tag Is MyEditor).ToArray()
+        MyTabs().Single().CloseContent()
+        Assert.Empty(MyTabs())
+        For i As Integer = 1 To 2
+            CType(Member(mvarMain, "DCStartPage"), FormStartPage).Activate()
+            Press(WorkspaceTree, SelectNode(WorkspaceTree, MyEditor))
+            Answering(Sub(f) Return, Sub() Choose(WorkspaceTree, "MenuViewItem"))
+            Assert.Same(MyTabs().Single(), mvarMain.DockingManager.ActiveDocument)
+            Assert.Equal(Mdx, CType(Member(MyTabs().Single(), "MdxQueryEditor"), Control).Text)
+        Next
+        MyTabs().Single().CloseContent()
+    End Sub
+
+    ''' <summary>
     ''' Save Workspace registers the workspace as a project a new client (the next start) lists;
     ''' Clear Workspace, answered No to saving, empties it; File > Open > Workspace registers the
     ''' project file it opens.

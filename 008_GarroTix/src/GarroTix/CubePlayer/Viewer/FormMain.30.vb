@@ -435,7 +435,11 @@ Namespace GarroTix.CubePlayer.Viewer
             If DCDesignerMeasureSource.IsHidden Then DCDesignerMeasureSource.Show()
             DCDesignerMeasureSource.ViewItem(CurrentDocument)
         End Sub
+        ''' <summary>
+        ''' Opens a query editor in the MDX editor, or brings its open tab to the front.
+        ''' </summary>
         Friend Sub ViewItem(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor)
+            DCWorkspaceExplorer.WorkspaceExplorerControl.EditItem(MyItem)
         End Sub
         Friend Sub ViewItem(ByRef MyItem As Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory)
         End Sub
