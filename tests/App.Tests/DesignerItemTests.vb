@@ -8,7 +8,7 @@ Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 ''' <summary>
 ''' A designer laid out in its window (categories on rows, regions on columns): Document Generator >
 ''' Dynamic > Document lists its query, and its file keeps its query and Auto Run (Save Workspace
-''' copies the file).
+''' copies the file); the result table's commands change its query with its lists.
 ''' </summary>
 <Collection("Program")>
 Public Class DesignerItemTests
@@ -83,5 +83,27 @@ Public Class DesignerItemTests
         Dim MyRead As New QueryDesigner(MyWindow.QueryDesigner.Solution, MyWindow.QueryDesigner.ItemFile)
         Assert.Equal(MyWindow.QueryDesigner.MdxCommand, MyRead.MdxCommand)
         Assert.False(MyRead.IsAutoExecution)
+    End Sub
+
+    ''' <summary>
+    ''' The result table's commands to the designer (a column header's dimension Remove, a measure
+    ''' header's Isolate, the Remove Filter menu) change the designer's query with its lists (they
+    ''' emptied the lists and left the query as it was).
+    ''' </summary>
+    <Fact>
+    Public Sub TableCommands_ChangeTheDesignersQueryWithItsLists()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyCube As Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
+        MyWindow.FilterDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Date].[Date].[Year].&[2023]"))
+        Assert.Contains("[Date].[Date].[Year].&[2023]", MyWindow.QueryDesigner.MdxCommand)
+        mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "HierarchyRemove", MyMembersAsString:="[Region].[Region]", MySource:="Col")
+        Assert.DoesNotContain("[Region]", MyWindow.QueryDesigner.MdxCommand)
+        mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "IsolateOneMeasure", MyMembersAsString:="[Measures].[Quantity]")
+        Assert.DoesNotContain("[Measures].[Amount]", MyWindow.QueryDesigner.MdxCommand)
+        Assert.Contains("[Measures].[Quantity]", MyWindow.QueryDesigner.MdxCommand)
+        mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "RemoveFilter", MyMembersAsString:="[Date].[Date]")
+        Assert.DoesNotContain("[Date]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
 End Class

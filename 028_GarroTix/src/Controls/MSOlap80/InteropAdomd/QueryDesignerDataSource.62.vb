@@ -120,8 +120,6 @@ Partial Public Class QueryDesignerDataSource
         ShowColumns
         ListViewControl
         SlicerAddMember
-        NoItemSelectedForMove
-        SelectedItemForMove
         RefreshDataSource
         InitialiseDataSource
         ClearAllItems
@@ -153,6 +151,10 @@ Partial Public Class QueryDesignerDataSource
         OlapClearAll = ItemClearAll
         ' The list raises these for its delete and for its moves (menu, keys, dragging in the list).
         NodeIsChecked = ItemDeleted
+        ' The result table's commands to the designer (a dimension's Remove, RemoveFilter, a measure's
+        ' Remove or Isolate) raise these once they took items out of the list, left empty or not.
+        NoItemSelectedForMove = ItemDeleted
+        SelectedItemForMove = ItemDeleted
         PropertyTag = ItemMoved
         ItemMoveUpDown = ItemMoved
         ' A paste or a direct drop raises this once its items are in the list.
