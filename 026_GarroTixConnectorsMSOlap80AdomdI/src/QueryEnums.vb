@@ -224,10 +224,11 @@ Public Enum DisplayModeEnum
     Display_Topdown
     Display_Bottomup
     Display_columnsTotal
-    Members
-    UniqueNames
-    MembersAndUniqueNames
-    TotalOnly
+    ' The static result's (027) chart groups are made in its simple, partial and full displays.
+    Members = SimpleDisplay
+    UniqueNames = PartialDisplay
+    MembersAndUniqueNames = FullDisplay
+    TotalOnly = Display_columnsTotal + 4
     ' The static result's (027) measure reader reads the simple grid's cells under this name.
     FastOnDemand = dmFastMode
     FastDisplay = TotalOnly + 2

@@ -105,4 +105,46 @@ Public Class PairGraphTests
             Directory.Delete(mvarRoot, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A static report saved from a result with its graph (regions by Amount and Quantity on the
+    ''' columns): the graph's All draws both measures for each region, and the pair Amount against
+    ''' Quantity, each summed over the categories.
+    ''' </summary>
+    <Fact>
+    Public Sub StaticReport_AllAndPairDrawBothMeasuresForEachRegion()
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, "SELECT [Region].[Region].[Region].Members * {[Measures].[Amount], [Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]")
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Dim report As FormQueryStaticReportSingleSource = Nothing
+        Dim name As String = "RAQ" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Try
+            ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
+            Click(Ribbon("MenuGraph2DDisplay"))
+            ResultsWindowTests.WaitUntil(Function() results.CubePlayerResultsGraph2DSource IsNot Nothing)
+            StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
+                                                                 CType(StaticReportTests.Member(d, "txtItemName"), TextBox).Text = name
+                                                                 CType(StaticReportTests.Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                 CType(StaticReportTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                             End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
+            Dim explorer As Object = StaticReportTests.Member(StaticReportTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
+            PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
+            report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
+            Dim graph = report.CubePlayerResultsGraph2DSource
+            Dim drawn = Function(caption As String)
+                            graph.SelectedMeasure.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = caption).PerformClick()
+                            Return {0, 1}.Select(Function(g) graph.Chart2DControl.ChartGroups(g).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(s) Enumerable.Range(0, s.Length).Select(Function(p) CDbl(s.Y(p))).ToArray()).ToArray()).ToArray()
+                        End Function
+            ' All: the Amount and Quantity series, a point a region; the pair: Amount, then Quantity on the second group.
+            Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("All")(0))
+            Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("P - Amount,Quantity").SelectMany(Function(g) g))
+        Finally
+            If report IsNot Nothing Then report.Close()
+            results.Close()
+            Directory.Delete(mvarRoot, True)
+        End Try
+    End Sub
 End Class

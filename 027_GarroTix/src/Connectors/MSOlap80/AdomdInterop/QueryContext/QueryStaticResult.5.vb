@@ -101,6 +101,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         ' 0. Measure Format
                         Graph2DAllMember.MeasureFormat = QueryMeasure.FormatStringOriginal
                         Graph2DAllMember.MeasureFormatToUse = QueryMeasure.FormatStringToUse
+                        Graph2DAllMember.QueryMeasuresInMDX = Me.QueryMeasures
 
                         ' I. Trends
                         Graph2DAllMember.DoWeHaveTrends = Me.DoWeHaveTrends

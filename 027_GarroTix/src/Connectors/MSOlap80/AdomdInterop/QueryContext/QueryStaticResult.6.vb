@@ -149,9 +149,9 @@ Partial Public Class QueryStaticResult
 				If MyGroupSetters.Count > 0 Then
 
 					For Each MyGroupSetter In MyGroupSetters
-						' One unique name is added per group setter, in the order the measures and
-						' columns were walked. That count sizes the data array.
-						sGroups.Add(MyGroupSetter.UniqueName)
+						' Each group's unique name is added once, in the order the columns were
+						' walked (every measure walks the same columns). That count sizes the data array.
+						If Not sGroups.Contains(MyGroupSetter.UniqueName) Then sGroups.Add(MyGroupSetter.UniqueName)
                     Next
 
                 End If
@@ -279,7 +279,7 @@ Partial Public Class QueryStaticResult
                 If MyGroupSetters.Count > 0 Then
 
                     For Each MyGroupSetter In MyGroupSetters
-                        sGroups.Add(MyGroupSetter.UniqueName)
+                        If Not sGroups.Contains(MyGroupSetter.UniqueName) Then sGroups.Add(MyGroupSetter.UniqueName)
                     Next
 
                 End If
@@ -447,7 +447,7 @@ Partial Public Class QueryStaticResult
                 If MyGroupSetters.Count > 0 Then
 
                     For Each MyGroupSetter In MyGroupSetters
-                        sGroups.Add(MyGroupSetter.UniqueName)
+                        If Not sGroups.Contains(MyGroupSetter.UniqueName) Then sGroups.Add(MyGroupSetter.UniqueName)
                     Next
 
                 End If
@@ -572,7 +572,7 @@ Partial Public Class QueryStaticResult
                 If MyGroupSetters.Count > 0 Then
 
                     For Each MyGroupSetter In MyGroupSetters
-                        sGroups.Add(MyGroupSetter.UniqueName)
+                        If Not sGroups.Contains(MyGroupSetter.UniqueName) Then sGroups.Add(MyGroupSetter.UniqueName)
                     Next
 
                 End If
