@@ -751,21 +751,49 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
-    ''' In a query's results window (no designer: the isolate is the table's own query) the graph's
-    ''' Isolate > Clothing on the Clothing / East bar leaves the Clothing row.
+    ''' In a query's results window (no designer: the isolate is the table's own query, its sets
+    ''' without braces) the graph's Isolate > Clothing on the Clothing / East bar leaves the Clothing row.
     ''' </summary>
     <Fact>
     Public Sub Graph2D_BarMenuIsolate_InAQuerysResults_LeavesTheRow()
-        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]", 4)
+        Dim results As FormQueryResultsSource = RunEditor("SELECT [Region].[Region].[Region].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales]", 4)
         Try
             Click("MenuGraph2DDisplay")
             WaitUntil(Function() results.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso results.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
             Click("ToolButtonGraphBar")
             Dim MyItems As ToolStripItem() = BarMenu(results.CubePlayerResultsGraph2DSource, 1, 2, "menuIsolate")
             Assert.Equal({"East", "Clothing"}, MyItems.Take(2).Select(Function(i) i.Text))
-            MyItems(1).PerformClick()
-            WaitForResult(TableOf(results), 2)
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                              MyItems(1).PerformClick()
+                                                              WaitForResult(TableOf(results), 2)
+                                                          End Sub)
             Assert.Equal("Clothing|6,390.00|6,740.00|6,540.00|6,780.00", Shown(TableOf(results)).Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' In a query's results window whose axis sets have no braces, the row header's Isolate > Clothing
+    ''' and the column header's Isolate > North each keep their member, the other axis whole.
+    ''' </summary>
+    <Theory>
+    <InlineData(2, 0, "Clothing|6,390.00|6,740.00|6,540.00|6,780.00")>
+    <InlineData(0, 1, "Bikes|211,200.00", "Clothing|6,390.00", "Accessories|4,065.00")>
+    Public Sub HeaderIsolate_InAQuerysResults_OfSetsWithoutBraces_KeepsTheMember(ByVal row As Integer, ByVal col As Integer, ByVal ParamArray shownRows As String())
+        Dim results As FormQueryResultsSource = RunEditor("SELECT [Region].[Region].[Region].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Measures].[Amount])", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(row, col)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+            CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                              CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+                                                              WaitUntil(Function() Shown(table).Skip(1).SequenceEqual(shownRows))
+                                                          End Sub)
+            Assert.Equal(shownRows, Shown(table).Skip(1))
         Finally
             results.Close()
         End Try

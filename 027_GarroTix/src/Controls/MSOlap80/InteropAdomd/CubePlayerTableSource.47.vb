@@ -165,7 +165,7 @@ Partial Public Class CubePlayerTableSource
                         If QueryTableResult.IsNonEmptyDefinedOnRow Then
                             myCustomDescribeMdx = myCustomDescribeMdx & "NON EMPTY|"
                         End If
-                        myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjects
+                        myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjects & "|"
                         If myColumnAxisObjectsProperty <> "" Then
                             myCustomDescribeMdx = myCustomDescribeMdx & "DIMENSION PROPERTIES|"
                             myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjectsProperty & "|"
@@ -197,7 +197,7 @@ Partial Public Class CubePlayerTableSource
                     If QueryTableResult.IsNonEmptyDefinedOnColumn Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "NON EMPTY|"
                     End If
-                    myCustomDescribeMdx = myCustomDescribeMdx & myRowAxisObjects
+                    myCustomDescribeMdx = myCustomDescribeMdx & myRowAxisObjects & "|"
 
                     If myRowAxisObjectsProperty <> "" Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "DIMENSION PROPERTIES|"
@@ -292,7 +292,7 @@ Partial Public Class CubePlayerTableSource
                         If QueryTableResult.IsNonEmptyDefinedOnRow Then
                             myCustomDescribeMdx = myCustomDescribeMdx & "NON EMPTY|"
                         End If
-                        myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjects
+                        myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjects & "|"
                         If myColumnAxisObjectsProperty <> "" Then
                             myCustomDescribeMdx = myCustomDescribeMdx & "DIMENSION PROPERTIES|"
                             myCustomDescribeMdx = myCustomDescribeMdx & myColumnAxisObjectsProperty & "|"
@@ -318,7 +318,7 @@ Partial Public Class CubePlayerTableSource
                     If QueryTableResult.IsNonEmptyDefinedOnColumn Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "NON EMPTY|"
                     End If
-                    myCustomDescribeMdx = myCustomDescribeMdx & myRowAxisObjects
+                    myCustomDescribeMdx = myCustomDescribeMdx & myRowAxisObjects & "|"
 
                     If myRowAxisObjectsProperty <> "" Then
                         myCustomDescribeMdx = myCustomDescribeMdx & "DIMENSION PROPERTIES|"
@@ -415,7 +415,7 @@ Partial Public Class CubePlayerTableSource
                         If QueryTableResult.IsNonEmptyDefinedOnRow Then
                             myCustomDescribeMdx.Append("NON EMPTY|")
                         End If
-                        myCustomDescribeMdx.Append(myColumnAxisObjects)
+                        myCustomDescribeMdx.Append(myColumnAxisObjects & "|")
                         If myColumnAxisObjectsProperty <> "" Then
                             myCustomDescribeMdx.Append("DIMENSION PROPERTIES|")
                             myCustomDescribeMdx.Append(myColumnAxisObjectsProperty & "|")
@@ -439,7 +439,7 @@ Partial Public Class CubePlayerTableSource
                     If QueryTableResult.IsNonEmptyDefinedOnColumn Then
                         myCustomDescribeMdx.Append("NON EMPTY|")
                     End If
-                    myCustomDescribeMdx.Append(myRowAxisObjects)
+                    myCustomDescribeMdx.Append(myRowAxisObjects & "|")
                     If myRowAxisObjectsProperty <> "" Then
                         myCustomDescribeMdx.Append("DIMENSION PROPERTIES|")
                         myCustomDescribeMdx.Append(myRowAxisObjectsProperty & "|")
@@ -531,7 +531,7 @@ Partial Public Class CubePlayerTableSource
                         If qtr.IsNonEmptyDefinedOnRow Then
                             myCustomDescribeMdx.Append("NON EMPTY|")
                         End If
-                        myCustomDescribeMdx.Append(myColumnAxisObjects)
+                        myCustomDescribeMdx.Append(myColumnAxisObjects & "|")
                         If myColumnAxisObjectsProperty <> "" Then
                             myCustomDescribeMdx.Append("DIMENSION PROPERTIES|")
                             myCustomDescribeMdx.Append(myColumnAxisObjectsProperty & "|")
@@ -557,7 +557,7 @@ Partial Public Class CubePlayerTableSource
                     If qtr.IsNonEmptyDefinedOnColumn Then
                         myCustomDescribeMdx.Append("NON EMPTY|")
                     End If
-                    myCustomDescribeMdx.Append(myRowAxisObjects)
+                    myCustomDescribeMdx.Append(myRowAxisObjects & "|")
                     If myRowAxisObjectsProperty <> "" Then
                         myCustomDescribeMdx.Append("DIMENSION PROPERTIES|")
                         myCustomDescribeMdx.Append(myRowAxisObjectsProperty & "|")
