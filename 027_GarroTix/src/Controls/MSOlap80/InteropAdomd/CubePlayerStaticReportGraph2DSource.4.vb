@@ -438,9 +438,9 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
                 Else
                     MyBase.OnPropertyChanged(PropertyEnum.Graph2DDataChanged, Nothing)
                 End If
-                ' This early exit skips the AddPeriods toggling and PrepareGraph3D that the normal
-                ' path does.
+                ' This early exit skips the AddPeriods toggling that the normal path does.
                 PrepareGraphMeasureMenus_NoExecute()
+                PrepareGraph3D()
                 Exit Sub
             End If
         End If
