@@ -141,9 +141,7 @@ Public Class PairGraphTests
             ' All: the Amount and Quantity series, a point a region; the pair: Amount, then Quantity on the second group.
             Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("All")(0))
             Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("P - Amount,Quantity").SelectMany(Function(g) g))
-            ' Chosen from the ribbon, closed and opened again: the pair is drawn across the whole graph panel.
-            Click(Ribbon("MenuGraph2DPairMeasures"))
-            Click(CType(Ribbon("MenuGraph2DSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().Single(Function(b) b.Text = "P - Amount,Quantity"))
+            ' The pair, the last measure chosen in the graph's menu, comes back when the report opens again, across the whole graph panel.
             report.Close()
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
             report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()

@@ -58,7 +58,6 @@ Partial Public Class CubePlayerStaticReportBaseSource
         ParseCellSet
         ResultsMode
         StaticResultsModeTable
-        QueryGraph2DAllMember
         CubesGridRefreshed
         Graph2DDataChanged
         MiniGraphDependency
@@ -73,6 +72,8 @@ Partial Public Class CubePlayerStaticReportBaseSource
         StatusInformation
         WaitForm
         ConnectionChanged
+        ' The graph's measure menus raise this once a measure is chosen.
+        QueryGraph2DAllMember = Graph2DMeasureChanged
     End Enum
     Public Delegate Sub PropertyChangeHandler(ByRef MySender As CubePlayerStaticReportBaseSource, ByVal MyProperty As PropertyEnum, ByRef MyData As Object)
 #End Region
