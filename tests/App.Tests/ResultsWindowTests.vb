@@ -656,6 +656,50 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer's legend, shown from the ribbon's Show Legends, stays with the toggle pressed
+    ''' through the ribbon's Line and Bar, the bar menu's Graph Type > Line and the legend's Remove.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_ShownLegend_StaysThroughGraphTypesAndRemove()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.MeasureDataSource.DropItemOnListView(designer.QueryDesigner.Cube.Measures.ItemByUniqueName("[Measures].[Quantity]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 3)
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitUntil(Function() TableOf(designer).GridQueryResults.Cols.Count = 9)
+            WaitForResult(TableOf(designer), 5)
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
+            Click("ToolButtonGraphBar")
+            Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
+            Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
+            Dim shown = Sub(MyStep As String)
+                            Assert.True(chart.Legend.Visible, MyStep)
+                            Assert.True(CType(Ribbon("MenuGraph2DShowLegends"), C1.Win.C1Ribbon.RibbonToggleButton).Pressed, MyStep)
+                        End Sub
+            Click("MenuGraph2DShowLegends")
+            shown("Show Legends")
+            Click("ToolButtonGraphLine")
+            shown("Line")
+            Click("ToolButtonGraphBar")
+            shown("Bar")
+            BarMenu(graph, 1, 0, "menuGraphType")
+            CType(Member(graph, "menuGraphTypeLine"), ToolStripMenuItem).PerformClick()
+            shown("Graph Type > Line")
+            chart.Refresh()
+            Dim MyGroup As Integer, MySeries As Integer
+            Dim MyPlace As Point = Enumerable.Range(0, chart.Width * chart.Height \ 16).Select(Function(i) New Point((i Mod (chart.Width \ 4)) * 4, (i \ (chart.Width \ 4)) * 4)).First(Function(p) chart.Legend.SeriesFromCoord(p.X, p.Y, MyGroup, MySeries) AndAlso MySeries = 1)
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.Right, 1, MyPlace.X, MyPlace.Y, 0)})
+            CType(Member(graph, "PopupMenu"), ContextMenuStrip).Close()
+            CType(Member(graph, "menuFilter"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Clothing").PerformClick()
+            WaitForResult(TableOf(designer), 4)
+            shown("Remove > Clothing")
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Moving the mouse over a bar of a designer's graph builds its tooltip from the grid cell behind
     ''' the bar (the default, partial, grid): the tooltip names the bar's value.
     ''' </summary>
