@@ -99,6 +99,9 @@ Public Class PairGraphTests
             choosePair()
             Assert.Empty(MyBoxes)
             Assert.Equal({New Double() {863600.0, 26450.0, 15445.0}, New Double() {785.0, 760.0, 773.0}}, Plotted(designer))
+            ' A measure chosen in the graph's own menu is the designer's last, the one its graph opens with next time.
+            designer.CubePlayerResultsGraph2DSource.SelectedMeasure.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Quantity").PerformClick()
+            Assert.Equal("Quantity", MyDesigner.LastMeasure)
         Finally
             MyAnswer.Stop()
             designer.Close()

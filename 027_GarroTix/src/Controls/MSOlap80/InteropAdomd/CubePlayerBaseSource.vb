@@ -99,7 +99,6 @@ Partial Public Class CubePlayerBaseSource
         GraphQueryExecuting
         GraphQueryExecuted
         All
-        Graph2D
         CP_PROP_IS_NORMALPLUSSUBTOTAL_VIEW
         CP_PROP_QUERY_RESULTS_MODE
         GraphType
@@ -237,6 +236,8 @@ Partial Public Class CubePlayerBaseSource
         ShortcutActionDrillThrough = DrillThrough
         ' The grid just filled with a new result: a dashboard's graph panel draws its graph from it.
         Rebind = Repaint
+        ' The graph's measure menus raise this once a measure is chosen.
+        Graph2D = Graph2DMeasureChanged
     End Enum
 
     ''' <summary>
