@@ -106,4 +106,14 @@ Public Class DesignerItemTests
         mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "RemoveFilter", MyMembersAsString:="[Date].[Date]")
         Assert.DoesNotContain("[Date]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
+
+    ''' <summary>The result table's Add Filter hands the picked members to the designer's filter list and query.</summary>
+    <Fact>
+    Public Sub TableAddFilter_PutsTheMembersInTheDesignersQuery()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyMembers As New GarroTix.Strings.CPStrings
+        MyMembers.Add("[Date].[Date].[Year].&[2023]")
+        mvarProgram.MainWindow.DesignerCommandDispatcher(MyMembers, EventArgs.Empty, "AddFilter", MyMembersAsString:="[Date].[Date]", FunctionType:="199")
+        Assert.Contains("[Date].[Date].[Year].&[2023]", MyWindow.QueryDesigner.MdxCommand)
+    End Sub
 End Class

@@ -119,7 +119,6 @@ Partial Public Class QueryDesignerDataSource
         HasChanged
         ShowColumns
         ListViewControl
-        SlicerAddMember
         RefreshDataSource
         InitialiseDataSource
         ClearAllItems
@@ -159,6 +158,8 @@ Partial Public Class QueryDesignerDataSource
         ItemMoveUpDown = ItemMoved
         ' A paste or a direct drop raises this once its items are in the list.
         HierarchiesInDesignerColumnList = ItemAdded
+        ' The result table's Add Filter / Replace Filter raise this once the picked members are in the filter list.
+        SlicerAddMember = ItemAdded
         ' Create Set raises this once the new set stands in the list in place of its members.
         Ev_CPMemberUpdate = ItemAdded
         ' A member made in a list (Create Member: the simple calculation, the MDX expression, a
