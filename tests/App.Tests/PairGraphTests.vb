@@ -147,12 +147,17 @@ Public Class PairGraphTests
             ' The pair, the last measure chosen in the graph's menu, comes back when the report opens again, across the whole graph panel.
             report.Close()
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
-            report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
+            Assert.NotSame(report, mvarProgram.MainWindow.DockingManager.ActiveDocument)
+            report = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource)
             Dim chart As C1.Win.C1Chart.C1Chart = report.CubePlayerResultsGraph2DSource.Chart2DControl
             Assert.Equal("Amount - Quantity", report.CubePlayerResultsGraph2DSource.Caption)
             Assert.Equal(chart.Parent.ClientSize.Width, chart.Width)
         Finally
-            If report IsNot Nothing Then report.Close()
+            ' Closed reports stay among the open forms, hidden, and take the keyboard from later windows: they go.
+            For Each MyReport As FormQueryStaticReportSingleSource In Application.OpenForms.OfType(Of FormQueryStaticReportSingleSource)().ToArray()
+                MyReport.Close()
+                MyReport.Dispose()
+            Next
             results.Close()
             Directory.Delete(mvarRoot, True)
         End Try
