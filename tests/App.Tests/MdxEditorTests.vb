@@ -105,8 +105,6 @@ Public Class MdxEditorTests
         answer.Start()
         MainWindowTests.Invoke(source, "MenuInsertWithMember_Click", Nothing, EventArgs.Empty)
         answer.Dispose()
-        ' The keyboard comes back through the window system's focus events, which a busy machine may deliver later.
-        ResultsWindowTests.WaitUntil(Function() area.Focused)
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
