@@ -37,6 +37,19 @@ Public Class MdxEditorTests
         Return source
     End Function
 
+    ''' <summary>
+    ''' A user answers a dialog once the program waits for input, not while it still handles the
+    ''' messages that show it (a timer due by then would answer first, under load).
+    ''' </summary>
+    Private Shared Sub WhenIdle(ByVal answer As Action)
+        Dim handler As EventHandler = Nothing
+        handler = Sub()
+                      RemoveHandler Application.Idle, handler
+                      answer()
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
     Private Shared Sub Press(ByVal area As TextArea, ByVal keys As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(area, {New KeyEventArgs(keys)})
     End Sub
@@ -97,7 +110,8 @@ Public Class MdxEditorTests
                                     For Each f As Form In Application.OpenForms
                                         If TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogPopupCubeDimensions AndAlso f.Visible Then
                                             answer.Stop()
-                                            CType(MainWindowTests.Member(f, "ButtonCancel"), Button).PerformClick()
+                                            Dim picker As Form = f
+                                            WhenIdle(Sub() CType(MainWindowTests.Member(picker, "ButtonCancel"), Button).PerformClick())
                                             Exit For
                                         End If
                                     Next
@@ -118,7 +132,7 @@ Public Class MdxEditorTests
         Dim area As TextArea = Nothing
         Dim source As FormMDXQuerySource = OpenEditor("SELECT {[Measures].[Amount]} ON 0 FROM [Sales]", area)
         area.Focus()
-        StaticReportTests.Answering(Of DialogMDXReplaceNewLine)(Sub(d) CType(MainWindowTests.Member(d, "cmdCancel"), Button).PerformClick(),
+        StaticReportTests.Answering(Of DialogMDXReplaceNewLine)(Sub(d) WhenIdle(Sub() CType(MainWindowTests.Member(d, "cmdCancel"), Button).PerformClick()),
                                                                 Sub() MainWindowTests.Invoke(source, "MenuInsertFormat_Click", Nothing, EventArgs.Empty))
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
