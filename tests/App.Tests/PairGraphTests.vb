@@ -129,11 +129,11 @@ Public Class PairGraphTests
             Click(Ribbon("MenuGraph2DDisplay"))
             ResultsWindowTests.WaitUntil(Function() results.CubePlayerResultsGraph2DSource IsNot Nothing)
             StaticReportTests.Answering(Of DialogCreateFile)(Sub(d)
-                                                                 CType(StaticReportTests.Member(d, "txtItemName"), TextBox).Text = name
-                                                                 CType(StaticReportTests.Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
-                                                                 CType(StaticReportTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                                 CType(MainWindowTests.Member(d, "txtItemName"), TextBox).Text = name
+                                                                 CType(MainWindowTests.Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                 CType(MainWindowTests.Member(d, "ButtonOk"), Button).PerformClick()
                                                              End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
-            Dim explorer As Object = StaticReportTests.Member(StaticReportTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
+            Dim explorer As Object = MainWindowTests.Member(MainWindowTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
             report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
             Dim graph = report.CubePlayerResultsGraph2DSource

@@ -29,7 +29,7 @@ Public Class StaticReportTests
         Directory.Delete(mvarRoot, True)
     End Sub
 
-    Friend Shared Function Member(ByVal owner As Object, ByVal name As String) As Object
+    Private Shared Function Member(ByVal owner As Object, ByVal name As String) As Object
         Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(owner)
     End Function
 
