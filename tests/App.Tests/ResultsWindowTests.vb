@@ -656,8 +656,9 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
-    ''' A designer's legend, shown from the ribbon's Show Legends, stays with the toggle pressed
-    ''' through the ribbon's Line and Bar, the bar menu's Graph Type > Line and the legend's Remove.
+    ''' A designer's legend, shown from the ribbon's Show Legends after a bar's Isolate and the Undo
+    ''' that reloads the query, stays with the toggle pressed through the ribbon's Line and Bar, the
+    ''' bar menu's Graph Type > Line and the legend's Remove.
     ''' </summary>
     <Fact>
     Public Sub Graph2D_ShownLegend_StaysThroughGraphTypesAndRemove()
@@ -671,6 +672,10 @@ Public Class ResultsWindowTests
             Click("MenuGraph2DDisplay")
             WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso designer.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count = 3)
             Click("ToolButtonGraphBar")
+            BarMenu(designer.CubePlayerResultsGraph2DSource, 1, 0, "menuIsolate").Single(Function(i) i.Text = "Clothing").PerformClick()
+            WaitForResult(TableOf(designer), 3)
+            Click("MenuEditUndo")
+            WaitForResult(TableOf(designer), 5)
             Dim graph As CubePlayerResultsGraph2DSource = designer.CubePlayerResultsGraph2DSource
             Dim chart As C1.Win.C1Chart.C1Chart = graph.Chart2DControl
             Dim shown = Sub(MyStep As String)

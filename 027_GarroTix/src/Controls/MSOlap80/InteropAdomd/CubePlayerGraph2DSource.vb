@@ -938,6 +938,8 @@ Public Class CubePlayerGraph2DSource
 
     Public ReadOnly Property CPGraph2DSetting() As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting Implements QueryContext.IQueryGraph2DStyle.CPGraph2DSetting
         Get
+            ' The query builds a new settings object when it reloads (Undo): the setters write to that one.
+            If (Not mvarIQueryGraphStyle Is Nothing) Then mvarCPGraph2DSetting = mvarIQueryGraphStyle.CPGraph2DSetting
             Return mvarCPGraph2DSetting
         End Get
     End Property
