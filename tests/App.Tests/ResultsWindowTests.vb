@@ -866,8 +866,6 @@ Public Class ResultsWindowTests
             Click("RBCellProperties")
             answer.Stop()
             Assert.True(CType(Ribbon("RBCellProperties"), C1.Win.C1Ribbon.RibbonToggleButton).Pressed)
-            ' The next layout change writes the designer's query with the clause.
-            designer.FilterDataSource.DropItemOnListView(designer.QueryDesigner.Cube.MemberFromUniqueName("[Region].[Region].&[North]"))
             Assert.Contains("CELL PROPERTIES", designer.QueryDesigner.MdxCommand)
             Assert.Contains("FORMATTED_VALUE", designer.QueryDesigner.MdxCommand)
             WaitForResult(TableOf(designer), 4)
@@ -878,13 +876,18 @@ Public Class ResultsWindowTests
     End Sub
     ''' <summary>
     ''' A right click on a row header of the designer's result offers Cell properties; it runs the
-    ''' ribbon's Designer > Cell Properties: its dialog, whose choice the designer then uses.
+    ''' ribbon's Designer > Cell Properties: its dialog, whose OK puts the chosen properties in the
+    ''' designer's query at once, the values staying right. The Settings menu's Cell Properties toggle
+    ''' puts the clause in and takes it out at once.
     ''' </summary>
     <Fact>
     Public Sub RowHeaderCellProperties_RunsTheDesignersCellPropertiesDialog()
         Dim designer As FormQueryDesignerSource = ShowDesigner()
         Dim table As CubePlayerResultsTableSource = TableOf(designer)
         Try
+            Click("rbtCELL_PROPERTIES")
+            Assert.Contains("FORMATTED_VALUE", designer.QueryDesigner.MdxCommand)
+            WaitForResult(table, 4)
             Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
             Dim MyCell As Rectangle = grid.GetCellRect(1, 0)
             Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
@@ -896,10 +899,16 @@ Public Class ResultsWindowTests
             Assert.Contains(MyItem, MyMenu.Items.Cast(Of ToolStripItem)())
             StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCellProperties)(
                 Sub(f)
-                    CType(Member(f, "CheckBoxActive"), CheckBox).Checked = True
+                    f.Controls.OfType(Of CheckBox)().First(Function(c) c.Text = "FORMATTED_VALUE").Checked = False
                     CType(Member(f, "ButtonOk"), Button).PerformClick()
                 End Sub, Sub() MyItem.PerformClick())
             Assert.True(designer.IsUseCell_Properties)
+            Assert.Contains("CELL PROPERTIES", designer.QueryDesigner.MdxCommand)
+            Assert.DoesNotContain("FORMATTED_VALUE", designer.QueryDesigner.MdxCommand)
+            WaitForResult(table, 4)
+            Assert.Equal({"Product.Product|Amount", "Bikes|863600", "Clothing|26450", "Accessories|15445"}, Shown(table))
+            Click("rbtCELL_PROPERTIES")
+            Assert.DoesNotContain("CELL PROPERTIES", designer.QueryDesigner.MdxCommand)
         Finally
             designer.Close()
         End Try

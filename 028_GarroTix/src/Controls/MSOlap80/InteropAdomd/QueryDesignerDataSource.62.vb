@@ -72,8 +72,8 @@ Partial Public Class QueryDesignerDataSource
         FontItalic
         FontUnderline
         FontStrikeout
-        CellProperties
-        Underline2000
+        ' Numbered past the slot that CellProperties held, so the members below keep their values.
+        Underline2000 = FontStrikeout + 2
         Bold2000
         Italic2000
         Undoline2000
@@ -180,6 +180,9 @@ Partial Public Class QueryDesignerDataSource
         ' between the lists) raise these once the hierarchy's items are to move.
         MoveDimensionToRows = DimensionMoveToRow
         MoveDimensionToColumns = DimensionMoveToColumn
+        ' The designer's Cell Properties dialog raises this on OK: its query is rebuilt with the
+        ' chosen properties as for a changed setting.
+        CellProperties = SetNonEmpty
     End Enum
 
     Public Enum DataTypeEnum

@@ -208,10 +208,11 @@ Namespace Forms.MSOlap80.InteropAdomd
                     End If
 
                 ' A changed setting or measure position (the Settings menu, the lists' Non Empty and
-                ' measure position buttons) rebuilds the layout's query with it, run where the
-                ' designer runs automatically.
+                ' measure position buttons, the Cell Properties toggle) rebuilds the layout's query
+                ' with it, run where the designer runs automatically.
                 Case GeneralPropertyEnum.DiscardEmptyRows, GeneralPropertyEnum.DiscardEmptyColumns, GeneralPropertyEnum.NonEmptyCrossJoin,
-                     GeneralPropertyEnum.AllowDistinctMembers, GeneralPropertyEnum.MeasureLocationRow, GeneralPropertyEnum.MeasureLocationColumn
+                     GeneralPropertyEnum.AllowDistinctMembers, GeneralPropertyEnum.MeasureLocationRow, GeneralPropertyEnum.MeasureLocationColumn,
+                     GeneralPropertyEnum.UseCellProperties_True, GeneralPropertyEnum.UseCellProperties_False
                     OnQueryDesignerDataSource(RowDataSource, QueryDesignerDataSource.PropertyEnum.SetNonEmpty)
 
                 Case GeneralPropertyEnum.SortAscending,
