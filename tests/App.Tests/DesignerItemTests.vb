@@ -107,6 +107,30 @@ Public Class DesignerItemTests
         Assert.DoesNotContain("[Date]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
 
+    ''' <summary>
+    ''' The same commands take out every item of the list they name, not every other one (Mono's list
+    ''' items were removed while they were walked, so the item after each removed one stayed).
+    ''' </summary>
+    <Fact>
+    Public Sub TableCommands_TakeOutEachItemTheyName()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyCube As Server.Cube = MyWindow.QueryDesigner.Cube
+        For Each MyName As String In {"Amount", "Quantity", "Average Price"}
+            MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[" & MyName & "]"))
+        Next
+        mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "IsolateOneMeasure", MyMembersAsString:="[Measures].[Average Price]")
+        Assert.DoesNotContain("[Measures].[Quantity]", MyWindow.QueryDesigner.MdxCommand)
+        Dim MyYears As New GarroTix.Strings.CPStrings
+        MyYears.Add("[Date].[Date].[Year].&[2023]")
+        For Each MyCommand As String In {"RemoveFilter", "ReplaceFilter"}
+            MyWindow.FilterDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Date].[Date].[Year].&[2023]"))
+            MyWindow.FilterDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Date].[Date].[Year].&[2024]"))
+            mvarProgram.MainWindow.DesignerCommandDispatcher(MyYears, EventArgs.Empty, MyCommand, MyMembersAsString:="[Date].[Date]", FunctionType:="201")
+            Assert.DoesNotContain("[2024]", MyWindow.QueryDesigner.MdxCommand)
+        Next
+        Assert.Contains("[2023]", MyWindow.QueryDesigner.MdxCommand)
+    End Sub
+
     ''' <summary>The result table's Add Filter hands the picked members to the designer's filter list and query.</summary>
     <Fact>
     Public Sub TableAddFilter_PutsTheMembersInTheDesignersQuery()

@@ -32,7 +32,7 @@ Partial Public Class QueryDesignerDataSource
         ' new members replace them. Any other TypeM adds the members alongside the existing ones.
         If TypeM = "201" Then
             If LV.SelectedItems.Count > -1 Then
-                For Each myitem In LV.Items
+                For Each myitem In LV.Items.Cast(Of ListViewItem).ToList()
                     Dim mymem As IBaseOlapElement = myitem.Tag
 
                     If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -79,7 +79,7 @@ Partial Public Class QueryDesignerDataSource
 
         If LV.SelectedItems.Count > -1 Then
 
-            For Each myitem As ListViewItem In LV.Items
+            For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                 Dim mymem As IBaseOlapElement = myitem.Tag
 
                 If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -155,7 +155,7 @@ Partial Public Class QueryDesignerDataSource
         Dim mycurrent As String = ""
         Dim mymem As IBaseOlapElement = Nothing
 
-        For Each myitem As ListViewItem In LV.Items
+        For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
             mymem = myitem.Tag
 
             If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -309,7 +309,7 @@ Partial Public Class QueryDesignerDataSource
 
             'Member Filter
             If (Members.Length - 1) > 1 Then
-                For Each myitem As ListViewItem In LV.Items
+                For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                     Dim mymem As IBaseOlapElement = myitem.Tag
 
                     If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -346,7 +346,7 @@ Partial Public Class QueryDesignerDataSource
                     ' Measure items are matched on their own UniqueName. All other items are
                     ' matched on the UniqueName of their Heirarchy.
                     If DataType = DataTypeEnum.MeasureData Then
-                        For Each myitem As ListViewItem In LV.Items
+                        For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                             Dim mymem As IBaseOlapElement = myitem.Tag
 
                             If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -360,7 +360,7 @@ Partial Public Class QueryDesignerDataSource
                             End If
                         Next
                     Else
-                        For Each myitem As ListViewItem In LV.Items
+                        For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                             Dim mymem As IBaseOlapElement = myitem.Tag
 
                             If Not TypeOf myitem.Tag Is IHierarchy Then
@@ -429,7 +429,7 @@ Partial Public Class QueryDesignerDataSource
             If LV.SelectedItems.Count > -1 Then
                 'Member Filter
                 If (Members.Length - 1) > 1 Then
-                    For Each myitem As ListViewItem In LV.Items
+                    For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                         Dim maMember As IBaseOlapElement = myitem.Tag
                         Dim mycheck As Boolean = False
 
@@ -450,7 +450,7 @@ Partial Public Class QueryDesignerDataSource
 
         Else
             If LV.SelectedItems.Count > -1 Then
-                For Each myitem As ListViewItem In LV.Items
+                For Each myitem As ListViewItem In LV.Items.Cast(Of ListViewItem).ToList()
                     Dim maMember As IBaseOlapElement = myitem.Tag
 
                     ' This is a prefix match. An empty Hun keeps every item, because
