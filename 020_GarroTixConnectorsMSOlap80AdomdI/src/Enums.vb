@@ -160,10 +160,10 @@ Public Enum HierarchyOriginEnum
     User_Attribute = Attribute
     AttributeOrNamedSet = Attribute
     oltPropertyHierarchy = Attribute
-    Parent = ParentChild
+    Parent = User
     Parent_Child = ParentChild
     TimeRelated = Time
-    Normal = Standard
+    Normal = Attribute
     Origin_StandardDimension = Standard
     dimHeirarchyOriginRegular = Standard
     USER_DERIVED = Derived

@@ -844,6 +844,41 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A data cell's Filters > Add Filter > Date lists the Date hierarchy (of the origin the server
+    ''' reports); chosen, its dialog with 2023 ticked and accepted filters the table to 2023.
+    ''' </summary>
+    <Fact>
+    Public Sub CellAddFilter_OfADimensionsHierarchy_FiltersTheTable()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] WHERE ([Measures].[Amount])", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(1, 1)
+            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+            CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+            Dim MyDate As ToolStripMenuItem = CType(Member(table, "menuAddFilter"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Date")
+            Dim MyItem As ToolStripItem = Assert.Single(MyDate.DropDownItems.Cast(Of ToolStripItem)())
+            Assert.Equal("Date", MyItem.Text)
+            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension)(
+                Sub(f)
+                    Dim MyTree As TreeView = CType(Member(f, "TreeViewControl"), TreeView)
+                    MyTree.Nodes(0).Expand()
+                    Dim MyAll As TreeNode = MyTree.Nodes(0).Nodes(0)
+                    MyAll.Expand()
+                    Dim MyYear As TreeNode = MyAll.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "2023")
+                    MyYear.Checked = True
+                    GetType(TreeView).GetMethod("OnAfterCheck", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyTree, {New TreeViewEventArgs(MyYear, TreeViewAction.ByMouse)})
+                    CType(Member(f, "ButtonOk"), Button).PerformClick()
+                End Sub, Sub() MyItem.PerformClick())
+            WaitUntil(Function() Shown(table).Contains("Bikes|102,600.00|108,600.00|117,200.00|116,200.00"))
+            Assert.Equal({"Bikes|102,600.00|108,600.00|117,200.00|116,200.00", "Clothing|2,990.00|3,330.00|3,380.00|3,790.00", "Accessories|1,930.00|1,865.00|1,780.00|1,715.00"}, Shown(table).Skip(1))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
     ''' </summary>
