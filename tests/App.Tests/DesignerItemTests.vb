@@ -108,8 +108,9 @@ Public Class DesignerItemTests
     End Sub
 
     ''' <summary>
-    ''' The same commands take out every item of the list they name, not every other one (Mono's list
-    ''' items were removed while they were walked, so the item after each removed one stayed).
+    ''' The same commands, and the table's Move dimension to rows, take out every item of the list
+    ''' they name, not every other one (Mono's list items were removed while they were walked, so the
+    ''' item after each removed one stayed).
     ''' </summary>
     <Fact>
     Public Sub TableCommands_TakeOutEachItemTheyName()
@@ -129,6 +130,14 @@ Public Class DesignerItemTests
             Assert.DoesNotContain("[2024]", MyWindow.QueryDesigner.MdxCommand)
         Next
         Assert.Contains("[2023]", MyWindow.QueryDesigner.MdxCommand)
+        ' A hierarchy of three items moved by the table's Move dimension to rows.
+        For Each MyName As String In {"North", "South"}
+            MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Region].[Region].&[" & MyName & "]"))
+        Next
+        Assert.Equal(3, MyWindow.ColumnDataSource.ListViewControl.Items.Count)
+        mvarProgram.MainWindow.DesignerCommandDispatcher(Nothing, EventArgs.Empty, "MoveH", MyMembersAsString:="[Region].[Region]", MySource:="Col")
+        Assert.Equal(0, MyWindow.ColumnDataSource.ListViewControl.Items.Count)
+        Assert.Equal(4, MyWindow.RowDataSource.ListViewControl.Items.Count)
     End Sub
 
     ''' <summary>The result table's Add Filter hands the picked members to the designer's filter list and query.</summary>

@@ -243,7 +243,7 @@ Partial Public Class QueryDesignerDataSource
 
         ListViewControl.BeginUpdate()
 
-        For Each _Item As Windows.Forms.ListViewItem In ListViewControl.Items
+        For Each _Item As Windows.Forms.ListViewItem In ListViewControl.Items.Cast(Of Windows.Forms.ListViewItem).ToList()
             Dim _OlapElement As IBaseOlapElement = CType(_Item.Tag, IBaseOlapElement)
             ' Items whose tag is not an IHierarchy are never moved.
             If Not TypeOf _Item.Tag Is IHierarchy Then Continue For

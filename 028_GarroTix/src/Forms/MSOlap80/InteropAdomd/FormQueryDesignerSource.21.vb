@@ -1499,7 +1499,7 @@ Partial Public Class FormQueryDesignerSource
 						RowDataSource.CPHeirarchies.Add(cpHeirarchy, False)
 						listForChecking.ListViewControl.BeginUpdate()
 
-						For Each MyItem In listForChecking.ListViewControl.Items
+						For Each MyItem In listForChecking.ListViewControl.Items.Cast(Of ListViewItem).ToList()
 							Dim listViewHierarchy As Server.IHierarchy
 							listViewHierarchy = CType(MyItem.Tag, Server.IHierarchy)
 
@@ -1640,7 +1640,7 @@ Partial Public Class FormQueryDesignerSource
 						Dim MyItem As ListViewItem
 						listForChecking.ListViewControl.BeginUpdate()
 
-						For Each MyItem In listForChecking.ListViewControl.Items
+						For Each MyItem In listForChecking.ListViewControl.Items.Cast(Of ListViewItem).ToList()
 							Dim listViewHierarchy As Server.IHierarchy
 							listViewHierarchy = CType(MyItem.Tag, Server.IHierarchy)
 
@@ -1715,7 +1715,7 @@ Partial Public Class FormQueryDesignerSource
 					Dim MyItem As ListViewItem
 					listForChecking.ListViewControl.BeginUpdate()
 
-					For Each MyItem In listForChecking.ListViewControl.Items
+					For Each MyItem In listForChecking.ListViewControl.Items.Cast(Of ListViewItem).ToList()
 						Dim listViewHierarchy As Server.IHierarchy
 						listViewHierarchy = CType(MyItem.Tag, Server.IHierarchy)
 
