@@ -261,8 +261,9 @@ namespace OlapServer
         readonly Dictionary<string, object> cache = new Dictionary<string, object>();
         int depth;
 
-        // Base: the default members with the slicer's tuple in place; Slicer: a slicer of several tuples, whose cells add up.
-        public Member[] Base; public SetV Slicer, Where;
+        // Base: the default members with the slicer's tuple in place; Slicer: a slicer of several tuples, whose stored cells add up;
+        // a calculated cell over it is computed from those sums (agg: its stored cells are aggregated over the slicer).
+        public Member[] Base; public SetV Slicer, Where; bool agg;
 
         public Evaluator(Cube cube, Query q)
         {
@@ -282,6 +283,7 @@ namespace OlapServer
         public object AxisCell(Member[] coord)
         {
             if (Slicer == null) return Cell(coord);
+            if (coord.Any(m => m.Expr != null)) { agg = true; try { return Cell(coord); } finally { agg = false; } }
             var v = Slicer.T.Select(t => Cell(With(coord, t))).Where(x => x != null).ToList();
             return v.Count == 0 ? null : v.All(x => x is double) ? v.Sum(x => (double)x) : v[0];
         }
@@ -349,7 +351,7 @@ namespace OlapServer
         public object Cell(Member[] coord)
         {
             if (coord.Any(m => m == null)) return null;
-            string key = string.Join("|", coord.Select(m => m.UName));
+            string key = (agg ? "~" : "") + string.Join("|", coord.Select(m => m.UName));
             if (cache.TryGetValue(key, out var v)) return v;
             Member calc = null;
             foreach (var m in coord) if (m.Expr != null && (calc == null || m.SolveOrder >= calc.SolveOrder)) calc = m;
@@ -358,6 +360,7 @@ namespace OlapServer
                 if (++depth > 60) throw new MdxException("Infinite recursion in the calculated member " + calc.UName + ".");
                 try { v = ToVal(Eval(calc.Expr, coord), coord); } finally { depth--; }
             }
+            else if (agg) { agg = false; try { v = AxisCell(coord); } finally { agg = true; } }
             else
             {
                 int mi = coord[Cube.Measures.Index].Measure; double sum = 0; bool any = false;
@@ -455,6 +458,7 @@ namespace OlapServer
                     var ms = n.A.Select(a => Eval(a, c)).ToList();
                     if (ms.All(x => x is Member || x == null)) return new Tup(ms.Cast<Member>().ToArray());
                     if (ms.All(x => x is Member || x is Tup)) return new Tup(ms.SelectMany(x => x is Tup t ? t.M : new[] { (Member)x }).ToArray());
+                    if (ms.Any(x => x is SetV)) return Cross(ms.Select(ToSet).ToArray());
                     throw new MdxException("A tuple may hold only members.");
                 case "set":
                     var s = new SetV(null);

@@ -49,4 +49,22 @@ Public Class ServerTests
         Assert.Null(cs)
         Assert.NotNull(errorInfo)
     End Sub
+
+    <Fact>
+    Public Sub ExecuteCellSet_SetInSlicerTuple_IsCrossJoinedWithTheTuplesMembers()
+        Dim errorInfo As VirtualErrorInfoBase = Nothing
+        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Product].[Product].[Category].&[Bikes] ON 0 FROM [Sales] WHERE ([Measures].[Amount], " &
+                                                     "{[Region].[Region].[Region].&[North], [Region].[Region].[Region].&[South]})", errorInfo)
+        Assert.Null(errorInfo)
+        Assert.Equal(428000.0, CDbl(cs.Cells(0).Value))
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteCellSet_CalculatedMeasureOverSlicerOfSeveralMembers_IsComputedFromTheirTotals()
+        Dim errorInfo As VirtualErrorInfoBase = Nothing
+        Dim cs = mvarServer.SalesCube.ExecuteCellSet("SELECT [Measures].[Average Price] ON 0, [Product].[Product].[Category].&[Bikes] ON 1 FROM [Sales] " &
+                                                     "WHERE {[Region].[Region].[Region].&[North], [Region].[Region].[Region].&[South]}", errorInfo)
+        Assert.Null(errorInfo)
+        Assert.Equal(428000.0 / 390, CDbl(cs.Cells(0).Value), 6)
+    End Sub
 End Class
