@@ -238,4 +238,34 @@ Public Class DesignerWindowTests
         Assert.Equal({"Bikes/Amount", "Bikes/Quantity", "Clothing/Amount", "Clothing/Quantity", "Accessories/Amount", "Accessories/Quantity"}, MyRows)
         Assert.Equal(Amount("Clothing", 1), Convert.ToDouble(MyCellSet.Cells(1, 2).Value))
     End Sub
+
+    ''' <summary>
+    ''' A level's Add To Rows > Inner Functions > Top Count, count 2, accepted: the function's item
+    ''' stands in the rows list and the designer's query holds the TopCount at once.
+    ''' </summary>
+    <Fact>
+    Public Sub InnerFunction_Accepted_ChangesTheQueryAtOnce()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Dim MyCube As Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Region].[Region].[Region]"))
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        Dim MyMenu As New ToolStripMenuItem("Add To Rows")
+        GetType(QueryDesignerDataSource).GetMethod("PrepareExtendedLevelMenuExternal", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(Server.Level).MakeByRefType(), GetType(ToolStripMenuItem).MakeByRefType()}, Nothing).Invoke(MyWindow.RowDataSource, {MyCube.LevelFromUniqueName("[Product].[Product].[Category]"), MyMenu})
+        Dim MyAnswer As New Timer With {.Interval = 100}
+        AddHandler MyAnswer.Tick, Sub()
+                                      For Each f As FormOlapInnerFunctionSelector In Application.OpenForms.OfType(Of FormOlapInnerFunctionSelector)().Where(Function(x) x.Visible).ToArray()
+                                          CType(f.Controls.Find("txtValue", True)(0), C1.Win.C1Input.C1NumericEdit).Value = 2
+                                          CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                      Next
+                                  End Sub
+        MyAnswer.Start()
+        Try
+            CType(MyMenu.DropDownItems(2), ToolStripMenuItem).DropDownItems(0).PerformClick()
+        Finally
+            MyAnswer.Stop()
+        End Try
+        Assert.Equal(1, MyWindow.RowDataSource.ListViewControl.Items.Count)
+        Assert.Contains("TopCount", MyWindow.QueryDesigner.MdxCommand)
+    End Sub
 End Class

@@ -115,8 +115,8 @@ Partial Public Class QueryDesignerDataSource
         ClearDataArea
         PropertyPostBack
         RefreshDesigner
-        MemberAdded
-        HasChanged
+        ' Numbered past the slot that MemberAdded held, so the members below keep their values.
+        HasChanged = RefreshDesigner + 2
         ShowColumns
         ListViewControl
         RefreshDataSource
@@ -183,6 +183,9 @@ Partial Public Class QueryDesignerDataSource
         ' The designer's Cell Properties dialog raises this on OK: its query is rebuilt with the
         ' chosen properties as for a changed setting.
         CellProperties = SetNonEmpty
+        ' A list item's Inner Functions (Top Count and the others) raise this once the function's
+        ' item stands in the list: the query is rebuilt as for any item added.
+        MemberAdded = ItemAdded
     End Enum
 
     Public Enum DataTypeEnum
