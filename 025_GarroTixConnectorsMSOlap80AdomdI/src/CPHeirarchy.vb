@@ -44,14 +44,15 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server
         End Property
 
         ''' <summary>
-        ''' Wraps MyMdx in every inner function, the first added innermost. Returns "" when the
-        ''' hierarchy has no function, so callers fall back to the plain set.
+        ''' Wraps MyMdx in every inner function, the first added innermost, each given its inner
+        ''' text as a set ("{|" inner "|}|"). Returns "" when the hierarchy has no function, so
+        ''' callers fall back to the plain set.
         ''' </summary>
         Public Function GetFunctionMdx(ByVal MyMdx As String) As String
             If mvarCPInnerFunctions.Count <= 0 Then Return ""
             Dim MyExpression As String = MyMdx
             For Each MyFunction As CPInnerFunction In mvarCPInnerFunctions
-                MyExpression = MyFunction.GetFunctionMdx(MyExpression)
+                MyExpression = MyFunction.GetFunctionMdx("{|" & MyExpression & "|}|")
             Next
             Return MyExpression
         End Function

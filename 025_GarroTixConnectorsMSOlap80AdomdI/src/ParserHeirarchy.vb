@@ -144,7 +144,7 @@ Public Class ParserHeirarchy
                     'nothing to do
                 Else
                     strDummy = ""
-                    ' The inner function receives the member list without the outer braces. A
+                    ' GetFunctionMdx hands the member list to each inner function as a set. A
                     ' non-empty result is returned as it is, and the braces below are never added.
                     strDummy = MyCPHeirarchy.GetFunctionMdx(MyTempHeirarchy)
                     If strDummy <> "" Then

@@ -27,6 +27,10 @@ Public Class QueryDesignerTests
             Next
             InitialiseControls()
         End Sub
+        ''' <summary>What the column list raises when it has changed (an inner function added).</summary>
+        Public Sub ColumnsChanged()
+            OnQueryDesignerDataSource(ColumnDataSource, 0)
+        End Sub
     End Class
 
     Private ReadOnly mvarServer As OlapServerFixture
@@ -152,5 +156,32 @@ Public Class QueryDesignerTests
         MyWindow.ClearDataArea()
         Assert.True(String.IsNullOrEmpty(MyDesigner.MdxCommand), MyDesigner.MdxCommand)
         Assert.True(String.IsNullOrEmpty(MyWindow.QueryEditorSource.MdxCommand), MyWindow.QueryEditorSource.MdxCommand)
+    End Sub
+
+    ''' <summary>
+    ''' Isolate South (as the column header's Isolate adds it) on a column list that holds North and
+    ''' South as two member items: the two reach Filter as one set and South comes back (they were
+    ''' passed to Filter as two arguments, and the stand-in took North for the set).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_IsolateOfTwoMemberItemsFiltersTheirSet()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Region].[Region].[Region].&[North]"))
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.MemberFromUniqueName("[Region].[Region].[Region].&[South]"))
+        Dim MyIsolate As New Server.CPInnerFunction With {.FunctionName = "Isolate"}
+        MyIsolate.FunctionParameters.Add(New Server.CPInnerFunctionParameter With {.ParameterOperator = Server.CPInnerFunction.CPInnerFunctionOperator.OperatorNot,
+            .ParameterMembersExpression = "([Region].[Region].CurrentMember IS [Region].[Region].[Region].&[South])"})
+        MyWindow.ColumnDataSource.CPHeirarchies.Item("[Region].[Region]").CPInnerFunctions.Add(MyIsolate, True)
+        MyWindow.ColumnsChanged()
+
+        Dim MyMdx As String = MyDesigner.MdxCommand
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Adomd.CellSet = MyCube.ExecuteCellSet(MyMdx, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyMdx)
+        Assert.Equal({"South"}, MyCellSet.Axes(0).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
     End Sub
 End Class
