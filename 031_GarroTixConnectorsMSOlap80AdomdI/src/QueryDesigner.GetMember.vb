@@ -59,6 +59,16 @@ Partial Public Class QueryDesigner
                     If MyIncluded <> "" Then MyCPMember.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
                     MyObject = New ParserObject(MyCPMember)
 
+                Case ParserObjectEnum.CPLevel.ToString
+                    ' A level item with inner functions (Top Count...): its level, then the
+                    ' InnerFunctions the writers keep on it, read by GetCPLevel.
+                    Dim MyLevel As Server.Level = Cube.LevelFromUniqueName(MyElement.GetAttribute("LevelUniqueName"))
+                    If MyLevel Is Nothing Then Return Nothing
+                    Dim MyCPLevel As CPLevel = GetCPLevel(MyLevel, MyElement("InnerFunctions"))
+                    If MyCPLevel Is Nothing Then Return Nothing
+                    If MyIncluded <> "" Then MyCPLevel.IsIncluded = XmlConvert.ToBoolean(MyIncluded)
+                    MyObject = New ParserObject(MyCPLevel)
+
                 Case ParserObjectEnum.Measure.ToString
                     For Each MyMeasure As Server.Measure In Cube.Measures
                         If MyMeasure.UniqueName.ToUpper = MyUniqueName Then

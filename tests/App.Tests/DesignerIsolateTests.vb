@@ -52,4 +52,26 @@ Partial Public Class DesignerWindowTests
         Assert.Equal(Parser.ParserParameterOperator.OperatorLess, MyList.ParserFunctions(0).FunctionParameters(0).ParameterOperator)
         Assert.Contains("< 20000", MyList.ParserFunctions(0).GetFunctionMdx("[Product].[Product].[Category].Members"))
     End Sub
+
+    ''' <summary>
+    ''' A designer's rows with a level item and its own Top Count, read back as an Undo step reads
+    ''' them (its GetInnerXML through SetInnerXML, the lists cleared): the rows keep the item with its
+    ''' function (the reader had no case for a level item, which was lost with "Can not reconstruct
+    ''' missing element in row area").
+    ''' </summary>
+    <Fact>
+    Public Sub LevelTopCount_ReadBackAsAnUndo_KeepsItsFunction()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyTopCount As New Server.CPInnerFunction With {.FunctionName = "TopCount"}
+        MyTopCount.FunctionParameters.Add(New Server.CPInnerFunctionParameter With {.ParameterValueNumeric = 2, .ParameterExpression = "[Measures].[Amount]"})
+        Dim MyCategory As New Server.CPLevel(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]")) With {.CPInnerFunction = MyTopCount}
+        MyDesigner.AddRowMembers(New Parser.ParserObjects(True, True) From {New Parser.ParserObject(MyCategory)})
+
+        Dim MyInnerXML As String = MyDesigner.GetInnerXML()
+        MyDesigner.RowParserObjects.Clear()
+        MyDesigner.SetInnerXML(MyInnerXML)
+        Dim MyItem As Server.CPLevel = CType(MyDesigner.GetRowMembers()(0).ServerObject, Server.CPLevel)
+        Assert.Equal("[Product].[Product].[Category]", MyItem.Level.UniqueName)
+        Assert.Equal(2.0, MyItem.CPInnerFunction.FunctionParameters(0).ParameterValueNumeric)
+    End Sub
 End Class
