@@ -550,7 +550,8 @@ namespace OlapServer
                         return r;
                     }
                 case "CROSSJOIN": return Cross(a.Select((x, i) => S(i)).ToArray());
-                case "NONEMPTYCROSSJOIN": { var r = Cross(a.Select((x, i) => S(i)).Where(x => x != null).ToArray()); return SetV.Of(r.T.Where(t => ToVal(new Tup(t), c) != null), r.H); }
+                // a trailing number is the count of sets to cross join; the program's count names every set listed
+                case "NONEMPTYCROSSJOIN": { var r = Cross(a.Select((x, i) => x.K == "num" ? null : S(i)).Where(x => x != null).ToArray()); return SetV.Of(r.T.Where(t => ToVal(new Tup(t), c) != null), r.H); }
                 case "NONEMPTY":
                     {
                         var s = S(0); var other = a.Count > 1 ? S(1) : null;

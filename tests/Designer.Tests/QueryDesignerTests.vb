@@ -184,4 +184,27 @@ Public Class QueryDesignerTests
         Assert.True(MyCellSet IsNot Nothing, MyMdx)
         Assert.Equal({"South"}, MyCellSet.Axes(0).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
     End Sub
+
+    ''' <summary>
+    ''' Settings > NonEmptyCrossJoin with two hierarchies on rows: the statement ends the sets with
+    ''' their count (NonEmptyCrossjoin({a},{b},2)), which the server takes as such.
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_NonEmptyCrossJoinOfTwoRowHierarchiesIsAnswered()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Region].[Region].[Region]"))
+        MyWindow.IsNonEmptyCrossJoin = True
+
+        Dim MyMdx As String = MyDesigner.MdxCommand
+        Assert.Contains("NonEmptyCrossjoin", MyMdx)
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Adomd.CellSet = MyCube.ExecuteCellSet(MyMdx, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyMdx & " " & If(MyError Is Nothing, "", MyError.Description))
+        Assert.Equal(12, MyCellSet.Axes(1).Positions.Count)
+    End Sub
 End Class
