@@ -186,6 +186,36 @@ Public Class QueryDesignerTests
     End Sub
 
     ''' <summary>
+    ''' The member picker that a function dialog's Add opens (as the Isolate dialog makes it): its
+    ''' first tab lists the standard dimensions with their hierarchies and members, its second the
+    ''' time dimension (the first tab's mode had no case in the tree builder: the cube node stood alone).
+    ''' </summary>
+    <Fact>
+    Public Sub MemberPicker_ListsTheStandardDimensionsDownToTheirMembers()
+        Dim MyPicker As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectCubeMember(NewDesigner().Cube, "Isolate")
+        For i As Integer = 1 To 210
+            MyPicker.ImageList16.Images.Add(New Bitmap(16, 16))
+            If i <= 70 Then MyPicker.ImageList16Olap.Images.Add(New Bitmap(16, 16))
+        Next
+        MyPicker.InitialiseControls()
+
+        Dim MyCubeNodes As New List(Of TreeNode)
+        Dim MyControls As New Stack(Of Control)({MyPicker})
+        While MyControls.Count > 0
+            Dim MyControl As Control = MyControls.Pop()
+            If TypeOf MyControl Is GarroTix.Controls.MSOlap80.InteropAdomd.CalculatedDimensionSource Then MyCubeNodes.Add(CType(MyControl, GarroTix.Controls.MSOlap80.InteropAdomd.CalculatedDimensionSource).TreeViewControl.Nodes(0))
+            For Each MyChild As Control In MyControl.Controls : MyControls.Push(MyChild) : Next
+        End While
+        Dim MyDimensions As String()() = MyCubeNodes.Select(Function(n) n.Nodes.Cast(Of TreeNode).Select(Function(d) d.Text).ToArray()).ToArray()
+        Assert.Contains({"Date"}, MyDimensions)
+        Dim MyStandard As TreeNode = MyCubeNodes.Single(Function(n) n.Nodes.Count = 2)
+        Assert.Equal({"Product", "Region"}, MyStandard.Nodes.Cast(Of TreeNode).Select(Function(d) d.Text))
+        Dim MyCategory As TreeNode = MyStandard.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(l) l.Text = "Category")
+        MyCategory.Expand()
+        Assert.Equal({"Bikes", "Clothing", "Accessories"}, MyCategory.Nodes.Cast(Of TreeNode).Select(Function(m) m.Text))
+    End Sub
+
+    ''' <summary>
     ''' Settings > NonEmptyCrossJoin with two hierarchies on rows: the statement ends the sets with
     ''' their count (NonEmptyCrossjoin({a},{b},2)), which the server takes as such.
     ''' </summary>

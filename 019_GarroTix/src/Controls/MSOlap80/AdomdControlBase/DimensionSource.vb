@@ -100,8 +100,9 @@ Public Class DimensionSource
         Kpi_Viewer = KPIs
         DimensionDisplayMode_AutoLayout = Standard
         DimensionDisplayMode_ExtendedView = Time
+        ' The member picker's (028) tree of the standard dimensions.
+        DisplayMemberTree = Standard
         ' Modes of the query designer's selectors (028) with no meaning above.
-        DisplayMemberTree = 22
         Ordinal = 23
     End Enum
 
