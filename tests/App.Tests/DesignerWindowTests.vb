@@ -268,4 +268,21 @@ Public Class DesignerWindowTests
         Assert.Equal(1, MyWindow.RowDataSource.ListViewControl.Items.Count)
         Assert.Contains("TopCount", MyWindow.QueryDesigner.MdxCommand)
     End Sub
+
+    ''' <summary>
+    ''' The rows list's Use Generate Function in Set on categories and years: ticked, the
+    ''' designer's query takes the Generate at once; unticked, it drops it at once.
+    ''' </summary>
+    <Fact>
+    Public Sub UseGenerateFunction_TickedAndUnticked_ChangesTheQueryAtOnce()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Layout(MyWindow, "[Measures].[Amount]")
+        MyWindow.RowDataSource.DropItemOnListView(MyWindow.QueryDesigner.Cube.LevelFromUniqueName("[Date].[Date].[Year]"))
+        Dim MyMenu As ToolStripMenuItem = CType(GetType(QueryDesignerDataSource).GetProperty("MenuUseGenerate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyWindow.RowDataSource), ToolStripMenuItem)
+        MyMenu.PerformClick()
+        Assert.Contains("Generate", MyWindow.QueryDesigner.MdxCommand)
+        MyMenu.PerformClick()
+        Assert.DoesNotContain("Generate", MyWindow.QueryDesigner.MdxCommand)
+    End Sub
 End Class

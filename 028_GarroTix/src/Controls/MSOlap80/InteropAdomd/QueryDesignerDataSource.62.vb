@@ -135,9 +135,8 @@ Partial Public Class QueryDesignerDataSource
         SpecialFunctionRemovedFromObject_MEASURE
         SpecialFunctionEdit
         SpecialFunctionEdit_MEASURE
-        IS_AddPeriods
-        IS_RemovePeriods
-        None
+        ' Numbered past the slots that IS_AddPeriods and IS_RemovePeriods held, so the members below keep their values.
+        None = SpecialFunctionEdit_MEASURE + 3
         Explicite_ReorderADOMD
         Empthy
         LeftAsInternal
@@ -186,6 +185,10 @@ Partial Public Class QueryDesignerDataSource
         ' A list item's Inner Functions (Top Count and the others) raise this once the function's
         ' item stands in the list: the query is rebuilt as for any item added.
         MemberAdded = ItemAdded
+        ' A list's Use Generate Function in Set, ticked or unticked, raises these: the query is
+        ' rebuilt with the lists' Generate setting as for a changed layout.
+        IS_AddPeriods = HasChanged
+        IS_RemovePeriods = HasChanged
     End Enum
 
     Public Enum DataTypeEnum
