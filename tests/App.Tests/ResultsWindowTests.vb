@@ -884,6 +884,48 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' On a slicer of several members (North and South), a data cell's Filters > Replace filter >
+    ''' North with South and East ticked, then Remove Filter > South, write the slicer's measure once
+    ''' (it was written once per slicer tuple, and the server refused the statement).
+    ''' </summary>
+    <Fact>
+    Public Sub CellReplaceAndRemoveFilter_OnASlicerOfSeveralMembers_FilterTheTable()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT [Date].[Date].[Year].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Measures].[Amount], {[Region].[Region].&[North], [Region].[Region].&[South]})", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim FilterItem = Function(menu As String, caption As String) As ToolStripItem
+                             Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(1, 1)
+                             Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+                             GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                             GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                             CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+                             Return CType(Member(table, menu), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = caption)
+                         End Function
+        Try
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                              Dim MyNorth As ToolStripItem = FilterItem("menuReplaceFilter", "North")
+                                                              StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension)(
+                                                                  Sub(f)
+                                                                      Dim MyTree As TreeView = CType(Member(f, "TreeViewControl"), TreeView)
+                                                                      MyTree.Nodes(0).Expand()
+                                                                      MyTree.Nodes(0).Nodes(0).Expand()
+                                                                      For Each MyNode As TreeNode In MyTree.Nodes(0).Nodes(0).Nodes
+                                                                          MyNode.Checked = MyNode.Text = "South" OrElse MyNode.Text = "East"
+                                                                          GetType(TreeView).GetMethod("OnAfterCheck", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyTree, {New TreeViewEventArgs(MyNode, TreeViewAction.ByMouse)})
+                                                                      Next
+                                                                      CType(Member(f, "ButtonOk"), Button).PerformClick()
+                                                                  End Sub, Sub() MyNorth.PerformClick())
+                                                              WaitUntil(Function() Shown(table).Contains("Bikes|225,800.00|207,800.00"))
+                                                              Assert.Equal({"Bikes|225,800.00|207,800.00", "Clothing|6,710.00|6,570.00", "Accessories|3,645.00|4,090.00"}, Shown(table).Skip(1))
+                                                              FilterItem("menuRemoveFilter", "South").PerformClick()
+                                                              WaitUntil(Function() Shown(table).Contains("Bikes|444,600.00|419,000.00"))
+                                                              Assert.Equal("Bikes|444,600.00|419,000.00", Shown(table).Skip(1).FirstOrDefault())
+                                                          End Sub)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
     ''' </summary>

@@ -192,7 +192,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' Each filter-axis member is kept only if its hierarchy differs from MyLevel's and its
             ' unique name appears as text in the current WhereClause. Members are joined with "
             ' ,|". For example, filter members [A].[x] and [C].[z], both in WhereClause and
-            ' outside MyLevel's hierarchy, give "[A].[x] ,|[C].[z]".
+            ' outside MyLevel's hierarchy, give "[A].[x] ,|[C].[z]". A member is written once, though
+            ' a slicer of several tuples repeats it in each position.
             For Each CurPosition As Microsoft.AnalysisServices.AdomdClient.Position In QueryTableResult.CellSet.FilterAxis.Positions
                 For Each CurMember As Microsoft.AnalysisServices.AdomdClient.Member In CurPosition.Members
                     Dim SourceLevelForFilter As Level = mvarCurrentCube.LevelFromUniqueName(CurMember.LevelName)
@@ -205,7 +206,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         IsSpecialLevel = True
                     End If
 
-                    If Not IsSpecialLevel AndAlso QueryTableResult.WhereClause.Contains(CurMember.UniqueName) Then
+                    If Not IsSpecialLevel AndAlso QueryTableResult.WhereClause.Contains(CurMember.UniqueName) AndAlso _
+                       Array.IndexOf(Split(ReturnString, " ,|"), CurMember.UniqueName) < 0 Then
                         If Not ReturnString = "" Then
                             ReturnString &= " ,|"
                         End If

@@ -188,7 +188,9 @@ Partial Public Class DialogSelectDimension
 
                 End If
 
-                If Not bellever Then
+                ' A slicer of several tuples has one position per tuple: a member already written
+                ' is not written again.
+                If Not bellever AndAlso Array.IndexOf(Split(WhereStr, " ,|"), MyMember.UniqueName) < 0 Then
                     ' Members are joined with " ,|". For example, two members give "[A].[x]
                     ' ,|[B].[y]", with no separator before the first member or after the last.
                     If WhereStr <> "" Then WhereStr = WhereStr + " ,|"
