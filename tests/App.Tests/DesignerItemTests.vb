@@ -1,6 +1,8 @@
 Imports System.IO
+Imports System.Reflection
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
+Imports GarroTix.Controls.MSOlap80.InteropAdomd
 Imports GarroTix.CubePlayer.Viewer
 Imports Xunit
 Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
@@ -148,5 +150,36 @@ Public Class DesignerItemTests
         MyMembers.Add("[Date].[Date].[Year].&[2023]")
         mvarProgram.MainWindow.DesignerCommandDispatcher(MyMembers, EventArgs.Empty, "AddFilter", MyMembersAsString:="[Date].[Date]", FunctionType:="199")
         Assert.Contains("[Date].[Date].[Year].&[2023]", MyWindow.QueryDesigner.MdxCommand)
+    End Sub
+
+    ''' <summary>
+    ''' The rows item's Functions > Product.Product > Remove, Clothing picked and accepted: the designer's query
+    ''' leaves Clothing out at once (the list's PropertyDimensionFunctionsChanged was handled by nobody).
+    ''' </summary>
+    <Fact>
+    Public Sub ItemFunctionRemove_ChangesTheQueryAtOnce()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyClothing As Server.Member = MyWindow.QueryDesigner.Cube.MemberFromUniqueName("[Product].[Product].[Category].&[Clothing]")
+        GetType(QueryDesignerDataSource).GetMethod("PrepareDimFunctions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyWindow.RowDataSource, Nothing)
+        Dim MyMenu = CType(GetType(QueryDesignerDataSource).GetField("MenuItemDimFunctions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyWindow.RowDataSource), ToolStripMenuItem)
+        Dim MyAnswer As New Timer With {.Interval = 100}
+        AddHandler MyAnswer.Tick, Sub()
+                                      For Each f As FormOlapInnerFunctionSelector In Application.OpenForms.OfType(Of FormOlapInnerFunctionSelector)().Where(Function(x) x.Visible).ToArray()
+                                          ' The member picker's row, as its Accept adds it.
+                                          Dim MyGrid = CType(f.Controls.Find("GridMembers", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                                          MyGrid.Rows.Count += 1
+                                          MyGrid(1, 1) = MyClothing.Caption
+                                          MyGrid.Rows(1).UserData = MyClothing
+                                          CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                      Next
+                                  End Sub
+        MyAnswer.Start()
+        Try
+            CType(MyMenu.DropDownItems(0), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text.StartsWith("Remove")).PerformClick()
+        Finally
+            MyAnswer.Stop()
+        End Try
+        Assert.Contains("NOT", MyWindow.QueryDesigner.MdxCommand)
+        Assert.Contains("IS [Product].[Product].[Category].&[Clothing]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
 End Class

@@ -310,11 +310,11 @@ Partial Public Class FormOlapFunctionSelector
 
             Case 12
                 Dim theParam As Parser.ParserFunctionParameter = New Parser.ParserFunctionParameter
-                ' Unlike the earlier condition function, only NOTEQUAL builds generated text here.
-                ' ISNULL and ISNOTNULL take the pass-through branch.
+                ' Remove's only condition is NOT (index 6, OperatorNot): it builds "NOT ( ... IS ... )"
+                ' here. Any other operator takes the pass-through branch.
                 theParam.ParameterOperator = CType(Me.cmbCondition.SelectedIndex + 1, Parser.ParserParameterOperator)
 
-                If theParam.ParameterOperator = Parser.ParserParameterOperator.NOTEQUAL Then
+                If theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNot Then
                     Try
                         Dim membersStr As String = ""
                         Dim hierarchyUniquename As String = ""

@@ -144,8 +144,10 @@ Partial Public Class QueryDesignerDataSource
         ExpandMember
         listRebind
         PropertyMeasureAdded
-        PropertyDimensionFunctionsChanged
-        RefreshQueryDimensionListProperty
+        ' A list item's Functions raise this once the function is on the item's hierarchy: the form
+        ' rebuilds the query as for an added item. The member below keeps its number.
+        PropertyDimensionFunctionsChanged = ItemAdded
+        RefreshQueryDimensionListProperty = PropertyMeasureAdded + 2
         OlapClearAll = ItemClearAll
         ' The list raises these for its delete and for its moves (menu, keys, dragging in the list).
         NodeIsChecked = ItemDeleted
