@@ -138,7 +138,7 @@ Partial Public Class FormOlapFunctionSelector
                 theParam.ParameterOperator = CType(Me.cmbCondition.SelectedIndex + 1, Parser.ParserParameterOperator)
 
 
-                If theParam.ParameterOperator = Parser.ParserParameterOperator.NOTEQUAL Then
+                If theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNot Then
                     ' If any lookup or string step throws, no parameter is added, so the function
                     ' ends up with an empty parameter list.
                     Try
@@ -181,7 +181,7 @@ Partial Public Class FormOlapFunctionSelector
                     Catch ex As Exception
 
                     End Try
-                ElseIf theParam.ParameterOperator = Parser.ParserParameterOperator.ISNOTNULL Then
+                ElseIf theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNotIsEmpty Then
                     Try
                         Dim membersStr As String = ""
                         Dim hierarchyUniquename As String = ""
@@ -223,7 +223,7 @@ Partial Public Class FormOlapFunctionSelector
                     Catch ex As Exception
 
                     End Try
-                ElseIf theParam.ParameterOperator = Parser.ParserParameterOperator.ISNULL Then
+                ElseIf theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNotNull Then
                     Try
                         Dim membersStr As String = ""
                         Dim hierarchyUniquename As String = ""
@@ -234,7 +234,7 @@ Partial Public Class FormOlapFunctionSelector
                         uniqueNameStr = Me.ParameterMembersExpression
                         Dim memebers() As String = uniqueNameStr.Split("|"c)
                         theMember = mvarCube.MemberFromUniqueName(Me.ParameterExpression)
-                        ' Same tuple as the ISNOTNULL branch, compared with null. For example,
+                        ' Same tuple as the NOT IsEmpty branch, compared with null. For example,
                         ' with expression [E] and member [x] the text is "NOT (( [E], [x]) =
                         ' null)".
                         membersStr = membersStr & vbNewLine & "NOT (( " & Me.ParameterExpression
