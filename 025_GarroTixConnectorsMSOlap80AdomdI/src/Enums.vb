@@ -62,7 +62,8 @@ Public Enum ParserParameterOperator
     ISNOTNULL = OperatorNotNull
     optionOperatorNot = OperatorNot
     ParserParameterOperatorIsNot = OperatorNot
-    _IN = [IN]
+    ' The set function list's caption writer (028) shows the NOT member list under this name.
+    _IN = OperatorNot
     optionOperatorNULL = IsNull
     ' Names the solutions part (031) uses for the same values.
     NoOperator = OperatorNone
