@@ -182,4 +182,41 @@ Public Class DesignerItemTests
         Assert.Contains("NOT", MyWindow.QueryDesigner.MdxCommand)
         Assert.Contains("IS [Product].[Product].[Category].&[Clothing]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
+
+    ''' <summary>
+    ''' The Set Function tab's rows list: Add Set Function > Filter on Amount, condition NOT, Bikes picked, then
+    ''' Remove with Accessories (its NOT), each accepted: the designer's query leaves out each member with
+    ''' NOT ( ... IS ... ) (the NOT condition passed the bare member list through).
+    ''' </summary>
+    <Fact>
+    Public Sub SetFunctionFilterAndRemoveWithNot_LeaveTheMemberOutOfTheQuery()
+        Dim MyWindow As FormQueryDesignerSource = LaidOutDesigner()
+        Dim MyCube As Server.Cube = MyWindow.QueryDesigner.Cube
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        Dim MyAdd = CType(WorkspaceTests.Member(MyWindow.QueryRowFunctionSelector, "MenuAdd"), ToolStripMenuItem)
+        For Each MyChoice In {Tuple.Create(9, "Bikes"), Tuple.Create(12, "Accessories")}
+            Dim MyMember As Server.Member = MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[" & MyChoice.Item2 & "]")
+            Dim MyAnswer As New Timer With {.Interval = 100}
+            AddHandler MyAnswer.Tick, Sub()
+                                          For Each f As FormOlapFunctionSelector In Application.OpenForms.OfType(Of FormOlapFunctionSelector)().Where(Function(x) x.Visible).ToArray()
+                                              ' Function, measure and condition NOT (index 6) as picked in their boxes; the member as the picker adds it.
+                                              CType(f.Controls.Find("ComboBoxFunction", True)(0), ComboBox).SelectedIndex = MyChoice.Item1
+                                              f.Controls.Find("TextBoxMeasure", True)(0).Text = "Amount"
+                                              CType(f.Controls.Find("cmbCondition", True)(0), ComboBox).SelectedIndex = 6
+                                              Dim MyGrid = CType(f.Controls.Find("GridMembers", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                                              MyGrid.Rows.Count += 1
+                                              MyGrid(1, 1) = MyMember.Caption
+                                              MyGrid.Rows(1).UserData = MyMember
+                                              CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                          Next
+                                      End Sub
+            MyAnswer.Start()
+            Try
+                MyAdd.PerformClick()
+            Finally
+                MyAnswer.Stop()
+            End Try
+            Assert.Contains("Currentmember IS " & MyMember.UniqueName, MyWindow.QueryDesigner.MdxCommand)
+        Next
+    End Sub
 End Class
