@@ -162,23 +162,8 @@ Public Class DesignerItemTests
         Dim MyClothing As Server.Member = MyWindow.QueryDesigner.Cube.MemberFromUniqueName("[Product].[Product].[Category].&[Clothing]")
         GetType(QueryDesignerDataSource).GetMethod("PrepareDimFunctions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyWindow.RowDataSource, Nothing)
         Dim MyMenu = CType(GetType(QueryDesignerDataSource).GetField("MenuItemDimFunctions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyWindow.RowDataSource), ToolStripMenuItem)
-        Dim MyAnswer As New Timer With {.Interval = 100}
-        AddHandler MyAnswer.Tick, Sub()
-                                      For Each f As FormOlapInnerFunctionSelector In Application.OpenForms.OfType(Of FormOlapInnerFunctionSelector)().Where(Function(x) x.Visible).ToArray()
-                                          ' The member picker's row, as its Accept adds it.
-                                          Dim MyGrid = CType(f.Controls.Find("GridMembers", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
-                                          MyGrid.Rows.Count += 1
-                                          MyGrid(1, 1) = MyClothing.Caption
-                                          MyGrid.Rows(1).UserData = MyClothing
-                                          CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                      Next
-                                  End Sub
-        MyAnswer.Start()
-        Try
-            CType(MyMenu.DropDownItems(0), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text.StartsWith("Remove")).PerformClick()
-        Finally
-            MyAnswer.Stop()
-        End Try
+        StaticReportTests.Answering(Of FormOlapInnerFunctionSelector)(Sub(f) AcceptWithMember(f, MyClothing),
+            Sub() CType(MyMenu.DropDownItems(0), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text.StartsWith("Remove")).PerformClick())
         Assert.Contains("NOT", MyWindow.QueryDesigner.MdxCommand)
         Assert.Contains("IS [Product].[Product].[Category].&[Clothing]", MyWindow.QueryDesigner.MdxCommand)
     End Sub
@@ -196,27 +181,24 @@ Public Class DesignerItemTests
         Dim MyAdd = CType(WorkspaceTests.Member(MyWindow.QueryRowFunctionSelector, "MenuAdd"), ToolStripMenuItem)
         For Each MyChoice In {Tuple.Create(9, "Bikes"), Tuple.Create(12, "Accessories")}
             Dim MyMember As Server.Member = MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[" & MyChoice.Item2 & "]")
-            Dim MyAnswer As New Timer With {.Interval = 100}
-            AddHandler MyAnswer.Tick, Sub()
-                                          For Each f As FormOlapFunctionSelector In Application.OpenForms.OfType(Of FormOlapFunctionSelector)().Where(Function(x) x.Visible).ToArray()
-                                              ' Function, measure and condition NOT (index 6) as picked in their boxes; the member as the picker adds it.
-                                              CType(f.Controls.Find("ComboBoxFunction", True)(0), ComboBox).SelectedIndex = MyChoice.Item1
-                                              f.Controls.Find("TextBoxMeasure", True)(0).Text = "Amount"
-                                              CType(f.Controls.Find("cmbCondition", True)(0), ComboBox).SelectedIndex = 6
-                                              Dim MyGrid = CType(f.Controls.Find("GridMembers", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
-                                              MyGrid.Rows.Count += 1
-                                              MyGrid(1, 1) = MyMember.Caption
-                                              MyGrid.Rows(1).UserData = MyMember
-                                              CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                          Next
-                                      End Sub
-            MyAnswer.Start()
-            Try
-                MyAdd.PerformClick()
-            Finally
-                MyAnswer.Stop()
-            End Try
+            StaticReportTests.Answering(Of FormOlapFunctionSelector)(
+                Sub(f)
+                    ' Function, measure and condition NOT (index 6) as picked in their boxes.
+                    CType(f.Controls.Find("ComboBoxFunction", True)(0), ComboBox).SelectedIndex = MyChoice.Item1
+                    f.Controls.Find("TextBoxMeasure", True)(0).Text = "Amount"
+                    CType(f.Controls.Find("cmbCondition", True)(0), ComboBox).SelectedIndex = 6
+                    AcceptWithMember(f, MyMember)
+                End Sub, Sub() MyAdd.PerformClick())
             Assert.Contains("Currentmember IS " & MyMember.UniqueName, MyWindow.QueryDesigner.MdxCommand)
         Next
+    End Sub
+
+    ''' <summary>A function dialog's member grid given the member as the picker's Accept adds it, then its OK.</summary>
+    Private Shared Sub AcceptWithMember(ByVal MyDialog As Form, ByVal MyMember As Server.Member)
+        Dim MyGrid = CType(MyDialog.Controls.Find("GridMembers", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+        MyGrid.Rows.Count += 1
+        MyGrid(1, 1) = MyMember.Caption
+        MyGrid.Rows(1).UserData = MyMember
+        CType(MyDialog.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
     End Sub
 End Class

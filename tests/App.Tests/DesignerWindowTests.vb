@@ -252,19 +252,11 @@ Public Class DesignerWindowTests
         MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
         Dim MyMenu As New ToolStripMenuItem("Add To Rows")
         GetType(QueryDesignerDataSource).GetMethod("PrepareExtendedLevelMenuExternal", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(Server.Level).MakeByRefType(), GetType(ToolStripMenuItem).MakeByRefType()}, Nothing).Invoke(MyWindow.RowDataSource, {MyCube.LevelFromUniqueName("[Product].[Product].[Category]"), MyMenu})
-        Dim MyAnswer As New Timer With {.Interval = 100}
-        AddHandler MyAnswer.Tick, Sub()
-                                      For Each f As FormOlapInnerFunctionSelector In Application.OpenForms.OfType(Of FormOlapInnerFunctionSelector)().Where(Function(x) x.Visible).ToArray()
-                                          CType(f.Controls.Find("txtValue", True)(0), C1.Win.C1Input.C1NumericEdit).Value = 2
-                                          CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                      Next
-                                  End Sub
-        MyAnswer.Start()
-        Try
-            CType(MyMenu.DropDownItems(2), ToolStripMenuItem).DropDownItems(0).PerformClick()
-        Finally
-            MyAnswer.Stop()
-        End Try
+        StaticReportTests.Answering(Of FormOlapInnerFunctionSelector)(
+            Sub(f)
+                CType(f.Controls.Find("txtValue", True)(0), C1.Win.C1Input.C1NumericEdit).Value = 2
+                CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+            End Sub, Sub() CType(MyMenu.DropDownItems(2), ToolStripMenuItem).DropDownItems(0).PerformClick())
         Assert.Equal(1, MyWindow.RowDataSource.ListViewControl.Items.Count)
         Assert.Contains("TopCount", MyWindow.QueryDesigner.MdxCommand)
     End Sub
