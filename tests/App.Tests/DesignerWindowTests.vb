@@ -277,4 +277,29 @@ Public Class DesignerWindowTests
         MyMenu.PerformClick()
         Assert.DoesNotContain("Generate", MyWindow.QueryDesigner.MdxCommand)
     End Sub
+
+    ''' <summary>
+    ''' The rows list's Use Generate Function in Set ticked, then the main window's Undo and Redo:
+    ''' the redone step is the tick, its Generate query and its ticked menu.
+    ''' </summary>
+    <Fact>
+    Public Sub UseGenerateFunction_Ticked_UndoThenRedo_BringsTheTickBack()
+        Dim MyWindow As FormQueryDesignerSource = Open(NewDesigner())
+        MyWindow.IsAutoExecution = False
+        Layout(MyWindow, "[Measures].[Amount]")
+        MyWindow.RowDataSource.DropItemOnListView(MyWindow.QueryDesigner.Cube.LevelFromUniqueName("[Date].[Date].[Year]"))
+        Dim MyMenu As ToolStripMenuItem = CType(GetType(QueryDesignerDataSource).GetProperty("MenuUseGenerate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyWindow.RowDataSource), ToolStripMenuItem)
+        MyMenu.PerformClick()
+        ' The ribbon's command, as its button hands the click on.
+        Dim MyClick = Sub(name As String)
+                          Dim MyItem As Object = GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing)
+                          CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate]).DynamicInvoke(MyItem, EventArgs.Empty)
+                      End Sub
+        MyClick("MenuEditUndo")
+        Assert.DoesNotContain("Generate", MyWindow.QueryDesigner.MdxCommand)
+        Assert.False(MyMenu.Checked)
+        MyClick("MenuEditRedo")
+        Assert.Contains("Generate", MyWindow.QueryDesigner.MdxCommand)
+        Assert.True(MyMenu.Checked)
+    End Sub
 End Class

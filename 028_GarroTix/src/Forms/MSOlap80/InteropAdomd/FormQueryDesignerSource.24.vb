@@ -255,8 +255,12 @@ Partial Public Class FormQueryDesignerSource
             mvarFilterDataSource.PrepareParserObjects()
             mvarQueryRowFunctionSelector.InitialiseControlState()
             mvarQueryColumnFunctionSelector.InitialiseControlState()
+            ' The generate menus take the loaded layout's checks before the measure placement is
+            ' synced: that sync rebuilds the query, writing the menus' checks back to the designer.
+            If Not ColumnDataSource.MenuUseGenerate Is Nothing Then ColumnDataSource.MenuUseGenerate.Checked = mvarQueryDesigner.UseColumnGenerateFunction
+            If Not RowDataSource.MenuUseGenerate Is Nothing Then RowDataSource.MenuUseGenerate.Checked = mvarQueryDesigner.UseRowGenerateFunction
             ' mvarRecordChanges is False while the measure placement is synced, True while the
-            ' generate menu checks are assigned, and False again during the notifications.
+            ' filter's inner query menus are prepared, and False again during the notifications.
             mvarRecordChanges = False
             Me.IsMeasureInColumn = mvarQueryDesigner.IsMeasureInColumn
             ' IsMeasureInRow is always set to the opposite of IsMeasureInColumn.
@@ -266,8 +270,6 @@ Partial Public Class FormQueryDesignerSource
                 IsMeasureInRow = False
             End If
             mvarRecordChanges = True
-            If Not ColumnDataSource.MenuUseGenerate Is Nothing Then ColumnDataSource.MenuUseGenerate.Checked = mvarQueryDesigner.UseColumnGenerateFunction
-            If Not RowDataSource.MenuUseGenerate Is Nothing Then RowDataSource.MenuUseGenerate.Checked = mvarQueryDesigner.UseRowGenerateFunction
             ' The inner query menus of the filter area are not prepared for Xmla servers.
             If Not mvarQueryDesigner.Cube.ServerType = OlapServerType.Xmla Then FilterDataSource.PrepareInnerQueryMenus()
             mvarRecordChanges = False
