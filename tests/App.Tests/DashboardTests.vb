@@ -32,8 +32,11 @@ Public Class DashboardTests
         Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(owner)
     End Function
 
-    <Fact>
-    Public Sub MadeFromAQuery_ShowsPrintsAndExportsItsPanel()
+    ''' <summary>
+    ''' A query's results (AmountByRegion) and the dashboard made from their report, once its
+    ''' panel's table (its query answers on another thread) shows a header row and a row a region.
+    ''' </summary>
+    Private Function NewDashboard(ByRef results As GarroTix.CubePlayer.Viewer.FormQueryResultsSource) As GarroTix.CubePlayer.Viewer.FormQueryDashboardSource
         Dim editor As QueryEditor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
         ' The connection the user registered, which the dashboard's panels connect through.
@@ -41,26 +44,32 @@ Public Class DashboardTests
         mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", editor.ServerName, "", "Sales", "Sales", Date.Now, "u"), MyError)
         mvarProgram.MainWindow.Show()
         PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
-        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        Dim waited As Integer = 0
+        While Not results.IsTableDisplayEnabled AndAlso waited < 200
+            Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+        End While
+        Dim report = CType(PrintTests.Run(results, "GetStaticReport", "DB" & Guid.NewGuid().ToString("N").Substring(0, 8), ""), QueryStaticReport)
+        Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "DashBoardExplorerControl")
+        OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(explorer, "AddExistingDashBoard", report, False))
+        Dim dashboard = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDashboardSource)().Last()
+        Dim grid = dashboard.CubePlayerResultsTableSource.GridQueryControl
+        waited = 0
+        While grid.Rows.Count < 5 AndAlso waited < 200
+            Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+        End While
+        Return dashboard
+    End Function
+
+    <Fact>
+    Public Sub MadeFromAQuery_ShowsPrintsAndExportsItsPanel()
+        Dim results As GarroTix.CubePlayer.Viewer.FormQueryResultsSource = Nothing
         Dim dashboard As GarroTix.CubePlayer.Viewer.FormQueryDashboardSource = Nothing
         Dim file As String = Path.Combine(mvarRoot, "Regions.xlsx")
         Try
-            Dim waited As Integer = 0
-            While Not results.IsTableDisplayEnabled AndAlso waited < 200
-                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
-            End While
-            Dim report = CType(PrintTests.Run(results, "GetStaticReport", "DB" & Guid.NewGuid().ToString("N").Substring(0, 8), ""), QueryStaticReport)
-            Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "DashBoardExplorerControl")
-            OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(explorer, "AddExistingDashBoard", report, False))
-            dashboard = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDashboardSource)().Last()
-
-            ' The panel's table (its query answers on another thread): a header row and a row a
-            ' region, with the stand-in's amounts.
+            dashboard = NewDashboard(results)
+            ' The panel's table, with the stand-in's amounts.
             Dim grid = dashboard.CubePlayerResultsTableSource.GridQueryControl
-            waited = 0
-            While grid.Rows.Count < 5 AndAlso waited < 200
-                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
-            End While
             Assert.Equal({"North", "South", "East", "West"}, Enumerable.Range(1, 4).Select(Function(r) CStr(grid(r, 0)).TrimStart("·"c, " "c)))
             Assert.Equal({"221,655.00", "227,470.00", "227,145.00", "229,225.00"}, Enumerable.Range(1, 4).Select(Function(r) CStr(grid(r, 1))))
 
@@ -95,7 +104,48 @@ Public Class DashboardTests
             Assert.Equal(1, items.Count)
         Finally
             If dashboard IsNot Nothing Then dashboard.Close()
-            results.Close()
+            If results IsNot Nothing Then results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A right click on a panel's cell (South's amount): its Drill through > Sales Details, then its
+    ''' Run action > Sales Details, each open a drill-through document of the cell's fact rows, all
+    ''' of South and adding up to the cell's 227,470.
+    ''' </summary>
+    <Fact>
+    Public Sub PanelCell_DrillThroughAndRunAction_OpenTheCellsRows()
+        Dim results As GarroTix.CubePlayer.Viewer.FormQueryResultsSource = Nothing
+        Dim dashboard As GarroTix.CubePlayer.Viewer.FormQueryDashboardSource = Nothing
+        Dim drills As New List(Of GarroTix.CubePlayer.Viewer.FormQueryDrillThrough)
+        Try
+            dashboard = NewDashboard(results)
+            Dim table = dashboard.CubePlayerResultsTableSource
+            Dim grid = table.GridQueryControl
+            For Each MyCommand As Integer In {0, 1}
+                Dim MyCell As Rectangle = grid.GetCellRect(2, 1)
+                Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+                For Each MyEvent As String In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                    GetType(Control).GetMethod(MyEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+                Next
+                Dim MyMenu = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+                MyMenu.Close()
+                ' Drill through's item and Run action's, both named after the stand-in's action.
+                Dim MyItems = MyMenu.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)()).Where(Function(i) i.Text = "Sales Details").ToArray()
+                Assert.Equal(2, MyItems.Length)
+                MyItems(MyCommand).PerformClick()
+                ResultsWindowTests.WaitUntil(Function() mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDrillThrough)().Count() > drills.Count)
+                drills.Add(mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDrillThrough)().Last())
+                Dim MyFacts = CType(Member(drills.Last().ControlDrillThrough, "GridQueryResults"), C1.Win.C1FlexGrid.C1FlexGrid)
+                Dim MyColumn As Func(Of String, Integer) = Function(name) Enumerable.Range(0, MyFacts.Cols.Count).First(Function(c) Convert.ToString(MyFacts(0, c)).Contains(name))
+                Dim MyRows = Enumerable.Range(1, MyFacts.Rows.Count - 1).Where(Function(r) MyFacts(r, MyColumn("[Amount]")) IsNot Nothing).ToArray()
+                Assert.Equal(227470.0, MyRows.Sum(Function(r) CDbl(MyFacts(r, MyColumn("[Amount]")))), 2)
+                Assert.All(MyRows, Sub(r) Assert.Equal("South", Convert.ToString(MyFacts(r, MyColumn("Region")))))
+            Next
+        Finally
+            drills.ForEach(Sub(d) d.Close())
+            If dashboard IsNot Nothing Then dashboard.Close()
+            If results IsNot Nothing Then results.Close()
         End Try
     End Sub
 End Class

@@ -434,6 +434,49 @@ Namespace GarroTix.CubePlayer.Viewer
         End Sub
 
         ''' <summary>
+        ''' A panel table's Drill through, Show details, Run action and Exceptions commands, for the
+        ''' current panel, as the designer window answers them for its query (same payload checks,
+        ''' same suffixes); every other event goes to the base.
+        ''' </summary>
+        Protected Overrides Sub OnQueryResultsTableSource(ByRef MySender As CubePlayerBaseSource, ByVal MyProperty As CubePlayerBaseSource.PropertyEnum, ByRef MyData As Object)
+            Dim MyMeasure As QueryMeasure = Nothing
+            If TypeOf MySender Is CubePlayerTableSource Then MyMeasure = DirectCast(MySender, CubePlayerTableSource).ExceptionMeasure
+            Select Case MyProperty
+                Case CubePlayerBaseSource.PropertyEnum.DrillThrough, CubePlayerBaseSource.PropertyEnum.OpenActionAction
+                    If MyData Is Nothing OrElse Not MyData.GetType Is GetType(Server.Action) OrElse mvarCurrentPanelSource Is Nothing Then Exit Sub
+                    Dim MyAction As Server.Action = DirectCast(MyData, Server.Action)
+                    ' Only DrillThrough actions do anything, as in the designer window.
+                    If MyAction.Type <> Server.ActionTypeEnum.DrillThrough Then Exit Sub
+                    If MyProperty = CubePlayerBaseSource.PropertyEnum.DrillThrough Then
+                        FormMain.MainForm.RunDrillThrough(MyAction, mvarCurrentPanelSource.QueryDashBoardPanel, False)
+                    Else
+                        FormMain.MainForm.RunActionAsDrillThrough(MyAction, mvarCurrentPanelSource.QueryDashBoardPanel, False)
+                    End If
+
+                ' High, Low and Middle (also All with one band): an exception editor, its suffix
+                ' from the exception measure's bounds, or .ExHi / .ExLo / .ExMi without one.
+                Case CubePlayerBaseSource.PropertyEnum.ExceptionMdx, CubePlayerBaseSource.PropertyEnum.IsolateMax
+                    If Not TypeOf MyData Is String OrElse CStr(MyData) = "" Then Exit Sub
+                    CreateExceptionEditor(CStr(MyData), If(MyMeasure Is Nothing, ".ExHi", "." & FormMain.MainForm.GetValidName(CInt(MyMeasure.MaximumValue).ToString)))
+                Case CubePlayerBaseSource.PropertyEnum.IsolateMinExceptionCommand, CubePlayerBaseSource.PropertyEnum.IsolateMin
+                    If Not TypeOf MyData Is String OrElse CStr(MyData) = "" Then Exit Sub
+                    CreateExceptionEditor(CStr(MyData), If(MyMeasure Is Nothing, ".ExLo", "." & FormMain.MainForm.GetValidName(CInt(MyMeasure.MinimumValue).ToString)))
+                Case CubePlayerBaseSource.PropertyEnum.IsolateMiddleExceptionCommand, CubePlayerBaseSource.PropertyEnum.IsolateMiddle
+                    If Not TypeOf MyData Is String OrElse CStr(MyData) = "" Then Exit Sub
+                    CreateExceptionEditor(CStr(MyData), If(MyMeasure Is Nothing, ".ExMi", "." & FormMain.MainForm.GetValidName(CInt(MyMeasure.MinimumValue).ToString & "_" & CInt(MyMeasure.MaximumValue).ToString)))
+
+                ' All: the exception dashboard of the High / Middle / Low statements.
+                Case CubePlayerBaseSource.PropertyEnum.IsolateAll
+                    If MyData Is Nothing OrElse Not MyData.GetType() Is GetType(GarroTix.Strings.StringCollection) OrElse mvarCurrentPanelSource Is Nothing Then Exit Sub
+                    If DirectCast(MyData, GarroTix.Strings.StringCollection).Count = 0 Then Exit Sub
+                    FormMain.MainForm.CreateExceptionDashboard(mvarCurrentPanelSource.QueryDashBoardPanel, DirectCast(MyData, GarroTix.Strings.StringCollection), ".ExAll", MyMeasure)
+
+                Case Else
+                    MyBase.OnQueryResultsTableSource(MySender, MyProperty, MyData)
+            End Select
+        End Sub
+
+        ''' <summary>
         ''' Same behaviour as OnMenuGrid, but not an override. It calls the base switch directly, so
         ''' any further override of OnMenuGrid is not run from here.
         ''' </summary>
