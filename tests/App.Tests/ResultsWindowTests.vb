@@ -849,6 +849,70 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer's data cell, after Define Exceptions gave Amount a minimum of 5,000 and a maximum
+    ''' of 150,000: Exceptions > Amount > High opens an editor of the cells above the maximum (the
+    ''' Bikes row), the title header's popup shows Export to Excel and Filters, and Clothing / South's
+    ''' Run action > Sales Details opens its 38 fact rows (6,740).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_CellsExceptionHighAndRunAction_OpenTheirWindows()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim table As CubePlayerResultsTableSource = TableOf(designer)
+        Dim MyOpened As New List(Of Form)
+        Try
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitForResult(table, 5)
+            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
+                Sub(f)
+                    CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)(1, 5) = True
+                    f.GetType().GetMethod("CheckValues", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                    f.Controls.Find("C1MinimumValue", True)(0).Text = "5000"
+                    f.Controls.Find("C1MaximumValue", True)(0).Text = "150000"
+                    CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                End Sub, Sub() Click("RBAnalysisExceptions"))
+            WaitForResult(table, 5)
+            Dim RightClick As Action = Sub()
+                                           Dim MyRow As Integer = Enumerable.Range(0, table.GridQueryResults.Rows.Count).First(Function(r) Convert.ToString(table.GridQueryResults(r, 0)).EndsWith("Clothing"))
+                                           Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(MyRow, 2)
+                                           Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+                                           GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                                           GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                                           CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+                                       End Sub
+            RightClick()
+            ' Amount's items: All, a separator, High, Middle, Low.
+            CType(CType(Member(table, "MenuExceptions"), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem).DropDownItems(2).PerformClick()
+            WaitUntil(Function() TypeOf mvarProgram.MainWindow.DockingManager.ActiveDocument Is FormQueryResultsSource)
+            Dim MyEditor As FormQueryResultsSource = Assert.IsType(Of FormQueryResultsSource)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
+            MyOpened.Add(MyEditor)
+            WaitForResult(TableOf(MyEditor), 5)
+            Assert.Equal({"211,200.00", "216,800.00", "216,800.00", "218,800.00"}, Shown(TableOf(MyEditor)).Skip(1).Select(Function(r) r.Split("|"c).Last()))
+            designer.Activate()
+            ' The title header: a left click fills its popup, a right click shows Export to Excel and Filters.
+            Dim MyTitle As GarroTix.Controls.ControlBase.SuperHeader = table.SuperHeaders(0)
+            For Each MyButton As MouseButtons In {MouseButtons.Left, MouseButtons.Right}
+                GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table, {New MouseEventArgs(MyButton, 1, MyTitle.DrawBounds.X + 5, MyTitle.DrawBounds.Y + 5, 0)})
+            Next
+            Application.DoEvents()
+            Assert.Equal(2, MyTitle.PopupMenu.Items.Cast(Of ToolStripItem)().Count(Function(i) i.Visible))
+            MyTitle.PopupMenu.Close()
+            RightClick()
+            CType(Member(table, "menuRunAction"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+            WaitUntil(Function() TypeOf mvarProgram.MainWindow.DockingManager.ActiveDocument Is FormQueryDrillThrough)
+            Dim MyDrill As FormQueryDrillThrough = Assert.IsType(Of FormQueryDrillThrough)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
+            MyOpened.Add(MyDrill)
+            Dim MyFacts As C1.Win.C1FlexGrid.C1FlexGrid = CType(Member(MyDrill.ControlDrillThrough, "GridQueryResults"), C1.Win.C1FlexGrid.C1FlexGrid)
+            Dim MyAmount As Integer = Enumerable.Range(0, MyFacts.Cols.Count).First(Function(c) Convert.ToString(MyFacts(0, c)) = "[Sales].[Amount]")
+            Dim MyRows As Integer() = Enumerable.Range(1, MyFacts.Rows.Count - 1).Where(Function(r) MyFacts(r, MyAmount) IsNot Nothing).ToArray()
+            Assert.Equal(38, MyRows.Length)
+            Assert.Equal(6740.0, MyRows.Sum(Function(r) CDbl(MyFacts(r, MyAmount))), 2)
+        Finally
+            MyOpened.ForEach(Sub(f) f.Close())
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A data cell's Filters > Add Filter > Date lists the Date hierarchy (of the origin the server
     ''' reports); chosen, its dialog with 2023 ticked and accepted filters the table to 2023.
     ''' </summary>

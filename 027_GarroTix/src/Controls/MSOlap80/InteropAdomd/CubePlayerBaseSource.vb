@@ -138,10 +138,11 @@ Partial Public Class CubePlayerBaseSource
         PrepareDataComboZoom
         VPGridResize
         ReleasedQueryMode
-        IsolateMax
-        IsolateMiddle
-        IsolateMin
-        IsolateAll
+        ' Isolate All with one band only: that band's own command, whose editor the windows open.
+        IsolateMax = ExceptionMdx
+        IsolateMiddle = IsolateMiddleExceptionCommand
+        IsolateMin = IsolateMinExceptionCommand
+        IsolateAll = 118
         Copy
         QueryTableResultsMode
         NormalPlusSubTotalChange
@@ -156,6 +157,8 @@ Partial Public Class CubePlayerBaseSource
         PropertyMiniGraphCalculatingValues
         ProgressStatusMessage
         ' Names the application's result and designer windows (008) answer.
+        ' Those of the table's exceptions, Run action, title header and selection statistics are the
+        ' names it raises, by value; the member after each keeps its own number.
         AfterBeginQueryGraph2DSource
         AfterCancelQueryGraph2DResults
         AfterCancelQueryGraph2DSource
@@ -170,19 +173,19 @@ Partial Public Class CubePlayerBaseSource
         BeforeBeginQueryResultsTable
         BeginExecute
         BeginSorting
-        CreateExceptionDashboard
-        CreateExceptionHi
-        CreateExceptionLo
-        CreateExceptionMiMa
-        CreateMeasureQueryEditor
+        CreateExceptionDashboard = IsolateAll
+        CreateExceptionHi = ExceptionMdx
+        CreateExceptionLo = IsolateMinExceptionCommand
+        CreateExceptionMiMa = IsolateMiddleExceptionCommand
+        CreateMeasureQueryEditor = 150
         CreateSetQueryEditor
         CubePlayerSortingOnColumnFinished
         CubePlayerSortingOnColumnStarted
         EndEvaluation
         EndSorting
-        InitialiseHeaderPopup
-        OnAction
-        OnCellValueChanged
+        InitialiseHeaderPopup = HeaderClick
+        OnAction = OpenActionAction
+        OnCellValueChanged = 158
         OnDisplayAtWorkspaceExplorerFinished
         OnDisplayAtWorkspaceExplorerStart
         OnExecuteQueryCancel = 163
@@ -191,8 +194,8 @@ Partial Public Class CubePlayerBaseSource
         OnExecuteQueryFinished
         OnExecuteQueryStartingOnServer
         OnFillTreeGridHierarchiesByLevelFinished
-        OnGetCellValue = 170
-        OnHistoryAddedRemoveRedo
+        OnGetCellValue = CellInfo
+        OnHistoryAddedRemoveRedo = 171
         OnHistoryAddedStarting
         OnPrepareDataArrayFinished
         OnPrepareGraphDataFinished
@@ -204,18 +207,18 @@ Partial Public Class CubePlayerBaseSource
         OnSortingOnColumnsCanceled
         OnSortingOnColumnsFinished
         OnSortingOnColumnsStarted
-        OnStatusbarSetCellValues
-        RefreshQueryDimensionListProperty
-        ShortcutActionDrill
+        OnStatusbarSetCellValues = CellInfo
+        RefreshQueryDimensionListProperty = 184
+        ShortcutActionDrill = ExceptionMdx
         ShortcutActionEditException = 187
-        ShortcutActionLow
-        ShortcutActionMax
-        ShortcutActionMiddle
-        ShortcutActionMin
-        ShortcutActionNavigationType
-        ShortcutActionShowAll
-        ShortcutActionSummary
-        ShortcutMenu
+        ShortcutActionLow = IsolateMinExceptionCommand
+        ShortcutActionMax = 189
+        ShortcutActionMiddle = IsolateMiddleExceptionCommand
+        ShortcutActionMin = 191
+        ShortcutActionNavigationType = OpenActionAction
+        ShortcutActionShowAll = IsolateAll
+        ShortcutActionSummary = 194
+        ShortcutMenu = HeaderClick
         ' The names the result and designer windows take for the events the table raises: the start of
         ' a run, the result shown (once a display), its error and the result handed on.
         OnExecuteQueryStart = ExecuteQuery

@@ -352,6 +352,10 @@ Partial Public Class CubePlayerTableSource
         Catch ex As Exception
         End Try
 
+        ' With show False the caller puts the submenu in its own menu (a title header's popup). Mono's
+        ' Add leaves an item in the menu that held it, which then still draws it, so it leaves this one
+        ' first, as .NET's Add takes it out.
+        If Not show Then PopupMenu.Items.Remove(menuTableFilters)
         Return menuTableFilters
     End Function
 

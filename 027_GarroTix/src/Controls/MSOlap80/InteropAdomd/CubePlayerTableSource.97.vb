@@ -2433,6 +2433,9 @@ AfterCellMembers:
                             menuTableFilters.DropDownItems.Clear()
 
                             PopupMenu.Items.Add(Menu_Before_Filter_separator)
+                            ' A title header's popup may hold it (PrepareFilterMenues hands it there); Mono's
+                            ' Add leaves it there, drawn by that popup, so it leaves it first, as .NET's Add does.
+                            If menuTableFilters.Owner IsNot Nothing Then menuTableFilters.Owner.Items.Remove(menuTableFilters)
                             PopupMenu.Items.Add(menuTableFilters)
 
                             If (menuAddFilter.DropDownItems.Count > 0) Then
