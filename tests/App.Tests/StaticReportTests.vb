@@ -157,4 +157,46 @@ Public Class StaticReportTests
             results.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Selection_ShowsItsFiguresInTheStatusBar()
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        Dim reports As New List(Of Form)
+        Dim status As Object = Member(mvarProgram.MainWindow, "SBPanelValue")
+        Try
+            Dim waited As Integer = 0
+            While Not results.IsTableDisplayEnabled AndAlso waited < 200
+                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+            End While
+            Answering(Of GarroTix.CubePlayer.Viewer.DialogCreateFile)(Sub(d)
+                                                                           CType(Member(d, "txtItemName"), TextBox).Text = mvarName
+                                                                           CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                           CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                                       End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
+            Dim text As String = File.ReadAllText(mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName).ItemFile)
+            Dim panel As String = text.Substring(text.IndexOf("<QueryStaticReportPanel "), text.IndexOf("</QueryStaticReportPanel>") + 25 - text.IndexOf("<QueryStaticReportPanel "))
+            Dim twoPanels As String = Path.Combine(mvarRoot, "Two.sreport-cfg")
+            File.WriteAllText(twoPanels, text.Replace(panel, panel & panel.Replace("name=""" & mvarName & """", "name=""Second""")), System.Text.Encoding.Unicode)
+            ' The report of one panel, then the one of two (its second panel's table).
+            Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
+            For Each item As StaticReport In {mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName), New StaticReport(mvarProgram.MainWindow.SolutionClient, twoPanels)}
+                PrintTests.Run(explorer, "ExecuteItem", item)
+                reports.Add(CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, Form))
+                Dim grid = AllControls(reports.Last()).OfType(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportTableSource)().Last().GridQueryControl
+                ' North and South's amounts (221,655 and 227,470), then East alone.
+                grid.Select(1, 1, 2, 1)
+                Assert.Equal("Avg: 224562.5  Count: 2  Sum: 449125", CStr(status.Text))
+                grid.Select(3, 1, 3, 1)
+                Assert.Equal("", CStr(status.Text))
+            Next
+            Assert.IsType(Of GarroTix.CubePlayer.Viewer.FormQueryStaticReportMultiSource)(reports.Last())
+        Finally
+            reports.ForEach(Sub(f) f.Close())
+            results.Close()
+        End Try
+    End Sub
 End Class

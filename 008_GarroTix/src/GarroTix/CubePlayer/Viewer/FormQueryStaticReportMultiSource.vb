@@ -159,6 +159,11 @@ Public Class FormQueryStaticReportMultiSource
         AddtoStaticReportGenerator()
     End Sub
 
+    ''' <summary>A panel table's selection figures (CellInfo) go to the status bar, as a designer's window does.</summary>
+    Protected Overrides Sub OnQueryResultsTableSource(ByRef MySender As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum, ByRef MyData As Object)
+        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum.CellInfo Then FormMain.MainForm.StatusbarSetCellValues(MyData, "", "")
+    End Sub
+
     Public Sub AddtoStaticReportGenerator()
         StaticReportSourceCommon.AddReportToStaticReportGenerator(QueryStaticReport)
     End Sub

@@ -128,9 +128,10 @@ Public Class FormQueryStaticReportSingleSource
         StaticReportSourceCommon.AddReportToStaticReportGenerator(ReportPanel.QueryStaticReport)
     End Sub
 
-    ''' <summary>The table's Show As switched: the ribbon's Show As shows the view drawn, as a designer's window does.</summary>
+    ''' <summary>The table's Show As switched: the ribbon's Show As shows the view drawn; a selection's figures (CellInfo) go to the status bar; both as a designer's window does.</summary>
     Protected Overrides Sub OnQueryResultsTableSource(ByRef MySender As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum, ByRef MyData As Object)
         If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum.StaticResultsModeTable Then FormMain.MainForm.SetCheckedStateForTable()
+        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportBaseSource.PropertyEnum.CellInfo Then FormMain.MainForm.StatusbarSetCellValues(MyData, "", "")
     End Sub
 
     ''' <summary>

@@ -33,7 +33,8 @@ Public Class CubePlayerStaticReportMultiDataSource
         QUERY_RESULTS_GRAPH2D
         QUERY_SELECTED
         QUERY_OPEN
-        QUERY_RESULTS_TABLE
+        ' The report window's name for a panel table's events, which are raised as QueryTableSource.
+        QUERY_RESULTS_TABLE = QueryTableSource
     End Enum
 #End Region
 
