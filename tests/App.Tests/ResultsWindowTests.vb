@@ -913,6 +913,49 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A query's results with a hierarchy on rows only, after Define Exceptions gave Quantity a
+    ''' minimum of 765 and a maximum of 780: a Quantity cell's Exceptions > Quantity > Low opens
+    ''' Clothing's 760 and Middle Accessories' 773 (both opened the High rows, Bikes' 785).
+    ''' </summary>
+    <Fact>
+    Public Sub CellsExceptionLowAndMiddle_OnARowsOnlyQuery_OpenTheirBands()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim MyOpened As New List(Of Form)
+        Try
+            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
+                Sub(f)
+                    Dim MyList As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                    MyList.Row = 2
+                    MyList(2, 5) = True
+                    f.GetType().GetMethod("CheckValues", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                    f.Controls.Find("C1MinimumValue", True)(0).Text = "765"
+                    f.Controls.Find("C1MaximumValue", True)(0).Text = "780"
+                    CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                End Sub, Sub() Click("RBAnalysisExceptions"))
+            WaitForResult(table, 4)
+            ' Quantity's items: All, a separator, High, Middle, Low.
+            For Each MyBand As KeyValuePair(Of Integer, String) In {New KeyValuePair(Of Integer, String)(4, "Clothing|760"), New KeyValuePair(Of Integer, String)(3, "Accessories|773")}
+                results.Activate()
+                Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(3, 2)
+                Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+                GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+                CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+                CType(CType(Member(table, "MenuExceptions"), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem).DropDownItems(MyBand.Key).PerformClick()
+                WaitUntil(Function() mvarProgram.MainWindow.DockingManager.ActiveDocument IsNot results AndAlso TypeOf mvarProgram.MainWindow.DockingManager.ActiveDocument Is FormQueryResultsSource)
+                Dim MyEditor As FormQueryResultsSource = Assert.IsType(Of FormQueryResultsSource)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
+                MyOpened.Add(MyEditor)
+                WaitForResult(TableOf(MyEditor), 2)
+                Assert.Equal(MyBand.Value, Shown(TableOf(MyEditor))(1))
+            Next
+        Finally
+            MyOpened.ForEach(Sub(f) f.Close())
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A data cell's Filters > Add Filter > Date lists the Date hierarchy (of the origin the server
     ''' reports); chosen, its dialog with 2023 ticked and accepted filters the table to 2023.
     ''' </summary>

@@ -195,8 +195,9 @@ Partial Public Class QueryTableResult
                     MdxExceptionExpression1 = CommonRoutines.OptimizeMdxCommand(MdxExceptionExpression1)
                 End If
             Else
-                ' Rows are cut down to the dimensions in sMembersList with Extract. This filter
-                ' always compares against MaximumValue, whatever exceptionType says.
+                ' Rows are cut down to the dimensions in sMembersList with Extract. The filter keeps
+                ' the exceptionType band of the measure alone: the clicked cell's members could only
+                ' be this axis's own, one fixed tuple for every row.
                 If sMembersList.Count > 0 Then
                     MdxExceptionExpression1 &= "SELECT" & gsCounterClause
                     If IsNonEmptyDefinedOnRow Then MdxExceptionExpression1 &= "NON EMPTY" & gsCounterClause
@@ -222,7 +223,7 @@ Partial Public Class QueryTableResult
                         MdxExceptionExpression1 &= ")" & gsCounterClause
                     End If
                     MdxExceptionExpression1 &= "," & gsCounterClause
-                    If Not QueryMeasures(MyUniqueName) Is Nothing Then MdxExceptionExpression1 &= String.Concat(MyUniqueName, " >= ", GetStringFromDouble(QueryMeasures(MyUniqueName).MaximumValue))
+                    If Not QueryMeasures(MyUniqueName) Is Nothing Then MdxExceptionExpression1 &= sPropertiesToExtractExcept.Replace(sMembers, MyUniqueName)
                     MdxExceptionExpression1 &= ")" & gsCounterClause
                     '
 
@@ -252,8 +253,8 @@ Partial Public Class QueryTableResult
                     End If
                 End If
                 ' The column axis set, cut down to sMembersListExtract, is placed on AXIS(1). The
-                ' columns then list every query measure. The filter again compares against
-                ' MaximumValue.
+                ' columns then list every query measure. The filter again keeps the band of the
+                ' measure alone.
                 If sMembersListExtract.Count > 0 Then
                     MdxExceptionExpression1 &= "SELECT" & gsCounterClause
                     If IsNonEmptyDefinedOnRow Then MdxExceptionExpression1 &= "NON EMPTY" & gsCounterClause
@@ -277,7 +278,7 @@ Partial Public Class QueryTableResult
                     End If
 
                     MdxExceptionExpression1 &= "," & gsCounterClause
-                    If Not QueryMeasures(MyUniqueName) Is Nothing Then MdxExceptionExpression1 &= String.Concat(MyUniqueName, " >= ", GetStringFromDouble(QueryMeasures(MyUniqueName).MaximumValue))
+                    If Not QueryMeasures(MyUniqueName) Is Nothing Then MdxExceptionExpression1 &= sPropertiesToExtractExcept.Replace(sMembers, MyUniqueName)
                     MdxExceptionExpression1 &= ")" & gsCounterClause
                     If Not sDimensionProperties = "" Then
                         MdxExceptionExpression1 &= "DIMENSION PROPERTIES" & gsCounterClause
