@@ -135,7 +135,8 @@ Public Class PairGraphTests
                                                              End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
             Dim explorer As Object = MainWindowTests.Member(MainWindowTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
-            report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryStaticReportSingleSource)().Single()
+            ' The report just opened is the active document (a report closed by an earlier test may still be listed).
+            report = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource)
             Dim graph = report.CubePlayerResultsGraph2DSource
             Dim drawn = Function(caption As String)
                             graph.SelectedMeasure.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = caption).PerformClick()
