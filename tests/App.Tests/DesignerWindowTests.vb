@@ -291,10 +291,7 @@ Public Class DesignerWindowTests
         Dim MyMenu As ToolStripMenuItem = CType(GetType(QueryDesignerDataSource).GetProperty("MenuUseGenerate", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MyWindow.RowDataSource), ToolStripMenuItem)
         MyMenu.PerformClick()
         ' The ribbon's command, as its button hands the click on.
-        Dim MyClick = Sub(name As String)
-                          Dim MyItem As Object = GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing)
-                          CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate]).DynamicInvoke(MyItem, EventArgs.Empty)
-                      End Sub
+        Dim MyClick = Sub(name As String) ResultsWindowTests.Click(CType(GetType(FormMain).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing), C1.Win.C1Ribbon.RibbonItem), name)
         MyClick("MenuEditUndo")
         Assert.DoesNotContain("Generate", MyWindow.QueryDesigner.MdxCommand)
         Assert.False(MyMenu.Checked)

@@ -87,7 +87,7 @@ Public Class ResultsWindowTests
         Click(Ribbon(name), name)
     End Sub
 
-    Private Shared Sub Click(ByVal MyItem As C1.Win.C1Ribbon.RibbonItem, ByVal name As String)
+    Friend Shared Sub Click(ByVal MyItem As C1.Win.C1Ribbon.RibbonItem, ByVal name As String)
         Dim MyClick As [Delegate] = CType(GetType(C1.Win.C1Ribbon.RibbonButton).GetField("Click", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(MyItem), [Delegate])
         Assert.True(MyItem.Enabled AndAlso MyClick IsNot Nothing, name)
         MyClick.DynamicInvoke(MyItem, EventArgs.Empty)
@@ -116,6 +116,29 @@ Public Class ResultsWindowTests
     Private Shared Function TableOf(ByVal window As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryResultsSource) As CubePlayerResultsTableSource
         Return window.CubePlayerResultsTableSource
     End Function
+
+    ''' <summary>The right button pressed and released over a cell of the table: its popup menu built, then closed.</summary>
+    Private Shared Sub RightClickCell(ByVal table As CubePlayerResultsTableSource, ByVal row As Integer, ByVal col As Integer)
+        Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(row, col)
+        Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+        GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
+        CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+    End Sub
+
+    ''' <summary>Table > More > Define Exceptions: the measure of the dialog's list row enabled, with its minimum and maximum.</summary>
+    Private Sub DefineExceptions(ByVal row As Integer, ByVal minimum As String, ByVal maximum As String)
+        StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
+            Sub(f)
+                Dim MyList As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+                MyList.Row = row
+                MyList(row, 5) = True
+                f.GetType().GetMethod("CheckValues", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                f.Controls.Find("C1MinimumValue", True)(0).Text = minimum
+                f.Controls.Find("C1MaximumValue", True)(0).Text = maximum
+                CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+            End Sub, Sub() Click("RBAnalysisExceptions"))
+    End Sub
 
     ''' <summary>The window's message loop, until its table's query (run on a worker thread) shows its rows.</summary>
     Private Shared Sub WaitForResult(ByVal table As CubePlayerTableSource, ByVal rows As Integer)
@@ -833,11 +856,7 @@ Public Class ResultsWindowTests
         Dim results As FormQueryResultsSource = RunEditor("SELECT [Region].[Region].[Region].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Measures].[Amount])", 4)
         Dim table As CubePlayerResultsTableSource = TableOf(results)
         Try
-            Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(row, col)
-            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-            CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+            RightClickCell(table, row, col)
             ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
                                                               CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
                                                               WaitUntil(Function() Shown(table).Skip(1).SequenceEqual(shownRows))
@@ -862,23 +881,9 @@ Public Class ResultsWindowTests
         Try
             designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
             WaitForResult(table, 5)
-            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
-                Sub(f)
-                    CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)(1, 5) = True
-                    f.GetType().GetMethod("CheckValues", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-                    f.Controls.Find("C1MinimumValue", True)(0).Text = "5000"
-                    f.Controls.Find("C1MaximumValue", True)(0).Text = "150000"
-                    CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                End Sub, Sub() Click("RBAnalysisExceptions"))
+            DefineExceptions(1, "5000", "150000")
             WaitForResult(table, 5)
-            Dim RightClick As Action = Sub()
-                                           Dim MyRow As Integer = Enumerable.Range(0, table.GridQueryResults.Rows.Count).First(Function(r) Convert.ToString(table.GridQueryResults(r, 0)).EndsWith("Clothing"))
-                                           Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(MyRow, 2)
-                                           Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-                                           GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-                                           GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-                                           CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
-                                       End Sub
+            Dim RightClick As Action = Sub() RightClickCell(table, Enumerable.Range(0, table.GridQueryResults.Rows.Count).First(Function(r) Convert.ToString(table.GridQueryResults(r, 0)).EndsWith("Clothing")), 2)
             RightClick()
             ' Amount's items: All, a separator, High, Middle, Low.
             CType(CType(Member(table, "MenuExceptions"), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem).DropDownItems(2).PerformClick()
@@ -923,25 +928,12 @@ Public Class ResultsWindowTests
         Dim table As CubePlayerResultsTableSource = TableOf(results)
         Dim MyOpened As New List(Of Form)
         Try
-            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
-                Sub(f)
-                    Dim MyList As C1.Win.C1FlexGrid.C1FlexGrid = CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
-                    MyList.Row = 2
-                    MyList(2, 5) = True
-                    f.GetType().GetMethod("CheckValues", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-                    f.Controls.Find("C1MinimumValue", True)(0).Text = "765"
-                    f.Controls.Find("C1MaximumValue", True)(0).Text = "780"
-                    CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                End Sub, Sub() Click("RBAnalysisExceptions"))
+            DefineExceptions(2, "765", "780")
             WaitForResult(table, 4)
             ' Quantity's items: All, a separator, High, Middle, Low.
             For Each MyBand As KeyValuePair(Of Integer, String) In {New KeyValuePair(Of Integer, String)(4, "Clothing|760"), New KeyValuePair(Of Integer, String)(3, "Accessories|773")}
                 results.Activate()
-                Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(3, 2)
-                Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-                GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-                GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-                CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+                RightClickCell(table, 3, 2)
                 CType(CType(Member(table, "MenuExceptions"), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem).DropDownItems(MyBand.Key).PerformClick()
                 WaitUntil(Function() mvarProgram.MainWindow.DockingManager.ActiveDocument IsNot results AndAlso TypeOf mvarProgram.MainWindow.DockingManager.ActiveDocument Is FormQueryResultsSource)
                 Dim MyEditor As FormQueryResultsSource = Assert.IsType(Of FormQueryResultsSource)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
@@ -964,11 +956,7 @@ Public Class ResultsWindowTests
         Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] WHERE ([Measures].[Amount])", 4)
         Dim table As CubePlayerResultsTableSource = TableOf(results)
         Try
-            Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(1, 1)
-            Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-            GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-            CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
+            RightClickCell(table, 1, 1)
             Dim MyDate As ToolStripMenuItem = CType(Member(table, "menuAddFilter"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Date")
             Dim MyItem As ToolStripItem = Assert.Single(MyDate.DropDownItems.Cast(Of ToolStripItem)())
             Assert.Equal("Date", MyItem.Text)
