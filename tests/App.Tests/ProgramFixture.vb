@@ -14,42 +14,52 @@ Public Class ProgramFixture
     Implements IDisposable
 
     Public ReadOnly MainWindow As FormMain
+    ' Each modal window's first and last look that saw it (ms of mvarClock), held weakly: a closed
+    ' window is collected as without the watch (the browse dialog test counts on it).
+    Private ReadOnly mvarSeen As New Runtime.CompilerServices.ConditionalWeakTable(Of Form, Long())
+    Private ReadOnly mvarClock As Stopwatch = Stopwatch.StartNew()
+    Private mvarLastLook As Long
 
     Public Sub New()
         AddHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), GetType(ModuleMain).GetMethod("GiveBackFormsOfHiddenDialogs", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)), EventHandler)
         ModuleMain.mainForm = New FormMain()
         ModuleMain.mainForm.StartUpSequence(New String() {})
         MainWindow = ModuleMain.mainForm
-        Dim watchdog As New Threading.Thread(AddressOf CloseUnansweredDialogs) With {.IsBackground = True}
-        watchdog.Start()
+        Dim MyWatch As New Threading.Thread(AddressOf WatchModalWindows) With {.IsBackground = True}
+        MyWatch.Start()
     End Sub
 
     ''' <summary>
     ''' A modal window that no test answers within two minutes is written to the error output and
-    ''' closed on its own thread, so the run goes on with its test instead of waiting on it until
-    ''' the host is stopped, which ends the run with every test after it left unrun.
+    ''' closed, so the run goes on with its test instead of waiting on it until the host is
+    ''' stopped, which ends the run with every test after it left unrun. The program's own thread
+    ''' looks every five seconds, from whichever message loop it is in.
     ''' </summary>
-    Private Shared Sub CloseUnansweredDialogs()
-        Dim shown As New Dictionary(Of Form, Stopwatch)
-        Do
+    Private Sub WatchModalWindows()
+        Do Until MainWindow.IsDisposed
             Threading.Thread.Sleep(5000)
             Try
-                Dim modal As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToArray()
-                For Each f As Form In shown.Keys.Except(modal).ToList()
-                    shown.Remove(f)
-                Next
-                For Each f As Form In modal
-                    If Not shown.ContainsKey(f) Then shown.Add(f, Stopwatch.StartNew())
-                    If shown(f).Elapsed.TotalSeconds < 120 Then Continue For
-                    Dim texts As IEnumerable(Of String) = f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))
-                    Console.Error.WriteLine("Unanswered dialog closed: {0} ""{1}"" {2}", f.GetType().FullName, f.Text, String.Join(" | ", texts.Concat(f.Controls.Cast(Of Control)().Select(Function(c) c.Text)).Where(Function(t) Not String.IsNullOrEmpty(t))))
-                    shown.Remove(f)
-                    f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
-                Next
+                MainWindow.BeginInvoke(New MethodInvoker(AddressOf CloseUnansweredDialogs))
             Catch ex As Exception
-                ' The forms changed while they were read (or one closed on its own): read again at the next turn.
+                ' The main window is closing at the run's end.
             End Try
         Loop
+    End Sub
+
+    Private Sub CloseUnansweredDialogs()
+        Dim MyNow As Long = mvarClock.ElapsedMilliseconds
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible).ToArray()
+            Dim MySeen As Long() = mvarSeen.GetValue(f, Function(x) New Long() {MyNow, MyNow})
+            ' Not seen at the last look: shown again since.
+            If MySeen(1) < mvarLastLook Then MySeen(0) = MyNow
+            MySeen(1) = MyNow
+            If MyNow - MySeen(0) < 120000 Then Continue For
+            Dim MyTexts As IEnumerable(Of String) = f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))
+            Console.Error.WriteLine("Unanswered dialog closed: {0} ""{1}"" {2}", f.GetType().FullName, f.Text, String.Join(" | ", MyTexts.Concat(f.Controls.Cast(Of Control)().Select(Function(c) c.Text)).Where(Function(t) Not String.IsNullOrEmpty(t))))
+            mvarSeen.Remove(f)
+            f.Close()
+        Next
+        mvarLastLook = MyNow
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
