@@ -335,10 +335,8 @@ Public Class WorkspaceTests
         Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuDelete"), ToolStripMenuItem).PerformClick(), "Yes")
         Assert.DoesNotContain(MyNode, MyGroup.SuperLevel.SuperNodes.Cast(Of Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode)())
         CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
-        ' The panel's changes undone, as No to the closing question does; the shared window's
-        ' close then asks nothing.
+        ' The panel's changes undone, as No to the closing question does.
         Answering(Sub(f) Return, Sub() Run(Member(MyPanel, "StartPage"), "SaveStartPage"), "No")
-        mvarMain.GetType().GetField("SkipSavingStartPage", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(mvarMain, True)
 
         Dim MyStyled As New Cydalio.SuperLibrary.Controls.DimensionTree.SuperNode()
         MyStyled.ParseString("FontFamily:Tahoma;FontSize:8,25;")
@@ -625,7 +623,5 @@ Public Class WorkspaceTests
         Answering(Sub(f) Return, Sub() CType(Member(MyPanel, "MenuDelete"), ToolStripMenuItem).PerformClick(), "Yes")
         CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
         Assert.Same(MyFirst, MyNodes().Single())
-        ' The shared window's close asks nothing about the panel.
-        mvarMain.GetType().GetField("SkipSavingStartPage", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(mvarMain, True)
     End Sub
 End Class
