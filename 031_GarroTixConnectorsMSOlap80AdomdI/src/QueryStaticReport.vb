@@ -562,9 +562,9 @@ Public Class QueryStaticReport
             ' The value is compared with the enum member names, for example "Vertical". Any
             ' other text, including a differently cased name, falls back to Horizontal.
             Select Case mvarItemRoot.Attributes("Direction").Value
-                Case QueryDocumentDirection.Horizontal.ToString
+                Case NameOf(QueryDocumentDirection.Horizontal)
                     mvarDirection = QueryDocumentDirection.Horizontal
-                Case QueryDocumentDirection.Vertical.ToString
+                Case NameOf(QueryDocumentDirection.Vertical)
                     mvarDirection = QueryDocumentDirection.Vertical
                 Case Else
                     mvarDirection = QueryDocumentDirection.Horizontal
@@ -750,7 +750,8 @@ Public Class QueryStaticReport
                         ' description only when it is the fourth attribute.
                         mvarItemRoot.SetAttribute("name", mvarItemName)
                         mvarItemRoot.SetAttribute("location", mvarItemLocation)
-                        mvarItemRoot.SetAttribute("Direction", Me.Direction.ToString)
+                        ' Under the name the reader tests: Mono's ToString may give any name of a value.
+                        mvarItemRoot.SetAttribute("Direction", If(Me.Direction = QueryDocumentDirection.Vertical, NameOf(QueryDocumentDirection.Vertical), NameOf(QueryDocumentDirection.Horizontal)))
                         mvarItemRoot.SetAttribute("description", mvarItemDescription)
 
                         ' Comments is placed before the groups element. InitialiseDocument
@@ -818,7 +819,7 @@ Public Class QueryStaticReport
                                         ' Create And Set SubNodes
                                         ' PanelType
                                         myElement = QueryDocument.CreateElement("PanelType")
-                                        myElement.SetAttribute("value", QueryPanelTypeEnum.Unknown.ToString)
+                                        myElement.SetAttribute("value", NameOf(QueryPanelTypeEnum.Unknown))
                                         myPanelElement.AppendChild(myElement)
 
                                         ' Server

@@ -403,7 +403,7 @@ Public Class StaticReport
                 MyNewReportElement = QueryDocument.CreateElement("QueryStaticReport")
                 MyNewReportElement.setAttribute("name", MyQueryStaticReport.ItemName)
                 MyNewReportElement.setAttribute("location", mvarItemLocation$ & "\" & mvarItemName)
-                MyNewReportElement.setAttribute("Direction", MyQueryStaticReport.Direction.ToString)
+                MyNewReportElement.setAttribute("Direction", If(MyQueryStaticReport.Direction = QueryDocumentDirection.Vertical, NameOf(QueryDocumentDirection.Vertical), NameOf(QueryDocumentDirection.Horizontal)))
                 MyNewReportElement.InnerXML = MyInnerXML
                 mvarQueryStaticReportsElement.AppendChild(MyNewReportElement)
 

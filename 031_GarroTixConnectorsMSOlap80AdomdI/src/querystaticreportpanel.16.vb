@@ -434,14 +434,19 @@ Partial Public Class QueryStaticReportPanel
             If mvarItemPanelType.Attributes(0).Value Is Nothing Then Return QueryPanelTypeEnum.Unknown
             If mvarItemPanelType.Attributes(0).Value.Trim = "" Then Return QueryPanelTypeEnum.Unknown
             Dim MyType As String = mvarItemPanelType.Attributes(0).Value
-            If MyType = QueryPanelTypeEnum.Unknown.ToString Then Return QueryPanelTypeEnum.Unknown
-            If MyType = QueryPanelTypeEnum.Table.ToString Then Return QueryPanelTypeEnum.Table
-            If MyType = QueryPanelTypeEnum.Graph2D.ToString Then Return QueryPanelTypeEnum.Graph2D
+            If MyType = NameOf(QueryPanelTypeEnum.Unknown) Then Return QueryPanelTypeEnum.Unknown
+            If MyType = NameOf(QueryPanelTypeEnum.Table) Then Return QueryPanelTypeEnum.Table
+            If MyType = NameOf(QueryPanelTypeEnum.Graph2D) Then Return QueryPanelTypeEnum.Graph2D
             Return QueryPanelTypeEnum.Unknown
         End Get
         Set
-            ' The element must already exist. Each assignment saves the whole document.
-            mvarItemPanelType.SetAttribute("value", Value.ToString)
+            ' The element must already exist. Each assignment saves the whole document. The file
+            ' keeps the names the getter reads: Mono's ToString may give any name of a value.
+            Dim MyName As String = Value.ToString
+            If Value = QueryPanelTypeEnum.Unknown Then MyName = NameOf(QueryPanelTypeEnum.Unknown)
+            If Value = QueryPanelTypeEnum.Table Then MyName = NameOf(QueryPanelTypeEnum.Table)
+            If Value = QueryPanelTypeEnum.Graph2D Then MyName = NameOf(QueryPanelTypeEnum.Graph2D)
+            mvarItemPanelType.SetAttribute("value", MyName)
             Me.QueryStaticReport.SaveDocument()
         End Set
     End Property

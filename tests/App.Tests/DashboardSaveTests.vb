@@ -220,4 +220,46 @@ Public Class DashboardSaveTests
         Assert.NotEqual(QueryPanelTypeEnum.Graph2D, Sources(0).QueryDashBoardPanel.QueryDashBoardPanelType)
         MyForm.Close()
     End Sub
+
+    ''' <summary>
+    ''' File > Save As > Static Report (registered) of a dashboard whose second panel shows its graph:
+    ''' opened from Registered Objects, one window of both panels, the graph drawn at once; a click on
+    ''' a panel's title makes it current and the ribbon's graph types follow it.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveAsStaticReport_OpensOneWindowOfBothPanels_GraphDrawn_TitleClickMakesCurrent()
+        Dim MyForm As FormQueryDashboardSource = NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                                               "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"})
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        MyForm.Activate()
+        CType(Panels(MyForm)(1).Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).OnPanelChanged(True)
+        MyForm.OnMenuGraph(Nothing, EventArgs.Empty)
+        Dim MyName As String = "MR" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Answering(Sub(f)
+                      If Not TypeOf f Is DialogCreateFile Then Return
+                      CType(Find(f, "txtItemName"), TextBox).Text = MyName
+                      CType(Find(f, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                      CType(Find(f, "ButtonOk"), Button).PerformClick()
+                  End Sub, Sub() MyForm.Save(GarroTix.Utility.Management.DocumentType.Report))
+        MyForm.Close()
+        Dim MyRegistered As StaticReport = mvarMain.SolutionClient.StaticReports.Item(MyName)
+        Assert.True(MyRegistered IsNot Nothing, "registered")
+        ' Each panel's type under its own name, as the report reads it back.
+        Assert.Equal({"Unknown", "Graph2D"}, Text.RegularExpressions.Regex.Matches(File.ReadAllText(MyRegistered.ItemFile), "<PanelType value=""(\w+)""").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value))
+
+        WorkspaceTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "StaticReportExplorerControl"), "ExecuteItem", MyRegistered)
+        Dim MyReport As FormQueryStaticReportMultiSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource)
+        Dim MySources As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource() = MainWindowTests.AllControls(MyReport).OfType(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource)().ToArray()
+        Assert.Equal(2, MySources.Length)
+        Dim MyChart As C1.Win.C1Chart.ChartGroup = MySources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0)
+        Assert.Equal("221655|227470|227145|229225", String.Join("|", MyChart.ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(c) CDbl(c.Y(0)))))
+        Dim Bar As C1.Win.C1Ribbon.RibbonButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton)
+        MySources(1).OnPanelChanged(True)
+        Assert.Same(MySources(1), MyReport.CurrentPanelSource)
+        Assert.True(Bar.Enabled, "Bar on the graph panel")
+        MySources(0).OnPanelChanged(True)
+        Assert.Same(MySources(0), MyReport.CurrentPanelSource)
+        Assert.False(Bar.Enabled, "Bar on the table panel")
+        MyReport.Close()
+    End Sub
 End Class

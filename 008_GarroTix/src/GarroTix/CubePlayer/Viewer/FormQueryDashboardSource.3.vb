@@ -12,6 +12,61 @@ Partial Public Class FormQueryDashboardSource
 #Region "Add to Static Reports"
 
     ''' <summary>
+    ''' A dashboard panel shown as a graph makes its static report panel a Graph2D panel with the
+    ''' dashboard panel's chart options.
+    ''' </summary>
+    Private Sub SetStaticReportGraph(ByVal MyCurrentPanelSource As CubePlayerDashboardDataSource, ByVal MyQueryStaticReportPanel As QueryStaticReportPanel)
+        ' Only when SelectedDisplay is 1 is the panel typed as Graph2D and
+        ' given the dashboard's chart options. Otherwise the panel keeps its
+        ' default type, and none of the chart settings are copied.
+        If MyCurrentPanelSource.SelectedDisplay = 1 Then
+            MyQueryStaticReportPanel.QueryStaticReportType = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.Graph2D
+
+            If Not MyCurrentPanelSource.QueryDashBoardPanel Is Nothing Then
+                MyQueryStaticReportPanel.QueryGraph2DType = MyCurrentPanelSource.QueryDashBoardPanel.QueryGraph2DType
+                MyQueryStaticReportPanel.ShowLegend = MyCurrentPanelSource.QueryDashBoardPanel.ShowLegend
+                MyQueryStaticReportPanel.ShowLabels = MyCurrentPanelSource.QueryDashBoardPanel.ShowLabels
+                MyQueryStaticReportPanel.ShowInverted = MyCurrentPanelSource.QueryDashBoardPanel.ShowInverted
+                MyQueryStaticReportPanel.ShowOutline = MyCurrentPanelSource.QueryDashBoardPanel.ShowOutline
+                MyQueryStaticReportPanel.ShowStacked = MyCurrentPanelSource.QueryDashBoardPanel.ShowStacked
+                MyQueryStaticReportPanel.DrawGradient = MyCurrentPanelSource.QueryDashBoardPanel.DrawGradient
+                MyQueryStaticReportPanel.DrawHatched = MyCurrentPanelSource.QueryDashBoardPanel.DrawHatched
+                MyQueryStaticReportPanel.GridLinesAxisX = MyCurrentPanelSource.QueryDashBoardPanel.GridLinesAxisX
+                MyQueryStaticReportPanel.GridLinesAxisY = MyCurrentPanelSource.QueryDashBoardPanel.GridLinesAxisY
+                MyQueryStaticReportPanel.AxisXReversed = MyCurrentPanelSource.QueryDashBoardPanel.AxisXReversed
+                MyQueryStaticReportPanel.AxisXVisible = MyCurrentPanelSource.QueryDashBoardPanel.AxisXVisible
+                MyQueryStaticReportPanel.AxisYReversed = MyCurrentPanelSource.QueryDashBoardPanel.AxisYReversed
+                MyQueryStaticReportPanel.AxisYVisible = MyCurrentPanelSource.QueryDashBoardPanel.AxisYVisible
+                MyQueryStaticReportPanel.Show3D = MyCurrentPanelSource.QueryDashBoardPanel.Show3D
+                MyQueryStaticReportPanel.Show3DDepth = MyCurrentPanelSource.QueryDashBoardPanel.Show3DDepth
+                MyQueryStaticReportPanel.Show3DElevation = MyCurrentPanelSource.QueryDashBoardPanel.Show3DElevation
+                MyQueryStaticReportPanel.Show3DRotation = MyCurrentPanelSource.QueryDashBoardPanel.Show3DRotation
+                MyQueryStaticReportPanel.Show3DShading = MyCurrentPanelSource.QueryDashBoardPanel.Show3DShading
+                MyQueryStaticReportPanel.ClusterOverlap = MyCurrentPanelSource.QueryDashBoardPanel.ClusterOverlap
+                MyQueryStaticReportPanel.ClusterWidth = MyCurrentPanelSource.QueryDashBoardPanel.ClusterWidth
+                MyQueryStaticReportPanel.Offset = MyCurrentPanelSource.QueryDashBoardPanel.Offset
+                MyQueryStaticReportPanel.LastMeasure = MyCurrentPanelSource.QueryDashBoardPanel.LastMeasure
+                MyQueryStaticReportPanel.SchemaName = MyCurrentPanelSource.QueryDashBoardPanel.SchemaName
+
+                ' A failure here leaves Show2DGraph at its default; the chart
+                ' settings copied above stay in place.
+                Try
+                    MyQueryStaticReportPanel.Show2DGraph = IsGraphPanelPresent()
+                Catch ex As Exception
+
+                End Try
+
+                ' A failure copying the chart style XML is ignored, so the
+                ' report can be saved without the custom 2D style.
+                Try
+                    MyQueryStaticReportPanel.SetGraph2DStyleInnerXML(MyCurrentPanelSource.QueryDashBoardPanel.GetGraph2DStyleInnerXML)
+                Catch ex As Exception
+                End Try
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Builds a static report with one group holding one panel from the current dashboard panel's
     ''' query result, then hands it to the workspace's report list. Any failed precondition exits
     ''' silently, before the cursor or status bar is touched.
@@ -246,54 +301,7 @@ Partial Public Class FormQueryDashboardSource
                             Catch ex As Exception
                             End Try
 
-                            ' Only when SelectedDisplay is 1 is the panel typed as Graph2D and
-                            ' given the dashboard's chart options. Otherwise the panel keeps its
-                            ' default type, and none of the chart settings are copied.
-                            If MyCurrentPanelSource.SelectedDisplay = 1 Then
-                                MyQueryStaticReportPanel.QueryStaticReportType = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryPanelTypeEnum.Graph2D
-
-                                If Not MyCurrentPanelSource.QueryDashBoardPanel Is Nothing Then
-                                    MyQueryStaticReportPanel.QueryGraph2DType = MyCurrentPanelSource.QueryDashBoardPanel.QueryGraph2DType
-                                    MyQueryStaticReportPanel.ShowLegend = MyCurrentPanelSource.QueryDashBoardPanel.ShowLegend
-                                    MyQueryStaticReportPanel.ShowLabels = MyCurrentPanelSource.QueryDashBoardPanel.ShowLabels
-                                    MyQueryStaticReportPanel.ShowInverted = MyCurrentPanelSource.QueryDashBoardPanel.ShowInverted
-                                    MyQueryStaticReportPanel.ShowOutline = MyCurrentPanelSource.QueryDashBoardPanel.ShowOutline
-                                    MyQueryStaticReportPanel.ShowStacked = MyCurrentPanelSource.QueryDashBoardPanel.ShowStacked
-                                    MyQueryStaticReportPanel.DrawGradient = MyCurrentPanelSource.QueryDashBoardPanel.DrawGradient
-                                    MyQueryStaticReportPanel.DrawHatched = MyCurrentPanelSource.QueryDashBoardPanel.DrawHatched
-                                    MyQueryStaticReportPanel.GridLinesAxisX = MyCurrentPanelSource.QueryDashBoardPanel.GridLinesAxisX
-                                    MyQueryStaticReportPanel.GridLinesAxisY = MyCurrentPanelSource.QueryDashBoardPanel.GridLinesAxisY
-                                    MyQueryStaticReportPanel.AxisXReversed = MyCurrentPanelSource.QueryDashBoardPanel.AxisXReversed
-                                    MyQueryStaticReportPanel.AxisXVisible = MyCurrentPanelSource.QueryDashBoardPanel.AxisXVisible
-                                    MyQueryStaticReportPanel.AxisYReversed = MyCurrentPanelSource.QueryDashBoardPanel.AxisYReversed
-                                    MyQueryStaticReportPanel.AxisYVisible = MyCurrentPanelSource.QueryDashBoardPanel.AxisYVisible
-                                    MyQueryStaticReportPanel.Show3D = MyCurrentPanelSource.QueryDashBoardPanel.Show3D
-                                    MyQueryStaticReportPanel.Show3DDepth = MyCurrentPanelSource.QueryDashBoardPanel.Show3DDepth
-                                    MyQueryStaticReportPanel.Show3DElevation = MyCurrentPanelSource.QueryDashBoardPanel.Show3DElevation
-                                    MyQueryStaticReportPanel.Show3DRotation = MyCurrentPanelSource.QueryDashBoardPanel.Show3DRotation
-                                    MyQueryStaticReportPanel.Show3DShading = MyCurrentPanelSource.QueryDashBoardPanel.Show3DShading
-                                    MyQueryStaticReportPanel.ClusterOverlap = MyCurrentPanelSource.QueryDashBoardPanel.ClusterOverlap
-                                    MyQueryStaticReportPanel.ClusterWidth = MyCurrentPanelSource.QueryDashBoardPanel.ClusterWidth
-                                    MyQueryStaticReportPanel.Offset = MyCurrentPanelSource.QueryDashBoardPanel.Offset
-                                    MyQueryStaticReportPanel.LastMeasure = MyCurrentPanelSource.QueryDashBoardPanel.LastMeasure
-                                    MyQueryStaticReportPanel.SchemaName = MyCurrentPanelSource.QueryDashBoardPanel.SchemaName
-
-                                    ' A failure here leaves Show2DGraph at its default; the chart
-                                    ' settings copied above stay in place.
-                                    Try
-                                        MyQueryStaticReportPanel.Show2DGraph = IsGraphPanelPresent()
-                                    Catch ex As Exception
-
-                                    End Try
-
-                                    ' A failure copying the chart style XML is ignored, so the
-                                    ' report can be saved without the custom 2D style.
-                                    Try
-                                        MyQueryStaticReportPanel.SetGraph2DStyleInnerXML(MyCurrentPanelSource.QueryDashBoardPanel.GetGraph2DStyleInnerXML)
-                                    Catch ex As Exception
-                                    End Try
-                                End If
-                            End If
+                            SetStaticReportGraph(MyCurrentPanelSource, MyQueryStaticReportPanel)
 
                             ' Header and data members are read from the grid control after all
                             ' styles and settings are set, so they go into the panel that is saved

@@ -8,15 +8,18 @@ Partial Public Class FormQueryDashboardSource
 
     ''' <summary>
     ''' Builds the report in the layout of the dashboard, each panel taking the connection, query,
-    ''' layout and table styles of its panel's result as AddtoStaticReportGenerator does for one
-    ''' panel. Returns Nothing when no panel holds a result or the report is not valid.
+    ''' layout and table styles of its panel's result, and a graph panel its chart options, as
+    ''' AddtoStaticReportGenerator does for one panel. Returns Nothing when no panel holds a result or the report is not valid.
     ''' </summary>
     Private Function GetStaticReport(ByVal MyItemName As String, ByVal MyComments As String) As QueryStaticReport
         If MainPanelGroup Is Nothing OrElse MainPanelGroup.SmartPanelGroups Is Nothing Then Return Nothing
         Dim MyReport As New QueryStaticReport
         MyReport.Direction = QueryDashBoard.Direction
         MyReport.ItemName = MyItemName
-        MyReport.ItemComments = MyComments
+        ' CreateXMLNode writes the report to its file and reads it back, so the report is built in a
+        ' folder of its own, as the results window's report is; the caller writes the file it keeps.
+        MyReport.ItemLocation = FormMain.MainForm.DCWorkspaceExplorer.MailDirectory.FullName & "\" & GarroTix.Strings.GuidHelper.GetGUID(False, True)
+        MyReport.ItemFile = MyReport.ItemLocation & "\" & MyItemName & ".sreport-cfg"
         Dim MySources As New List(Of CubePlayerDashboardDataSource)
         Dim MyPanels As New List(Of QueryStaticReportPanel)
         For Each MyViewer As GarroTix.Controls.SmartPanel.SmartPanelViewer In MainPanelGroup.SmartPanelGroups
@@ -38,10 +41,21 @@ Partial Public Class FormQueryDashboardSource
                 MyPanels.Add(MyPanel)
             Next
         Next
-        If MyPanels.Count = 0 Then Return Nothing
         Try
+            If MyPanels.Count = 0 Then Return Nothing
+            System.IO.Directory.CreateDirectory(MyReport.ItemLocation)
             MyReport.CreateXMLNode()
             If Not MyReport.IsValidDocument Then Return Nothing
+            ' The comments need the document. The panels to fill are the ones CreateXMLNode read
+            ' back, in the order they were written.
+            MyReport.ItemComments = MyComments
+            MyPanels.Clear()
+            For Each MyGroup As QueryStaticReportGroup In MyReport.QueryStaticReportGroups
+                For Each MyPanel As QueryStaticReportPanel In MyGroup.QueryStaticReportPanels
+                    MyPanels.Add(MyPanel)
+                Next
+            Next
+            If MyPanels.Count <> MySources.Count Then Return Nothing
             For i As Integer = 0 To MyPanels.Count - 1
                 Dim MyTable As CubePlayerResultsTableSource = MySources(i).CubePlayerResultsTableSource
                 Dim MyResult As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult = MyTable.QueryTableResult
@@ -70,12 +84,17 @@ Partial Public Class FormQueryDashboardSource
                         .QueryTableColumnHeaderLength = MyTable.IQueryTableStyle.QueryTableColumnHeaderLength
                     End If
                 End With
+                SetStaticReportGraph(MySources(i), MyPanels(i))
                 ' The report keeps the panel's headers and data, as a static report of one panel does.
                 MyResult.AddTableHeaderMembers(MyTable.GridQueryControl, MyPanels(i))
                 MyResult.AddTableDataMembers(MyTable.GridQueryControl, MyPanels(i))
             Next
         Catch ex As Exception
             Return Nothing
+        Finally
+            ' The caller set them before asking for the report, as the results window's caller does.
+            FormMain.MainForm.SetPanelStatus("")
+            FormMain.MainForm.Cursor = Cursors.Default
         End Try
         Return MyReport
     End Function

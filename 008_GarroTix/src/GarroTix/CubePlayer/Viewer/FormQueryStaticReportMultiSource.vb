@@ -17,6 +17,13 @@ Public Class FormQueryStaticReportMultiSource
         ImageList16Olap = FormMain.MainForm.ImageList16Olap
         ImageList16KPI = FormMain.MainForm.ImageList16KPI
         ImageList32KPI = FormMain.MainForm.ImageList32KPI
+        ' The panels' title colours, the current panel's in white, as in the dashboard.
+        TitleStartColor1 = Color.FromArgb(59, 128, 237)
+        TitleStartColor2 = Color.FromArgb(49, 106, 197)
+        TitleForeColor = Color.Black
+        ActiveTitleStartColor1 = Color.FromArgb(59, 128, 237)
+        ActiveTitleStartColor2 = Color.FromArgb(49, 106, 197)
+        ActiveTitleForeColor = Color.White
         InitailiseControlState()
     End Sub
 
@@ -166,6 +173,16 @@ Public Class FormQueryStaticReportMultiSource
 
     Public Sub AddtoStaticReportGenerator()
         StaticReportSourceCommon.AddReportToStaticReportGenerator(QueryStaticReport)
+    End Sub
+
+    ''' <summary>A panel clicked becomes the current one: the menus and toolbars follow its view, as in the dashboard.</summary>
+    Protected Overrides Sub OnQueryLayoutDataSource(ByRef MySender As Object, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource.PropertyEnum, ByVal MyChildProperty As Integer, ByRef MyData As Object)
+        MyBase.OnQueryLayoutDataSource(MySender, MyProperty, MyChildProperty, MyData)
+        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource.PropertyEnum.QUERY_SELECTED AndAlso Not FormMain.MainForm.IsTabChecking Then
+            FormMain.MainForm.InitialiseMenuState()
+            FormMain.MainForm.InitialiseGeneralToolbar()
+            FormMain.MainForm.InitialiseApplicationToolbar()
+        End If
     End Sub
 
 End Class

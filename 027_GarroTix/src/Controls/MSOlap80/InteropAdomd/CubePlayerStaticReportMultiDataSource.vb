@@ -30,9 +30,11 @@ Public Class CubePlayerStaticReportMultiDataSource
         QueryHeaderClick
         QueryHeaderDoubleClick
         ' Names the files of this part use that were not declared.
-        QUERY_RESULTS_GRAPH2D
-        QUERY_SELECTED
-        QUERY_OPEN
+        ' The report window's names for the events the panels raise as QueryGraphSource and
+        ' QueryHeaderClick. QUERY_OPEN, raised by none, keeps the number it had.
+        QUERY_RESULTS_GRAPH2D = QueryGraphSource
+        QUERY_SELECTED = QueryHeaderClick
+        QUERY_OPEN = 7
         ' The report window's name for a panel table's events, which are raised as QueryTableSource.
         QUERY_RESULTS_TABLE = QueryTableSource
     End Enum

@@ -157,6 +157,8 @@ Partial Public Class CubePlayerStaticReportTableSource
         End Try
 
         Me.CheckForNotes()
+        ' The report's panel builds its graph from this table once it has run.
+        OnPropertyChanged(PropertyEnum.ExecutionCompleted, Nothing)
     End Sub
     Public Overridable Sub ExecuteExceptions()
         If Me.mvarQueryStaticResult Is Nothing Then
