@@ -12,9 +12,10 @@ Public Enum QueryPanelTypeEnum
     ''' </summary>
     PivotGrid = 3
     ''' <summary>
-    ''' The generic static report type that the report view stores back as QueryStaticReportGrid.
+    ''' The generic static report type, a new report panel's (Unknown, as CreateXMLNode writes it),
+    ''' that the report view stores back as QueryStaticReportGrid.
     ''' </summary>
-    QueryStaticReport = 4
+    QueryStaticReport = Unknown
     ''' <summary>
     ''' Other names the callers use for the types above.
     ''' </summary>

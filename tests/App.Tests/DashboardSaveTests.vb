@@ -260,6 +260,10 @@ Public Class DashboardSaveTests
         MySources(0).OnPanelChanged(True)
         Assert.Same(MySources(0), MyReport.CurrentPanelSource)
         Assert.False(Bar.Enabled, "Bar on the table panel")
+        ' Display 2D Graph: the current (table) panel shows its graph, the ribbon's graph types with it.
+        WorkspaceTests.Run(mvarMain, "OnMenuGraph2DDisplay", Nothing, EventArgs.Empty)
+        Assert.True(MyReport.IsGraphPanelPresent(), "the table panel's graph")
+        Assert.True(Bar.Enabled, "Bar on its graph")
         MyReport.Close()
     End Sub
 End Class

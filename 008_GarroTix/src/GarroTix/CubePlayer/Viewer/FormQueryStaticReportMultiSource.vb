@@ -178,11 +178,25 @@ Public Class FormQueryStaticReportMultiSource
     ''' <summary>A panel clicked becomes the current one: the menus and toolbars follow its view, as in the dashboard.</summary>
     Protected Overrides Sub OnQueryLayoutDataSource(ByRef MySender As Object, ByVal MyProperty As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource.PropertyEnum, ByVal MyChildProperty As Integer, ByRef MyData As Object)
         MyBase.OnQueryLayoutDataSource(MySender, MyProperty, MyChildProperty, MyData)
-        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource.PropertyEnum.QUERY_SELECTED AndAlso Not FormMain.MainForm.IsTabChecking Then
-            FormMain.MainForm.InitialiseMenuState()
-            FormMain.MainForm.InitialiseGeneralToolbar()
-            FormMain.MainForm.InitialiseApplicationToolbar()
-        End If
+        If MyProperty = GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource.PropertyEnum.QUERY_SELECTED Then MenusFollowCurrentPanel()
+    End Sub
+
+    ''' <summary>The current panel shown as its graph or its table (Display 2D Graph): the menus and toolbars follow, as in the dashboard.</summary>
+    Public Overrides Sub OnMenuGraph(ByVal sender As Object, ByVal e As EventArgs)
+        MyBase.OnMenuGraph(sender, e)
+        MenusFollowCurrentPanel()
+    End Sub
+
+    Public Overrides Sub OnMenuGrid(ByVal sender As Object, ByVal e As EventArgs)
+        MyBase.OnMenuGrid(sender, e)
+        MenusFollowCurrentPanel()
+    End Sub
+
+    Private Sub MenusFollowCurrentPanel()
+        If FormMain.MainForm.IsTabChecking Then Exit Sub
+        FormMain.MainForm.InitialiseMenuState()
+        FormMain.MainForm.InitialiseGeneralToolbar()
+        FormMain.MainForm.InitialiseApplicationToolbar()
     End Sub
 
 End Class
