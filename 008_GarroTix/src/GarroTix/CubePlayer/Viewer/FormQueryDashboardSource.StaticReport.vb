@@ -9,7 +9,8 @@ Partial Public Class FormQueryDashboardSource
     ''' <summary>
     ''' Builds the report in the layout of the dashboard, each panel taking the connection, query,
     ''' layout and table styles of its panel's result, and a graph panel its chart options, as
-    ''' AddtoStaticReportGenerator does for one panel. Returns Nothing when no panel holds a result or the report is not valid.
+    ''' AddtoStaticReportGenerator does for one panel. Returns Nothing when no panel holds a result
+    ''' or the report is not valid.
     ''' </summary>
     Private Function GetStaticReport(ByVal MyItemName As String, ByVal MyComments As String) As QueryStaticReport
         If MainPanelGroup Is Nothing OrElse MainPanelGroup.SmartPanelGroups Is Nothing Then Return Nothing
