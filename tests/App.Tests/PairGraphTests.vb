@@ -146,7 +146,8 @@ Public Class PairGraphTests
             Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("All")(0))
             Assert.Equal({New Double() {221655.0, 227470.0, 227145.0, 229225.0}, New Double() {576.0, 589.0, 577.0, 576.0}}, drawn("P - Amount,Quantity").SelectMany(Function(g) g))
             ' The pair, the last measure chosen in the graph's menu, comes back when the report opens again, across the whole graph panel.
-            report.Close()
+            ' Closed as its tab's close does (Form.Close on a docked window is not always carried out on Mono).
+            report.DockHandler.Close()
             PrintTests.Run(explorer, "ExecuteItem", mvarProgram.MainWindow.SolutionClient.StaticReports.Item(name))
             Assert.NotSame(report, mvarProgram.MainWindow.DockingManager.ActiveDocument)
             report = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource)
