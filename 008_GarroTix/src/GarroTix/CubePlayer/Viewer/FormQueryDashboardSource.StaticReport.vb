@@ -22,7 +22,6 @@ Partial Public Class FormQueryDashboardSource
         MyReport.ItemLocation = FormMain.MainForm.DCWorkspaceExplorer.MailDirectory.FullName & "\" & GarroTix.Strings.GuidHelper.GetGUID(False, True)
         MyReport.ItemFile = MyReport.ItemLocation & "\" & MyItemName & ".sreport-cfg"
         Dim MySources As New List(Of CubePlayerDashboardDataSource)
-        Dim MyPanels As New List(Of QueryStaticReportPanel)
         For Each MyViewer As GarroTix.Controls.SmartPanel.SmartPanelViewer In MainPanelGroup.SmartPanelGroups
             Dim MyGroup As QueryStaticReportGroup = Nothing
             For Each MySmartPanel As GarroTix.Controls.SmartPanel.SmartPanel In MyViewer.SmartPanels
@@ -39,18 +38,17 @@ Partial Public Class FormQueryDashboardSource
                 MyPanel.ItemName = MySource.QueryDashBoardPanel.ItemName
                 MyGroup.QueryStaticReportPanels.Add(MyPanel)
                 MySources.Add(MySource)
-                MyPanels.Add(MyPanel)
             Next
         Next
         Try
-            If MyPanels.Count = 0 Then Return Nothing
+            If MySources.Count = 0 Then Return Nothing
             System.IO.Directory.CreateDirectory(MyReport.ItemLocation)
             MyReport.CreateXMLNode()
             If Not MyReport.IsValidDocument Then Return Nothing
             ' The comments need the document. The panels to fill are the ones CreateXMLNode read
             ' back, in the order they were written.
             MyReport.ItemComments = MyComments
-            MyPanels.Clear()
+            Dim MyPanels As New List(Of QueryStaticReportPanel)
             For Each MyGroup As QueryStaticReportGroup In MyReport.QueryStaticReportGroups
                 For Each MyPanel As QueryStaticReportPanel In MyGroup.QueryStaticReportPanels
                     MyPanels.Add(MyPanel)
