@@ -10,6 +10,7 @@ Imports GarroTix.Utility
 Imports GarroTix.Common.Licensing
 Imports GarroTix.Comomon.Definitions
 Imports System.Xml
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Partial Public Class QueryBase
     Inherits BaseObject
@@ -243,9 +244,9 @@ Partial Public Class QueryBase
             End If
 
             Dim mm = mvarItemPanelDirection.Attributes(0).Value
-            If mm = QueryDocumentDirection.Vertical.ToString Then
+            If mm = NameOf(QueryDocumentDirection.Vertical) Then
                 Return QueryDocumentDirection.Vertical
-            ElseIf mm = QueryDocumentDirection.Horizontal.ToString Then
+            ElseIf mm = NameOf(QueryDocumentDirection.Horizontal) Then
                 Return QueryDocumentDirection.Horizontal
             End If
 
@@ -256,7 +257,7 @@ Partial Public Class QueryBase
             ' If the element is missing, SetAttribute throws and the exception is swallowed, so
             ' nothing is saved.
             Try
-                mvarItemPanelDirection.SetAttribute("value", MyValue.ToString)
+                mvarItemPanelDirection.SetAttribute("value", DeclaredName(MyValue))
                 QueryDocument.Save(mvarItemFile)
             Catch ex As Exception
             End Try

@@ -749,7 +749,7 @@ Partial Public Class QueryBase
             If mvarItemPanelDirection Is Nothing Then
                 mvarItemPanelDirection = mvarQueryDocument.CreateElement("PanelDirection")
                 ' Stored by member name, here "Vertical", so the same renaming rule applies.
-                mvarItemPanelDirection.SetAttribute("value", QueryDocumentDirection.Vertical.ToString())
+                mvarItemPanelDirection.SetAttribute("value", NameOf(QueryDocumentDirection.Vertical))
                 mvarItemRoot.AppendChild(mvarItemPanelDirection)
             End If
 

@@ -1048,7 +1048,7 @@ Partial Public Class QueryBase
                                    rootElement, _
                                     mvarItemPanelDirection, _
                                     "PanelDirection", _
-                                    QueryDocumentDirection.Vertical.ToString)
+                                    NameOf(QueryDocumentDirection.Vertical))
 
         document = CreateDocElement(document, _
                                    rootElement, _

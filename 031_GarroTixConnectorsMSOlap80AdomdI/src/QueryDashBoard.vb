@@ -7,6 +7,7 @@ Imports GarroTix.Utility
 Imports GarroTix.Common.Version
 Imports GarroTixInteropAdomdQueryContext
 Imports Garrotix.Orion.Core
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 
 ''' <summary>
@@ -1620,7 +1621,7 @@ Public Class QueryDashBoard
 
                 xme.SetAttribute("name", ItemName)
                 xme.SetAttribute("location", ItemLocation)
-                xme.SetAttribute("Direction", Direction.ToString)
+                xme.SetAttribute("Direction", DeclaredName(Direction))
                 xme.SetAttribute("description", "")
 
                 Dim xmlRoot As XmlNode = mvarQueryDocument
@@ -2044,9 +2045,9 @@ Public Class QueryDashBoard
 
             Dim dosc As String = mvarItemRoot.Attributes("Direction").Value
 
-            If dosc = QueryDocumentDirection.Horizontal.ToString Then
+            If dosc = NameOf(QueryDocumentDirection.Horizontal) Then
                 mvarDirection = QueryDocumentDirection.Horizontal
-            ElseIf dosc = QueryDocumentDirection.Vertical.ToString Then
+            ElseIf dosc = NameOf(QueryDocumentDirection.Vertical) Then
                 mvarDirection = QueryDocumentDirection.Vertical
             Else
                 mvarDirection = QueryDocumentDirection.Horizontal
@@ -2162,9 +2163,9 @@ Public Class QueryDashBoard
 
             Dim dosc As String = mvarItemRoot.Attributes("Direction").Value
 
-            If dosc = QueryDocumentDirection.Horizontal.ToString Then
+            If dosc = NameOf(QueryDocumentDirection.Horizontal) Then
                 mvarDirection = QueryDocumentDirection.Horizontal
-            ElseIf dosc = QueryDocumentDirection.Vertical.ToString Then
+            ElseIf dosc = NameOf(QueryDocumentDirection.Vertical) Then
                 mvarDirection = QueryDocumentDirection.Vertical
             Else
                 mvarDirection = QueryDocumentDirection.Horizontal
@@ -2353,7 +2354,7 @@ Public Class QueryDashBoard
 
             mvarItemRoot.SetAttribute("name", mvarItemName)
             mvarItemRoot.SetAttribute("location", mvarItemLocation)
-            mvarItemRoot.SetAttribute("Direction", Direction.ToString)
+            mvarItemRoot.SetAttribute("Direction", DeclaredName(Direction))
             mvarItemRoot.SetAttribute("description", mvarItemDescription)
 
             mvarItemComments = QueryDocument.CreateElement("Comments")

@@ -7,6 +7,7 @@ Imports GarroTix.Orion.Configuration
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Connectors
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Partial Public Class QueryStaticReportPanel
     Inherits BaseObject
@@ -234,15 +235,15 @@ TheEnd:
             End If
             Dim myValue As String
             myValue = mvarItemPanelDirection.Attributes(0).Value
-            If myValue = QueryDocumentDirection.Vertical.ToString Then Return QueryDocumentDirection.Vertical
-            If myValue = QueryDocumentDirection.Horizontal.ToString Then Return QueryDocumentDirection.Horizontal
+            If myValue = NameOf(QueryDocumentDirection.Vertical) Then Return QueryDocumentDirection.Vertical
+            If myValue = NameOf(QueryDocumentDirection.Horizontal) Then Return QueryDocumentDirection.Horizontal
             Return QueryDocumentDirection.Vertical
         End Get
         Set(ByVal Value As QueryDocumentDirection)
             ' If the element is Nothing, SetAttribute throws and the catch swallows it, so
             ' nothing is stored or saved and no error reaches the caller.
             Try
-                mvarItemPanelDirection.SetAttribute("value", Value.ToString)
+                mvarItemPanelDirection.SetAttribute("value", DeclaredName(Value))
                 Call QueryStaticReport.SaveDocument()
             Catch ex As Exception
             End Try

@@ -12,6 +12,7 @@ Imports GarroTix.Connectors.MSOlap80.Utility
 Imports GarroTix.Utility.Ostalo
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
 Imports System.Reflection
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 ''' <summary>
 ''' QueryStaticReport Class encapsulates #CubePlayer Query Static Report Document #
@@ -750,8 +751,7 @@ Public Class QueryStaticReport
                         ' description only when it is the fourth attribute.
                         mvarItemRoot.SetAttribute("name", mvarItemName)
                         mvarItemRoot.SetAttribute("location", mvarItemLocation)
-                        ' Under the name the reader tests: Mono's ToString may give any name of a value.
-                        mvarItemRoot.SetAttribute("Direction", If(Me.Direction = QueryDocumentDirection.Vertical, NameOf(QueryDocumentDirection.Vertical), NameOf(QueryDocumentDirection.Horizontal)))
+                        mvarItemRoot.SetAttribute("Direction", DeclaredName(Me.Direction))
                         mvarItemRoot.SetAttribute("description", mvarItemDescription)
 
                         ' Comments is placed before the groups element. InitialiseDocument

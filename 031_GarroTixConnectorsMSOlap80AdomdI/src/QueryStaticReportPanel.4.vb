@@ -397,7 +397,7 @@ Partial Public Class QueryStaticReportPanel
             ' The panel direction is stored by enum name and defaults to Vertical.
             If mvarItemPanelDirection Is Nothing Then
                 mvarItemPanelDirection = QueryStaticReport.QueryDocument.CreateElement("PanelDirection")
-                mvarItemPanelDirection.SetAttribute("value", QueryDocumentDirection.Vertical.ToString())
+                mvarItemPanelDirection.SetAttribute("value", NameOf(QueryDocumentDirection.Vertical))
                 mvarItemRoot.AppendChild(mvarItemPanelDirection)
             End If
             If mvarItemPanelLag Is Nothing Then

@@ -4,6 +4,7 @@ Imports System.IO
 
 Imports GarroTix.Utility
 Imports GarroTix.Utility.Ostalo
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Public Class StaticReport
     Inherits BaseObject
@@ -403,7 +404,7 @@ Public Class StaticReport
                 MyNewReportElement = QueryDocument.CreateElement("QueryStaticReport")
                 MyNewReportElement.setAttribute("name", MyQueryStaticReport.ItemName)
                 MyNewReportElement.setAttribute("location", mvarItemLocation$ & "\" & mvarItemName)
-                MyNewReportElement.setAttribute("Direction", If(MyQueryStaticReport.Direction = QueryDocumentDirection.Vertical, NameOf(QueryDocumentDirection.Vertical), NameOf(QueryDocumentDirection.Horizontal)))
+                MyNewReportElement.setAttribute("Direction", DeclaredName(MyQueryStaticReport.Direction))
                 MyNewReportElement.InnerXML = MyInnerXML
                 mvarQueryStaticReportsElement.AppendChild(MyNewReportElement)
 

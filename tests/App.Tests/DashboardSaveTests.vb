@@ -74,6 +74,20 @@ Public Class DashboardSaveTests
         Return MyGroups.SmartPanelGroups.Cast(Of GarroTix.Controls.SmartPanel.SmartPanelViewer)().SelectMany(Function(v) v.SmartPanels.Cast(Of GarroTix.Controls.SmartPanel.SmartPanel)()).ToArray()
     End Function
 
+    ''' <summary>Where the second panel stands from the first: (1, 0) beside it, (0, 1) below it.</summary>
+    Private Shared Function Placement(ByVal MyFirst As Control, ByVal MySecond As Control) As Drawing.Point
+        ' From the windows' own bounds: the panels' handles may not be made yet.
+        Dim MyAt = Function(c As Control)
+                       Dim MyPoint As Drawing.Point = Drawing.Point.Empty
+                       Do While c IsNot Nothing
+                           MyPoint.Offset(c.Location)
+                           c = c.Parent
+                       Loop
+                       Return MyPoint
+                   End Function
+        Return New Drawing.Point(Math.Sign(MyAt(MySecond).X - MyAt(MyFirst).X), Math.Sign(MyAt(MySecond).Y - MyAt(MyFirst).Y))
+    End Function
+
     ''' <summary>File > New > Dashboard, with a workspace query of each MDX dropped on its panel.</summary>
     Private Function NewDashboard(ByVal MyMdx As String()) As FormQueryDashboardSource
         Dim MyWorkspace As DockContentWorkspaceExplorer = CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer)
@@ -112,6 +126,8 @@ Public Class DashboardSaveTests
                   End Sub, Sub() Assert.True(MyForm.Save(GarroTix.Utility.Management.DocumentType.MDox)))
         Dim MyFile As New FileInfo(Path.Combine(mvarMain.SolutionClient.DashBoardDirectory, MyName & ".dashboard-cfg"))
         Assert.True(MyFile.Exists)
+        ' Element vertical, under the direction's first name (Mono's ToString may give another).
+        Assert.Contains("Direction=""Horizontal""", File.ReadAllText(MyFile.FullName))
         Assert.True(mvarMain.SolutionClient.QueryDashBoards.Item(MyName) IsNot Nothing, "registered")
         ' File > Close on its window.
         MyForm.Activate()
@@ -231,6 +247,7 @@ Public Class DashboardSaveTests
         Dim MyForm As FormQueryDashboardSource = NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
                                                                "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"})
         Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Assert.Equal(New Drawing.Point(1, 0), Placement(Panels(MyForm)(0), Panels(MyForm)(1)))
         MyForm.Activate()
         CType(Panels(MyForm)(1).Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).OnPanelChanged(True)
         MyForm.OnMenuGraph(Nothing, EventArgs.Empty)
@@ -251,6 +268,8 @@ Public Class DashboardSaveTests
         Dim MyReport As FormQueryStaticReportMultiSource = CType(mvarMain.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource)
         Dim MySources As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource() = MainWindowTests.AllControls(MyReport).OfType(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportMultiDataSource)().ToArray()
         Assert.Equal(2, MySources.Length)
+        ' Side by side, as in the dashboard (Element vertical).
+        Assert.Equal(New Drawing.Point(1, 0), Placement(MySources(0), MySources(1)))
         Dim MyChart As C1.Win.C1Chart.ChartGroup = MySources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0)
         Assert.Equal("221655|227470|227145|229225", String.Join("|", MyChart.ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Select(Function(c) CDbl(c.Y(0)))))
         Dim Bar As C1.Win.C1Ribbon.RibbonButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton)

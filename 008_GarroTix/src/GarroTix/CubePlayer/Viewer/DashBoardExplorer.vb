@@ -11,6 +11,7 @@ Imports GarroTix.Connectors.MSOlap80.ErrorInfo
 Imports GarroTix.DockingManager
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Core
 Imports GarroTix.Orion.Core
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 Namespace GarroTix.CubePlayer.Viewer
 ''' <summary>
 ''' Side panel that lists dashboards as a tree of dashboards, group headers, groups, panel headers
@@ -287,7 +288,7 @@ Public Class DashBoardExplorer
 
                 xmlRoot.SetAttribute("name", ItemNameNew)
                 xmlRoot.SetAttribute("location", "")
-                xmlRoot.SetAttribute("Direction", myDashBoardSelected.Direction.ToString())
+                xmlRoot.SetAttribute("Direction", DeclaredName(myDashBoardSelected.Direction))
                 xmlRoot.SetAttribute("description", ItemDescription)
                 myXmlDoc.AppendChild(xmlRoot)
                 ' The declaration is inserted in front of the root after the root is appended, so
@@ -447,7 +448,7 @@ Public Class DashBoardExplorer
 
             xmlRoot.SetAttribute("name", ItemNameNew)
             xmlRoot.SetAttribute("location", "")
-            xmlRoot.SetAttribute("Direction", MyDashBoard.Direction.ToString())
+            xmlRoot.SetAttribute("Direction", DeclaredName(MyDashBoard.Direction))
             xmlRoot.SetAttribute("description", ItemDescription)
             myXmlDoc.AppendChild(xmlRoot)
             myXmlDoc.InsertBefore(xmlDeclaration, xmlRoot)

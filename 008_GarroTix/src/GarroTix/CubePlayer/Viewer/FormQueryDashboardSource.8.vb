@@ -60,6 +60,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 Imports FileSystem = Microsoft.VisualBasic.FileIO.FileSystem
 Imports GarroTix.ProcessExplorerHelper
 Imports C1.Win.C1Chart3D
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 
 
@@ -505,7 +506,7 @@ Partial Public Class FormQueryDashboardSource
             Dim XmlNodeElement As XmlElement = aXmlDocument.CreateElement("QueryDashBoard")
             XmlNodeElement.SetAttribute("name", myBaseName)
             XmlNodeElement.SetAttribute("location", "")
-            XmlNodeElement.SetAttribute("Direction", myCurrentDashBoard.Direction.ToString)
+            XmlNodeElement.SetAttribute("Direction", DeclaredName(myCurrentDashBoard.Direction))
 
             XmlNodeElement.SetAttribute("description", myDescription)
 
@@ -591,9 +592,9 @@ Partial Public Class FormQueryDashboardSource
             ' the Direction attribute unset.
             Select Case myCurrentDashBoard.Direction
                 Case QueryDocumentDirection.Horizontal
-                    XmlNodeElement.SetAttribute("Direction", QueryDocumentDirection.Vertical.ToString)
+                    XmlNodeElement.SetAttribute("Direction", NameOf(QueryDocumentDirection.Vertical))
                 Case QueryDocumentDirection.Vertical
-                    XmlNodeElement.SetAttribute("Direction", QueryDocumentDirection.Horizontal.ToString)
+                    XmlNodeElement.SetAttribute("Direction", NameOf(QueryDocumentDirection.Horizontal))
             End Select
 
 

@@ -40,6 +40,7 @@ Imports GarroTix.ABCAnalysis.InteropABCAnalysis
 Imports GarroTix.ABCAnalysis.InteropABCAnalysis.QueryDesigner
 Imports GarroTix.ABCAnalysis.InteropABCAnalysis.QueryBusinessControl
 Imports GarroTix.Shared.InteropAdomd.QueryContext
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Namespace GarroTix.CubePlayer.Viewer
 Partial Public Class FormQueryDashboardSource
@@ -205,7 +206,7 @@ Partial Public Class FormQueryDashboardSource
             ' dashboard lives.
             xmlElem1.SetAttribute("name", strNameSource)
             xmlElem1.SetAttribute("location", "")
-            xmlElem1.SetAttribute("Direction", MyDashBoard.Direction.ToString())
+            xmlElem1.SetAttribute("Direction", DeclaredName(MyDashBoard.Direction))
             xmlElem1.SetAttribute("description", strDescription)
             objDoc1.AppendChild(xmlElem1)
             ' The declaration has to come before the root element, so it is inserted ahead of the

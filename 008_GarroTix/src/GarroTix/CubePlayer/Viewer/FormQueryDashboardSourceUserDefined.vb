@@ -3,6 +3,7 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Utility
 Imports GarroTix.Compatibility
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Namespace GarroTix.CubePlayer.Viewer
     Partial Public Class FormQueryDashboardSource
@@ -108,7 +109,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 MyRoot = MyXmlDocument.CreateElement("QueryDashBoard")
                 MyRoot.SetAttribute("name", MyItemName)
                 MyRoot.SetAttribute("location", "")
-                MyRoot.SetAttribute("Direction", MyQueryDashBoard.Direction.ToString)
+                MyRoot.SetAttribute("Direction", DeclaredName(MyQueryDashBoard.Direction))
                 MyRoot.SetAttribute("description", MyDescription)
                 MyXmlDocument.AppendChild(MyRoot)
                 ' The root is appended first so that the declaration can be inserted ahead of it.
