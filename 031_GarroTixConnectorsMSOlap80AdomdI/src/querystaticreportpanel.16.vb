@@ -5,6 +5,7 @@ Imports GarroTix.Orion.Core
 Imports GarroTix.Utility
 Imports GarroTix.MiniGraph
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
+Imports GarroTix.Connectors.MSOlap80.Constants.EnumNames
 
 Partial Public Class QueryStaticReportPanel
     Inherits BaseObject
@@ -441,12 +442,8 @@ Partial Public Class QueryStaticReportPanel
         End Get
         Set
             ' The element must already exist. Each assignment saves the whole document. The file
-            ' keeps the names the getter reads: Mono's ToString may give any name of a value.
-            Dim MyName As String = Value.ToString
-            If Value = QueryPanelTypeEnum.Unknown Then MyName = NameOf(QueryPanelTypeEnum.Unknown)
-            If Value = QueryPanelTypeEnum.Table Then MyName = NameOf(QueryPanelTypeEnum.Table)
-            If Value = QueryPanelTypeEnum.Graph2D Then MyName = NameOf(QueryPanelTypeEnum.Graph2D)
-            mvarItemPanelType.SetAttribute("value", MyName)
+            ' keeps the first names, which the getter reads.
+            mvarItemPanelType.SetAttribute("value", DeclaredName(Value))
             Me.QueryStaticReport.SaveDocument()
         End Set
     End Property
