@@ -100,19 +100,22 @@ Public Class DashboardSaveTests
         Dim MyForm As FormQueryDashboardSource = mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Last()
         Assert.Equal(2, Panels(MyForm).Length)
 
-        ' Each query dropped on its panel, as the workspace tree drags it.
-        Answering(Sub(f) Return,
-                  Sub()
-                      For i As Integer = 0 To 1
-                          Dim MyData As New DataObject()
-                          MyData.SetData(GetType(QueryEditor), MyQueries(i))
-                          Dim MyDrag As New DragEventArgs(MyData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-                          WorkspaceTests.Run(MyForm, "OnSmartDragOver", Panels(MyForm)(i), MyDrag)
-                          WorkspaceTests.Run(MyForm, "OnSmartDragDrop", Panels(MyForm)(i), MyDrag)
-                      Next
-                  End Sub)
+        For i As Integer = 0 To 1
+            Drop(MyForm, Panels(MyForm)(i), MyQueries(i))
+        Next
         Return MyForm
     End Function
+
+    ''' <summary>The query dropped on the panel, as the workspace tree drags it.</summary>
+    Private Sub Drop(ByVal MyForm As FormQueryDashboardSource, ByVal MyPanel As GarroTix.Controls.SmartPanel.SmartPanel, ByVal MyQuery As QueryEditor)
+        Dim MyData As New DataObject()
+        MyData.SetData(GetType(QueryEditor), MyQuery)
+        Dim MyDrag As New DragEventArgs(MyData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        Answering(Sub(f) Return, Sub()
+                                     WorkspaceTests.Run(MyForm, "OnSmartDragOver", MyPanel, MyDrag)
+                                     WorkspaceTests.Run(MyForm, "OnSmartDragDrop", MyPanel, MyDrag)
+                                 End Sub)
+    End Sub
 
     ''' <summary>Saved as a registered dashboard, closed with File > Close, and opened again from its file.</summary>
     Private Function SavedClosedAndOpened(ByVal MyForm As FormQueryDashboardSource) As FormQueryDashboardSource
@@ -235,6 +238,60 @@ Public Class DashboardSaveTests
         Assert.Equal("Area", Sources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType.ToString())
         Assert.NotEqual(QueryPanelTypeEnum.Graph2D, Sources(0).QueryDashBoardPanel.QueryDashBoardPanelType)
         MyForm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Dashboard > Add Panel, a panel current: a panel in its group, where a dropped query shows its
+    ''' numbers; Add Group: a group of one panel. Remove Panel and Remove Group, answered Yes, take
+    ''' them away; a group's last panel and the last group are kept (the program's messages). Saved
+    ''' with two groups and opened again: every panel with its numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub AddAndRemovePanelsAndGroups_SavedWithTwoGroupsAndOpened()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"}
+        ' The third query first: its window opens as the active document.
+        Dim MyThird As QueryEditor = NewQuery(CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer), MyMdx(2))
+        Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx.Take(2).ToArray())
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Dim Current As Action(Of Integer) = Sub(i) CType(Panels(MyForm)(i).Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).OnPanelChanged(True)
+        Dim Click As Action(Of String, String) = Sub(MyAnswer, MyMenu) ExplorerMenuTests.AnsweringMessageBoxes(MyAnswer, Sub() WorkspaceTests.Run(mvarMain, MyMenu, Nothing, EventArgs.Empty))
+        MyForm.Activate()
+        Current(1)
+        WorkspaceTests.Run(mvarMain, "InitialiseMenuState")
+        Assert.True(CType(WorkspaceTests.Member(mvarMain, "MenuWindowsRemovePanel"), C1.Win.C1Ribbon.RibbonButton).Enabled, "Remove Panel")
+        Assert.True(CType(WorkspaceTests.Member(mvarMain, "MenuWindowsRemoveGroup"), C1.Win.C1Ribbon.RibbonButton).Enabled, "Remove Group")
+
+        Click("", "OnMenuWindowsAddPanel")
+        Assert.Equal(3, Panels(MyForm).Length)
+        Assert.Same(Panels(MyForm)(0).SmartPanelViewer, Panels(MyForm)(2).SmartPanelViewer)
+        Drop(MyForm, Panels(MyForm)(2), MyThird)
+        Dim MyGrid As C1.Win.C1FlexGrid.C1FlexGrid = PanelGrids(MyForm)(2)
+        Assert.Equal(mvarServer.SalesCube.ExecuteCellSet(MyMdx(2)).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray(), Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) MyGrid(r, 1)?.ToString()).ToArray())
+
+        ' Add Group: its panel is current; Remove Panel keeps a group's last panel, Remove Group takes it.
+        Click("", "OnMenuWindowsAddGroup")
+        Assert.Equal(4, Panels(MyForm).Length)
+        Assert.NotSame(Panels(MyForm)(0).SmartPanelViewer, Panels(MyForm)(3).SmartPanelViewer)
+        Click("OK", "OnMenuWindowsRemovePanel")
+        Assert.Equal(4, Panels(MyForm).Length)
+        Click("Yes", "OnMenuWindowsRemoveGroup")
+        Assert.Equal(3, Panels(MyForm).Length)
+        Current(2)
+        Click("Yes", "OnMenuWindowsRemovePanel")
+        Assert.Equal(2, Panels(MyForm).Length)
+        Click("OK", "OnMenuWindowsRemoveGroup")
+        Assert.Equal(2, Panels(MyForm).Length)
+
+        Click("", "OnMenuWindowsAddGroup")
+        Drop(MyForm, Panels(MyForm)(2), MyThird)
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the new group's table")
+        Dim MyOpened As FormQueryDashboardSource = SavedClosedAndOpened(MyForm)
+        Assert.Equal(3, Panels(MyOpened).Length)
+        Assert.NotSame(Panels(MyOpened)(0).SmartPanelViewer, Panels(MyOpened)(2).SmartPanelViewer)
+        Assert.True(PanelGrids(MyOpened) IsNot Nothing, "the opened dashboard's tables")
+        MyOpened.Close()
     End Sub
 
     ''' <summary>

@@ -118,6 +118,8 @@ Public Class DashBoardExplorer
         Me.PopupMenu.Items.Add(New Windows.Forms.ToolStripSeparator())
         Me.PopupMenu.Items.Add(Me.MenuEdit)
         Me.PopupMenu.Items.Add(New Windows.Forms.ToolStripSeparator())
+        Me.PopupMenu.Items.Add(Me.MenuNewDashboardGroup)
+        Me.PopupMenu.Items.Add(Me.MenuNewDashboardPanel)
         Me.PopupMenu.Items.Add(Me.MenuRename)
         Me.PopupMenu.Items.Add(Me.MenuDelete)
         Me.PopupMenu.Items.Add(New Windows.Forms.ToolStripSeparator())
@@ -1069,7 +1071,7 @@ Public Class DashBoardExplorer
 
     ''' <summary>
     ''' Rebuilds the root list from the registered dashboards, with one node per dashboard and image
-    ''' 114 for all of them.
+    ''' 114 for all of them, each holding its groups and panels.
     ''' </summary>
     Friend Sub AddQueryDashBoards()
         If Me.IsDisposed Then Exit Sub
@@ -1088,6 +1090,7 @@ Public Class DashBoardExplorer
             myNode = New TreeNode(pCrtDash.ItemName, 114, 114)
             myNode.Tag = pCrtDash
             TreeViewControl.Nodes.Add(myNode)
+            AddQueryDashBoardsGroups(myNode)
         Next pCrtDash
 
         TreeViewControl.EndUpdate()
@@ -1095,8 +1098,9 @@ Public Class DashBoardExplorer
     End Sub
 
     ''' <summary>
-    ''' Adds one dashboard node, chooses its icon by type, and selects it; it can also open the
-    ''' dashboard. MyNodeIndex must be -1 to append, or between 0 and Nodes.Count to insert.
+    ''' Adds one dashboard node with its groups and panels, chooses its icon by type, and selects it;
+    ''' it can also open the dashboard. MyNodeIndex must be -1 to append, or between 0 and
+    ''' Nodes.Count to insert.
     ''' </summary>
     Friend Sub AddQueryDashBoard(ByRef MyQueryDashBoard As QueryDashBoard, _
         Optional ByVal MyOpenItem As Boolean = False, Optional ByVal MyNodeIndex As Integer = -1, Optional ByVal MyShowInTree As Boolean = True)
@@ -1144,6 +1148,7 @@ Public Class DashBoardExplorer
             Else
                 TreeViewControl.Nodes.Add(myNode)
             End If
+            AddQueryDashBoardsGroups(myNode)
 
             ' Selection uses a case-insensitive text match, so with duplicate labels the first
             ' node in the list is selected.

@@ -233,9 +233,10 @@ Partial Public Class FormQueryDashboardSource
                     For countPanel As Integer = 0 To intChildCount
                         ' The path assumes the saved XML mirrors the in-memory collections: root
                         ' child 1 holds the groups, each group's child 0 holds its panels, and
-                        ' child 5 of each panel is emptied. Reordering elements in GetInnerXML
-                        ' would clear the wrong node.
-                        xmlElem1.ChildNodes(1).ChildNodes(countGrp).ChildNodes(0).ChildNodes(countPanel).ChildNodes(5).RemoveAll()
+                        ' each panel's histories (QueryInternalQueries) are emptied. They are found
+                        ' by name: a panel with a datasourceinfo element holds its MdxCommand at
+                        ' the place they take in one without it.
+                        xmlElem1.ChildNodes(1).ChildNodes(countGrp).ChildNodes(0).ChildNodes(countPanel).SelectSingleNode("QueryInternalQueries").RemoveAll()
                     Next
                 Next
             Catch ex As Exception

@@ -22,6 +22,24 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Property
 
         ''' <summary>
+        ''' Remove Group acts on the current panel's group (FormMain's OnMenuWindowsRemoveGroup).
+        ''' </summary>
+        Public Overrides ReadOnly Property IsRemoveGroupEnabled() As Boolean
+            Get
+                Return IsRemovePanelEnabled AndAlso mvarCurrentPanelSource.QueryDashBoardPanel.QueryDashBoardGroup IsNot Nothing
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Remove Panel acts on the current panel (FormMain's OnMenuWindowsRemovePanel).
+        ''' </summary>
+        Public Overrides ReadOnly Property IsRemovePanelEnabled() As Boolean
+            Get
+                Return mvarCurrentPanelSource IsNot Nothing AndAlso mvarCurrentPanelSource.QueryDashBoardPanel IsNot Nothing
+            End Get
+        End Property
+
+        ''' <summary>
         ''' True when the current panel shows its 2D graph (its graph page is selected).
         ''' </summary>
         Public Overrides Function IsGraphPanelPresent() As Boolean
