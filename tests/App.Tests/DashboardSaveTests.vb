@@ -62,7 +62,7 @@ Public Class DashboardSaveTests
         Dim MyWait As Stopwatch = Stopwatch.StartNew()
         Do
             Application.DoEvents()
-            Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = Panels(MyForm).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).CubePlayerResultsTableSource.GridQueryResults).ToArray()
+            Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = Sources(MyForm).Select(Function(d) d.CubePlayerResultsTableSource.GridQueryResults).ToArray()
             If MyGrids.All(Function(g) g.Rows.Count > 1) Then Return MyGrids
             Threading.Thread.Sleep(20)
         Loop While MyWait.Elapsed.TotalSeconds < 20
@@ -72,6 +72,21 @@ Public Class DashboardSaveTests
     Private Shared Function Panels(ByVal MyForm As FormQueryDashboardSource) As GarroTix.Controls.SmartPanel.SmartPanel()
         Dim MyGroups As GarroTix.Controls.SmartPanel.SmartPanelGrouper = CType(WorkspaceTests.Member(MyForm, "MainPanelGroup"), GarroTix.Controls.SmartPanel.SmartPanelGrouper)
         Return MyGroups.SmartPanelGroups.Cast(Of GarroTix.Controls.SmartPanel.SmartPanelViewer)().SelectMany(Function(v) v.SmartPanels.Cast(Of GarroTix.Controls.SmartPanel.SmartPanel)()).ToArray()
+    End Function
+
+    ''' <summary>Each panel's data source.</summary>
+    Private Shared Function Sources(ByVal MyForm As FormQueryDashboardSource) As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource()
+        Return Panels(MyForm).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)).ToArray()
+    End Function
+
+    ''' <summary>The cells of the query on the stand-in, as the tables show them.</summary>
+    Private Function Cells(ByVal MyMdx As String) As String()
+        Return mvarServer.SalesCube.ExecuteCellSet(MyMdx).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()
+    End Function
+
+    ''' <summary>A table's first column of values, under its header row.</summary>
+    Private Shared Function FirstColumn(ByVal MyGrid As C1.Win.C1FlexGrid.C1FlexGrid) As String()
+        Return Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) MyGrid(r, 1)?.ToString()).ToArray()
     End Function
 
     ''' <summary>Where the second panel stands from the first: (1, 0) beside it, (0, 1) below it.</summary>
@@ -149,18 +164,18 @@ Public Class DashboardSaveTests
         Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
                                  "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
         Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
-        Dim MyExpected As String()() = MyMdx.Select(Function(m) mvarServer.SalesCube.ExecuteCellSet(m).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray()).ToArray()
+        Dim MyExpected As String()() = MyMdx.Select(Function(m) Cells(m)).ToArray()
         Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyForm)
         Assert.True(MyGrids IsNot Nothing, "the dropped queries' tables")
         For i As Integer = 0 To 1
-            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
+            Assert.Equal(MyExpected(i), FirstColumn(MyGrids(i)))
         Next
 
         Dim MyOpened As FormQueryDashboardSource = SavedClosedAndOpened(MyForm)
         MyGrids = PanelGrids(MyOpened)
         Assert.True(MyGrids IsNot Nothing, "the opened dashboard's tables")
         For i As Integer = 0 To 1
-            Assert.Equal(MyExpected(i), Enumerable.Range(1, MyGrids(i).Rows.Count - 1).Select(Function(r) MyGrids(i)(r, 1)?.ToString()).ToArray())
+            Assert.Equal(MyExpected(i), FirstColumn(MyGrids(i)))
         Next
         MyOpened.Close()
     End Sub
@@ -188,7 +203,6 @@ Public Class DashboardSaveTests
                                  "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"}
         Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx)
         Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
-        Dim Sources As Func(Of FormQueryDashboardSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource()) = Function(f) Panels(f).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)).ToArray()
         Dim Charts As Func(Of FormQueryDashboardSource, C1.Win.C1Chart.ChartGroup()) = Function(f) Sources(f).Select(Function(d) d.CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0)).ToArray()
 
         ' Display 2D Graph > Apply to all panels, the first panel current: the ribbon's graph types are
@@ -224,19 +238,19 @@ Public Class DashboardSaveTests
         Dim MyForm As FormQueryDashboardSource = NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
                                                                "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"})
         Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
-        Dim Sources As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource() = Panels(MyForm).Select(Function(p) CType(p.Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)).ToArray()
+        Dim MySources As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource() = Sources(MyForm)
         Dim Bar As C1.Win.C1Ribbon.RibbonButton = CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton)
         MyForm.Activate()
         ' The second panel clicked and shown as its graph, then each panel clicked in turn.
-        Sources(1).OnPanelChanged(True)
+        MySources(1).OnPanelChanged(True)
         MyForm.OnMenuGraph(Nothing, EventArgs.Empty)
-        Sources(0).OnPanelChanged(True)
+        MySources(0).OnPanelChanged(True)
         Assert.False(Bar.Enabled, "Bar on the table panel")
-        Sources(1).OnPanelChanged(True)
+        MySources(1).OnPanelChanged(True)
         Assert.True(Bar.Enabled, "Bar on the graph panel")
         WorkspaceTests.Run(mvarMain, "OnMenuGraphTypeArea", Nothing, EventArgs.Empty)
-        Assert.Equal("Area", Sources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType.ToString())
-        Assert.NotEqual(QueryPanelTypeEnum.Graph2D, Sources(0).QueryDashBoardPanel.QueryDashBoardPanelType)
+        Assert.Equal("Area", MySources(1).CubePlayerResultsGraph2DSource.Chart2DControl.ChartGroups(0).ChartType.ToString())
+        Assert.NotEqual(QueryPanelTypeEnum.Graph2D, MySources(0).QueryDashBoardPanel.QueryDashBoardPanelType)
         MyForm.Close()
     End Sub
 
@@ -255,7 +269,7 @@ Public Class DashboardSaveTests
         Dim MyThird As QueryEditor = NewQuery(CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer), MyMdx(2))
         Dim MyForm As FormQueryDashboardSource = NewDashboard(MyMdx.Take(2).ToArray())
         Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
-        Dim Current As Action(Of Integer) = Sub(i) CType(Panels(MyForm)(i).Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).OnPanelChanged(True)
+        Dim Current As Action(Of Integer) = Sub(i) Sources(MyForm)(i).OnPanelChanged(True)
         Dim Click As Action(Of String, String) = Sub(MyAnswer, MyMenu) ExplorerMenuTests.AnsweringMessageBoxes(MyAnswer, Sub() WorkspaceTests.Run(mvarMain, MyMenu, Nothing, EventArgs.Empty))
         MyForm.Activate()
         Current(1)
@@ -268,7 +282,7 @@ Public Class DashboardSaveTests
         Assert.Same(Panels(MyForm)(0).SmartPanelViewer, Panels(MyForm)(2).SmartPanelViewer)
         Drop(MyForm, Panels(MyForm)(2), MyThird)
         Dim MyGrid As C1.Win.C1FlexGrid.C1FlexGrid = PanelGrids(MyForm)(2)
-        Assert.Equal(mvarServer.SalesCube.ExecuteCellSet(MyMdx(2)).Cells.Cast(Of Microsoft.AnalysisServices.AdomdClient.Cell)().Select(Function(c) c.FormattedValue).ToArray(), Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) MyGrid(r, 1)?.ToString()).ToArray())
+        Assert.Equal(Cells(MyMdx(2)), FirstColumn(MyGrid))
 
         ' Add Group: its panel is current; Remove Panel keeps a group's last panel, Remove Group takes it.
         Click("", "OnMenuWindowsAddGroup")
@@ -306,7 +320,7 @@ Public Class DashboardSaveTests
         Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
         Assert.Equal(New Drawing.Point(1, 0), Placement(Panels(MyForm)(0), Panels(MyForm)(1)))
         MyForm.Activate()
-        CType(Panels(MyForm)(1).Controls(0), GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource).OnPanelChanged(True)
+        Sources(MyForm)(1).OnPanelChanged(True)
         MyForm.OnMenuGraph(Nothing, EventArgs.Empty)
         Dim MyName As String = "MR" & Guid.NewGuid().ToString("N").Substring(0, 6)
         Answering(Sub(f)
