@@ -167,9 +167,6 @@ Public Enum InternalDrillTypeEnum
     idtRowFunction
     ildtPaste
     px_Calculation
-    ReplaceResults
-    DownLastHistory
-    RollupLastHistory
     ''' <summary>
     ''' Other names the callers use for the drills above.
     ''' </summary>
@@ -211,6 +208,9 @@ Public Enum InternalDrillTypeEnum
     idtGoToEnd = GoLast
     idtGoToNext = GoNext
     idtGoToPrevious = GoPrevious
+    ReplaceResults = GoFirst
+    DownLastHistory = GoPrevious
+    RollupLastHistory = GoLast
     INTERNAL_DRILL_NONE = UnKnown
     INTERNAL_DRILL_MOVE_FIRST = GoFirst
     INTERNAL_DRILL_MOVE_LAST = GoLast

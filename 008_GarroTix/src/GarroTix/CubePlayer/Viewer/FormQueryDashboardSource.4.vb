@@ -436,7 +436,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' <summary>
         ''' A panel table's Drill through, Show details, Run action and Exceptions commands, for the
         ''' current panel, as the designer window answers them for its query (same payload checks,
-        ''' same suffixes); every other event goes to the base.
+        ''' same suffixes), and its history steps; every other event goes to the base.
         ''' </summary>
         Protected Overrides Sub OnQueryResultsTableSource(ByRef MySender As CubePlayerBaseSource, ByVal MyProperty As CubePlayerBaseSource.PropertyEnum, ByRef MyData As Object)
             Dim MyMeasure As QueryMeasure = Nothing
@@ -470,6 +470,13 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MyData Is Nothing OrElse Not MyData.GetType() Is GetType(GarroTix.Strings.StringCollection) OrElse mvarCurrentPanelSource Is Nothing Then Exit Sub
                     If DirectCast(MyData, GarroTix.Strings.StringCollection).Count = 0 Then Exit Sub
                     FormMain.MainForm.CreateExceptionDashboard(mvarCurrentPanelSource.QueryDashBoardPanel, DirectCast(MyData, GarroTix.Strings.StringCollection), ".ExAll", MyMeasure)
+
+                ' A step of the panel's query (an Isolate, a drill...): recorded in the current
+                ' panel's history, as the results window records its own.
+                Case CubePlayerBaseSource.PropertyEnum.OnHistoryAdded
+                    If TypeOf MyData Is QueryHistory Then UpdateHistory(DirectCast(MyData, QueryHistory))
+                Case CubePlayerBaseSource.PropertyEnum.OnHistoryAddedStarting
+                    If TypeOf MyData Is QueryHistory Then UpdateHistory1(DirectCast(MyData, QueryHistory))
 
                 Case Else
                     MyBase.OnQueryResultsTableSource(MySender, MyProperty, MyData)

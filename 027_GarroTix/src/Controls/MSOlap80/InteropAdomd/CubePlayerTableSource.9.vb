@@ -437,13 +437,14 @@ Partial Public Class CubePlayerTableSource
                 mvarQueryInternalBase = Nothing
             End If
             ' HistriSad.Parent is read here without a check, so a history entry must be passed
-            ' whenever a command is found. The unique name is the drill type in brackets, for
-            ' example None gives "[None]". The friendly name is the localized Z0032_GOTO text
+            ' whenever a command is found. The unique name is the drill type's first declared name
+            ' in brackets, for example DownLastHistory gives "[GoPrevious]", a step a dashboard
+            ' panel does not record. The friendly name is the localized Z0032_GOTO text
             ' followed by the entry's name in parentheses.
             mvarQueryInternalBase = New QueryHistory(HistriSad.Parent, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.RexecuteBase)
             mvarQueryInternalBase.ItemName = ""
             mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0032_GOTO + "(" + regularName + ")"
-            mvarQueryInternalBase.ItemUniqueName = "[" + IDT.ToString + "]"
+            mvarQueryInternalBase.ItemUniqueName = "[" + GarroTix.Connectors.MSOlap80.Constants.EnumNames.DeclaredName(IDT) + "]"
             ExecuteInternalQuery(MySqlCommand, True)
 
         End If
