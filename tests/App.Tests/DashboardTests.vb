@@ -61,19 +61,6 @@ Public Class DashboardTests
         Return dashboard
     End Function
 
-    ''' <summary>The right button pressed and released over a cell of a panel's table: its popup menu, closed.</summary>
-    Private Shared Function RightClick(ByVal table As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerResultsTableSource, ByVal row As Integer, ByVal col As Integer) As ContextMenuStrip
-        Dim grid = table.GridQueryControl
-        Dim MyCell As Rectangle = grid.GetCellRect(row, col)
-        Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
-        For Each MyEvent As String In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
-            GetType(Control).GetMethod(MyEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
-        Next
-        Dim MyMenu = CType(Member(table, "PopupMenu"), ContextMenuStrip)
-        MyMenu.Close()
-        Return MyMenu
-    End Function
-
     <Fact>
     Public Sub MadeFromAQuery_ShowsPrintsAndExportsItsPanel()
         Dim results As GarroTix.CubePlayer.Viewer.FormQueryResultsSource = Nothing
@@ -136,7 +123,7 @@ Public Class DashboardTests
             Dim table = dashboard.CubePlayerResultsTableSource
             Dim grid = table.GridQueryControl
             For Each MyCommand As Integer In {0, 1}
-                Dim MyMenu = RightClick(table, 2, 1)
+                Dim MyMenu = ResultsWindowTests.RightClickCell(table, 2, 1)
                 ' Drill through's item and Run action's, both named after the stand-in's action.
                 Dim MyItems = MyMenu.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)()).Where(Function(i) i.Text = "Sales Details").ToArray()
                 Assert.Equal(2, MyItems.Length)
@@ -170,7 +157,7 @@ Public Class DashboardTests
             Dim grid = table.GridQueryControl
             Dim Rows As Func(Of String) = Function() String.Join("|", Enumerable.Range(0, grid.Rows.Count).Skip(1).Select(Function(r) CStr(grid(r, 0)).TrimStart("·"c, " "c)))
             Dim Ribbon As Func(Of String, C1.Win.C1Ribbon.RibbonItem) = Function(name) CType(Member(mvarProgram.MainWindow, name), C1.Win.C1Ribbon.RibbonItem)
-            RightClick(table, 1, 0)
+            ResultsWindowTests.RightClickCell(table, 1, 0)
             CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
             ResultsWindowTests.WaitUntil(Function() Rows() = "North" AndAlso Ribbon("MenuEditUndo").Enabled)
             ResultsWindowTests.Click(Ribbon("MenuEditUndo"), "Undo")

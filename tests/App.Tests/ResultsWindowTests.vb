@@ -118,13 +118,15 @@ Public Class ResultsWindowTests
     End Function
 
     ''' <summary>The right button pressed and released over a cell of the table: its popup menu built, then closed.</summary>
-    Private Shared Sub RightClickCell(ByVal table As CubePlayerResultsTableSource, ByVal row As Integer, ByVal col As Integer)
+    Friend Shared Function RightClickCell(ByVal table As CubePlayerResultsTableSource, ByVal row As Integer, ByVal col As Integer) As ContextMenuStrip
         Dim MyCell As Rectangle = table.GridQueryResults.GetCellRect(row, col)
         Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
         GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
         GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table.GridQueryResults, {MyArgs})
-        CType(Member(table, "PopupMenu"), ContextMenuStrip).Close()
-    End Sub
+        Dim MyMenu = CType(Member(table, "PopupMenu"), ContextMenuStrip)
+        MyMenu.Close()
+        Return MyMenu
+    End Function
 
     ''' <summary>Table > More > Define Exceptions: the measure of the dialog's list row enabled, with its minimum and maximum.</summary>
     Private Sub DefineExceptions(ByVal row As Integer, ByVal minimum As String, ByVal maximum As String)
