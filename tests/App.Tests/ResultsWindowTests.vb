@@ -427,6 +427,39 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' The window of a query's history step (the Workspace's Run in workspace: FormMain.RunItem): its
+    ''' row header's Isolate > Clothing is a step of the window's history (Undo comes on), and Undo brings
+    ''' the four rows back.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryStepsWindow_Isolate_IsAStepOfItsHistoryAndIsUndone()
+        Dim query As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim editor As QueryEditor = query.CurrentEditor
+        Dim stepWindow As FormQueryResultsSource = Nothing
+        Try
+            WaitUntil(Function() editor.QueryHistories.Count > 0)
+            Run("RunItem", editor.QueryHistories(editor.QueryHistories.Count - 1))
+            stepWindow = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+            Dim table As CubePlayerResultsTableSource = TableOf(stepWindow)
+            WaitForResult(table, 4)
+            Dim MyAll As String() = Shown(table)
+            RightClickCell(table, 2, 0)
+            ' A box (the fault this guards against) is answered so that the test does not wait on it.
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                              CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+                                                              WaitUntil(Function() Shown(table).Length = 2)
+                                                          End Sub)
+            Assert.Equal({"Clothing|26,450.00|760"}, Shown(table).Skip(1))
+            Click("MenuEditUndo")
+            WaitUntil(Function() Shown(table).Length = 4)
+            Assert.Equal(MyAll, Shown(table))
+        Finally
+            If stepWindow IsNot Nothing Then stepWindow.Close()
+            query.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Choosing another designer's tab moves the ribbon and the cube explorer to it: the result
     ''' commands follow the designer that shows a result, the explorer shows the active one's cube.
     ''' </summary>

@@ -135,7 +135,11 @@ Namespace Forms.MSOlap80.InteropAdomd
             QueryTableSource.ExecuteQuery(MyItem, MyCellSet, MyParameters)
         End Sub
 
+        ''' <summary>
+        ''' A history step's commands write their table operations to the query editor the step belongs to.
+        ''' </summary>
         Public Overridable Sub ExecuteQuery(ByRef MyItem As QueryHistory)
+            mvarCurrentEditor = TryCast(MyItem.Parent, QueryEditor)
             mvarIsFirstTimeExecution = True
             QueryTableSource.ExecuteQuery(MyItem)
         End Sub
