@@ -206,7 +206,7 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Property
 
         ''' <summary>
-        ''' The query editor run in this window: the one passed to ExecuteQuery, else the Tag.
+        ''' The query editor of this window: the one passed to ExecuteQuery (for a history step, the step's query), else the Tag.
         ''' </summary>
         Public ReadOnly Property CurrentEditor() As QueryEditor
             Get
