@@ -460,6 +460,37 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A query with a parameter: a row header's Isolate in the parameter's window (its Run) and in
+    ''' the query's own window (its Run, where the table hands the command to the window) shows the
+    ''' member alone; in the parameter's window it is a step of that window's history.
+    ''' </summary>
+    <Fact>
+    Public Sub QueryWithAParameter_IsolateInItsWindows_ShowsTheMemberAlone()
+        Dim editor As QueryEditor = NewEditor(CategoriesByMeasures)
+        Dim parameter As New QueryParameter(editor) With {.ItemName = "Category", .MdxCommand = CategoriesByMeasures}
+        editor.QueryParameters.Add(parameter)
+        mvarProgram.MainWindow.Show()
+        For Each MyItem As Object In {parameter, editor}
+            Run("RunItem", MyItem)
+            Dim window As FormQueryResultsSource = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+            Try
+                Dim table As CubePlayerResultsTableSource = TableOf(window)
+                WaitForResult(table, 4)
+                RightClickCell(table, 2, 0)
+                ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                                  CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+                                                                  WaitUntil(Function() Shown(table).Length = 2)
+                                                              End Sub)
+                Assert.Equal({"Clothing|26,450.00|760"}, Shown(table).Skip(1))
+                ' In the parameter's window the Isolate is a step of the window's list, after its run.
+                If MyItem Is parameter Then Assert.Equal(2, window.CPInternalQueries.Count)
+            Finally
+                window.Close()
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Choosing another designer's tab moves the ribbon and the cube explorer to it: the result
     ''' commands follow the designer that shows a result, the explorer shows the active one's cube.
     ''' </summary>

@@ -626,9 +626,11 @@ Namespace GarroTix.CubePlayer.Viewer
 
                     ' A designer's New Window (Query): a query the results table builds itself
                     ' (Show Me, How Many, a pasted member) runs as that designer's query, as in
-                    ' the designer window.
-                    If Not TypeOf MyData Is String OrElse Not TypeOf Me.Tag Is QueryDesigner Then Exit Sub
-                    CubePlayerResultsTableSource.ExecuteQuery(CType(Me.Tag, QueryDesigner), CStr(MyData))
+                    ' the designer window; in the window of a query with parameters it runs as
+                    ' that query's.
+                    If Not TypeOf MyData Is String Then Exit Sub
+                    If TypeOf Me.Tag Is QueryDesigner Then CubePlayerResultsTableSource.ExecuteQuery(CType(Me.Tag, QueryDesigner), CStr(MyData))
+                    If TypeOf Me.Tag Is QueryEditor Then CubePlayerResultsTableSource.ExecuteQuery(CType(Me.Tag, QueryEditor), CStr(MyData))
 
                 Case CubePlayerBaseSource.PropertyEnum.OnStatusbarSetCellValues
                     ' The cell values go to the status bar as text in the first slot, with the

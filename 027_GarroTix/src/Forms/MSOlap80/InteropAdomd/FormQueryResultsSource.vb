@@ -145,9 +145,11 @@ Namespace Forms.MSOlap80.InteropAdomd
         End Sub
 
         ''' <summary>
-        ''' A query parameter's own query (FormMain.RunItem), run through its parent's settings.
+        ''' A query parameter's own query (FormMain.RunItem), run through its parent's settings; its
+        ''' commands write their table operations to that parent query editor.
         ''' </summary>
         Public Overridable Sub ExecuteQuery(ByRef MyItem As QueryParameter)
+            mvarCurrentEditor = TryCast(MyItem.Parent, QueryEditor)
             mvarIsFirstTimeExecution = True
             QueryTableSource.ExecuteQuery(MyItem)
         End Sub
