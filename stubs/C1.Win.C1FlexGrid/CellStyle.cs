@@ -154,7 +154,8 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        static string ColorText(Color c) { return c.IsNamedColor ? c.Name : "#" + c.ToArgb().ToString("X8"); }
+        // A colour without a name is written as the program's own style strings write it: "R, G, B" ("A, R, G, B" when not opaque).
+        static string ColorText(Color c) { return c.IsNamedColor ? c.Name : (c.A < 255 ? c.A + ", " : "") + c.R + ", " + c.G + ", " + c.B; }
 
         static Color ParseColor(string s)
         {
@@ -199,8 +200,10 @@ namespace C1.Win.C1FlexGrid
                             string[] b = v.Split(',');
                             Border.Style = (BorderStyleEnum)Enum.Parse(typeof(BorderStyleEnum), b[0]);
                             if (b.Length > 1) Border.Width = int.Parse(b[1]);
-                            if (b.Length > 2) Border.Color = ParseColor(b[2]);
-                            if (b.Length > 3) Border.Direction = (BorderDirEnum)Enum.Parse(typeof(BorderDirEnum), b[3]);
+                            // "Style,Width,Colour,Direction": the colour may hold commas itself, the direction is the last part.
+                            int last = b.Length > 3 ? b.Length - 1 : b.Length;
+                            if (last > 2) Border.Color = ParseColor(string.Join(",", b, 2, last - 2));
+                            if (b.Length > 3) Border.Direction = (BorderDirEnum)Enum.Parse(typeof(BorderDirEnum), b[last]);
                             break;
                     }
                 }

@@ -953,6 +953,35 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' A designer of the categories by regions whose Define Exceptions gave Amount a minimum of 5,000
+    ''' and a maximum of 150,000, closed and opened again from the file it wrote: its table reads the
+    ''' exceptions back, each category's cells in the colours they had (Bikes' the maximum's,
+    ''' Accessories' the minimum's, Clothing's neither).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_Exceptions_StayAfterReopening()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Dim MyFile As String = designer.QueryDesigner.ItemFile
+        ' The back colours of the four regions' cells of Bikes, Clothing and Accessories (rows 2 to 4).
+        Dim Colours As Func(Of Integer()()) = Function() Enumerable.Range(2, 3).Select(Function(r) Enumerable.Range(1, 4).Select(Function(c) TableOf(designer).GridQueryResults.GetCellStyleDisplay(r, c).BackColor.ToArgb()).ToArray()).ToArray()
+        Try
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitForResult(TableOf(designer), 5)
+            DefineExceptions(1, "5000", "150000")
+            WaitForResult(TableOf(designer), 5)
+            Dim MyColours As Integer()() = Colours()
+            Assert.All({MyColours(0), MyColours(2)}, Sub(c) Assert.NotEqual(MyColours(1), c))
+            designer.Close()
+            Run("ViewItem", New QueryDesigner(mvarSolution, MyFile))
+            designer = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryDesignerSource)
+            WaitForResult(TableOf(designer), 5)
+            Assert.Equal(MyColours, Colours())
+        Finally
+            designer.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A query's results with a hierarchy on rows only, after Define Exceptions gave Quantity a
     ''' minimum of 765 and a maximum of 780: a Quantity cell's Exceptions > Quantity > Low opens
     ''' Clothing's 760 and Middle Accessories' 773 (both opened the High rows, Bikes' 785).
