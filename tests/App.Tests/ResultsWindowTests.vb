@@ -128,6 +128,19 @@ Public Class ResultsWindowTests
         Return MyMenu
     End Function
 
+    ''' <summary>
+    ''' A header cell's Isolate > its member (the table's own popup menu), until the table shows the
+    ''' rows expected below its title row; a box (a fault) is answered so that the test does not wait on it.
+    ''' </summary>
+    Private Shared Sub IsolateHeader(ByVal table As CubePlayerResultsTableSource, ByVal row As Integer, ByVal col As Integer, ByVal ParamArray shownRows As String())
+        RightClickCell(table, row, col)
+        ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
+                                                          CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+                                                          WaitUntil(Function() Shown(table).Skip(1).SequenceEqual(shownRows))
+                                                      End Sub)
+        Assert.Equal(shownRows, Shown(table).Skip(1))
+    End Sub
+
     ''' <summary>Table > More > Define Exceptions: the measure of the dialog's list row enabled, with its minimum and maximum.</summary>
     Private Sub DefineExceptions(ByVal row As Integer, ByVal minimum As String, ByVal maximum As String)
         StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions)(
@@ -443,13 +456,7 @@ Public Class ResultsWindowTests
             Dim table As CubePlayerResultsTableSource = TableOf(stepWindow)
             WaitForResult(table, 4)
             Dim MyAll As String() = Shown(table)
-            RightClickCell(table, 2, 0)
-            ' A box (the fault this guards against) is answered so that the test does not wait on it.
-            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
-                                                              CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
-                                                              WaitUntil(Function() Shown(table).Length = 2)
-                                                          End Sub)
-            Assert.Equal({"Clothing|26,450.00|760"}, Shown(table).Skip(1))
+            IsolateHeader(table, 2, 0, "Clothing|26,450.00|760")
             Click("MenuEditUndo")
             WaitUntil(Function() Shown(table).Length = 4)
             Assert.Equal(MyAll, Shown(table))
@@ -476,12 +483,7 @@ Public Class ResultsWindowTests
             Try
                 Dim table As CubePlayerResultsTableSource = TableOf(window)
                 WaitForResult(table, 4)
-                RightClickCell(table, 2, 0)
-                ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
-                                                                  CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
-                                                                  WaitUntil(Function() Shown(table).Length = 2)
-                                                              End Sub)
-                Assert.Equal({"Clothing|26,450.00|760"}, Shown(table).Skip(1))
+                IsolateHeader(table, 2, 0, "Clothing|26,450.00|760")
                 ' In the parameter's window the Isolate is a step of the window's list, after its run.
                 If MyItem Is parameter Then Assert.Equal(2, window.CPInternalQueries.Count)
             Finally
@@ -922,12 +924,7 @@ Public Class ResultsWindowTests
         Dim results As FormQueryResultsSource = RunEditor("SELECT [Region].[Region].[Region].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Measures].[Amount])", 4)
         Dim table As CubePlayerResultsTableSource = TableOf(results)
         Try
-            RightClickCell(table, row, col)
-            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub()
-                                                              CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems(0).PerformClick()
-                                                              WaitUntil(Function() Shown(table).Skip(1).SequenceEqual(shownRows))
-                                                          End Sub)
-            Assert.Equal(shownRows, Shown(table).Skip(1))
+            IsolateHeader(table, row, col, shownRows)
         Finally
             results.Close()
         End Try
