@@ -42,8 +42,10 @@ namespace GarroTix.MiniGraph
                 double maxV = configuration.GetValue<double>("exception_max_value");
 
                 PointStyle ps;
+                int i = -1;
                 foreach (PointF p in c1Chart.ChartGroups[0].ChartData[0].PointData)
                 {
+                    i++;
                     // The upper limit is exclusive and the lower one inclusive, so a value equal
                     // to maxV keeps the default fill while a value equal to minV gets the minimum
                     // colour.
@@ -53,11 +55,17 @@ namespace GarroTix.MiniGraph
                         // between them keep the default fill.
                         ps = chartData.PointStylesList.AddNewPointStyle();
                         ps.FillStyle.Color1 = maxC;
+                        ps.Selection = PointStyleSelectionEnum.SeriesPointIndex;
+                        ps.SeriesIndex = 0;
+                        ps.PointIndex = i;
                     }
                     else if (p.Y <= minV)
                     {
                         ps = chartData.PointStylesList.AddNewPointStyle();
                         ps.FillStyle.Color1 = minC;
+                        ps.Selection = PointStyleSelectionEnum.SeriesPointIndex;
+                        ps.SeriesIndex = 0;
+                        ps.PointIndex = i;
                     }
                 }
             }
@@ -230,6 +238,8 @@ namespace GarroTix.MiniGraph
             // underneath shows through.
             bufGraph.FillRectangle(Brushes.White, r);
             bufGraph.DrawString(label, font, brush, r, rightFormat);
+            bufGraph.Dispose();
+            if (cs != null) brush.Dispose();
 
             // The composite image replaces the bar-only buffer so that later draws use the full
             // cell picture.

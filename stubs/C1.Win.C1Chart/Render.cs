@@ -444,7 +444,9 @@ namespace C1.Win.C1Chart
                                 double from = grp.ChartType == Chart2DTypeEnum.Gantt && i < ser.Y1.Length ? ser.Y1.Values[i] : grp.Stacked ? below : baseY;
                                 PointF a = Map(x0, from, ya), c = Map(x0 + width, top, ya);
                                 var box = RectangleF.FromLTRB(Math.Min(a.X, c.X), Math.Min(a.Y, c.Y), Math.Max(a.X, c.X), Math.Max(a.Y, c.Y));
-                                Color color = s == 0 && i < grp.ChartData.PointStylesList.Count && !grp.ChartData.PointStylesList[i].FillStyle.Color1.IsEmpty ? grp.ChartData.PointStylesList[i].FillStyle.Color1 : Fill(ser);
+                                PointStyle st = null;
+                                foreach (PointStyle pst in grp.ChartData.PointStylesList) if (pst.Selection == PointStyleSelectionEnum.SeriesPointIndex && pst.SeriesIndex == s && pst.PointIndex == i && !pst.FillStyle.Color1.IsEmpty) st = pst;
+                                Color color = st != null ? st.FillStyle.Color1 : Fill(ser);
                                 if (shadow) using (var sb = new SolidBrush(Color.FromArgb(60, Color.Black))) g.FillRectangle(sb, box.X + 3, box.Y + 3, box.Width, box.Height);
                                 if (grp.Use3D && view.Depth > 0)
                                 {
