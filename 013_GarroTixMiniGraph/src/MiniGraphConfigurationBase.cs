@@ -125,8 +125,8 @@ namespace GarroTix.MiniGraph
 
         public bool MergeRowsAndColumns
         {
-            // This is true when both merge flags are equal, including when both are off.
-            get { return this.MergeColumns == this.MergeRows; }
+            // This is true only when both merge flags are on.
+            get { return this.MergeColumns && this.MergeRows; }
         }
 
         public bool MergeRows
