@@ -44,6 +44,7 @@ namespace GarroTix.MiniGraph
             {
                 // Width and height are clamped to at least 1 because a Bitmap cannot have zero
                 // size.
+                if (bufferedImage != null) bufferedImage.Dispose();
                 bufferedImage = new Bitmap(rcBounds.Width < 1 ? 1 : rcBounds.Width, rcBounds.Height < 1 ? 1 : rcBounds.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb);
                 bufGraph = Graphics.FromImage(bufferedImage);
                 rcBounds = new Rectangle(0, 0, bufferedImage.Width, bufferedImage.Height);
@@ -135,6 +136,7 @@ namespace GarroTix.MiniGraph
                 configuration.SetValue("formated_value", val);
                 configuration.SetValue("nonformated_value", doub);
                 configuration.SetValue("is_formated_value_calculated", true);
+                bufGraph.Dispose();
             }
 
             if (bufferedImage != null) g.DrawImage(bufferedImage, cellBounds.X, cellBounds.Y);
