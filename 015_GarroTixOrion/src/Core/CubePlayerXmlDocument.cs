@@ -42,9 +42,10 @@ namespace Garrotix.Orion.Core {
 			settings.Encoding = Encoding.GetEncoding(GetFileEncoding(filename));
 			settings.NewLineHandling = NewLineHandling.Replace;
             try {
-                // Failures are swallowed, so a failed save raises nothing to the caller.
+                // Failures are passed on to the caller.
                 base.Save(filename);
             } catch (Exception) {
+                throw;
             }
         }
 
@@ -56,9 +57,10 @@ namespace Garrotix.Orion.Core {
 			settings.NewLineHandling    = NewLineHandling.Replace;
 
 			XmlDeclaration decl         = InitDeclaration();
+			if (decl != null)
+				decl.Encoding           = writer.Encoding.WebName;
 
-			// Writes OuterXml without indentation; the declaration still says UTF-16 whatever the
-			// writer's encoding is.
+			// Writes OuterXml without indentation; the declaration names the writer's encoding.
 			writer.Write(this.OuterXml);
 		}
 
