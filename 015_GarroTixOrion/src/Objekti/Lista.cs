@@ -132,6 +132,8 @@ namespace GarroTix.Orion.Objekti {
 		public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors) {
 			PropertyDescriptorCollection props = null;
 			if (null == listAccessors) {
+				if (properties == null)
+					InitProps();
 				props = properties;
 			}
 			else {
@@ -284,7 +286,7 @@ namespace GarroTix.Orion.Objekti {
 		}
 
 		public static implicit operator ParametriPretrage<T>(string val) {
-			return (ParametriPretrage<T>)Poly.Instanciraj(typeof(T));
+			return new ParametriPretrage<T>();
 		}
 
 		public static implicit operator string(ParametriPretrage<T> val) {
@@ -351,7 +353,7 @@ namespace GarroTix.Orion.Objekti {
 				string result = "";
 				foreach (string p in putanje)
 					result += string.Format(".{0}", p);
-				return result;
+				return result.Length > 0 ? result.Substring(1) : result;
 			}
 			set {
 				if (value == null)
