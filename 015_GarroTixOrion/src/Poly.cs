@@ -64,7 +64,7 @@ namespace GarroTix.Orion {
             ret = default( T );
             try {
                 if( HasProperty( BindingFlags.DeclaredOnly | BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic, o, property ) ) {
-                    ret = ( T )o.GetType().GetProperty( property ).GetValue( o, ix );
+                    ret = ( T )o.GetType().GetProperty( property, BindingFlags.DeclaredOnly | BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic ).GetValue( o, ix );
                 } else {
                     if( HasProperty( BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic, o, property ) ) {
                         ret = ( T )o.GetType().GetProperty( property, BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic ).GetValue( o, ix );
@@ -132,7 +132,7 @@ namespace GarroTix.Orion {
             } catch( Exception e ) {
                 throw new Exception( string.Format( "SerializeObject({0}) failed.", pObject.GetType().Name ), e );
             }
-            return memoryStream.GetBuffer();
+            return memoryStream.ToArray();
         }
         public static byte[] SerializeObject( object pObject ) {
             return SerializeObject( new BinaryFormatter(), pObject );
@@ -264,7 +264,7 @@ namespace GarroTix.Orion {
 
                 value = pi.GetValue( s, null );
                 valueClone = Serializiraj( value );
-                pi.SetValue( d, valueClone, null );
+                d.GetType().GetProperty( pi.Name ).SetValue( d, valueClone, null );
                 count++;
             }
             return count;
@@ -290,7 +290,7 @@ namespace GarroTix.Orion {
 
                 value = pi.GetValue( s, null );
                 valueClone = Serializiraj( value );
-                pi.SetValue( d, valueClone, null );
+                d.GetType().GetProperty( pi.Name, bindings ).SetValue( d, valueClone, null );
                 count++;
             }
             return count;
@@ -323,7 +323,7 @@ namespace GarroTix.Orion {
 
                 value = fi.GetValue( s );
                 valueClone = Serializiraj( value );
-                fi.SetValue( d, valueClone );
+                d.GetType().GetField( fi.Name, bindings ).SetValue( d, valueClone );
                 count++;
             }
             return count;
