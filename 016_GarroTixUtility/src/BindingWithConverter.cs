@@ -21,7 +21,7 @@ namespace GarroTix.Utility
                 {
                     TypeConverterAttribute tc = (TypeConverterAttribute)attrs[0];
                     TypeConverter p = (TypeConverter)Poly.Instanciraj(System.Type.GetType(tc.ConverterTypeName));
-                    object result = p.ConvertTo(cevent.Value, cevent.DesiredType);
+                    object result = p.ConvertFrom(cevent.Value);
 
                     Poly.SetValue(this.DataSource, this.BindingMemberInfo.BindingField, result);
                 }
