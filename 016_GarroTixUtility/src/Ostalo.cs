@@ -81,14 +81,14 @@ namespace GarroTix.Utility
 
         public static void Msg(Exception ex, object source, Form parent, Ostalo.MsgType msgType, params object[] args)
         {
-            string exMessage = string.Format("{0}\r\n{1}", GetMsgFormat(msgType), ExceptionToString(ex));
+            string exMessage = string.Format("{0}\r\n{1}", GetMsgFormat(msgType), ExceptionToString(ex).Replace("{", "{{").Replace("}", "}}"));
 
             Msg(source, parent, GetMsgButtons(msgType), GetMsgIcon(msgType), exMessage, args);
         }
 
         public static void Msg(object source, Form parent, Ostalo.MsgType msgType, params object[] args)
         {
-            string format = GetMsgFormat(msgType);
+            string format = GetMsgFormat(msgType) ?? string.Empty;
             Msg(source, parent, GetMsgButtons(msgType), GetMsgIcon(msgType), format, args);
         }
 
