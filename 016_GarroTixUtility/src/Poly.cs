@@ -19,7 +19,7 @@ namespace GarroTix.Utility
             try
             {
                 if (HasProperty(BindingFilter2, o, property))
-                    result = (T)o.GetType().GetProperty(property).GetValue(o, ix);
+                    result = (T)o.GetType().GetProperty(property, BindingFilter2).GetValue(o, ix);
             }
             catch
             {
@@ -45,7 +45,7 @@ namespace GarroTix.Utility
                 throw new Exception(string.Format("SerializeObject({0}) failed.", pObject.GetType().Name), ex);
             }
 
-            return mSerStr.GetBuffer();
+            return mSerStr.ToArray();
         }
 
         public static object DeserializeObject(byte[] raw)
@@ -137,7 +137,7 @@ namespace GarroTix.Utility
                 object pSourceValue = pi.GetValue(s, null);
                 object pDestinationValue = Serializiraj(pSourceValue); 
 
-                pi.SetValue(d, pDestinationValue, null);
+                d.GetType().GetProperty(pi.Name).SetValue(d, pDestinationValue, null);
 
                 result++;
             }
@@ -164,7 +164,7 @@ namespace GarroTix.Utility
                 object pSourceValue = pi.GetValue(s, null);
                 object pDestinationValue = Serializiraj(pSourceValue);
 
-                pi.SetValue(d, pDestinationValue, null);
+                d.GetType().GetProperty(pi.Name, bindings).SetValue(d, pDestinationValue, null);
 
                 result++;
             }
@@ -195,7 +195,7 @@ namespace GarroTix.Utility
 
                 object pDestinationValue = Serializiraj(pSourceValue);
 
-                fi.SetValue(d, pDestinationValue);
+                d.GetType().GetField(fi.Name, bindings).SetValue(d, pDestinationValue);
 
                 result++;
             }
