@@ -27,7 +27,7 @@ namespace GarroTix.Utility.Recovery
             {
                 this.location = location;
                 // For example, "C:\ws\Sales.dashboard-cfg" gives Name "Sales" and Folder "C:\ws".
-                this.name = fi.Name.Replace(fi.Extension, "");
+                this.name = string.IsNullOrEmpty(fi.Extension) ? fi.Name : fi.Name.Replace(fi.Extension, "");
                 this.folder = fi.Directory.FullName;
             }
         }
