@@ -19,6 +19,7 @@ namespace GarroTix.WinForms
         private SortedList<string, DropZoneArea> zones;
         private DropZoneArea lastIntersect;
         private Bitmap bufferedImage;
+        private List<DropZoneArea> refusedZones = new List<DropZoneArea>();
 
         [NonSerialized]
         private C1.Win.C1FlexGrid.C1FlexGrid grid;
@@ -54,11 +55,11 @@ namespace GarroTix.WinForms
             {
                 // Handlers are removed from the current grid before the reference is swapped, so
                 // the old grid never keeps calling into this component.
-                UnPrepareGrid();
                 if (grid != value)
                 {
+                    UnPrepareGrid();
                     grid = value;
-                    if (autoConfigure)
+                    if (autoConfigure && grid != null)
                         PrepareGrid();
                 }
             }
@@ -139,10 +140,16 @@ namespace GarroTix.WinForms
             if (f.Length>0)
                 if (!f[0].StartsWith("GarroTix.Connectors.MSOlap80.AdomdInterop.Server."))
                     foreach (DropZoneArea zone in Zones.Values)
-                        zone.Enabled = false;
+                        if (zone.Enabled)
+                        {
+                            zone.Enabled = false;
+                            refusedZones.Add(zone);
+                        }
 
             // The grid is snapshotted and its own repainting is turned off. The overlay is then
             // drawn over a frozen image instead of being painted over by the grid.
+            if (bufferedImage != null)
+                bufferedImage.Dispose();
             bufferedImage = new Bitmap(grid.Bounds.Width, grid.Bounds.Height);
             grid.DrawToBitmap(bufferedImage, new Rectangle(0, 0, grid.Bounds.Width, grid.Bounds.Height));
             grid.Redraw = false;
@@ -166,6 +173,9 @@ namespace GarroTix.WinForms
         {
             grid.Redraw = true;
             lastIntersect = null;
+            foreach (DropZoneArea zone in refusedZones)
+                zone.Enabled = true;
+            refusedZones.Clear();
             // Setting all areas back to zero size means nothing can be hit until the next
             // DragEnter.
             CalculateAreas(0, 0);
@@ -242,6 +252,9 @@ namespace GarroTix.WinForms
             }
 
             g.DrawImage(image, 0, 0);
+            l.Dispose();
+            g.Dispose();
+            image.Dispose();
 
         }
 
