@@ -325,14 +325,14 @@ namespace GarroTix.WinForms
     {
       // The key must match an existing item, otherwise the indexer returns null and this throws.
       lv.Items[key].Selected = true;
-      if (view == ElementFinderView.Members) lv.Items[key].Checked = true;
+      if (view == ElementFinderView.Members) { IsKeySpaceOnListView = true; lv.Items[key].Checked = true; IsKeySpaceOnListView = false; }
     }
     public void SelectFirstElement()
     {
       if (lv.Items != null && lv.Items.Count > 0)
       {
         lv.Items[0].Selected = true;
-        if (view == ElementFinderView.Members) lv.Items[0].Checked = true;
+        if (view == ElementFinderView.Members) { IsKeySpaceOnListView = true; lv.Items[0].Checked = true; IsKeySpaceOnListView = false; }
       }
       else
       {
@@ -360,6 +360,7 @@ namespace GarroTix.WinForms
     public void ResetSearchSettings()
     {
       tbFunction.DefaultItem = tbFunction.DropDownItems[0];
+      finderFunction = ElementFinderFunction.All;
       tbFunction.Text = tbFunction.DropDownItems[0].Text;
       tbcCriteriaValue.Text = "";
       tbcLimit.SelectedIndex = 0;
@@ -372,12 +373,12 @@ namespace GarroTix.WinForms
     public void SetElements(IList elements)
     {
       // On first use for a view the key is added with null and then filled below. On later calls
-      // the previous list object is emptied in place before the new one is stored, so a list
-      // passed in earlier comes back empty.
+      // the previous list reference is dropped before the new one is stored, and the list itself
+      // is left untouched.
       if (!allElements.ContainsKey(view)) allElements.Add(view, null);
       else
       {
-        allElements[view].Clear();
+        allElements[view] = null;
         if (itIsDesigner) lv.SelectedItems.Clear();
       }
       allElements[view] = elements;
@@ -744,7 +745,7 @@ namespace GarroTix.WinForms
           {
             text = tag = e[i].ToString();
           }
-          lvi = lv.Items.Add(text, tag);
+          lvi = lv.Items.Add(tag, text, tag);
           lvi.Tag = tag;
         }
         // Member lists are sorted ascending unless the first item is a hierarchy element of a
@@ -770,7 +771,7 @@ namespace GarroTix.WinForms
       if (view == ElementFinderView.Levels)
       {
         // In designer mode FireAccept is blocked for level clicks, and a selection raises
-        // OnSelectionChanged directly.
+        // OnSelectionChanged.
         if (blokFireAccept == false)
         {
           FireAccept();
@@ -781,9 +782,8 @@ namespace GarroTix.WinForms
           if (lv.SelectedItems.Count > 0)
           {
 
-            // Called directly, so this throws if no handler is attached. The Fire methods check
-            // for null first.
-            OnSelectionChanged();
+            // Raised through FireSelectionChanged, which checks for a handler first.
+            FireSelectionChanged();
           }
           if (itIsDesigner)
           {
@@ -913,7 +913,7 @@ namespace GarroTix.WinForms
       foreach (ListViewItem lvi in lv.SelectedItems)
       { lvi.Selected = false; }
       foreach (ListViewItem lvi in lv.CheckedItems)
-      { lvi.Checked = false; }
+      { IsKeySpaceOnListView = true; lvi.Checked = false; }
       index = lv.SelectedItems.Count;
       FireReset();
       index = lv.SelectedItems.Count;
@@ -1075,7 +1075,7 @@ namespace GarroTix.WinForms
       {
         ResetToolbar(tbAll.Tag.ToString(), tbAll.ToString());
       }
-      else if (finderFunction == ElementFinderFunction.All)
+      else if (finderFunction == ElementFinderFunction.All && tbcLimit.SelectedIndex != 0)
       {
         ResetToolbar(tbFirst.Tag.ToString(), tbFirst.ToString());
       }
@@ -1283,6 +1283,7 @@ namespace GarroTix.WinForms
     {
       // Enter accepts when something is selected and otherwise searches. Space on the focused list
       // raises the flag that lets lv_ItemCheck apply the toggle.
+      if (e.KeyCode == Keys.Space && lv.Focused) this.IsKeySpaceOnListView = true;
       if (fireAcceptOnEnterInListView)
       {
         switch (e.KeyCode)
