@@ -55,9 +55,10 @@ namespace GarroTix.WinForms
                 // while debugging.
                 Thread t = new Thread(LoadData);
                 t.Name = string.Format("Fast preview {0}", gid);
-                t.Start(p);
                 // The thread is registered under its id so it can be found later.
-                SimpleThreadQueue.Instance.Tredovi.Add(gid, t); 
+                lock (SimpleThreadQueue.Instance.Tredovi)
+                    SimpleThreadQueue.Instance.Tredovi.Add(gid, t);
+                t.Start(p);
             }
             catch (ThreadAbortException) { /* Faster Loader Stop */}
             catch (Exception ex)
@@ -106,8 +107,11 @@ namespace GarroTix.WinForms
             // This cleanup runs after both success and an ordinary exception. A
             // ThreadAbortException is re-raised at the end of its catch block, so an aborted
             // thread does not reach this line.
-            if (SimpleThreadQueue.Instance.Tredovi.ContainsKey(p.GID))
-                SimpleThreadQueue.Instance.Tredovi.Remove(p.GID);
+            lock (SimpleThreadQueue.Instance.Tredovi)
+            {
+                if (SimpleThreadQueue.Instance.Tredovi.ContainsKey(p.GID))
+                    SimpleThreadQueue.Instance.Tredovi.Remove(p.GID);
+            }
         }
 
         public static MemoryStream LoadData(String connectionString, String mdx, ParamsForThread p)
@@ -116,11 +120,12 @@ namespace GarroTix.WinForms
             // non-null stream.
             MemoryStream ms = new MemoryStream();
             XmlReader reader = null;
+            AdomdConnection conn = null;
 
             try
             {
                 //Fetch the data and store it in an XmlReader.
-                AdomdConnection conn = new AdomdConnection(connectionString);
+                conn = new AdomdConnection(connectionString);
                 conn.Open();
                 AdomdCommand cmd = new AdomdCommand(mdx, conn);
                 try
@@ -338,6 +343,13 @@ namespace GarroTix.WinForms
             catch (Exception e)
             {
                 GarroTix.Utility.Ostalo.E(e);
+            }
+            finally
+            {
+                if (reader != null)
+                    reader.Close();
+                if (conn != null)
+                    conn.Close();
             }
 
             // After a failure in the transform, the stream comes back as it was when the failure
