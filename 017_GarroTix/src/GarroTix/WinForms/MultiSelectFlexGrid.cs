@@ -60,7 +60,7 @@ namespace GarroTix.WinForms
 				{
 					// For merged cells, the right edge of the column is used, not the merged
 					// rectangle.
-					if(flex.Cols[htCol].Right - e.X < 18)
+					if(flex.GetCellRect(htRow, htCol).Right - e.X < 18)
 					{
 						if(htRow < flex.Rows.Fixed - 1 && htCol > -1)
 						{
