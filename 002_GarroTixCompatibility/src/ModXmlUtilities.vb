@@ -81,8 +81,8 @@ Module modXmlUtilities
 
     'XML global flags (used to produce XML header tags)
     Public Const TAG_XML_HEADER As String = "<?xml version='@XML_VERSION_TOKEN'  encoding='@XML_ENCODING_TOKEN' standalone='yes' ?>"
-    Public Const TAG_XML_STYLESHEET_HEADER As String = "<?xml-stylesheet type=''text/xsl' href='@HREF_TOKEN' ?>"
-    Public Const TAG_XML_CASCADING_STYLESHEET_HEADER As String = "<?xml-stylesheet type=''text/css' href='@HREF_TOKEN' ?>"
+    Public Const TAG_XML_STYLESHEET_HEADER As String = "<?xml-stylesheet type='text/xsl' href='@HREF_TOKEN' ?>"
+    Public Const TAG_XML_CASCADING_STYLESHEET_HEADER As String = "<?xml-stylesheet type='text/css' href='@HREF_TOKEN' ?>"
 
     'XML global flags (used to produce CDATA tags)
     Public Const TAG_CDATA_START As String = "<![CDATA["
@@ -151,11 +151,11 @@ PROC_ERR:
     End Function
 
     ''' <summary>
-    ''' The result is the Date2Xml text, a T, then the Time2Xml text, with both halves getting the
-    ''' same time zone arguments.
+    ''' The result is the Date2Xml text, a T, then the Time2Xml text, with only the time half
+    ''' getting the time zone arguments.
     ''' </summary>
     Public Function DateTime2Xml(ByVal AnyDate As Date, Optional ByRef IncludeTimeZone As Boolean = False, Optional ByRef TimeZoneShift As Integer = 0) As String
-        Dim XmlDate As String = Date2Xml(AnyDate, IncludeTimeZone, TimeZoneShift)
+        Dim XmlDate As String = Date2Xml(AnyDate, False, TimeZoneShift)
         Dim XmlTime As String = Time2Xml(AnyDate, IncludeTimeZone, TimeZoneShift)
         DateTime2Xml = XmlDate & "T" & XmlTime
     End Function
@@ -223,10 +223,12 @@ PROC_ERR:
         ' The search ignores case, so Encoding= is found as well.
         p1 = InStr(1, XMLDocument, "encoding=", CompareMethod.Text)
         If p1 > 0 Then
-            ' The value runs from just after encoding= up to the next standalone=. For the header
+            ' The value runs from just after encoding= up to the next standalone=, or up to ?> when
+            ' no standalone= follows. For the header
             ' PrepareXmlHeader builds, the slice is 'UTF-8' plus a space, which becomes UTF-8 once
             ' the quotes are stripped and the text trimmed.
             Dim p2 As Integer = InStr(p1 + Len("encoding=") + 1, XMLDocument, "standalone=", CompareMethod.Text)
+            If p2 = 0 Then p2 = InStr(p1 + Len("encoding=") + 1, XMLDocument, "?>", CompareMethod.Text)
             Dim tempstr As String = Mid(XMLDocument, p1 + Len("encoding="), p2 - p1 - Len("encoding="))
             ' Only single quotes are stripped, matching the quoting this module writes; a value in
             ' double quotes keeps its quotes.
@@ -472,9 +474,8 @@ PROC_ERR:
         If DecimalSeparator <> "." Or GroupSeparator <> "," Then
             tNumber = XMLString
             tValue = Replace(tNumber, ",", "|", 1, -1, CompareMethod.Binary)
+            tValue = Replace(tValue, ".", DecimalSeparator, 1, -1, CompareMethod.Binary)
             tValue = Replace(tValue, "|", GroupSeparator, 1, -1, CompareMethod.Binary)
-            tValue = Replace(tNumber, ".", "|", 1, -1, CompareMethod.Binary)
-            tValue = Replace(tValue, "|", DecimalSeparator, 1, -1, CompareMethod.Binary)
         Else
             tValue = XMLString
         End If
@@ -562,22 +563,22 @@ PROC_ERR:
             tTime = ""
         End If
 
-        RegionalPattern = System.Globalization.DateTimeFormatInfo.CurrentInfo.LongDatePattern
+        RegionalPattern = System.Globalization.DateTimeFormatInfo.CurrentInfo.ShortDatePattern
 
         'rebuild the regional date
         RegionalDate = RegionalPattern
 
         ' The longer token is replaced before the shorter one, so YYYY is not first broken up by
-        ' YY; the same holds for MM before M and DD before D. Replace compares case-sensitively
-        ' here, so only uppercase tokens are filled in.
-        RegionalDate = Replace(RegionalDate, "YYYY", tYear)
-        RegionalDate = Replace(RegionalDate, "YY", tYear)
+        ' YY; the same holds for MM before M and DD before D. Replace ignores case
+        ' here, so lowercase tokens are filled in as well.
+        RegionalDate = Replace(RegionalDate, "YYYY", tYear, 1, -1, CompareMethod.Text)
+        RegionalDate = Replace(RegionalDate, "YY", tYear, 1, -1, CompareMethod.Text)
 
-        RegionalDate = Replace(RegionalDate, "MM", tMonth)
-        RegionalDate = Replace(RegionalDate, "M", tMonth)
+        RegionalDate = Replace(RegionalDate, "MM", tMonth, 1, -1, CompareMethod.Text)
+        RegionalDate = Replace(RegionalDate, "M", tMonth, 1, -1, CompareMethod.Text)
 
-        RegionalDate = Replace(RegionalDate, "DD", tDay)
-        RegionalDate = Replace(RegionalDate, "D", tDay)
+        RegionalDate = Replace(RegionalDate, "DD", tDay, 1, -1, CompareMethod.Text)
+        RegionalDate = Replace(RegionalDate, "D", tDay, 1, -1, CompareMethod.Text)
 
         RegionalDate = Trim(RegionalDate & " " & tTime)
 
@@ -611,9 +612,8 @@ PROC_ERR:
         If DecimalSeparator <> "." Or GroupSeparator <> "," Then
             tNumber = XMLString
             tValue = Replace(tNumber, ",", "|", 1, -1, CompareMethod.Binary)
+            tValue = Replace(tValue, ".", DecimalSeparator, 1, -1, CompareMethod.Binary)
             tValue = Replace(tValue, "|", GroupSeparator, 1, -1, CompareMethod.Binary)
-            tValue = Replace(tNumber, ".", "|", 1, -1, CompareMethod.Binary)
-            tValue = Replace(tValue, "|", DecimalSeparator, 1, -1, CompareMethod.Binary)
         Else
             tValue = XMLString
         End If
@@ -658,9 +658,8 @@ PROC_ERR:
         If DecimalSeparator <> "." Or GroupSeparator <> "," Then
             tNumber = XMLString
             tValue = Replace(tNumber, ",", "|", 1, -1, CompareMethod.Binary)
+            tValue = Replace(tValue, ".", DecimalSeparator, 1, -1, CompareMethod.Binary)
             tValue = Replace(tValue, "|", GroupSeparator, 1, -1, CompareMethod.Binary)
-            tValue = Replace(tNumber, ".", "|", 1, -1, CompareMethod.Binary)
-            tValue = Replace(tValue, "|", DecimalSeparator, 1, -1, CompareMethod.Binary)
         Else
             tValue = XMLString
         End If
@@ -693,9 +692,8 @@ PROC_ERR:
         If DecimalSeparator <> "." Or GroupSeparator <> "," Then
             tNumber = XMLString
             tValue = Replace(tNumber, ",", "|", 1, -1, CompareMethod.Binary)
+            tValue = Replace(tValue, ".", DecimalSeparator, 1, -1, CompareMethod.Binary)
             tValue = Replace(tValue, "|", GroupSeparator, 1, -1, CompareMethod.Binary)
-            tValue = Replace(tNumber, ".", "|", 1, -1, CompareMethod.Binary)
-            tValue = Replace(tValue, "|", DecimalSeparator, 1, -1, CompareMethod.Binary)
         Else
             tValue = XMLString
         End If
@@ -744,17 +742,17 @@ PROC_ERR:
         tTime = ""
 
         'check if XML date data is prepended
-        p1 = InStr(1, tDate, "T", CompareMethod.Text)
+        p1 = InStr(1, XMLString, "T", CompareMethod.Text)
         If p1 > 0 Then
             tTime = Mid(XMLString, p1 + 1)
 
             'Calc hour
-            p1 = InStr(1, tTime, "-", CompareMethod.Text)
+            p1 = InStr(1, tTime, ":", CompareMethod.Text)
             tHour = Left(tTime, p1 - 1)
             tTime = Mid(tTime, p1 + 1)
 
             'Calc minute
-            p1 = InStr(1, tTime, "-", CompareMethod.Text)
+            p1 = InStr(1, tTime, ":", CompareMethod.Text)
             tMinute = Left(tTime, p1 - 1)
             tTime = Mid(tTime, p1 + 1)
 
@@ -767,6 +765,7 @@ PROC_ERR:
             Else
                 tSecond = tTime
             End If
+            tTime = tHour & ":" & tMinute & ":" & tSecond
         End If
 
         RegionalPattern = System.Globalization.DateTimeFormatInfo.CurrentInfo.LongDatePattern
