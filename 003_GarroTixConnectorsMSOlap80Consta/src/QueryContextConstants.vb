@@ -184,6 +184,7 @@ Public Class QueryContextConstants
                                                         "NON_EMPTY_BEHAVIOR, " & vbCrLf & _
                                                         "BACK_COLOR, " & vbCrLf & _
                                                         "FORE_COLOR, " & vbCrLf & _
+                                                        "FONT_NAME, " & vbCrLf & _
                                                         "FONT_SIZE, " & vbCrLf & _
                                                         "FONT_FLAGS"
 
