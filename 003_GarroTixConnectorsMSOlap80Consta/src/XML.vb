@@ -482,7 +482,7 @@ Public Class XML
   Public Const XML_ELEMENT_END_TEMPLATE As String = "</ElementName>"
 
   'XML tags
-  Public Const XML_TAG_CDATA_START_INCOMPLETE As String = "<![CData["
+  Public Const XML_TAG_CDATA_START_INCOMPLETE As String = "<![CDATA["
   ''' <summary>
   ''' Any "]]&gt;" inside the wrapped text ends the section early, so such content cannot be placed
   ''' in one section unchanged.
