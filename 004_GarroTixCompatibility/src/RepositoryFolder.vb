@@ -122,8 +122,8 @@ Public Class RepositoryFolder
 
             'CONFIGURATION FILE
             If FileInfo1.Exists Then
-                ' ReadFile returns Nothing instead of throwing when the read fails.
-                FileContents = ReadFile(XmlFile)
+                ' A failed read throws, and the caller receives the error.
+                FileContents = GarroTix.Orion.Core.EncodingUtility.ReadFile(XmlFile)
                 mvarRemoteFiles = XmlHandler.CreateRemoteFilesFromXml(FileContents, XmlText)
 
                 'READ EACH FILE IN THE CONFIGURATION FILE
@@ -140,6 +140,7 @@ Public Class RepositoryFolder
                         Extension = Mid(FileInfo1.Extension, 2)
                         ' Both sides are upper-cased, so matching ignores case: "Sales.PDF" is
                         ' typed as FilePdf.
+                        FileType1 = Nothing
                         Select Case Extension.ToUpper
                             Case "dyndoc-cfg".ToUpper : FileType1 = FileType.FileCydalioDocument
                             Case "dashboard-cfg".ToUpper : FileType1 = FileType.FileCydalioDashboard
