@@ -96,7 +96,7 @@ Imports System.Drawing
         End Get
         Set(ByVal Value As Color)
             If mvarWindowHandle = 0 Then Exit Property
-            mvarTextColor = Color.White
+            mvarBackColor = Value
             Win32APIHelper.SetToolTipBackColor(mvarWindowHandle, mvarBackColor)
         End Set
     End Property
@@ -107,7 +107,7 @@ Imports System.Drawing
         End Get
         Set(ByVal Value As Color)
             If mvarWindowHandle = 0 Then Exit Property
-            mvarTextColor = Color.Black
+            mvarTextColor = Value
             Win32APIHelper.SetToolTipTextColor(mvarWindowHandle, mvarTextColor)
         End Set
     End Property
