@@ -26,6 +26,8 @@ Public Class Tooltips1
                     ByVal BaloonStyle As Boolean)
         ' Runs the default setup first, so every overload starts from the same delays.
         MyClass.New()
+        mvarToolTipControl.ToolTipTitle = Text
+        mvarToolTipControl.IsBalloon = BaloonStyle
         mvarControl = ParentHandle
     End Sub
 
@@ -33,6 +35,7 @@ Public Class Tooltips1
                     ByVal BaloonStyle As Boolean, ByVal MaxWidth As Integer)
         MyClass.New()
         mvarToolTipControl.ToolTipTitle = Text
+        mvarToolTipControl.IsBalloon = BaloonStyle
         mvarControl = ParentHandle
     End Sub
 
@@ -40,6 +43,7 @@ Public Class Tooltips1
             ByVal BaloonStyle As Boolean, ByVal MaxWidth As Integer, _
                         ByVal UsingVbCrLf As Boolean)
         MyClass.New()
+        mvarToolTipControl.IsBalloon = BaloonStyle
         'Setup the Tooltip object with values to alter default values.
         mvarToolTipControl.ToolTipTitle = Text
         mvarControl = ParentHandle
@@ -54,6 +58,7 @@ Public Class Tooltips1
         mvarToolTipControl.ToolTipTitle = Text
         mvarToolTipControl.BackColor = TooltipBackColor
         mvarToolTipControl.ForeColor = TooltipTextColor
+        mvarToolTipControl.IsBalloon = BaloonStyle
         mvarControl = ParentHandle
     End Sub
 
