@@ -50,7 +50,7 @@ Public Class CatalogItems
     Public Overloads Function IndexOf(ByVal Name As String) As Integer
         ' Names are compared with "=", unlike Server.GetCatalogItemByName, which upper-cases
         ' both sides.
-        Dim myIndex As Integer
+        Dim myIndex As Integer = -1
         For Each iCatalogItem As CatalogItem In Me
             If iCatalogItem.Name = Name Then
                 myIndex = MyBase.IndexOf(iCatalogItem)
