@@ -519,7 +519,7 @@ Public Class ReportMdxQueryItems
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
-            Return IndexOf(MyCategory)
+            Return List.IndexOf(Me(MyCategory.UniqueName))
         End If
     End Function
     Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As ReportMdxQueryItem)
