@@ -206,6 +206,7 @@ Partial Public Class Report
                     Dim MyDS As DataSourceDefinition = Nothing
                     Dim myname As String = ""
                     isLinkedToSharedDS = False
+                    sharedDS = ""
                     ' For a shared reference, the lookup name becomes the node's Name attribute
                     ' and sharedDS takes the reference text. If Name is missing or empty, the
                     ' lookup uses the reference text instead.
