@@ -459,9 +459,12 @@ Partial Public Class ErrorLogQueue
                 If data <> "" Then
                     'create text file for line to be entered :
                     streamWriter = File.AppendText(mvarLogFilename)
-                    streamWriter.Write(data)
-                    streamWriter.Flush()
-                    streamWriter.Close()
+                    Try
+                        streamWriter.Write(data)
+                        streamWriter.Flush()
+                    Finally
+                        streamWriter.Close()
+                    End Try
                 End If
 
                 WriteQueueToFile = True
@@ -512,14 +515,16 @@ Partial Public Class ErrorLogQueue
                     End Try
 
                     ' The source name equals the log name, matching the source registered above.
-                    Dim oLog As New EventLog(mvarLogName, pstrComputerName, _
+                    Using oLog As New EventLog(mvarLogName, pstrComputerName, _
                                              mvarLogName)
-                    ' Every entry is written with event ID 1; only the entry type differs.
-                    oLog.WriteEntry(strLogEntry, LogEntryType, 1)
+                        ' Every entry is written with event ID 1; only the entry type differs.
+                        oLog.WriteEntry(strLogEntry, LogEntryType, 1)
+                    End Using
 
                     WriteQueueToWindowsLog = True
                 Next
             Catch oEx As Exception
+                WriteQueueToWindowsLog = False
                 oException = New ApplicationError(ErrorTypeEnum.Exception, _
                                 ErrorSeverityEnum.High, oEx, DECLARED_MODULE_NAME)
             End Try
@@ -535,8 +540,8 @@ Partial Public Class ErrorLogQueue
 
         If Monitor.TryEnter(Me, 500) Then
             Try
-                WriteQueueToDatabase = (Not mvarLogDataService.WriteErrorMessages(mvarLogConnectionString, _
-                                                                                 mvarLogUserID, mvarErrorQueue, (oException)) _
+                WriteQueueToDatabase = (mvarLogDataService.WriteErrorMessages(mvarLogConnectionString, _
+                                                                                 mvarLogUserID, mvarErrorQueue, oException) _
                                        AndAlso oException Is Nothing)
             Catch oEx As Exception
                 oException = New ApplicationError(ErrorTypeEnum.Exception, _
