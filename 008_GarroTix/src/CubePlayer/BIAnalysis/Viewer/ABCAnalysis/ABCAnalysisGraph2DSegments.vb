@@ -480,7 +480,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .AutoMin = True
                     .AutoMax = False
                     .Origin = 0
-                    .Compass = CompassEnum.West
+                    .Compass = CompassEnum.East
                     .OnTop = False
 
                     'Set inital minimum and maximum limits
