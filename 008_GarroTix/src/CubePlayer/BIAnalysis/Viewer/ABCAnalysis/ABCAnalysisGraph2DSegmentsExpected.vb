@@ -142,15 +142,15 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         DataArr(k) = Cell.Value
                     End If
 
-                    ' MaxValue ends up holding the smallest clamped value and MinValue the
+                    RunningSum = RunningSum + DataArr(k)
+                    RunningSumArr(k) = RunningSum
+
+                    ' MaxValue ends up holding the smallest running sum and MinValue the
                     ' largest, because of Math.Min and Math.Max. Their starting values of
                     ' Double.MaxValue and Double.MinValue make the first cell win both
                     ' comparisons. The Y-axis range below depends on this pairing.
-                    MaxValue = Math.Min(MaxValue, DataArr(k))
-                    MinValue = Math.Max(MinValue, DataArr(k))
-
-                    RunningSum = RunningSum + DataArr(k)
-                    RunningSumArr(k) = RunningSum
+                    MaxValue = Math.Min(MaxValue, RunningSum)
+                    MinValue = Math.Max(MinValue, RunningSum)
 
                     k = k + 1
 
@@ -264,9 +264,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         .Compass = CompassEnum.West
                         .OnTop = False
 
-                        ' The Y minimum is 0 unless some single value is negative, in which case
-                        ' the axis starts at that value and the automatic origin is turned off.
-                        ' For example, values 5 and -3 give running sums 5 and 2, so Min = -3.
+                        ' The Y minimum is 0 unless some running sum is negative, in which case
+                        ' the axis starts at the smallest one and the automatic origin is turned off.
+                        ' For example, values -3 and 5 give running sums -3 and 2, so Min = -3.
                         If (MaxValue < 0) Then
                             .Min = MaxValue
                             .AutoOrigin = False
@@ -275,7 +275,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         End If
 
                         ' The Y maximum is the larger of the final running sum and the largest
-                        ' single value, so a peak before later negative values is not cut off.
+                        ' running sum, so a peak before later negative values is not cut off.
                         ' With values 5 and -3 the running sum ends at 2, but Max = 5.
                         If (RunningSum > MinValue) Then
                             .Max = RunningSum
