@@ -96,14 +96,16 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 Else
                     YcoordMeases(i) = MySourceCell.Value
                 End If
-                ' Min and Max track single cell values, not the running total. The axis range
-                ' below depends on that.
+                ' Min and Max take in each single cell value and each running total, so the axis
+                ' range below covers the whole curve.
                 MinValue = Math.Min(MinValue, YcoordMeases(i))
                 MaxValue = Math.Max(MaxValue, YcoordMeases(i))
                 RSUM = RSUM + YcoordMeases(i)
                 ' Each point is the sum of all cells up to and including this one. For cells 50,
                 ' 30 and 20 the points are 50, 80 and 100.
                 YcoordRSUM(i) = RSUM
+                MinValue = Math.Min(MinValue, RSUM)
+                MaxValue = Math.Max(MaxValue, RSUM)
                 i += 1
             Next
             ' Only the running total is plotted. X holds the positions 0 to NoOfCells - 1, which
@@ -188,7 +190,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .Origin = 0.0
                     .Compass = C1.Win.C1Chart.CompassEnum.East
                     .OnTop = False
-                    ' With a negative cell, the axis starts at the smallest single cell value.
+                    ' With a negative cell or running total, the axis starts at the smallest one.
                     ' AutoOrigin is turned off so the origin stays at the 0.0 set above instead of
                     ' following the new minimum.
                     If MinValue < 0 Then
@@ -198,8 +200,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         .Min = 0
                     End If
                     ' The top of the axis is the larger of the final running total and the largest
-                    ' single cell. Negative cells can leave the total below a single cell: cells 5
-                    ' and -3 end at 2, so Max is 5.
+                    ' single cell or running total. Negative cells can leave the total below its
+                    ' peak: cells 5 and -3 end at 2, so Max is 5.
                     If RSUM > MaxValue Then
                         .Max = RSUM
                     Else
