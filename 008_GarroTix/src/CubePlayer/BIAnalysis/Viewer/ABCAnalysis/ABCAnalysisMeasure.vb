@@ -460,6 +460,7 @@ Public Class ABCAnalysisMeasure
 
     Dim myRunningSum As Double = 0
     Dim i As Integer = 0
+    Dim myBFound As Boolean = False
 
     For Each myABCAnalysisCell In Me.ABCAnalysisCells
       i += 1
@@ -477,12 +478,13 @@ Public Class ABCAnalysisMeasure
         End If
       End If
 
-      If mvarABCAnalysisSummary.SegmentValue_B = 0 Then
+      If mvarABCAnalysisSummary.SegmentValue_B = 0 AndAlso Not myBFound Then
         ' B ends where the cumulative sum reaches 80 %, counted after A. In the same example the
         ' sum reaches 80 at i = 2, so B gets 2 - 1 = 1 cell worth 80 - 50 = 30.
         If myRunningSum >= 0.8 * mvarABCAnalysisSummary.RunningSum Then
           mvarABCAnalysisSummary.SegmentNumber_B = (i - mvarABCAnalysisSummary.SegmentNumber_A)
           mvarABCAnalysisSummary.SegmentValue_B = myRunningSum - mvarABCAnalysisSummary.SegmentValue_A
+          myBFound = True
         End If
       End If
 
