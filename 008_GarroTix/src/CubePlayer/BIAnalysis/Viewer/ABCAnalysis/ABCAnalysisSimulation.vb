@@ -73,12 +73,12 @@ Public Class ABCAnalysisSimulation
       .mvarSegmentContribution_E = Me.mvarSegmentContribution_E
       .mvarSegmentContribution_F = Me.mvarSegmentContribution_F
 
-      .mvarSegmentMember_A = Me.mvarSegmentNumber_A
-      .mvarSegmentMember_B = Me.mvarSegmentNumber_B
-      .mvarSegmentMember_C = Me.mvarSegmentNumber_C
-      .mvarSegmentMember_D = Me.mvarSegmentNumber_D
-      .mvarSegmentMember_E = Me.mvarSegmentNumber_E
-      .mvarSegmentMember_F = Me.mvarSegmentNumber_F
+      .mvarSegmentMember_A = Me.mvarSegmentMember_A
+      .mvarSegmentMember_B = Me.mvarSegmentMember_B
+      .mvarSegmentMember_C = Me.mvarSegmentMember_C
+      .mvarSegmentMember_D = Me.mvarSegmentMember_D
+      .mvarSegmentMember_E = Me.mvarSegmentMember_E
+      .mvarSegmentMember_F = Me.mvarSegmentMember_F
 
       .mvarSimulation = Me.mvarSimulation
     End With
