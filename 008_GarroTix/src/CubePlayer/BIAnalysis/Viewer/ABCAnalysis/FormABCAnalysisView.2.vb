@@ -282,7 +282,7 @@ Partial Public Class FormABCAnalysisView
 
                                 ' The cell is registered for classification with the target
                                 ' coordinates and the user data just written to the target.
-                                ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, mcolregion, mcolcntr, .GetUserData(mcolregion, mcolcntr))
+                                If Not ABCAnalysisMeasure Is Nothing Then ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, mcolregion, mcolcntr, .GetUserData(mcolregion, mcolcntr))
 
                                 mcolcntr = mcolcntr + 1
 
@@ -429,7 +429,7 @@ Partial Public Class FormABCAnalysisView
                                 .SetUserData(mrowregion, mcolregion, MySourceGrid.GetUserData(r2, c2))
                                 .SetCellStyle(mrowregion, mcolregion, DataStyle)
 
-                                ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, mrowregion, mcolregion, .GetUserData(mrowregion, mcolregion))
+                                If Not ABCAnalysisMeasure Is Nothing Then ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, mrowregion, mcolregion, .GetUserData(mrowregion, mcolregion))
 
                                 If Not DataTargetFirstRowFound Then DataTargetFirstRowFound = True
 
