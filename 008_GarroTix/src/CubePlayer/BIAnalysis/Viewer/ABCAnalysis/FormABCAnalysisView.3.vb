@@ -334,7 +334,7 @@ Partial Public Class FormABCAnalysisView
 
                                 ' The cell goes to the analysis only after its value, user data
                                 ' and DataStyle are set; it receives the user data just stored.
-                                ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, Row, c, .GetUserData(Row, c))
+                                If ABCAnalysisMeasure IsNot Nothing Then ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, Row, c, .GetUserData(Row, c))
 
                                 c += 1
                             End If
@@ -523,7 +523,7 @@ Partial Public Class FormABCAnalysisView
                                 .SetUserData(Row, c, MySourceGrid.GetUserData(r, i))
                                 .SetCellStyle(Row, c, DataStyle)
 
-                                ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, Row, c, .GetUserData(Row, c))
+                                If ABCAnalysisMeasure IsNot Nothing Then ABCAnalysisMeasure.AddRangeCell(MyTargetGrid, Row, c, .GetUserData(Row, c))
 
                                 If Not HasData Then HasData = True
 
