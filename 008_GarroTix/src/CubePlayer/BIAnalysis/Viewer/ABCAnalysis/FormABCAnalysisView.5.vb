@@ -556,6 +556,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 End With
 
             Catch exp As Exception
+                MessageBox.Show(exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                GridQueryResults.Redraw = True
             End Try
 
             ' Prepare graphs for X Axis
@@ -732,6 +735,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     End If
                 End If
             Catch exp As Exception
+                MessageBox.Show(exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             'Add chart here
@@ -1180,6 +1184,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .Repaint = True
                 End With
             Catch exp As Exception
+                MessageBox.Show(exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                ChartControl3D.Repaint = True
             End Try
 
             ' Clear panel status
