@@ -113,7 +113,8 @@ Partial Public Class FormABCAnalysisView
             End With
 
         Catch ex As Exception
-
+            System.Diagnostics.Debug.WriteLine(ex.ToString())
+            Me.ChartControl3D.Repaint = True
         End Try
 
     End Sub
