@@ -86,14 +86,14 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         ''' Reading this property has a side effect. While Apply is enabled (both totals 100), every
         ''' read copies the visible control values into the stored object. Otherwise it returns the
         ''' values stored earlier. Only segments up to the current type are written, and fields for
-        ''' higher segments keep whatever they held. It needs mvarABCAnalysisSimulation to exist,
-        ''' and only the private InitialiseControlState creates it.
+        ''' higher segments keep whatever they held. Until the private InitialiseControlState
+        ''' creates mvarABCAnalysisSimulation, it returns Nothing.
         ''' </summary>
         Public ReadOnly Property ABCAnalysisSimulation() As ABCAnalysisSimulation
             Get
                 ' RETURN IF CONTROLS ARE CHANGED
                 ' YOU THEREFORE NEED TO DO A APPLY
-                If Me.ButtonApply.Enabled = True Then
+                If Me.ButtonApply.Enabled = True AndAlso mvarABCAnalysisSimulation Is Nothing = False Then
                     mvarABCAnalysisSimulation.Simulation = LastSimulation
                     ' SEE IF YOU NEED TO UPDATE NOW
                     Select Case LastSimulation
