@@ -351,8 +351,8 @@ Public Class StaticABCAnalysisCell
 
                                         End If
 
-                                        ' This branch appends LevelCaption, not a member caption.
-                                        Result += oMember.LevelCaption
+                                        ' This branch appends the member caption.
+                                        Result += oMember.MemberCaption
 
                                     End If
 
@@ -378,7 +378,7 @@ Public Class StaticABCAnalysisCell
 
                                         End If
 
-                                        Result += oMember.LevelCaption
+                                        Result += oMember.MemberCaption
 
                                     End If
 
