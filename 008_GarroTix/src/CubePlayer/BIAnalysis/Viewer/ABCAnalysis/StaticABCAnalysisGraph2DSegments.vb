@@ -139,6 +139,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         ' Running total by cell order, e.g. values 50, 30, 20 give 50, 80, 100.
         mySum += myArrayDataY(i)
         myArrayRunningSum(i) = mySum
+        myMin = Math.Min(myMin, mySum)
+        myMax = Math.Max(myMax, mySum)
 
         i += 1
       Next
@@ -286,6 +288,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
       mySeries += 1
       myPoints = MyABCAnalysisMeasure.StaticABCAnalysisCells.Count
       myDataSeries = Chart2DControl.ChartGroups(0).ChartData.SeriesList.AddNewSeries()
+      Dim myRunMax As Double = System.Double.MinValue            'Hold the maximum running total
+      Dim myRunMin As Double = System.Double.MaxValue            'Hold the minimum running total
 
       Dim myArrayDataX(0 To (myPoints - 1)) As Double
       Dim myArrayDataY(0 To (myPoints - 1)) As Double
@@ -325,6 +329,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
         mySum += myArrayDataY(i)
         myArrayRunningSum(i) = mySum
+        myRunMax = Math.Max(myRunMax, mySum)
+        myRunMin = Math.Min(myRunMin, mySum)
 
         i += 1
       Next
@@ -426,8 +432,10 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
           .OnTop = False
 
+          ' The running total falls below 0 only where some cell is negative, and then it may
+          ' fall below the smallest cell.
           If myMin < 0 Then
-            .Min = myMin
+            .Min = Math.Min(myMin, myRunMin)
             .AutoOrigin = False
           Else
             .Min = 0
@@ -438,6 +446,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
           Else
             .Max = myMax
           End If
+          If myRunMax > .Max Then .Max = myRunMax
 
           .AnnoFormatString = ReturnFormatStringOptimised(.Max, .Min)
 
@@ -612,8 +621,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         Dim myValueLabel As C1.Win.C1Chart.ValueLabel
         ' A label is still added for every point, but only one per step gets text, so the axis
         ' stays readable. The step is 10000 above 100000 points, 1000 above 10000, 100 above 1000,
-        ' 50 above 500 and 10 above 30. For example, 200 points use step 10 and show 19 labels,
-        ' "10" to "190".
+        ' 50 above 500 and 10 above 30. For example, 200 points use step 10 and show 20 labels,
+        ' "10" to "200".
         If mvarDataPoints > 100000 Then
           Dim myRecords As Integer = 0
           Dim myRowNumber As Integer = 0
@@ -623,8 +632,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             myValueLabel.NumericValue = i + 1
             myValueLabel.Text = (i + 1).ToString
 
-            If myRecords > 10000 Then
-              myRecords = 1
+            If myRecords >= 10000 Then
+              myRecords = 0
               myRowNumber += 1
               myValueLabel.Text = (myRowNumber * 10000).ToString
             Else
@@ -640,8 +649,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             myValueLabel.NumericValue = i + 1
             myValueLabel.Text = (i + 1).ToString
 
-            If myRecords > 1000 Then
-              myRecords = 1
+            If myRecords >= 1000 Then
+              myRecords = 0
               myRowNumber += 1
               myValueLabel.Text = (myRowNumber * 1000).ToString
             Else
@@ -657,8 +666,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             myValueLabel.NumericValue = i + 1
             myValueLabel.Text = (i + 1).ToString
 
-            If myRecords > 100 Then
-              myRecords = 1
+            If myRecords >= 100 Then
+              myRecords = 0
               myRowNumber += 1
               myValueLabel.Text = (myRowNumber * 100).ToString
             Else
@@ -674,8 +683,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             myValueLabel.NumericValue = i + 1
             myValueLabel.Text = (i + 1).ToString
 
-            If myRecords > 50 Then
-              myRecords = 1
+            If myRecords >= 50 Then
+              myRecords = 0
               myRowNumber += 1
               myValueLabel.Text = (myRowNumber * 50).ToString
             Else
@@ -691,8 +700,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             myValueLabel.NumericValue = i + 1
             myValueLabel.Text = (i + 1).ToString
 
-            If myRecords > 10 Then
-              myRecords = 1
+            If myRecords >= 10 Then
+              myRecords = 0
               myRowNumber += 1
               myValueLabel.Text = (myRowNumber * 10).ToString
             Else
