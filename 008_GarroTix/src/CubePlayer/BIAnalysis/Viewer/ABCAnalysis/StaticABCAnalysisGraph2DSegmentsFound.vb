@@ -129,6 +129,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 ' the single clamped value. For cell values 50, 30, 20 the running totals are 50,
                 ' 80, 100, and somma_per_media_incr ends at 100.
                 FValoriUC(mi) = somma_per_media_incr
+                ABSminimo = Math.Min(ABSminimo, somma_per_media_incr)
+                ABSmassimo = Math.Max(ABSmassimo, somma_per_media_incr)
                 mi = mi + 1
             Next
 
@@ -223,8 +225,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .Compass = C1.Win.C1Chart.CompassEnum.Far
 
                     .OnTop = False
-                    ' A negative single value pulls the axis start down to that value and turns
-                    ' off the automatic origin. Otherwise the axis starts at 0.
+                    ' A negative single value or running total pulls the axis start down to the
+                    ' lowest such value and turns off the automatic origin. Otherwise the axis
+                    ' starts at 0.
                     If ABSminimo < 0 Then
                         .Min = ABSminimo
                         .AutoOrigin = False
@@ -232,7 +235,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         .Min = 0
                     End If
 
-                    ' Max is the larger of the final running total and the largest single value.
+                    ' Max is the larger of the highest running total and the largest single value.
                     ' With values 100 and -40 the total is 60, so Max becomes 100.
                     If somma_per_media_incr > ABSmassimo Then
                         .Max = somma_per_media_incr
