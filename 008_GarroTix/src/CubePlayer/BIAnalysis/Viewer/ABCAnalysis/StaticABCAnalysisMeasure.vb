@@ -459,9 +459,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 Return
             End If
 
-            ' Only RunningSum is cleared here. The "not yet found" tests below rely on
-            ' SegmentValue_A and SegmentValue_B being 0 on entry, as a fresh summary from Init
-            ' leaves them.
+            ' Only RunningSum is cleared here. The "not yet found" test for A below relies on
+            ' SegmentValue_A being 0 on entry, as a fresh summary from Init leaves it.
             mvarABCAnalysisSummary.RunningSum = 0
 
             Dim MyCell As StaticABCAnalysisCell
@@ -473,6 +472,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             Next
 
             Dim mySum As Double = 0.0
+            Dim MyBFound As Boolean = False
             Dim i As Integer = 0
             ' The second pass adds the same values in the same order. For a non-negative total,
             ' the last cell's mySum therefore equals RunningSum exactly, and the 80% test is met
@@ -496,8 +496,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 ' B ends at the first cell where the cumulative sum reaches 80%. Its count and
                 ' value are whatever lies past A. In the example the sum after the second cell is
                 ' 80, so B = 2 - 1 = 1 cell worth 80 - 50 = 30.
-                If mvarABCAnalysisSummary.SegmentValue_B = 0 Then
+                If Not MyBFound Then
                     If mySum >= 0.8 * mvarABCAnalysisSummary.RunningSum Then
+                        MyBFound = True
                         mvarABCAnalysisSummary.SegmentNumber_B = (i - mvarABCAnalysisSummary.SegmentNumber_A)
                         mvarABCAnalysisSummary.SegmentValue_B = (mySum - mvarABCAnalysisSummary.SegmentValue_A)
                     End If
