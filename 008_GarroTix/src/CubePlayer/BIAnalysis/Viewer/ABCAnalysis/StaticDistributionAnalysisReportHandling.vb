@@ -112,7 +112,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                             ' caption names only dimension members.
                                             If T.LevelUniqueName <> "[Measures].[MeasuresLevel]" Then
                                                 If R <> "" Then R &= "|"
-                                                R &= T.LevelCaption
+                                                R &= T.MemberCaption
                                             End If
                                         End If
                                     Next
@@ -123,7 +123,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                             Dim T As QueryStaticReportMember = .GetUserData(Row, i)
                                             If T.LevelUniqueName <> "[Measures].[MeasuresLevel]" Then
                                                 If R <> "" Then R &= "|"
-                                                R &= T.LevelCaption
+                                                R &= T.MemberCaption
                                             End If
                                         End If
                                     Next
