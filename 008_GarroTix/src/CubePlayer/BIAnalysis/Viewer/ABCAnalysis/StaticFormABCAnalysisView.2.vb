@@ -322,6 +322,7 @@ Partial Public Class StaticFormABCAnalysisView
             ' Runs the analysis as the Run button would, with no sender.
             OnRBRun(Nothing, System.EventArgs.Empty)
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -361,6 +362,7 @@ Partial Public Class StaticFormABCAnalysisView
             End If
 
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
