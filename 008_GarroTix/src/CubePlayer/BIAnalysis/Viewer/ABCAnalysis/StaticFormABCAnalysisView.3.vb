@@ -321,7 +321,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                     '' Use Grade A As a Parameter For Coloring
                                     '' id Not Set it is OK
                                     ''
-                                    Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, RowCounterTarget, ColCounterTarget, .GetUserData(RowCounterTarget, ColCounterTarget))
+                                    If Me.StaticABCAnalysisMeasure IsNot Nothing Then Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, RowCounterTarget, ColCounterTarget, .GetUserData(RowCounterTarget, ColCounterTarget))
 
                                     ''don't forget to copy fixed row headers.
                                     ColCounterTarget += 1
@@ -494,7 +494,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                     '' Use Grade A As a Parameter For Coloring
                                     '' id Not Set it is OK
                                     ''
-                                    Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, RowCounterTarget, ColCounterTarget, .GetUserData(RowCounterTarget, ColCounterTarget))
+                                    If Me.StaticABCAnalysisMeasure IsNot Nothing Then Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, RowCounterTarget, ColCounterTarget, .GetUserData(RowCounterTarget, ColCounterTarget))
 
                                     ''don't forget to copy fixed column headers.
                                     If HasMeasureValue = False Then
