@@ -281,7 +281,7 @@ Partial Public Class StaticFormABCAnalysisView
 
                                 ' AddRangeCell receives the source cell's user data just stored on
                                 ' the target cell.
-                                Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, TargetRow, TargetColumn, .GetUserData(TargetRow, TargetColumn))
+                                If Not (Me.StaticABCAnalysisMeasure Is Nothing) Then Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, TargetRow, TargetColumn, .GetUserData(TargetRow, TargetColumn))
 
                                 TargetColumn = TargetColumn + 1
 
@@ -444,7 +444,7 @@ Partial Public Class StaticFormABCAnalysisView
                                 .SetUserData(TargetRow, TargetColumn, MySourceGrid.GetUserData(iRow, iCol))
                                 .SetCellStyle(TargetRow, TargetColumn, DataStyle)
 
-                                Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, TargetRow, TargetColumn, .GetUserData(TargetRow, TargetColumn))
+                                If Not (Me.StaticABCAnalysisMeasure Is Nothing) Then Me.StaticABCAnalysisMeasure.AddRangeCell(MyTargetGrid, TargetRow, TargetColumn, .GetUserData(TargetRow, TargetColumn))
                                 ' Records that this source row produced at least one value, so the
                                 ' target row is kept.
                                 If ValueColumnsCopied = False Then
