@@ -22,7 +22,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
         Private Sub OnRBRun(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBRun.Click
             ' Cursor and status are restored at the end of the method. Each of the three stages
-            ' below has its own empty Catch, so an exception in one stage is dropped and the next
+            ' below has its own Catch, so an exception in one stage is reported and the next
             ' stage still runs.
             Me.Cursor = Cursors.WaitCursor
             Me.SetPanelStatus("Preparing the ABC+ Analysis view, please wait...")
@@ -429,6 +429,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 End With
 
             Catch ex As Exception
+                Me.GridQueryResults.Redraw = True
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Try
@@ -575,6 +577,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             'Set the color for Bars of 3D and set the ABC+ Caption
@@ -813,6 +816,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                 lChart.Repaint = True
             Catch ex As Exception
+                Me.ChartControl3D.Repaint = True
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
 
