@@ -192,6 +192,8 @@ Partial Public Class StaticFormABCAnalysisView
             End With
 
         Catch ex As Exception
+            Me.GridRange.Redraw = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         ' This runs outside the Try, so the panel state is refreshed even when building the grid
@@ -226,6 +228,8 @@ Partial Public Class StaticFormABCAnalysisView
             End With
 
         Catch ex As Exception
+            Me.GridRange.Redraw = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Me.CheckValues()
@@ -313,6 +317,8 @@ Partial Public Class StaticFormABCAnalysisView
                 End If
             End With
         Catch ex As Exception
+            Me.GridRange.Redraw = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
