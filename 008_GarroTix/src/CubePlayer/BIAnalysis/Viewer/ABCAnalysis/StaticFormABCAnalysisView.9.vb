@@ -36,9 +36,13 @@ Partial Public Class StaticFormABCAnalysisView
                 ' Filling the rectangle, shrinking it by one pixel on each side and filling again
                 ' leaves a one-pixel outline around the inner bar.
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), rc)
+                Using brOuter As New SolidBrush(Color.FromArgb(193, 229, 255))
+                    e.Graphics.FillRectangle(brOuter, rc)
+                End Using
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(227, 239, 255)), rc)
+                Using brInner As New SolidBrush(Color.FromArgb(227, 239, 255))
+                    e.Graphics.FillRectangle(brInner, rc)
+                End Using
                 e.DrawCell(DrawCellFlags.Content)
 
             Case 3
@@ -61,7 +65,9 @@ Partial Public Class StaticFormABCAnalysisView
 
                 e.DrawCell(DrawCellFlags.Background Or DrawCellFlags.Border)
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), rc)
+                Using brOuter As New SolidBrush(Color.FromArgb(193, 229, 255))
+                    e.Graphics.FillRectangle(brOuter, rc)
+                End Using
                 rc.Inflate(-1, -1)
                 e.Graphics.FillRectangle(Brushes.LightGoldenrodYellow, rc)
                 e.DrawCell(DrawCellFlags.Content)
@@ -116,6 +122,7 @@ Partial Public Class StaticFormABCAnalysisView
                 mOpenDocument = mDialog.OpenDocument
             End If
             RemoveOwnedForm(mDialog)
+            mDialog.Dispose()
             ' An empty file name means the dialog was cancelled or not confirmed.
             If mFileName = "" Then Exit Sub
 
@@ -231,6 +238,7 @@ Partial Public Class StaticFormABCAnalysisView
             ' On failure the status is cleared here, and once more below. Clearing twice has no
             ' further effect.
             SetPanelStatus()
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
         ' Done
