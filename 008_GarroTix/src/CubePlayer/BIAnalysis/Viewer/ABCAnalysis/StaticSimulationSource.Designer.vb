@@ -315,7 +315,7 @@ Partial Class StaticSimulationSource
         'NUDMembersF
         '
         Me.NUDMembersF.Location = New System.Drawing.Point(28, 165)
-        Me.NUDMembersF.Maximum = New Decimal(New Integer() {84, 0, 0, 0})
+        Me.NUDMembersF.Maximum = New Decimal(New Integer() {80, 0, 0, 0})
         Me.NUDMembersF.Minimum = New Decimal(New Integer() {4, 0, 0, 0})
         Me.NUDMembersF.Name = "NUDMembersF"
         Me.NUDMembersF.Size = New System.Drawing.Size(42, 21)
@@ -336,7 +336,7 @@ Partial Class StaticSimulationSource
         'NUDMembersE
         '
         Me.NUDMembersE.Location = New System.Drawing.Point(28, 136)
-        Me.NUDMembersE.Maximum = New Decimal(New Integer() {80, 0, 0, 0})
+        Me.NUDMembersE.Maximum = New Decimal(New Integer() {84, 0, 0, 0})
         Me.NUDMembersE.Minimum = New Decimal(New Integer() {4, 0, 0, 0})
         Me.NUDMembersE.Name = "NUDMembersE"
         Me.NUDMembersE.Size = New System.Drawing.Size(42, 21)
