@@ -60,7 +60,7 @@ Public Class StaticSimulationSource
     Public ReadOnly Property StaticABCAnalysisSimulation() As StaticABCAnalysisSimulation
         Get
 
-            If ButtonApply.Enabled Then
+            If ButtonApply.Enabled AndAlso mvarABCAnalysisSimulation IsNot Nothing Then
                 mvarABCAnalysisSimulation.Simulation = LastSimulation
                 ' Only the segments of the current type are copied; fields for higher segments
                 ' keep whatever they held before, e.g. an E value left over from an earlier A..E
@@ -324,6 +324,8 @@ Public Class StaticSimulationSource
             'Use default if there is any error
             cboSimulation.SelectedIndex = 0
             mvarLastSimulation = SimulationType.A_B_C
+            mvarFirstPass = False
+            cboSimulation_SelectedIndexChanged(cboSimulation, EventArgs.Empty)
         End Try
 
         ' Order matters: handlers are re-armed first, then the simulation object is filled from
