@@ -228,6 +228,8 @@ Partial Public Class FormDistributionAnalysisView
                 .Redraw = True
             End With
         Catch ex As Exception
+            GridRangeAnalysis.Redraw = True
+            System.Diagnostics.Trace.TraceError(ex.ToString)
         End Try
     End Sub
 
@@ -273,9 +275,8 @@ Partial Public Class FormDistributionAnalysisView
             With Graph2DRangeAnalysis.ChartGroups(0).ChartData.SeriesList.AddNewSeries()
                 Dim lvarSeriesCount As Integer
 
-                ' Both arrays are sized to DistributionMeasure.Cells. Selected cells fill them
-                ' from index 0 in range order, and any slots left over keep 0 and are still
-                ' plotted.
+                ' Both arrays are sized to DistributionMeasure.Cells, the cell count of the
+                ' selected ranges, whose cells fill them from index 0 in range order.
                 Dim lvarArrayX(lvarCellTotal - 1) As Double, lvarArrayY(lvarCellTotal - 1) As Double
 
                 ' Min and max start at the opposite extremes, so the first value replaces both.
