@@ -356,7 +356,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                 If b < 0 Then b = 0
 
                 'Set The Colors.
-                MyColors(x) = Color.FromArgb(CInt(r), CInt(g), CInt(b))
+                MyColors(x) = Color.FromArgb(CInt(b), CInt(g), CInt(r))
             Next x
 
         End Sub
@@ -365,12 +365,12 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
 
             'Get The Start and End Colors.
             Dim r As Integer = CInt(MyStartColor.R And 255)
-            Dim g As Integer = CInt((MyStartColor.G And 65280) / 255)
-            Dim b As Integer = CInt((MyStartColor.B And 16711680) / 65280)
+            Dim g As Integer = CInt(MyStartColor.G)
+            Dim b As Integer = CInt(MyStartColor.B)
 
             Dim ei As Integer = CInt(MyEndColor.R And 255)
-            Dim eg As Integer = CInt((MyEndColor.G And 65280) / 255)
-            Dim eb As Integer = CInt((MyEndColor.B And 16711680) / 65280)
+            Dim eg As Integer = CInt(MyEndColor.G)
+            Dim eb As Integer = CInt(MyEndColor.B)
 
             Dim r_diff% = CInt((ei - r) / UBound(MyColors))
             Dim g_diff% = CInt((eg - g) / UBound(MyColors))
@@ -589,6 +589,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                 End With
 
             Catch ex As Exception
+                GridQueryResults.Redraw = True
             End Try
 
             Try
@@ -642,6 +643,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                 End With
 
             Catch ex As Exception
+                ChartControl3D.Repaint = True
             End Try
 
             Try
