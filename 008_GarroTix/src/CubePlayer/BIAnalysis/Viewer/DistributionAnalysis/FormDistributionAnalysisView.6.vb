@@ -18,8 +18,8 @@ Partial Public Class FormDistributionAnalysisView
 #Region " PreparGraph [3D] "
 
     ''' <summary>
-    ''' Repaint is off while axes, labels and data are set, and is turned back on only after the
-    ''' grid is filled.
+    ''' Repaint is off while axes, labels and data are set, and is turned back on after the
+    ''' grid is filled, or when filling it fails.
     ''' </summary>
     Private Sub PrepareGraph3D()
         Try
@@ -88,7 +88,9 @@ Partial Public Class FormDistributionAnalysisView
 
                 Dim MySet As Chart3DDataSetGrid = CType(.ChartGroups.Group0.ChartData.Set, Chart3DDataSetGrid)
 
-                ' The data grid is sized from the bounds of the measure's two-dimensional array.
+                ' The data grid is sized from the bounds of the measure's two-dimensional array: the
+                ' set is indexed (column, row), so its columns come from dimension 0 and its rows
+                ' from dimension 1.
                 MySet.RowCount = DistributionMeasure.Array.GetUpperBound(1) - DistributionMeasure.Array.GetLowerBound(1) + 1
                 MySet.ColumnCount = DistributionMeasure.Array.GetUpperBound(0) - DistributionMeasure.Array.GetLowerBound(0) + 1
 
@@ -107,6 +109,8 @@ Partial Public Class FormDistributionAnalysisView
                 .Repaint = True
             End With
         Catch ex As Exception
+            ChartControl3D.Repaint = True
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -285,6 +289,7 @@ ContinueTest:
                 LastExcelLocationToSave = MyFileDialog.ItemLocation
             End If
             Me.RemoveOwnedForm(MyFileDialog)
+            MyFileDialog.Dispose()
             ' If the dialog was cancelled, FileLocation is still empty and the export stops here.
             If FileLocation = "" Then Exit Sub
 
