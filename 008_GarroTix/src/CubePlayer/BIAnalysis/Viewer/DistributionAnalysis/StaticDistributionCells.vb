@@ -114,11 +114,10 @@ Public Class StaticDistributionCell
               For t As Integer = 0 To .Rows.Fixed - 1
                 If Not .GetUserData(t, Column) Is Nothing AndAlso .GetUserData(t, Column).GetType Is GetType(QueryStaticReportMember) Then
                   m = CType(.GetUserData(t, Column), QueryStaticReportMember)
-                  ' This branch appends LevelCaption, while the other branches append the member's
-                  ' Caption.
+                  ' Like the other branches, this branch appends the member's Caption.
                   If Not m.LevelUniqueName = "[Measures].[MeasuresLevel]" Then
                     If Not result = "" Then result = result & "|"
-                    result = result & m.LevelCaption
+                    result = result & m.MemberCaption
                   End If
                 End If
               Next
@@ -129,7 +128,7 @@ Public Class StaticDistributionCell
                   m = CType(.GetUserData(Row, t), QueryStaticReportMember)
                   If Not m.LevelUniqueName = "[Measures].[MeasuresLevel]" Then
                     If Not result = "" Then result = result & "|"
-                    result = result & m.LevelCaption
+                    result = result & m.MemberCaption
                   End If
                 End If
               Next
