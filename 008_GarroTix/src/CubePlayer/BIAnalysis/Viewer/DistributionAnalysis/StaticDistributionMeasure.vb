@@ -357,8 +357,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                             Dim myStaticRangeStyle As C1.Win.C1FlexGrid.CellStyle = .Styles.Add("CPRangeStyle_" & myNumber.ToString())
                             myStaticRangeStyle.Font = New System.Drawing.Font(.Font, FontStyle.Regular)
                             ' RangeColors needs one entry per row of RangeData. A shortfall
-                            ' throws, the catch below ignores it, and only the ranges built so far
-                            ' remain.
+                            ' throws, and the catch below passes the exception on to the caller.
                             myStaticRangeStyle.BackColor = RangeColors(myNumber)
                             myStaticRangeStyle.ForeColor = .ForeColor
                             myStaticRangeStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
@@ -384,7 +383,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                     End If
                 End With
             Catch myException As Exception
-                'do nothing
+                Throw
             End Try
         End Sub
 
