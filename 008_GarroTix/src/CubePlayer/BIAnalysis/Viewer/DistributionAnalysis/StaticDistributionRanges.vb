@@ -57,7 +57,7 @@ Public Class StaticDistributionRange
             Return mvarIsFound
         End Get
         Set(ByVal Value As Boolean)
-            mvarIsFound = True
+            mvarIsFound = Value
         End Set
     End Property
 
