@@ -237,6 +237,7 @@ Partial Public Class StaticFormDistributionAnalysisView
                 .Redraw = True
             End With
         Catch ex As System.Exception
+            GridRangeAnalysis.Redraw = True
         End Try
     End Sub
 
