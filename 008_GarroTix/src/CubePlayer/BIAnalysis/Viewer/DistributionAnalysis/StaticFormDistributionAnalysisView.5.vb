@@ -535,13 +535,13 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
             Dim intStartBlue As Double
             Dim intEndBlue As Double
 
-            intStartRed = MyStartColor.ToArgb And 255
-            intStartGreen = (MyStartColor.ToArgb And 65280) / 255
-            intStartBlue = (MyStartColor.ToArgb And &HFF0000) / 65280
+            intStartRed = MyStartColor.R
+            intStartGreen = MyStartColor.G
+            intStartBlue = MyStartColor.B
 
-            intEndRed = MyEndColor.ToArgb() And 255
-            intEndGreen = (MyEndColor.ToArgb() And 65280) / 255
-            intEndBlue = (MyEndColor.ToArgb() And &HFF0000) / 65280
+            intEndRed = MyEndColor.R
+            intEndGreen = MyEndColor.G
+            intEndBlue = MyEndColor.B
 
             intRedInc = (intEndRed - intStartRed) / MyColors.GetUpperBound(0)
             intGreenInc = (intEndGreen - intStartGreen) / MyColors.GetUpperBound(0)
@@ -581,12 +581,12 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
             Dim intEndBlue As Integer
 
             intStartRed = MyStartColor.R And &HFF
-            intStartGreen = (MyStartColor.G And &HFF00&) / 255
-            intStartBlue = (MyStartColor.B And &HFF0000) / 65280
+            intStartGreen = MyStartColor.G
+            intStartBlue = MyStartColor.B
 
             intEndRed = MyEndColor.R And &HFF
-            intEndGreen = (MyEndColor.G And &HFF00&) / 255
-            intEndBlue = (MyEndColor.B And &HFF0000) / 65280
+            intEndGreen = MyEndColor.G
+            intEndBlue = MyEndColor.B
 
             intRedInc = (intEndRed - intStartRed) / UBound(MyColors)
             intGreenInc = (intEndGreen - intStartGreen) / UBound(MyColors)
