@@ -103,6 +103,7 @@ Partial Public Class StaticFormDistributionAnalysisView
 
             End With
         Catch exp As Exception
+            Me.GridQueryResults.EndUpdate()
         End Try
 
         Try
@@ -160,6 +161,7 @@ Partial Public Class StaticFormDistributionAnalysisView
             End With
 
         Catch exp As Exception
+            Me.ChartControl3D.Repaint = True
         End Try
 
         Try
@@ -506,6 +508,7 @@ Partial Public Class StaticFormDistributionAnalysisView
                 openDocument = FileForm.OpenDocument
             End If
             Me.RemoveOwnedForm(FileForm)
+            FileForm.Dispose()
             ' An empty file name means the dialog was cancelled or gave no file, so nothing is
             ' written.
             If ItemFileName = "" Then
@@ -533,6 +536,7 @@ Partial Public Class StaticFormDistributionAnalysisView
             ' The status is cleared here and again after the block, so it is reset whether or not
             ' the export succeeds.
             SetPanelStatus("")
+            MessageBox.Show(Me, exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         SetPanelStatus("")
