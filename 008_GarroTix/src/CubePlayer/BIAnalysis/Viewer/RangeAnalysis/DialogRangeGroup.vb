@@ -54,7 +54,9 @@ Public Class DialogRangeGroup
     Protected Overrides Sub OnButtonOkClick(ByVal MySender As Object, ByVal e As System.EventArgs)
         ' Compares the fields, not the edit controls; they hold the last text that parsed as a
         ' number. Equal bounds pass, and only a maximum strictly below the minimum is refused.
-        If mvarMaximumValue < mvarMinimumValue Then
+        If Not Me.IsNumericVariant(C1MaximumValue.Text) OrElse Not Me.IsNumericVariant(C1MinimumValue.Text) Then
+            MessageBox.Show(Me, "Please enter numeric values for Minimum and Maximum.", "Exception Violation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        ElseIf mvarMaximumValue < mvarMinimumValue Then
             Dim msg As String = ""
             msg += "Maximum value is less then mimimum value." & vbCrLf
             msg += "Please enter correct values (Maximum>Minimum)"
@@ -160,8 +162,8 @@ Public Class DialogRangeGroup
     Private Sub C1MaximumValueTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1MaximumValue.TextChanged
         If C1MaximumValue.Text IsNot Nothing Then
             If Me.IsNumericVariant(C1MaximumValue.Text) Then
-                ' Text that does not parse leaves the last good value in place, so OK may check a
-                ' value the box no longer shows.
+                ' Text that does not parse leaves the last good value in place; OK refuses while a
+                ' box holds such text.
                 mvarMaximumValue = CDbl(C1MaximumValue.Text)
             End If
         End If
