@@ -17,6 +17,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 Partial Public Class FormRangeAnalysisView
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
+    Private mvarRangeAnalysisFailed As Boolean
+
 #Region "Constructor"
 
 
@@ -309,6 +311,10 @@ Partial Public Class FormRangeAnalysisView
         ' range runs and before the grid is prepared.
         InitialiseRangeAnalysis()
 
+        If mvarRangeAnalysisFailed Then
+            Exit Sub
+        End If
+
         OnRBAutoRange(Nothing, EventArgs.Empty)
         PrepareRangeAnalysisGrid()
 
@@ -317,10 +323,12 @@ Partial Public Class FormRangeAnalysisView
     ''' <summary>
     ''' The measure values and their statistics are cached on the RangeMeasure, so the data is
     ''' fetched and the statistics are computed once per measure. The reference value, segments and
-    ''' colours are rebuilt on every call. Any exception is swallowed, so labels may be left partly
-    ''' updated.
+    ''' colours are rebuilt on every call. Any exception is caught and recorded in
+    ''' mvarRangeAnalysisFailed, so labels may be left partly updated.
     ''' </summary>
     Private Sub InitialiseRangeAnalysis(Optional ByVal MyGenerateRange As Boolean = False)
+
+        mvarRangeAnalysisFailed = False
 
         If Me.RMSelectedMeasure.Tag Is Nothing Then
             Return
@@ -532,7 +540,8 @@ Partial Public Class FormRangeAnalysisView
                 OnRBRun(Nothing, EventArgs.Empty)
             End If
         Catch ex As Exception
-            ' ignore errors
+            ' the failure is recorded for the caller
+            mvarRangeAnalysisFailed = True
         End Try
 
     End Sub
