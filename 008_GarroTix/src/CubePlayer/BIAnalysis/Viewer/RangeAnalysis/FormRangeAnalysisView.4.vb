@@ -502,10 +502,10 @@ Partial Public Class FormRangeAnalysisView
             End If
 
             ' Rows are raised to the font height plus 2 only when the grid font is smaller.
-            ' Example: a 16-pixel font gives 18-pixel rows. The row counts come from the source
-            ' query result, not from this grid.
+            ' Example: a 16-pixel font gives 18-pixel rows. The row ranges come from this grid's
+            ' fixed rows; the conditions still test the source query result.
             If MyTargetGrid.Font.Height < MyRowHeaderStyle.Font.Height AndAlso DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedRowCount > 0 Then
-                For IndexRow As Integer = 0 To DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedRowCount - 1
+                For IndexRow As Integer = 0 To .Rows.Fixed - 1
                     .Rows.Item(IndexRow).Height = MyRowHeaderStyle.Font.Height + 2
                 Next
             End If
@@ -513,13 +513,13 @@ Partial Public Class FormRangeAnalysisView
             ' This loop and the next one cover the same rows. When the data font is taller than
             ' the row header font, the data style height, applied last, wins.
             If MyTargetGrid.Font.Height < MyColumnHeaderStyle.Font.Height AndAlso DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedColumnCount > 0 AndAlso DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).RowCount > 0 Then
-                For IndexRow As Integer = DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedRowCount To .Rows.Count - 1
+                For IndexRow As Integer = .Rows.Fixed To .Rows.Count - 1
                     .Rows.Item(IndexRow).Height = MyColumnHeaderStyle.Font.Height + 2
                 Next
             End If
 
             If MyTargetGrid.Font.Height < MyDataStyle.Font.Height AndAlso MyDataStyle.Font.Height > MyRowHeaderStyle.Font.Height AndAlso DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).ColumnCount > 0 AndAlso DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).RowCount > 0 Then
-                For IndexRow As Integer = DirectCast(QueryTableResult, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryResult).FixedRowCount To .Rows.Count - 1
+                For IndexRow As Integer = .Rows.Fixed To .Rows.Count - 1
                     .Rows.Item(IndexRow).Height = MyDataStyle.Font.Height + 2
                 Next
             End If
