@@ -138,10 +138,15 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                                             FoundCellMeasureNumber = True
                                             CellMeasureNumber += 1
                                             If Not aCell.Value Is Nothing Then
-                                                ' An exception here or anywhere in the loop ends the
-                                                ' whole parse. Rows already added to RangeRows are
-                                                ' kept.
-                                                CellValue += CType(aCell.Value, Double)
+                                                ' A value that cannot be converted to a number is
+                                                ' skipped and adds nothing to the total.
+                                                Dim tmpCellValue As Double
+                                                Try
+                                                    tmpCellValue = CType(aCell.Value, Double)
+                                                Catch convEx As Exception
+                                                    Continue For
+                                                End Try
+                                                CellValue += tmpCellValue
                                                 If Not aCell.FormattedValue Is Nothing Then
                                                     ' This is overwritten by each valued cell, so only
                                                     ' the last one decides whether a "%" was seen.
@@ -394,14 +399,14 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                     ' Heights are raised to the font height plus 2 so larger header fonts are not
                     ' clipped. These loops only raise heights when the style font is larger than
                     ' the grid font.
-                    For i As Integer = 0 To CType(Me.QueryTableResult, QueryTableResult).FixedRowCount - 1
+                    For i As Integer = 0 To .Rows.Fixed - 1
                         .Rows(i).Height = cHeaderStyle.Font.Height + 2
                     Next
                 End If
                 If .Font.Height < cHeaderStyle2.Font.Height AndAlso _
                     CType(Me.QueryTableResult, QueryTableResult).FixedColumnCount > 0 AndAlso _
                     CType(Me.QueryTableResult, QueryTableResult).RowCount > 0 Then
-                    For i As Integer = CType(Me.QueryTableResult, QueryTableResult).FixedRowCount To .Rows.Count - 1
+                    For i As Integer = .Rows.Fixed To .Rows.Count - 1
                         .Rows(i).Height = cHeaderStyle2.Font.Height + 2
                     Next
                 End If
@@ -411,7 +416,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                     cDataStyle.Font.Height > cHeaderStyle.Font.Height AndAlso _
                     CType(Me.QueryTableResult, QueryTableResult).ColumnCount > 0 AndAlso _
                     CType(Me.QueryTableResult, QueryTableResult).RowCount > 0 Then
-                    For i As Integer = CType(Me.QueryTableResult, QueryTableResult).FixedRowCount To .Rows.Count - 1
+                    For i As Integer = .Rows.Fixed To .Rows.Count - 1
                         .Rows(i).Height = cDataStyle.Font.Height + 2
                     Next
                 End If
