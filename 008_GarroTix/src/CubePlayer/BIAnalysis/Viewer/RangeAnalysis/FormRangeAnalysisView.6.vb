@@ -36,6 +36,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
 		Private Sub PrepareRangeGrid()
 
+			Dim MyIsUpdating As Boolean = False
+
 			Try
 				' Make a drawing grid
 				' First we clear and dump the object's contents to screen
@@ -95,6 +97,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
 				With GridRange
 					.BeginUpdate()
+					MyIsUpdating = True
 					' Counts are reset to zero first so that no rows or columns from a previous
 					' build survive.
 					.Rows.Count = 0
@@ -103,7 +106,6 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 					.Cols.Fixed = 0
 					.Clear()
 
-					.Styles.Clear()
 					.Styles.EmptyArea.BackColor = Color.LightSteelBlue
 					.Rows.Count = 1
 					.Cols.Count = 5
@@ -172,6 +174,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 					Next
 
 					.EndUpdate()
+					MyIsUpdating = False
 
 				End With
 
@@ -220,7 +223,10 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 				End If
 
 			Catch ex As Exception
-
+				If MyIsUpdating Then
+					Me.GridRange.EndUpdate()
+				End If
+				System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 			End Try
 
 			' This runs even when building the grid throws, because it sits outside the Try.
