@@ -22,8 +22,12 @@ Partial Public Class FormRangeAnalysisView
                 Dim k As Integer, NewMessage As String = ""
 
                 ' This check runs before anything is written, so a rejected edit leaves the range
-                ' untouched. Equal limits pass. CDbl throws on an empty value, and the Catch ends
-                ' the handler without a message.
+                ' untouched. Equal limits pass. An empty or non-numeric value is reported before
+                ' CDbl runs.
+                If Not IsNumeric(C1MinimumValue.Value) OrElse Not IsNumeric(C1MaximumValue.Value) Then
+                    MessageBox.Show(Me, "Please enter both a minimum and a maximum value.", "Range Violation", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End If
                 If CDbl(C1MaximumValue.Value) < CDbl(C1MinimumValue.Value) Then
                     NewMessage = ""
                     NewMessage = "In the selected range " & vbCrLf
