@@ -187,9 +187,13 @@ Partial Public Class FormRangeAnalysisView
                     ' Each Inflate(-1, -1) shrinks the rectangle by one pixel on every side,
                     ' leaving a one-pixel edge of the first colour around the inner fill.
                     tr.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), tr)
+                    Using tBrush As New SolidBrush(Color.FromArgb(193, 229, 255))
+                        e.Graphics.FillRectangle(tBrush, tr)
+                    End Using
                     tr.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(227, 239, 255)), tr)
+                    Using tBrush As New SolidBrush(Color.FromArgb(227, 239, 255))
+                        e.Graphics.FillRectangle(tBrush, tr)
+                    End Using
 
                     e.DrawCell(C1.Win.C1FlexGrid.DrawCellFlags.Content)
 
@@ -213,7 +217,9 @@ Partial Public Class FormRangeAnalysisView
                     e.DrawCell(C1.Win.C1FlexGrid.DrawCellFlags.Background Or C1.Win.C1FlexGrid.DrawCellFlags.Border)
 
                     tr.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), tr)
+                    Using tBrush As New SolidBrush(Color.FromArgb(193, 229, 255))
+                        e.Graphics.FillRectangle(tBrush, tr)
+                    End Using
                     tr.Inflate(-1, -1)
                     e.Graphics.FillRectangle(Brushes.LightGoldenrodYellow, tr)
 
@@ -320,6 +326,8 @@ Partial Public Class FormRangeAnalysisView
                 ' The total series holds the running sum: values 3, -1, 4 give 3, 2, 6.
                 GraphRunningTotal += TempGraphY(GraphCnt)
                 TempTotalGraphY(GraphCnt) = GraphRunningTotal
+                GraphMin = Math.Min(GraphMin, GraphRunningTotal)
+                GraphMax = Math.Max(GraphMax, GraphRunningTotal)
                 GraphCnt += 1
                 MyCaptions.Add(GraphP.Caption)
             Next
@@ -432,8 +440,8 @@ Partial Public Class FormRangeAnalysisView
                     Else
                         .Min = 0
                     End If
-                    ' Max is the larger of the running total and the largest single value: for 3,
-                    ' -1, 4 it is 6, with Min -1.
+                    ' Max is the larger of the highest running total and the largest single value:
+                    ' for 3, -1, 4 it is 6, with Min -1.
                     If GraphRunningTotal > GraphMax Then
                         .Max = GraphRunningTotal
                     Else
