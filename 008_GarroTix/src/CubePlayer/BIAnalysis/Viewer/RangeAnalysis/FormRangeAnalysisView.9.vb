@@ -7,6 +7,7 @@ Partial Public Class FormRangeAnalysisView
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
 #Region "Variables & constants"
+    Private RangeGridFont As Font
 
 #End Region
 
@@ -29,32 +30,36 @@ Partial Public Class FormRangeAnalysisView
                 Dim MyStyleColYAxis As C1.Win.C1FlexGrid.CellStyle
                 Dim MyStyleColValue As C1.Win.C1FlexGrid.CellStyle
 
+                .Styles.Clear()
+                If RangeGridFont IsNot Nothing Then RangeGridFont.Dispose()
+                RangeGridFont = New Font(.Font, FontStyle.Regular)
+
                 MyStyleRowFixed = .Styles.Add("FixedRow")
-                MyStyleRowFixed.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleRowFixed.Font = RangeGridFont
                 MyStyleRowFixed.BackColor = Color.DarkBlue
                 MyStyleRowFixed.ForeColor = Color.White
                 MyStyleRowFixed.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
 
                 MyStyleColFixed = .Styles.Add("FixedCol")
-                MyStyleColFixed.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleColFixed.Font = RangeGridFont
                 MyStyleColFixed.BackColor = Color.DarkBlue
                 MyStyleColFixed.ForeColor = Color.White
                 MyStyleColFixed.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
 
                 MyStyleColXAxis = .Styles.Add("XAxisCol")
-                MyStyleColXAxis.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleColXAxis.Font = RangeGridFont
                 MyStyleColXAxis.BackColor = Color.White
                 MyStyleColXAxis.ForeColor = Color.Black
                 MyStyleColXAxis.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
 
                 MyStyleColYAxis = .Styles.Add("YAxisCol")
-                MyStyleColYAxis.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleColYAxis.Font = RangeGridFont
                 MyStyleColYAxis.BackColor = Color.White
                 MyStyleColYAxis.ForeColor = Color.Black
                 MyStyleColYAxis.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.LeftCenter
 
                 MyStyleColValue = .Styles.Add("ValueCol")
-                MyStyleColValue.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleColValue.Font = RangeGridFont
                 MyStyleColValue.BackColor = Color.White
                 MyStyleColValue.ForeColor = SystemColors.ControlText
                 MyStyleColValue.DataType = GetType(Double)
@@ -63,7 +68,7 @@ Partial Public Class FormRangeAnalysisView
 
                 Dim MyStyleColPercentage As C1.Win.C1FlexGrid.CellStyle
                 MyStyleColPercentage = .Styles.Add("PercentageCol")
-                MyStyleColPercentage.Font = New Font(.Font, FontStyle.Regular)
+                MyStyleColPercentage.Font = RangeGridFont
                 MyStyleColPercentage.BackColor = Color.White
                 MyStyleColPercentage.ForeColor = SystemColors.ControlText
                 MyStyleColPercentage.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
@@ -80,7 +85,6 @@ Partial Public Class FormRangeAnalysisView
                 .Cols.Fixed = 0
 
                 .Clear()
-                .Styles.Clear()
 
                 ' The empty-area colour is set after the styles are cleared, so the clear does not
                 ' undo it.
@@ -137,7 +141,7 @@ Partial Public Class FormRangeAnalysisView
                 RowIndex = 2
                 For Each MyRangeRow In MyRange.RangeRows
                     ' The measure is looked up by RangeMeasure.UniqueName in every range row. A
-                    ' row without that key fails the whole build, and the Catch below discards the
+                    ' row without that key fails the whole build, and the Catch below reports the
                     ' error.
                     .SetData(RowIndex, 2, MyRangeRow.RangeRowMeasures(Me.RangeMeasure.UniqueName).Value)
                     .SetUserData(RowIndex, 2, MyRangeRow.RangeRowMeasures(Me.RangeMeasure.UniqueName))
@@ -240,7 +244,8 @@ Partial Public Class FormRangeAnalysisView
             End With
 
         Catch exp As Exception
-
+            GridRangeSelected.Redraw = True
+            MessageBox.Show("Error during range display" & vbCrLf & vbCrLf & exp.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -271,6 +276,7 @@ Partial Public Class FormRangeAnalysisView
                 End If
                 Me.RemoveOwnedForm(MyDialog)
             End With
+            MyDialog.Dispose()
             ' SavingFileLocation stays empty when the dialog is not confirmed, so cancelling exits
             ' without creating a workbook.
             If SavingFileLocation = "" Then Exit Sub
