@@ -203,7 +203,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 RCPReferenceColor.Color = MyRangeMeasure.ReferenceColor
 
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
             mvarFirstPass = False
         End Sub
@@ -243,7 +243,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 Next
 
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
         End Sub
 
