@@ -296,12 +296,12 @@ Partial Public Class FormRangeAnalysisViewStatic
             ' leaves a small margin, e.g. font height 15 gives row height 17.
             If MyTargetGrid.Font.Height < lTargetRowHeaderStyle.Font.Height AndAlso Me.QueryTableResult.FixedRowCount > 0 Then
                 'Set Fixed and ColumnMembers Rows Heights best to fit Styles
-                For lixR2 As Integer = 0 To Me.QueryTableResult.FixedRowCount - 1
+                For lixR2 As Integer = 0 To .Rows.Fixed - 1
                     .Rows.Item(lixR2).Height = lTargetRowHeaderStyle.Font.Height + 2
                 Next
             End If
             If MyTargetGrid.Font.Height < lTargetColumnHeaderStyle.Font.Height AndAlso Me.QueryTableResult.FixedColumnCount > 0 AndAlso Me.QueryTableResult.RowCount > 0 Then
-                For lIxR As Integer = Me.QueryTableResult.FixedRowCount To .Rows.Count - 1
+                For lIxR As Integer = .Rows.Fixed To .Rows.Count - 1
                     .Rows.Item(lIxR).Height = lTargetColumnHeaderStyle.Font.Height + 2
                 Next
             End If
@@ -309,7 +309,7 @@ Partial Public Class FormRangeAnalysisViewStatic
             ' and the row header font.
             If MyTargetGrid.Font.Height < lTargetCellStyle.Font.Height AndAlso lTargetCellStyle.Font.Height > lTargetRowHeaderStyle.Font.Height AndAlso Me.QueryTableResult.ColumnCount > 0 AndAlso Me.QueryTableResult.RowCount > 0 Then
                 'Set Data Rect Heights best to fit Styles
-                For lixR2 As Integer = Me.QueryTableResult.FixedRowCount To .Rows.Count - 1
+                For lixR2 As Integer = .Rows.Fixed To .Rows.Count - 1
                     .Rows.Item(lixR2).Height = lTargetCellStyle.Font.Height + 2
                 Next
             End If
