@@ -137,6 +137,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
                         Catch ex As Exception
 
+                            RangeRowsStatic.Clear()
+                            Throw
+
                         End Try
 
                     End If
@@ -314,22 +317,22 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 
                 End If
 
-                ' Heights add 2 pixels of padding to the font height, so 15 becomes 17. These
-                ' loops use the source result's counts, not the target's.
+                ' Heights add 2 pixels of padding to the font height, so 15 becomes 17. The row
+                ' ranges come from this grid's fixed rows; the conditions test the source result.
                 If .Font.Height < myTableRowHeaderStyle.Font.Height AndAlso QueryTableResult.FixedRowCount > 0 Then
-                    For loopRow As Integer = 0 To QueryTableResult.FixedRowCount - 1
+                    For loopRow As Integer = 0 To .Rows.Fixed - 1
                         .Rows(loopRow).Height = myTableRowHeaderStyle.Font.Height + 2
                     Next
                 End If
 
                 If .Font.Height < myTableColumnHeaderStyle.Font.Height AndAlso QueryTableResult.FixedColumnCount > 0 AndAlso QueryTableResult.RowCount > 0 Then
-                    For loopRow As Integer = QueryTableResult.FixedRowCount To .Rows.Count - 1
+                    For loopRow As Integer = .Rows.Fixed To .Rows.Count - 1
                         .Rows(loopRow).Height = myTableColumnHeaderStyle.Font.Height + 2
                     Next
                 End If
 
                 If .Font.Height < myDataStyle.Font.Height AndAlso myDataStyle.Font.Height > myTableRowHeaderStyle.Font.Height AndAlso QueryTableResult.ColumnCount > 0 AndAlso QueryTableResult.RowCount > 0 Then
-                    For loopRow As Integer = QueryTableResult.FixedRowCount To .Rows.Count - 1
+                    For loopRow As Integer = .Rows.Fixed To .Rows.Count - 1
                         .Rows(loopRow).Height = myDataStyle.Font.Height + 2
                     Next
                 End If
