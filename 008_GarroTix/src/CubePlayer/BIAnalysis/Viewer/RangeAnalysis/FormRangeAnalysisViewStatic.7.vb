@@ -60,6 +60,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 					Range.Name = txtGroupName.Text.Trim
 				Next Range
 			Catch ex As Exception
+				GridRange.Redraw = True
+				MessageBox.Show(Me, ex.Message, "Apply Range", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
 			End Try
 		End Sub
