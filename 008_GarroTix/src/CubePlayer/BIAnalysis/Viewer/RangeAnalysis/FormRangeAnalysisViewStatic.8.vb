@@ -188,9 +188,13 @@ Partial Public Class FormRangeAnalysisViewStatic
                     ' text sits on top.
                     e.DrawCell(DrawCellFlags.Background Or DrawCellFlags.Border)
                     r.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), r)
+                    Using OuterBrush As New SolidBrush(Color.FromArgb(193, 229, 255))
+                        e.Graphics.FillRectangle(OuterBrush, r)
+                    End Using
                     r.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(227, 239, 255)), r)
+                    Using InnerBrush As New SolidBrush(Color.FromArgb(227, 239, 255))
+                        e.Graphics.FillRectangle(InnerBrush, r)
+                    End Using
                     e.DrawCell(DrawCellFlags.Content)
 
                 End If
@@ -214,7 +218,9 @@ Partial Public Class FormRangeAnalysisViewStatic
                     End If
                     e.DrawCell(DrawCellFlags.Background Or DrawCellFlags.Border)
                     r.Inflate(-1, -1)
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), r)
+                    Using OuterBrush As New SolidBrush(Color.FromArgb(193, 229, 255))
+                        e.Graphics.FillRectangle(OuterBrush, r)
+                    End Using
                     r.Inflate(-1, -1)
                     e.Graphics.FillRectangle(Brushes.LightGoldenrodYellow, r)
                     e.DrawCell(DrawCellFlags.Content)
@@ -274,6 +280,8 @@ Partial Public Class FormRangeAnalysisViewStatic
             Dim RangeMax As Double = Double.MinValue
             Dim myIndex As Integer
             Dim CumulativeValue As Double = 0
+            Dim CumulativeMin As Double = Double.MaxValue
+            Dim CumulativeMax As Double = Double.MinValue
 
 
             For myIndex = 0 To RowCount - 1
@@ -299,6 +307,8 @@ Partial Public Class FormRangeAnalysisViewStatic
                 RangeMin = Math.Min(RangeMin, YValues(myIndex))
                 RangeMax = Math.Max(RangeMax, YValues(myIndex))
                 CumulativeValue += YValues(myIndex)
+                CumulativeMin = Math.Min(CumulativeMin, CumulativeValue)
+                CumulativeMax = Math.Max(CumulativeMax, CumulativeValue)
                 ' Running total for the area series: values 3, -1, 4 give 3, 2, 6.
                 YPerentages(myIndex) = CumulativeValue
                 myIndex += 1
@@ -415,8 +425,8 @@ Partial Public Class FormRangeAnalysisViewStatic
                         .Origin = 0
                         .Compass = CompassEnum.West
                         .OnTop = False
-                        If RangeMin < 0 Then
-                            .Min = RangeMin
+                        If Math.Min(RangeMin, CumulativeMin) < 0 Then
+                            .Min = Math.Min(RangeMin, CumulativeMin)
                             .AutoOrigin = False
                         Else
                             .Min = 0
@@ -425,8 +435,8 @@ Partial Public Class FormRangeAnalysisViewStatic
                         ' cover the running total. Example: for 3, -1, 4, RangeMax is 4 and the
                         ' total is 6, so Max is 6. When negative values keep the total below
                         ' RangeMax, RangeMax is kept.
-                        If CumulativeValue > RangeMax Then
-                            .Max = CumulativeValue
+                        If CumulativeMax > RangeMax Then
+                            .Max = CumulativeMax
                         Else
                             .Max = RangeMax
                         End If
