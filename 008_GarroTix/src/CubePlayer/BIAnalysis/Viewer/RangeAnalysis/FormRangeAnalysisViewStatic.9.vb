@@ -288,6 +288,7 @@ Partial Public Class FormRangeAnalysisViewStatic
             End If
 
             Me.RemoveOwnedForm(dlg)
+            dlg.Dispose()
 
             ' A cancelled dialog leaves arrpath empty and ends the export before any workbook is
             ' built.
@@ -352,6 +353,7 @@ Partial Public Class FormRangeAnalysisViewStatic
         Catch ex As Exception
             ' The status is cleared on failure here and on success below.
             SetPanelStatus("")
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         SetPanelStatus("")
