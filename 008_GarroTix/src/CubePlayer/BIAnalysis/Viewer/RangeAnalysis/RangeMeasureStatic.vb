@@ -464,6 +464,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                                                         ' Cells without user data keep their own style.
                                                         Case nColumn <> MyColumn
                                                             oldStyle = MySourceGrid.GetCellStyle(MyRow, nColumn)
+                                                            If oldStyle Is Nothing Then oldStyle = .GetCellStyleDisplay(MyRow, nColumn)
                                                             SetOnlyCellStyle1(MySourceGrid, oldStyle, MyRow, nColumn, .Styles(_Range.Style.Name), _Range.Style.Name & "_R_" & oldStyle.Format)
                                                     End Select
                                                 End If
