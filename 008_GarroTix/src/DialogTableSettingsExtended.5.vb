@@ -130,7 +130,7 @@ Partial Public Class DialogTableSettingsExtended
     ''' </summary>
     Private Sub MoveUpColumns_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonMoveUpColumns.Click
         Try
-            If GridColorsColumns.Selection.r1 = GridColorsColumns.Selection.r2 AndAlso GridColorsColumns.Selection.r1 > 1 AndAlso GridColorsColumns.Rows.Count > 2 Then
+            If GridColorsColumns.Selection.r1 = GridColorsColumns.Selection.r2 AndAlso GridColorsColumns.Selection.r1 > 1 AndAlso GridColorsColumns.Selection.r1 < GridColorsColumns.Rows.Count - 1 AndAlso GridColorsColumns.Rows.Count > 2 Then
                 Dim iRow As DataRow
                 Dim rRowTemp As DataRow
                 Dim nRowNew, nRowOld As Integer
@@ -158,7 +158,8 @@ Partial Public Class DialogTableSettingsExtended
                 GridColorsColumns.Redraw = True
             End If
         Catch ex As Exception
-
+            GridColorsColumns.Redraw = True
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub
