@@ -128,9 +128,9 @@ Partial Public Class DialogTableSettingsExtendedStatic
     Private Sub MoveUpColumns_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
         ButtonMoveUpColumns.Click
         Try
-            ' Needs exactly one selected row, and that row must not be the first data row. Grid
-            ' row r maps to data row r - 1.
-            If GridColorsColumns.Selection.r1 = GridColorsColumns.Selection.r2 AndAlso GridColorsColumns.Selection.r1 > 1 AndAlso GridColorsColumns.Rows.Count > 2 Then
+            ' Needs exactly one selected row, and that row must be neither the first data row nor
+            ' the trailing entry row. Grid row r maps to data row r - 1.
+            If GridColorsColumns.Selection.r1 = GridColorsColumns.Selection.r2 AndAlso GridColorsColumns.Selection.r1 > 1 AndAlso GridColorsColumns.Selection.r1 < GridColorsColumns.Rows.Count - 1 AndAlso GridColorsColumns.Rows.Count > 2 Then
                 Dim n As Integer = GridColorsColumns.Selection.r1 - 1
                 Dim m As Integer = n - 1
                 GridColorsColumns.Redraw = False
@@ -153,6 +153,8 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 GridColorsColumns.Redraw = True
             End If
         Catch ex As Exception
+            GridColorsColumns.Redraw = True
+            Utility.E(ex)
         End Try
     End Sub
 
