@@ -258,11 +258,11 @@ Partial Public Class FrmMiniGraphConfiguration
     End Sub
 
     Private Sub Preview()
-        Dim bmp As New Bitmap(picPreview.Width, picPreview.Height)
-        Dim g As Graphics = Graphics.FromImage(bmp)
-
         ' Calls made before the form is shown do nothing.
         If Visible = False Then Exit Sub
+
+        Dim bmp As New Bitmap(picPreview.Width, picPreview.Height)
+        Dim g As Graphics = Graphics.FromImage(bmp)
 
 
         ' Without a renderer, only the chart template is drawn. It comes from btnSettings.Tag, or
@@ -273,7 +273,7 @@ Partial Public Class FrmMiniGraphConfiguration
             If btnSettings.Tag IsNot Nothing Then
                 graph.LoadChartFromString(btnSettings.Tag.ToString)
             Else
-                If cfg_orig Is Nothing Then Exit Sub
+                If cfg_orig Is Nothing Then g.Dispose() : bmp.Dispose() : Exit Sub
                 graph.LoadChartFromString(cfg_orig.SavedGraph)
             End If
 
@@ -292,6 +292,7 @@ Partial Public Class FrmMiniGraphConfiguration
                 c1c.ChartGroups(0).Stacked = chkStacked.Checked
                 c1c.ChartArea.Inverted = chkInverted.Checked
                 sampleRenderer.LoadGraphFromString(c1c.SaveChartToString)
+                c1c.Dispose()
 
                 ' A settings string chosen through btnSettings replaces the chart just built,
                 ' including its Stacked and Inverted values.
@@ -322,12 +323,17 @@ Partial Public Class FrmMiniGraphConfiguration
                 ' When the renderer buffers its output, that image replaces whatever was drawn
                 ' into bmp through g.
                 If sampleRenderer.BufferedImage IsNot Nothing Then
+                    g.Dispose()
+                    bmp.Dispose()
                     bmp = New Bitmap(sampleRenderer.BufferedImage)
                 End If
             End If
         End If
+        g.Dispose()
         ' For the Numeric type nothing is drawn, so the preview shows a blank bitmap.
+        Dim oldImage As Image = picPreview.Image
         picPreview.Image = bmp
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub MiniGraph_LoadSettings()
@@ -407,10 +413,9 @@ Partial Public Class FrmMiniGraphConfiguration
                 IO.Directory.CreateDirectory(path_to_dir)
             End If
 
-            ' The settings string is cleared before the confirmation, so it is dropped even when
-            ' the user cancels.
-            btnSettings.Tag = Nothing
+            ' The settings string is cleared only after the user confirms the removal.
             If MessageBox.Show("You are about to remove MG default definition for measure" + vbNewLine + vbNewLine + MeasureName + vbNewLine + vbNewLine + "Do you want to continue?", "CubePlayer", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Cancel Then Return
+            btnSettings.Tag = Nothing
 
             Dim new_mgdef As New MGDefinition
             new_mgdef.Cube = CubeName
@@ -586,8 +591,8 @@ Partial Public Class FrmMiniGraphConfiguration
             ChkSrafure1.Enabled = True
             ChkSrafure2.Enabled = True
             ChkSrafure3.Enabled = True
-            ' Both branches enable exceptions, so chkExceptions ends up enabled for every type
-            ' despite the earlier branch.
+            ' Exceptions stay available for every type: MiniGraphConfigurator's defaults turn them
+            ' on for bar, line and area as well as for the data bar and pin types.
             chkExceptions.Enabled = True
             ChkPinRelativeSize.Enabled = False
             chkSpread.Enabled = True
