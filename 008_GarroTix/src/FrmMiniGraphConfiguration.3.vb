@@ -112,12 +112,15 @@ Partial Public Class FrmMiniGraphConfiguration
     End Sub
 
     Private Sub chkRedish1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkRedish.CheckStateChanged
+        If chkRedish.Checked = True AndAlso chkMinMaxDots.Checked = True Then
+            chkMinMaxDots.Checked = False
+        End If
         Preview()
     End Sub
 
     ''' <summary>
-    ''' Min/max dots and chkRedish cannot both be on. Turning dots on clears chkRedish, but turning
-    ''' chkRedish on does not clear the dots. chkMinMaxDots_CheckedChanged also fires for the same
+    ''' Min/max dots and chkRedish cannot both be on. Turning dots on clears chkRedish, and turning
+    ''' chkRedish on clears the dots. chkMinMaxDots_CheckedChanged also fires for the same
     ''' click, so Preview runs twice.
     ''' </summary>
     Private Sub chkMinMaxDots1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkMinMaxDots.CheckStateChanged
