@@ -82,7 +82,7 @@ Partial Public Class FrmMiniGraphConfiguration
                 numWidth.Value = 0
                 background = False
                 chkHightAuto.Checked = False
-                numHight.Value = 0
+                NumenumHight.Value = 0
                 Me.ChkSingleSerieColor.Checked = False
                 NumOverlap.Value = 80
                 NumBarSize.Value = -1
