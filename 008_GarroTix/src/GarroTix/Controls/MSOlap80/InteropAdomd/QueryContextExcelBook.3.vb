@@ -84,14 +84,14 @@ Partial Public Class QueryContextExcelBook
                     Dim baseSheetName As String = MySheetName
 
                     ' The first free suffix wins: with "Sales" and "Sales1" present the new sheet
-                    ' is "Sales2". This search compares names with exact case.
+                    ' is "Sales2". This search ignores case.
                     For i = 1 To 100000
 
                         MySheetName = baseSheetName & i.ToString
                         bSheetExists = False
 
                         For j = 0 To Me.Sheets.Count - 1
-                            If Me.Sheets(j).Name.Equals(MySheetName) Then
+                            If Me.Sheets(j).Name.ToUpper.Equals(MySheetName.ToUpper) Then
                                 bSheetExists = True
                                 Exit For
                             End If
@@ -193,7 +193,7 @@ Partial Public Class QueryContextExcelBook
                                 ' never added twice.
                                 spread = CountSameRows(MyGridControl, i, j)
                                 If Me.DaLiDaSpanamRow Then
-                                    If spread > 1 Then
+                                    If spread > 1 AndAlso (i = MyQueryTableResult.FixedRowCount OrElse CountSameRows(MyGridControl, i - 1, j) <> spread + 1) Then
                                         cellRangeXL = New C1.C1Excel.XLCellRange(i, i + spread - 1, j, j)
                                         If Not sheetXL.MergedCells.Contains(cellRangeXL) Then
                                             sheetXL.MergedCells.Add(cellRangeXL)
@@ -227,7 +227,7 @@ Partial Public Class QueryContextExcelBook
 
                         spread = CountSameCols(MyGridControl, j, i)
                         If Me.DaLiDaSpanamColumn Then
-                            If spread > 1 Then
+                            If spread > 1 AndAlso (i = MyQueryTableResult.FixedColumnCount OrElse CountSameCols(MyGridControl, j, i - 1) <> spread + 1) Then
                                 ' A run of 4 at column 2 merges columns 2 to 5 in that header row.
                                 cellRangeXL = New C1.C1Excel.XLCellRange(j, j, i, i + spread - 1)
                                 If Not sheetXL.MergedCells.Contains(cellRangeXL) Then
@@ -257,6 +257,8 @@ Partial Public Class QueryContextExcelBook
 
                     For j = MyQueryTableResult.FixedColumnCount + intOffset To MyGridControl.Cols.Count - 1
                         bIsNumeric = True
+                        ' A value that cannot be read leaves the cell empty, not the previous cell's.
+                        qvalue = Nothing
 
                         If True Then
                             If Not MyGridControl.GetUserData(i, j) Is Nothing Then
@@ -492,7 +494,7 @@ Partial Public Class QueryContextExcelBook
                         ' Corner cells are merged across columns whenever labels repeat, without
                         ' the DaLiDaSpanamColumn switch used above.
                         spread = CountSameCols(MyGridControl, i, j)
-                        If spread > 1 Then
+                        If spread > 1 AndAlso (j = 0 OrElse CountSameCols(MyGridControl, i, j - 1) <> spread + 1) Then
                             cellRangeXL = New C1.C1Excel.XLCellRange(i, i, j, j + spread - 1)
                             If Not sheetXL.MergedCells.Contains(cellRangeXL) Then
                                 sheetXL.MergedCells.Add(cellRangeXL)
