@@ -68,8 +68,8 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             MySheetName = baseSheetName & i.ToString
                             fSheetExists = False
                             For idx As Integer = 0 To Me.Sheets.Count - 1
-                                ' This suffix check compares names case-sensitively.
-                                If Me.Sheets(idx).Name.Equals(MySheetName) Then
+                                ' This suffix check also ignores case.
+                                If Me.Sheets(idx).Name.ToUpper.Equals(MySheetName.ToUpper) Then
                                     fSheetExists = True
                                     Exit For
                                 End If
@@ -210,6 +210,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             ' LastIsNumber is reset for each cell. It stays True unless the cell
                             ' value is a String or DateTime.
                             LastIsNumber = True
+                            MyValue = Nothing
 
                             If Not MyGridControl.GetUserData(myRow, myCol) Is Nothing Then
                                 Try
@@ -334,7 +335,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                                 End If
                             End If
                             Dim mergedCols As Integer = CountSameCols(MyGridControl, myRow, myCol)
-                            If mergedCols > 1 Then
+                            If mergedCols > 1 AndAlso (myCol = 0 OrElse CountSameCols(MyGridControl, myRow, myCol - 1) <> mergedCols + 1) Then
                                 Dim rangeToMerge As New XLCellRange(myRow, myRow, myCol, myCol + mergedCols - 1)
                                 If Not mySheet.MergedCells.Contains(rangeToMerge) Then
                                     mySheet.MergedCells.Add(rangeToMerge)
