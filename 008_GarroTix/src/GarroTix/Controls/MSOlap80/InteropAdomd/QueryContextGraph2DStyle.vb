@@ -470,7 +470,7 @@ Public Class QueryContextGraph2DStyle
             End If
 
             If Not CPGraph2DStyle Is Nothing Then
-                CPGraph2DStyle.Gradient = mvarStyle.HatchStyle
+                CPGraph2DStyle.Hatch = mvarStyle.HatchStyle
             End If
         End If
 
