@@ -460,6 +460,11 @@ Implements ILocation
             Dim ErrorInfoMessage As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
             ' Load the xmlstring
             Dim XmlString As String = XMLHelper.ReadFile(AssemblyName, ErrorInfoMessage)
+            ' Remove the temporary copy; only the string read from it is needed below.
+            Try
+                XMLDirInfo.Delete(True)
+            Catch
+            End Try
             If XmlString = "" Then
                 Ostalo.Msg(Me, Nothing, Ostalo.MsgType.Warning, AssemblyName)
                 Return MyEqualRowID
