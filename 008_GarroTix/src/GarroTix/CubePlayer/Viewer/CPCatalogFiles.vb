@@ -12,9 +12,9 @@ Public Class CPCatalogFiles
                 Me.Insert(Me.Count, MyCategory)
                 Return Me.Count - 1
             Else
-                ' When the display name already exists, nothing is added; the index comes from
-                ' IndexOf on the given object, not from a name search.
-                Return IndexOf(MyCategory)
+                ' When the display name already exists, nothing is added; the index is that of
+                ' the existing entry found by its display name.
+                Return IndexOf(Me.Item(MyCategory.DisplayFile))
             End If
         Else
             Me.Insert(Me.Count, MyCategory)
