@@ -398,6 +398,11 @@ Public Class CPCatalogFolder
                         End If
 
                         MyCPCatalogFolder = New CPCatalogFolder(Me.CPCatalog, IQDir)
+                        If MyCPCatalogFolder.IsValid = True Then
+                            MyCPCatalogFolder.FolderType = CPCatalogObjectTypeEnum.IQ
+                            MyCPCatalogFolder.IsDeleteable = False
+                            mvarCPCatalogFolders.Add(MyCPCatalogFolder, True)
+                        End If
 
                     Case CPCatalogObjectTypeEnum.CubePlayerObjects
                         Dim MyCPCatalogFolder1 As New CPCatalogFolder(Me.CPCatalog, ABCDir)
@@ -605,6 +610,8 @@ Public Class CPCatalogFolder
 
                 MessageBox.Show(MyError, "CubePlayer _ CP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
+
+            FormMain.MainForm.Cursor = Cursors.Default
 
             Return mvarCPCatalogFiles
         End Get
@@ -1026,8 +1033,11 @@ Public Class CPCatalogFolder
 
             mvarDisplayLocation = MyNewPath
             ' DisplayLocation and DisplayName are updated only after the disk rename has
-            ' succeeded. The cached child and file lists still hold entries under the old path.
+            ' succeeded. The cached child and file lists are dropped so they are rebuilt from the
+            ' new path.
             mvarDisplayName = MyNewName
+            mvarCPCatalogFolders = Nothing
+            mvarCPCatalogFiles = Nothing
 
             Return True
         Catch ex As Exception
