@@ -67,7 +67,10 @@ Partial Public Class CPConfiguration
             ' When the solution client has no schemas, this returns Nothing rather than an empty
             ' collection, and the user's schemas in the file are not read at all.
             If ((FormMain.MainForm.SolutionClient.QueryGraphColorSchemas IsNot Nothing) AndAlso (FormMain.MainForm.SolutionClient.QueryGraphColorSchemas.Count > 0)) Then
-                schemas = FormMain.MainForm.SolutionClient.QueryGraphColorSchemas
+                schemas = New QueryGraphColorSchemas
+                For Each clientSchema As QueryGraphColorSchema In FormMain.MainForm.SolutionClient.QueryGraphColorSchemas
+                    schemas.Add(clientSchema)
+                Next
                 ' mvarGraphColorSchemas is used without a Nothing check. The configuration must
                 ' contain the graph schema section whenever the client supplies schemas.
                 If (mvarGraphColorSchemas.ChildNodes Is Nothing) Then
