@@ -157,7 +157,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 vItemProperty.AppendChild(vStaticReportPropertyData)
 
                 Dim vItemStaticReports As XmlElement = vCP3Document.CreateElement("Reports")
-                vItemStaticReportDocument.AppendChild(vItemProperty)
+                vItemStaticReportDocument.AppendChild(vItemStaticReports)
 
                 ''''''''''''''''''''''''''''''''''''''''''
                 ' Add DashBoard Documents
@@ -179,7 +179,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 vItemProperty.AppendChild(vStaticReportPropertyData)
 
                 vItemStaticReports = vCP3Document.CreateElement("Reports")
-                vItemStaticReportDocument.AppendChild(vItemProperty)
+                vItemStaticReportDocument.AppendChild(vItemStaticReports)
 
                 ''''''''''''''''''''''''''''''''''''''''''
                 ' Add Dynamic Document
@@ -201,7 +201,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 vItemProperty.AppendChild(vStaticReportPropertyData)
 
                 vItemStaticReports = vCP3Document.CreateElement("Reports")
-                vItemStaticReportDocument.AppendChild(vItemProperty)
+                vItemStaticReportDocument.AppendChild(vItemStaticReports)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 ' add editors
@@ -222,7 +222,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 vItemProperty.AppendChild(vStaticReportPropertyData)
 
                 vItemStaticReports = vCP3Document.CreateElement("Reports")
-                vItemStaticReportDocument.AppendChild(vItemProperty)
+                vItemStaticReportDocument.AppendChild(vItemStaticReports)
 
                 '''''''''''''''''''''''''''''''''''''''''''''
                 ' add designers
@@ -243,7 +243,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 vItemProperty.AppendChild(vStaticReportPropertyData)
 
                 vItemStaticReports = vCP3Document.CreateElement("Reports")
-                vItemStaticReportDocument.AppendChild(vItemProperty)
+                vItemStaticReportDocument.AppendChild(vItemStaticReports)
 
                 ' Passing False overwrites an existing file at this path instead of appending to
                 ' it. The text encoding comes from the writer.
@@ -365,14 +365,14 @@ Namespace GarroTix.CubePlayer.Viewer
                 If mvarLocalRepositories.Count > 0 Then
                     Dim vItemLocalRepository As XmlElement
                     Dim vLocationText As XmlCDataSection
-                    For Each vLocalRepository In mvarLocalRepositories
+                    For Each vListedRepository As LocalRepository In mvarLocalRepositories
                         ' Invalid entries stay in the in-memory list but are left out of the saved
                         ' file, so they are gone after the next load.
-                        If vLocalRepository.IsValid Then
+                        If vListedRepository.IsValid Then
                             vItemLocalRepository = mvarConfigurationDocument.CreateElement(CP_LOCAL_REPOSITORY)
                             mvarItemLocalRepositories.AppendChild(vItemLocalRepository)
 
-                            vLocationText = mvarConfigurationDocument.CreateCDataSection(vLocalRepository.DisplayLocation)
+                            vLocationText = mvarConfigurationDocument.CreateCDataSection(vListedRepository.DisplayLocation)
                             vItemLocalRepository.AppendChild(vLocationText)
                         End If
                     Next
