@@ -153,10 +153,11 @@ Namespace GarroTix.CubePlayer.Viewer
 
 							mvarConfigurationDocument.Save(mvarConfigurationFileName)
 						Catch ex As Exception
+							Throw
 						End Try
 
 					End If
-					' This assignment runs even if the legacy rewrite failed silently above.
+					' This assignment is skipped when the legacy rewrite above fails.
 					mvarExcelFilePath = Value
 				End If
 			End Set
@@ -273,11 +274,11 @@ Namespace GarroTix.CubePlayer.Viewer
 										CType(mvarItemDocumentationFilePath.ChildNodes(0), XmlCDataSection)
 						mvarXMLCDataSection.Value = value
 						mvarConfigurationDocument.Save(mvarConfigurationFileName)
-					ElseIf mvarItemDocumentationFilePath.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
-						'value is stored as CDataSection
-						Dim mvarXMLCDataSection As XmlCDataSection = _
-										CType(mvarItemDocumentationFilePath.ChildNodes(0), XmlCDataSection)
-						mvarXMLCDataSection.Value = value
+					ElseIf mvarItemDocumentationFilePath.ChildNodes(0).GetType Is GetType(XmlText) Then
+						'in backward compatibility mode, value is stored as XmlText
+						Dim mvarNodeItem As XmlNode = _
+										mvarItemDocumentationFilePath.ChildNodes(0)
+						mvarNodeItem.Value = value
 						mvarConfigurationDocument.Save(mvarConfigurationFileName)
 					End If
 
@@ -335,6 +336,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 							mvarConfigurationDocument.Save(mvarConfigurationFileName)
 						Catch ex As Exception
+							Throw
 						End Try
 
 					End If
@@ -392,6 +394,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 							mvarConfigurationDocument.Save(mvarConfigurationFileName)
 						Catch ex As Exception
+							Throw
 						End Try
 
 					End If
@@ -579,6 +582,7 @@ Namespace GarroTix.CubePlayer.Viewer
 			mvarCatalogControlPanel = ""
 			mvarCataLogTableStyle = ""
 			mvarCataLogGraph = ""
+			mvarCataLogGraphSetting = ""
 
 			If mvarCatalogFolder.Equals(String.Empty) Then
 			Else
