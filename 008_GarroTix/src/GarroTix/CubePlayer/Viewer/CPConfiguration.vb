@@ -121,7 +121,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' fails.
                         MessageBox.Show("                                            " & MyString & ":" & vbCrLf & vbCrLf & "                                          " & fullPath & vbCrLf & vbCrLf & _
                                            "                                          " & My.Resources.CubePlayerLocalization.Z00139_LOCAL_REPOSITORY_CREATE_ERROR & "." & vbCrLf & vbCrLf & _
-                           ex.Message, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                           ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 Else
                     Return Nothing
@@ -328,7 +328,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                 For Each MyUserNode In MyUsersNode.ChildNodes
                     If MyUserNode.Name = "User" Then
-                        If MyUserNode.Attributes.Count > 0 Then
+                        If MyUserNode.Attributes.Count > 1 Then
                             ' Only a User element whose first attribute is "name" and second is
                             ' "account" can match, which is the order both creation paths write
                             ' them in; a hand-edited file with the attributes swapped is never
