@@ -122,7 +122,7 @@ Friend Class CPFilterMembers
                 Insert(List.Count, MyCategory)
                 Return List.Count - 1
             Else
-                Return IndexOf(MyCategory)
+                Return IndexOf(Item(MyCategory.UniqueName))
             End If
         Else
             Insert(List.Count, MyCategory)
@@ -140,6 +140,9 @@ Friend Class CPFilterMembers
                 Insert(List.Count, MyCategory)
                 Return List.Count - 1
             Else
+                For KeyIndex As Integer = 0 To Count - 1
+                    If CType(Item(KeyIndex).Dimension, BaseObject).UniqueName.Equals(CType(MyCategory.Dimension, BaseObject).UniqueName) AndAlso Item(KeyIndex).MemberKey.ToUpper.Equals(MyCategory.MemberKey.ToUpper) Then Return KeyIndex
+                Next
                 Return IndexOf(MyCategory)
             End If
         Else
