@@ -243,12 +243,12 @@ Namespace GarroTix.CubePlayer.Viewer
                   End If
 
                   ' For the first entry, the history passed on is the parent's first history,
-                  ' reached through the second entry's Tag. With a single entry, or a
-                  ' non-QueryHistory Tag there, this throws, and the surrounding Try skips the
-                  ' re-run.
+                  ' reached through the second entry's Tag. With a single entry, or a Tag of
+                  ' another type there, this throws, and the surrounding Try skips the re-run.
+                  ' An empty Tag there keeps the first entry's own history.
                   If LocalCPInternalQuery.Index = 1 Then
                      Dim CurrentHistory As QueryHistory = CType(CPInternalQueries(1).Tag, QueryHistory)
-                     PreviousHistory = CurrentHistory.Parent.QueryHistories(0)
+                     If Not CurrentHistory Is Nothing Then PreviousHistory = CurrentHistory.Parent.QueryHistories(0)
                   End If
 
                   CubePlayerResultsTableSource.OnReExecuteMeasures2(LocalCPInternalQuery.MdxCommand, True, LocalCPInternalQuery.QueryMeasures, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.ReplaceResults, PreviousHistory, Nothing, Nothing)
@@ -288,11 +288,11 @@ Namespace GarroTix.CubePlayer.Viewer
                      PreviousHistory = CType(LocalCPInternalQuery.Tag, QueryHistory)
                   End If
 
-                  ' Same first-entry handling as in MoveFirst: it needs a second entry with a
-                  ' QueryHistory Tag.
+                  ' Same first-entry handling as in MoveFirst: an empty Tag on the second entry
+                  ' keeps the first entry's own history.
                   If LocalCPInternalQuery.Index = 1 Then
                      Dim CurrentHistory As QueryHistory = CType(CPInternalQueries(1).Tag, QueryHistory)
-                     PreviousHistory = CurrentHistory.Parent.QueryHistories(0)
+                     If Not CurrentHistory Is Nothing Then PreviousHistory = CurrentHistory.Parent.QueryHistories(0)
                   End If
 
                   CubePlayerResultsTableSource.OnReExecuteMeasures2(LocalCPInternalQuery.MdxCommand, True, LocalCPInternalQuery.QueryMeasures, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.DownLastHistory, PreviousHistory, Nothing, Nothing)
@@ -335,7 +335,7 @@ Namespace GarroTix.CubePlayer.Viewer
                   If LocalCPInternalQuery.Index = 1 Then
                      Dim CurrentHistory As QueryHistory = CType(CPInternalQueries(1).Tag, QueryHistory)
 
-                     If True Then
+                     If Not CurrentHistory Is Nothing Then
                         PreviousHistory = CurrentHistory.Parent.QueryHistories(0)
                      End If
                   End If
@@ -423,7 +423,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                Return List.Count - 1
             Else
-               Return IndexOf(MyCategory)
+               Return IndexOf(Item(MyCategory.ID))
             End If
          Else
             Insert(List.Count, MyCategory)
