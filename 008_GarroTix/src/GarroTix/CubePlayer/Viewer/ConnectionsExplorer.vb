@@ -874,6 +874,7 @@ Public Class ConnectionsExplorer
                         Dim s As String = ""
                         s = "'*' " & My.Resources.CubePlayerLocalization.Z00052_NOT_VALID_NAME & "     " & vbCrLf
                         MessageBox.Show(s, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        frm.Dispose()
                         Exit Sub
                     End If
                     Dim connected As Boolean
@@ -938,7 +939,7 @@ Public Class ConnectionsExplorer
 
                                                                     Dim nodes As System.Xml.XmlNodeList = xmlDoc.GetElementsByTagName("Connection")
                                                                     If nodes.Count <= 0 Then
-                                                                        Exit Sub
+                                                                        Continue For
                                                                     End If
 
                                                                     Dim i As Integer = 0
@@ -1019,6 +1020,7 @@ Public Class ConnectionsExplorer
                 End If
 
                 frm.Close()
+                frm.Dispose()
                 frm = Nothing
             End If
         Catch ex2 As Exception
