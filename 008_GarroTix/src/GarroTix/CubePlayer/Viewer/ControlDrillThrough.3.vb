@@ -139,7 +139,7 @@ Partial Public Class ControlDrillThrough
                 Dim col As Integer = .MouseCol
 
                 ' Save the mouse coordinates
-                If .MouseRow = 0 AndAlso .MouseCol = 0 Then
+                If .MouseRow = 0 AndAlso .MouseCol >= 0 Then
                     Sort(GridQueryResults, Nothing, .MouseCol, 0)
                 End If
             End With
@@ -371,9 +371,8 @@ Partial Public Class ControlDrillThrough
         QueryMeasures = mvarQmeasures
 
         Dim DefaultCellStyle As CellStyle
-        If mvarQueryExceptions Is Nothing Then
-            mvarQueryExceptions = New QueryExceptions
-        End If
+        ' The exception list is rebuilt from scratch each time
+        mvarQueryExceptions = New QueryExceptions
 
         ' With fewer than two columns nothing is rebuilt and no exception items are added.
         If MyGridControl.Cols.Count < 2 Then Exit Sub
