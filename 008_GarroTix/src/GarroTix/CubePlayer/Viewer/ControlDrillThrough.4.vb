@@ -171,15 +171,16 @@ Partial Public Class ControlDrillThrough
                     End If
 
                     aCellStyle = mCellStyle_DEFAULT
-                    ' An empty cell leaves tmpValue as it was for the previous cell. Text that
-                    ' CDbl cannot convert counts as 0, which falls below any positive
-                    ' MinimumValue.
+                    ' An empty cell counts as 0, as does text that CDbl cannot convert, which
+                    ' falls below any positive MinimumValue.
                     If .Item(aRowLBound, aColLBound) IsNot Nothing Then
                         Try
                             tmpValue = CDbl(.Item(aRowLBound, aColLBound))
                         Catch ex As Exception
                             tmpValue = 0
                         End Try
+                    Else
+                        tmpValue = 0
                     End If
 
                     If Not tmpQueryMeasure Is Nothing Then
@@ -427,7 +428,7 @@ Partial Public Class ControlDrillThrough
                                                 tmpStr_Min = Replace(tmpStr_Min, "BackColor:", "")
                                             End If
                                         Else
-                                            If aExistsFormatMax Then
+                                            If tmpArray_Min(0).Contains("Format") Then
                                                 tmpStr_Min = tmpArray_Min(2)
                                             Else
                                                 tmpStr_Min = tmpArray_Min(1)
