@@ -510,30 +510,29 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' appended.
                 If mymeastest = "" OrElse Not wasOrganized Then
                     If mymeastest = "" AndAlso wasOrganized Then
-                        Dim ara() As String
                         Dim StrMat As String = ""
                         StrMat = varAction.MDX
-                        ' Splitting the upper-cased text finds the first RETURN in any case,
-                        ' anywhere in the MDX. ara(0).Length is the offset of that RETURN.
-                        ara = Split(StrMat.ToUpper, "RETURN")
-                        If ara.Length > 1 Then
-                            ' Length - 1 also drops the one character just before RETURN, which is
+                        ' The first RETURN keyword in any case, outside bracketed names and
+                        ' standing as a whole word, marks the clause. pos is its offset.
+                        Dim pos As Integer = FindReturnClause(StrMat)
+                        If pos > 0 Then
+                            ' pos - 1 also drops the one character just before RETURN, which is
                             ' normally the separator. Everything from RETURN on is removed.
-                            varAction.MDX = varAction.MDX.Substring(0, ara(0).Length - 1)
+                            varAction.MDX = varAction.MDX.Substring(0, pos - 1)
                         End If
                         ' An empty string marks a query with no RETURN clause.
                         LastReturnStatement = ""
+                        varAction.MojiFilteri = ""
                         ExecuteQuery(varAction, MaxNUDnumber)
                     End If
                 Else
-                    Dim ara() As String
                     Dim StrMat As String = ""
                     StrMat = varAction.MDX
-                    ara = Split(StrMat.ToUpper, "RETURN")
-                    If ara.Length > 1 Then
+                    Dim pos As Integer = FindReturnClause(StrMat)
+                    If pos > 0 Then
                         ' Any existing RETURN clause and everything after it is replaced by the
                         ' dialog's command.
-                        varAction.MDX = varAction.MDX.Substring(0, ara(0).Length - 1) & vbCrLf & "RETURN" & vbCrLf & mymeastest
+                        varAction.MDX = varAction.MDX.Substring(0, pos - 1) & vbCrLf & "RETURN" & vbCrLf & mymeastest
                     Else
                         varAction.MDX = varAction.MDX & vbCrLf & "RETURN" & vbCrLf & mymeastest
                     End If
@@ -567,6 +566,32 @@ Namespace GarroTix.CubePlayer.Viewer
                 mvarLastReturnStatement = Value
             End Set
         End Property
+
+        Private Function FindReturnClause(ByVal Mdx As String) As Integer
+            Dim up As String = Mdx.ToUpper
+            Dim inBracket As Boolean = False
+            Dim i As Integer = 0
+            While i <= up.Length - 6
+                Dim c As Char = up(i)
+                If inBracket Then
+                    If c = "]"c Then
+                        If i + 1 < up.Length AndAlso up(i + 1) = "]"c Then
+                            i += 1
+                        Else
+                            inBracket = False
+                        End If
+                    End If
+                ElseIf c = "["c Then
+                    inBracket = True
+                ElseIf String.CompareOrdinal(up, i, "RETURN", 0, 6) = 0 _
+                    AndAlso (i = 0 OrElse Not (Char.IsLetterOrDigit(up(i - 1)) OrElse up(i - 1) = "_"c)) _
+                    AndAlso (i + 6 = up.Length OrElse Not (Char.IsLetterOrDigit(up(i + 6)) OrElse up(i + 6) = "_"c)) Then
+                    Return i
+                End If
+                i += 1
+            End While
+            Return -1
+        End Function
 
         Private Function GetFastQueryMeasureQM(ByRef MyGridControl As C1FlexGrid, ByVal MyRow As Integer, ByVal MyColumn As Integer) As QueryMeasure
             Dim querymeasure As QueryMeasure = Nothing
