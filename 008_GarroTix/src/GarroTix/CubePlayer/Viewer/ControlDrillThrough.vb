@@ -103,12 +103,12 @@ Partial Public Class ControlDrillThrough
     ''' </summary>
     Public Sub ExecuteQuery(ByRef MyAction As AdomdInterop.Server.Action, Optional ByVal MyMaxcount As Integer = 1000)
         varAction = MyAction
+        Dim cmd1 As Microsoft.AnalysisServices.AdomdClient.AdomdCommand = Nothing
+        Dim dataReader As Microsoft.AnalysisServices.AdomdClient.AdomdDataReader = Nothing
         Try
 
             Dim fixedRowStyle, fixedColStyle, dataStyle, drillThroughExtraRowStyle As C1.Win.C1FlexGrid.CellStyle
             Dim i As Integer
-            Dim cmd1 As Microsoft.AnalysisServices.AdomdClient.AdomdCommand
-            Dim dataReader As Microsoft.AnalysisServices.AdomdClient.AdomdDataReader
             Dim myQuery As String
             Dim myRow As DataRow
             Dim myTable As DataTable
@@ -150,7 +150,7 @@ Partial Public Class ControlDrillThrough
                         shortenQuery1 = ""
                         If Not String.IsNullOrEmpty(MyAction.MDX) Then
                             If MyMaxcount > 0 Then
-                                Dim temp As String() = Split(originalQuery.ToUpper(), "SELECT", -1, CompareMethod.Binary)
+                                Dim temp As String() = Split(originalQuery.ToUpper(), "SELECT", 2, CompareMethod.Binary)
                                 ' If there is no SELECT, shortenQuery1 stays empty. The action's
                                 ' MDX is then cleared, and the query falls back to the action's
                                 ' Content below.
@@ -202,7 +202,7 @@ Partial Public Class ControlDrillThrough
                         shortenQuery1 = ""
                         If Not String.IsNullOrEmpty(MyAction.MDX) Then
                             If MyMaxcount > 0 Then
-                                Dim temp As String() = Split(originalQuery.ToUpper(), "SELECT", -1, CompareMethod.Binary)
+                                Dim temp As String() = Split(originalQuery.ToUpper(), "SELECT", 2, CompareMethod.Binary)
                                 If temp.Length > 1 Then
 
                                     shortenQuery = originalQuery.Substring(originalQuery.Length - temp(1).Length, temp(1).Length)
@@ -540,9 +540,9 @@ Partial Public Class ControlDrillThrough
             If Me.IsExceptionsDefined Then
                 If Not Me.mvarPreviousQmeasures Is Nothing AndAlso Not Me.mvarPreviousQmeasures.Count <= 0 Then
                     For ii = 0 To Me.mvarQmeasures.Count - 1
-                        For iii = 0 To Me.mvarPreviousQmeasures.Count - 1
+                        For iii = Me.mvarPreviousQmeasures.Count - 1 To 0 Step -1
                             ' Measures are matched by UniqueNameDrillThrough. Exit For takes the
-                            ' first match, which is the earliest copy appended to the previous
+                            ' first match, which is the latest copy appended to the previous
                             ' list.
                             If Me.mvarQmeasures.Item(ii).UniqueNameDrillThrough = Me.mvarPreviousQmeasures.Item(iii).UniqueNameDrillThrough Then
                                 Me.mvarQmeasures.Item(ii).IsExceptionDefined = Me.mvarPreviousQmeasures.Item(iii).IsExceptionDefined
@@ -566,6 +566,9 @@ Partial Public Class ControlDrillThrough
             ' Any failure is reported here. Execution continues, so the grid update ends and the
             ' cursor is restored.
             MessageBox.Show(ex.Message, ex.Source, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not dataReader Is Nothing AndAlso Not dataReader.IsClosed Then dataReader.Close()
+            If Not cmd1 Is Nothing Then cmd1.Dispose()
         End Try
 
         GridQueryResults.EndUpdate()
