@@ -68,7 +68,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                Return List.Count - 1
             Else
-               Return IndexOf(MyCategory)
+               Return IndexOf(Item(MyCategory.InnerXML))
             End If
          Else
             Insert(List.Count, MyCategory)
