@@ -40,7 +40,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                         With MyWB
 
-                            MyWS = .Worksheets(0)
+                            MyWS = .Worksheets(1)
 
                             With MyWS
                                 .Cells(3, 4) = "its a sample page"
