@@ -172,8 +172,8 @@ Public Class DashBoardExplorer
         Dim InnerXml As String = ""
         Dim ErrorMessage As String = ""
 
-        ' Every exception, including file and XML errors, is swallowed by the empty Catch at the
-        ' end, so the user gets no message when a step fails.
+        ' Every exception, including file and XML errors, is caught at the end and shown to the
+        ' user.
         Try
             If mvarSelectedNode Is Nothing Then Return
             If mvarSelectedNode.Tag Is Nothing Then Return
@@ -339,6 +339,7 @@ Public Class DashBoardExplorer
             End If
 
         Catch excpt As Exception
+            MessageBox.Show("Could not add the dashboard." & vbCrLf & excpt.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -495,6 +496,7 @@ Public Class DashBoardExplorer
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(ItemFileNew)
             End If
         Catch excpt As Exception
+            MessageBox.Show("Could not add the dashboard." & vbCrLf & excpt.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -837,10 +839,15 @@ Public Class DashBoardExplorer
                 If Not myDashBoard.IsValidDocument Then
                     Return
                 End If
-                ' Dashboard group and panel are paired with the source group and panel by their
-                ' position.
+                ' Dashboard group and panel are paired by position with the source groups that
+                ' have panels and with their panels.
                 Dim iIndex As Integer = 0
                 For Each pCrtGroup As QueryDashBoardGroup In myDashBoard.QueryDashBoardGroups
+                    Do While iIndex < MyItem.QueryStaticReportGroups.Count AndAlso _
+                        (MyItem.QueryStaticReportGroups.Item(iIndex).QueryStaticReportPanels Is Nothing OrElse _
+                        MyItem.QueryStaticReportGroups.Item(iIndex).QueryStaticReportPanels.Count <= 0)
+                        iIndex = iIndex + 1
+                    Loop
                     If Not pCrtGroup.QueryDashBoardPanels Is Nothing Then
                         If pCrtGroup.QueryDashBoardPanels.Count > 0 Then
                             Dim iSubIndex As Integer = 0
@@ -1184,10 +1191,10 @@ Public Class DashBoardExplorer
         rootNode.SelectedImageIndex = 0
         Dim pCrtDashBoard As QueryDashBoard = CType(MyRootNode.Tag, QueryDashBoard)
         If pCrtDashBoard.QueryDashBoardGroups Is Nothing Then Return
-        If pCrtDashBoard.QueryDashBoardGroups.Count <= 0 Then Return
         ' The collection tag is what lets mouse-down and New Group recognise this header node.
-        ' With no groups, the header stays untagged.
+        ' It is set even when there are no groups.
         rootNode.Tag = pCrtDashBoard.QueryDashBoardGroups
+        If pCrtDashBoard.QueryDashBoardGroups.Count <= 0 Then Return
 
         Dim myNode As TreeNode
         For Each pCrtGroup As QueryDashBoardGroup In pCrtDashBoard.QueryDashBoardGroups
@@ -1215,9 +1222,9 @@ Public Class DashBoardExplorer
         rootNode.SelectedImageIndex = 0
         Dim myGroup As QueryDashBoardGroup = CType(MyRootNode.Tag, QueryDashBoardGroup)
         If myGroup.QueryDashBoardPanels Is Nothing Then Return
-        If myGroup.QueryDashBoardPanels.Count <= 0 Then Return
-        ' With no panels, the "Panels" header keeps no tag.
+        ' The "Panels" header is tagged even when there are no panels.
         rootNode.Tag = myGroup.QueryDashBoardPanels
+        If myGroup.QueryDashBoardPanels.Count <= 0 Then Return
 
         Dim myNode As TreeNode
         ' Hedged note: this is generated text, not verified by a compiler or reviewer; check each
@@ -1869,8 +1876,7 @@ Public Class DashBoardExplorer
         If myNode Is Nothing Then
             PaintSelectedNode()
         Else
-            ' Untagged nodes, such as an empty Groups or Panels header, are not selected and
-            ' enable no menu items.
+            ' Untagged nodes are not selected and enable no menu items.
             If myNode.Tag Is Nothing Then
                 PaintSelectedNode()
             Else
@@ -2181,7 +2187,7 @@ Public Class DashBoardExplorer
     ''' </summary>
     Public Sub OnMenuEdit(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEdit.Click
         Dim myItem As QueryDashBoard
-        If sender Is GetType(QueryDashBoard) Then
+        If TypeOf sender Is QueryDashBoard Then
             myItem = CType(sender, QueryDashBoard)
         Else
             If TreeViewControl.SelectedNode Is Nothing Then Return
@@ -2278,7 +2284,7 @@ Public Class DashBoardExplorer
             Case (TreeViewControl.SelectedNode.Tag.GetType Is GetType(QueryDashBoard))
                 If TreeViewControl.SelectedNode.GetNodeCount(False) > 0 Then
                     For Each myTreeNode As TreeNode In TreeViewControl.SelectedNode.Nodes
-                        If myTreeNode.Tag.GetType Is GetType(QueryDashBoardGroups) Then
+                        If myTreeNode.Tag IsNot Nothing AndAlso myTreeNode.Tag.GetType Is GetType(QueryDashBoardGroups) Then
                             myNode = myTreeNode
                             Exit For
                         End If
@@ -2408,7 +2414,7 @@ Public Class DashBoardExplorer
             Case (TreeViewControl.SelectedNode.Tag.GetType Is GetType(QueryDashBoardGroup))
                 If TreeViewControl.SelectedNode.GetNodeCount(False) > 0 Then
                     For Each myTreeNode As TreeNode In TreeViewControl.SelectedNode.Nodes
-                        If myTreeNode.Tag.GetType Is GetType(QueryDashBoardPanels) Then
+                        If myTreeNode.Tag IsNot Nothing AndAlso myTreeNode.Tag.GetType Is GetType(QueryDashBoardPanels) Then
                             myNode = myTreeNode
                             Exit For
                         End If
@@ -2582,6 +2588,7 @@ Public Class DashBoardExplorer
             Exit Sub
 
         Catch excpt As Exception
+            MessageBox.Show(excpt.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
