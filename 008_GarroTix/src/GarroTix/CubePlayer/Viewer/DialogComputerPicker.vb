@@ -383,6 +383,7 @@ Public Class DialogComputerPicker
             End If
 
             For MyiCtr = MyControllers.GetLowerBound(0) To MyControllers.GetUpperBound(0)
+                Try
                 MyInstance = ""
                 ' Upper-casing both sides makes the match case-insensitive. Named instances are
                 ' recognised by the "MSOLAP$" prefix.
@@ -399,8 +400,11 @@ Public Class DialogComputerPicker
                             AndAlso MyControllers(MyiCtr).Status = System.ServiceProcess.ServiceControllerStatus.Running Then
                     MyServices.Add(MyInstance)
                 End If
+                Catch ex As Exception
+                Finally
                 ' Every controller is closed after it is inspected, whether or not it matched.
                 MyControllers(MyiCtr).Close()
+                End Try
             Next
 
         Catch ex As Exception
