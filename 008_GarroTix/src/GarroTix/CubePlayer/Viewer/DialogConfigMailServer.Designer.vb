@@ -50,7 +50,7 @@ Partial Class DialogConfigMailServer
         Me.txtItemLocation.BackColor = System.Drawing.Color.White
         Me.txtItemLocation.Location = New System.Drawing.Point(6, 83)
         Me.txtItemLocation.Name = "txtItemLocation"
-        Me.txtItemLocation.ReadOnly = True
+        Me.txtItemLocation.ReadOnly = False
         Me.txtItemLocation.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.txtItemLocation.Size = New System.Drawing.Size(480, 21)
         Me.txtItemLocation.TabIndex = 9
