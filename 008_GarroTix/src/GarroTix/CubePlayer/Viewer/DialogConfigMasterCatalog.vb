@@ -83,8 +83,8 @@ Public Class DialogConfigMasterCatalog
         Dim mvarMessage As String = String.Empty
         Try
 
-            ' An empty or malformed path makes DirectoryInfo throw. The exception is swallowed,
-            ' and the dialog still closes as accepted.
+            ' An empty or malformed path makes DirectoryInfo throw. The dialog then stays open
+            ' with the same location message.
             Dim DirInfo As New System.IO.DirectoryInfo(Me.txtItemLocation.Text)
             ' An existing folder is required to accept; a missing one keeps the dialog open.
             If Not DirInfo.Exists Then
@@ -94,8 +94,12 @@ Public Class DialogConfigMasterCatalog
                 Exit Sub
             End If
         Catch ex As Exception
+            mvarMessage = "'" & Me.txtItemLocation.Text & "'"
+            mvarMessage &= My.Resources.CubePlayerLocalization.Z00043_MC_ERROR_LOCATION
+            System.Windows.Forms.MessageBox.Show(mvarMessage, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
         End Try
-        ' Reached also when the existence check threw.
+        ' Reached only when the existence check passed.
         Me.mvarDialogOk = True
         Me.Hide()
 
@@ -132,8 +136,11 @@ Public Class DialogConfigMasterCatalog
             If String.IsNullOrEmpty(Me.textManualInput.Text.Trim) Then Exit Sub
             mvarInputFolder = Me.textManualInput.Text
             Dim DirCatalogue As DirectoryInfo = New DirectoryInfo(mvarInputFolder)
-            ' If the input folder does not exist, no folder is created here and mvarCounter stays
-            ' 0.
+            ' If the input folder does not exist, it is created first.
+            If Not DirCatalogue.Exists Then
+                DirCatalogue.Create()
+                DirCatalogue.Refresh()
+            End If
             If DirCatalogue.Exists Then
 
                 Dim mvarMasterFiles As DirectoryInfo
@@ -276,9 +283,9 @@ Public Class DialogConfigMasterCatalog
 
 
         ' mvarCounter counts only newly created subfolders. The three top-level folders are never
-        ' counted. Example: if 5 subfolders are new, the partial branch shows "(9) --> (14)",
-        ' since noUpdate = 14 - 5.
-        Dim numTests As Integer = 14 ' noDirectories to be created
+        ' counted. Example: if 5 subfolders are new, the partial branch shows "(10) --> (15)",
+        ' since noUpdate = 15 - 5.
+        Dim numTests As Integer = 15 ' noDirectories to be created
 
         ' All counted folders new gives the created message, none new gives the OK message, and
         ' anything in between gives the updated message with counts.
@@ -570,7 +577,6 @@ Public Class DialogConfigMasterCatalog
                 FormMain.MainForm.CPConfiguration.MasterCatalogFolder = ""
             ElseIf FormMain.MainForm.CPConfiguration.MasterCatalogs.Count > 1 Then
                 FormMain.MainForm.CPConfiguration.MasterCatalogs.Remove(mvarCurrentFolder)
-                InitializeComponent()
                 ResetLocalization()
             End If
             ' Errors while updating the configuration are ignored, and the list update below still
@@ -601,6 +607,7 @@ Public Class DialogConfigMasterCatalog
             End If
         Next
 
+        MasterCatlogExplorer.ListView.Clear()
         InitailiseMasterCatalogs()
         FormMain.MainForm.CPConfiguration.ResetMasterCatalogs()
         FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.InitialiseMasterCatalog(True)
