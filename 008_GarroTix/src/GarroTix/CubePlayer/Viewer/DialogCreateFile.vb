@@ -275,6 +275,8 @@ Public Class DialogCreateFile
             ' Registering is not offered for designers, ABC analyses and control panels.
             Me.ChkRegister.Visible = Not (mvarItemExtension = ".designer-cfg" Or mvarItemExtension = ".abcAnalysis-cfg" Or mvarItemExtension = ".controlPanel-cfg")
 
+            ' The list is filled again for this type, also when a location was set before it.
+            Me.locations.Clear()
             Me.FillCombobox()
             Me.UpdateButtonStatus()
         End Set
@@ -408,6 +410,11 @@ Public Class DialogCreateFile
         Dim msgstr As String = ""
         Dim result As Boolean
         If Me.ItemName = "" Then
+            Exit Sub
+        End If
+
+        If Not Me.ChkRegister.Checked AndAlso Me.cboLocation.SelectedItem Is Nothing Then
+            ' No location selected; leave now
             Exit Sub
         End If
 
@@ -866,15 +873,16 @@ Public Class DialogCreateFile
         Dim Dialog As New DialogCreateFile
         ' ItemName is set first so that it becomes the initial name used by the overwrite check.
         Dialog.ItemName = itemName
+        Dialog.ItemExtension = itemExtension
         ' An empty location skips the setter, leaving the selection to the combo fill done by the
         ' ItemExtension setter.
         If itemLocation <> "" Then
             Dialog.ItemLocation = itemLocation
         End If
-        Dialog.ItemExtension = itemExtension
         Dialog.AllowReplacing = allowReplace
         ' The result is Nothing unless the dialog reports OK.
-        If Dialog.ShowDialog = DialogResult.OK Then
+        Dialog.ShowDialog()
+        If Dialog.DialogOk Then
             RetVal = New CreateFileParams(Dialog.ItemName, Dialog.ItemFile, Dialog.Register, Dialog.ItemLocation, Dialog.ItemDescription, Dialog.AllowReplacing)
         Else
             ' canceled
