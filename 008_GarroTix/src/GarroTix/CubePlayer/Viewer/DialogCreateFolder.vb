@@ -167,6 +167,7 @@ Public Class DialogCreateFolder
         ElseIf CheckItemName() = False Then
             Exit Sub
         Else
+            Try
             MyDirectoryInfo = New System.IO.DirectoryInfo(ItemLocation)
             ' When the folder already exists, the dialog stays open so the name can be changed.
             If MyDirectoryInfo.Exists Then
@@ -185,6 +186,13 @@ Public Class DialogCreateFolder
                 ' and ItemLocation afterwards.
                 Me.Hide()
             End If
+            Catch ex As Exception
+                ' The folder could not be created, so the dialog stays open.
+                System.Windows.Forms.MessageBox.Show(ex.Message, _
+                                                        "CubePlayer", _
+                                                        Windows.Forms.MessageBoxButtons.OK, _
+                                                        Windows.Forms.MessageBoxIcon.Exclamation)
+            End Try
         End If
 
     End Sub
