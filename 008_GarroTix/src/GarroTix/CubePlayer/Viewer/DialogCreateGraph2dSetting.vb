@@ -24,6 +24,7 @@ Public Class DialogCreateGraph2dSetting
         txtItemName.Select()
         Me.KeyPreview = True
         mvarAllowOverwrite = False
+        UpdateButtonStatus()
 
         PrepareHeaderIcons()
         ' A failure loading localized texts, images or the icon is swallowed and the designer
