@@ -149,12 +149,15 @@ Public Class DialogCreateTableStyle
         ' Create a picture based on an Icon and add to the ImageList.
         MyAssembly = System.Reflection.Assembly.GetExecutingAssembly()
         MyStream = MyAssembly.GetManifestResourceStream("TableStyle.ico")
+        Try
+            tmpIcon = New System.Drawing.Icon(MyStream)
 
-        tmpIcon = New System.Drawing.Icon(MyStream)
+            AlphaImagelist.AddFromImage(tmpIcon, ImageListHeader)
 
-        AlphaImagelist.AddFromImage(tmpIcon, ImageListHeader)
-
-        tmpIcon.Dispose()
+            tmpIcon.Dispose()
+        Finally
+            If MyStream IsNot Nothing Then MyStream.Dispose()
+        End Try
 
         ' The list was cleared above, so index 0 is the icon just added.
         PanelTop.Image = ImageListHeader.Images(0)
