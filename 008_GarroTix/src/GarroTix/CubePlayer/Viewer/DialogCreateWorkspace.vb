@@ -162,6 +162,9 @@ Public Class DialogCreateWorkspace
 				If MyErrorInfo Is Nothing = False Then
 					MsgBox(MyErrorInfo.Description)
 				End If
+				' An invalid project read back must not turn the next OK into an edit.
+				mvarProject = Nothing
+				Return
 			End If
 
 		Else
