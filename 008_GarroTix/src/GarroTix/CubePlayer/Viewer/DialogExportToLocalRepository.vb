@@ -390,10 +390,9 @@ Public Class DialogExportToLocalRepository
                         Exit Sub
                     End If
             End Select
-            ' File.Copy without the overwrite flag throws when the target exists, so the confirmed
-            ' replacement is deleted first.
-            If File.Exists(ItemFile) Then File.Delete(ItemFile)
-            File.Copy(SourceFile, ItemFile)
+            ' The source is read whole before a confirmed existing item is written over, so that
+            ' item stays when the source cannot be read, and also when it is the source itself.
+            File.WriteAllBytes(ItemFile, File.ReadAllBytes(SourceFile))
             ' Hide rather than Close keeps the dialog alive so the caller can read DialogOk and
             ' the item properties.
             mvarDialogOk = True
