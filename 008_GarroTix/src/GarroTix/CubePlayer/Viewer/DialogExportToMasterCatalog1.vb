@@ -362,7 +362,7 @@ Public Class DialogExportToMasterCatalog1
                 For indx = 0 To Me.ComboBoxMasterCatalogs.Items.Count - 1
                     Me.ComboBoxMasterCatalogs.Items(indx) = Me.ComboBoxMasterCatalogs.Items(indx).ToString + appex
                     Me.ListViewMasterCatalogs.ListView.BeginUpdate()
-                    Me.ListViewMasterCatalogs.ListView.Items(indx).Text = Me.ComboBoxMasterCatalogs.Items(indx).ToString
+                    Me.ListViewMasterCatalogs.ListView.Items(Me.ComboBoxMasterCatalogs.Items.Count - 1 - indx).Text = Me.ComboBoxMasterCatalogs.Items(indx).ToString
                     Me.ListViewMasterCatalogs.ListView.EndUpdate()
                 Next
                 ' Only the first catalog path found in the location is used.
@@ -676,12 +676,16 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                SaveGraphColorSchema(mvarSchema, FileName)
+                                If Not SaveGraphColorSchema(mvarSchema, FileName) Then
+                                    ErrorsFound = False
+                                    Return ErrorsFound
+                                End If
                             End If
                         Case CatalogItemTypeEnum.LocalCalculatedSet
                             mvarItemExtension = ".localset-cfg"
                             If mvarLocalCalculatedSet Is Nothing Then
                                 ErrorMessage(1)
+                                ErrorsFound = False
                                 Return ErrorsFound
                             Else
                                 'SAVING LocalCalculatedSet
@@ -747,6 +751,7 @@ Public Class DialogExportToMasterCatalog1
                                         objWriter.Close()
                                     End If
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                             End If
                         Case CatalogItemTypeEnum.Measure
@@ -798,6 +803,7 @@ Public Class DialogExportToMasterCatalog1
                                         objWriter.Close()
                                     End If
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                             End If
                         Case CatalogItemTypeEnum.Member
@@ -865,6 +871,7 @@ Public Class DialogExportToMasterCatalog1
                                         objWriter.Close()
                                     End If
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                             End If
                         Case CatalogItemTypeEnum.NamedSet
@@ -918,6 +925,7 @@ Public Class DialogExportToMasterCatalog1
                                         objWriter.Close()
                                     End If
                                 Catch ex As Exception
+                                    Throw
                                 End Try
                             End If
                         Case CatalogItemTypeEnum.SmartReport
@@ -936,7 +944,10 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                SaveTableStyle(mvarTableStyle, FileName)
+                                If Not SaveTableStyle(mvarTableStyle, FileName) Then
+                                    ErrorsFound = False
+                                    Return ErrorsFound
+                                End If
                             End If
                         Case CatalogItemTypeEnum.GraphSetting
                             mvarItemExtension = ".graphsetting-cfg"
@@ -945,7 +956,10 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                SaveGraphSetting(mvarCPGraph2DSetting, FileName)
+                                If Not SaveGraphSetting(mvarCPGraph2DSetting, FileName) Then
+                                    ErrorsFound = False
+                                    Return ErrorsFound
+                                End If
                             End If
                     End Select
                 End If
