@@ -234,8 +234,10 @@ Partial Public Class DialogFileLocation
         enableOkButton = txtItemName.Text.Trim.Length > 0
         enableOkButton = enableOkButton And txtItemLocation.Text.Trim.Length > 0
 
-        If CheckBoxExportToExcel2003.Checked Then
-            ' The preview path follows the 2003 checkbox. For example, name "Sales" with the box
+        If mvarFiletype = FileTypeEnum.PDF Then
+            lblItemLocation.Text = mvarFileLocation & txtItemLocation.Text & "\" & txtItemName.Text.Trim & ".pdf"
+        ElseIf CheckBoxExportToExcel2003.Checked Then
+            ' For Excel, the preview path follows the 2003 checkbox. For example, name "Sales" with the box
             ' checked ends in "\Sales.xls".
             lblItemLocation.Text = mvarFileLocation & txtItemLocation.Text & "\" & txtItemName.Text.Trim & ".xls"
         Else
