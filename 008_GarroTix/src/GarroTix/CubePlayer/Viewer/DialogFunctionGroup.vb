@@ -128,10 +128,6 @@ Public Class DialogFunctionGroup
         If QueryClient.QueryFunctionGroups Is Nothing Then
             Return
         End If
-        If QueryClient.QueryFunctionGroups.Count <= 0 Then
-            Return
-        End If
-
         ' Names are compared upper-cased, so "Sales" clashes with an existing "SALES"; the loop
         ' stops at the first match.
         For Each varGroup In QueryClient.QueryFunctionGroups
