@@ -90,10 +90,12 @@ Public Class DialogOpenedDocuments
         mySourcesDocument = FormMain.MainForm.DockingManager.ActiveDocument
 
         ListViewControl.SmallImageList = FormMain.MainForm.ImageList16
-        ' Each call appends one image to the main form's shared ImageList16, so its count grows by
-        ' one per call.
-        ListViewControl.SmallImageList.Images.Add(FormMain.MainForm.GetDrillThroughIcon())
-        Dim iIndexToDrillThroughIcon As Integer = ListViewControl.SmallImageList.Images.Count
+        ' The drill-through image is appended to the main form's shared ImageList16 once, under a
+        ' key, and reused on later calls.
+        If Not ListViewControl.SmallImageList.Images.ContainsKey("DrillThrough") Then
+            ListViewControl.SmallImageList.Images.Add("DrillThrough", FormMain.MainForm.GetDrillThroughIcon())
+        End If
+        Dim iIndexToDrillThroughIcon As Integer = ListViewControl.SmallImageList.Images.IndexOfKey("DrillThrough")
 
         ListViewControl.SuspendLayout()
         ListViewControl.Items.Clear()
@@ -142,7 +144,7 @@ Public Class DialogOpenedDocuments
                         lvItm.ImageIndex = 114
                     Case "GarroTix.CubePlayer.Viewer.FormQueryDrillThrough"
                         Try
-                            lvItm.ImageIndex = 204
+                            lvItm.ImageIndex = iIndexToDrillThroughIcon
                         Catch ex As Exception
                         End Try
                         If DockContent Is Nothing Then Exit Select
