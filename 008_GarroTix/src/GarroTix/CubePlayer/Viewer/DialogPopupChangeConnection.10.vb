@@ -64,7 +64,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
         ''' <summary>
-        ''' Only mouse clicks cascade. Checked changes made in code raise AfterCheck with
+        ''' Only mouse clicks and key presses cascade. Checked changes made in code raise AfterCheck with
         ''' TreeViewAction.Unknown, so the CheckAllChildNodes call here does not re-enter this
         ''' handler for every child. Unchecking a node also unchecks its ancestors, but checking one
         ''' never checks its parent.
@@ -72,7 +72,7 @@ Namespace GarroTix.CubePlayer.Viewer
         Private Sub OnTreeviewAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewABC.AfterCheck, TreeViewLocal.AfterCheck, TreeViewSelected.AfterCheck
 
 
-            If e.Action = TreeViewAction.ByMouse Then
+            If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
                 If (e.Node.Nodes.Count > 0) Then
                     CheckAllChildNodes(e.Node, e.Node.Checked)
                 End If
