@@ -209,13 +209,13 @@ Partial Public Class DialogPopupChangeConnection
         myDialog.InitailiseConnectionsState()
         myDialog.ShowDialog()
 
-        ' The connection is read before Close. A cancelled popup leaves myConnection as Nothing,
+        ' The connection is read before Dispose. A cancelled popup leaves myConnection as Nothing,
         ' and the text boxes stay unchanged.
         If myDialog.DialogOk Then
             myConnection = myDialog.Connection
         End If
 
-        myDialog.Close()
+        myDialog.Dispose()
         myDialog = Nothing
 
         ' Returning here keeps the current find values when no connection was chosen.
@@ -235,7 +235,7 @@ Partial Public Class DialogPopupChangeConnection
         Catch ex As Exception
         End Try
         ' The popup is anchored below the Replace button inside the Replace group box.
-        Dim myPosition As Point = PointToScreen(New Point(GroupBoxReplace.Left + ButtonFindConnection.Left, tabMain.Top + myOffset + GroupBoxReplace.Top + ButtonReplaceConnection.Bottom))
+        Dim myPosition As Point = PointToScreen(New Point(GroupBoxReplace.Left + ButtonReplaceConnection.Left, tabMain.Top + myOffset + GroupBoxReplace.Top + ButtonReplaceConnection.Bottom))
         Dim myDialog As DialogPopupSelectConnection
         Dim myConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection = Nothing
 
@@ -249,7 +249,7 @@ Partial Public Class DialogPopupChangeConnection
             myConnection = myDialog.Connection
         End If
 
-        myDialog.Close()
+        myDialog.Dispose()
         myDialog = Nothing
 
         ' Returning here keeps the current replace values when no connection was chosen.
