@@ -243,6 +243,7 @@ namespace GarroTix.MiniGraph
 
             // The composite image replaces the bar-only buffer so that later draws use the full
             // cell picture.
+            bufferedImage.Dispose();
             bufferedImage = image;
 
             g.DrawImage(image, cellBounds.X, cellBounds.Y);
