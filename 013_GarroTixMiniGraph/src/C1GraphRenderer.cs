@@ -72,6 +72,7 @@ namespace GarroTix.MiniGraph
         public virtual void Render(Graphics g, Rectangle cellBounds)
         {
             PrepareGraph(cellBounds);
+            if (bufferedImage != null) bufferedImage.Dispose();
             bufferedImage = new Bitmap(cellBounds.Width < 1 ? 1 : cellBounds.Width, cellBounds.Height < 1 ? 1 : cellBounds.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb);
             using (Graphics bufGraph = Graphics.FromImage(bufferedImage))
             {
