@@ -52,8 +52,11 @@ namespace GarroTix.WinForms
 		public void Kill(Guid id)
 		{
 			Thread t;
-			if (!Tredovi.TryGetValue(id, out t)) return;
-			Tredovi.Remove(id);
+			lock (Tredovi)
+			{
+				if (!Tredovi.TryGetValue(id, out t)) return;
+				Tredovi.Remove(id);
+			}
 			if (t.IsAlive) t.Abort();
 		}
 
