@@ -34,9 +34,8 @@ Public Class ReportItemsTablixes
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
-            ' For a duplicate, this returns IndexOf of the argument, not the position of the
-            ' stored item that has the same name.
-            Return IndexOf(MyCategory)
+            ' For a duplicate, this returns the position of the stored item that has the same name.
+            Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
