@@ -46,7 +46,7 @@ Public Class ReportMdxParameterDefinitions
         If Item(MyCategory.Name) Is Nothing Then
             Return List.Add(MyCategory)
         Else
-            Return IndexOf(MyCategory)
+            Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
