@@ -36,14 +36,13 @@ Public Class ReportDataSetFields
     Public Function Add(ByVal MyCategory As ReportDataSetField) As Integer
         ' Names are compared with String.Equals, so the check is ordinal and case-sensitive:
         ' "Amount" and "amount" both get in. When the name is taken nothing is added, and the
-        ' index returned is what IndexOf gives for the passed object, not the position of the
-        ' item that already holds the name.
+        ' index returned is the position of the item that already holds the name.
         If Not CheckingExistingItem(MyCategory.Name) Then
             ' Inserting at List.Count appends; with 3 items the new one goes to index 3.
             Insert(List.Count, MyCategory)
             ' After the append Count is 4, so 4 - 1 = 3 is the new item's index.
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
@@ -213,12 +212,12 @@ Public Class ReportDataSetQueryParameters
     ''' <remarks></remarks>
     Public Function Add(ByVal MyCategory As ReportDataSetQueryParameter) As Integer
         ' Same rule as the other collections: ordinal, case-sensitive name check; on a clash
-        ' nothing is added and IndexOf of the passed object is returned.
+        ' nothing is added and the position of the item holding the name is returned.
         If Not CheckingExistingItem(MyCategory.Name) Then
             ' Appends; the next line returns the new last index.
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
@@ -399,7 +398,7 @@ Public Class ReportDataSets
         If Not CheckingExistingItem(MyCategory.Name) Then
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
@@ -557,7 +556,7 @@ Public Class ReportDataSources
         If Not CheckingExistingItem(MyCategory.Name) Then
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
@@ -714,7 +713,7 @@ Public Class ReportParameters
         If Not CheckingExistingItem(MyCategory.Name) Then
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
@@ -875,7 +874,7 @@ Public Class ReportParameterValues
             If Not CheckingExistingItem(MyCategory.Value) Then
                 Insert(List.Count, MyCategory)
                 Return (List.Count - 1)
-            Else : Return Me.IndexOf(MyCategory)
+            Else : Return List.IndexOf(Me(MyCategory.Value))
             End If
         Else
             ' Appended with no check at all, so duplicates of the same value are kept.
@@ -1043,7 +1042,7 @@ Public Class Servers
         If Not CheckingExistingItem(MyCategory.Name) Then
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
-        Else : Return Me.IndexOf(MyCategory)
+        Else : Return List.IndexOf(Me(MyCategory.Name))
         End If
     End Function
 
