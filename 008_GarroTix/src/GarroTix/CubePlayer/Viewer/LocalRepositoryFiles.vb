@@ -10,9 +10,8 @@ Public Class LocalRepositoryFiles
     End Sub
 
     ''' <summary>
-    ''' With MyCheck, a path already present is not added again. In that case IndexOf matches by
-    ''' reference, so a different instance with the same path returns -1. Without MyCheck,
-    ''' duplicates are allowed. New items always go to the end.
+    ''' With MyCheck, a path already present is not added again; the position of the item holding
+    ''' it is returned. Without MyCheck, duplicates are allowed. New items always go to the end.
     ''' </summary>
     Public Function Add(ByVal MyCategory As LocalRepositoryFile, Optional ByVal MyCheck As Boolean = True) As Integer
         If MyCheck Then
@@ -20,7 +19,7 @@ Public Class LocalRepositoryFiles
                 Me.Insert(List.Count, MyCategory)
                 Return List.Count - 1
             Else
-                Return IndexOf(MyCategory)
+                Return List.IndexOf(Me(MyCategory.DisplayFile))
             End If
         Else
             Me.Insert(List.Count, MyCategory)
