@@ -12,8 +12,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
         ''' <summary>
         ''' With MyCheck, an item whose DisplayLocation is already listed is not added. The result
-        ''' is then IndexOf of the passed object, which is -1 when a different object holds that
-        ''' location. Without MyCheck, duplicates are allowed.
+        ''' is then the position of the item that holds that location. Without MyCheck, duplicates are allowed.
         ''' </summary>
         Public Function Add(ByVal MyCategory As GarroTix.Compatibility.Manager4Repository, Optional ByVal MyCheck As Boolean = True) As Integer
             If MyCheck Then
@@ -21,7 +20,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     Insert(List.Count, MyCategory)
                     Return List.Count - 1
                 Else
-                    Return IndexOf(MyCategory)
+                    Return List.IndexOf(Me(MyCategory.DisplayLocation))
                 End If
             Else
                 Insert(List.Count, MyCategory)
