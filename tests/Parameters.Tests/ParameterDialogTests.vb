@@ -209,4 +209,23 @@ Public Class ParameterDialogTests
         Assert.Equal(0, MyCreate.QueryParameter.MdxParameterSubstitutionList.Count)
         MyCreate.Close()
     End Sub
+
+    ''' <summary>
+    ''' The members finder of the select-parameters dialogs: All picked in its function menu while a
+    ''' limit is set searches all, and the dialogs' ResetSearchSettings searches all again.
+    ''' </summary>
+    <Fact>
+    Public Sub ElementFinder_AllPickedWithALimitAndReset_SearchAll()
+        Dim MyFinder As New GarroTix.WinForms.ElementFinder()
+        MyFinder.SearchFunction = "First"
+        MyFinder.Limit = "50"
+        Dim MyAll As ToolStripItem = MyFinder.Controls.OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.OfType(Of ToolStripDropDownItem)()) _
+            .SelectMany(Function(d) d.DropDownItems.Cast(Of ToolStripItem)()).First(Function(i) "All".Equals(i.Tag))
+        MyAll.PerformClick()
+        Assert.Equal(GarroTix.WinForms.ElementFinderFunction.All, MyFinder.FinderFunction)
+        Assert.Equal(Integer.MaxValue, MyFinder.MaxElements)
+        MyFinder.SearchFunction = "Contains"
+        MyFinder.ResetSearchSettings()
+        Assert.Equal(GarroTix.WinForms.ElementFinderFunction.All, MyFinder.FinderFunction)
+    End Sub
 End Class
