@@ -386,7 +386,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
           .AutoMin = True
           .AutoMax = False
           .Origin = 0
-          .Compass = CompassEnum.East
+          .Compass = CompassEnum.West
 
           .OnTop = False
 
