@@ -163,6 +163,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 RunningSum = RunningSum + YArray(i)
 
                 YArray_RunningTotal(i) = RunningSum
+                DataMinimum = Math.Min(DataMinimum, RunningSum)
+                DataMaximum = Math.Max(DataMaximum, RunningSum)
                 i = i + 1
             Next
 
@@ -330,6 +332,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             Dim DataMinimum As Double
             Dim DataMaximum As Double
             Dim RunningSum As Double
+            Dim RunningMinimum As Double = Double.MaxValue
+            Dim RunningMaximum As Double = Double.MinValue
 
             DataMinimum = Double.MaxValue
             DataMaximum = Double.MinValue
@@ -368,6 +372,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 RunningSum = RunningSum + YArray(i)
 
                 YArray_RunningTotal(i) = RunningSum
+                RunningMinimum = Math.Min(RunningMinimum, RunningSum)
+                RunningMaximum = Math.Max(RunningMaximum, RunningSum)
                 i = i + 1
             Next
 
@@ -484,18 +490,20 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .OnTop = False
 
                     'Set inital minimum and maximum limits
+                    ' The running total falls below 0 only where some value is negative, and then
+                    ' it may fall below the smallest value.
                     If DataMinimum < 0 Then
-                        .Min = DataMinimum
+                        .Min = Math.Min(DataMinimum, RunningMinimum)
                         .AutoOrigin = False
                     Else
                         .Min = 0
                     End If
 
-                    ' AxisY2 takes the larger of the final running sum and the largest single
+                    ' AxisY2 takes the larger of the highest running sum and the largest single
                     ' value. Unlike PrepareGraphData, the summary's running sum is not considered
                     ' here.
-                    If RunningSum > DataMaximum Then
-                        .Max = RunningSum
+                    If RunningMaximum > DataMaximum Then
+                        .Max = RunningMaximum
                     Else
                         .Max = DataMaximum
                     End If
@@ -747,9 +755,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                         MyLabelX.Text = (a + 1).ToString
 
-                        If MyCounter > 10000 Then
+                        If MyCounter >= 10000 Then
 
-                            MyCounter = 1
+                            MyCounter = 0
                             MyCounter100000 = MyCounter100000 + 1
                             MyLabelX.Text = (MyCounter100000 * 10000).ToString
                         Else
@@ -776,9 +784,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                         MyLabelX.Text = (a + 1).ToString
 
-                        If MyCounter > 1000 Then
+                        If MyCounter >= 1000 Then
 
-                            MyCounter = 1
+                            MyCounter = 0
                             MyCounter10000 = MyCounter10000 + 1
                             MyLabelX.Text = (MyCounter10000 * 1000).ToString
                         Else
@@ -805,9 +813,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                         MyLabelX.Text = (a + 1).ToString
 
-                        If MyCounter > 100 Then
+                        If MyCounter >= 100 Then
 
-                            MyCounter = 1
+                            MyCounter = 0
                             MyCounter1000 = MyCounter1000 + 1
                             MyLabelX.Text = (MyCounter1000 * 100).ToString
                         Else
@@ -834,9 +842,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                         MyLabelX.Text = (a + 1).ToString
 
-                        If MyCounter > 50 Then
+                        If MyCounter >= 50 Then
 
-                            MyCounter = 1
+                            MyCounter = 0
                             MyCounter500 = MyCounter500 + 1
                             MyLabelX.Text = (MyCounter500 * 50).ToString
                         Else
@@ -863,11 +871,11 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                         MyLabelX.Text = (a + 1).ToString
 
-                        ' The counter passes 10 on the 11th point and then resets to 1. With 35
-                        ' points, text appears at positions 11, 21 and 31, reading 10, 20 and 30.
-                        If MyCounter > 10 Then
+                        ' The counter reaches 10 on the 10th point and then resets to 0. With 35
+                        ' points, text appears at positions 10, 20 and 30, reading 10, 20 and 30.
+                        If MyCounter >= 10 Then
 
-                            MyCounter = 1
+                            MyCounter = 0
                             MyCounter10 = MyCounter10 + 1
                             MyLabelX.Text = (MyCounter10 * 10).ToString
                         Else
