@@ -223,10 +223,10 @@ Public Class ABCAnalysisGraph2DSegments
                     vLab3.NumericValue = intCounter_01 + 1
                     vLab3.Text = (intCounter_01 + 1).ToString
 
-                    ' intCounter_02 counts up to the step and then restarts at 1. Example with
-                    ' step 10: the labels at X = 11, 21, 31 read 10, 20, 30.
-                    If intCounter_02 > 10000 Then
-                        intCounter_02 = 1
+                    ' intCounter_02 counts up to the step and then restarts at 0. Example with
+                    ' step 10: the labels at X = 10, 20, 30 read 10, 20, 30.
+                    If intCounter_02 >= 10000 Then
+                        intCounter_02 = 0
                         intCounter_04 += 1
                         vLab3.Text = (intCounter_04 * 10000).ToString
                     Else
@@ -248,8 +248,8 @@ Public Class ABCAnalysisGraph2DSegments
                     vLab3.NumericValue = intCounter_01 + 1
                     vLab3.Text = (intCounter_01 + 1).ToString
 
-                    If intCounter_02 > 1000 Then
-                        intCounter_02 = 1
+                    If intCounter_02 >= 1000 Then
+                        intCounter_02 = 0
                         intCounter_04 += 1
                         vLab3.Text = (intCounter_04 * 1000).ToString
                     Else
@@ -271,8 +271,8 @@ Public Class ABCAnalysisGraph2DSegments
                     vLab3.NumericValue = intCounter_01 + 1
                     vLab3.Text = (intCounter_01 + 1).ToString
 
-                    If intCounter_02 > 100 Then
-                        intCounter_02 = 1
+                    If intCounter_02 >= 100 Then
+                        intCounter_02 = 0
                         intCounter_04 += 1
                         vLab3.Text = (intCounter_04 * 100).ToString
                     Else
@@ -294,8 +294,8 @@ Public Class ABCAnalysisGraph2DSegments
                     vLab3.NumericValue = intCounter_01 + 1
                     vLab3.Text = (intCounter_01 + 1).ToString
 
-                    If intCounter_02 > 50 Then
-                        intCounter_02 = 1
+                    If intCounter_02 >= 50 Then
+                        intCounter_02 = 0
                         intCounter_04 += 1
                         vLab3.Text = (intCounter_04 * 50).ToString
                     Else
@@ -317,8 +317,8 @@ Public Class ABCAnalysisGraph2DSegments
                     vLab3.NumericValue = intCounter_01 + 1
                     vLab3.Text = (intCounter_01 + 1).ToString
 
-                    If intCounter_02 > 10 Then
-                        intCounter_02 = 1
+                    If intCounter_02 >= 10 Then
+                        intCounter_02 = 0
                         intCounter_04 += 1
                         vLab3.Text = (intCounter_04 * 10).ToString
                     Else
