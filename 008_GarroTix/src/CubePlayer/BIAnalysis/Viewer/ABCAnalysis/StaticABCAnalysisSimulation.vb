@@ -30,8 +30,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         Private mvarSegmentContribution_E As Int32 = 0
         Private mvarSegmentContribution_F As Int32 = 0
         ''' <summary>
-        ''' SegmentMember values have no setter. Only Clone fills them, so they stay 0 on any
-        ''' instance not produced by Clone.
+        ''' SegmentMember values have no setter. Clone copies them from its source.
         ''' </summary>
         Private mvarSegmentMember_A As Int32 = 0
         Private mvarSegmentMember_B As Int32 = 0
@@ -72,14 +71,12 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
             NewSimulation.mvarSegmentContribution_F = mvarSegmentContribution_F
 
 
-            ' The clone's SegmentMember values are taken from the source's SegmentNumber values,
-            ' not from its SegmentMember values.
-            NewSimulation.mvarSegmentMember_A = mvarSegmentNumber_A
-            NewSimulation.mvarSegmentMember_B = mvarSegmentNumber_B
-            NewSimulation.mvarSegmentMember_C = mvarSegmentNumber_C
-            NewSimulation.mvarSegmentMember_D = mvarSegmentNumber_D
-            NewSimulation.mvarSegmentMember_E = mvarSegmentNumber_E
-            NewSimulation.mvarSegmentMember_F = mvarSegmentNumber_F
+            NewSimulation.mvarSegmentMember_A = mvarSegmentMember_A
+            NewSimulation.mvarSegmentMember_B = mvarSegmentMember_B
+            NewSimulation.mvarSegmentMember_C = mvarSegmentMember_C
+            NewSimulation.mvarSegmentMember_D = mvarSegmentMember_D
+            NewSimulation.mvarSegmentMember_E = mvarSegmentMember_E
+            NewSimulation.mvarSegmentMember_F = mvarSegmentMember_F
             NewSimulation.mvarSimulation = mvarSimulation
 
             Return NewSimulation
