@@ -19,7 +19,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         ''' <summary>
         ''' Fills the 3D chart from StaticABCAnalysisMeasure.Array and sets the axis titles from the
         ''' query's non-measure hierarchies. Any exception is swallowed, leaving the chart partly
-        ''' set up.
+        ''' set up but painting again.
         ''' </summary>
         Private Sub PrepareGraph3D()
 
@@ -138,7 +138,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 End With
 
             Catch ex As Exception
-
+                Me.ChartControl3D.Repaint = True
             End Try
 
         End Sub
