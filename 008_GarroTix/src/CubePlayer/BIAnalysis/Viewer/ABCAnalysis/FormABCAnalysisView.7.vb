@@ -258,7 +258,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 End With
 
             Catch ex As Exception
-
+                GridRange.Redraw = True
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             ' Called outside the Try so the panel state is refreshed even if building the grid
@@ -285,7 +286,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     .Redraw = True
                 End With
             Catch ex As Exception
-
+                GridRange.Redraw = True
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             CheckValues()
@@ -383,7 +385,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 
                 End With
             Catch ex As Exception
-
+                GridRange.Redraw = True
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
