@@ -235,6 +235,7 @@ Partial Public Class FormABCAnalysisView
             End If
             OnRBRun(Nothing, System.EventArgs.Empty)
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -266,6 +267,7 @@ Partial Public Class FormABCAnalysisView
                 Me.ABCAnalysisMeasure.PrepareABCSummary()
             End If
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
