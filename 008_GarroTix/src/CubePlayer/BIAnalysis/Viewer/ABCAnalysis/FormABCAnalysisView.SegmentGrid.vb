@@ -26,9 +26,13 @@ Partial Public Class FormABCAnalysisView
                 ' Filling the rectangle, shrinking it by one pixel on each side and filling again
                 ' leaves a one-pixel outline around the inner bar.
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), rc)
+                Using brOuter As New SolidBrush(Color.FromArgb(193, 229, 255))
+                    e.Graphics.FillRectangle(brOuter, rc)
+                End Using
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(227, 239, 255)), rc)
+                Using brInner As New SolidBrush(Color.FromArgb(227, 239, 255))
+                    e.Graphics.FillRectangle(brInner, rc)
+                End Using
                 e.DrawCell(DrawCellFlags.Content)
 
             Case 3
@@ -51,7 +55,9 @@ Partial Public Class FormABCAnalysisView
 
                 e.DrawCell(DrawCellFlags.Background Or DrawCellFlags.Border)
                 rc.Inflate(-1, -1)
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(193, 229, 255)), rc)
+                Using brOuter As New SolidBrush(Color.FromArgb(193, 229, 255))
+                    e.Graphics.FillRectangle(brOuter, rc)
+                End Using
                 rc.Inflate(-1, -1)
                 e.Graphics.FillRectangle(Brushes.LightGoldenrodYellow, rc)
                 e.DrawCell(DrawCellFlags.Content)
