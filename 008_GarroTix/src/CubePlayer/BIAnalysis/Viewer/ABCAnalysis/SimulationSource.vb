@@ -332,6 +332,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 ' This is set directly, so the property setter's UpdateButtonStatus does not run
                 ' here. The explicit call below covers it.
                 mvarLastSimulation = SimulationType.A_B_C
+                mvarFirstPass = False
+                cboSimulation_SelectedIndexChanged(cboSimulation, EventArgs.Empty)
             End Try
             ' The flag must be cleared before the calls below. After this point, control changes
             ' trigger recalculation again.
