@@ -32,11 +32,11 @@ Public Class ResultAnalysisTests
     End Sub
 
     ''' <summary>The results window's table over the query's cell set, in its default (partial) display.</summary>
-    Private Function NewTable(ByVal window As Form) As CubePlayerResultsTableSource
-        Dim editor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, QuantityByMonth)
+    Private Function NewTable(ByVal window As Form, Optional ByVal mdx As String = QuantityByMonth) As CubePlayerResultsTableSource
+        Dim editor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, mdx)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
         Dim MyError As VirtualErrorInfoBase = Nothing
-        Dim cellSet As Adomd.CellSet = editor.Cube.ExecuteCellSet(QuantityByMonth, MyError)
+        Dim cellSet As Adomd.CellSet = editor.Cube.ExecuteCellSet(mdx, MyError)
         Dim table As New CubePlayerResultsTableSource With {.Dock = DockStyle.Fill}
         table.ImageList16 = mvarProgram.MainWindow.ImageList16 : table.ImageList16Olap = mvarProgram.MainWindow.ImageList16Olap
         table.ImageList16KPI = mvarProgram.MainWindow.ImageList16 : table.ImageList32KPI = mvarProgram.MainWindow.ImageList16
@@ -81,6 +81,25 @@ Public Class ResultAnalysisTests
         Finally
             abc.Close()
             distribution.Close()
+            window.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' All alone passes 80 % of the total (All and one month), so A and B end on its cell: B holds
+    ''' no cell and C the month.
+    ''' </summary>
+    <Fact>
+    Public Sub Abc_FirstCellPastEightyPercent_LeavesTheRestToC()
+        Dim window As New Form
+        Dim abc As New FormABCAnalysisView(NewTable(window, "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Date].[Date].[All], [Date].[Date].[Month].&[202301]} ON ROWS FROM [Sales]"))
+        Try
+            ShowActivated(abc)
+            Dim summary = abc.ABCAnalysisMeasure.ABCAnalysisSummary
+            Assert.Equal({1, 0, 1}, {summary.SegmentNumber_A, summary.SegmentNumber_B, summary.SegmentNumber_C})
+            Assert.Equal(RangeAnalysisTests.QuantityOfMonth(0), summary.SegmentValue_C, 6)
+        Finally
+            abc.Close()
             window.Dispose()
         End Try
     End Sub
