@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports CubePlayer.BIAnalysis.Viewer.ABCAnalysis
 Imports CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.CubePlayer.Viewer
@@ -117,6 +118,24 @@ Public Class StaticReportAnalysisTests
             ' A fifth range from the last one's end to the largest value takes no row: All stays in the fourth.
             button("RBAddRange").PerformClick()
             Assert.Equal({4, 0, 0, 1, 0}, counts())
+        Finally
+            view.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' ABC+ Analysis... of the report names each of its cells by its row's member (All and the
+    ''' four regions), not by the member's level.
+    ''' </summary>
+    <Fact>
+    Public Sub AbcAnalysis_OfAStaticReport_NamesEachCellByItsMember()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim view As New StaticFormABCAnalysisView(report.CubePlayerResultsTableSource)
+        view.Show(mvarProgram.MainWindow)
+        Try
+            GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
+            Application.DoEvents()
+            Assert.Equal({"All", "East", "North", "South", "West"}, view.StaticABCAnalysisMeasure.StaticABCAnalysisCells.Select(Function(c) c.Caption).OrderBy(Function(c) c).ToArray())
         Finally
             view.Close()
         End Try
