@@ -274,8 +274,8 @@ Partial Public Class StaticFormDistributionAnalysisView
             Dim max As Double
             Dim min As Double
             Dim count As Integer = 1
-            ' The arrays are sized from the measure's cell count. Positions that are not filled
-            ' from a selected range stay at 0.
+            ' The arrays are sized from the measure's cell count, the cells of the selected ranges,
+            ' which fill every position.
             Dim totalRecords As Integer = Me.StaticDistributionMeasure.Cells
             If totalRecords = 0 Then Exit Sub
 
