@@ -326,6 +326,8 @@ Partial Public Class StaticFormDistributionAnalysisView
                 .Repaint = True
 
             Catch exp As Exception
+                .Repaint = True
+                MessageBox.Show(Me, exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End With
 
