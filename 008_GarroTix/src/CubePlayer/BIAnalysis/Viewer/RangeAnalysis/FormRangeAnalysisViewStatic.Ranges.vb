@@ -277,6 +277,8 @@ Partial Public Class FormRangeAnalysisViewStatic
 
         Private Sub PrepareRangeGrid()
 
+            Dim MyIsUpdating As Boolean = False
+
             Try
                 ' Make a drawing grid
                 ' First we clear and dump the object's contents to screen
@@ -336,6 +338,7 @@ Partial Public Class FormRangeAnalysisViewStatic
 
                 With GridRange
                     .BeginUpdate()
+                    MyIsUpdating = True
                     ' Counts are reset to zero first so that no rows or columns from a previous
                     ' build survive.
                     .Rows.Count = 0
@@ -344,7 +347,6 @@ Partial Public Class FormRangeAnalysisViewStatic
                     .Cols.Fixed = 0
                     .Clear()
 
-                    .Styles.Clear()
                     .Styles.EmptyArea.BackColor = Color.LightSteelBlue
                     .Rows.Count = 1
                     .Cols.Count = 5
@@ -413,6 +415,7 @@ Partial Public Class FormRangeAnalysisViewStatic
                     Next
 
                     .EndUpdate()
+                    MyIsUpdating = False
 
                 End With
 
@@ -461,7 +464,10 @@ Partial Public Class FormRangeAnalysisViewStatic
                 End If
 
             Catch ex As Exception
-
+                If MyIsUpdating Then
+                    Me.GridRange.EndUpdate()
+                End If
+                System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
 
             ' This runs even when building the grid throws, because it sits outside the Try.
