@@ -27,6 +27,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 Partial Public Class FormRangeAnalysisViewStatic
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
+    Private RangeGridFont As Font
+
     ''' <summary>
     ''' Fills GridRangeSelected with one range's rows: member caption, measure value, share of the
     ''' range and share of the whole set. MyHeader becomes the merged top caption.
@@ -41,32 +43,36 @@ Partial Public Class FormRangeAnalysisViewStatic
             Dim CSPercentage As CellStyle
 
             With GridRangeSelected
+                .Styles.Clear()
+                If RangeGridFont IsNot Nothing Then RangeGridFont.Dispose()
+                RangeGridFont = New Font(.Font, FontStyle.Regular)
+
                 CSFixedRow = .Styles.Add("FixedRow")
-                CSFixedRow.Font = New Font(.Font, FontStyle.Regular)
+                CSFixedRow.Font = RangeGridFont
                 CSFixedRow.BackColor = Color.DarkBlue
                 CSFixedRow.ForeColor = Color.White
                 CSFixedRow.TextAlign = TextAlignEnum.CenterCenter
 
                 CSFixedCol = .Styles.Add("FixedCol")
-                CSFixedCol.Font = New Font(.Font, FontStyle.Regular)
+                CSFixedCol.Font = RangeGridFont
                 CSFixedCol.BackColor = Color.DarkBlue
                 CSFixedCol.ForeColor = Color.White
                 CSFixedCol.TextAlign = TextAlignEnum.LeftCenter
 
                 CSAxisX = .Styles.Add("XAxisCol")
-                CSAxisX.Font = New Font(.Font, FontStyle.Regular)
+                CSAxisX.Font = RangeGridFont
                 CSAxisX.BackColor = Color.White
                 CSAxisX.ForeColor = Color.Black
                 CSAxisX.TextAlign = TextAlignEnum.LeftCenter
 
                 CSAxisY = .Styles.Add("YAxisCol")
-                CSAxisY.Font = New Font(.Font, FontStyle.Regular)
+                CSAxisY.Font = RangeGridFont
                 CSAxisY.BackColor = Color.White
                 CSAxisY.ForeColor = Color.Black
                 CSAxisY.TextAlign = TextAlignEnum.LeftCenter
 
                 CSValue = .Styles.Add("ValueCol")
-                CSValue.Font = New Font(.Font, FontStyle.Regular)
+                CSValue.Font = RangeGridFont
                 CSValue.BackColor = Color.White
                 CSValue.ForeColor = SystemColors.ControlText
                 CSValue.DataType = GetType(Double)
@@ -74,7 +80,7 @@ Partial Public Class FormRangeAnalysisViewStatic
                 CSValue.TextAlign = TextAlignEnum.RightCenter
 
                 CSPercentage = .Styles.Add("PercentageCol")
-                CSPercentage.Font = New Font(.Font, FontStyle.Regular)
+                CSPercentage.Font = RangeGridFont
                 CSPercentage.BackColor = Color.White
                 CSPercentage.ForeColor = SystemColors.ControlText
                 CSPercentage.TextAlign = TextAlignEnum.RightCenter
@@ -95,7 +101,6 @@ Partial Public Class FormRangeAnalysisViewStatic
                 .Cols.Count = 0
                 .Cols.Fixed = 0
                 .Clear()
-                .Styles.Clear()
                 .Styles.EmptyArea.BackColor = Color.FromArgb(255, 193, 219, 255)
                 ' Row 0 repeats the range caption in columns 1–4 so free merging shows it as one
                 ' heading. Row 1 holds the column titles.
@@ -160,7 +165,7 @@ Partial Public Class FormRangeAnalysisViewStatic
                 For Each RangeRow In MyRange.RangeRowsStatic
 
                     ' Every range row must hold an entry keyed by the active measure's UniqueName.
-                    ' Any exception is swallowed by the Catch below, and the grid keeps whatever
+                    ' Any exception is reported by the Catch below, and the grid keeps whatever
                     ' state it had reached.
                     .Item(c, 2) = RangeRow.RangeRowMeasuresStatic(RangeMeasureStatic.UniqueName).Value
                     .SetUserData(c, 2, RangeRow.RangeRowMeasuresStatic(RangeMeasureStatic.UniqueName))
@@ -255,7 +260,8 @@ Partial Public Class FormRangeAnalysisViewStatic
 
             End With
         Catch ex As Exception
-
+            GridRangeSelected.Redraw = True
+            MessageBox.Show(Me, "Error during range display" & vbCrLf & vbCrLf & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
