@@ -230,10 +230,11 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 RCPReferenceColor.Color = MyRangeMeasure.ReferenceColor
 
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
 
             ' This runs after the Try/Catch, so the flag is cleared even when a step throws. An
-            ' exception ends the remaining steps without a message, so later labels and colour
+            ' exception ends the remaining steps with a message, and later labels and colour
             ' pickers keep their previous values.
             mvarFirstPass = False
 
@@ -277,6 +278,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 PrepareGraph3D()
 
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
 
         End Sub
