@@ -17,6 +17,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 Partial Public Class FormRangeAnalysisViewStatic
     Inherits C1.Win.C1Ribbon.C1RibbonForm
 
+    Private mvarRangeAnalysisFailed As Boolean
+
     Public Sub New(ByRef MyQueryTableSource As GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerResultsTableSource)
 
         MyBase.New()
@@ -296,6 +298,7 @@ Partial Public Class FormRangeAnalysisViewStatic
 
         ' Ranges must exist before the auto-range step and the grid preparation that follow.
         InitialiseRangeAnalysis()
+        If mvarRangeAnalysisFailed Then Exit Sub
         OnRBAutoRange(Nothing, EventArgs.Empty)
         PrepareRangeAnalysisGrid()
 
@@ -306,6 +309,7 @@ Partial Public Class FormRangeAnalysisViewStatic
     ' </summary>
 
     Private Sub InitialiseRangeAnalysis(Optional ByVal MyGenerateRange As Boolean = False)
+        mvarRangeAnalysisFailed = False
         ' Check that we have a current range measure and a query table
         If RMSelectedMeasure.Tag Is Nothing Then Exit Sub
         ' Only a RangeMeasureStatic Tag is accepted; any other object ends the call.
@@ -515,7 +519,8 @@ Partial Public Class FormRangeAnalysisViewStatic
             End If
 
         Catch ex As Exception
-            Exit Sub
+            ' the failure is recorded for the caller
+            mvarRangeAnalysisFailed = True
         End Try
 
     End Sub
