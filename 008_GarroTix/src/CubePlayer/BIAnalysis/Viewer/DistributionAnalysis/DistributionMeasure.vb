@@ -352,7 +352,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.DistributionAnalysis
                     End If
                 End With
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
