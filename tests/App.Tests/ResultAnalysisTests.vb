@@ -78,6 +78,9 @@ Public Class ResultAnalysisTests
             Assert.Equal(values.Average(), statistics.MeanAverage, 6)
             Assert.Equal(Math.Sqrt(values.Sum(Function(v) (v - values.Average()) ^ 2) / 23), statistics.StdDev, 6)
             Assert.Equal(24, distribution.DistributionMeasure.Ranges.Cast(Of CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.DistributionRange)().Sum(Function(r) r.Cells.Count))
+            ' The 3D chart holds each month's value: its set is indexed (column, row), the measure's array (month, measure).
+            Dim chart3D = CType(CType(WorkspaceTests.Member(distribution, "ChartControl3D"), C1.Win.C1Chart3D.C1Chart3D).ChartGroups.Group0.ChartData.Set, C1.Win.C1Chart3D.Chart3DDataSetGrid)
+            Assert.Equal(values, Enumerable.Range(0, chart3D.ColumnCount).Select(Function(m) CDbl(chart3D(m, 0))).ToArray())
         Finally
             abc.Close()
             distribution.Close()
