@@ -142,6 +142,26 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>
+    ''' Distribution Analysis... of the report names each cell of its ranges by its region (the
+    ''' member's caption, as the range grid and the chart labels show it), not by the level.
+    ''' </summary>
+    <Fact>
+    Public Sub DistributionAnalysis_OfAStaticReport_NamesEachCellByItsMember()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim view As New CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.StaticFormDistributionAnalysisView(report.CubePlayerResultsTableSource)
+        view.Show(mvarProgram.MainWindow)
+        Try
+            GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
+            Application.DoEvents()
+            Dim names As String() = view.StaticDistributionMeasure.StaticRanges.Cast(Of CubePlayer.BIAnalysis.Viewer.DistributionAnalysis.StaticDistributionRange)().SelectMany(Function(r) r.StaticCells).Select(Function(c) c.Caption).ToArray()
+            Assert.Equal(5, names.Distinct().Count())
+            Assert.Contains("North", names)
+        Finally
+            view.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Format > Colors on a row header of the report (its own header menu), condition 1 and a
     ''' yellow back colour: the row's cells are painted yellow, the others not, and the grid is
     ''' drawn again after the dialog's Accept.
