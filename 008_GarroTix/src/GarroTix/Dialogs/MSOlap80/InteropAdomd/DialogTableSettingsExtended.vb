@@ -444,8 +444,9 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
                 Dim r As Integer
                 Dim rNew As DataRow
                 ' Grid row 0 is the header, so grid row n is table row n - 1. r1 > 1 keeps the
-                ' first rule from moving up, and only a single-row selection is moved.
-                If gridColors.Selection.r1 = gridColors.Selection.r2 AndAlso gridColors.Selection.r1 > 1 AndAlso gridColors.Rows.Count > 2 Then
+                ' first rule from moving up, the trailing entry row holds no rule, and only a
+                ' single-row selection is moved.
+                If gridColors.Selection.r1 = gridColors.Selection.r2 AndAlso gridColors.Selection.r1 > 1 AndAlso gridColors.Selection.r1 < gridColors.Rows.Count - 1 AndAlso gridColors.Rows.Count > 2 Then
                     r = gridColors.Selection.r1 - 1
                     Dim rDestination As Integer = r - 1
                     gridColors.Redraw = False
