@@ -449,8 +449,8 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
         Try
             ' Grid row r is table row r - 1. Requiring r1 > 1 keeps the first data row from moving
-            ' above the header.
-            If ((Me.gridColors.Selection.r1 = Me.gridColors.Selection.r2) AndAlso (Me.gridColors.Selection.r1 > 1) AndAlso (Me.gridColors.Rows.Count > 2)) Then
+            ' above the header; the trailing entry row holds no rule to move.
+            If ((Me.gridColors.Selection.r1 = Me.gridColors.Selection.r2) AndAlso (Me.gridColors.Selection.r1 > 1) AndAlso (Me.gridColors.Selection.r1 < Me.gridColors.Rows.Count - 1) AndAlso (Me.gridColors.Rows.Count > 2)) Then
                 Dim selrow As Integer = Me.gridColors.Selection.r1 - 1
                 Dim destrow As Integer = (selrow - 1)
                 Me.gridColors.Redraw = False
