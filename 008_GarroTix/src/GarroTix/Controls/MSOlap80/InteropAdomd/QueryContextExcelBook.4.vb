@@ -145,11 +145,11 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                                         MyXLCell.Style = StyleXLAux
                                     End If
                                     ' For example, mergedRows = 3 at row 5 merges rows 5 to 7 in
-                                    ' this column.
+                                    ' this column, once, at the run's first row.
                                     Dim mergedRows As Integer = CountSameRows(MyGridControl, myRow, myCol)
                                     'If row spanam option is checked then merge cell
                                     If DaLiDaSpanamRow Then
-                                        If mergedRows > 1 Then
+                                        If mergedRows > 1 AndAlso (myRow = MyQueryTableResult.FixedRowCount OrElse CountSameRows(MyGridControl, myRow - 1, myCol) <> mergedRows + 1) Then
                                             Dim rangeToMerge As New XLCellRange(myRow, myRow + mergedRows - 1, myCol, myCol)
                                             ' The Contains check keeps the same range from being
                                             ' added twice.
@@ -186,7 +186,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             Dim mergedCols As Integer = CountSameCols(MyGridControl, myRow, myCol)
                             'If col spanam option is checked then merge cell
                             If DaLiDaSpanamColumn Then
-                                If mergedCols > 1 Then
+                                If mergedCols > 1 AndAlso (myCol = MyQueryTableResult.FixedColumnCount OrElse CountSameCols(MyGridControl, myRow, myCol - 1) <> mergedCols + 1) Then
                                     Dim rangeToMerge As New XLCellRange(myRow, myRow, myCol, myCol + mergedCols - 1)
                                     If Not mySheet.MergedCells.Contains(rangeToMerge) Then
                                         mySheet.MergedCells.Add(rangeToMerge)
