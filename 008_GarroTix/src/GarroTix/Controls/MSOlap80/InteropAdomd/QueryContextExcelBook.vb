@@ -63,8 +63,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                     SheetExists = False
 
                     For Each xlSheet In Me.Sheets
-                        ' This check ignores case, but the suffix search below compares names with
-                        ' case.
+                        ' This check ignores case, and so does the suffix search below.
                         If xlSheet.Name.ToUpper().Equals(MySheetName.ToUpper()) Then
                             SheetExists = True
                             Exit For
@@ -85,7 +84,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             SheetExists = False
 
                             For j As Integer = 0 To Me.Sheets.Count - 1
-                                If Me.Sheets(j).Name.Equals(NewSheetNAme) Then
+                                If Me.Sheets(j).Name.ToUpper().Equals(NewSheetNAme.ToUpper()) Then
                                     SheetExists = True
                                     Exit For
                                 End If
@@ -341,8 +340,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                     SheetExists = False
 
                     For Each xlSheet In Me.Sheets
-                        ' This check ignores case, but the suffix search below compares names with
-                        ' case.
+                        ' This check ignores case, and so does the suffix search below.
                         If xlSheet.Name.ToUpper().Equals(MySheetName.ToUpper()) Then
                             SheetExists = True
                             Exit For
@@ -360,7 +358,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             SheetExists = False
 
                             For j As Integer = 0 To Me.Sheets.Count - 1
-                                If Me.Sheets(j).Name.Equals(NewSheetNAme) Then
+                                If Me.Sheets(j).Name.ToUpper().Equals(NewSheetNAme.ToUpper()) Then
                                     SheetExists = True
                                     Exit For
                                 End If
