@@ -53,7 +53,7 @@ Partial Public Class QueryContextExcelBook
                         MySheetName &= k.ToString
                         sNameFound = False
                         For l As Integer = 0 To Me.Sheets.Count - 1
-                            If Me.Sheets(l).Name.Equals(MySheetName) Then
+                            If Me.Sheets(l).Name.ToUpper.Equals(MySheetName.ToUpper) Then
                                 sNameFound = True
                                 Exit For
                             End If
