@@ -90,8 +90,8 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
 
-            ' Five ReportGroup entries follow, each with DisplayName "Reports" and an empty
-            ' Property.
+            ' Five ReportGroup entries follow, each with DisplayName "Reports", an empty Property
+            ' and an empty Reports element.
             objElementNode = objDocument.CreateElement("ReportGroups")
             objUserNode.AppendChild(objElementNode)
 
@@ -112,7 +112,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
             objElementNode.AppendChild(objReportGroupNode)
@@ -128,24 +128,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
-
-
-            objReportGroupNode = objDocument.CreateElement("ReportGroup")
-            objElementNode.AppendChild(objReportGroupNode)
-
-            objSubElementNode = objDocument.CreateElement("DisplayName")
-            objReportGroupNode.AppendChild(objSubElementNode)
-            objCDataNode = objDocument.CreateCDataSection("Reports")
-            objSubElementNode.AppendChild(objCDataNode)
-
-            objSubElementNode = objDocument.CreateElement("Property")
-            objReportGroupNode.AppendChild(objSubElementNode)
-            objCDataNode = objDocument.CreateCDataSection("")
-            objSubElementNode.AppendChild(objCDataNode)
-
-            objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
@@ -162,7 +145,8 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
+
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
             objElementNode.AppendChild(objReportGroupNode)
@@ -178,7 +162,23 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
+            objReportGroupNode.AppendChild(objReportsNode)
+
+            objReportGroupNode = objDocument.CreateElement("ReportGroup")
+            objElementNode.AppendChild(objReportGroupNode)
+
+            objSubElementNode = objDocument.CreateElement("DisplayName")
             objReportGroupNode.AppendChild(objSubElementNode)
+            objCDataNode = objDocument.CreateCDataSection("Reports")
+            objSubElementNode.AppendChild(objCDataNode)
+
+            objSubElementNode = objDocument.CreateElement("Property")
+            objReportGroupNode.AppendChild(objSubElementNode)
+            objCDataNode = objDocument.CreateCDataSection("")
+            objSubElementNode.AppendChild(objCDataNode)
+
+            objReportsNode = objDocument.CreateElement("Reports")
+            objReportGroupNode.AppendChild(objReportsNode)
 
             ' Encoding comes from EncodingUtility, and ReadFile reads back with the same encoding.
             Dim objStreamWriter As New System.IO.StreamWriter(mvarFileName, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
@@ -291,7 +291,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
             objElementNode.AppendChild(objReportGroupNode)
@@ -307,7 +307,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
@@ -324,7 +324,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
             objElementNode.AppendChild(objReportGroupNode)
@@ -340,7 +340,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
             objReportGroupNode = objDocument.CreateElement("ReportGroup")
             objElementNode.AppendChild(objReportGroupNode)
@@ -356,7 +356,7 @@ Partial Public Class StartPage
             objSubElementNode.AppendChild(objCDataNode)
 
             objReportsNode = objDocument.CreateElement("Reports")
-            objReportGroupNode.AppendChild(objSubElementNode)
+            objReportGroupNode.AppendChild(objReportsNode)
 
             ' Set before saving because ReadStartPageXML loads from mvarFileName. If this line is
             ' dropped, the reload reads whatever path was set before.
@@ -617,8 +617,8 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
 
-                ' Five ReportGroup entries follow, each with DisplayName "Reports" and an empty
-                ' Property, matching the default file.
+                ' Five ReportGroup entries follow, each with DisplayName "Reports", an empty
+                ' Property and an empty Reports element, matching the default file.
                 objElementNode = mvarDocument.CreateElement("ReportGroups")
                 objUserNode.AppendChild(objElementNode)
 
@@ -640,7 +640,7 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
                 objReportsNode = mvarDocument.CreateElement("Reports")
-                objReportGroupNode.AppendChild(objSubElementNode)
+                objReportGroupNode.AppendChild(objReportsNode)
 
 
                 'Create report group
@@ -658,7 +658,7 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
                 objReportsNode = mvarDocument.CreateElement("Reports")
-                objReportGroupNode.AppendChild(objSubElementNode)
+                objReportGroupNode.AppendChild(objReportsNode)
 
 
                 'Create report group
@@ -676,7 +676,7 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
                 objReportsNode = mvarDocument.CreateElement("Reports")
-                objReportGroupNode.AppendChild(objSubElementNode)
+                objReportGroupNode.AppendChild(objReportsNode)
 
 
                 'Create report group
@@ -694,7 +694,7 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
                 objReportsNode = mvarDocument.CreateElement("Reports")
-                objReportGroupNode.AppendChild(objSubElementNode)
+                objReportGroupNode.AppendChild(objReportsNode)
 
 
                 'Create report group
@@ -712,7 +712,7 @@ Partial Public Class StartPage
                 objSubElementNode.AppendChild(objCDataNode)
 
                 objReportsNode = mvarDocument.CreateElement("Reports")
-                objReportGroupNode.AppendChild(objSubElementNode)
+                objReportGroupNode.AppendChild(objReportsNode)
 
 
                 ' From here on, callers use the new node as the current user's settings.
