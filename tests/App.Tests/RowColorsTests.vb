@@ -174,4 +174,33 @@ Partial Public Class ResultsWindowTests
                 Assert.Equal({False, True, True}, {"Bikes", "Clothing", "Accessories"}.Select(Function(m) MySaved.Contains(".&[" & m & "]||")))
             End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Row and column colors with a rule for each member: Move Up on the grid's empty last row
+    ''' moves no rule and leaves the grid drawing (its row was out of the table's range, and the
+    ''' grid kept Redraw off).
+    ''' </summary>
+    <Fact>
+    Public Sub RuleGrids_MoveUpOnTheEmptyLastRow_KeepTheRulesAndTheGridDrawing()
+        For Each MyGrid As String() In {New String() {"gridColors", "ButtonColors", "ButtonMoveUp"}, New String() {"GridColorsColumns", "ButtonColorsColumn", "ButtonMoveUpColumns"}}
+            Dim MyBefore As String = "", MyAfter As String = "", MyRedraw As Boolean = False
+            InExtendedSettings(MyGrid(0),
+                Sub(f, MyRules) StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
+                                    Sub(d) CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick(),
+                                    Sub() CType(f.Controls.Find(MyGrid(1), True)(0), Button).PerformClick()),
+                Sub(f, MyRules)
+                    Dim Shown As Func(Of String) = Function() String.Join(",", Enumerable.Range(1, MyRules.Rows.Count - 1).Select(Function(r) MyRules.GetDataDisplay(r, MyRules.Cols("mcaption").Index)))
+                    MyBefore = Shown()
+                    MyRules.Select(MyRules.Rows.Count - 1, 1)
+                    CType(f.Controls.Find(MyGrid(2), True)(0), Button).PerformClick()
+                    MyRedraw = MyRules.Redraw
+                    MyAfter = Shown()
+                End Sub,
+                Sub(table)
+                    Assert.True(MyBefore.Count(Function(c) c = ","c) > 2, MyBefore)
+                    Assert.Equal(MyBefore, MyAfter)
+                    Assert.True(MyRedraw, MyGrid(0))
+                End Sub)
+        Next
+    End Sub
 End Class
