@@ -25,6 +25,7 @@ Public Class DialogCreateTableStyle
         txtItemName.Select()
         Me.KeyPreview = True
         mvarAllowOverwrite = False
+        UpdateButtonStatus()
 
         ' Runs outside the Try below, so the embedded resource "TableStyle.ico" must exist under
         ' that exact name or the constructor fails.
