@@ -502,10 +502,10 @@ Public Class DialogOrganizeAllDimensionMembers
 
 #Region " OnTreeview... "
     Private Sub OnTreeviewAfterCheck(ByVal MySender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvRowMembers.AfterCheck, tvColumnMembers.AfterCheck
-        ' Only mouse clicks cascade and refresh the buttons. Check changes made from code, as in
-        ' CheckAllChildNodes and UnCheckParentNodes, arrive with another action, so they do not
-        ' re-enter this handler.
-        If e.Action = TreeViewAction.ByMouse Then
+        ' Only mouse clicks and key presses cascade and refresh the buttons. Check changes made
+        ' from code, as in CheckAllChildNodes and UnCheckParentNodes, arrive with another action,
+        ' so they do not re-enter this handler.
+        If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
             If e.Node.Nodes.Count > 0 Then Me.CheckAllChildNodes(e.Node, e.Node.Checked)
             ' Unchecking a node unchecks every ancestor up to the root, but checking a node never
             ' re-checks its parents. Only member-level check marks are read when the query is
