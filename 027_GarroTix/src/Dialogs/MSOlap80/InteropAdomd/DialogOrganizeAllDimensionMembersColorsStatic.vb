@@ -579,11 +579,10 @@ Public Class DialogOrganizeAllDimensionMembersColorsStatic
 
 #Region "Friend event handling"
     Private Sub OnTreeviewAfterCheck(ByVal MySender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvRowMembers.AfterCheck, tvColumnMembers.AfterCheck
-        ' Only mouse clicks cascade. Setting Checked from code raises AfterCheck with
-        ' TreeViewAction.Unknown, so the recursive changes made by CheckAllChildNodes and
-        ' UnCheckParentNodes do not re-enter this handler. Toggling with the keyboard arrives as
-        ' ByKeyboard and does not cascade either.
-        If e.Action = TreeViewAction.ByMouse Then
+        ' Only mouse clicks and key presses cascade. Setting Checked from code raises AfterCheck
+        ' with TreeViewAction.Unknown, so the recursive changes made by CheckAllChildNodes and
+        ' UnCheckParentNodes do not re-enter this handler.
+        If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
 
 
 
