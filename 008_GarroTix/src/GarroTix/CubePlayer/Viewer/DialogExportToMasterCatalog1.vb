@@ -518,12 +518,6 @@ Public Class DialogExportToMasterCatalog1
                             If MessageBox.Show(mvarMessage, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.No Then
                                 UserWantsNotToReplaceobject = True
                             End If
-                            If UserWantsNotToReplaceobject = False Then
-                                ' In ExportIt, File.Copy is called without overwrite and throws
-                                ' IOException when the target exists. That is why the old file is
-                                ' removed here once the user agrees to replace it.
-                                System.IO.File.Delete(LVI.Text + "\" + Me.ItemName + mvarItemExtension)
-                            End If
                         End If
                         If UserWantsNotToReplaceobject = False Then
                             ' ExportIt writes only rows that are still checked, so a row is
@@ -563,9 +557,6 @@ Public Class DialogExportToMasterCatalog1
                             mvarMessage += My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT + vbCrLf
                             If MessageBox.Show(mvarMessage, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.No Then
                                 UserWantsNotToReplaceobject = True
-                            End If
-                            If UserWantsNotToReplaceobject = False Then
-                                System.IO.File.Delete(LVI.Text + "\" + Me.ItemName + mvarItemExtension)
                             End If
                         End If
                         If UserWantsNotToReplaceobject = False Then
@@ -636,11 +627,11 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                ' File.Copy without overwrite throws IOException if the target
-                                ' exists; OnButtonOk deletes an accepted replacement first. The
-                                ' exception is reported by the handler below, and the method
+                                ' The source is read whole before an accepted replacement is
+                                ' written over, so that item stays when the source cannot be read.
+                                ' The exception is reported by the handler below, and the method
                                 ' returns False.
-                                IO.File.Copy(mvarSourceFile, FileName)
+                                IO.File.WriteAllBytes(FileName, IO.File.ReadAllBytes(mvarSourceFile))
                             End If
                         Case CatalogItemTypeEnum.Dashboard
                             mvarItemExtension = ".dashboard-cfg"
@@ -649,7 +640,7 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                IO.File.Copy(mvarSourceFile, FileName)
+                                IO.File.WriteAllBytes(FileName, IO.File.ReadAllBytes(mvarSourceFile))
                             End If
                         Case CatalogItemTypeEnum.Designer
                             mvarItemExtension = ".designer-cfg"
@@ -658,7 +649,7 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                IO.File.Copy(mvarSourceFile, FileName)
+                                IO.File.WriteAllBytes(FileName, IO.File.ReadAllBytes(mvarSourceFile))
                             End If
                         Case CatalogItemTypeEnum.DynamicDocument
                             mvarItemExtension = ".dyndoc-cfg"
@@ -667,7 +658,7 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                IO.File.Copy(mvarSourceFile, FileName)
+                                IO.File.WriteAllBytes(FileName, IO.File.ReadAllBytes(mvarSourceFile))
                             End If
                         Case CatalogItemTypeEnum.GraphStyle
                             mvarItemExtension = ".graphstyle-cfg"
@@ -935,7 +926,7 @@ Public Class DialogExportToMasterCatalog1
                                 ErrorsFound = False
                                 Return ErrorsFound
                             Else
-                                IO.File.Copy(mvarSourceFile, FileName)
+                                IO.File.WriteAllBytes(FileName, IO.File.ReadAllBytes(mvarSourceFile))
                             End If
                         Case CatalogItemTypeEnum.TableStyle
                             mvarItemExtension = ".tablestyle-cfg"
