@@ -624,4 +624,27 @@ Public Class WorkspaceTests
         CType(Member(MyPanel, "PopupMenu"), ContextMenuStrip).Close()
         Assert.Same(MyFirst, MyNodes().Single())
     End Sub
+
+    ''' <summary>
+    ''' Move to Local Repository of a dashboard file that already stands in the repository's
+    ''' dashboard folder: the replace of that same item confirmed, the file keeps its content.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveToLocalRepository_OfTheRepositorysOwnDashboard_KeepsItsFile()
+        Dim MyFile As New FileInfo(Path.Combine(mvarMain.CPConfiguration.DashBoardDirectory.Replace("\", "/"), "Own" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".dashboard-cfg"))
+        File.WriteAllText(MyFile.FullName, "<QueryDashBoard name=""Own"" />")
+        Dim MyTarget As String = ""
+        Try
+            Answering(Sub(f)
+                          If Not TypeOf f Is DialogExportToLocalRepository OrElse MyTarget <> "" Then Return
+                          MyTarget = CType(f, DialogExportToLocalRepository).ItemFile
+                          ' Pressed after this tick, so the timer answers the box that OK opens.
+                          f.BeginInvoke(Sub() CType(Find(f, "ButtonOk"), Button).PerformClick())
+                      End Sub, Sub() Run(mvarMain, "MoveDashboardToLocalRepository", MyFile, ""), "Yes")
+            Assert.Equal(MyFile.FullName, Path.GetFullPath(MyTarget.Replace("\", "/")))
+            Assert.Equal("<QueryDashBoard name=""Own"" />", File.ReadAllText(MyFile.FullName))
+        Finally
+            MyFile.Delete()
+        End Try
+    End Sub
 End Class
