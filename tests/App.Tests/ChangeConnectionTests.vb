@@ -115,6 +115,43 @@ Public Class ChangeConnectionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The local repository tree's folder of a designer ticked from the keyboard (Space, which
+    ''' raises AfterCheck by keyboard) ticks the designer, so Accept moves it too.
+    ''' </summary>
+    <Fact>
+    Public Sub Accept_MovesTheDesignerOfAFolderTickedFromTheKeyboard()
+        Const FromServer As String = "http://127.0.0.1:3/xmla"
+        Const ToServer As String = "http://localhost:3/xmla"
+        Dim MyRepository As LocalRepository = mvarProgram.MainWindow.CPConfiguration.LocalRepositories.Cast(Of LocalRepository)().First()
+        Dim MyName As String = "Keyed" & Guid.NewGuid().ToString("N")
+        Dim MyFile As String = Path.Combine(MyRepository.DisplayLocation, "Designers", MyName & ".designer-cfg")
+        File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Keyed"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", FromServer))
+        ' Listed in its folder as the program lists a file it saves there.
+        WorkspaceTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "LFRepostioryExplorer"), "AddFile", MyFile)
+        Try
+            Using MyDialog As New DialogPopupChangeConnection()
+                CType(Friendly(MyDialog, "TextBoxFindServer"), TextBox).Text = FromServer
+                CType(Friendly(MyDialog, "TextBoxReplaceServer"), TextBox).Text = ToServer
+                For Each MyBox As String In {"TextBoxFindDatabase", "TextBoxReplaceDatabase", "TextBoxFindCube", "TextBoxReplaceCube"}
+                    CType(Friendly(MyDialog, MyBox), TextBox).Text = "Sales"
+                Next
+                CType(Friendly(MyDialog, "CheckBoxUserdefined"), CheckBox).Checked = False
+                Click(MyDialog, "ButtonScan_Click")
+                Dim MyTree As TreeView = CType(Friendly(MyDialog, "TreeViewLocal"), TreeView)
+                Dim MyFolder As TreeNode = AllNodes(MyTree.Nodes).Single(Function(n) TypeOf n.Tag Is LocalRepositoryFile AndAlso CType(n.Tag, LocalRepositoryFile).DisplayName = MyName).Parent
+                MyFolder.Checked = True
+                GetType(TreeView).GetMethod("OnAfterCheck", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyTree, {New TreeViewEventArgs(MyFolder, TreeViewAction.ByKeyboard)})
+                Click(MyDialog, "ButtonOk_Click")
+            End Using
+            Dim MyDocument As New XmlDocument()
+            MyDocument.Load(MyFile)
+            Assert.Equal(ToServer, MyDocument.SelectSingleNode("/QueryDesigner/Server/@name").Value)
+        Finally
+            File.Delete(MyFile)
+        End Try
+    End Sub
+
     Private Shared Function AllNodes(ByVal nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
         Return nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
     End Function
