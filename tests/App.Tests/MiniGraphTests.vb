@@ -100,6 +100,31 @@ Partial Public Class DesignerWindowTests
         Assert.True(Bar(MyPreview) > MyPreview.Width * MyPreview.Height \ 10, "bar pixels: " & Bar(MyPreview))
     End Sub
 
+    ''' <summary>
+    ''' Mg type bar for Amount (its default height is 30, set by hand), then its Settings: the
+    ''' height box shows 30, and OK keeps the height 30.
+    ''' </summary>
+    <Fact>
+    Public Sub MiniGraphs_TheSettingsOfABar_ShowAndKeepItsHeight()
+        Dim MyWindow As FormQueryDesignerSource = RunLayout()
+        Dim MyTable As CubePlayerTableSource = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource)
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu()
+        Dim MyGroup As C1.Win.C1Ribbon.RibbonGroup = MyMain.MiniGraph_FindGroup("[Measures].[Amount]")
+        CType(MyGroup.Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 1
+        Application.DoEvents()
+        Dim MyShown As Decimal = -1
+        StaticReportTests.Answering(Of FrmMiniGraphConfiguration)(
+            Sub(f)
+                MyShown = CType(f.Controls.Find("NumenumHight", True)(0), NumericUpDown).Value
+                CType(f.Controls.Find("btnOk", True)(0), Button).PerformClick()
+            End Sub,
+            Sub() GetType(FormMain).GetMethod("MiniGraph_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyMain, {MyGroup.Items(8), EventArgs.Empty}))
+        Application.DoEvents()
+        Assert.Equal(30D, MyShown)
+        Assert.Equal(30D, MyTable.MiniGraph.GetRenderer(MyTable.GridQueryResults.Rows.Fixed, 1).Configuration.GetValue(Of Decimal)("hight"))
+    End Sub
+
     ''' <summary>The bar pixels of Amount's North cell in a row, drawn at the cell's size as the grid draws it.</summary>
     Private Shared Function CellBar(ByVal MyTable As CubePlayerTableSource, ByVal MyRow As Integer) As Integer
         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
