@@ -165,7 +165,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
 
                             iSpan = CountSameRows(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iRow = MyGridControl.Rows.Fixed OrElse CountSameRows(MyGridControl, iRow - 1, iCol) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow + iSpan - 1, iCol, iCol)
                                 ' A range that is already in the merged list is not added again.
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
@@ -188,7 +188,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
 
                             iSpan = CountSameCols(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iCol = MyGridControl.Cols.Fixed OrElse CountSameCols(MyGridControl, iRow, iCol - 1) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow, iCol, iCol + iSpan - 1)
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
                                     xlSheet.MergedCells.Add(cellRange)
@@ -228,7 +228,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             xlStyle = GetStyleFromFlexCell(cr.StyleDisplay, "RC", GetFormat(cr.DataDisplay, Nothing, False, ""))
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
                             iSpan = CountSameCols(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iCol = 0 OrElse CountSameCols(MyGridControl, iRow, iCol - 1) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow, iCol, iCol + iSpan - 1)
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
                                     xlSheet.MergedCells.Add(cellRange)
@@ -424,7 +424,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
 
                             iSpan = CountSameRows(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iRow = MyGridControl.Rows.Fixed OrElse CountSameRows(MyGridControl, iRow - 1, iCol) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow + iSpan - 1, iCol, iCol)
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
                                     xlSheet.MergedCells.Add(cellRange)
@@ -446,7 +446,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
 
                             iSpan = CountSameCols(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iCol = MyGridControl.Cols.Fixed OrElse CountSameCols(MyGridControl, iRow, iCol - 1) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow, iCol, iCol + iSpan - 1)
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
                                     xlSheet.MergedCells.Add(cellRange)
@@ -495,7 +495,7 @@ Namespace GarroTix.Controls.MSOlap80.InteropAdomd
                             xlStyle = GetStyleFromFlexCell(cr.StyleDisplay, "RC", GetFormat(cr.DataDisplay, Nothing, False, ""))
                             If Not xlStyle Is Nothing Then cell.Style = xlStyle
                             iSpan = CountSameCols(MyGridControl, iRow, iCol)
-                            If iSpan > 1 Then
+                            If iSpan > 1 AndAlso (iCol = 0 OrElse CountSameCols(MyGridControl, iRow, iCol - 1) <> iSpan + 1) Then
                                 cellRange = New XLCellRange(iRow, iRow, iCol, iCol + iSpan - 1)
                                 If Not xlSheet.MergedCells.Contains(cellRange) Then
                                     xlSheet.MergedCells.Add(cellRange)
