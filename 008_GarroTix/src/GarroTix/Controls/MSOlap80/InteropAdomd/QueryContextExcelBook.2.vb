@@ -136,7 +136,7 @@ Partial Public Class QueryContextExcelBook
                             cell.Style = style
                         End If
                         sameCount = CountSameRows(grid, i, j)
-                        If sameCount > 1 Then
+                        If sameCount > 1 AndAlso (i = grid.Rows.Fixed OrElse CountSameRows(grid, i - 1, j) <> sameCount + 1) Then
                             rgn = New C1.C1Excel.XLCellRange(i, i + sameCount - 1, j, j)
                             ' The Contains check keeps an identical region from being added to
                             ' MergedCells twice.
@@ -161,7 +161,7 @@ Partial Public Class QueryContextExcelBook
                             cell.Style = style
                         End If
                         sameCount = CountSameCols(grid, i, j)
-                        If sameCount > 1 Then
+                        If sameCount > 1 AndAlso (j = grid.Cols.Fixed OrElse CountSameCols(grid, i, j - 1) <> sameCount + 1) Then
                             rgn = New C1.C1Excel.XLCellRange(i, i, j, j + sameCount - 1)
                             If Not s.MergedCells.Contains(rgn) Then
                                 s.MergedCells.Add(rgn)
@@ -283,7 +283,7 @@ Partial Public Class QueryContextExcelBook
                         End If
 
                         sameCount = CountSameCols(grid, i, j)
-                        If sameCount > 1 Then
+                        If sameCount > 1 AndAlso (j = 0 OrElse CountSameCols(grid, i, j - 1) <> sameCount + 1) Then
                             rgn = New C1.C1Excel.XLCellRange(i, i, j, j + sameCount - 1)
                             If Not s.MergedCells.Contains(rgn) Then
                                 s.MergedCells.Add(rgn)
