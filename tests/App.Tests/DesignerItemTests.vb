@@ -28,6 +28,13 @@ Public Class DesignerItemTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each document In mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormQueryDesignerSource)().ToList()
+            ' The query that the test's last step started writes the table's settings to the designer's file as it
+            ' ends, and a save that fails raises: it ends before the window closes and the folder goes.
+            Dim MyQuery = CType(WorkspaceTests.Member(document.CubePlayerResultsTableSource, "mvarCPAsynQuery"), Server.CPAsynQuery)
+            Dim MyWait As Stopwatch = Stopwatch.StartNew()
+            Do While MyQuery IsNot Nothing AndAlso MyQuery.BackgroundWorker.IsBusy AndAlso MyWait.Elapsed.TotalSeconds < 20
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+            Loop
             document.Close()
         Next
         Directory.Delete(mvarRoot, True)
