@@ -845,14 +845,12 @@ Partial Public Class QueryBase
                                 ' values or the defaults set above.
                                 AxisXVisible = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.Visible
                                 AxisXReversed = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.Reversed
-                                GridLinesAxisX = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.GridMajor
-                                GridLinesAxisX = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.GridMinor
+                                GridLinesAxisX = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.GridMajor AndAlso Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisX.GridMinor
                             End If
                             If Not Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY Is Nothing Then
                                 AxisYVisible = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.Visible
                                 AxisYReversed = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.Reversed
-                                GridLinesAxisY = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMajor
-                                GridLinesAxisY = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMinor
+                                GridLinesAxisY = Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMajor AndAlso Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMinor
                             End If
 
                         End If
@@ -874,11 +872,10 @@ Partial Public Class QueryBase
                     Else
 
                         ' Without a template, the chart is filled from the named colour scheme
-                        ' and the flat options. If no scheme is found under SchemaName, none
-                        ' of the chart values below are touched, axes and 3D included.
+                        ' and the flat options. If no scheme is found under SchemaName, only the
+                        ' colours are left as they are.
                         Dim oColorSchema As QueryGraphColorSchema = Me.GetColorSchema(SchemaName)
-                        If Not oColorSchema Is Nothing Then
-                            If Not Me.CPGraph2DSetting.CPGraph2DChart Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle Is Nothing Then
+                            If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DChart Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle Is Nothing Then
                                 ' Both back colours of a section get the same scheme colour,
                                 ' so each of these sections is given a single colour rather
                                 ' than two.
@@ -900,7 +897,7 @@ Partial Public Class QueryBase
                                     Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMajor = GridLinesAxisY
                                     Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMinor = GridLinesAxisY
                                 End If
-                                If Not Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle Is Nothing Then
+                                If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle Is Nothing Then
                                     Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle.BackColor1 = oColorSchema.BackgroundColor
                                     Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle.BackColor2 = oColorSchema.BackgroundColor
                                 End If
@@ -915,7 +912,7 @@ Partial Public Class QueryBase
                                     Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DPlotAreaView3D.Rotation = Show3DRotation
                                     Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DPlotAreaView3D.Shading = Show3DShading
                                 End If
-                                If Not Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle Is Nothing Then
+                                If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle Is Nothing Then
                                     ' The plot area is the only section that takes
                                     ' PlotAreaColor; every other section takes
                                     ' BackgroundColor.
@@ -923,11 +920,11 @@ Partial Public Class QueryBase
                                     Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle.BackColor2 = oColorSchema.PlotAreaColor
                                 End If
                             End If
-                            If Not Me.CPGraph2DSetting.CPGraph2DFooter Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle Is Nothing Then
+                            If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DFooter Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle Is Nothing Then
                                 Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle.BackColor1 = oColorSchema.BackgroundColor
                                 Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle.BackColor2 = oColorSchema.BackgroundColor
                             End If
-                            If Not Me.CPGraph2DSetting.CPGraph2DHeader Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle Is Nothing Then
+                            If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DHeader Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle Is Nothing Then
                                 Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle.BackColor1 = oColorSchema.BackgroundColor
                                 Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle.BackColor2 = oColorSchema.BackgroundColor
                             End If
@@ -938,13 +935,11 @@ Partial Public Class QueryBase
                                     ' ShowLegend flag.
                                     Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DLegendProperty.Enabled = ShowLegend
                                 End If
-                                If Not Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle Is Nothing Then
+                                If Not oColorSchema Is Nothing AndAlso Not Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle Is Nothing Then
                                     Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle.BackColor1 = oColorSchema.BackgroundColor
                                     Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle.BackColor2 = oColorSchema.BackgroundColor
                                 End If
                             End If
-
-                        End If
 
                     End If
                 End If
