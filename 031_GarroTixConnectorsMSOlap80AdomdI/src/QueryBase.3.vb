@@ -365,8 +365,8 @@ Partial Public Class QueryBase
             dssParam.CreateXMLNode()
 
             ' The parameter is saved and added to the collection only when its node is valid.
-            ' Otherwise, and on any exception, the method returns Nothing and no error is
-            ' reported.
+            ' Otherwise the method returns Nothing. An exception is passed to E and the method
+            ' returns Nothing.
             If (dssParam.IsValidDocument) Then
 
                 dssParam.SaveDocument()
@@ -382,7 +382,7 @@ Partial Public Class QueryBase
             End If
 
         Catch ex As Exception
-
+            E(ex)
         End Try
 
         Return Nothing
@@ -438,7 +438,7 @@ Partial Public Class QueryBase
             End If
 
         Catch ex As Exception
-
+            E(ex)
         End Try
 
         Return False
@@ -471,7 +471,7 @@ Partial Public Class QueryBase
             Return True
 
         Catch ex As Exception
-
+            E(ex)
         End Try
 
         Return False
@@ -521,7 +521,7 @@ Partial Public Class QueryBase
             End If
 
         Catch ex As Exception
-
+            E(ex)
         End Try
 
         Return False
@@ -542,10 +542,10 @@ Partial Public Class QueryBase
             Dim i As Integer
             ' Counts down so that removing a child does not shift the index of the children still
             ' to be visited.
-            For i = mvarItemQueryInternalQueries.ChildNodes.Count - 1 To 1 Step -1
+            For i = mvarItemQueryInternalQueries.ChildNodes.Count - 1 To 0 Step -1
                 mvarItemQueryInternalQueries.RemoveChild(mvarItemQueryInternalQueries.ChildNodes.Item(i))
             Next i
-            For i = mvarHistories.Count - 1 To 1 Step -1
+            For i = mvarHistories.Count - 1 To 0 Step -1
                 mvarHistories.Remove(mvarHistories.Item(i))
             Next i
 
@@ -553,7 +553,7 @@ Partial Public Class QueryBase
             Return True
 
         Catch ex As Exception
-
+            E(ex)
         End Try
 
         Return False
