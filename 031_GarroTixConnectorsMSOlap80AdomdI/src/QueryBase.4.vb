@@ -434,6 +434,7 @@ Partial Public Class QueryBase
 		Set(ByVal Value As Integer)
 			If mvarItemQueryTableRowHeaderLength Is Nothing Then
 				mvarItemQueryTableRowHeaderLength = mvarQueryDocument.CreateElement("TableRowHeaderLength")
+				mvarItemRoot.AppendChild(mvarItemQueryTableRowHeaderLength)
 			End If
 			' The value is stored as text in the "value" attribute.
 			mvarItemQueryTableRowHeaderLength.SetAttribute("value", Value.ToString)
@@ -463,6 +464,7 @@ Partial Public Class QueryBase
 		Set(ByVal Value As Integer)
 			If mvarItemQueryTableColumnHeaderLength Is Nothing Then
 				mvarItemQueryTableColumnHeaderLength = mvarQueryDocument.CreateElement("TableColumnHeaderLength")
+				mvarItemRoot.AppendChild(mvarItemQueryTableColumnHeaderLength)
 			End If
 			mvarItemQueryTableColumnHeaderLength.SetAttribute("value", Value.ToString)
 			mvarQueryDocument.Save(mvarItemFile)
@@ -545,12 +547,11 @@ Partial Public Class QueryBase
 			Return strRet.Trim
 		End Get
 		Set(ByVal Value As String)
-			' On first creation the CDATA text comes from the client's default table style, not
-			' from Value.
+			' On first creation the CDATA text comes from Value.
 			If mvarItemQueryAverageBottomStyle Is Nothing Then
 				mvarItemQueryAverageBottomStyle = mvarQueryDocument.CreateElement("QueryAverageBottomStyle")
 				mvarItemRoot.AppendChild(mvarItemQueryAverageBottomStyle)
-				Dim objDescription As System.Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection(Me.Client.DefaultTableStyle.QueryDifferenceBottomStyle)
+				Dim objDescription As System.Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection(Value)
 				mvarItemQueryAverageBottomStyle.AppendChild(objDescription)
 				mvarQueryDocument.Save(mvarItemFile)
 			Else
@@ -635,12 +636,11 @@ Partial Public Class QueryBase
 		End Get
 		Set(ByVal Value As String)
 			
-			' On first creation the CDATA text comes from the client's default right style, not
-			' from Value. Value is stored only once the element already exists.
+			' On first creation the CDATA text comes from Value.
 			If mvarItemQueryAverageRightStyle Is Nothing Then
 				mvarItemQueryAverageRightStyle = mvarQueryDocument.CreateElement("QueryAverageRightStyle")
 				mvarItemRoot.AppendChild(mvarItemQueryAverageRightStyle)
-				Dim objDescription As System.Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection(Me.Client.DefaultTableStyle.QueryAverageRightStyle)
+				Dim objDescription As System.Xml.XmlCDataSection = mvarQueryDocument.CreateCDataSection(Value)
 				mvarItemQueryAverageRightStyle.AppendChild(objDescription)
 				mvarQueryDocument.Save(mvarItemFile)
 			Else
