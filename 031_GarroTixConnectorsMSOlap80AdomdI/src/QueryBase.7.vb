@@ -96,7 +96,7 @@ Partial Public Class QueryBase
         Dim node As System.Xml.XmlNode
         ' Finds stored entries whose MemberUniqueName equals the measure name. A match is
         ' updated in place; otherwise a new QueryAxisMember is appended.
-        Dim nodeList As System.Xml.XmlNodeList = mvarQueryDocument.SelectNodes(String.Format("//QueryEditor/QueryExceptionsStyles/QueryAxisMember[MemberUniqueName = '{0}']", MyMember.MeasureName))
+        Dim nodeList As System.Xml.XmlNodeList
         If mvarQueryDocument Is Nothing Then
             Exit Sub
         End If
@@ -125,6 +125,7 @@ Partial Public Class QueryBase
                 End If
             End If
         End If
+        nodeList = mvarQueryDocument.SelectNodes(String.Format("//QueryEditor/QueryExceptionsStyles/QueryAxisMember[MemberUniqueName = {0}]", ExceptionNameXPathLiteral(MyMember.MeasureName)))
         If nodeList.Count > 0 Then 'ima update
             For Each node In nodeList
                 SetExceptionMember(node, MyMember, MyMaxStyle, MyMinStyle)
@@ -157,13 +158,17 @@ Partial Public Class QueryBase
                 strMaxTemp = Replace(strMaxTemp, "B=", "")
                 strMinTemp = Replace(strMinTemp, "B=", "")
 
-                ' Styles are ';'-separated segments. The second segment (index 1) holds the
-                ' back colour and is overwritten with the measure's colour; all other segments
-                ' are kept.
+                ' Styles are ';'-separated segments. The second segment (index 1), when present,
+                ' holds the back colour and is overwritten with the measure's colour; all other
+                ' segments are kept.
                 Dim sArray() As String = Split(MyMaxStyle, ";")
                 Dim sArray2() As String = Split(MyMinStyle, ";")
-                sArray(1) = strMaxTemp
-                sArray2(1) = strMinTemp
+                If sArray.Length > 1 Then
+                    sArray(1) = strMaxTemp
+                End If
+                If sArray2.Length > 1 Then
+                    sArray2(1) = strMinTemp
+                End If
                 ' Segments are joined back using the segment count of the max style. If the
                 ' min style has fewer segments, the index fails, the error is swallowed and
                 ' both styles stay exactly as passed in. Extra min segments beyond the max
@@ -233,6 +238,19 @@ Partial Public Class QueryBase
             QueryDocument.Save(mvarItemFile)
         End If
     End Sub
+
+    Private Shared Function ExceptionNameXPathLiteral(ByVal value As String) As String
+        If value Is Nothing Then
+            Return "''"
+        End If
+        If value.IndexOf("'"c) < 0 Then
+            Return "'" & value & "'"
+        End If
+        If value.IndexOf(""""c) < 0 Then
+            Return """" & value & """"
+        End If
+        Return "concat('" & value.Replace("'", "',""'"",'") & "')"
+    End Function
 
     ''' <summary>
     ''' Each of the seven child elements must exist and already hold a first child node, as
@@ -318,6 +336,9 @@ Partial Public Class QueryBase
                 If mvarItemQueryExceptionsStyle.ChildNodes.Count = 0 Then
                     Return False
                 End If
+            End If
+            If mvarQueryExceptions.Count > 0 Then
+                mvarQueryExceptions.Clear()
             End If
             Try
                 If mvarItemQueryExceptionsStyle.ChildNodes.Count > 0 Then
@@ -543,6 +564,7 @@ Partial Public Class QueryBase
         Set(ByVal Value As QueryContext.DisplayModeEnum)
             If mvarItemTableDisplayMode Is Nothing Then
                 mvarItemTableDisplayMode = QueryDocument.CreateElement("TableDisplayMode")
+                mvarItemRoot.AppendChild(mvarItemTableDisplayMode)
             End If
             ' Stores the enum member name, for example "Transpose", which the getter matches.
             mvarItemTableDisplayMode.SetAttribute("value", DisplayModeNames.DesignerName(Value))
