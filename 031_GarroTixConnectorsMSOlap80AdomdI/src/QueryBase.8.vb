@@ -127,6 +127,9 @@ Partial Public Class QueryBase
               If mvarItemGraphType Is Nothing Then
                   mvarItemGraphType = QueryDocument.CreateElement( _
                       "GraphType")
+                  If Not mvarItemRoot Is Nothing Then
+                      mvarItemRoot.AppendChild(mvarItemGraphType)
+                  End If
               End If
               ' Value.ToString() formats with the current culture, while every other setter here
               ' uses the culture-invariant XmlConvert.ToString.
@@ -186,6 +189,7 @@ Partial Public Class QueryBase
               If mvarAxisXReversed Is Nothing Then
                   mvarAxisXReversed = QueryDocument.CreateElement( _
                       "GraphAxisXReversed")
+                  mvarItemRoot.AppendChild(mvarAxisXReversed)
               End If
               ' SetAttribute changes an existing "value" where it stands and adds a missing one
               ' at the end. The getter reads the new value back only while "value" is the
@@ -242,6 +246,7 @@ Partial Public Class QueryBase
               If mvarAxisXVisible Is Nothing Then
                   mvarAxisXVisible = QueryDocument.CreateElement( _
                       "GraphAxisXVisible")
+                  mvarItemRoot.AppendChild(mvarAxisXVisible)
               End If
               mvarAxisXVisible.SetAttribute( _
                   "value", _
@@ -294,6 +299,7 @@ Partial Public Class QueryBase
               If mvarAxisYReversed Is Nothing Then
                   mvarAxisYReversed = QueryDocument.CreateElement( _
                       "GraphAxisYReversed")
+                  mvarItemRoot.AppendChild(mvarAxisYReversed)
               End If
               mvarAxisYReversed.SetAttribute( _
                   "value", _
@@ -345,6 +351,7 @@ Partial Public Class QueryBase
               If mvarAxisYVisible Is Nothing Then
                   mvarAxisYVisible = QueryDocument.CreateElement( _
                       "GraphAxisYVisible")
+                  mvarItemRoot.AppendChild(mvarAxisYVisible)
               End If
               mvarAxisYVisible.SetAttribute( _
                   "value", _
@@ -400,6 +407,7 @@ Partial Public Class QueryBase
               If mvarClusterOverlap Is Nothing Then
                   mvarClusterOverlap = QueryDocument.CreateElement( _
                       "GraphClusterOverlap")
+                  mvarItemRoot.AppendChild(mvarClusterOverlap)
               End If
               mvarClusterOverlap.SetAttribute( _
                   "value", _
@@ -452,6 +460,7 @@ Partial Public Class QueryBase
               If mvarClusterWidth Is Nothing Then
                   mvarClusterWidth = QueryDocument.CreateElement( _
                       "GraphClusterWidth")
+                  mvarItemRoot.AppendChild(mvarClusterWidth)
               End If
               mvarClusterWidth.SetAttribute( _
                   "value", _
@@ -504,6 +513,7 @@ Partial Public Class QueryBase
               If mvarDrawGradient Is Nothing Then
                   mvarDrawGradient = QueryDocument.CreateElement( _
                       "GraphDrawGradient")
+                  mvarItemRoot.AppendChild(mvarDrawGradient)
               End If
               mvarDrawGradient.SetAttribute( _
                   "value", _
@@ -561,6 +571,7 @@ Partial Public Class QueryBase
                   mvarItemQueryStyleType_Graph = QueryDocument. _
                       CreateElement( _
                           "GraphStyleType")
+                  mvarItemRoot.AppendChild(mvarItemQueryStyleType_Graph)
               End If
               ' The string is stored as given, with no trimming or checking.
               mvarItemQueryStyleType_Graph.SetAttribute("value", Value)
@@ -612,6 +623,7 @@ Partial Public Class QueryBase
               If mvarDrawHatched Is Nothing Then
                   mvarDrawHatched = QueryDocument.CreateElement( _
                       "GraphDrawHatched")
+                  mvarItemRoot.AppendChild(mvarDrawHatched)
               End If
               mvarDrawHatched.SetAttribute( _
                   "value", _
@@ -664,6 +676,7 @@ Partial Public Class QueryBase
               If mvarGridLinesAxisX Is Nothing Then
                   mvarGridLinesAxisX = QueryDocument.CreateElement( _
                       "GraphGridLinesAxisX")
+                  mvarItemRoot.AppendChild(mvarGridLinesAxisX)
               End If
               mvarGridLinesAxisX.SetAttribute( _
                   "value", _
@@ -715,6 +728,7 @@ Partial Public Class QueryBase
               If mvarGridLinesAxisY Is Nothing Then
                   mvarGridLinesAxisY = QueryDocument.CreateElement( _
                       "GraphGridLinesAxisY")
+                  mvarItemRoot.AppendChild(mvarGridLinesAxisY)
               End If
               mvarGridLinesAxisY.SetAttribute( _
                   "value", _
@@ -766,6 +780,7 @@ Partial Public Class QueryBase
               If mvarOffset Is Nothing Then
                   mvarOffset = QueryDocument.CreateElement( _
                       "GraphOffset")
+                  mvarItemRoot.AppendChild(mvarOffset)
               End If
               mvarOffset.SetAttribute( _
                   "value", _
@@ -817,6 +832,7 @@ Partial Public Class QueryBase
               If mvarShow3D Is Nothing Then
                   mvarShow3D = QueryDocument.CreateElement( _
                       "GraphShow3D")
+                  mvarItemRoot.AppendChild(mvarShow3D)
               End If
               mvarShow3D.SetAttribute( _
                   "value", _
@@ -868,6 +884,7 @@ Partial Public Class QueryBase
               If mvarShow3DDepth Is Nothing Then
                   mvarShow3DDepth = QueryDocument.CreateElement( _
                       "GraphShow3DDepth")
+                  mvarItemRoot.AppendChild(mvarShow3DDepth)
               End If
               mvarShow3DDepth.SetAttribute( _
                   "value", _
@@ -921,6 +938,7 @@ Partial Public Class QueryBase
                   mvarShow3DElevation = _
                       QueryDocument.CreateElement( _
                           "GraphShow3DElevation")
+                  mvarItemRoot.AppendChild(mvarShow3DElevation)
               End If
               mvarShow3DElevation.SetAttribute( _
                   "value", _
@@ -972,6 +990,7 @@ Partial Public Class QueryBase
               If mvarShow3DRotation Is Nothing Then
                   mvarShow3DRotation = QueryDocument.CreateElement( _
                       "GraphShow3DRotation")
+                  mvarItemRoot.AppendChild(mvarShow3DRotation)
               End If
               mvarShow3DRotation.SetAttribute( _
                   "value", _
@@ -1025,6 +1044,7 @@ Partial Public Class QueryBase
               If mvarShow3DShading Is Nothing Then
                   mvarShow3DShading = QueryDocument.CreateElement( _
                       "GraphShow3DShading")
+                  mvarItemRoot.AppendChild(mvarShow3DShading)
               End If
               mvarShow3DShading.SetAttribute( _
                   "value", _
