@@ -46,7 +46,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowInverted Is Nothing Then mvarShowInverted = QueryDocument.CreateElement("GraphShowInverted")
+            If mvarShowInverted Is Nothing Then mvarShowInverted = QueryDocument.CreateElement("GraphShowInverted") : mvarItemRoot.AppendChild(mvarShowInverted)
             mvarShowInverted.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -67,7 +67,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowLabels Is Nothing Then mvarShowLabels = QueryDocument.CreateElement("GraphShowLabels")
+            If mvarShowLabels Is Nothing Then mvarShowLabels = QueryDocument.CreateElement("GraphShowLabels") : mvarItemRoot.AppendChild(mvarShowLabels)
             mvarShowLabels.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -88,7 +88,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowLabelsX Is Nothing Then mvarShowLabelsX = QueryDocument.CreateElement("GraphShowLabelsX")
+            If mvarShowLabelsX Is Nothing Then mvarShowLabelsX = QueryDocument.CreateElement("GraphShowLabelsX") : mvarItemRoot.AppendChild(mvarShowLabelsX)
             mvarShowLabelsX.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -109,7 +109,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowLabelsY Is Nothing Then mvarShowLabelsY = QueryDocument.CreateElement("GraphShowLabelsY")
+            If mvarShowLabelsY Is Nothing Then mvarShowLabelsY = QueryDocument.CreateElement("GraphShowLabelsY") : mvarItemRoot.AppendChild(mvarShowLabelsY)
             mvarShowLabelsY.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -130,7 +130,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowLegend Is Nothing Then mvarShowLegend = QueryDocument.CreateElement("GraphShowLegend")
+            If mvarShowLegend Is Nothing Then mvarShowLegend = QueryDocument.CreateElement("GraphShowLegend") : mvarItemRoot.AppendChild(mvarShowLegend)
             mvarShowLegend.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -151,7 +151,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowOutline Is Nothing Then mvarShowOutline = QueryDocument.CreateElement("GraphShowOutline")
+            If mvarShowOutline Is Nothing Then mvarShowOutline = QueryDocument.CreateElement("GraphShowOutline") : mvarItemRoot.AppendChild(mvarShowOutline)
             mvarShowOutline.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -172,7 +172,7 @@ Partial Public Class QueryBase
             End Try
         End Get
         Set(ByVal Value As Boolean)
-            If mvarShowStacked Is Nothing Then mvarShowStacked = QueryDocument.CreateElement("GraphShowStacked")
+            If mvarShowStacked Is Nothing Then mvarShowStacked = QueryDocument.CreateElement("GraphShowStacked") : mvarItemRoot.AppendChild(mvarShowStacked)
             mvarShowStacked.SetAttribute("value", System.Xml.XmlConvert.ToString(Value))
             QueryDocument.Save(mvarItemFile)
         End Set
@@ -375,6 +375,7 @@ Partial Public Class QueryBase
             If mvarItemQueryMeasuresStyle.ChildNodes.Count = 0 Then Return False
             If mvarItemQueryMeasuresStyle.ChildNodes.Count > 0 Then
                 ' we have style nodes
+                mvarQueryMeasureStyles = New QueryMeasureStyles
                 For Each node As XmlElement In mvarItemQueryMeasuresStyle.ChildNodes
                     'ignore node if it's not a QueryAxisMember node
                     If node.Name.Equals("QueryAxisMember") Then
@@ -413,9 +414,9 @@ Partial Public Class QueryBase
                                         End If
                                     Case "DisplayType"
                                         If n.ChildNodes Is Nothing Then
-                                            MyMeasureStyle.Style = ""
+                                            MyMeasureStyle.Display = Nothing
                                         ElseIf n.ChildNodes.Count <= 0 Then
-                                            MyMeasureStyle.Style = ""
+                                            MyMeasureStyle.Display = Nothing
                                         ElseIf (n.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection)) Then
                                             Dim mcs As XmlCDataSection = DirectCast(n.ChildNodes(0), XmlCDataSection)
                                             If Not String.IsNullOrEmpty(mcs.Value) Then MyMeasureStyle.Display = GarroTix.Orion.Poly.ObjectFromBase64(Of GarroTix.MiniGraph.IMiniGraphConfiguration)(mcs.Value)
