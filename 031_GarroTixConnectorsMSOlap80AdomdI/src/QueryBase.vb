@@ -346,9 +346,10 @@ Partial Public Class QueryBase
     End Sub
 
     Protected Overridable Sub Init()
-        ' LoadDoc returns Nothing when the file does not exist, so the next line needs the
-        ' file to be present.
+        ' LoadDoc returns Nothing when the file does not exist. The query then keeps no
+        ' document and stays invalid.
         mvarQueryDocument = LoadDoc(mvarItemFile)
+        If mvarQueryDocument Is Nothing Then Exit Sub
 
         mvarItemRoot = mvarQueryDocument.DocumentElement
 
@@ -741,10 +742,11 @@ Partial Public Class QueryBase
     End Function
 
     ''' <summary>
-    ''' mvarItemMdxCommandCData must already refer to the query-text CDATA section before this
-    ''' runs.
+    ''' Reads the query text from mvarItemMdxCommandCData. When that section is not set (the
+    ''' derived class did not load the file), the query text is left as it is.
     ''' </summary>
     Protected Overridable Sub InitialiseDocument()
+        If mvarItemMdxCommandCData Is Nothing Then Exit Sub
         Dim text As String = mvarItemMdxCommandCData.Value
         Me.MdxCommand = XMLHelper.Xml2String(text)
     End Sub
