@@ -69,8 +69,11 @@ Partial Public Class QueryBase
         ' Encoding.Unicode writes the file as UTF-16 with a byte order mark, so readers must
         ' detect that encoding.
         Dim xmlWriter As New XmlTextWriter(path, System.Text.Encoding.Unicode)
-        xmlDocument.Save(xmlWriter)
-        xmlWriter.Close()
+        Try
+            xmlDocument.Save(xmlWriter)
+        Finally
+            xmlWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -115,6 +118,7 @@ Partial Public Class QueryBase
         ' setting without overwriting a stored one.
         Try
             Dim item As XmlElement = Nothing
+            Dim isNew As Boolean = False
             ' GetElementsByTagName searches all descendants, not just direct children, so the
             ' first match anywhere under rootElement is used. Item(0) gives Nothing when there
             ' is no match.
@@ -122,11 +126,13 @@ Partial Public Class QueryBase
             If (item Is Nothing) Then
                 item = document.CreateElement(elementName)
                 rootElement.AppendChild(item)
+                isNew = True
             End If
 
             ' memberVar is Nothing only until the first call binds it (see the end of this
-            ' method), so this default branch runs at most once per member.
-            If (memberVar Is Nothing) Then
+            ' method), so this default branch runs at most once per member, and only for a
+            ' newly created element.
+            If (memberVar Is Nothing AndAlso isNew) Then
 
                 ' Any non-Nothing cdata, even "", takes this branch. In that case defaultValue
                 ' and attributeName are ignored and an empty string still produces an empty
@@ -154,7 +160,7 @@ Partial Public Class QueryBase
                         item.SetAttribute(attrName, defaultValue)
                     End If
                 End If
-            Else
+            ElseIf (memberVar IsNot Nothing) Then
                 ' When memberVar already is this same node, the two OuterXml strings match and
                 ' nothing is copied.
                 If memberVar.OuterXml <> item.OuterXml Then
@@ -228,10 +234,6 @@ Partial Public Class QueryBase
             item.InnerXml = memberVar.InnerXml
             For Each attrib In memberVar.Attributes
                 item.SetAttribute(attrib.Name, attrib.Value)
-            Next
-
-            For Each node As XmlNode In memberVar.ChildNodes
-                item.AppendChild(node)
             Next
         Else
             If (cdata Is Nothing) Then
@@ -657,7 +659,7 @@ Partial Public Class QueryBase
         End If
 
         Dim stl As String = ""
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableRowHeaderStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableRowHeaderStyle.ToString, "")
         ' Because cdata is passed here, CreateDocElement ignores the default value and
         ' attribute name arguments.
         document = CreateDocElement(document, _
@@ -666,7 +668,7 @@ Partial Public Class QueryBase
                             "TableRowHeaderStyle", _
                             "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableColumnHeaderStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableColumnHeaderStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryTableColumnHeaderStyle, _
@@ -674,14 +676,14 @@ Partial Public Class QueryBase
                                     "", "", stl)
 
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableExtraRowHeaderStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableExtraRowHeaderStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryTableExtraRowHeaderStyle, _
                                     "TableExtraRowHeaderStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableExtraColumnHeaderStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableExtraColumnHeaderStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryTableExtraColumnHeaderStyle, _
@@ -689,35 +691,35 @@ Partial Public Class QueryBase
                                     "", "", stl)
 
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableDataStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableDataStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryTableDataStyle, _
                                     "DataStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableEmptyAreaStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryTableEmptyAreaStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryTableEmptyAreaStyle, _
                                     "EmptyArea", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQuerySumsRightStyle, _
                                     "QuerySumsRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQuerySumsBottomStyle, _
                                     "QuerySumsBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySumsRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQuerySumsRightBottomStyle, _
@@ -725,126 +727,126 @@ Partial Public Class QueryBase
                                     "", "", stl)
 
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSetRightStyle, _
                                     "QueryPercentInSetRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSetBottomStyle, _
                                     "QueryPercentInSetBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSetRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSetRightBottomStyle, _
                                     "QueryPercentInSetRightBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSeriesRightStyle, _
                                     "QueryPercentInSeriesRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSeriesBottomStyle, _
                                     "QueryPercentInSeriesBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryPercentInSeriesRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryPercentInSeriesRightBottomStyle, _
                                     "QueryPercentInSeriesRightBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryMaxStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryMaxStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryMaxStyle, _
                                     "QueryMaxStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryMinStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryMinStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryMinStyle, _
                                     "QueryMinStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryAverageRightStyle, _
                                     "QueryAverageRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryAverageBottomStyle, _
                                     "QueryAverageBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryAverageRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryAverageRightBottomStyle, _
                                     "QueryAverageRightBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryRankRightStyle, _
                                     "QueryRankRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryRankBottomStyle, _
                                     "QueryRankBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryRankRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryRankRightBottomStyle, _
                                     "QueryRankRightBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceRightStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceRightStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryDifferenceRightStyle, _
                                     "QueryDifferenceRightStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryDifferenceBottomStyle, _
                                     "QueryDifferenceBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceRightBottomStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryDifferenceRightBottomStyle.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryDifferenceRightBottomStyle, _
                                     "QueryDifferenceRightBottomStyle", _
                                     "", "", stl)
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySubtotalStyle, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QuerySubtotalStyle.ToString, "")
 
         document = CreateDocElement(document, _
                                     rootElement, _
@@ -868,7 +870,7 @@ Partial Public Class QueryBase
                                     "0")
 
 
-        stl = IIf(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryStyleType_Table, "").ToString
+        stl = If(HasDefaultStyles, Me.Client.DefaultTableStyle.QueryStyleType_Table.ToString, "")
         document = CreateDocElement(document, _
                                     rootElement, _
                                     mvarItemQueryStyleType_Table, _
@@ -1113,9 +1115,9 @@ Partial Public Class QueryBase
         If (mvarItemCPGraph2DSetting Is Nothing) Then
             mvarItemCPGraph2DSetting = document.CreateElement(GetType(CPGraph2DSetting).Name)
             rootElement.AppendChild(mvarItemCPGraph2DSetting)
-            ' Me.Client must be set whenever the element is missing, since its default 2D
-            ' settings are read here.
-            mvarItemCPGraph2DSetting.InnerXml = Me.Client.DefaultCPGraph2DSetting.GetInnerXML
+            ' When Me.Client is set and the element is missing, its default 2D settings are
+            ' read here.
+            If Me.Client IsNot Nothing Then mvarItemCPGraph2DSetting.InnerXml = Me.Client.DefaultCPGraph2DSetting.GetInnerXML
 
         End If
 
