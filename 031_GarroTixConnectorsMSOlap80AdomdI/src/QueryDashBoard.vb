@@ -463,6 +463,8 @@ Public Class QueryDashBoard
                     Dim PanelElName0 As String = String.Empty
                     Dim ItemElName0 As String = String.Empty
 
+                    LinkedParamList = Nothing
+
                     For Each elem As XmlElement In el0.ChildNodes
 
                         Select Case elem.Name
@@ -1537,7 +1539,7 @@ Public Class QueryDashBoard
         End While
 
         If Not IsFound Then Return Nothing
-        Return Nothing
+        Return CType(en.Current, QueryParameter)
 
     End Function
 
@@ -1735,9 +1737,9 @@ Public Class QueryDashBoard
                     mvarShortTooltip &= " Panels         : " & vartmpCount.ToString
                 End If
 
-            End If
+                mvarShortTooltip &= vbNewLine
 
-            mvarShortTooltip &= vbNewLine
+            End If
 
             Return mvarShortTooltip
 
@@ -1852,7 +1854,6 @@ Public Class QueryDashBoard
         Dim xmlRoot As XmlElement
         If doc Is Nothing Then myDoc = QueryDocument Else myDoc = doc
         If root Is Nothing Then xmlRoot = myDoc.DocumentElement Else xmlRoot = root
-        xmlRoot = myDoc.DocumentElement
         mvarItemRoot = xmlRoot
         ' The location attribute is blanked on every build. Loading takes the location from the
         ' path instead.
@@ -1907,9 +1908,8 @@ Public Class QueryDashBoard
                     End If
                     Dim objPanel As XmlElement = Nothing
                     For Each el As XmlElement In elementChilds.ChildNodes
-                        ' The lookup uses p.ItemName while the name written below is panelname.
-                        ' The two differ only for an unnamed panel.
-                        If el.GetAttribute("name") = p.ItemName Then
+                        ' The lookup uses panelname, the same name written below.
+                        If el.GetAttribute("name") = panelname Then
                             objPanel = el
                             Exit For
                         End If
@@ -1963,18 +1963,20 @@ Public Class QueryDashBoard
         Me.Direction = CType([Enum].Parse(GetType(QueryDocumentDirection), directionValue), QueryDocumentDirection)
         ItemDescription = xmlRoot.GetAttribute("description")
         mvarItemComments = CType(xmlRoot.GetElementsByTagName("Comments").Item(0), XmlElement)
-        ' The document must contain a QueryDashBoardGroups element. When it is absent qdgNode
-        ' stays Nothing and the loop below throws.
+        ' When the document has no QueryDashBoardGroups element qdgNode stays Nothing and no
+        ' groups are loaded.
         qdgNode = CType(xmlRoot.GetElementsByTagName("QueryDashBoardGroups").Item(0), XmlElement)
 
         mvarQueryDashBoardGroups = New QueryDashBoardGroups(Me)
 
         ' GetElementsByTagName searches all descendants. Every group found is added without the
         ' IsValidDocument check that the QueryDashBoardGroups property applies.
-        For Each node As XmlNode In qdgNode.GetElementsByTagName("QueryDashBoardGroup")
-            Dim qdg As QueryDashBoardGroup = New QueryDashBoardGroup(Me, CType(node, XmlElement))
-            mvarQueryDashBoardGroups.Add(qdg)
-        Next
+        If Not qdgNode Is Nothing Then
+            For Each node As XmlNode In qdgNode.GetElementsByTagName("QueryDashBoardGroup")
+                Dim qdg As QueryDashBoardGroup = New QueryDashBoardGroup(Me, CType(node, XmlElement))
+                mvarQueryDashBoardGroups.Add(qdg)
+            Next
+        End If
 
         Dim xpath As String = "/" + xmlRoot.Name + "/LinkedParameters"
         Dim xns As XmlNodeList = xmlRoot.SelectNodes(xpath)
