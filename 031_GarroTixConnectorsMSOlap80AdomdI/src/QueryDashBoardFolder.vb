@@ -49,6 +49,7 @@ Public Class QueryDashBoardFolder
     Public Sub New(ByRef MyQueryDashBoardFolder As QueryDashBoardFolder, ByVal MyName As String)
         MyBase.New()
         mvarClient = MyQueryDashBoardFolder.Client
+        mvarObjectType = ObjectTypeEnum.QueryDashboardFolder
         mvarParent = MyQueryDashBoardFolder
         mvarQueryDashBoardFolders = New QueryDashBoardFolders(Me)
         mvarItemName = MyName
@@ -181,7 +182,7 @@ Public Class QueryDashBoardFolders
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
-            Return IndexOf(MyCategory)
+            Return List.IndexOf(Item(MyCategory.ItemName))
         End If
     End Function
 
