@@ -44,16 +44,18 @@ Public Class QueryDashBoardGroup
             ' elements are all invalid rescans the XML on every read.
             If mvarQueryDashBoardPanels.Count = 0 Then
                 Dim mvartItemChild As XmlElement
+                Dim mvartItemNode As XmlNode
                 Dim mvarNewPanel As QueryDashBoardPanel
 
                 If mvarQueryDashBoardPanels Is Nothing Then mvarQueryDashBoardPanels = New QueryDashBoardPanels(Me)
                 If mvarItemQueryDashBoardPanels Is Nothing Then Return mvarQueryDashBoardPanels
                 If mvarItemQueryDashBoardPanels.ChildNodes Is Nothing Then Return mvarQueryDashBoardPanels
                 If mvarItemQueryDashBoardPanels.ChildNodes.Count <= 0 Then Return mvarQueryDashBoardPanels
-                ' Every child of the panels element must be an element node. A comment or text
-                ' node fails the cast to XmlElement.
-                For Each mvartItemChild In mvarItemQueryDashBoardPanels.ChildNodes
-                    If mvartItemChild.Name = "QueryDashBoardPanel" Then
+                ' Only element children of the panels element are read; comment or text
+                ' nodes are skipped.
+                For Each mvartItemNode In mvarItemQueryDashBoardPanels.ChildNodes
+                    mvartItemChild = TryCast(mvartItemNode, XmlElement)
+                    If mvartItemChild IsNot Nothing AndAlso mvartItemChild.Name = "QueryDashBoardPanel" Then
                         mvarNewPanel = New QueryDashBoardPanel(Me, mvartItemChild)
                         ' Panel elements that fail validation are left in the document but
                         ' kept out of the collection.
