@@ -885,6 +885,7 @@ Public Class QueryDashBoardPanel
         Set(ByVal value As QueryPanelTypeEnum)
             If mvarItemPanelType Is Nothing Then
                 mvarItemPanelType = QueryDocument.CreateElement("PanelType")
+                mvarItemRoot.AppendChild(mvarItemPanelType)
             End If
             mvarItemPanelType.SetAttribute("value", value.ToString)
             QueryDashBoard.SaveDocument()
@@ -1096,7 +1097,7 @@ Public Class QueryDashBoardPanel
         Dim MySource As QueryEditor = Nothing
         MySource = MySourceUlaz
         Dim sTest As String
-        If MySourceUlaz.IsExceptionDefined = True Then
+        If MySourceUlaz.IsExceptionDefined = True AndAlso Not MySource Is MySourceUlaz Then
             For Each oQueryException As QueryException In MySourceUlaz.QueryExceptions
                 MySource.QueryExceptions.Add(oQueryException)
             Next
@@ -1937,6 +1938,11 @@ Public Class QueryDashBoardPanel
             ' names, MDX and the default command are then set on top, and exceptions and parameter
             ' MDX are reset to empty.
             mvarItemRoot.InnerXml = MySource.InnerXML
+            If VersionSwitch.IsStableVersion Then
+                InitialiseDocument()
+            Else
+                Init()
+            End If
             ServerName = MySource.Level.Server.NetworkName
             DatabaseName = MySource.Level.Database.Name
             CubeName = MySource.Level.Cube.Name
@@ -1960,10 +1966,15 @@ Public Class QueryDashBoardPanel
                 mvarDefaultMdxCommand = MdxCommand
                 Return
             End If
+            mvarItemRoot.InnerXml = MySource.InnerXML
+            If VersionSwitch.IsStableVersion Then
+                InitialiseDocument()
+            Else
+                Init()
+            End If
             ServerName = MySource.Level.Server.NetworkName
             DatabaseName = MySource.Level.Database.Name
             CubeName = MySource.Level.Cube.Name
-            mvarItemRoot.InnerXml = MySource.InnerXML
 
             If MyMdxCommand <> "" Then
                 MdxCommand = MyMdxCommand
@@ -2117,6 +2128,7 @@ Public Class QueryDashBoardPanel
         Dim myFindServerName As String = FindServerName
         Dim myFindDatabaseName As String = FindDatabaseName
         Dim myFindCubeName As String = FindCubeName
+        Dim changed1 As Boolean = False
 
         'Parameters
         Dim myParameterNode As XmlNode = ItemRoot.SelectSingleNode("QueryParameters")
@@ -2258,15 +2270,14 @@ Public Class QueryDashBoardPanel
                                 Dim myConnectionString As String = mycdata.Value
                                 If Not myConnectionString = "" Then
                                     If myFindServerName <> "*" Then
-                                        ' Replace works on the upper-cased string, so the whole
-                                        ' connection string is stored in upper case. It also
-                                        ' matches prefixes. For example, "Data Source=srvA;Initial
-                                        ' Catalog=Sales" with find "srva" and new "srvB" becomes
-                                        ' "DATA SOURCE=SRVB;INITIAL CATALOG=SALES". "DATA
-                                        ' SOURCE=SRVAB" would become "DATA SOURCE=SRVBB". The text
-                                        ' must read exactly "DATA SOURCE=" with no spaces around
-                                        ' "=".
-                                        myConnectionString = myConnectionString.ToUpper.Replace("DATA SOURCE=" & myFindServerName.ToUpper, "DATA SOURCE=" & MyServerName.ToUpper)
+                                        ' The match ignores case, and the rest of the connection
+                                        ' string keeps its case. It also matches prefixes. For
+                                        ' example, "Data Source=srvA;Initial Catalog=Sales" with
+                                        ' find "srva" and new "srvB" becomes "DATA
+                                        ' SOURCE=srvB;Initial Catalog=Sales". "Data Source=srvAB"
+                                        ' would become "DATA SOURCE=srvBB". The text must read
+                                        ' "DATA SOURCE=", in any case, with no spaces around "=".
+                                        myConnectionString = System.Text.RegularExpressions.Regex.Replace(myConnectionString, "DATA SOURCE=" & System.Text.RegularExpressions.Regex.Escape(myFindServerName), "DATA SOURCE=" & MyServerName.Replace("$", "$$"), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                                     End If
                                     If Not myConnectionString = "" Then
                                         mycdata.Value = myConnectionString
@@ -2274,6 +2285,9 @@ Public Class QueryDashBoardPanel
                                 End If
                             End If
                         End If
+                    End If
+                    If changed Then
+                        changed1 = True
                     End If
 
                 Next
@@ -2283,7 +2297,6 @@ Public Class QueryDashBoardPanel
         End If
 
         '1
-        Dim changed1 As Boolean = False
         Try
             If MyServerName <> "*" Then
                 If MyServerName <> "" Then
@@ -2353,9 +2366,8 @@ Public Class QueryDashBoardPanel
                 End If
             End If
 
-            ' Only changes to the panel's own server, database or cube set changed1. Edits made to
-            ' parameter nodes above are not written to mvarItemFile by this call unless one of
-            ' those also changed.
+            ' changed1 is set by the panel's own server, database and cube updates above and by
+            ' any parameter edited in the loop.
             If changed1 Then
                 QueryDocument.Save(mvarItemFile)
             End If
