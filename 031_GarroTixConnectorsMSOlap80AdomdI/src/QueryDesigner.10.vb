@@ -313,11 +313,8 @@ Partial Public Class QueryDesigner
                                     Next
 
                                     InnerFunctionNode.AppendChild(GrandGrandParentElement)
-                                    ' The function node is attached only inside the parameters
-                                    ' test. An ancestor function with no parameters is built
-                                    ' but not written.
-                                    GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                                 End If
+                                GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                             Catch ex As Exception
                             End Try
                         Next
@@ -413,10 +410,8 @@ Partial Public Class QueryDesigner
                             Next
 
                             InnerFunctionNode.AppendChild(GrandGrandParentElement)
-                            ' Same rule as for ancestors: written only when the function has
-                            ' at least one parameter.
-                            GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                         End If
+                        GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                     End If
                 Catch ex As Exception
                 End Try
@@ -720,11 +715,10 @@ Partial Public Class QueryDesigner
                                         Next
 
                                         InnerFunctionNode.AppendChild(GrandGrandParentElement)
-                                        ' For chain entries the function hangs under that
-                                        ' entry's own element, not under InnerFunctions. It is
-                                        ' written only when it has at least one parameter.
-                                        GrParent.AppendChild(InnerFunctionNode)
                                     End If
+                                    ' For chain entries the function hangs under that
+                                    ' entry's own element, not under InnerFunctions.
+                                    GrParent.AppendChild(InnerFunctionNode)
 
                             End Select
                             ParentElement.AppendChild(GrParent)
@@ -823,13 +817,12 @@ Partial Public Class QueryDesigner
                             Next
 
                             InnerFunctionNode.AppendChild(GrandGrandParentElement)
-                            GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                         End If
+                        GrandParentInnerFuncs.AppendChild(InnerFunctionNode)
                     End If
                 Catch ex As Exception
                 End Try
-                ' Attached even when empty, for example when the function has no parameters or
-                ' writing it threw.
+                ' Attached even when empty, for example when writing the function threw.
                 ChildNode.AppendChild(GrandParentInnerFuncs)
             Else
                 If Not PO.ServerObject Is Nothing AndAlso _
@@ -1180,8 +1173,8 @@ Partial Public Class QueryDesigner
                                             Next
 
                                             InnerFunctionNode.AppendChild(GrandGrandParentElement)
-                                            GrParent.AppendChild(InnerFunctionNode)
                                         End If
+                                        GrParent.AppendChild(InnerFunctionNode)
 
                                 End Select
                                 ParentElement.AppendChild(GrParent)
