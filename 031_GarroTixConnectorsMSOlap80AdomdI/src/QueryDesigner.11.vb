@@ -37,6 +37,7 @@ Partial Public Class QueryDesigner
         ' members, then functions.
         If mvarItemDataAxis Is Nothing Then
             mvarItemDataAxis = QueryDocument.CreateElement("QueryDataAxis")
+            QueryDocument.DocumentElement.AppendChild(mvarItemDataAxis)
 
             myItemAxisMembers = QueryDocument.CreateElement("QueryAxisMembers")
             myItemAxisFunctions = QueryDocument.CreateElement("QueryAxisFunctions")
