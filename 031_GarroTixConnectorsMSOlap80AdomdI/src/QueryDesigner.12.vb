@@ -65,6 +65,7 @@ Partial Public Class QueryDesigner
 			mvarItemRowAxis_QueryAxisFunctions = QueryDocument.CreateElement("QueryAxisFunctions")
 			mvarItemRowAxis.AppendChild(mvarItemRowAxis_QueryAxisMembers)
 			mvarItemRowAxis.AppendChild(mvarItemRowAxis_QueryAxisFunctions)
+			QueryDocument.DocumentElement.AppendChild(mvarItemRowAxis)
 		Else
 			' If the stored element has another name, neither section is picked up here and both
 			' are created fresh and appended to it below.
@@ -228,6 +229,7 @@ Partial Public Class QueryDesigner
 			mvarItemColumnAxis_QueryAxisFunctions = QueryDocument.CreateElement("QueryAxisFunctions")
 			mvarItemColumnAxis.AppendChild(mvarItemColumnAxis_QueryAxisMembers)
 			mvarItemColumnAxis.AppendChild(mvarItemColumnAxis_QueryAxisFunctions)
+			QueryDocument.DocumentElement.AppendChild(mvarItemColumnAxis)
 		Else
 			If mvarItemColumnAxis.Name.Equals("QueryColumnAxis") = True Then
 				If mvarItemColumnAxis.ChildNodes Is Nothing = False Then
@@ -405,7 +407,7 @@ Partial Public Class QueryDesigner
 						Else
 							' When rebuilding returns Nothing, the user is told and the member's
 							' UniqueName is kept in MissingMembers so it can be reported later.
-							ReconstructErrorMessage(srcString)
+							ReconstructErrorMessage(srcString, mvarXMLChild)
 							ItIsMissingMember(mvarXMLChild)
 						End If
 					Else
