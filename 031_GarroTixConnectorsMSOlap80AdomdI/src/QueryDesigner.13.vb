@@ -29,7 +29,7 @@ Partial Public Class QueryDesigner
         ' Named layout: the element is recognised by a non-empty attribute at index 7 called
         ' "MdxExpression". Attributes 1 to 3 must still hold the dimension, hierarchy and
         ' level unique names, compared case-insensitively.
-        If myelement.Attributes.Count > 6 AndAlso myelement.Attributes.Item(7).Name = "MdxExpression" AndAlso myelement.Attributes.Item(7).InnerText <> "" Then
+        If myelement.Attributes.Count > 7 AndAlso myelement.Attributes.Item(7).Name = "MdxExpression" AndAlso myelement.Attributes.Item(7).InnerText <> "" Then
             isexpression = 1
         Else
             isexpression = 0
@@ -136,7 +136,7 @@ Partial Public Class QueryDesigner
             ' Second layout: the element is recognised by an attribute named "MdxExpression"
             ' at index 8. Values below are then read purely by position, so attribute order in
             ' the saved XML must not change.
-            If myelement.Attributes.Count > 6 AndAlso myelement.Attributes.Item(8).Name = "MdxExpression" AndAlso myelement.Attributes.Item(8).InnerText <> "" Then
+            If myelement.Attributes.Count > 8 AndAlso myelement.Attributes.Item(8).Name = "MdxExpression" AndAlso myelement.Attributes.Item(8).InnerText <> "" Then
                 isexpression = 1
             Else
                 isexpression = 0
@@ -169,7 +169,7 @@ Partial Public Class QueryDesigner
                     Dim calcmember2 As New Server.Member(lv)
                     calcmember2.UniqueName = myelement.Attributes.Item(7).InnerText
                     mm = Cube.MemberFromUniqueName(myelement.Attributes.Item(7).InnerText)
-                    Dim calcmember1 As New Server.LocalCalculatedMember(mm)
+                    Dim calcmember1 As New Server.LocalCalculatedMember(If(mm Is Nothing, calcmember2, mm))
 
                     Try
                         calcmember1.Dimension.UniqueName = myelement.Attributes.Item(1).InnerText
