@@ -284,7 +284,7 @@ Partial Public Class QueryDesigner
                 mvarFilterParserObjects.Add(parentObj)
                 parentObj.AxisIndexEnum = AdomdInterop.Server.AxisIndexEnum.FilterAxisEnum
               Else ' Not found member
-                ReconstructErrorMessage(SourceName, CType(Nothing, System.Xml.XmlElement))
+                ReconstructErrorMessage(SourceName, xItem)
                 ItIsMissingMember(xItem)
               End If
             Else
