@@ -128,7 +128,7 @@ Partial Public Class QueryDesigner
                                         ' A value is taken only when the first child is a CDATA
                                         ' section. Plain text content leaves the property
                                         ' unchanged.
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             ' XmlConvert.ToBoolean accepts "true", "false", "1"
                                             ' and "0". Any other text throws FormatException,
@@ -145,7 +145,7 @@ Partial Public Class QueryDesigner
                                             mvarAxisFunction.FunctionItemName = ""
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             ' Taken exactly as stored, with no trimming.
                                             mvarAxisFunction.FunctionItemName = mxmlcData.Value
@@ -160,7 +160,7 @@ Partial Public Class QueryDesigner
                                             mvarAxisFunction.FunctionName = ""
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             mvarAxisFunction.FunctionName = mxmlcData.Value
                                         End If
@@ -174,7 +174,7 @@ Partial Public Class QueryDesigner
                                             mvarAxisFunction.FunctionStandardOrder = False
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             ' Read with the same boolean rules as FunctionIsLocal,
                                             ' so "1" gives True and "yes" throws.
@@ -190,35 +190,35 @@ Partial Public Class QueryDesigner
                                             mvarAxisFunction.FunctionExpression = ""
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             mvarAxisFunction.FunctionExpression = mxmlcData.Value
                                         End If
 
                                     Case "FunctionWithExpression"
                                         If ItemAxisFunctionParameterNode.ChildNodes Is Nothing Then
-                                            mvarAxisFunction.FunctionExpression = ""
+                                            mvarAxisFunction.WithExpression = ""
                                         End If
 
                                         If ItemAxisFunctionParameterNode.ChildNodes.Count <= 0 Then
-                                            mvarAxisFunction.FunctionExpression = ""
+                                            mvarAxisFunction.WithExpression = ""
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             mvarAxisFunction.WithExpression = mxmlcData.Value
                                         End If
 
                                     Case "FunctionHelperExpression"
                                         If ItemAxisFunctionParameterNode.ChildNodes Is Nothing Then
-                                            mvarAxisFunction.FunctionExpression = ""
+                                            mvarAxisFunction.FunctionHelperExpression = ""
                                         End If
 
                                         If ItemAxisFunctionParameterNode.ChildNodes.Count <= 0 Then
-                                            mvarAxisFunction.FunctionExpression = ""
+                                            mvarAxisFunction.FunctionHelperExpression = ""
                                         End If
 
-                                        If ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                        If ItemAxisFunctionParameterNode.ChildNodes.Count > 0 AndAlso ItemAxisFunctionParameterNode.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                             mxmlcData = DirectCast(ItemAxisFunctionParameterNode.ChildNodes(0), System.Xml.XmlCDataSection)
                                             mvarAxisFunction.FunctionHelperExpression = mxmlcData.Value
                                         End If
@@ -254,7 +254,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterExpressionConnector = ParserParameterExpressionConnector.NoExpression
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
 
                                                                             ' The connector may be stored either as its numeric
@@ -297,7 +297,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterExpression = ""
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                             ' Stored as the raw expression text from the CDATA
                                                                             ' section.
@@ -313,7 +313,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterMembersExpression = ""
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                             mvarAxisFunctionParameter.ParameterMembersExpression = mxmlcData.Value
                                                                         End If
@@ -327,7 +327,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterIsNumeric = False
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                             ' Same boolean rules as above. A value other than
                                                                             ' true/false/1/0 throws and ends reading.
@@ -343,7 +343,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.NoOperator
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
 
                                                                             ' The operator may be stored either as a numeric
@@ -385,6 +385,8 @@ Partial Public Class QueryDesigner
                                                                                     mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.LowerEqual
                                                                                 Case ParserParameterOperator.ParameterValue.ToString
                                                                                     mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.ParameterValue
+                                                                                Case ParserParameterOperator.LIKE.ToString
+                                                                                    mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.LIKE
                                                                                 Case Else
                                                                                     mvarAxisFunctionParameter.ParameterOperator = ParserParameterOperator.NoOperator
                                                                             End Select
@@ -400,7 +402,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterValueNumeric = Nothing
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                             mvarAxisFunctionParameter.ParameterValueNumeric = System.Xml.XmlConvert.ToDouble(mxmlcData.Value)
                                                                         End If
@@ -414,7 +416,7 @@ Partial Public Class QueryDesigner
                                                                             mvarAxisFunctionParameter.ParameterValueExpression = ""
                                                                         End If
 
-                                                                        If ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                        If ItemAxisParameter.ChildNodes.Count > 0 AndAlso ItemAxisParameter.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                                                             mxmlcData = DirectCast(ItemAxisParameter.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                             ' Kept as text. It sits next to
                                                                             ' ParameterValueNumeric, and the shown code does not
