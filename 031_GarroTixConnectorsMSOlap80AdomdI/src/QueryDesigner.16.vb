@@ -117,6 +117,7 @@ Partial Public Class QueryDesigner
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
                                             mvarParserFunction.FunctionIsLocal = False
+                                            Exit Select
                                         End If
 
                                         ' Values are expected as CDATA, and only the first
@@ -141,6 +142,7 @@ Partial Public Class QueryDesigner
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
                                             mvarParserFunction.FunctionItemName = ""
+                                            Exit Select
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -156,6 +158,7 @@ Partial Public Class QueryDesigner
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
                                             mvarParserFunction.FunctionName = ""
+                                            Exit Select
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -171,6 +174,7 @@ Partial Public Class QueryDesigner
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
                                             mvarParserFunction.FunctionStandardOrder = False
+                                            Exit Select
                                         End If
 
                                         ' Same rules as FunctionIsLocal: for example "1" gives
@@ -188,6 +192,7 @@ Partial Public Class QueryDesigner
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
                                             mvarParserFunction.FunctionExpression = ""
+                                            Exit Select
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -197,11 +202,12 @@ Partial Public Class QueryDesigner
                                     Case "FunctionWithExpression"
 
                                         If objItemColumnFunctionProperty.ChildNodes Is Nothing = True Then
-                                            mvarParserFunction.FunctionExpression = ""
+                                            mvarParserFunction.WithExpression = ""
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
-                                            mvarParserFunction.FunctionExpression = ""
+                                            mvarParserFunction.WithExpression = ""
+                                            Exit Select
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -214,11 +220,12 @@ Partial Public Class QueryDesigner
                                     Case "FunctionHelperExpression"
 
                                         If objItemColumnFunctionProperty.ChildNodes Is Nothing = True Then
-                                            mvarParserFunction.FunctionExpression = ""
+                                            mvarParserFunction.FunctionHelperExpression = ""
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes.Count <= 0 Then
-                                            mvarParserFunction.FunctionExpression = ""
+                                            mvarParserFunction.FunctionHelperExpression = ""
+                                            Exit Select
                                         End If
 
                                         If objItemColumnFunctionProperty.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -267,6 +274,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterExpressionConnector = ParserParameterExpressionConnector.None
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -304,6 +312,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterExpression = ""
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -319,6 +328,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterMembersExpression = ""
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -334,6 +344,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterIsNumeric = False
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -351,6 +362,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterOperator = ParserParameterOperator.None
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -395,6 +407,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterValueNumeric = 0
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
@@ -410,6 +423,7 @@ Partial Public Class QueryDesigner
 
                                                                         If objItemColumnFunctionParameter.ChildNodes.Count <= 0 Then
                                                                             mvarParserFunctionParameter.ParameterValueExpression = ""
+                                                                            Exit Select
                                                                         End If
 
                                                                         If objItemColumnFunctionParameter.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
