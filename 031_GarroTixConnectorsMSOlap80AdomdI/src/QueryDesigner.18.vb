@@ -544,7 +544,7 @@ Partial Public Class QueryDesigner
             ' an earlier cached view is removed so that its dimension and measure lists are
             ' not left behind.
             If Not cachedCubeViewNode Is Nothing Then
-                QueryDocument.RemoveChild(cachedCubeViewNode)
+                mvarItemRoot.RemoveChild(cachedCubeViewNode)
             End If
         End If
 
