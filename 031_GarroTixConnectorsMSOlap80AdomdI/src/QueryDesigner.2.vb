@@ -110,7 +110,7 @@ Partial Public Class QueryDesigner
         mymeasure.MemberChildrenCardinality = MemberChildrenCardinality
         mymeasure.MemberDefault = MemberDefault
         mymeasure.MemberExpression = myExpression
-        mymeasure.MemberKey = ""
+        mymeasure.MemberKey = MemberKey
         mymeasure.MemberIsPlaceholder = MemberIsPlaceholder
         mymeasure.MemberIsData = MemberIsData
         mymeasure.MDXwithALL = MyMDXwithALLExpression
