@@ -166,7 +166,7 @@ Partial Public Class QueryDesigner
                                             ' read. A plain text child is not converted and
                                             ' leaves the property at its default. The same rule
                                             ' holds for every property below.
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 ' An unparsable boolean throws here, and that
                                                 ' exception ends this hierarchy's reading in the
@@ -180,7 +180,7 @@ Partial Public Class QueryDesigner
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
                                                 CPInnerFunction.FunctionItemName = ""
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.FunctionItemName = xmlcds.Value
                                             End If
@@ -191,7 +191,7 @@ Partial Public Class QueryDesigner
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
                                                 CPInnerFunction.FunctionName = ""
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.FunctionName = xmlcds.Value
                                             End If
@@ -202,7 +202,7 @@ Partial Public Class QueryDesigner
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
                                                 CPInnerFunction.FunctionStandardOrder = False
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.FunctionStandardOrder = XmlConvert.ToBoolean(xmlcds.Value)
                                             End If
@@ -213,29 +213,29 @@ Partial Public Class QueryDesigner
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
                                                 CPInnerFunction.FunctionExpression = ""
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.FunctionExpression = xmlcds.Value
                                             End If
                                         Case "FunctionWithExpression"
                                             If CurrentInnerFunctionPropertyElement.ChildNodes Is Nothing Then
-                                                CPInnerFunction.FunctionExpression = ""
+                                                CPInnerFunction.WithExpression = ""
                                             End If
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
-                                                CPInnerFunction.FunctionExpression = ""
+                                                CPInnerFunction.WithExpression = ""
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.WithExpression = xmlcds.Value
                                             End If
                                         Case "FunctionHelperExpression"
                                             If CurrentInnerFunctionPropertyElement.ChildNodes Is Nothing Then
-                                                CPInnerFunction.FunctionExpression = ""
+                                                CPInnerFunction.FunctionHelperExpression = ""
                                             End If
                                             If CurrentInnerFunctionPropertyElement.ChildNodes.Count <= 0 Then
-                                                CPInnerFunction.FunctionExpression = ""
+                                                CPInnerFunction.FunctionHelperExpression = ""
                                             End If
-                                            If CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If CurrentInnerFunctionPropertyElement.ChildNodes.Count > 0 AndAlso CurrentInnerFunctionPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim xmlcds As XmlCDataSection = CType(CurrentInnerFunctionPropertyElement.ChildNodes(0), XmlCDataSection)
                                                 CPInnerFunction.FunctionHelperExpression = xmlcds.Value
                                             End If
@@ -276,7 +276,7 @@ Partial Public Class QueryDesigner
                                                                         ' As with the function properties, only a CDATA
                                                                         ' first child sets the connector. Other content
                                                                         ' leaves the default of the new parameter.
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             ' A connector is accepted either as its numeric code
                                                                             ' or as the member name of
@@ -318,7 +318,7 @@ Partial Public Class QueryDesigner
                                                                         End If
                                                                         ' The expression text is stored exactly as written
                                                                         ' in the CDATA, with no trimming or validation here.
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             FunctionParameter.ParameterExpression = xmlcds.Value
                                                                         End If
@@ -329,7 +329,7 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes.Count <= 0 Then
                                                                             FunctionParameter.ParameterMembersExpression = ""
                                                                         End If
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             FunctionParameter.ParameterMembersExpression = xmlcds.Value
                                                                         End If
@@ -340,7 +340,7 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes.Count <= 0 Then
                                                                             FunctionParameter.ParameterIsNumeric = False
                                                                         End If
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             ' The same ToBoolean rule applies: any value other
                                                                             ' than "true", "false", "1" or "0" throws into the
@@ -354,7 +354,7 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes.Count <= 0 Then
                                                                             FunctionParameter.ParameterOperator = CPInnerFunctionOperator.OperatorNone
                                                                         End If
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             ' An operator is accepted either as its numeric code
                                                                             ' "0" to "9" (the number the writer stores) or as a
@@ -407,7 +407,7 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes.Count <= 0 Then
                                                                             FunctionParameter.ParameterValueNumeric = 0
                                                                         End If
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             FunctionParameter.ParameterValueNumeric = XmlConvert.ToDouble(xmlcds.Value)
                                                                         End If
@@ -418,7 +418,7 @@ Partial Public Class QueryDesigner
                                                                         If CurrentParameterPropertyElement.ChildNodes.Count <= 0 Then
                                                                             FunctionParameter.ParameterValueExpression = ""
                                                                         End If
-                                                                        If CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                        If CurrentParameterPropertyElement.ChildNodes.Count > 0 AndAlso CurrentParameterPropertyElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                             Dim xmlcds As XmlCDataSection = CType(CurrentParameterPropertyElement.ChildNodes(0), XmlCDataSection)
                                                                             FunctionParameter.ParameterValueExpression = xmlcds.Value
                                                                         End If
