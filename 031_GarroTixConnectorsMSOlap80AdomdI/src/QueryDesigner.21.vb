@@ -164,9 +164,9 @@ Partial Public Class QueryDesigner
                                 Next
                                 'Add Parameters to Function
                                 MyInnerFunctionNode.AppendChild(MyInnerFunctionParametersNode)
-                                'Add Function to Functions
-                                MyInnerFunctionsNode.AppendChild(MyInnerFunctionNode)
                             End If
+                            'Add Function to Functions
+                            MyInnerFunctionsNode.AppendChild(MyInnerFunctionNode)
                         Next
                         MyHeirarchyCPNode.AppendChild(MyInnerFunctionsNode)
                         'Add Heirarchy to ColumnCPHeirarchies
