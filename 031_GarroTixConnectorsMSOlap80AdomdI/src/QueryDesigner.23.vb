@@ -40,7 +40,7 @@ Partial Public Class QueryDesigner
         mvarQueryDocument.Save(mvarItemFile)
 
         If mvarInnerQueries Is Nothing Then mvarInnerQueries = New DesignerInnerQueries
-        mvarInnerQueries.Clear()
+        mvarInnerQueries = New DesignerInnerQueries
         If Not (MyDesignerInnerQueries Is Nothing) AndAlso MyDesignerInnerQueries.Count > 0 Then
             For Each designerInnerQuery As DesignerInnerQuery In MyDesignerInnerQueries
                 ' Items are cloned so the caller's list and objects are not shared. Adding
@@ -84,11 +84,10 @@ Partial Public Class QueryDesigner
         If MyInnerXML Is Nothing Then Exit Function
         If mvarItemDesignerInnerQueries Is Nothing Then Exit Function
         If Not (mvarItemDesignerInnerQueries.ChildNodes Is Nothing) AndAlso mvarItemDesignerInnerQueries.ChildNodes.Count > 0 Then
-            mvarItemDesignerInnerQueries.RemoveAll()
+            mvarItemDesignerInnerQueries.InnerXml = String.Empty
         End If
-        ' The UseInnerQuery attribute removed above is not put back, because InnerXml sets
-        ' only the content; the next parse then reads UseInnerQuery as False. Text that is not
-        ' well-formed XML makes this assignment throw.
+        ' Only the child content is replaced, so the UseInnerQuery attribute is kept. Text
+        ' that is not well-formed XML makes this assignment throw.
         mvarItemDesignerInnerQueries.InnerXml = MyInnerXML
         ' The cached list is not touched here, so the DesignerInnerQueries property keeps
         ' returning the old entries while that list is non-empty.
@@ -474,8 +473,8 @@ Public Class ZaldezoQueryDynamicDocument
 
             documentNode.AppendChild(dashboardsNode)
 
-            For Each designer In designers
-                designer.BuildXmlDocument(dashboardsNode, doc, True, True)
+            For Each dashboard In dashboards
+                dashboard.BuildXmlDocument(dashboardsNode, doc)
             Next
         End With
 
