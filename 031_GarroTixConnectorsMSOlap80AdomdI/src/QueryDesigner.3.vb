@@ -81,7 +81,7 @@ Partial Public Class QueryDesigner
                                                ' Only the first child node is read, and only when
                                                ' it is a CDATA section. Plain text content leaves
                                                ' the property at its initial value.
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    ' XmlConvert.ToBoolean accepts only "true", "false",
                                                    ' "1" or "0", ignoring surrounding whitespace.
@@ -92,21 +92,21 @@ Partial Public Class QueryDesigner
                                            Case "FunctionItemName"
                                                If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionItemName = ""
                                                If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionItemName = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    _CPInnerFunctionElem.FunctionItemName = _CDataSect.Value
                                                End If
                                            Case "FunctionName"
                                                If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionName = ""
                                                If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionName = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    _CPInnerFunctionElem.FunctionName = _CDataSect.Value
                                                End If
                                            Case "FunctionStandardOrder"
                                                If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionStandardOrder = False
                                                If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionStandardOrder = False
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    ' Same rule as above: only "true", "false", "1" or
                                                    ' "0" are accepted, and any other text drops this
@@ -116,7 +116,7 @@ Partial Public Class QueryDesigner
                                            Case "FunctionExpression"
                                                If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionExpression = ""
                                                If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionExpression = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    _CPInnerFunctionElem.FunctionExpression = _CDataSect.Value
                                                End If
@@ -124,18 +124,18 @@ Partial Public Class QueryDesigner
                                            ' WithExpression, not in a property named after the
                                            ' element.
                                            Case "FunctionWithExpression"
-                                               If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionExpression = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionExpression = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.WithExpression = ""
+                                               If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.WithExpression = ""
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    _CPInnerFunctionElem.WithExpression = _CDataSect.Value
                                                End If
                                            ' The CDATA content here goes to
                                            ' FunctionHelperExpression.
                                            Case "FunctionHelperExpression"
-                                               If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionExpression = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionExpression = ""
-                                               If _CPInnerFunctionChildElement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                               If _CPInnerFunctionChildElement.ChildNodes Is Nothing Then _CPInnerFunctionElem.FunctionHelperExpression = ""
+                                               If _CPInnerFunctionChildElement.ChildNodes.Count <= 0 Then _CPInnerFunctionElem.FunctionHelperExpression = ""
+                                               If TypeOf _CPInnerFunctionChildElement.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                    _CDataSect = CType(_CPInnerFunctionChildElement.ChildNodes(0), System.Xml.XmlCDataSection)
                                                    _CPInnerFunctionElem.FunctionHelperExpression = _CDataSect.Value
                                                End If
@@ -169,7 +169,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterExpressionConnector = 0
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterExpressionConnector = 0
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                ' The connector may be saved either as a digit or as
                                                                                ' a ParserParameterExpressionConnector member name,
@@ -197,7 +197,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterExpression = ""
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterExpression = ""
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                _CPInnerFunctionParameter.ParameterExpression = _CDataSect.Value
                                                                            End If
@@ -205,7 +205,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterMembersExpression = ""
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterMembersExpression = ""
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                _CPInnerFunctionParameter.ParameterMembersExpression = _CDataSect.Value
                                                                            End If
@@ -213,7 +213,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterIsNumeric = False
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterIsNumeric = False
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                ' Only "true", "false", "1" or "0" are accepted
                                                                                ' here; anything else throws and drops the entry.
@@ -223,7 +223,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterOperator = 0
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterOperator = 0
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                ' The operator is accepted as a single digit 0
                                                                                ' through 9 or as a ParserParameterOperator member
@@ -260,7 +260,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterValueNumeric = 0
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterValueNumeric = 0
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                _CPInnerFunctionParameter.ParameterValueNumeric = System.Xml.XmlConvert.ToDouble(_CDataSect.Value)
                                                                            End If
@@ -268,7 +268,7 @@ Partial Public Class QueryDesigner
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes Is Nothing Then _CPInnerFunctionParameter.ParameterValueExpression = ""
                                                                            If _CPInnerFunctionParameterChildElem.ChildNodes.Count <= 0 Then _CPInnerFunctionParameter.ParameterValueExpression = ""
 
-                                                                           If _CPInnerFunctionParameterChildElem.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                                                           If TypeOf _CPInnerFunctionParameterChildElem.ChildNodes(0) Is System.Xml.XmlCDataSection Then
                                                                                _CDataSect = CType(_CPInnerFunctionParameterChildElem.ChildNodes(0), System.Xml.XmlCDataSection)
                                                                                ' Stored as it appears in the CDATA section, with no
                                                                                ' trimming or validation.
