@@ -36,10 +36,8 @@ Partial Public Class QueryDesigner
         Dim pom3 As String = ""
         Dim pom4 As String = ""
         Dim pom5 As String = ""
-        ' pom6 and the three collections below are created once per call, not once per entry.
-        ' A second Tuple or TupleMember entry in the same definition therefore adds its
-        ' strings after those of the first. Because the counter restarts, its prefixes begin
-        ' again at 6000000.
+        ' pom6 and the three collections below are created again for each entry, so every
+        ' Tuple or TupleMember link gets its own lists, with prefixes starting at 6000000.
         Dim pom6 As New GarroTix.Strings.CPStrings()
         Dim MySetMemberslStringsPOM As New GarroTix.Strings.CPStrings()
         Dim MySetHierarchiesStringsPOM As New GarroTix.Strings.CPStrings()
@@ -65,6 +63,10 @@ Partial Public Class QueryDesigner
         ' The loop casts each child to XmlElement, so every child must be an element. A
         ' comment or a preserved whitespace node ends the call with an InvalidCastException.
         For Each MyCPParentMember As XmlElement In MyParentElement.ChildNodes
+            pom6 = New GarroTix.Strings.CPStrings()
+            MySetMemberslStringsPOM = New GarroTix.Strings.CPStrings()
+            MySetHierarchiesStringsPOM = New GarroTix.Strings.CPStrings()
+            MySetDimensionsStringsPOM = New GarroTix.Strings.CPStrings()
             ' The option is read only when "Direction" is the first attribute and its value is
             ' not blank. An element with the attribute in another position, or with a blank
             ' value, falls through to the second layout handled by the ElseIf below.
@@ -603,13 +605,13 @@ Partial Public Class QueryDesigner
                         Dim pomStringValue As String = ""
                         Dim IsPreviousYMDParentElementFound As Boolean = False
 
-                        ' The loop variable is declared outside the loop, so afterwards it
-                        ' holds the last child, not the matching one. The flag only proves
-                        ' that an InnerFunction element exists somewhere. The checks below
-                        ' then require that element to be the last child.
+                        ' The loop variable is declared outside the loop and the loop stops
+                        ' at the first InnerFunction element, so afterwards it holds that
+                        ' element.
                         For Each CPMyParentMember In MyCPParentMember.ChildNodes
                             If CPMyParentMember.Name.Equals("InnerFunction") Then
                                 IsPreviousYMDParentElementFound = True
+                                Exit For
                             End If
                         Next
                         If IsPreviousYMDParentElementFound = False Then Return Nothing
@@ -621,8 +623,8 @@ Partial Public Class QueryDesigner
                         If CPMyParentMember.ChildNodes.Count <= 0 Then Return Nothing
 
                         Dim MyInnerFunctionParameters As New CPInnerFunction()
-                        ' Every child of InnerFunction must be an element, and each parameter
-                        ' element must have at least one child node. A value is taken only
+                        ' Every child of InnerFunction must be an element. A parameter element
+                        ' with no child node keeps its default. A value is taken only
                         ' when that first child is a CDATA section. Plain text content leaves
                         ' the property at its default.
                         For Each MyInnerFunctionParameter As XmlElement In CPMyParentMember.ChildNodes
@@ -635,7 +637,7 @@ Partial Public Class QueryDesigner
                                     ' XmlConvert.ToBoolean accepts only "true", "false", "1"
                                     ' and "0", with surrounding whitespace allowed. "True" or
                                     ' "yes" throws a FormatException.
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionIsLocal = XmlConvert.ToBoolean(pomXmlCdataSection.Value)
                                     End If
@@ -644,7 +646,7 @@ Partial Public Class QueryDesigner
                                         MyInnerFunctionParameters.FunctionItemName = ""
                                     End If
                                     If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionItemName = ""
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionItemName = pomXmlCdataSection.Value
                                     End If
@@ -653,7 +655,7 @@ Partial Public Class QueryDesigner
                                         MyInnerFunctionParameters.FunctionName = ""
                                     End If
                                     If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionName = ""
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionName = pomXmlCdataSection.Value
                                     End If
@@ -662,7 +664,7 @@ Partial Public Class QueryDesigner
                                         MyInnerFunctionParameters.FunctionStandardOrder = False
                                     End If
                                     If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionStandardOrder = False
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionStandardOrder = XmlConvert.ToBoolean(pomXmlCdataSection.Value)
                                     End If
@@ -671,25 +673,25 @@ Partial Public Class QueryDesigner
                                         MyInnerFunctionParameters.FunctionExpression = ""
                                     End If
                                     If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionExpression = ""
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionExpression = pomXmlCdataSection.Value
                                     End If
                                 Case "FunctionWithExpression"
                                     If MyInnerFunctionParameter.ChildNodes Is Nothing Then
-                                        MyInnerFunctionParameters.FunctionExpression = ""
+                                        MyInnerFunctionParameters.WithExpression = ""
                                     End If
-                                    If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionExpression = ""
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.WithExpression = ""
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.WithExpression = pomXmlCdataSection.Value
                                     End If
                                 Case "FunctionHelperExpression"
                                     If MyInnerFunctionParameter.ChildNodes Is Nothing Then
-                                        MyInnerFunctionParameters.FunctionExpression = ""
+                                        MyInnerFunctionParameters.FunctionHelperExpression = ""
                                     End If
-                                    If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionExpression = ""
-                                    If MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyInnerFunctionParameter.ChildNodes.Count <= 0 Then MyInnerFunctionParameters.FunctionHelperExpression = ""
+                                    If MyInnerFunctionParameter.ChildNodes.Count > 0 AndAlso MyInnerFunctionParameter.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         Dim pomXmlCdataSection As XmlCDataSection = MyInnerFunctionParameter.ChildNodes(0)
                                         MyInnerFunctionParameters.FunctionHelperExpression = pomXmlCdataSection.Value
                                     End If
@@ -710,7 +712,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterExpressionConnector = CPInnerFunction.CPInnerFunctionConnector.INLINE_CONNECTOR_AND
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterExpressionConnector = CPInnerFunction.CPInnerFunctionConnector.INLINE_CONNECTOR_AND
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     Dim pomValue As String = pomXmlCdataSection.Value
 
@@ -747,7 +749,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterExpression = ""
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterExpression = ""
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     MyInnerParameters.ParameterExpression = pomXmlCdataSection.Value
                                                                 End If
@@ -756,7 +758,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterMembersExpression = ""
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterMembersExpression = ""
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     MyInnerParameters.ParameterMembersExpression = pomXmlCdataSection.Value
                                                                 End If
@@ -765,7 +767,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterIsNumeric = False
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterIsNumeric = False
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     MyInnerParameters.ParameterIsNumeric = XmlConvert.ToBoolean(pomXmlCdataSection.Value)
                                                                 End If
@@ -774,7 +776,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_EQUAL
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.INLINE_OPERATOR_EQUAL
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     Dim pomValue As String = pomXmlCdataSection.Value
 
@@ -826,7 +828,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterValueNumeric = 0
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterValueNumeric = 0
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     MyInnerParameters.ParameterValueNumeric = XmlConvert.ToDouble(pomXmlCdataSection.Value)
                                                                 End If
@@ -835,7 +837,7 @@ Partial Public Class QueryDesigner
                                                                     MyInnerParameters.ParameterValueExpression = ""
                                                                 End If
                                                                 If cNode.ChildNodes.Count <= 0 Then MyInnerParameters.ParameterValueExpression = ""
-                                                                If cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                                                If cNode.ChildNodes.Count > 0 AndAlso cNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                                     Dim pomXmlCdataSection As XmlCDataSection = cNode.ChildNodes(0)
                                                                     MyInnerParameters.ParameterValueExpression = pomXmlCdataSection.Value
                                                                 End If
