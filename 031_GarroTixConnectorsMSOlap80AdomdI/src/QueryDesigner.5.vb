@@ -281,11 +281,11 @@ Partial Public Class QueryDesigner
 
                 Case "ParallelPeriods"
                     If _XmlNode1.ChildNodes Is Nothing Then
-                        ' Unlike the Member overload, an empty ParallelPeriods element returns
-                        ' from the whole method, so sibling elements after it are never read.
-                        Return
+                        ' As in the Member overload, an empty ParallelPeriods element is
+                        ' skipped, so sibling elements after it are still read.
+                        Continue For
                     ElseIf _XmlNode1.ChildNodes.Count <= 0 Then
-                        Return
+                        Continue For
                     End If
 
                     'obtain the name of the definition
