@@ -248,9 +248,9 @@ Partial Public Class QueryDesigner
                                             CPInnerFunctionQPE.AppendChild(CdataElement)
 
                                             ' The InnerFunction element is added to the step
-                                            ' only inside this block, which means only when at
-                                            ' least one parameter exists. With none, the step
-                                            ' keeps just its Direction.
+                                            ' after this block, with or without parameters. The
+                                            ' parameter list is written only when at least one
+                                            ' parameter exists.
                                             If Not (MyInnerFunction.FunctionParameters Is Nothing) AndAlso MyInnerFunction.FunctionParameters.Count > 0 Then
                                                 Dim CPQueryAxisFunctionParameters As XmlElement = QueryDocument.CreateElement("QueryAxisFunctionParameters")
                                                 For Each MyCPInnerFunctionParameter As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPInnerFunctionParameter In MyInnerFunction.FunctionParameters
@@ -302,8 +302,8 @@ Partial Public Class QueryDesigner
                                                     CPQueryAxisFunctionParameters.AppendChild(CPQueryAxisFunctionParameter)
                                                 Next
                                                 CPInnerFunctionQPE.AppendChild(CPQueryAxisFunctionParameters)
-                                                CP_ParentMember.AppendChild(CPInnerFunctionQPE)
                                             End If
+                                            CP_ParentMember.AppendChild(CPInnerFunctionQPE)
                                     End Select
 
                                     CPParentMembers.AppendChild(CP_ParentMember)
@@ -311,11 +311,14 @@ Partial Public Class QueryDesigner
                                 ' The chain is nested inside MyElement, which is the element
                                 ' created last above (DescendantLevel, MathBaseMemberCaption,
                                 ' ParentUN and so on), not directly under MyParent. If none of
-                                ' those was created, MyElement is still Nothing. The resulting
-                                ' exception is caught, a message box is shown, and the member
-                                ' is saved without its chain.
+                                ' those was created, MyElement is still Nothing and the chain
+                                ' is placed directly under MyParent.
                                 Try
-                                    MyElement.AppendChild(CPParentMembers)
+                                    If MyElement Is Nothing Then
+                                        MyParent.AppendChild(CPParentMembers)
+                                    Else
+                                        MyElement.AppendChild(CPParentMembers)
+                                    End If
                                 Catch ex As Exception
                                     MessageBox.Show("Prepare Time Members. QDesigenr6670", "CubePlayer", MessageBoxButtons.OK)
                                 End Try
@@ -503,8 +506,8 @@ Partial Public Class QueryDesigner
                                             End If
                                             Dim MyInnerFunction = tmpCPMembers.Item(i).CPInnerFunction
                                             ' Same layout as the InnerFunction element in the
-                                            ' Child branch, including adding it to the step only
-                                            ' when parameters exist.
+                                            ' Child branch, including adding it to the step
+                                            ' whether or not parameters exist.
                                             Dim CPInnerFunctionQPE As XmlElement = QueryDocument.CreateElement("InnerFunction")
                                             Dim Cdata As XmlCDataSection
                                             Dim CdataElement As XmlElement
@@ -587,8 +590,8 @@ Partial Public Class QueryDesigner
                                                     CPQueryAxisFunctionParameters.AppendChild(CPQueryAxisFunctionParameter)
                                                 Next
                                                 CPInnerFunctionQPE.AppendChild(CPQueryAxisFunctionParameters)
-                                                CP_ParentMember.AppendChild(CPInnerFunctionQPE)
                                             End If
+                                            CP_ParentMember.AppendChild(CPInnerFunctionQPE)
                                     End Select
 
                                     CPParentMembers.AppendChild(CP_ParentMember)
