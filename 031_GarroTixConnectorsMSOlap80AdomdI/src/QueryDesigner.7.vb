@@ -43,6 +43,7 @@ Partial Public Class QueryDesigner
 
         If mvarItemRowAxis Is Nothing Then
             mvarItemRowAxis = QueryDocument.CreateElement("QueryRowAxis")
+            QueryDocument.DocumentElement.AppendChild(mvarItemRowAxis)
             xeP = QueryDocument.CreateElement(GetType(ParserMemberProperties).Name)
             mvarItemRowAxis.AppendChild(xeP)
         Else
@@ -147,6 +148,7 @@ Partial Public Class QueryDesigner
 
         If mvarItemColumnAxis Is Nothing Then
             mvarItemColumnAxis = QueryDocument.CreateElement("QueryColumnAxis")
+            QueryDocument.DocumentElement.AppendChild(mvarItemColumnAxis)
             xeP = QueryDocument.CreateElement(GetType(ParserMemberProperties).Name)
             mvarItemColumnAxis.AppendChild(xeP)
         Else
