@@ -275,9 +275,9 @@ Partial Public Class QueryDesigner
                                         mvarItemInnerFunctionParameters.AppendChild(mvarItemInnerFunctionSubItem)
                                     Next
                                     mvarItemInnerFunction.AppendChild(mvarItemInnerFunctionParameters)
-                                    mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
 
                                 End If
+                                mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
 
                             Catch ex As Exception
 
@@ -329,8 +329,8 @@ Partial Public Class QueryDesigner
                             mvarItemInnerFunctionParameters.AppendChild(mvarItemInnerFunctionSubItem)
                         Next
                         mvarItemInnerFunction.AppendChild(mvarItemInnerFunctionParameters)
-                        mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
                     End If
+                    mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
 
                 Catch ex As Exception
 
@@ -524,8 +524,8 @@ Partial Public Class QueryDesigner
                                                     mvarItemInnerFunctionParameters.AppendChild(mvarItemInnerFunctionSubItem)
                                                 Next
                                                 mvarItemInnerFunction.AppendChild(mvarItemInnerFunctionParameters)
-                                                mvarItemParentMember.AppendChild(mvarItemInnerFunction)
                                             End If
+                                            mvarItemParentMember.AppendChild(mvarItemInnerFunction)
 
                                         End If
 
@@ -577,8 +577,8 @@ Partial Public Class QueryDesigner
                                 mvarItemInnerFunctionParameters.AppendChild(mvarItemInnerFunctionSubItem)
                             Next
                             mvarItemInnerFunction.AppendChild(mvarItemInnerFunctionParameters)
-                            mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
                         End If
+                        mvarItemInnerFunctions.AppendChild(mvarItemInnerFunction)
 
                     Catch ex As Exception
 
@@ -838,8 +838,8 @@ Partial Public Class QueryDesigner
                                                         mvarItemInnerFunctionParameters.AppendChild(mvarItemInnerFunctionSubItem)
                                                     Next
                                                     mvarItemInnerFunction.AppendChild(mvarItemInnerFunctionParameters)
-                                                    mvarItemParentMember.AppendChild(mvarItemInnerFunction)
                                                 End If
+                                                mvarItemParentMember.AppendChild(mvarItemInnerFunction)
 
                                             End If
 
