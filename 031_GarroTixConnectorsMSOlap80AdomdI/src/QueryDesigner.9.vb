@@ -320,8 +320,8 @@ Partial Public Class QueryDesigner
                                             ' FunctionHelperExpression.
                                             ' QueryAxisFunctionParameters comes last.
                                             elmQAMenuFunction.AppendChild(elmQueryAxisFunctionParameters)
-                                            elmCPLevelInnerFunctions.AppendChild(elmQAMenuFunction)
                                         End If
+                                        elmCPLevelInnerFunctions.AppendChild(elmQAMenuFunction)
                                     End If
                                 End With
                             Catch ex As Exception
@@ -420,9 +420,9 @@ Partial Public Class QueryDesigner
                             elmQueryAxisFunctionParameters.AppendChild(elmQAMenuFunctionParameter)
                         Next
                         elmQAMenuFunction.AppendChild(elmQueryAxisFunctionParameters)
-                        ' 8) Add Function To parent
-                        elmCPLevelInnerFunctions.AppendChild(elmQAMenuFunction)
                     End If
+                    ' 8) Add Function To parent
+                    elmCPLevelInnerFunctions.AppendChild(elmQAMenuFunction)
 
                 Catch ex As Exception
                 End Try
@@ -452,10 +452,9 @@ Partial Public Class QueryDesigner
                     Dim tmpChildCPMembers As New CPMembers
                     ' This holds the option of the ancestor most recently stepped to, so it
                     ' ends as the farthest ancestor's option. With only one ancestor no step
-                    ' is taken. It then keeps its initial Nothing, which is the enum's zero
-                    ' value, and the check below compares ts_Null_Member against that zero
-                    ' value rather than the ancestor's own option.
-                    Dim tmpChildCPMemberOption As CPMember.CPOption = Nothing
+                    ' is taken. It then keeps its initial value, the nearest ancestor's own
+                    ' option, which the check below compares against ts_Null_Member.
+                    Dim tmpChildCPMemberOption As CPMember.CPOption = tmpChildCPMember.CPMemberOption
                     While Not tmpChildCPMember Is Nothing
                         ' Add receives the chain nearest first, and the write loop below
                         ' reverses it.
@@ -705,12 +704,11 @@ Partial Public Class QueryDesigner
                                             elmQueryAxisFunctionParameters.AppendChild(elmQAMenuFunctionParameter)
                                         Next
                                         elmQAMenuFunction.AppendChild(elmQueryAxisFunctionParameters)
-                                        ' An ancestor's function entry goes inside that
-                                        ' ancestor's CPParentMember, not into the member's
-                                        ' InnerFunctions. As elsewhere, it is written only
-                                        ' when it has parameters.
-                                        elmCPMemberInnerFunction.AppendChild(elmQAMenuFunction)
                                     End If
+                                    ' An ancestor's function entry goes inside that
+                                    ' ancestor's CPParentMember, not into the member's
+                                    ' InnerFunctions.
+                                    elmCPMemberInnerFunction.AppendChild(elmQAMenuFunction)
                             End Select
                             ' Every ancestor in this branch gets a DefinitionString child. The
                             ' matching loop in the final Else writes none, so a reader has to
@@ -815,9 +813,9 @@ Partial Public Class QueryDesigner
                             elmQueryAxisFunctionParameters.AppendChild(elmQAMenuFunctionParameter)
                         Next
                         elmQAMenuFunction.AppendChild(elmQueryAxisFunctionParameters)
-                        ' 8) Add Function To parent
-                        elmCPMemberInnerFunctions.AppendChild(elmQAMenuFunction)
                     End If
+                    ' 8) Add Function To parent
+                    elmCPMemberInnerFunctions.AppendChild(elmQAMenuFunction)
                 Catch ex As Exception
                 End Try
                 ' This is always attached, even when it is empty.
@@ -929,13 +927,13 @@ Partial Public Class QueryDesigner
                         End If
                     End If
                     ' This is the same ancestor walk and null-member rule as in the
-                    ' function-member branch, including the zero-value comparison when there
-                    ' is only one ancestor.
+                    ' function-member branch, including the comparison against the nearest
+                    ' ancestor's option when there is only one ancestor.
                     If Not CType(mtmc.ServerObject, CPMember).ParentCPMember Is Nothing Then
                         Dim tmpCPMember As CPMember = CType(mtmc.ServerObject, CPMember)
                         Dim tmpChildCPMember As CPMember = tmpCPMember.ParentCPMember
                         Dim tmpChildCPMembers As New CPMembers
-                        Dim tmpChildCPMemberOption As CPMember.CPOption = Nothing
+                        Dim tmpChildCPMemberOption As CPMember.CPOption = tmpChildCPMember.CPMemberOption
                         While Not tmpChildCPMember Is Nothing
                             tmpChildCPMembers.Add(tmpChildCPMember, True)
                             If Not tmpChildCPMember.ParentCPMember Is Nothing Then
@@ -1156,8 +1154,8 @@ Partial Public Class QueryDesigner
                                                 elmQueryAxisFunctionParameters.AppendChild(elmQAMenuFunctionParameter)
                                             Next
                                             elmQAMenuFunction.AppendChild(elmQueryAxisFunctionParameters)
-                                            elmCPMemberInnerFunction.AppendChild(elmQAMenuFunction)
                                         End If
+                                        elmCPMemberInnerFunction.AppendChild(elmQAMenuFunction)
                                 End Select
                                 elmCPParentMembers.AppendChild(elmCPMemberInnerFunction)
                             Next
