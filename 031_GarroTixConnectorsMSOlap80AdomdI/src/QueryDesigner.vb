@@ -73,6 +73,8 @@ Partial Public Class QueryDesigner
     ''' </summary>
     Protected Overrides Sub InitialiseDocument()
         Init()
+        ' A missing file leaves no document: the designer stays invalid, as Init leaves it.
+        If mvarQueryDocument Is Nothing Then Exit Sub
         ReadQueryConfiguration()
         ' ChangeConnection rewrites the connection elements of the document Init built.
         mvarItemServer = CType(QueryDocument.DocumentElement.GetElementsByTagName("Server").Item(0), System.Xml.XmlElement)
@@ -626,7 +628,7 @@ Partial Public Class QueryDesigner
         Get
             ' The lookup is repeated on each read while no name has been found. "[Measures]"
             ' is returned when the cube has no measure dimension.
-            If String.IsNullOrEmpty(mvarMeasuresHUn) Then
+            If String.IsNullOrEmpty(mvarMeasuresHUn) AndAlso Me.Cube IsNot Nothing Then
                 FindMeasureHierarchyUniqueName(Me.Cube)
             End If
             If String.IsNullOrEmpty(mvarMeasuresHUn) Then Return "[Measures]"
