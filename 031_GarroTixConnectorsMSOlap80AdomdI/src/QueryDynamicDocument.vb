@@ -478,11 +478,15 @@ Public Class QueryDynamicDocument
                             End If
                         Next
                     End If
+                Else
+                    mvarSolution = Nothing
+                    Return Nothing
                 End If
                 Return (mvarSolution)
 
             Catch ex As Exception
-                'do nothing when error occurs
+                'drop the partly built solution when an error occurs
+                mvarSolution = Nothing
             End Try
             Return Nothing
         End Get
@@ -611,8 +615,7 @@ Public Class QueryDynamicDocument
             mvarDesignersElement.AppendChild(NewElement)
 
             'Save the design file
-            Me.SaveDocument()
-            Return (True)
+            Return (Me.SaveDocument())
         Catch ex As Exception
         End Try
         Return (False)
@@ -674,8 +677,7 @@ Public Class QueryDynamicDocument
             mvarEditorsElement.AppendChild(NewElement)
 
             'Save the design file
-            Me.SaveDocument()
-            Return (True)
+            Return (Me.SaveDocument())
         Catch ex As Exception
         End Try
         Return (False)
