@@ -211,27 +211,27 @@ Public Class QueryEditor
             If Me.mvarLongTooltip = "" Then
                 Dim array() As String = Me.ReturnCorrectedToolTipTExt
                 If array.Length = 9 Then
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(0) & ": " & Me.ItemName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(1) & ": " & Me.mvarServerName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(2) & ": " & Me.mvarDatabaseName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(3) & ": " & Me.mvarCubeName & vbNewLine
-                    Me.mvarShortTooltip &= "--------------------------------------------" & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(4) & ": " & Me.mvarQueryParseTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(5) & ": " & Me.mvarQueryExecutionTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(6) & ": " & Me.mvarQueryPrepareGridTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(7) & ": " & Me.mvarQueryDisplayTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & array(8) & ": " & Me.mvarQueryPrepareDataTime.ToString
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(0) & ": " & Me.ItemName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(1) & ": " & Me.mvarServerName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(2) & ": " & Me.mvarDatabaseName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(3) & ": " & Me.mvarCubeName & vbNewLine
+                    Me.mvarLongTooltip &= "--------------------------------------------" & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(4) & ": " & Me.mvarQueryParseTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(5) & ": " & Me.mvarQueryExecutionTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(6) & ": " & Me.mvarQueryPrepareGridTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(7) & ": " & Me.mvarQueryDisplayTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & array(8) & ": " & Me.mvarQueryPrepareDataTime.ToString
                 Else
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Name       : " & Me.ItemName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Server      : " & Me.mvarServerName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Database : " & Me.mvarDatabaseName & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Cube        : " & Me.mvarCubeName & vbNewLine
-                    Me.mvarShortTooltip &= "--------------------------------------------" & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Parse time : " & Me.mvarQueryParseTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Execution time : " & Me.mvarQueryExecutionTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Prepare time : " & Me.mvarQueryPrepareGridTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Display time : " & Me.mvarQueryDisplayTime.ToString & vbNewLine
-                    Me.mvarShortTooltip = Me.mvarShortTooltip & "Prepare Data time : " & Me.mvarQueryPrepareDataTime.ToString
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Name       : " & Me.ItemName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Server      : " & Me.mvarServerName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Database : " & Me.mvarDatabaseName & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Cube        : " & Me.mvarCubeName & vbNewLine
+                    Me.mvarLongTooltip &= "--------------------------------------------" & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Parse time : " & Me.mvarQueryParseTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Execution time : " & Me.mvarQueryExecutionTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Prepare time : " & Me.mvarQueryPrepareGridTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Display time : " & Me.mvarQueryDisplayTime.ToString & vbNewLine
+                    Me.mvarLongTooltip = Me.mvarLongTooltip & "Prepare Data time : " & Me.mvarQueryPrepareDataTime.ToString
                 End If
 
             End If
@@ -802,9 +802,9 @@ Public Class QueryEditor
                         mvarDoWeHaveSum = el
                     Case "DoWeHaveAverage"
                         mvarDoWeHaveAverage = el
-                    Case " IsPivotTable"
+                    Case "IsPivotTable"
                         mvarIsPivotTable = el
-                    Case " IsMixedTable"
+                    Case "IsMixedTable"
                         mvarIsMixedTable = el
                     Case "CellProperties"
                         mvarItemUseCellProperties = el
@@ -932,6 +932,10 @@ ExitEmpty:
         End Get
         Set(ByVal Value As String)
             ' Set the value to the attribute
+            If mvarItemAkString Is Nothing Then
+                mvarItemAkString = QueryDocument.CreateElement("AkString")
+                Me.mvarItemRoot.AppendChild(mvarItemAkString)
+            End If
             mvarItemAkString.SetAttribute("value", Value)
             ' The setter requires the AkString element to have been loaded, and each set saves the
             ' whole document to mvarItemFile. A "value" attribute that is not the first attribute
@@ -1900,14 +1904,13 @@ ExitEmpty:
                                 ' With a "*" server find value, the connection string is written
                                 ' back unchanged.
                                 If FindServer <> "*" Then
-                                    ' The whole connection string is upper-cased before the
-                                    ' replace, so it is written back in upper case even when no
-                                    ' server name matched. Example: "Provider=MSOLAP;Data
+                                    ' The replace ignores case and leaves the rest of the
+                                    ' connection string as it was. Example: "Provider=MSOLAP;Data
                                     ' Source=Srv1" with find name "srv1" and new name "Srv2"
-                                    ' becomes "PROVIDER=MSOLAP;DATA SOURCE=SRV2". The match is on
+                                    ' becomes "Provider=MSOLAP;DATA SOURCE=Srv2". The match is on
                                     ' the exact text "DATA SOURCE=" directly followed by the name,
                                     ' so spaces around the equals sign stop it from matching.
-                                    connString = connString.ToUpper().Replace("DATA SOURCE=" & FindServer.ToUpper, "DATA SOURCE=" & MyServerName.ToUpper)
+                                    connString = Replace(connString, "DATA SOURCE=" & FindServer, "DATA SOURCE=" & MyServerName, 1, -1, CompareMethod.Text)
                                 End If
 
 
@@ -1915,6 +1918,9 @@ ExitEmpty:
                                     cDataNode.Value = connString
                                 End If
                             End If
+                        End If
+                        If ParamChanged Then
+                            IsChanged = True
                         End If
                     Next
                 Catch ex As Exception
@@ -1993,9 +1999,8 @@ ExitEmpty:
                 End If
             End If
 
-            ' IsChanged is set only by the editor's own server, database and cube updates above.
-            ' The parameter edits made in the loop reach the file only when one of those also
-            ' changes; otherwise they stay in the in-memory document.
+            ' IsChanged is set by the editor's own server, database and cube updates above and by
+            ' any parameter edited in the loop.
             If IsChanged Then
                 Me.QueryDocument.Save(mvarItemFile)
 
