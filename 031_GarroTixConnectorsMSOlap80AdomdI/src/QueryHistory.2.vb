@@ -170,10 +170,9 @@ Partial Public Class QueryHistory
                         Me.mvarItemDrillType = xmlNode
                     ElseIf xmlNodeName = "MdxCommand" Then
                         mvarItemMdxCommand = xmlNode
-                        If mvarItemMdxCommand.ChildNodes Is Nothing Then Exit Sub
-                        If mvarItemMdxCommand.ChildNodes.Count <= 0 Then Exit Sub
-
-                        mvarItemMdxCommandCData = mvarItemMdxCommand.ChildNodes(0)
+                        If Not mvarItemMdxCommand.ChildNodes Is Nothing AndAlso mvarItemMdxCommand.ChildNodes.Count > 0 Then
+                            mvarItemMdxCommandCData = mvarItemMdxCommand.ChildNodes(0)
+                        End If
                     ElseIf xmlNodeName = "TableDisplayMode" Then
                         Me.mvarItemTableDisplayMode = xmlNode
                     ElseIf xmlNodeName = "TableResultsDisplay" Then
@@ -375,6 +374,11 @@ Partial Public Class QueryHistory
         End Get
         Set(ByVal value As String)
 
+            If mvarItemAkString Is Nothing Then
+                mvarItemAkString = mvarParent.QueryDocument.CreateElement("AkString")
+                mvarItemRoot.AppendChild(mvarItemAkString)
+            End If
+
             mvarItemAkString.SetAttribute("value", value)
 
             Me.mvarParent.QueryDocument.Save(Me.mvarParent.ItemFile)
@@ -410,6 +414,11 @@ Partial Public Class QueryHistory
         End Get
         Set(ByVal value As String)
 
+            If mvarItemTableOperationsListPacked Is Nothing Then
+                mvarItemTableOperationsListPacked = mvarParent.QueryDocument.CreateElement("TableOperationsListPacked")
+                mvarItemRoot.AppendChild(mvarItemTableOperationsListPacked)
+            End If
+
             mvarItemTableOperationsListPacked.SetAttribute("value", value)
 
             Me.mvarParent.QueryDocument.Save(Me.mvarParent.ItemFile)
@@ -444,6 +453,11 @@ Partial Public Class QueryHistory
 
         End Get
         Set(ByVal value As String)
+
+            If mvarTableOperationsBaseMDX Is Nothing Then
+                mvarTableOperationsBaseMDX = mvarParent.QueryDocument.CreateElement("TableOperationsBaseMDX")
+                mvarItemRoot.AppendChild(mvarTableOperationsBaseMDX)
+            End If
 
             mvarTableOperationsBaseMDX.SetAttribute("value", value)
 
