@@ -335,48 +335,48 @@ Partial Public Class QueryHistory
 
                     ' The labels come back padded to a common width, so the ": " separators
                     ' line up one under another.
-                    mvarShortTooltip = ShortToolTipText(0) & ": " & Parent.ServerName & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(1) & ": " & Parent.DatabaseName & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(2) & ": " & Parent.CubeName & vbNewLine
+                    mvarLongTooltip = ShortToolTipText(0) & ": " & Parent.ServerName & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(1) & ": " & Parent.DatabaseName & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(2) & ": " & Parent.CubeName & vbNewLine
 
                     If Not Parent Is Nothing Then
                         If Parent.ItemName <> "" Then
-                            mvarShortTooltip &= ShortToolTipText(3) & ": " & Parent.ItemName & vbNewLine
+                            mvarLongTooltip &= ShortToolTipText(3) & ": " & Parent.ItemName & vbNewLine
                         End If
                     End If
 
                     ' This line separates the connection context from the timings.
-                    mvarShortTooltip &= "--------------------------" & vbNewLine
+                    mvarLongTooltip &= "--------------------------" & vbNewLine
 
                     ' Times are formatted with the thread's current culture, not the selected
                     ' language culture. For example, 0.5 can show as "0,5".
-                    mvarShortTooltip &= ShortToolTipText(4) & ": " & mvarQueryParseTime.ToString & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(5) & ": " & mvarQueryExecutionTime.ToString & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(6) & ": " & mvarQueryPrepareGridTime.ToString & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(7) & ": " & mvarQueryDisplayTime.ToString & vbNewLine
-                    mvarShortTooltip &= ShortToolTipText(8) & ": " & mvarQueryPrepareDataTime.ToString
+                    mvarLongTooltip &= ShortToolTipText(4) & ": " & mvarQueryParseTime.ToString & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(5) & ": " & mvarQueryExecutionTime.ToString & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(6) & ": " & mvarQueryPrepareGridTime.ToString & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(7) & ": " & mvarQueryDisplayTime.ToString & vbNewLine
+                    mvarLongTooltip &= ShortToolTipText(8) & ": " & mvarQueryPrepareDataTime.ToString
 
                 Else
 
                     ' The English labels are used when the localized set did not split into
                     ' exactly nine parts.
-                    mvarShortTooltip = "Server : " & Parent.ServerName & vbNewLine
-                    mvarShortTooltip &= "Database : " & Parent.DatabaseName & vbNewLine
-                    mvarShortTooltip &= "Cube : " & Parent.CubeName & vbNewLine
+                    mvarLongTooltip = "Server : " & Parent.ServerName & vbNewLine
+                    mvarLongTooltip &= "Database : " & Parent.DatabaseName & vbNewLine
+                    mvarLongTooltip &= "Cube : " & Parent.CubeName & vbNewLine
 
                     If Not Parent Is Nothing Then
                         If Parent.ItemName <> "" Then
-                            mvarShortTooltip &= "Source : " & Parent.ItemName & vbNewLine
+                            mvarLongTooltip &= "Source : " & Parent.ItemName & vbNewLine
                         End If
                     End If
 
-                    mvarShortTooltip &= "--------------------------" & vbNewLine
+                    mvarLongTooltip &= "--------------------------" & vbNewLine
 
-                    mvarShortTooltip &= "Parse time : " & mvarQueryParseTime.ToString & vbNewLine
-                    mvarShortTooltip &= "Execution time : " & mvarQueryExecutionTime.ToString & vbNewLine
-                    mvarShortTooltip &= "Prepare time : " & mvarQueryPrepareGridTime.ToString & vbNewLine
-                    mvarShortTooltip &= "Display time : " & mvarQueryDisplayTime.ToString & vbNewLine
-                    mvarShortTooltip &= "Prepar Data time : " & mvarQueryPrepareDataTime.ToString
+                    mvarLongTooltip &= "Parse time : " & mvarQueryParseTime.ToString & vbNewLine
+                    mvarLongTooltip &= "Execution time : " & mvarQueryExecutionTime.ToString & vbNewLine
+                    mvarLongTooltip &= "Prepare time : " & mvarQueryPrepareGridTime.ToString & vbNewLine
+                    mvarLongTooltip &= "Display time : " & mvarQueryDisplayTime.ToString & vbNewLine
+                    mvarLongTooltip &= "Prepar Data time : " & mvarQueryPrepareDataTime.ToString
 
                 End If
 
