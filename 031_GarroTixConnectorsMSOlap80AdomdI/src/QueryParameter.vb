@@ -441,7 +441,7 @@ Public Class QueryParameter
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "1", "§")
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "2", "|")
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "3", "ß")
-            MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "4", "¤")
+            MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "4", "¦")
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "5", "÷")
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "6", "€")
             MyReplacementDefaultValue = Replace(MyReplacementDefaultValue, "7", "@")
