@@ -380,7 +380,7 @@ Public Class QueryParameterSubstitutionItems
             Me.Insert(List.Count, MyCategory)
             Return (List.Count - 1)
         Else
-            Return Me.IndexOf(MyCategory)
+            Return Me.IndexOf(Me.Item(MyCategory.MdxSubstitutionKeyName))
         End If
 
     End Function ' Add
