@@ -29,6 +29,7 @@ Public Class QueryStaticReport
     Private mvarDirection As QueryDocumentDirection ' local copy
     Private mvarQueryDocument As GarroTix.Orion.Core.CubePlayerXmlDocument   'local copy
     Private mvarClientElement As XmlElement
+    Private mvarLoadElement As XmlElement
 
     '------------------------------------------
     ' #CubePlayer Query Static Report Document# XML Nodes
@@ -132,6 +133,7 @@ Public Class QueryStaticReport
         ' ValidateClientElement. An invalid element leaves the report empty and invalid.
         If Me.ValidateClientElement(MyClientElement) Then
             mvarClientElement = MyClientElement
+            mvarLoadElement = MyClientElement
             Call InitialiseDocument()
         End If
 
@@ -188,7 +190,7 @@ Public Class QueryStaticReport
                 If mvarItemQueryStaticReportGroups.ChildNodes.Count <= 0 Then
                     Return mvarQueryStaticReportGroups
                 End If
-                For Each myQueryGroupXmlNode In mvarItemQueryStaticReportGroups.ChildNodes
+                For Each myQueryGroupXmlNode In mvarItemQueryStaticReportGroups.SelectNodes("*")
                     ' Children with any other name are skipped, and groups that fail their own
                     ' validation are dropped without notice.
                     If myQueryGroupXmlNode.Name.Equals("QueryStaticReportGroup") Then
@@ -452,6 +454,10 @@ Public Class QueryStaticReport
         Set(ByVal Value As XmlElement)
 
             mvarItemRoot = Value
+            mvarLoadElement = Value
+            mvarItemQueryStaticReportGroups = Nothing
+            mvarItemComments = Nothing
+            Call Me.QueryStaticReportGroups.Clear()
             Call Me.InitialiseDocument()
 
         End Set
@@ -473,6 +479,7 @@ Public Class QueryStaticReport
         Dim myGroupsRoot As QueryStaticReportGroups
         Dim myData As String
         Dim myNodeList As XmlNodeList
+        Dim myFromElement As Boolean
 
         Try
 
@@ -484,7 +491,13 @@ Public Class QueryStaticReport
             myErrorInfo = Nothing
             ' An empty result, whether the read failed or the file is empty, is reported as an
             ' XML file error. The document then stays invalid.
-            myData = XMLHelper.ReadFile(mvarItemFile, myErrorInfo)
+            If Not mvarLoadElement Is Nothing Then
+                myData = mvarLoadElement.OuterXml
+                mvarLoadElement = Nothing
+                myFromElement = True
+            Else
+                myData = XMLHelper.ReadFile(mvarItemFile, myErrorInfo)
+            End If
 
             If myData = "" Then
                 ' Invalide Document File
@@ -497,6 +510,9 @@ Public Class QueryStaticReport
             ' parsed.
             mvarQueryDocument.XmlResolver = Nothing
             mvarQueryDocument.LoadXml(myData)
+            If myFromElement Then
+                mvarQueryDocument.InsertBefore(mvarQueryDocument.CreateXmlDeclaration("1.0", "UTF-16", ""), mvarQueryDocument.DocumentElement)
+            End If
 
             ' Cast ItemRoot Node
             myNodeList = mvarQueryDocument.GetElementsByTagName("QueryStaticReport")
@@ -579,7 +595,7 @@ Public Class QueryStaticReport
 
             '-------------------------------------------------------------------------
             ' Iterate XmlElement ChildNodes
-            For Each myChildElement In mvarItemRoot.ChildNodes
+            For Each myChildElement In mvarItemRoot.SelectNodes("*")
                 Select Case myChildElement.Name
                     Case "QueryStaticReportGroups"
                         mvarItemQueryStaticReportGroups = myChildElement
@@ -626,9 +642,11 @@ Public Class QueryStaticReport
                 Dim myCData As XmlCDataSection = mvarQueryDocument.CreateCDataSection("")
                 mvarItemComments.AppendChild(myCData)
             End If
-            ' A successful load always writes the document back to mvarItemFile, even when
-            ' nothing was added. SaveReport is not consulted here.
-            QueryDocument.Save(mvarItemFile)
+            ' A successful load writes the document back to mvarItemFile whenever a file is
+            ' set, even when nothing was added. SaveReport is not consulted here.
+            If Not String.IsNullOrEmpty(mvarItemFile) Then
+                QueryDocument.Save(mvarItemFile)
+            End If
 
             '-------------------------------------------------------------------------
             ' OK Valid Document
@@ -990,7 +1008,7 @@ Public Class QueryStaticReport
     End Function
 
     ''' <summary>
-    ''' Only this method honours SaveReport. The ItemComments setter, InitialiseDocument and
+    ''' Only this method and Rename honour SaveReport. The ItemComments setter, InitialiseDocument and
     ''' CreateXMLNode write the file directly. Any save error here is swallowed, so callers
     ''' cannot tell whether the write succeeded.
     ''' </summary>
@@ -1039,12 +1057,11 @@ Public Class QueryStaticReport
         '---------------------------------------------------------------
         ' Try Renaming Report
         Try
-            ' The attribute and ItemName are updated before the save. Because SaveDocument
-            ' swallows errors, True is returned even if the file was not written or saving is
-            ' disabled.
+            ' The attribute and ItemName are updated before the save. A save error returns
+            ' False, while True is returned when saving is disabled.
             mvarItemRoot.SetAttribute("name", MyNewName)
             Me.ItemName = MyNewName
-            Me.SaveDocument()
+            If Me.SaveReport Then Me.QueryDocument.Save(Me.ItemFile)
             Return True
         Catch ex As Exception
             ' Error : UnknownSubSystem
