@@ -40,6 +40,7 @@ Public Class QueryStaticReportCell
         TargetQueryStaticReportCell.mvarShortTooltip = Me.mvarShortTooltip
         TargetQueryStaticReportCell.mvarCellCurrentRow = Me.mvarCellCurrentRow
         TargetQueryStaticReportCell.mvarCellCurrentColumn = Me.mvarCellCurrentColumn
+        TargetQueryStaticReportCell.mvarVisible = Me.mvarVisible
 
         Return TargetQueryStaticReportCell
     End Function
