@@ -62,7 +62,7 @@ Public Class QueryStaticReportGroup
                 Dim ElementQueryDashBoardPanel As XmlElement
                 Dim QueryDashBoardPanel As QueryStaticReportPanel
 
-                For Each ElementQueryDashBoardPanel In mvarItemQueryDashBoardPanels.ChildNodes
+                For Each ElementQueryDashBoardPanel In mvarItemQueryDashBoardPanels.SelectNodes("*")
                     Select Case ElementQueryDashBoardPanel.Name
                         Case "QueryStaticReportPanel"
                             QueryDashBoardPanel = New QueryStaticReportPanel(Me, ElementQueryDashBoardPanel)
@@ -94,6 +94,8 @@ Public Class QueryStaticReportGroup
             ' Reset first so that reassigning ItemRoot starts from an invalid state, and every
             ' early Return leaves the group invalid.
             mvarIsValidDocument = False
+            mvarItemQueryDashBoardPanels = Nothing
+            mvarQueryStaticReportPanels = New QueryStaticReportPanels(Me)
 
             If mvarItemRoot Is Nothing Then
                 Return
@@ -121,13 +123,13 @@ Public Class QueryStaticReportGroup
                 Return
             End If
 
-            Dim ElementPanelsGroup As XmlElement
+            Dim ElementPanelsGroup As XmlNode
 
             ' If several QueryStaticReportPanels children exist, the last one is used.
             For Each ElementPanelsGroup In mvarItemRoot.ChildNodes
                 Select Case ElementPanelsGroup.Name
                     Case "QueryStaticReportPanels"
-                        mvarItemQueryDashBoardPanels = ElementPanelsGroup
+                        mvarItemQueryDashBoardPanels = CType(ElementPanelsGroup, XmlElement)
                 End Select
             Next
 
@@ -386,7 +388,7 @@ Public Class QueryStaticReportKPI
                 Return
             End If
 
-            Dim ElementSubNode As XmlElement
+            Dim ElementSubNode As XmlNode
             Dim ElementName As String
 
             Dim cDataSection As XmlCDataSection
