@@ -131,6 +131,7 @@ Public Class QueryStaticReportLevel
 
             For i As Integer = MyMembers.GetLowerBound(0) To MyMembers.GetUpperBound(0)
                 If (Not (MyMembers(i) = "")) Then
+                    MyMembers(i) = MyMembers(i).Replace(".&[", "")
                     MyMembers(i) = MyMembers(i).Replace(".[", "")
                     MyMembers(i) = MyMembers(i).Replace("[", "")
                     MyMembers(i) = MyMembers(i).Replace("]", "")
@@ -159,6 +160,8 @@ Public Class QueryStaticReportLevel
                 Else
                     CurrentLevelMember = ""
                 End If
+            Else
+                CurrentLevelMember = ""
             End If
 
             Dim NewQueryStaticReportMember As New QueryStaticReportMember(Me, MyQueryStaticReportMember.MemberUniqueName, _
