@@ -358,7 +358,7 @@ Partial Public Class QueryStaticReportPanel
         If myQueryAxisHeirarchies Is Nothing = False Then
           If myQueryAxisHeirarchies.Count > 0 Then
             If myQueryAxisHeirarchies(myTempHierarchy.HierarchyUniqueName) Is Nothing = False Then
-              If myQueryAxisHeirarchies(myTempHierarchy.HierarchyUniqueName).QueryStaticReportLevels.Count >= myDepth Then
+              If myQueryAxisHeirarchies(myTempHierarchy.HierarchyUniqueName).QueryStaticReportLevels.Count > myDepth Then
                 ' Levels 0 through the deepest depth seen are taken from the saved hierarchy
                 ' layout. Any level the members did not mention is added, so gaps between the
                 ' top and the deepest level are filled.
