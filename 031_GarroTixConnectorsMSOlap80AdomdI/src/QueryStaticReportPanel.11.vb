@@ -159,15 +159,15 @@ Partial Public Class QueryStaticReportPanel
                                     ' Only the first child node is read, and only when it is a
                                     ' CDATA section. Any other first child leaves the field at its
                                     ' current value.
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellFormattedValue = MyCDataSection.Value
                                     End If
                                 Case "CellValue"
-                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
-                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
+                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellIsNull = True
+                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellIsNull = True
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
 
                                         If IsNumeric(MyCDataSection.Value) Then
@@ -179,10 +179,10 @@ Partial Public Class QueryStaticReportPanel
                                 ' CV fills the same fields as CellValue. If a member carries both,
                                 ' the one that comes later in the document wins.
                                 Case "CV"
-                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
-                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
+                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellIsNull = True
+                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellIsNull = True
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
 
                                         If IsNumeric(MyCDataSection.Value) Then
@@ -195,7 +195,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasure = ""
                                     If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasure = ""
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellMeasure = MyCDataSection.Value
                                     End If
@@ -203,7 +203,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
                                     If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellMeasureCaption = MyCDataSection.Value
                                     End If
@@ -343,15 +343,15 @@ Partial Public Class QueryStaticReportPanel
                                     ' Only the first child node is read, and only when it is a
                                     ' CDATA section. Any other first child leaves the field at its
                                     ' current value.
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellFormattedValue = MyCDataSection.Value
                                     End If
                                 Case "CellValue"
-                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
-                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
+                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellIsNull = True
+                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellIsNull = True
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
 
                                         If IsNumeric(MyCDataSection.Value) Then
@@ -363,10 +363,10 @@ Partial Public Class QueryStaticReportPanel
                                 ' CV fills the same fields as CellValue. If a member carries both,
                                 ' the one that comes later in the document wins.
                                 Case "CV"
-                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
-                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
+                                    If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellIsNull = True
+                                    If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellIsNull = True
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
 
                                         If IsNumeric(MyCDataSection.Value) Then
@@ -379,7 +379,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasure = ""
                                     If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasure = ""
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellMeasure = MyCDataSection.Value
                                     End If
@@ -387,7 +387,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyCellElement.ChildNodes Is Nothing Then MyReportCell.CellMeasureCaption = ""
                                     If MyCellElement.ChildNodes.Count <= 0 Then MyReportCell.CellMeasureCaption = ""
 
-                                    If MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyCellElement.ChildNodes.Count > 0 AndAlso MyCellElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyCDataSection = MyCellElement.ChildNodes(0)
                                         MyReportCell.CellMeasureCaption = MyCDataSection.Value
                                     End If
