@@ -312,7 +312,7 @@ Partial Public Class QueryStaticReportPanel
 									' Only a CDATA section as the first child is read. A plain
 									' text child leaves the unique name empty, and that member
 									' is then skipped.
-									If objItemNode1.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
+									If objItemNode1.ChildNodes.Count > 0 AndAlso objItemNode1.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
 										objItemCData = CType(objItemNode1.ChildNodes(0), Xml.XmlCDataSection)
 										strMemberUniqueName = objItemCData.Value
 									End If
@@ -328,7 +328,7 @@ Partial Public Class QueryStaticReportPanel
 									End If
 
 									' Extract Caption
-									If objItemNode1.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
+									If objItemNode1.ChildNodes.Count > 0 AndAlso objItemNode1.ChildNodes(0).GetType.FullName = "System.Xml.XmlCDataSection" Then
 										objItemCData = CType(objItemNode1.ChildNodes(0), Xml.XmlCDataSection)
 										strMemberCaption = objItemCData.Value
 									End If
