@@ -72,10 +72,9 @@ Partial Public Class QueryStaticReportPanel
             If mvarItemRoot.ChildNodes.Count <= 0 Then
                 Exit Sub
             Else
-                ' The loop variable is typed XmlElement, so a comment or text node among the
-                ' children fails the conversion. That exception aborts the load with the
-                ' definition invalid.
-                For Each _ChildNode In mvarItemRoot.ChildNodes
+                ' Only element children are visited, so comment or text nodes among the
+                ' children are skipped.
+                For Each _ChildNode In mvarItemRoot.SelectNodes("*")
                     _NodeName = _ChildNode.Name
                     ' Names are matched exactly as written. Unknown elements are ignored. If an
                     ' element appears twice, the later occurrence replaces the earlier one.
