@@ -65,6 +65,7 @@ Partial Public Class QueryStaticReportPanel
         Set(ByVal Value As String)
             If mvarItemQueryStyleType_Graph Is Nothing Then
                 mvarItemQueryStyleType_Graph = QueryDocument.CreateElement("GraphStyleType")
+                mvarItemRoot.AppendChild(mvarItemQueryStyleType_Graph)
             End If
 
             ' SetAttribute replaces an existing "value" attribute rather than adding a second one.
