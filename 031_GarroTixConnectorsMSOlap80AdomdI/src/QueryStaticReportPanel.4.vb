@@ -483,9 +483,8 @@ Partial Public Class QueryStaticReportPanel
                     Dim varColorSchema As QueryGraphColorSchema = GetColorSchema(Me.SchemaName)
                     ' The plot area takes PlotAreaColor, while the chart, chart area, header,
                     ' footer and legend all take BackgroundColor.
-                    If varColorSchema IsNot Nothing Then
                         ' Background Color
-                        If Me.CPGraph2DSetting.CPGraph2DChart IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle IsNot Nothing Then
+                        If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DChart IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle IsNot Nothing Then
                             ' BackColor1 and BackColor2 get the same scheme colour, here and
                             ' in every area below.
                             Me.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle.BackColor1 = varColorSchema.BackgroundColor
@@ -507,7 +506,7 @@ Partial Public Class QueryStaticReportPanel
                                 Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMajor = Me.GridLinesAxisY
                                 Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DChartAreaAxisY.GridMinor = Me.GridLinesAxisY
                             End If
-                            If Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle IsNot Nothing Then
+                            If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle IsNot Nothing Then
                                 Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle.BackColor1 = varColorSchema.BackgroundColor
                                 Me.CPGraph2DSetting.CPGraph2DChartArea.CPGraph2DStyle.BackColor2 = varColorSchema.BackgroundColor
                             End If
@@ -523,16 +522,16 @@ Partial Public Class QueryStaticReportPanel
                                 Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DPlotAreaView3D.Rotation = Me.Show3DRotation
                                 Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DPlotAreaView3D.Shading = Me.Show3DShading
                             End If
-                            If Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle IsNot Nothing Then
+                            If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle IsNot Nothing Then
                                 Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle.BackColor1 = varColorSchema.PlotAreaColor
                                 Me.CPGraph2DSetting.CPGraph2DPlotArea.CPGraph2DStyle.BackColor2 = varColorSchema.PlotAreaColor
                             End If
                         End If
-                        If Me.CPGraph2DSetting.CPGraph2DFooter IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle IsNot Nothing Then
+                        If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DFooter IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle IsNot Nothing Then
                             Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle.BackColor1 = varColorSchema.BackgroundColor
                             Me.CPGraph2DSetting.CPGraph2DFooter.CPGraph2DStyle.BackColor2 = varColorSchema.BackgroundColor
                         End If
-                        If Me.CPGraph2DSetting.CPGraph2DHeader IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle IsNot Nothing Then
+                        If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DHeader IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle IsNot Nothing Then
                             Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle.BackColor1 = varColorSchema.BackgroundColor
                             Me.CPGraph2DSetting.CPGraph2DHeader.CPGraph2DStyle.BackColor2 = varColorSchema.BackgroundColor
                         End If
@@ -541,12 +540,11 @@ Partial Public Class QueryStaticReportPanel
                                 ' The legend follows ShowLegend, which defaults to False.
                                 Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DLegendProperty.Enabled = Me.ShowLegend
                             End If
-                            If Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle IsNot Nothing Then
+                            If varColorSchema IsNot Nothing AndAlso Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle IsNot Nothing Then
                                 Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle.BackColor1 = varColorSchema.BackgroundColor
                                 Me.CPGraph2DSetting.CPGraph2DLegend.CPGraph2DStyle.BackColor2 = varColorSchema.BackgroundColor
                             End If
                         End If
-                    End If
                 End If
                 SaveCPGraph2DSetting = True
             End If
