@@ -347,6 +347,7 @@ Partial Public Class QueryStaticReportPanel
 		Next
 
 		If MyAxisMembers Is Nothing Then Exit Sub
+		If MyLevel Is Nothing Then Exit Sub
 
 		MyItemAxisMember = Me.QueryStaticReport.QueryDocument.CreateElement("QueryAxisMember")
 		MyItemAxisMember.SetAttribute("Row", XmlConvert.ToString(MyRow))
