@@ -155,18 +155,18 @@ Partial Public Class QueryStaticReportPanel
         Dim mvarAxisRow As Integer
         Dim mvarAxisCol As Integer
         ' Any exception, such as an element that is not a QueryTableCell, a Nothing cell, or a
-        ' CDbl that fails, ends the whole loop silently. Members already appended stay in the
+        ' CDbl that fails, ends the whole loop and is passed to the caller. Members already appended stay in the
         ' document, so the output can be partial.
         Try
             mvarAxisRow = MyStartRow
-            ' The loop walks the field mvarDataArray, which must be two-dimensional. Its own lower
+            ' The loop walks MyDataArray, which must be two-dimensional. Its own lower
             ' bounds are honoured, but the written Row and Column always count up from MyStartRow
             ' and MyStartCol. Example: bounds 0..1 by 0..2 with start 5 and 3 give six members, at
             ' rows 5 to 6 and columns 3 to 5.
-            For vRows As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
+            For vRows As Integer = MyDataArray.GetLowerBound(0) To MyDataArray.GetUpperBound(0)
                 mvarAxisCol = MyStartCol
-                For vCols As Integer = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
-                    mvarCellData = mvarDataArray.GetValue(vRows, vCols)
+                For vCols As Integer = MyDataArray.GetLowerBound(1) To MyDataArray.GetUpperBound(1)
+                    mvarCellData = MyDataArray.GetValue(vRows, vCols)
                     mvarItemAxisMember = QueryStaticReport.QueryDocument.CreateElement("QueryAxisMember")
                     mvarItemAxisMember.SetAttribute("Row", System.Xml.XmlConvert.ToString(mvarAxisRow))
                     mvarItemAxisMember.SetAttribute("Column", System.Xml.XmlConvert.ToString(mvarAxisCol))
@@ -213,6 +213,7 @@ Partial Public Class QueryStaticReportPanel
                 mvarAxisRow = mvarAxisRow + 1
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -241,12 +242,12 @@ Partial Public Class QueryStaticReportPanel
         Dim mvarAxisRow As Integer
         Dim mvarAxisCol As Integer
         Dim mvarCellData As QueryContext.QueryTableCell
-        ' As in AddDataMembersFull, a failure on any cell silently ends the loop, and cells
-        ' already written are kept.
+        ' As in AddDataMembersFull, a failure on any cell ends the loop and is passed to the
+        ' caller, and cells already written are kept.
         Try
-            For vRows As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
-                For vCols As Integer = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
-                    mvarCellData = mvarDataArray.GetValue(vRows, vCols)
+            For vRows As Integer = MyDataArray.GetLowerBound(0) To MyDataArray.GetUpperBound(0)
+                For vCols As Integer = MyDataArray.GetLowerBound(1) To MyDataArray.GetUpperBound(1)
+                    mvarCellData = MyDataArray.GetValue(vRows, vCols)
                     ' Row and Column come from the cell's original coordinates, not its place in
                     ' the array. Array order therefore does not change them, and two cells with
                     ' the same original coordinates give two members at one position.
@@ -292,6 +293,7 @@ Partial Public Class QueryStaticReportPanel
                 Next
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
