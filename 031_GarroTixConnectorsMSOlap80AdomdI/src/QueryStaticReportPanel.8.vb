@@ -37,8 +37,8 @@ Partial Public Class QueryStaticReportPanel
 #Region " LoadHeirarchyElementToCollection "
 
     Private Function GetTempHierarchies(ByVal MyHeirarchAxisMembersElement As XmlElement) As QueryStaticReportHeirarchies
-        ' This counter is declared outside the loop and is not reset per entry. A hierarchy
-        ' whose third child is not MPcount takes the count parsed for an earlier entry.
+        ' This counter is declared outside the loop and is reset for each entry. A hierarchy
+        ' whose third child is not MPcount starts from a count of 0.
         Dim _TempStaticCounter As Integer = 0
         ' Missing or empty input yields an empty collection rather than Nothing, so callers
         ' can iterate without a check.
@@ -56,6 +56,7 @@ Partial Public Class QueryStaticReportPanel
                 Dim _HeirarchySortOrder As String = ""
                 Dim _HierarchyName As String = ""
                 Dim _HierarchyUniqueName As String = ""
+                _TempStaticCounter = 0
 
                 Dim _NewHeirarchy As QueryStaticReportHierarchy = Nothing
 
@@ -70,7 +71,7 @@ Partial Public Class QueryStaticReportPanel
 
                         ' Only a CDATA section is read. Plain text content leaves the name
                         ' empty, and the entry is then skipped.
-                        If _tempHierarchyNameElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                        If _tempHierarchyNameElement.ChildNodes.Count > 0 AndAlso _tempHierarchyNameElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                             Dim _tempAxisMemberCData As XmlCDataSection = _tempHierarchyNameElement.ChildNodes(0)
                             _HierarchyName = _tempAxisMemberCData.Value
                         End If
@@ -83,7 +84,7 @@ Partial Public Class QueryStaticReportPanel
                         If _tempHierarchyUniqueNameElement.ChildNodes Is Nothing = True Then _HierarchyUniqueName = ""
                         If _tempHierarchyUniqueNameElement.ChildNodes.Count <= 0 Then _HierarchyUniqueName = ""
 
-                        If _tempHierarchyUniqueNameElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                        If _tempHierarchyUniqueNameElement.ChildNodes.Count > 0 AndAlso _tempHierarchyUniqueNameElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                             Dim _tempAxisMemberCData As XmlCDataSection = _tempHierarchyUniqueNameElement.ChildNodes(0)
                             _HierarchyUniqueName = _tempAxisMemberCData.Value
                         End If
@@ -98,7 +99,7 @@ Partial Public Class QueryStaticReportPanel
                         If _MPCountElement.ChildNodes.Count <= 0 Then _TempStaticCounter = 0
 
                         ' The count is taken from CDATA only. For example, "3" gives 3.
-                        If _MPCountElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                        If _MPCountElement.ChildNodes.Count > 0 AndAlso _MPCountElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                             Dim _MPCDATA As XmlCDataSection = _MPCountElement.ChildNodes(0)
                             Try
                                 ' A value that cannot be converted falls back to 0 instead of
@@ -129,9 +130,9 @@ Partial Public Class QueryStaticReportPanel
                     If Not _NewHeirarchy Is Nothing Then
 
 
-                        ' This runs for new and existing hierarchies alike, so the last entry
+                        ' This runs only for entries that carry MPcount, so the last such entry
                         ' with a given unique name decides the count.
-                        _NewHeirarchy.MemberPropertiesCount = _TempStaticCounter
+                        If _HeirarchyElement.ChildNodes(2).Name = "MPcount" Then _NewHeirarchy.MemberPropertiesCount = _TempStaticCounter
 
                         ' Levels are read only when the third child is QueryAxisLevels. That
                         ' is the same position checked for MPcount, so an entry carries either
@@ -155,7 +156,7 @@ Partial Public Class QueryStaticReportPanel
                                                     If _childElement.ChildNodes Is Nothing = True Then _LevelUniqueName = ""
                                                     If _childElement.ChildNodes.Count <= 0 Then _LevelUniqueName = ""
 
-                                                    If _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                                                    If _childElement.ChildNodes.Count > 0 AndAlso _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                                                         Dim _tempAxisMemberCData As XmlCDataSection = _childElement.ChildNodes(0)
                                                         _LevelUniqueName = _tempAxisMemberCData.Value
                                                     End If
@@ -163,7 +164,7 @@ Partial Public Class QueryStaticReportPanel
                                                     If _childElement.ChildNodes Is Nothing = True Then _LevelCaption = ""
                                                     If _childElement.ChildNodes.Count <= 0 Then _LevelCaption = ""
 
-                                                    If _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                                                    If _childElement.ChildNodes.Count > 0 AndAlso _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                                                         Dim _tempAxisMemberCData As XmlCDataSection = _childElement.ChildNodes(0)
                                                         _LevelCaption = _tempAxisMemberCData.Value
                                                     End If
@@ -171,7 +172,7 @@ Partial Public Class QueryStaticReportPanel
                                                     If _childElement.ChildNodes Is Nothing = True Then _LevelDepth = -1
                                                     If _childElement.ChildNodes.Count <= 0 Then _LevelDepth = -1
 
-                                                    If _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
+                                                    If _childElement.ChildNodes.Count > 0 AndAlso _childElement.ChildNodes(0).GetType Is GetType(XmlCDataSection) = True Then
                                                         Dim _tempAxisMemberCData As XmlCDataSection = _childElement.ChildNodes(0)
                                                         Try
                                                             ' XmlConvert parses without regard to culture, so
