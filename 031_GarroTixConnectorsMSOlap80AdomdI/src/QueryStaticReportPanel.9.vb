@@ -119,42 +119,42 @@ Partial Public Class QueryStaticReportPanel
                             Case "DimensionName"
                                 If objXmlelement.ChildNodes Is Nothing Then myDimensionName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myDimensionName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myDimensionName = myCdataSection.Value
                                 End If
                             Case "DimensionUniqueName"
                                 If objXmlelement.ChildNodes Is Nothing Then myDimensionUniqueName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myDimensionUniqueName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myDimensionUniqueName = myCdataSection.Value
                                 End If
                             Case "HeirarchyName"
                                 If objXmlelement.ChildNodes Is Nothing Then myHeirarchyName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myHeirarchyName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myHeirarchyName = myCdataSection.Value
                                 End If
                             Case "HeirarchyUniqueName"
                                 If objXmlelement.ChildNodes Is Nothing Then myHeirarchyUniqueName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myHeirarchyUniqueName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myHeirarchyUniqueName = myCdataSection.Value
                                 End If
                             Case "LevelUniqueName"
                                 If objXmlelement.ChildNodes Is Nothing Then myLevelUniqueName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myLevelUniqueName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myLevelUniqueName = myCdataSection.Value
                                 End If
                             Case "LevelCaption"
                                 If objXmlelement.ChildNodes Is Nothing Then myLevelCaption = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myLevelCaption = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myLevelCaption = myCdataSection.Value
                                 End If
@@ -163,7 +163,7 @@ Partial Public Class QueryStaticReportPanel
                             Case "LevelDepth"
                                 If objXmlelement.ChildNodes Is Nothing Then myLevelDepth = -1
                                 If objXmlelement.ChildNodes.Count <= 0 Then myLevelDepth = -1
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     Try
                                         myLevelDepth = XmlConvert.ToInt32(myCdataSection.Value)
@@ -174,21 +174,21 @@ Partial Public Class QueryStaticReportPanel
                             Case "MemberUniqueName"
                                 If objXmlelement.ChildNodes Is Nothing Then myMemberUniqueName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myMemberUniqueName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myMemberUniqueName = myCdataSection.Value
                                 End If
                             Case "MemberCaption"
                                 If objXmlelement.ChildNodes Is Nothing Then myMemberCaption = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myMemberCaption = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myMemberCaption = myCdataSection.Value
                                 End If
                             Case "MemberFullName"
                                 If objXmlelement.ChildNodes Is Nothing Then myMemberFullName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myMemberFullName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myMemberFullName = myCdataSection.Value
                                 End If
@@ -198,7 +198,7 @@ Partial Public Class QueryStaticReportPanel
                             Case "MPNUM"
                                 If objXmlelement.ChildNodes Is Nothing Then myMPNum = 0
                                 If objXmlelement.ChildNodes.Count <= 0 Then myMPNum = 0
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     Try
                                         myMPNum = CInt(myCdataSection.Value)
@@ -209,7 +209,7 @@ Partial Public Class QueryStaticReportPanel
                             Case "MPUN"
                                 If objXmlelement.ChildNodes Is Nothing Then myMembPropUnqName = ""
                                 If objXmlelement.ChildNodes.Count <= 0 Then myMembPropUnqName = ""
-                                If objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
+                                If objXmlelement.ChildNodes.Count > 0 AndAlso objXmlelement.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                                     Dim myCdataSection As System.Xml.XmlCDataSection = CType(objXmlelement.ChildNodes(0), System.Xml.XmlCDataSection)
                                     myMembPropUnqName = myCdataSection.Value
                                 End If
@@ -316,8 +316,8 @@ Partial Public Class QueryStaticReportPanel
                     If myTempHierarchies.Count > 0 Then
                         If myTempHierarchies(objhierarchy.HierarchyUniqueName) Is Nothing = False Then
                             ' The fill runs only when the axis definition for this hierarchy has
-                            ' at least as many levels as the deepest depth used.
-                            If myTempHierarchies(objhierarchy.HierarchyUniqueName).QueryStaticReportLevels.Count >= myMaxLevelDepth Then
+                            ' a level at every position up to the deepest depth used.
+                            If myTempHierarchies(objhierarchy.HierarchyUniqueName).QueryStaticReportLevels.Count > myMaxLevelDepth Then
                                 Dim myTempLevel As QueryStaticReportLevel
                                 ' Levels at positions 0 through the deepest depth of the axis
                                 ' definition are added when no member supplied them, so the
