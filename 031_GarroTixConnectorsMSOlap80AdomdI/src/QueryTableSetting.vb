@@ -121,7 +121,9 @@ Public Class QueryTableSetting
             Dim CName As String
             'ReadQueryConfiguration zaten kontol yapıyor tekrardan izin vermeye gerek yok
             'Okuma yapılacak ..
-            For Each CItem As System.Xml.XmlElement In mvarItemRoot.ChildNodes
+            For Each CNode As System.Xml.XmlNode In mvarItemRoot.ChildNodes
+                Dim CItem As System.Xml.XmlElement = TryCast(CNode, System.Xml.XmlElement)
+                If CItem Is Nothing Then Continue For
                 CName = CItem.Name
                 If CName = "TableDisplayMode" Then
                     mvarItemTableDisplayMode = CItem
