@@ -327,13 +327,13 @@ Partial Public Class DialogPopupChangeConnection
                                                                     If Not sConnectionString = "" Then
 
                                                                         If Not FindServer = "*" Then
-                                                                            ' The whole string is upper-cased before a plain
-                                                                            ' substring replace, and the key must appear exactly
+                                                                            ' The replace ignores case and leaves the rest of the
+                                                                            ' string as it was; the key must appear exactly
                                                                             ' as "DATA SOURCE=" with no spaces. Example: "Data
                                                                             ' Source=srv1;Initial Catalog=Sales" with FindServer
                                                                             ' "srv1" and ReplaceServer "srv2" becomes "DATA
-                                                                            ' SOURCE=SRV2;INITIAL CATALOG=SALES".
-                                                                            sConnectionString = sConnectionString.ToUpper.Replace("DATA SOURCE=" & FindServer.ToUpper, "DATA SOURCE=" & ReplaceServer.ToUpper)
+                                                                            ' SOURCE=srv2;Initial Catalog=Sales".
+                                                                            sConnectionString = Replace(sConnectionString, "DATA SOURCE=" & FindServer, "DATA SOURCE=" & ReplaceServer, 1, -1, CompareMethod.Text)
                                                                         End If
 
                                                                         If Not sConnectionString = "" Then
