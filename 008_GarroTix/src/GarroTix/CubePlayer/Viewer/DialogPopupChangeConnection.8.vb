@@ -236,14 +236,13 @@ Partial Public Class DialogPopupChangeConnection
                                                 Dim Value As String = CData.Value
                                                 If (Value <> "") Then
                                                     If (FindServer <> "*") Then
-                                                        ' When FindServer is not "*", the whole connection
-                                                        ' string is upper-cased, even if no data source
-                                                        ' matches. For example, with FindServer "srv1" and
+                                                        ' When FindServer is not "*", the data source is
+                                                        ' replaced, ignoring case; the rest of the string
+                                                        ' stays. For example, with FindServer "srv1" and
                                                         ' ReplaceServer "srv2", "Provider=MSOLAP;Data
-                                                        ' Source=srv1;" becomes "PROVIDER=MSOLAP;DATA
-                                                        ' SOURCE=SRV2;". A string whose data source is
-                                                        ' different is still saved back upper-cased.
-                                                        Value = Value.ToUpper.Replace("DATA SOURCE=" & FindServer.ToUpper, "DATA SOURCE=" & ReplaceServer.ToUpper)
+                                                        ' Source=srv1;" becomes "Provider=MSOLAP;DATA
+                                                        ' SOURCE=srv2;".
+                                                        Value = Replace(Value, "DATA SOURCE=" & FindServer, "DATA SOURCE=" & ReplaceServer, 1, -1, CompareMethod.Text)
                                                     End If
                                                     If (Value <> "") Then
                                                         CData.Value = Value
