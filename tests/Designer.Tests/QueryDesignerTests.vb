@@ -186,6 +186,28 @@ Public Class QueryDesignerTests
     End Sub
 
     ''' <summary>
+    ''' A column hierarchy's function without parameters (Hierarchize) is saved with the layout
+    ''' and read back by a designer opened on the file (it was left out of the file).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_ColumnFunctionWithoutParametersIsSaved()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.RowDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Product].[Product].[Category]"))
+        MyWindow.ColumnDataSource.DropItemOnListView(MyCube.LevelFromUniqueName("[Region].[Region].[Region]"))
+        MyWindow.ColumnDataSource.CPHeirarchies.Item("[Region].[Region]").CPInnerFunctions.Add(New Server.CPInnerFunction With {.FunctionName = "Hierarchize"}, True)
+        MyWindow.ColumnsChanged()
+
+        Dim MyReopened As New QueryDesigner(MyDesigner.Solution, MyDesigner.ItemFile)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() MyReopened.Cube))
+        Dim MyHierarchy As Server.CPHeirarchy = MyReopened.GetColumnCPHeirarchies().Item("[Region].[Region]")
+        Assert.NotNull(MyHierarchy)
+        Assert.Equal({"Hierarchize"}, MyHierarchy.CPInnerFunctions.Cast(Of Server.CPInnerFunction).Select(Function(f) f.FunctionName))
+    End Sub
+
+    ''' <summary>
     ''' The member picker that a function dialog's Add opens (as the Isolate dialog makes it): its
     ''' first tab lists the standard dimensions with their hierarchies and members, its second the
     ''' time dimension (the first tab's mode had no case in the tree builder: the cube node stood alone).
