@@ -102,6 +102,35 @@ Public Class SolutionFileTests
         Assert.Equal(1, New Client(mvarRoot).Projects("CPRec1").Solutions("Main").QueryEditors.Count)
     End Sub
 
+    ' Change Connection over a query whose parameter reads its members through a connection string,
+    ' as the Dynamic Documents list hands the query on: the server is replaced, and the rest of the
+    ' connection string, a password included, keeps its case in the saved file.
+    <Fact>
+    Public Sub ChangedConnectionKeepsTheCaseOfAParameterConnectionString()
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Moved.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Moved"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim MyProject As New Project(New Client(mvarRoot), MyProjectFile)
+        Dim MySolution As New Solution(MyProject)
+        MySolution.ItemName = "Main"
+        Assert.True(MyProject.RegisterSolution(MySolution, MyError))
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "Amounts.mdx")
+        File.WriteAllText(MyMdxFile, "SELECT [Measures].[Amount] ON 0 FROM [Sales]", System.Text.Encoding.Unicode)
+        Dim MyTemp As QueryTempEditor = MySolution.ParseManager4Query(MyMdxFile)(0)
+        MyTemp.ServerName = "srv1"
+        MyTemp.DatabaseName = "SalesDb"
+        MyTemp.CubeName = "Sales"
+        Dim MyEditor As QueryEditor = MySolution.AddManager4Query(MyTemp)
+        MyEditor.ItemRoot.SelectSingleNode("QueryParameters").InnerXml = "<QueryParameter><QueryParameterSubstitutionMdxCommand><Properties><Property name=""Server"" value=""srv1"" /><Property name=""Database"" value=""SalesDb"" /><Property name=""Cube"" value=""Sales"" /></Properties><ConnectionString><![CDATA[Provider=MSOLAP;Data Source=srv1;Password=AbC]]></ConnectionString></QueryParameterSubstitutionMdxCommand></QueryParameter>"
+
+        MyEditor.ChangeConnection("Srv2", "SalesDb", "Sales", "srv1", "SalesDb", "Sales")
+
+        Dim MyDocument As New Xml.XmlDocument()
+        MyDocument.Load(MyEditor.ItemFile)
+        Assert.Equal("Provider=MSOLAP;DATA SOURCE=Srv2;Password=AbC", MyDocument.SelectSingleNode("//ConnectionString").InnerText)
+    End Sub
+
     ' A briefing-book file (.bbk) is imported through the converter as one query holding the
     ' page's MDX command.
     <Fact>
