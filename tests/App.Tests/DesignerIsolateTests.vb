@@ -74,4 +74,23 @@ Partial Public Class DesignerWindowTests
         Assert.Equal("[Product].[Product].[Category]", MyItem.Level.UniqueName)
         Assert.Equal(2.0, MyItem.CPInnerFunction.FunctionParameters(0).ParameterValueNumeric)
     End Sub
+
+    ''' <summary>
+    ''' A designer's rows with a level item whose own function takes no parameters (Hierarchize), saved
+    ''' and read again from its file: the item comes back with its function (the writer attached the
+    ''' function only when it had parameters, the file kept an empty InnerFunctions and the item was
+    ''' lost with "Can not reconstruct missing element in row area").
+    ''' </summary>
+    <Fact>
+    Public Sub LevelFunctionWithoutParameters_SavedAndReopened_KeepsItsFunction()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCategory As New Server.CPLevel(MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]")) With {.CPInnerFunction = New Server.CPInnerFunction With {.FunctionName = "Hierarchize"}}
+        MyDesigner.AddRowMembers(New Parser.ParserObjects(True, True) From {New Parser.ParserObject(MyCategory)})
+
+        Dim MyReopened As New QueryDesigner(mvarSolution, MyDesigner.ItemFile)
+        Dim MyRows As Parser.ParserObjects = Nothing
+        ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() MyRows = MyReopened.GetRowMembers())
+        Assert.Equal(1, MyRows.Count)
+        Assert.Equal("Hierarchize", CType(MyRows(0).ServerObject, Server.CPLevel).CPInnerFunction.FunctionName)
+    End Sub
 End Class
