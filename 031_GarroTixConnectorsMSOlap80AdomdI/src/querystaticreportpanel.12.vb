@@ -168,7 +168,7 @@ Partial Public Class QueryStaticReportPanel
                                     ' Only a CDATA section as the first child supplies the
                                     ' value. A plain text child leaves the field empty, and
                                     ' the member is then rejected below.
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyDimension = MyItemCDataSection.Value
                                     End If
@@ -179,7 +179,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyDimensionUniqueName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyDimensionUniqueName = MyItemCDataSection.Value
                                     End If
@@ -190,7 +190,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyHeirarchyName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyHeirarchyName = MyItemCDataSection.Value
                                     End If
@@ -201,7 +201,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyHeirarchyUniqueName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyHeirarchyUniqueName = MyItemCDataSection.Value
                                     End If
@@ -212,7 +212,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyLevelUniqueName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyLevelUniqueName = MyItemCDataSection.Value
                                     End If
@@ -223,7 +223,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyLevelCaption = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyLevelCaption = MyItemCDataSection.Value
                                     End If
@@ -237,7 +237,7 @@ Partial Public Class QueryStaticReportPanel
                                     ' A depth that is not a valid integer becomes -1. That
                                     ' marks the member as incomplete, so it is dropped instead
                                     ' of raising an error.
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         Try
                                             MyLevelDepth = XmlConvert.ToInt32(MyItemCDataSection.Value)
@@ -252,7 +252,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyMemberUniqueName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyMemberUniqueName = MyItemCDataSection.Value
                                     End If
@@ -263,7 +263,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyMemberCaption = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyMemberCaption = MyItemCDataSection.Value
                                     End If
@@ -274,7 +274,7 @@ Partial Public Class QueryStaticReportPanel
                                     If MyItem2.ChildNodes.Count <= 0 Then
                                         MyMemberFullName = ""
                                     End If
-                                    If MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                    If MyItem2.ChildNodes.Count > 0 AndAlso MyItem2.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                         MyItemCDataSection = CType(MyItem2.ChildNodes(0), XmlCDataSection)
                                         MyMemberFullName = MyItemCDataSection.Value
                                     End If
@@ -404,7 +404,7 @@ Partial Public Class QueryStaticReportPanel
                         If MyTempHeirarchies.Count > 0 Then
 
                             If Not MyTempHeirarchies.Item(MyHeirarchy.HierarchyUniqueName) Is Nothing Then
-                                If MyTempHeirarchies.Item(MyHeirarchy.HierarchyUniqueName).QueryStaticReportLevels.Count >= MyMaxLevels Then
+                                If MyTempHeirarchies.Item(MyHeirarchy.HierarchyUniqueName).QueryStaticReportLevels.Count > MyMaxLevels Then
                                     ' The bound is inclusive, so template levels 0 through
                                     ' MyMaxLevels are checked. For example, if the deepest
                                     ' saved member is at depth 3 and only depth 3 was
