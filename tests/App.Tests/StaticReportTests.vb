@@ -199,4 +199,40 @@ Public Class StaticReportTests
             results.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub WithAnEmptyElementInItsLayout_ShowsTheResult()
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        Dim report As Form = Nothing
+        Try
+            Dim waited As Integer = 0
+            While Not results.IsTableDisplayEnabled AndAlso waited < 200
+                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+            End While
+            Answering(Of GarroTix.CubePlayer.Viewer.DialogCreateFile)(Sub(d)
+                                                                           CType(Member(d, "txtItemName"), TextBox).Text = mvarName
+                                                                           CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                           CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                                       End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
+            ' The saved layout of the row hierarchy, its name element left empty, run from the
+            ' Reports explorer.
+            Dim text As String = File.ReadAllText(mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName).ItemFile)
+            Dim start As Integer = text.IndexOf("<HeirarchyName>", text.IndexOf("<QueryAxisHeirarchy>", text.IndexOf("<QueryRowAxis>")))
+            Dim edited As String = Path.Combine(mvarRoot, "Empty.sreport-cfg")
+            File.WriteAllText(edited, text.Remove(start, text.IndexOf("</HeirarchyName>", start) + 16 - start).Insert(start, "<HeirarchyName />"), System.Text.Encoding.Unicode)
+            Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
+            PrintTests.Run(explorer, "ExecuteItem", New StaticReport(mvarProgram.MainWindow.SolutionClient, edited))
+            report = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, Form)
+            Dim grid = AllControls(report).OfType(Of GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportTableSource)().Last().GridQueryControl
+            Assert.Equal({"North", "South", "East", "West"}, Enumerable.Range(1, 4).Select(Function(r) CStr(grid(r, 0)).TrimStart("·"c, " "c)))
+            Assert.Equal({221655.0, 227470.0, 227145.0, 229225.0}, Enumerable.Range(1, 4).Select(Function(r) CDbl(grid(r, 1))))
+        Finally
+            If report IsNot Nothing Then report.Close()
+            results.Close()
+        End Try
+    End Sub
 End Class
