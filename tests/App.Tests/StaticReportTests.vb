@@ -159,6 +159,39 @@ Public Class StaticReportTests
     End Sub
 
     <Fact>
+    Public Sub WithNotesInItsFile_ShowsTheResult()
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        Dim report As GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource = Nothing
+        Try
+            Dim waited As Integer = 0
+            While Not results.IsTableDisplayEnabled AndAlso waited < 200
+                Application.DoEvents() : Threading.Thread.Sleep(50) : waited += 1
+            End While
+            Answering(Of GarroTix.CubePlayer.Viewer.DialogCreateFile)(Sub(d)
+                                                                           CType(Member(d, "txtItemName"), TextBox).Text = mvarName
+                                                                           CType(Member(d, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                                                                           CType(Member(d, "ButtonOk"), Button).PerformClick()
+                                                                       End Sub, Sub() Assert.True(results.Save(GarroTix.Utility.Management.DocumentType.Report)))
+            ' A note written by hand at the top of the report, its groups, group, panels and panel.
+            Dim text As String = File.ReadAllText(mvarProgram.MainWindow.SolutionClient.StaticReports.Item(mvarName).ItemFile)
+            Dim noted As String = Path.Combine(mvarRoot, "Noted.sreport-cfg")
+            File.WriteAllText(noted, System.Text.RegularExpressions.Regex.Replace(text, "<QueryStaticReport(Groups?|Panels?)?( [^>]*)?>", "$0<!-- note -->"), System.Text.Encoding.Unicode)
+            Dim explorer As Object = Member(Member(mvarProgram.MainWindow, "DCProjectExplorer"), "StaticReportExplorerControl")
+            PrintTests.Run(explorer, "ExecuteItem", New StaticReport(mvarProgram.MainWindow.SolutionClient, noted))
+            report = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryStaticReportSingleSource)().Single()
+            Dim grid = report.CubePlayerResultsTableSource.GridQueryControl
+            Assert.Equal({"North", "South", "East", "West"}, Enumerable.Range(1, 4).Select(Function(r) CStr(grid(r, 0)).TrimStart("·"c, " "c)))
+        Finally
+            If report IsNot Nothing Then report.Close()
+            results.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Selection_ShowsItsFiguresInTheStatusBar()
         Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, AmountByRegion)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
