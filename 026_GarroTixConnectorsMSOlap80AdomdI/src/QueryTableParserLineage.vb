@@ -292,6 +292,7 @@ Public Class QueryTableParserLevel
 
             For j As Integer = FullNameArray.GetLowerBound(0) To FullNameArray.GetUpperBound(0)
                 If FullNameArray(j) <> "" Then
+                    FullNameArray(j) = FullNameArray(j).Replace(".&[", "")
                     FullNameArray(j) = FullNameArray(j).Replace(".[", "")
                     FullNameArray(j) = FullNameArray(j).Replace("[", "")
                     FullNameArray(j) = FullNameArray(j).Replace("]", "")
@@ -330,6 +331,8 @@ Public Class QueryTableParserLevel
                         MyFullMemberName = ""
                     End If
                 End If
+            Else
+                MyFullMemberName = ""
             End If
 
 
