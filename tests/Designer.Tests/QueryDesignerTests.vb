@@ -259,4 +259,16 @@ Public Class QueryDesignerTests
         Assert.True(MyCellSet IsNot Nothing, MyMdx & " " & If(MyError Is Nothing, "", MyError.Description))
         Assert.Equal(12, MyCellSet.Axes(1).Positions.Count)
     End Sub
+
+    ''' <summary>
+    ''' A graph setting the designer saves (here the 3D elevation) is what the designer shows when
+    ''' it is opened again: the rebuild on opening wrote its default over the stored value.
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_GraphSettingKeepsItsValueWhenOpenedAgain()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        MyDesigner.Show3DElevation = 35
+        Dim MyReopened As New QueryDesigner(MyDesigner.Solution, MyDesigner.ItemFile)
+        Assert.Equal(35, MyReopened.Show3DElevation)
+    End Sub
 End Class
