@@ -138,6 +138,22 @@ Partial Public Class ResultTableTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The explorer's Delete of a query's history (UnRegisterHistories) removes every entry, from
+    ''' the query and from its file: the first entry stayed.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteHistories_RemovesEveryEntry()
+        Dim MyEditor As QueryEditor = NewEditor(CategoriesByMeasures)
+        For Each MyMdx As String In {CategoriesByMeasures, CategoriesByMeasures.Replace("[Quantity]", "[Amount]")}
+            Assert.True(New QueryHistory(MyEditor, InternalDrillTypeEnum.Base).CreateXMLNode(MyMdx), MyMdx)
+        Next
+        Assert.Equal(2, MyEditor.QueryHistories.Count)
+        Assert.True(MyEditor.UnRegisterHistories(Nothing))
+        Assert.Equal(0, MyEditor.QueryHistories.Count)
+        Assert.Equal(0, New QueryEditor(MyEditor.Solution, MyEditor.ItemFile).QueryHistories.Count)
+    End Sub
+
     ''' <summary>The table's Change Axes command runs the query again with rows and columns exchanged.</summary>
     <Fact>
     Public Sub ChangeAxes_ExchangesRowsAndColumns()
