@@ -158,4 +158,37 @@ Public Class SolutionFileTests
         Assert.Equal("DEFAULT", MyClient.TableStyles(0).ItemName)
         Assert.Equal("DEFAULT", MyClient.CPGraph2DSettings(0).ItemName)
     End Sub
+
+    ' A solution one of whose query files is damaged still lists its other query: the damaged
+    ' one is skipped as invalid instead of its load throwing out of the list.
+    <Fact>
+    Public Sub DamagedQueryFileIsSkippedFromTheList()
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim MySolution As New Solution(New Project(New Client(mvarRoot), MyProjectFile)) With {.ItemName = "Main", .ServerName = "localhost", .DatabaseName = "SalesDb", .CubeName = "Sales"}
+        Assert.True(MySolution.Project.RegisterSolution(MySolution, MyError))
+        Dim MyFiles As New List(Of String)
+        For Each MyName As String In {"Amounts", "Quantities"}
+            Dim MyMdxFile As String = Path.Combine(mvarRoot, MyName & ".mdx")
+            File.WriteAllText(MyMdxFile, "SELECT [Measures].[Amount] ON 0 FROM [Sales]", System.Text.Encoding.Unicode)
+            Dim MyTemp As QueryTempEditor = MySolution.ParseManager4Query(MyMdxFile)(0)
+            MyTemp.ServerName = "localhost" : MyTemp.DatabaseName = "SalesDb" : MyTemp.CubeName = "Sales"
+            Dim MyEditor As QueryEditor = MySolution.AddManager4Query(MyTemp)
+            Assert.True(MySolution.RegisterEditorQuery(MyEditor, MyError))
+            MyFiles.Add(MyEditor.ItemFile)
+        Next
+        File.WriteAllText(MyFiles(0), "<QueryEditor name=""Amounts.mdx""")
+        ' A registered designer whose file is gone is skipped too.
+        Dim MyDesignerFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Layout.designer-cfg")
+        Directory.CreateDirectory(Path.GetDirectoryName(MyDesignerFile))
+        File.WriteAllText(MyDesignerFile, "<QueryDesigner name=""Layout"" description=""""><Server name=""localhost"" /><Database name=""SalesDb"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>")
+        Assert.True(MySolution.RegisterDesignerQuery(New QueryDesigner(MySolution, MyDesignerFile), MyError))
+        File.Delete(MyDesignerFile)
+
+        Dim MyReloaded As Solution = New Project(New Client(mvarRoot), MyProjectFile).Solutions("Main")
+        Assert.Equal({"Quantities.mdx"}, MyReloaded.QueryEditors.Cast(Of QueryEditor).Select(Function(q) q.ItemName))
+        Assert.Empty(MyReloaded.QueryDesigners)
+    End Sub
 End Class
