@@ -2277,7 +2277,7 @@ Public Class QueryDashBoardPanel
                                         ' SOURCE=srvB;Initial Catalog=Sales". "Data Source=srvAB"
                                         ' would become "DATA SOURCE=srvBB". The text must read
                                         ' "DATA SOURCE=", in any case, with no spaces around "=".
-                                        myConnectionString = System.Text.RegularExpressions.Regex.Replace(myConnectionString, "DATA SOURCE=" & System.Text.RegularExpressions.Regex.Escape(myFindServerName), "DATA SOURCE=" & MyServerName.Replace("$", "$$"), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                        myConnectionString = Replace(myConnectionString, "DATA SOURCE=" & myFindServerName, "DATA SOURCE=" & MyServerName, 1, -1, CompareMethod.Text)
                                     End If
                                     If Not myConnectionString = "" Then
                                         mycdata.Value = myConnectionString
