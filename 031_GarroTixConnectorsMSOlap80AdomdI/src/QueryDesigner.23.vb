@@ -39,7 +39,6 @@ Partial Public Class QueryDesigner
         ' rebuilt; the second save below writes the items.
         mvarQueryDocument.Save(mvarItemFile)
 
-        If mvarInnerQueries Is Nothing Then mvarInnerQueries = New DesignerInnerQueries
         mvarInnerQueries = New DesignerInnerQueries
         If Not (MyDesignerInnerQueries Is Nothing) AndAlso MyDesignerInnerQueries.Count > 0 Then
             For Each designerInnerQuery As DesignerInnerQuery In MyDesignerInnerQueries

@@ -36,12 +36,6 @@ Partial Public Class QueryDesigner
         Dim pom3 As String = ""
         Dim pom4 As String = ""
         Dim pom5 As String = ""
-        ' pom6 and the three collections below are created again for each entry, so every
-        ' Tuple or TupleMember link gets its own lists, with prefixes starting at 6000000.
-        Dim pom6 As New GarroTix.Strings.CPStrings()
-        Dim MySetMemberslStringsPOM As New GarroTix.Strings.CPStrings()
-        Dim MySetHierarchiesStringsPOM As New GarroTix.Strings.CPStrings()
-        Dim MySetDimensionsStringsPOM As New GarroTix.Strings.CPStrings()
         Dim pom10 As New GarroTix.Strings.CPStrings()
         Dim pom11 As Integer = 0
         Dim MyDescendantName As String
@@ -63,10 +57,12 @@ Partial Public Class QueryDesigner
         ' The loop casts each child to XmlElement, so every child must be an element. A
         ' comment or a preserved whitespace node ends the call with an InvalidCastException.
         For Each MyCPParentMember As XmlElement In MyParentElement.ChildNodes
-            pom6 = New GarroTix.Strings.CPStrings()
-            MySetMemberslStringsPOM = New GarroTix.Strings.CPStrings()
-            MySetHierarchiesStringsPOM = New GarroTix.Strings.CPStrings()
-            MySetDimensionsStringsPOM = New GarroTix.Strings.CPStrings()
+            ' pom6 and the three collections below are created for each entry, so every Tuple
+            ' or TupleMember link gets its own lists, with prefixes starting at 6000000.
+            Dim pom6 As New GarroTix.Strings.CPStrings()
+            Dim MySetMemberslStringsPOM As New GarroTix.Strings.CPStrings()
+            Dim MySetHierarchiesStringsPOM As New GarroTix.Strings.CPStrings()
+            Dim MySetDimensionsStringsPOM As New GarroTix.Strings.CPStrings()
             ' The option is read only when "Direction" is the first attribute and its value is
             ' not blank. An element with the attribute in another position, or with a blank
             ' value, falls through to the second layout handled by the ElseIf below.
