@@ -20,8 +20,8 @@ Public Class QueryTempEditor
             If mvarItemRoot.Name <> "mdxCommand" Then
                 Exit Sub
             End If
-            If mvarItemRoot.Attributes(0).Name <> "date" AndAlso
-               mvarItemRoot.Attributes(1).Name <> "queryName" AndAlso
+            If mvarItemRoot.Attributes(0).Name <> "date" OrElse
+               mvarItemRoot.Attributes(1).Name <> "queryName" OrElse
                mvarItemRoot.Attributes(2).Name <> "queryDescription" Then
                 Exit Sub
             End If
@@ -53,18 +53,21 @@ Public Class QueryTempEditor
                 Select Case mvarItemElement.Name
                     Case "mdxQuery"
                         If mvarItemElement.ChildNodes Is Nothing = False Then
-                            If mvarItemElement.ChildNodes.Count >= 0 Then
+                            If mvarItemElement.ChildNodes.Count > 0 Then
                                 mvarItemMdxCommand = mvarItemElement
                                 ' The query text must be the first child and a CDATA section;
                                 ' any other node type fails the cast and the document is
                                 ' marked invalid.
                                 mvarItemMdxCommandCData = CType(mvarItemElement.ChildNodes(0), XmlCDataSection)
+                            Else
+                                Exit Sub
                             End If
                         End If
                     Case "mdxQueryParameters"
                         If mvarItemElement.ChildNodes IsNot Nothing Then
                             If mvarItemElement.ChildNodes.Count >= 0 Then
                                 For Each mvarItemElementQueryParameter In mvarItemElement.ChildNodes
+                                    mvarQueryParameter = Nothing
                                     If mvarItemElementQueryParameter.Name = "mdxQueryParameter" Then
                                         mvarQueryParameter = New QueryParameter(Me)
                                         If mvarItemElementQueryParameter.Attributes.Count > 0 Then
