@@ -527,7 +527,7 @@ Public Class Solution
                                         If Not Directory.Exists(DirectoryName) Then Directory.CreateDirectory(DirectoryName)
                                         TranslateDocumentFileToDashboardFile(mvarOldFileName, mvarFileName)
                                     Else
-                                        Return mvarQueryDashboards
+                                        Continue For
                                     End If
                                 End If
 
@@ -664,7 +664,7 @@ Public Class Solution
     ''' </summary>
     Public Function RegisterDesignerQuery(ByVal MyQueryDesigner As QueryDesigner, ByRef MyErrorInfo As VirtualErrorInfoBase) As Boolean
 
-        If Not mvarQueryDesigners Is Nothing Then
+        If Not QueryDesigners Is Nothing Then
             If mvarQueryDesigners.Count > 0 Then
                 Dim mvarQueryDesignerItem As QueryDesigner
 
@@ -853,7 +853,7 @@ Public Class Solution
     ''' </summary>
     Public Function RegisterEditorQuery(ByVal MyQueryEditor As QueryEditor, ByRef MyErrorInfo As VirtualErrorInfoBase) As Boolean
 
-        If Not mvarQueryEditors Is Nothing Then
+        If Not QueryEditors Is Nothing Then
             If mvarQueryEditors.Count > 0 Then
                 Dim MyQueryEditorItem As QueryEditor
 
@@ -1031,7 +1031,7 @@ Public Class Solution
     ''' Same rules as RegisterDesignerQuery. A duplicate ItemName returns True without adding.
     ''' </summary>
     Public Function RegisterQueryDashboard(ByRef MyQueryDashboard As QueryDashBoard) As Boolean
-        If Not mvarQueryDashboards Is Nothing Then
+        If Not QueryDashboards Is Nothing Then
             If mvarQueryDashboards.Count > 0 Then
                 Dim MyQueryDashboardItem As QueryDashBoard
 
@@ -1228,10 +1228,10 @@ Public Class Solution
             End If
 
             ' Text without a declaration is wrapped as one mdxCommand, with the MDX in CDATA
-            ' and the file name as queryName. Text containing "]]>" or a file name containing
-            ' an apostrophe breaks the wrapper and ends in the XML parse message.
+            ' and the file name as queryName. Text containing "]]>" breaks the wrapper and
+            ' ends in the XML parse message.
             If Not fileContent.Substring(0, MaxLenght).ToLower.Contains("<?xml") Then
-                fileContent = String.Format("<?xml version='1.0'  encoding='ISO-8859-2' standalone='yes' ?><root><mdxCommands><mdxCommand date='2008-01-01T00:00:00' queryName='{0}' queryDescription=''><mdxQuery><![CDATA[{1}]]></mdxQuery></mdxCommand></mdxCommands></root>", New IO.FileInfo(MyFilename).Name, fileContent)
+                fileContent = String.Format("<?xml version='1.0'  encoding='ISO-8859-2' standalone='yes' ?><root><mdxCommands><mdxCommand date='2008-01-01T00:00:00' queryName='{0}' queryDescription=''><mdxQuery><![CDATA[{1}]]></mdxQuery></mdxCommand></mdxCommands></root>", System.Security.SecurityElement.Escape(New IO.FileInfo(MyFilename).Name), fileContent)
             End If
 
             mvarEncoding = Encoding.Unicode
@@ -1300,9 +1300,16 @@ Public Class Solution
     Private Function ParseManagerProclarityQuery(ByVal MyFilename As String) As QueryTempEditors
         Dim converter As New ProclarityFormatConverter(MyFilename)
         Dim fileContent As String = Nothing
+        Dim mdxCommandsXml As New StringBuilder()
+        Dim pageName As String = New IO.FileInfo(MyFilename).Name
         For Each briefingPage As ProclarityFormatConverter.BriefingPage3 In converter.BriefingPages
-            fileContent = String.Format("<?xml version='1.0'  encoding='ISO-8859-2' standalone='yes' ?><root><mdxCommands><mdxCommand date='2008-01-01T00:00:00' queryName='{0}' queryDescription=''><mdxQuery><![CDATA[{1}]]></mdxQuery></mdxCommand></mdxCommands></root>", New IO.FileInfo(MyFilename).Name, briefingPage.MdxCommands(0))
+            ' The list keeps one query a name, so the pages after the first are numbered.
+            If mdxCommandsXml.Length > 0 Then pageName = String.Format("{0} ({1})", New IO.FileInfo(MyFilename).Name, converter.BriefingPages.IndexOf(briefingPage) + 1)
+            mdxCommandsXml.Append(String.Format("<mdxCommand date='2008-01-01T00:00:00' queryName='{0}' queryDescription=''><mdxQuery><![CDATA[{1}]]></mdxQuery></mdxCommand>", System.Security.SecurityElement.Escape(pageName), briefingPage.MdxCommands(0)))
         Next
+        If mdxCommandsXml.Length > 0 Then
+            fileContent = String.Format("<?xml version='1.0'  encoding='ISO-8859-2' standalone='yes' ?><root><mdxCommands>{0}</mdxCommands></root>", mdxCommandsXml.ToString())
+        End If
         Dim MaxLenght As Integer = 400
         Try
             Dim mvarQueryTempEditors As New QueryTempEditors(Me)

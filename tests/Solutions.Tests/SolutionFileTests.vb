@@ -146,6 +146,26 @@ Public Class SolutionFileTests
 
         Assert.Equal(1, MyTemps.Count)
         Assert.Equal(Mdx, MyTemps(0).MdxCommand)
+
+        ' A book of two pages gives a query for each page.
+        MyBookFile = Path.Combine(mvarRoot, "Year.bbk")
+        File.WriteAllText(MyBookFile, "<BriefingBook><BriefingPage><MdxCommand>" & Mdx & "</MdxCommand></BriefingPage><BriefingPage><MdxCommand>" & Mdx & " WHERE [North]</MdxCommand></BriefingPage></BriefingBook>")
+        MyTemps = MySolution.ParseManager4Query(MyBookFile)
+
+        Assert.Equal(2, MyTemps.Count)
+        Assert.Equal(Mdx & " WHERE [North]", MyTemps(1).MdxCommand)
+    End Sub
+
+    ' A query file whose name holds an apostrophe is imported under that name.
+    <Fact>
+    Public Sub QueryFileWithAnApostropheInItsNameIsImported()
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Named.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Named"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MySolution As New Solution(New Project(New Client(mvarRoot), MyProjectFile))
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "O'Neil.mdx")
+        File.WriteAllText(MyMdxFile, "SELECT [Measures].[Amount] ON 0 FROM [Sales]", System.Text.Encoding.Unicode)
+
+        Assert.Equal("O'Neil.mdx", MySolution.ParseManager4Query(MyMdxFile)(0).ItemName)
     End Sub
 
     ' A first start writes the default table and graph settings from the part's resources, and
@@ -186,9 +206,18 @@ Public Class SolutionFileTests
         File.WriteAllText(MyDesignerFile, "<QueryDesigner name=""Layout"" description=""""><Server name=""localhost"" /><Database name=""SalesDb"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>")
         Assert.True(MySolution.RegisterDesignerQuery(New QueryDesigner(MySolution, MyDesignerFile), MyError))
         File.Delete(MyDesignerFile)
+        ' A registered dashboard whose file is gone is skipped, and the one after it is listed.
+        For Each MyName As String In {"Gone", "Kept"}
+            Dim MyBoardFile As String = Path.Combine(mvarRoot, "Main", "Dashboards", MyName & ".dashboard-cfg")
+            Directory.CreateDirectory(Path.GetDirectoryName(MyBoardFile))
+            File.WriteAllText(MyBoardFile, String.Format("<QueryDashBoard name=""{0}"" location=""{1}"" Direction=""Horizontal""><QueryDashBoardGroups><QueryDashBoardGroup name=""G""><QueryDashBoardPanels><QueryDashBoardPanel /></QueryDashBoardPanels></QueryDashBoardGroup></QueryDashBoardGroups></QueryDashBoard>", MyName, mvarRoot))
+            Assert.True(MySolution.RegisterQueryDashboard(New QueryDashBoard(MySolution.Client, MyBoardFile, True)))
+        Next
+        File.Delete(Path.Combine(mvarRoot, "Main", "Dashboards", "Gone.dashboard-cfg"))
 
         Dim MyReloaded As Solution = New Project(New Client(mvarRoot), MyProjectFile).Solutions("Main")
         Assert.Equal({"Quantities.mdx"}, MyReloaded.QueryEditors.Cast(Of QueryEditor).Select(Function(q) q.ItemName))
         Assert.Empty(MyReloaded.QueryDesigners)
+        Assert.Equal({"Kept"}, MyReloaded.QueryDashboards.Cast(Of QueryDashBoard).Select(Function(q) q.ItemName))
     End Sub
 End Class
