@@ -379,7 +379,7 @@ Public Class StaticReport
         If MyOuterXML = "" Then Return Nothing
         Dim MyNewRegisteredQueryStaticReport As QueryStaticReport = Nothing
 
-        If mvarQueryStaticReports Is Nothing Then mvarQueryStaticReports = New QueryStaticReports(Me)
+        If Me.QueryStaticReports Is Nothing Then mvarQueryStaticReports = New QueryStaticReports(Me)
 
         ''check if report alredy exists
         If mvarQueryStaticReports.Count > 0 Then
@@ -436,8 +436,7 @@ Public Class StaticReport
         Dim MyIndex As Integer
 
         For MyIndex = 0 To mvarQueryStaticReports.Count - 1
-            ' Lookup in memory ignores case, but the XML match below is case-sensitive. If the
-            ' stored name differs only in case, the call returns False and nothing is removed.
+            ' Lookup in memory ignores case, and so does the XML match below.
             If mvarQueryStaticReports(MyIndex).ItemName.ToUpper.Equals(MyQueryStaticReport.ItemName.ToUpper) Then
                 MyFound = True
                 Exit For
@@ -457,7 +456,7 @@ Public Class StaticReport
                     If MyCurrentNode.Name = "QueryStaticReport" Then
                         If MyCurrentNode.Attributes.Count > 0 Then
                             For Each MyProperty In MyCurrentNode.Attributes
-                                If MyProperty.Name = "name" AndAlso MyProperty.Value = MyQueryStaticReport.ItemName Then
+                                If MyProperty.Name = "name" AndAlso MyProperty.Value.ToUpper.Equals(MyQueryStaticReport.ItemName.ToUpper) Then
                                     MyProperty.Value = MyQueryStaticReport.ItemName
                                     MyFound = True
                                     Exit For
@@ -558,9 +557,9 @@ Public Class StaticReport
                 If MyCurrentNode.Name = "QueryStaticReport" Then
                     If MyCurrentNode.Attributes.Count > 0 Then
                         For Each MyProperty In MyCurrentNode.Attributes
-                            ' The configuration entry is matched on the old name with
-                            ' case-sensitive comparison.
-                            If MyProperty.Name = "name" AndAlso MyProperty.Value = MyOldName Then
+                            ' The configuration entry is matched on the old name, ignoring
+                            ' case.
+                            If MyProperty.Name = "name" AndAlso MyProperty.Value.ToUpper.Equals(MyOldName.ToUpper) Then
                                 MyProperty.Value = MyNewName
                                 MyFound = True
                                 Exit For
@@ -573,9 +572,9 @@ Public Class StaticReport
 
             If Not MyQueryStaticReport.ItemRoot Is Nothing AndAlso _
                 MyQueryStaticReport.ItemRoot.Name = "QueryStaticReport" Then
-                If MyCurrentNode.Attributes.Count > 0 Then
+                If MyQueryStaticReport.ItemRoot.Attributes.Count > 0 Then
                     For Each MyProperty In MyQueryStaticReport.ItemRoot.Attributes
-                        If MyProperty.Name = "name" AndAlso MyProperty.Value = MyOldName Then
+                        If MyProperty.Name = "name" AndAlso MyProperty.Value.ToUpper.Equals(MyOldName.ToUpper) Then
                             MyProperty.Value = MyNewName
                             Exit For
                         End If
