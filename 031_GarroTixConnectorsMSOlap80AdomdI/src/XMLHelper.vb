@@ -157,7 +157,7 @@ Public Class XMLHelper
                 Else
                     MyStreamReader = New StreamReader(MyFileStream, True)
                     s = MyStreamReader.ReadToEnd()
-                    s = ReadFile(Filename, Nothing)
+                    s = ReadFile(Filename, ErrorInfo)
                 End If
                 ' The text read is shown in a modal dialog, so this method blocks until the user
                 ' closes it. It must run on a thread that can show Windows Forms UI.
@@ -255,7 +255,7 @@ Public Class XMLHelper
                     If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionIsLocal = False
                     ' Only a CDATA section as the first child is read. Plain text content leaves
                     ' the property at the value a new CPInnerFunction holds.
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         ' XmlConvert.ToBoolean accepts "true", "false", "1" and "0", with
                         ' surrounding whitespace. Any other text throws FormatException, which is
@@ -265,42 +265,42 @@ Public Class XMLHelper
                 Case "FunctionItemName"
                     If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionItemName = ""
                     If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionItemName = ""
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.FunctionItemName = MyCData.Value
                     End If
                 Case "FunctionName"
                     If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionName = ""
                     If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionName = ""
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.FunctionName = MyCData.Value
                     End If
                 Case "FunctionStandardOrder"
                     If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionStandardOrder = False
                     If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionStandardOrder = False
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.FunctionStandardOrder = XmlConvert.ToBoolean(MyCData.Value)
                     End If
                 Case "FunctionExpression"
                     If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionExpression = ""
                     If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionExpression = ""
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.FunctionExpression = MyCData.Value
                     End If
                 Case "FunctionWithExpression"
-                    If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionExpression = ""
-                    If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionExpression = ""
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.WithExpression = ""
+                    If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.WithExpression = ""
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.WithExpression = MyCData.Value
                     End If
                 Case "FunctionHelperExpression"
-                    If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionExpression = ""
-                    If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionExpression = ""
-                    If MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If MyElementSub.ChildNodes Is Nothing Then MyInnerFunction.FunctionHelperExpression = ""
+                    If MyElementSub.ChildNodes.Count <= 0 Then MyInnerFunction.FunctionHelperExpression = ""
+                    If MyElementSub.ChildNodes.Count > 0 AndAlso MyElementSub.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim MyCData As XmlCDataSection = MyElementSub.ChildNodes(0)
                         MyInnerFunction.FunctionHelperExpression = MyCData.Value
                     End If
@@ -325,7 +325,7 @@ Public Class XMLHelper
                                             ' name. Both forms map onto the Server enum. Codes are
                                             ' compared as text, so "00" or " 1" match nothing and
                                             ' become LogicalAnd.
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 Dim MyPart As String = MyCData.Value
                                                 If MyPart = "0" Then
@@ -357,21 +357,21 @@ Public Class XMLHelper
                                         Case "ParameterExpression"
                                             If MyProperty.ChildNodes Is Nothing Then MyParameter.ParameterExpression = ""
                                             If MyProperty.ChildNodes.Count <= 0 Then MyParameter.ParameterExpression = ""
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 MyParameter.ParameterExpression = MyCData.Value
                                             End If
                                         Case "ParameterMembersExpression"
                                             If MyProperty.ChildNodes Is Nothing Then MyParameter.ParameterMembersExpression = ""
                                             If MyProperty.ChildNodes.Count <= 0 Then MyParameter.ParameterMembersExpression = ""
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 MyParameter.ParameterMembersExpression = MyCData.Value
                                             End If
                                         Case "ParameterIsNumeric"
                                             If MyProperty.ChildNodes Is Nothing Then MyParameter.ParameterIsNumeric = False
                                             If MyProperty.ChildNodes.Count <= 0 Then MyParameter.ParameterIsNumeric = False
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 MyParameter.ParameterIsNumeric = XmlConvert.ToBoolean(MyCData.Value)
                                             End If
@@ -382,7 +382,7 @@ Public Class XMLHelper
                                             ' accepted only for the seven checked below, Equal
                                             ' through Containing. Any other text, including other
                                             ' names, becomes Equal.
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 Dim MyPart As String = MyCData.Value
                                                 If MyPart = "0" Then
@@ -426,14 +426,14 @@ Public Class XMLHelper
                                         Case "ParameterValueNumeric"
                                             If MyProperty.ChildNodes Is Nothing Then MyParameter.ParameterValueNumeric = 0
                                             If MyProperty.ChildNodes.Count <= 0 Then MyParameter.ParameterValueNumeric = 0
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 MyParameter.ParameterValueNumeric = XmlConvert.ToDouble(MyCData.Value)
                                             End If
                                         Case "ParameterValueExpression"
                                             If MyProperty.ChildNodes Is Nothing Then MyParameter.ParameterValueExpression = ""
                                             If MyProperty.ChildNodes.Count <= 0 Then MyParameter.ParameterValueExpression = ""
-                                            If MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                                            If MyProperty.ChildNodes.Count > 0 AndAlso MyProperty.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                                                 Dim MyCData As XmlCDataSection = MyProperty.ChildNodes(0)
                                                 MyParameter.ParameterValueExpression = MyCData.Value
                                             End If
