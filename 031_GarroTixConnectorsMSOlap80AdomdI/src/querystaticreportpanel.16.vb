@@ -246,6 +246,7 @@ Partial Public Class QueryStaticReportPanel
             If mvarItemQueryExceptionsStyle.ChildNodes.Count = 0 Then Return False
 
             If mvarItemQueryExceptionsStyle.ChildNodes.Count > 0 Then
+                mvarQueryExceptions.Clear()
                 Dim OElement As XmlElement
                 Dim SElement As XmlElement
                 Dim MyItem As XmlCDataSection
