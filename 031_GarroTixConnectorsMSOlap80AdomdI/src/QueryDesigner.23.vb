@@ -82,11 +82,8 @@ Partial Public Class QueryDesigner
         SetDesignerInnerQueriesInnerXML = False
         If MyInnerXML Is Nothing Then Exit Function
         If mvarItemDesignerInnerQueries Is Nothing Then Exit Function
-        If Not (mvarItemDesignerInnerQueries.ChildNodes Is Nothing) AndAlso mvarItemDesignerInnerQueries.ChildNodes.Count > 0 Then
-            mvarItemDesignerInnerQueries.InnerXml = String.Empty
-        End If
-        ' Only the child content is replaced, so the UseInnerQuery attribute is kept. Text
-        ' that is not well-formed XML makes this assignment throw.
+        ' Setting InnerXml replaces the old child content only, so the UseInnerQuery attribute
+        ' is kept. Text that is not well-formed XML makes this assignment throw.
         mvarItemDesignerInnerQueries.InnerXml = MyInnerXML
         ' The cached list is not touched here, so the DesignerInnerQueries property keeps
         ' returning the old entries while that list is non-empty.

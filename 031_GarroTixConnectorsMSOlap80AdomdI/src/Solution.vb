@@ -1301,10 +1301,11 @@ Public Class Solution
         Dim converter As New ProclarityFormatConverter(MyFilename)
         Dim fileContent As String = Nothing
         Dim mdxCommandsXml As New StringBuilder()
-        Dim pageName As String = New IO.FileInfo(MyFilename).Name
+        Dim bookName As String = New IO.FileInfo(MyFilename).Name
+        Dim pageName As String = bookName
         For Each briefingPage As ProclarityFormatConverter.BriefingPage3 In converter.BriefingPages
             ' The list keeps one query a name, so the pages after the first are numbered.
-            If mdxCommandsXml.Length > 0 Then pageName = String.Format("{0} ({1})", New IO.FileInfo(MyFilename).Name, converter.BriefingPages.IndexOf(briefingPage) + 1)
+            If mdxCommandsXml.Length > 0 Then pageName = String.Format("{0} ({1})", bookName, converter.BriefingPages.IndexOf(briefingPage) + 1)
             mdxCommandsXml.Append(String.Format("<mdxCommand date='2008-01-01T00:00:00' queryName='{0}' queryDescription=''><mdxQuery><![CDATA[{1}]]></mdxQuery></mdxCommand>", System.Security.SecurityElement.Escape(pageName), briefingPage.MdxCommands(0)))
         Next
         If mdxCommandsXml.Length > 0 Then
