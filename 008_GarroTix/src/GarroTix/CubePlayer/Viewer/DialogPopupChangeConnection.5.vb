@@ -59,9 +59,9 @@ Partial Public Class DialogPopupChangeConnection
                                 Else
                                     ' ToUpper on both sides makes the match case-insensitive under
                                     ' the current culture, so "srv01" matches "SRV01". FindServer
-                                    ' and ServerName must not be Nothing here, or ToUpper throws
-                                    ' and the Catch ends the fill.
-                                    If FindServer.ToUpper.Equals(Current_Designer.ServerName.ToUpper) Then
+                                    ' must not be Nothing here, or ToUpper throws and the Catch
+                                    ' ends the fill. A Nothing ServerName never matches a name.
+                                    If FindServer.ToUpper.Equals(If(Current_Designer.ServerName, String.Empty).ToUpper) Then
                                         _Server = True
                                     End If
                                 End If
@@ -71,8 +71,8 @@ Partial Public Class DialogPopupChangeConnection
                                     _DataBase = True
                                 Else
                                     ' The same rule as for the server. A Nothing DatabaseName
-                                    ' throws here unless FindDatabase is "*".
-                                    If FindDatabase.ToUpper.Equals(Current_Designer.DatabaseName.ToUpper) Then
+                                    ' never matches a specific FindDatabase.
+                                    If FindDatabase.ToUpper.Equals(If(Current_Designer.DatabaseName, String.Empty).ToUpper) Then
                                         _DataBase = True
                                     End If
                                 End If
@@ -81,7 +81,7 @@ Partial Public Class DialogPopupChangeConnection
                                     _NewCube = "*"
                                     _Cube = True
                                 Else
-                                    If FindCube.ToUpper.Equals(Current_Designer.CubeName.ToUpper) Then
+                                    If FindCube.ToUpper.Equals(If(Current_Designer.CubeName, String.Empty).ToUpper) Then
                                         _Cube = True
                                     End If
                                 End If
@@ -131,7 +131,7 @@ Partial Public Class DialogPopupChangeConnection
                                     _Newserver = "*"
                                     _Server = True
                                 Else
-                                    If FindServer.ToUpper.Equals(Current_Editor.ServerName.ToUpper) Then
+                                    If FindServer.ToUpper.Equals(If(Current_Editor.ServerName, String.Empty).ToUpper) Then
                                         _Server = True
                                     End If
                                 End If
@@ -140,7 +140,7 @@ Partial Public Class DialogPopupChangeConnection
                                     _NewDatabase = "*"
                                     _DataBase = True
                                 Else
-                                    If FindDatabase.ToUpper.Equals(Current_Editor.DatabaseName.ToUpper) Then
+                                    If FindDatabase.ToUpper.Equals(If(Current_Editor.DatabaseName, String.Empty).ToUpper) Then
                                         _DataBase = True
                                     End If
                                 End If
@@ -149,7 +149,7 @@ Partial Public Class DialogPopupChangeConnection
                                     _NewCube = "*"
                                     _Cube = True
                                 Else
-                                    If FindCube.ToUpper.Equals(Current_Editor.CubeName.ToUpper) Then
+                                    If FindCube.ToUpper.Equals(If(Current_Editor.CubeName, String.Empty).ToUpper) Then
                                         _Cube = True
                                     End If
                                 End If
@@ -170,6 +170,8 @@ Partial Public Class DialogPopupChangeConnection
 
                                 End If
                             Next
+
+                        End If
 
                             ' Panels are reached through dashboard, then group, then panel. A
                             ' Nothing or empty group or panel collection skips only that level.
@@ -200,9 +202,9 @@ Partial Public Class DialogPopupChangeConnection
                                                             _Newserver = "*"
                                                             _Server = True
                                                         Else
-                                                            ' A panel with a Nothing ServerName throws here
-                                                            ' unless FindServer is "*".
-                                                            If FindServer.ToUpper.Equals(Current_DashBoardPanel.ServerName.ToUpper) Then
+                                                            ' A panel with a Nothing ServerName never matches
+                                                            ' a specific FindServer.
+                                                            If FindServer.ToUpper.Equals(If(Current_DashBoardPanel.ServerName, String.Empty).ToUpper) Then
                                                                 _Server = True
                                                             End If
                                                         End If
@@ -211,7 +213,7 @@ Partial Public Class DialogPopupChangeConnection
                                                             _NewDatabase = "*"
                                                             _DataBase = True
                                                         Else
-                                                            If FindDatabase.ToUpper.Equals(Current_DashBoardPanel.DatabaseName.ToUpper) Then
+                                                            If FindDatabase.ToUpper.Equals(If(Current_DashBoardPanel.DatabaseName, String.Empty).ToUpper) Then
                                                                 _DataBase = True
                                                             End If
                                                         End If
@@ -220,7 +222,7 @@ Partial Public Class DialogPopupChangeConnection
                                                             _NewCube = "*"
                                                             _Cube = True
                                                         Else
-                                                            If FindCube.ToUpper.Equals(Current_DashBoardPanel.CubeName.ToUpper) Then
+                                                            If FindCube.ToUpper.Equals(If(Current_DashBoardPanel.CubeName, String.Empty).ToUpper) Then
                                                                 _Cube = True
                                                             End If
                                                         End If
@@ -258,7 +260,6 @@ Partial Public Class DialogPopupChangeConnection
                                 End If
 
                             Next
-                        End If
                     Next
                 End If
             Next
@@ -314,8 +315,8 @@ Partial Public Class DialogPopupChangeConnection
                                             _Server = True
                                         Else
                                             ' The match is case-insensitive. A Nothing ServerName
-                                            ' on a panel throws here unless FindServer is "*".
-                                            If FindServer.ToUpper.Equals(Current_DashBoardPanel.ServerName.ToUpper) Then
+                                            ' on a panel never matches a specific FindServer.
+                                            If FindServer.ToUpper.Equals(If(Current_DashBoardPanel.ServerName, String.Empty).ToUpper) Then
                                                 _Server = True
                                             End If
                                         End If
@@ -324,7 +325,7 @@ Partial Public Class DialogPopupChangeConnection
                                             _NewDatabase = "*"
                                             _DataBase = True
                                         Else
-                                            If FindDatabase.ToUpper.Equals(Current_DashBoardPanel.DatabaseName.ToUpper) Then
+                                            If FindDatabase.ToUpper.Equals(If(Current_DashBoardPanel.DatabaseName, String.Empty).ToUpper) Then
                                                 _DataBase = True
                                             End If
                                         End If
@@ -333,7 +334,7 @@ Partial Public Class DialogPopupChangeConnection
                                             _NewCube = "*"
                                             _Cube = True
                                         Else
-                                            If FindCube.ToUpper.Equals(Current_DashBoardPanel.CubeName.ToUpper) Then
+                                            If FindCube.ToUpper.Equals(If(Current_DashBoardPanel.CubeName, String.Empty).ToUpper) Then
                                                 _Cube = True
                                             End If
                                         End If
@@ -413,9 +414,9 @@ Partial Public Class DialogPopupChangeConnection
                             _Newserver = "*"
                             _Server = True
                         Else
-                            ' A Nothing ServerName on an editor throws here unless FindServer is
-                            ' "*".
-                            If FindServer.ToUpper.Equals(Current_Editor.ServerName.ToUpper) Then
+                            ' A Nothing ServerName on an editor never matches a specific
+                            ' FindServer.
+                            If FindServer.ToUpper.Equals(If(Current_Editor.ServerName, String.Empty).ToUpper) Then
                                 _Server = True
                             End If
                         End If
@@ -424,7 +425,7 @@ Partial Public Class DialogPopupChangeConnection
                             _NewDatabase = "*"
                             _DataBase = True
                         Else
-                            If FindDatabase.ToUpper.Equals(Current_Editor.DatabaseName.ToUpper) Then
+                            If FindDatabase.ToUpper.Equals(If(Current_Editor.DatabaseName, String.Empty).ToUpper) Then
                                 _DataBase = True
                             End If
                         End If
@@ -433,7 +434,7 @@ Partial Public Class DialogPopupChangeConnection
                             _NewCube = "*"
                             _Cube = True
                         Else
-                            If FindCube.ToUpper.Equals(Current_Editor.CubeName.ToUpper) Then
+                            If FindCube.ToUpper.Equals(If(Current_Editor.CubeName, String.Empty).ToUpper) Then
                                 _Cube = True
                             End If
                         End If
@@ -487,7 +488,7 @@ Partial Public Class DialogPopupChangeConnection
                                                 _Newserver = "*"
                                                 _Server = True
                                             Else
-                                                If FindServer.ToUpper.Equals(Current_DashBoardPanel.ServerName.ToUpper) Then
+                                                If FindServer.ToUpper.Equals(If(Current_DashBoardPanel.ServerName, String.Empty).ToUpper) Then
                                                     _Server = True
                                                 End If
                                             End If
@@ -496,7 +497,7 @@ Partial Public Class DialogPopupChangeConnection
                                                 _NewDatabase = "*"
                                                 _DataBase = True
                                             Else
-                                                If FindDatabase.ToUpper.Equals(Current_DashBoardPanel.DatabaseName.ToUpper) Then
+                                                If FindDatabase.ToUpper.Equals(If(Current_DashBoardPanel.DatabaseName, String.Empty).ToUpper) Then
                                                     _DataBase = True
                                                 End If
                                             End If
@@ -505,7 +506,7 @@ Partial Public Class DialogPopupChangeConnection
                                                 _NewCube = "*"
                                                 _Cube = True
                                             Else
-                                                If FindCube.ToUpper.Equals(Current_DashBoardPanel.CubeName.ToUpper) Then
+                                                If FindCube.ToUpper.Equals(If(Current_DashBoardPanel.CubeName, String.Empty).ToUpper) Then
                                                     _Cube = True
                                                 End If
                                             End If
