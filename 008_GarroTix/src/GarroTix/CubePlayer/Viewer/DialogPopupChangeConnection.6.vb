@@ -271,7 +271,7 @@ Partial Public Class DialogPopupChangeConnection
 
         ' Only the first ticked option, in the order Workspace, Dashboard, Dynamic documents,
         ' Static reports, Local files, Selected folders, ABC analysis, decides ButtonScan.Enabled.
-        ' If none is ticked, the button keeps whatever state it already had.
+        ' If none is ticked, the button is disabled.
         Select Case True
             Case CheckBoxWorkspace.CheckState = CheckState.Checked
                 ButtonScan.Enabled = MyBooleanControl AndAlso CheckBoxWorkspace.CheckState = CheckState.Checked
@@ -287,6 +287,8 @@ Partial Public Class DialogPopupChangeConnection
                 ButtonScan.Enabled = MyBooleanControl AndAlso CheckBoxSelectedFolders.CheckState = CheckState.Checked
             Case CheckBoxABCAnalysis.CheckState = CheckState.Checked
                 ButtonScan.Enabled = MyBooleanControl AndAlso CheckBoxABCAnalysis.CheckState = CheckState.Checked
+            Case Else
+                ButtonScan.Enabled = False
         End Select
 
         ' The folder button follows only the Selected folders box and does not depend on the text
