@@ -60,7 +60,7 @@ Partial Public Class DialogPopupChangeConnection
             Dim node2 As XmlNode = mynode.SelectSingleNode("Database")
             Dim node3 As XmlNode = mynode.SelectSingleNode("Cube")
 
-            ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
+            ChangeIt = ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
 
             Return ChangeIt
 
@@ -252,7 +252,7 @@ Partial Public Class DialogPopupChangeConnection
             End If
 
         Catch
-
+            ChangeIt = False
         End Try
 
         Return ChangeIt
@@ -433,10 +433,10 @@ Partial Public Class DialogPopupChangeConnection
                 If myconnection.Name <> "Connection" Then
                     Return False
                 End If
-                ' A connection with no children ends the loop with False, even when earlier
-                ' connections were already written to disk.
+                ' A connection with no children ends the loop; the result still reports whether
+                ' earlier connections were already written to disk.
                 If myconnection.ChildNodes.Count < 1 Then
-                    Return False
+                    Return Changed
                 End If
 
                 Dim myServer As String = Me.ReplaceServer
