@@ -146,6 +146,7 @@ Public Class DialogSaveSelectedObject
         End Get
         Set(ByVal Value As String)
             mvarItemDescription = Value
+            Me.txtItemDescription.Text = mvarItemDescription
             UpdateButtonStatus()
         End Set
     End Property
