@@ -185,11 +185,11 @@ Public Class DialogSelectDrillThroughItems
     ''' </param>
     ''' --------------------------------------------------------------------------------
     Private Sub OnListViewControlMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListViewControl.MouseDown
-        ' Every mouse down disables OK first. It is re-enabled here only when the Tag of the item
-        ' under the cursor is exactly a Connection; a later ItemChecked event recomputes it
-        ' through UpdateButtonStatus.
-        ButtonOk.Enabled = False
+        ' Every mouse down first sets OK from the ticked items. It is also enabled here when the
+        ' Tag of the item under the cursor is exactly a Connection; a later ItemChecked event
+        ' recomputes it through UpdateButtonStatus.
         mvarSelectedListItem = Nothing
+        UpdateButtonStatus()
         Dim mvarConnection As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection
         If ListViewControl.Items Is Nothing Then Exit Sub
         If ListViewControl.Items.Count <= 0 Then Exit Sub
