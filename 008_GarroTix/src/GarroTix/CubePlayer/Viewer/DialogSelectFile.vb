@@ -31,16 +31,16 @@ Public Class DialogSelectFile
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
         Localization()
-        ' If every entry turns out to be an archive, the constructor exits early and this
-        ' unfiltered array stays as the list's data.
+        ' If every entry turns out to be an archive, the constructor clears the list before
+        ' exiting early; otherwise this unfiltered array is replaced below.
         lstFiles.DataSource = files
         InitColors()
         Dim _string As String = ""
         Dim _split() As String
         Dim _xstring As String = ""
         For Each item As String In files
-            ' The match is case-sensitive, so names ending in ".ZIP" or ".RAR" stay in the list.
-            If item.ToString.EndsWith(".zip") OrElse item.ToString.EndsWith(".rar") Then
+            ' The match ignores case, so names ending in ".ZIP" or ".RAR" are skipped as well.
+            If item.ToString.EndsWith(".zip", StringComparison.OrdinalIgnoreCase) OrElse item.ToString.EndsWith(".rar", StringComparison.OrdinalIgnoreCase) Then
                 Continue For
             End If
             _string = _string & item.ToString & "|"
@@ -49,6 +49,7 @@ Public Class DialogSelectFile
         ' is shown.
         If _string.Length <= 0 Then
             MessageBox.Show("Documentation folder is empty." & vbNewLine & "There is no available documentation.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            lstFiles.DataSource = New String() {}
             Exit Sub
         End If
         ' Every kept name is followed by "|", so the last one is dropped here to avoid an empty
