@@ -214,6 +214,7 @@ Public Class DialogSelectProclarityObject
         ' When two pages map to the same path, the later entry replaces the Tag, so only that
         ' entry can be returned.
         Dim _Node As TreeNode = CreateNode("f", s.Caption, "page")
+        If _Node Is Nothing Then Exit Sub
         ' Tag has to be set before Checked, because the BeforeCheck handler cancels any check
         ' change on a node without a Tag.
         _Node.Tag = s
