@@ -449,7 +449,7 @@ Public Class DialogSelectSingleQuery
 				Exit Sub
 		End Select
 
-		Me.ButtonOk.Enabled = True
+		Me.ButtonOk.Enabled = (Me.TkoZove <> "Static")
 		Me.mvarSelectedNode = MyNode
 
 	End Sub 'OnTreeviewControlMouseDown
