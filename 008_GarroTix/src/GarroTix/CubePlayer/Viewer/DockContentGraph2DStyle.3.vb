@@ -73,6 +73,7 @@ Partial Public Class DockContentGraph2DStyle
             ' state shown for all data labels.
             If ChkShowDataLabels.Checked = True AndAlso Not mvarIQueryGraph2DStyle.Chart2DControl Is Nothing AndAlso Not mvarIQueryGraph2DStyle.Chart2DControl.ChartLabels Is Nothing _
             AndAlso Not mvarIQueryGraph2DStyle.Chart2DControl.ChartLabels.LabelsCollection Is Nothing _
+            AndAlso mvarIQueryGraph2DStyle.Chart2DControl.ChartLabels.LabelsCollection.Count > 0 _
             AndAlso Not mvarIQueryGraph2DStyle.Chart2DControl.ChartLabels.LabelsCollection.Item(0) Is Nothing Then
                 iLabel = mvarIQueryGraph2DStyle.Chart2DControl.ChartLabels.LabelsCollection.Item(0)
                 ' A failed Compass read leaves ilLabelCompass at 0, which maps to index 2, the
@@ -111,7 +112,7 @@ Partial Public Class DockContentGraph2DStyle
                     CboDataLabelCompass.SelectedIndex = 2
                 End If
                 NUDDatalabels.Value = iLabel.Offset
-                ChkDataLabelConnected.Enabled = iLabel.Connected
+                ChkDataLabelConnected.Checked = iLabel.Connected
             Else
                 ' With data labels off or no first label available, the controls show item 2 and
                 ' an offset of 10.
