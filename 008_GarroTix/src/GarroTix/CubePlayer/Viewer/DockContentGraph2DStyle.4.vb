@@ -22,7 +22,7 @@ Partial Public Class DockContentGraph2DStyle
     ''' </summary>
     Private Sub InitialiseControlState()
 
-        ' Any exception in any step ends the whole fill, because the outer Catch is empty.
+        ' Any exception in any step ends the whole fill, and the outer Catch shows its message.
         ' Controls after the failing step keep their earlier values. This includes a value outside
         ' a NumericUpDown's Minimum..Maximum and a Nothing anywhere in the CPGraph2DSetting chain,
         ' which is never checked here.
@@ -302,10 +302,10 @@ Partial Public Class DockContentGraph2DStyle
             mvarFirstPass = False
 
         Catch ex As Exception
-
+            SWF.MessageBox.Show(Me, ex.Message, Me.Text, SWF.MessageBoxButtons.OK, SWF.MessageBoxIcon.Error)
         End Try
 
-        ' Also reached after an exception, because the Catch swallows it. The flag therefore never
+        ' Also reached after an exception, because the Catch does not rethrow it. The flag therefore never
         ' stays True once this method returns, unless the Exit Sub at the top ran.
         mvarFirstPass = False
 
