@@ -313,11 +313,14 @@ Partial Public Class DockContentGraph2DStyle
         mvarFirstPass = False
     End Sub
 
+    Private Shared Function ClampColorComponent(ByVal Value As Integer) As Integer
+        Return System.Math.Max(0, System.Math.Min(255, Value))
+    End Function
+
     ''' <summary>
     ''' Recolours every tab strip placed directly in PanelTop from one base colour. Color.FromArgb
-    ''' throws when a component leaves 0..255, and only the fore colour lines are guarded. The base
-    ''' colour needs R ≤ 251, G ≤ 252 and B ≤ 252, and the back colour needs R ≥ 24, G ≥ 8 and B ≤
-    ''' 243. Outside those ranges the call throws before ResumeLayout.
+    ''' throws when a component leaves 0..255, so the fore colour lines are guarded and the base
+    ''' and back colour components are clamped to 0..255.
     ''' </summary>
     Public Sub SetBase(ByVal R As Integer, ByVal G As Integer, ByVal B As Integer, ByVal HaloColor As System.Drawing.Color)
         Me.SuspendLayout()
@@ -327,7 +330,7 @@ Partial Public Class DockContentGraph2DStyle
                 CType(CType(Ctl, TabStrip).Renderer, TabStripProfessionalRenderer).HaloColor = HaloColor
                 ' Example: a base of (200, 210, 220) gives a strip base colour of (204, 213, 223).
                 CType(CType(Ctl, TabStrip).Renderer, TabStripProfessionalRenderer).BaseColor =
-                    System.Drawing.Color.FromArgb(R + 4, G + 3, B + 3)
+                    System.Drawing.Color.FromArgb(ClampColorComponent(R + 4), ClampColorComponent(G + 3), ClampColorComponent(B + 3))
                 For i As Integer = 0 To CType(Ctl, TabStrip).Items.Count - 1
                     If CType(Ctl, TabStrip).Items(i).GetType() Is GetType(CubesPlayer.RibbonStyle.Tab) Then
                         Dim btnClr As Color = System.Drawing.Color.FromArgb(R, G, B)
@@ -353,7 +356,7 @@ Partial Public Class DockContentGraph2DStyle
                     End If
                 Next
                 ' Example: a base of (200, 210, 220) gives a strip back colour of (176, 202, 232).
-                Ctl.BackColor = System.Drawing.Color.FromArgb(R - 24, G - 8, B + 12)
+                Ctl.BackColor = System.Drawing.Color.FromArgb(ClampColorComponent(R - 24), ClampColorComponent(G - 8), ClampColorComponent(B + 12))
             End If
         Next
         Me.ResumeLayout()
