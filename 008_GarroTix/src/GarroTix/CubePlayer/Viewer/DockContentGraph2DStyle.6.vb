@@ -375,11 +375,10 @@ Partial Public Class DockContentGraph2DStyle
                                 myCompass = LabelCompassEnum.North
                             End If
 
-                        Else
-
-                            ' A label already matching the chosen compass is left as it is.
-                            myLabel.Compass = myCompass
                         End If
+
+                        ' A label already matching the chosen compass is left as it is.
+                        myLabel.Compass = myCompass
                     End If
                 Next
 
