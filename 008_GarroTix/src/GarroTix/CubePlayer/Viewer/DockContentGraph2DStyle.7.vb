@@ -515,12 +515,14 @@ Partial Class DockContentGraph2DStyle
         End If
 
         ' With overwrite, the entry of that name receives the current XML, and if no entry has
-        ' that name nothing is written. Without it, RegisterGraphSettings creates a new entry from
-        ' the XML.
+        ' that name RegisterGraphSettings creates one. Without it, RegisterGraphSettings creates a
+        ' new entry from the XML.
         If allowOverwrite Then
             setting = FormMain.MainForm.SolutionClient.CPGraph2DSettings.Item(itemName)
             If Not setting Is Nothing Then
                 setting.SetnnerXML(mvarIQueryGraph2DStyle.CPGraph2DSetting.GetInnerXML)
+            Else
+                setting = FormMain.MainForm.SolutionClient.RegisterGraphSettings(itemName, mvarIQueryGraph2DStyle.CPGraph2DSetting.GetInnerXML)
             End If
         Else
             setting = FormMain.MainForm.SolutionClient.RegisterGraphSettings(itemName, mvarIQueryGraph2DStyle.CPGraph2DSetting.GetInnerXML)
