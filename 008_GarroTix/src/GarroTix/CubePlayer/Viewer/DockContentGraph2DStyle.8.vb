@@ -352,9 +352,9 @@ Namespace GarroTix.CubePlayer.Viewer
 
             If mvarIQueryGraph2DStyle.Chart2DControl.VisualEffects.Styles(0).Enabled Then
                 mvarIQueryGraph2DStyle.Chart2DControl.VisualEffects.Styles(0).Light.Size = CSng(NUDLightSize.Value)
-                ' The value stored here is read from Light.Shift, not Light.Size, so this handler
-                ' never records the new size in the saved settings.
-                If Not CPGraph2DVisualEffects Is Nothing Then CPGraph2DVisualEffects.Shift = mvarIQueryGraph2DStyle.Chart2DControl.VisualEffects.Styles(0).Light.Shift
+                ' The value stored here is read back from Light.Size, so the saved settings hold
+                ' the size the chart uses.
+                If Not CPGraph2DVisualEffects Is Nothing Then CPGraph2DVisualEffects.Size = mvarIQueryGraph2DStyle.Chart2DControl.VisualEffects.Styles(0).Light.Size
             End If
         End Sub
 
