@@ -101,6 +101,7 @@ Partial Public Class DockContentTableStyle
 
                 ' With overwrite, the existing style of that name is reused; otherwise a new style
                 ' is registered under the name. A Nothing from either ends the request.
+                If (FormMain.MainForm.SolutionClient Is Nothing) Then Exit Sub
                 If bOverWrite Then
                     lQGP = FormMain.MainForm.SolutionClient.TableStyles(sAlias)
                 Else
