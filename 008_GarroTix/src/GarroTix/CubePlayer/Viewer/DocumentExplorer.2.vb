@@ -149,7 +149,7 @@ Partial Public Class DocumentExplorer
 
             Dim ElementQueryDynamicDocument As XmlElement = DocumentXml.CreateElement("QueryDynamicDocument")
             ElementQueryDynamicDocument.SetAttribute("name", ItemName)
-            ElementQueryDynamicDocument.SetAttribute("description", "")
+            ElementQueryDynamicDocument.SetAttribute("description", ItemDescription)
 
             DocumentXml.AppendChild(ElementQueryDynamicDocument)
             ' The declaration is inserted before the root so it is the first node of the saved
@@ -242,7 +242,8 @@ Partial Public Class DocumentExplorer
             End If
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, _
+              "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
         ' This runs after the catch and after Exit Try, but not after an Exit Sub in the Try
         ' block.
@@ -367,7 +368,7 @@ Partial Public Class DocumentExplorer
 
             Dim ElementQueryDynamicDocument As XmlElement = DocumentXml.CreateElement("QueryDynamicDocument")
             ElementQueryDynamicDocument.SetAttribute("name", ItemName)
-            ElementQueryDynamicDocument.SetAttribute("description", "")
+            ElementQueryDynamicDocument.SetAttribute("description", ItemDescription)
 
             DocumentXml.AppendChild(ElementQueryDynamicDocument)
             DocumentXml.InsertBefore(Xdc, ElementQueryDynamicDocument)
@@ -461,7 +462,8 @@ Partial Public Class DocumentExplorer
             End If
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, _
+              "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub
