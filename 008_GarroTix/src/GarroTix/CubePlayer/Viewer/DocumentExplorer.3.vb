@@ -37,7 +37,7 @@ Partial Public Class DocumentExplorer
     ''' and writes it to the file chosen in the dialog. It then registers the file with the dynamic
     ''' project or lists it in the file explorer. It needs a node with a Tag, at least one child
     ''' node, and a solution client with a dynamic project; otherwise it returns without a message.
-    ''' An exception from any step ends the method silently.
+    ''' An exception from any step ends the method with the could-not-add message.
     ''' </summary>
     Friend Sub CreateDynamicDocument_1(ByRef MyParentNode As TreeNode)
         Dim Cancel As Boolean
@@ -230,7 +230,7 @@ Partial Public Class DocumentExplorer
 
                 element_parameters = xmlDocument.CreateElement("QueryDynamicDocument")
                 element_parameters.SetAttribute("name", _DynDocName)
-                element_parameters.SetAttribute("description", "")
+                element_parameters.SetAttribute("description", Description)
                 xmlDocument.AppendChild(element_parameters)
                 xmlDocument.InsertBefore(xmlDeclaration, element_parameters)
 
@@ -310,10 +310,13 @@ Partial Public Class DocumentExplorer
 
                 ' Append is False, so an existing file at RepositoryPath is overwritten.
                 objWriter = New StreamWriter(RepositoryPath, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding())
-                xmlDocument.Save(objWriter)
-                If Not objWriter Is Nothing Then
-                    objWriter.Close()
-                End If
+                Try
+                    xmlDocument.Save(objWriter)
+                Finally
+                    If Not objWriter Is Nothing Then
+                        objWriter.Close()
+                    End If
+                End Try
 
                 If SrwOK Then
 
@@ -346,6 +349,7 @@ Partial Public Class DocumentExplorer
             End If
 
         Catch ex As Exception
+            ErrorMessage_CouldNotAdd()
 
         End Try
 
@@ -353,7 +357,7 @@ Partial Public Class DocumentExplorer
 
     ''' <summary>
     ''' Single-editor variant: writes a dynamic document holding only MyItem. MyItem and its Project
-    ''' must be set; a Nothing there raises inside the Try and ends the method without a message.
+    ''' must be set; a Nothing there raises inside the Try and ends the method with the could-not-add message.
     ''' </summary>
     Friend Sub CreateDynamicDocument(ByRef MyItem As QueryEditor)
         Dim Cancel As Boolean
@@ -529,7 +533,7 @@ Partial Public Class DocumentExplorer
 
             element_parameters = xmlDocument.CreateElement("QueryDynamicDocument")
             element_parameters.SetAttribute("name", ItemName)
-            element_parameters.SetAttribute("description", "")
+            element_parameters.SetAttribute("description", Description)
             xmlDocument.AppendChild(element_parameters)
             xmlDocument.InsertBefore(xmlDeclaration, element_parameters)
 
@@ -555,10 +559,13 @@ Partial Public Class DocumentExplorer
             End Try
 
             objWriter = New StreamWriter(RepositoryPath, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding())
-            xmlDocument.Save(objWriter)
-            If Not objWriter Is Nothing Then
-                objWriter.Close()
-            End If
+            Try
+                xmlDocument.Save(objWriter)
+            Finally
+                If Not objWriter Is Nothing Then
+                    objWriter.Close()
+                End If
+            End Try
 
             If SrwOK Then
 
@@ -584,6 +591,7 @@ Partial Public Class DocumentExplorer
             End If
 
         Catch ex As Exception
+            ErrorMessage_CouldNotAdd()
 
         End Try
 
