@@ -185,7 +185,7 @@ Partial Public Class DocumentExplorer
 
         If mReturn = False Then Exit Sub
         'show workspace explorer if not visible:
-        If Not FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
+        If FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
             FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
             FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
             FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
@@ -272,8 +272,7 @@ Partial Public Class DocumentExplorer
     Friend Sub ExecuteItem(ByVal MyItem As QueryEditor, ByVal MyNode As TreeNode)
 
         ' Any exception in the drillthrough branch, including from RunActionAsDrillThrough or a
-        ' Nothing MdxCommand, is swallowed. Execution then falls through and loads the editor into
-        ' the workspace instead.
+        ' Nothing MdxCommand, is shown in a message and execution stops there.
         Try
             If MyItem.MdxCommand.ToUpper.StartsWith("DRILLTHROUGH") Then
                 'execute as drillthrough:
@@ -301,10 +300,12 @@ Partial Public Class DocumentExplorer
                 Exit Sub
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         'show workspace explorer if not visible:
-        If Not FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
+        If FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
             FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
             FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
             FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
@@ -416,12 +417,14 @@ Partial Public Class DocumentExplorer
                                 End If
                                 mvarReturn = True
                             End If
+                        Else
+                            mvarReturn = True
                         End If
                     Else
                         If File.Exists(mvarFile) Then
                             File.Delete(mvarFile)
-                            mvarReturn = True
                         End If
+                        mvarReturn = True
                     End If
                 Else
                     'replace is not allowed:
@@ -431,16 +434,16 @@ Partial Public Class DocumentExplorer
                 If mvarAllowReplace Then
                     If File.Exists(mvarFile) Then
                         File.Delete(mvarFile)
-                        mvarReturn = True
                     End If
+                    mvarReturn = True
                 Else
                     'replace is not allowed:
                     mvarReturn = True
                 End If
             End If
-            ' mvarReturn is True only when the old item was unregistered, the old file was
-            ' deleted, or replacing is off. Every other path shows the could-not-replace message
-            ' and stops before anything is written.
+            ' mvarReturn is False only when a registered item with the same name could not be
+            ' unregistered. That path shows the could-not-replace message and stops before
+            ' anything is written.
             If mvarReturn = False Then
                 Call Me.ErrorMessage_CouldNotReplace()
                 Exit Sub
@@ -454,7 +457,7 @@ Partial Public Class DocumentExplorer
             Dim mvarRoot As XmlElement
             mvarRoot = cpXmlDocument.CreateElement("QueryDynamicDocument")
             mvarRoot.SetAttribute("name", mvarName)
-            mvarRoot.SetAttribute("description", "")
+            mvarRoot.SetAttribute("description", mvarDescription)
             cpXmlDocument.AppendChild(mvarRoot)
             'insert declaration:
             cpXmlDocument.InsertBefore(xmlDeclarartion, mvarRoot)
@@ -476,8 +479,8 @@ Partial Public Class DocumentExplorer
             'serialise content from here:
             Dim mvarXmlDesigner As String, mvarXmlEditor As String
             ' Empty strings leave the element empty. Assigning InnerXml parses the text, so a
-            ' malformed fragment throws and the outer Catch ends the save with no message and no
-            ' registration.
+            ' malformed fragment throws and the outer Catch ends the save with an error message and
+            ' no registration.
             mvarXmlDesigner = mvarSolution.GetDesignersOuterXML
             mvarXmlEditor = mvarSolution.GetEditorsOuterXML
             If Not mvarXmlDesigner = "" Then
@@ -523,6 +526,7 @@ Partial Public Class DocumentExplorer
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(mvarFile)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
