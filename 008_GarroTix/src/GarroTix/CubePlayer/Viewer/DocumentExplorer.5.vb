@@ -139,6 +139,10 @@ Partial Public Class DocumentExplorer
                         Exit Sub
                     Else
                         ' On failure the editor is reopened so the user can try another name.
+                        If DynamicDocument IsNot Nothing Then
+                            ErrorInfo = Nothing
+                            FormMain.MainForm.SolutionClient.RenameQueryDynamicDocument(DynamicDocument, MySolution.ItemName, ErrorInfo)
+                        End If
                         e.CancelEdit = True
                         e.Node.BeginEdit()
                         Exit Sub
@@ -403,7 +407,7 @@ Partial Public Class DocumentExplorer
         If Me.TreeViewControl.SelectedNode.Tag Is Nothing Then Exit Sub
 
 
-        ' Any exception stops the remaining steps without a message; steps already done stay done.
+        ' Any exception stops the remaining steps and is shown in a message; steps already done stay done.
         Try
             ' if solution
             Select Case Me.TreeViewControl.SelectedNode.Tag.GetType
@@ -449,6 +453,7 @@ Partial Public Class DocumentExplorer
                             End If
                             If DynDir.Exists Then DynDir.Delete(True)
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     End If
                 Case GetType(QueryEditor)
@@ -472,6 +477,7 @@ Partial Public Class DocumentExplorer
             End Select
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
