@@ -17,7 +17,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 Dim MultiStrategy As Boolean = False
                 ' The type check matches the exact runtime type only, so a subclass of
                 ' QueryDashBoard would not take this branch.
-                If TreeViewControl.SelectedNode.Tag.GetType Is GetType(QueryDashBoard) Then
+                If TreeViewControl.SelectedNode.Tag IsNot Nothing AndAlso TreeViewControl.SelectedNode.Tag.GetType Is GetType(QueryDashBoard) Then
                     ' The node's Tag is passed as the sender so the dashboard explorer receives
                     ' the dashboard object itself.
                     FormMain.MainForm.DCProjectExplorer.DashBoardExplorerControl.OnMenuEdit(TreeViewControl.SelectedNode.Tag, System.EventArgs.Empty)
@@ -319,7 +319,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' search cannot be removed below.
                             FindNode = Nothing
                             FindTreeNode(MySolution, Nothing, True)
-                            If MyQueryDyndoc IsNot Nothing Then
+                            If FormMain.MainForm.SolutionClient.QueryDynamicDocuments.Item(MySolution.ItemName) IsNot Nothing Then
                                 FormMain.MainForm.DCStartPage.RemoveNode(MySolution)
                                 Dim oErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
                                 FormMain.MainForm.SolutionClient.UnRegisterQueryDynamicDocument(MyQueryDyndoc, oErrorInfo)
@@ -356,7 +356,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 End If
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
@@ -435,7 +435,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 End If
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
@@ -511,7 +511,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 End If
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
     End Class
