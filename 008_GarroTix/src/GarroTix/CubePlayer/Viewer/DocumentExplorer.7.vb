@@ -25,8 +25,9 @@ Partial Public Class DocumentExplorer
 
         Dim i As Integer
         Dim l_MyNewFileName As String
+        Dim l_BaseName As String = MyName
         For i = MyStartPoint To MyEndPoint
-            If i > 0 Then MyName &= i.ToString
+            If i > 0 Then MyName = l_BaseName & i.ToString
             l_MyNewFileName = FormMain.MainForm.SolutionClient.DynamicProject.ItemLocation & "\" & MyName & ".dyndoc-cfg"
             ' With a display folder the name becomes a subfolder and the folder name becomes the
             ' file name, e.g. ItemLocation\Sales\Q1.dyndoc-cfg.
@@ -36,7 +37,8 @@ Partial Public Class DocumentExplorer
             End If
             If Not File.Exists(l_MyNewFileName) Then Return l_MyNewFileName
             If i = MyEndPoint Then
-                GetDynamicDocumentFileName(MyName, MyEndPoint, i * 2)
+                MyName = l_BaseName
+                Return GetDDFileName(MyName, MyDisplayFolder, MyEndPoint + 1, i * 2)
             End If
         Next
         Return MyName & "_" & Strings.GuidHelper.GetGUID(False, True)
@@ -140,8 +142,8 @@ Partial Public Class DocumentExplorer
                     If l_AllowReplacing Then
                         If File.Exists(l_MyFileName) Then
                             File.Delete(l_MyFileName)
-                            l_AlreadyExist = True
                         End If
+                        l_AlreadyExist = True
                     Else
                         l_AlreadyExist = True
                     End If
@@ -159,7 +161,7 @@ Partial Public Class DocumentExplorer
                 Dim l_commentXmlDeclaration As XmlDeclaration = l_MyQDDDocument.CreateXmlDeclaration("1.0", "UTF-16", "")
                 Dim l_MyQDDNode As XmlElement = l_MyQDDDocument.CreateElement("QueryDynamicDocument")
                 l_MyQDDNode.SetAttribute("name", l_MyStoreName)
-                l_MyQDDNode.SetAttribute("description", "")
+                l_MyQDDNode.SetAttribute("description", l_MyDescription)
                 l_MyQDDDocument.AppendChild(l_MyQDDNode)
                 l_MyQDDDocument.InsertBefore(l_commentXmlDeclaration, l_MyQDDNode)
 
