@@ -132,7 +132,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
         End Sub
 
@@ -331,7 +331,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' When MyShowInTree is False the document is run instead of listed. Either
                         ' way, nothing happens when DCProjectExplorer is Nothing.
                         If MyShowInTree Then
-                            If FormMain.MainForm.DCProjectExplorer.IsHidden = False Then
+                            If FormMain.MainForm.DCProjectExplorer.IsHidden = True Then
                                 FormMain.MainForm.DCProjectExplorer.IsHidden = False
                                 FormMain.MainForm.DCProjectExplorer.BringToFront()
                             End If
@@ -422,7 +422,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     FormMain.MainForm.SolutionClient.TempDynamicDocuments.Add(MyDynamicDocument)
                     If Not FormMain.MainForm.DCProjectExplorer Is Nothing Then
 
-                        If FormMain.MainForm.DCProjectExplorer.IsHidden = False Then
+                        If FormMain.MainForm.DCProjectExplorer.IsHidden = True Then
                             FormMain.MainForm.DCProjectExplorer.IsHidden = False
                             FormMain.MainForm.DCProjectExplorer.BringToFront()
                             FormMain.MainForm.DCProjectExplorer.TabMain.SelectedPageIndex = 4
