@@ -149,7 +149,7 @@ Public Class DocumentGenerator
 
     ''' <summary>
     ''' Does nothing until a temporary solution exists, and nothing without an open project. Any
-    ''' exception is swallowed, but the button state is still refreshed.
+    ''' exception is shown in a message, and the button state is still refreshed.
     ''' </summary>
     Friend Sub ClearDocuments()
 
@@ -166,25 +166,24 @@ Public Class DocumentGenerator
 
                 Dim myError As ErrorInfo.VirtualErrorInfoBase = Nothing
 
+                ' Confirmation is asked only when the folder exists and the list
+                ' has items.
+                If mySolutionDirectory.Exists AndAlso Not ListViewControl Is Nothing AndAlso ListViewControl.Items.Count > 0 Then
+                    If MessageBox.Show(My.Resources.CubePlayerLocalization.Z00031_CLEAR_GENERATOR_DYNAMIC, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
+                        Exit Sub
+                    End If
+                End If
+
                 If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.Project.UnRegisterSolution(mvarSolution, myError) Then
                     If mySolutionDirectory.Exists Then
 
                         If Not ListViewControl Is Nothing Then
                             If ListViewControl.Items.Count > 0 Then
 
-                                ' Confirmation is asked only when the folder exists and the list
-                                ' has items.
-                                If MessageBox.Show(My.Resources.CubePlayerLocalization.Z00031_CLEAR_GENERATOR_DYNAMIC, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
-                                    Exit Sub
-                                End If
-
                                 Cursor = Cursors.WaitCursor
                                 ' Deletes the solution folder with all its subfolders and files.
                                 mySolutionDirectory.Delete(True)
 
-                                ListViewControl.Items.Clear()
-
-                                CreateTempSolution()
                                 Cursor = Cursors.Default
                             End If
                         End If
@@ -195,7 +194,8 @@ Public Class DocumentGenerator
                 End If
             End If
         Catch ex As Exception
-
+            Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         UpdateButtonStatus()
@@ -730,7 +730,8 @@ Public Class DocumentGenerator
             For I As Integer = 0 To Solution.QueryEditors.Count - 1
                 aName.Add(Solution.QueryEditors(I).ItemName)
             Next I
-        ElseIf Solution.QueryDashboards.Count > 0 Then
+        End If
+        If Solution.QueryDashboards.Count > 0 Then
             For I As Integer = 0 To Solution.QueryDashboards.Count - 1
                 aName.Add(Solution.QueryDashboards(I).ItemName)
             Next I
