@@ -76,7 +76,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 			Dim ErrorInfo As VirtualErrorInfoBase = Nothing
 			' For a parameter named "Sales" the caption becomes "Sales.ABC". It is used as the
-			' dashboard name, the friendly name and the editor file name.
+			' dashboard name and the friendly name.
 			CaptionSub = _Parameter.Name
 			CaptionSub += ".ABC"
 			' create the group file 
@@ -123,7 +123,7 @@ Namespace GarroTix.CubePlayer.Viewer
 			Pane.ItemName = "Aggregate"
 			Group.QueryDashBoardPanels.Add(Pane)
 
-			' Any exception in this block is swallowed. If it happens before the dashboard is
+			' Any exception in this block is reported to the user. If it happens before the dashboard is
 			' registered, nothing is added, and editors already created stay in the workspace.
 			Try
 				DB.CreateXMLNode()
@@ -160,9 +160,9 @@ Namespace GarroTix.CubePlayer.Viewer
 											MdxScript = CommonRoutines.OptimizeMdxCommand(MdxScript)
 											EditorFolder = Sol.Project.ItemLocation + "\" + Sol.ItemName + "\" + "Editors"
 											EditorName = "A"
-											' The editor file path depends only on CaptionSub, so
-											' all four panels build the same path.
-											EditorFile = EditorFolder + "\" + CaptionSub + ".editor-cfg"
+											' The editor file is named after the editor, as the
+											' solution reads it back, so each panel has its own.
+											EditorFile = EditorFolder + "\" + EditorName + ".editor-cfg"
 											ErrorInfo = Nothing
 											Editor = Me.CreateQueryFile(Sol, EditorFile, EditorName, MdxScript, ErrorInfo)
 										End If
@@ -178,7 +178,7 @@ Namespace GarroTix.CubePlayer.Viewer
 											MdxScript = CommonRoutines.OptimizeMdxCommand(MdxScript)
 											EditorFolder = Sol.Project.ItemLocation + "\" + Sol.ItemName + "\" + "Editors"
 											EditorName = "B"
-											EditorFile = EditorFolder + "\" + CaptionSub + ".editor-cfg"
+											EditorFile = EditorFolder + "\" + EditorName + ".editor-cfg"
 											ErrorInfo = Nothing
 											Editor = Me.CreateQueryFile(Sol, EditorFile, EditorName, MdxScript, ErrorInfo)
 										End If
@@ -193,7 +193,7 @@ Namespace GarroTix.CubePlayer.Viewer
 											MdxScript = CommonRoutines.OptimizeMdxCommand(MdxScript)
 											EditorFolder = Sol.Project.ItemLocation + "\" + Sol.ItemName + "\" + "Editors"
 											EditorName = "C"
-											EditorFile = EditorFolder + "\" + CaptionSub + ".editor-cfg"
+											EditorFile = EditorFolder + "\" + EditorName + ".editor-cfg"
 											ErrorInfo = Nothing
 											Editor = Me.CreateQueryFile(Sol, EditorFile, EditorName, MdxScript, ErrorInfo)
 										End If
@@ -210,7 +210,7 @@ Namespace GarroTix.CubePlayer.Viewer
 											MdxScript = CommonRoutines.OptimizeMdxCommand(MdxScript)
 											EditorFolder = Sol.Project.ItemLocation + "\" + Sol.ItemName + "\" + "Editors"
 											EditorName = "ABC.Aggregate"
-											EditorFile = EditorFolder + "\" + CaptionSub + ".editor-cfg"
+											EditorFile = EditorFolder + "\" + EditorName + ".editor-cfg"
 											ErrorInfo = Nothing
 											Editor = Me.CreateQueryFile(Sol, EditorFile, EditorName, MdxScript, ErrorInfo)
 										End If
@@ -271,7 +271,7 @@ Namespace GarroTix.CubePlayer.Viewer
 				FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(DB, True)
 
 			Catch ex As Exception
-
+				MessageBox.Show(ex.Message)
 			End Try
 		End Sub
 
