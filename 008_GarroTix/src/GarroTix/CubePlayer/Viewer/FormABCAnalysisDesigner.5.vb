@@ -206,7 +206,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Ae"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         ' The error info is cleared before each call, so a value
                                         ' left by an earlier segment is never read for this one.
                                         objVirtualErrorInfoBase = Nothing
@@ -228,7 +228,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Be"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
@@ -248,7 +248,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Ce"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
@@ -268,7 +268,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "De"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
@@ -288,7 +288,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Ee"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
@@ -308,7 +308,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Fe"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
@@ -331,7 +331,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         sMdx = CommonRoutines.OptimizeMdxCommand(sMdx)
                                         sStudioPath = objSolution.Project.ItemLocation & "\" & objSolution.ItemName & "\" & "Editors"
                                         sEditorName = "Aggregate"
-                                        sEditorFile = sStudioPath & "\" & sDocumentName & ".editor-cfg"
+                                        sEditorFile = sStudioPath & "\" & sEditorName & ".editor-cfg"
                                         objVirtualErrorInfoBase = Nothing
                                         objQueryEditor = CreateQueryFile(objSolution, sEditorFile, sEditorName, sMdx, objVirtualErrorInfoBase)
                                     End If
