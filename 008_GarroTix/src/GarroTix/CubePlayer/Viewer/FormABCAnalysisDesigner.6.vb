@@ -241,11 +241,11 @@ Partial Public Class FormABCAnalysisDesigner
 
                                         ' For project location "Root" and solution "S1", this
                                         ' gives "Root\S1\Editors", and the file becomes
-                                        ' "Root\S1\Editors\Sales.ABCFound.editor-cfg".
+                                        ' "Root\S1\Editors\Af.editor-cfg".
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Af"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -271,7 +271,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Bf"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -298,7 +298,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Cf"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -324,7 +324,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Df"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -350,7 +350,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Ef"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -376,7 +376,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Ff"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
@@ -404,7 +404,7 @@ Partial Public Class FormABCAnalysisDesigner
                                         editorLocation = String.Format("{0}\{1}\Editors", MySolution.Project.ItemLocation, MySolution.ItemName)
                                         editorFriendlyName = "Aggregate"
 
-                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, DashBoardFriendlyName)
+                                        editorFileName = String.Format("{0}\{1}.editor-cfg", editorLocation, editorFriendlyName)
 
                                         myMessage = Nothing
 
