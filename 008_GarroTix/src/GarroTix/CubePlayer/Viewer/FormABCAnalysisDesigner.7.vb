@@ -175,6 +175,7 @@ Partial Public Class FormABCAnalysisDesigner
             Case Else
                 FormMain.MainForm.Save(Me, type)
         End Select
+        Return True
     End Function
 
     Public ReadOnly Property ServerName() As String Implements Utility.Documents.ISavableDocument.ServerName
