@@ -394,7 +394,10 @@ Partial Public Class FormABCAnalysisDesigner
 
                 ' The bitmap uses the viewer's own graphics resolution. DrawToBitmap then renders
                 ' the whole panel at the size set just above, not at its on-screen docked size.
-                Dim objBitmap1 As New Bitmap(Me.MainPanelViewer.Width, Me.MainPanelViewer.Height, Me.MainPanelViewer.CreateGraphics)
+                Dim objBitmap1 As Bitmap
+                Using objGraphics As Graphics = Me.MainPanelViewer.CreateGraphics
+                    objBitmap1 = New Bitmap(Me.MainPanelViewer.Width, Me.MainPanelViewer.Height, objGraphics)
+                End Using
                 Me.MainPanelViewer.DrawToBitmap(objBitmap1, New System.Drawing.Rectangle(0, 0, Me.MainPanelViewer.Width, Me.MainPanelViewer.Height))
 
                 Dim objImageAlign As New ImageAlign()
