@@ -70,9 +70,9 @@ Namespace GarroTix.CubePlayer.Viewer
             ' current direction.
             Select Case DockState
                 Case DockState.DockTop, DockState.DockBottom
-                    MainPanel.PanelDirection = SmartPanel.SmartPanelViewer.PanelDirectionEnum.Vertical
-                Case DockState.DockLeft, DockState.DockRight
                     MainPanel.PanelDirection = SmartPanel.SmartPanelViewer.PanelDirectionEnum.Horizontal
+                Case DockState.DockLeft, DockState.DockRight
+                    MainPanel.PanelDirection = SmartPanel.SmartPanelViewer.PanelDirectionEnum.Vertical
             End Select
         End Sub
     End Class
