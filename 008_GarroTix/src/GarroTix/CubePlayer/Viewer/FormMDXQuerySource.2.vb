@@ -530,7 +530,7 @@ Partial Public Class FormMDXQuerySource
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim Pt As New Point(e.X, e.Y)
-            MdxQueryEditor.PopupMenu.Show(MdxQueryEditor.PointToScreen(Pt))
+            MdxQueryEditor.PopupMenu.Show(MdxQueryEditor.ActiveTextAreaControl.TextArea.PointToScreen(Pt))
 
         End If
 
