@@ -202,20 +202,63 @@ Partial Public Class FormMDXQuerySource
                                 Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
                                 bResult = True
 
+                            ElseIf oItem.GetType Is GetType(QueryDashBoardPanel) Then
+
+                                Dim strMDX As String
+                                Dim strServer As String = ""
+                                Dim strDatabase As String = ""
+                                Dim strCube As String = ""
+                                strMDX = CType(oItem, QueryDashBoardPanel).MdxCommand
+                                If strMDX = "" Then
+                                    EmptyMDX()
+                                    Exit Function
+                                End If
+                                If CType(oItem, QueryDashBoardPanel).ServerName IsNot Nothing Then strServer = CType(oItem, QueryDashBoardPanel).ServerName
+                                If CType(oItem, QueryDashBoardPanel).DatabaseName IsNot Nothing Then strDatabase = CType(oItem, QueryDashBoardPanel).DatabaseName
+                                If CType(oItem, QueryDashBoardPanel).CubeName IsNot Nothing Then strCube = CType(oItem, QueryDashBoardPanel).CubeName
+
+                                If strServer.ToLower <> Me.mvarQueryEditor.ServerName.ToLower OrElse strDatabase.ToLower <> Me.mvarQueryEditor.DatabaseName.ToLower OrElse strCube.ToLower <> Me.mvarQueryEditor.CubeName.ToLower Then
+                                    Dim oRes As DialogResult = ServerDBCube(strServer, strDatabase, strCube)
+                                    Select Case oRes
+                                        'Stay with command copied
+                                        Case DialogResult.Yes
+                                            strMDX = strMDX
+
+                                        Case DialogResult.No
+                                            Exit Function
+                                    End Select
+                                End If
+                                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
+                                bResult = True
+
                             End If
                         Else
                             ' With exactly one query there is no dialog. A designer is taken
-                            ' before an editor. On this branch the designer's command is inserted
-                            ' without the server, database and cube check, and empty text exits
+                            ' before an editor. On this branch an empty designer command exits
                             ' without calling EmptyMDX.
                             If oSolution.QueryDesigners.Count > 0 Then
                                 Dim strMDX As String = oSolution.QueryDesigners(0).MdxCommand
                                 If strMDX = "" Then Exit Function
+                                Dim strServer As String = ""
+                                Dim strDatabase As String = ""
+                                Dim strCube As String = ""
+                                Dim oQuery As Object = oSolution.QueryDesigners(0)
+                                If CType(oQuery, QueryDesigner).ServerName IsNot Nothing Then strServer = CType(oQuery, QueryDesigner).ServerName
+                                If CType(oQuery, QueryDesigner).DatabaseName IsNot Nothing Then strDatabase = CType(oQuery, QueryDesigner).DatabaseName
+                                If CType(oQuery, QueryDesigner).CubeName IsNot Nothing Then strCube = CType(oQuery, QueryDesigner).CubeName
+
+                                If strServer.ToLower <> Me.mvarQueryEditor.ServerName.ToLower OrElse strDatabase.ToLower <> Me.mvarQueryEditor.DatabaseName.ToLower OrElse strCube.ToLower <> Me.mvarQueryEditor.CubeName.ToLower Then
+                                    Dim oRes As DialogResult = ServerDBCube(strServer, strDatabase, strCube)
+                                    If oRes = DialogResult.No Then Exit Function
+                                End If
                                 Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
                                 bResult = True
                             ElseIf oSolution.QueryEditors.Count > 0 Then
                                 Dim strMDX As String = oSolution.QueryEditors(0).MdxCommand
-                                If strMDX = "" Then Exit Function
+                                If strMDX = "" Then
+                                    EmptyMDX()
+                                    Exit Function
+                                End If
                                 Dim strServer As String = ""
                                 Dim strDatabase As String = ""
                                 Dim strCube As String = ""
