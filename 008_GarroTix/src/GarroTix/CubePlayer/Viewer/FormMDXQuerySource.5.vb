@@ -93,6 +93,7 @@ Partial Public Class FormMDXQuerySource
             heirarchy = dialogSelectHeirarchy.Heirarchy
         End If
         FormMain.MainForm.RemoveOwnedForm(dialogSelectHeirarchy)
+        dialogSelectHeirarchy.Dispose()
 
         ' A cancelled picker or a picker with no hierarchy chosen ends the command here.
         If heirarchy Is Nothing Then Exit Sub
@@ -117,7 +118,11 @@ Partial Public Class FormMDXQuerySource
                 Dim measureGroup As AdomdServer.CPMeasureGroup = Nothing
                 If dialogSelectMeasureGroup.DialogOk Then
                     measureGroup = dialogSelectMeasureGroup.MeasureGroup
-                    If measureGroup Is Nothing Then Return
+                    If measureGroup Is Nothing Then
+                        dialogSelectMeasureGroup.Close()
+                        dialogSelectMeasureGroup.Dispose()
+                        Return
+                    End If
                 Else
                     dialogSelectMeasureGroup.Close()
                     dialogSelectMeasureGroup.Dispose()
@@ -325,6 +330,7 @@ Partial Public Class FormMDXQuerySource
             heirarchy = dialogSelectHeirarchy.Heirarchy
         End If
         FormMain.MainForm.RemoveOwnedForm(dialogSelectHeirarchy)
+        dialogSelectHeirarchy.Dispose()
         If heirarchy Is Nothing Then Exit Sub
 
         Try
@@ -378,14 +384,13 @@ Partial Public Class FormMDXQuerySource
         Try
             Dim namedSet As AdomdServer.NamedSet = Nothing
             Dim setExpresion As String = ""
-            If Not String.IsNullOrEmpty(Me.MdxQueryEditor.SelectedText) Then
+            If Not String.IsNullOrEmpty(Trim(Me.MdxQueryEditor.SelectedText)) Then
                 setExpresion = Me.MdxQueryEditor.SelectedText
                 Dim prefixLeft As String = ""
                 Dim sufixRight As String = ""
                 setExpresion = Trim(setExpresion)
-                ' If the selection is only whitespace, Trim leaves an empty string and Substring
-                ' throws. The outer Catch then ends the command before the named set editor is
-                ' shown.
+                ' A selection that Trim would empty skips this block, so the trimmed text has at
+                ' least one character here.
                 prefixLeft = setExpresion.Substring(0, 1)
                 sufixRight = setExpresion.Substring(setExpresion.Length - 1, 1)
                 ' Braces are added only on the sides that lack them. Text that already starts with
@@ -417,11 +422,10 @@ Partial Public Class FormMDXQuerySource
             End If
             ' The named set is written into the query only when the IntelliSense form has
             ' ControlNamedSet set. Otherwise the set is only created through the dialog.
-            If Me.IntelliSenseForm.ControlNamedSet Then
+            If Me.IntelliSenseForm.ControlNamedSet AndAlso namedSet IsNot Nothing Then
                 ' dodaj ga
                 Dim izvor As String = Me.MdxQueryEditor.Text
-                ' When the editor was cancelled, namedSet is Nothing and this line throws. The
-                ' outer Catch then skips the whole insertion.
+                ' When the editor was cancelled, namedSet is Nothing and this block is skipped.
                 PutItDown(namedSet.UniqueName, 0, "", False)
                 CheckSyntax(False)
                 Dim novi As String = ""
