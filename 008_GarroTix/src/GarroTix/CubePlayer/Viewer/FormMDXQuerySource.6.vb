@@ -129,6 +129,7 @@ Partial Public Class FormMDXQuerySource
             Hr = Dlg2.Heirarchy
         End If
         FormMain.MainForm.RemoveOwnedForm(Dlg2)
+        Dlg2.Dispose()
         If Hr Is Nothing Then Exit Sub
 
         Try
@@ -136,14 +137,14 @@ Partial Public Class FormMDXQuerySource
             Dim calcSet As Server.LocalCalculatedSet = Nothing
 
             Dim SelectedMDX As String = ""
-            If Not String.IsNullOrEmpty(MdxQueryEditor.SelectedText) Then
+            If Not String.IsNullOrEmpty(Trim(MdxQueryEditor.SelectedText)) Then
                 SelectedMDX = MdxQueryEditor.SelectedText
                 Dim SelectedMDX_S1 As String = ""
                 Dim SelectedMDX_Sk As String = ""
 
                 SelectedMDX = Trim(SelectedMDX)
-                ' A selection of only spaces trims to an empty string, so Substring throws and the
-                ' outer Catch ends the command silently.
+                ' A selection of only spaces is treated as no selection, so the trimmed text here
+                ' always has at least one character for Substring.
                 SelectedMDX_S1 = SelectedMDX.Substring(0, 1)
                 SelectedMDX_Sk = SelectedMDX.Substring(SelectedMDX.Length - 1, 1)
 
@@ -251,6 +252,7 @@ Partial Public Class FormMDXQuerySource
             Hr = Dlg2.Heirarchy
         End If
         FormMain.MainForm.RemoveOwnedForm(Dlg2)
+        Dlg2.Dispose()
         If Hr Is Nothing Then Exit Sub
 
         ' An exception anywhere in the measure branch is caught here, and execution then continues
@@ -276,7 +278,11 @@ Partial Public Class FormMDXQuerySource
                 If dialogMeasureGroup.DialogOk Then
                     MeasureGroup = dialogMeasureGroup.MeasureGroup
                     ' A confirmed dialog with no group selected ends the command.
-                    If MeasureGroup Is Nothing Then Exit Sub
+                    If MeasureGroup Is Nothing Then
+                        dialogMeasureGroup.Close()
+                        dialogMeasureGroup.Dispose()
+                        Exit Sub
+                    End If
                 Else
                     dialogMeasureGroup.Close()
                     dialogMeasureGroup.Dispose()
