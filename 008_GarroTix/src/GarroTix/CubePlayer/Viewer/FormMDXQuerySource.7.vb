@@ -289,15 +289,16 @@ Partial Public Class FormMDXQuerySource
 
     Friend Function Replace(ByRef MyRegex As Regex, ByVal MyStartPos As Integer, ByVal MyReplaceWith As String, Optional ByVal MyFire As Boolean = True) As Integer
         Try
-            ' With a selection, the selected text itself is replaced and the search goes on from
-            ' its old end, whether or not it matches the regex.
-            If MdxQueryEditor.SelectedText.Length > 0 Then
+            ' With a selection that the regex matches in full, the selected text itself is
+            ' replaced and the search goes on from the end of the replacement.
+            If Not IsItReplaceAll AndAlso MdxQueryEditor.SelectedText.Length > 0 AndAlso MyRegex.Match(MdxQueryEditor.SelectedText).Value = MdxQueryEditor.SelectedText Then
 
                 Dim offset As Integer = MdxQueryEditor.ActiveTextAreaControl.SelectionManager.SelectionCollection(0).Offset
                 Dim length As Integer = MdxQueryEditor.SelectedText.Length
                 MdxQueryEditor.Document.Replace(offset, length, MyReplaceWith)
                 SetMainFormMenus()
-                Return Find(MyRegex, length + offset)
+                NumberOfChange += 1
+                Return Find(MyRegex, MyReplaceWith.Length + offset)
 
             End If
             Dim TempString As String = MdxQueryEditor.Text.Substring(MyStartPos)
@@ -341,12 +342,14 @@ Partial Public Class FormMDXQuerySource
 
             NumberOfChange = 0
             IsItReplaceAll = True
-            ' pos is never advanced, so every pass searches from the start of the text. The loop
-            ' bound is read once from the length at entry, which caps the number of passes even if
+            ' pos moves past each inserted replacement, so replaced text is not searched again. The
+            ' loop bound is read once from the length at entry, which caps the number of passes even if
             ' a replacement creates new matches.
             For i As Integer = 0 To MdxQueryEditor.Text.Length
+                Dim lenBefore As Integer = MdxQueryEditor.Text.Length
                 Dim Retval As Integer = Replace(MyRegex, pos, MyReplaceWith, False)
                 If Retval = 0 Then Exit For
+                pos = Retval + MdxQueryEditor.Text.Length - lenBefore
             Next
             If NumberOfChange > 0 Then
                 MessageBox.Show(NumberOfChange.ToString + " replacement(s) occured.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
