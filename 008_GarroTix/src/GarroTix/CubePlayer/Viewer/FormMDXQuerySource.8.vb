@@ -802,20 +802,24 @@ Partial Public Class FormMDXQuerySource
     End Sub
 
     ''' <summary>
-    ''' DocumentType values not listed do nothing. No Return is reached, so the result is False for
-    ''' every type.
+    ''' DocumentType values not listed do nothing and return False. Listed types return True once
+    ''' their save has been started.
     ''' </summary>
     Public Function Save(ByVal type As Utility.Management.DocumentType) As Boolean Implements Utility.Documents.ISavableDocument.Save
         Select Case type
             Case Utility.Management.DocumentType.MDox
                 ' OnSave is called with a Nothing sender.
                 OnSave(Nothing, New System.EventArgs)
+                Return True
             Case Utility.Management.DocumentType.MDynamicDoc
                 OnSaveAsDynamicDocument()
+                Return True
 
             Case Utility.Management.DocumentType.RDLX_Table
                 FormMain.MainForm.Save(Me, type)
+                Return True
         End Select
+        Return False
     End Function
 
     ''' <summary>
