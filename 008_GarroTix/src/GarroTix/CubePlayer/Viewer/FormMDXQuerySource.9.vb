@@ -163,6 +163,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                 g1.ReadXml(ms)
                             Catch ex As Exception
                                 MessageBox.Show(My.Resources.CubePlayerLocalization.Z00089_EMPTY_CELLSET, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                tp.ImageIndex = 169 'Error.ico
+                                g1.EndUpdate()
                                 Exit Sub
                             End Try
 
@@ -271,9 +273,10 @@ Namespace GarroTix.CubePlayer.Viewer
                 If tabResults.SelectedTab IsNot Nothing Then
                     If tabResults.SelectedTab.Tag IsNot Nothing Then
                         ' Unlike the other menu actions, this only warns and then carries on with
-                        ' the load into the editor.
+                        ' the load into the editor, unless the query is still running.
                         If tabResults.SelectedTab.ImageIndex <> 168 Then
                             MessageBox.Show(My.Resources.CubePlayerLocalization.Z00087_PREVIOUS_1 & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z00087_PREVIOUS_2 & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            If tabResults.SelectedTab.Tag.GetType Is GetType(Guid) Then Exit Sub
                         End If
 
                         'MDX:
@@ -398,6 +401,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' Query tabs pass their own result stream, which closing the tab later
                             ' disposes.
                             ms = q.Result
+                            ms.Position = 0
                         End If
 
                         'New FrmFastPreview:
