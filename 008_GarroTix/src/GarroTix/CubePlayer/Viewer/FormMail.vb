@@ -62,6 +62,9 @@ Partial Public Class FormMail
             directorySearcher.PropertiesToLoad.Add("cn")
 
             searchResultCollection = directorySearcher.FindAll()
+            Using directoryEntry
+            Using directorySearcher
+            Using searchResultCollection
             For Each searchResult In searchResultCollection
                 ' CStr of a missing value compares equal to "", so entries without cn are skipped
                 ' too.
@@ -69,6 +72,9 @@ Partial Public Class FormMail
                     ret.Add(searchResult.GetDirectoryEntry().Properties("uid").Value, searchResult.GetDirectoryEntry().Properties("cn").Value)
                 End If
             Next searchResult
+            End Using
+            End Using
+            End Using
         Catch e As System.Exception
             Return ret
         End Try
@@ -76,8 +82,8 @@ Partial Public Class FormMail
     End Function
 
     ''' <summary>
-    ''' Shared by the toolbar button and the File menu; every exception is caught here and not shown
-    ''' to the user.
+    ''' Shared by the toolbar button and the File menu; every exception is caught here and its
+    ''' message shown to the user.
     ''' </summary>
     Private Sub OnMenuFileSend(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSButtonSend.Click, MenuFileSend.Click
 
@@ -85,11 +91,13 @@ Partial Public Class FormMail
 
             Dim eMailMsg As MailMessage
             eMailMsg = New MailMessage
+            Using eMailMsg
 
             'Set email subject content
             eMailMsg.Subject = TextBoxSubject.Text.Trim
             'Create SMTP client object
             Dim SMTPClient As SmtpClient = New SmtpClient
+            Using SMTPClient
             'Set proper SMTP server 
             SMTPClient.Host = mvarExchangeServer
             'This is MS Exchange server in our domain.
@@ -97,10 +105,15 @@ Partial Public Class FormMail
             SMTPClient.UseDefaultCredentials = True
             'Send message using above mentioned SMTP server
             SMTPClient.Send(eMailMsg)
+            End Using
+            End Using
 
         Catch fex As System.FormatException
+            System.Windows.Forms.MessageBox.Show(fex.Message)
         Catch sex As System.Net.Mail.SmtpException
+            System.Windows.Forms.MessageBox.Show(sex.Message)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
