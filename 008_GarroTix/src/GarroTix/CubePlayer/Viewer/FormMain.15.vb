@@ -102,6 +102,7 @@ Partial Public Class FormMain
         ' This call is paired with SetGraph2DSettings(True). Every path past this point ends with
         ' the True call, so a new Exit Sub added below must make that call first.
         SetGraph2DSettings(False)
+        Try
 
         Dim CubePlayerResultsGraph2DSource As CubePlayerResultsGraph2DSource = Nothing
 
@@ -225,7 +226,8 @@ Partial Public Class FormMain
                 ' style before the chart source is checked. They change even when there is no
                 ' chart source or no selected measure.
                 With CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource)
-                    If Not QueryGraph2DAllMember.IsPairMeasure Then
+                    If .CubePlayerResultsTableSource Is Nothing Then
+                    ElseIf Not QueryGraph2DAllMember.IsPairMeasure Then
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.GetValue(Of Boolean)("DoWeHavePairs")
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.SetValue("DoWeHavePairs", False)
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.SetValue("PairsM1UN", "")
@@ -289,7 +291,8 @@ Partial Public Class FormMain
                 Dim CubePlayerStaticReportGraph2DSource As CubePlayerStaticReportGraph2DSource = Nothing
 
                 With CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource)
-                    If Not QueryGraph2DAllMember.IsPairMeasure Then
+                    If .CubePlayerResultsTableSource Is Nothing Then
+                    ElseIf Not QueryGraph2DAllMember.IsPairMeasure Then
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.GetValue(Of Boolean)("DoWeHavePairs")
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.SetValue("DoWeHavePairs", False)
                         CType(.CubePlayerResultsTableSource, CubePlayerStaticReportBaseSource).IQueryTableStyle.SetValue("PairsM1UN", "")
@@ -344,6 +347,10 @@ Partial Public Class FormMain
         If Not CubePlayerResultsGraph2DSource Is Nothing Then
             CType(CubePlayerResultsGraph2DSource, CubePlayerGraph2DSource).OnMenuStandardGraph(QueryGraph2DAllMember)
         End If
+        Catch
+            SetGraph2DSettings(True)
+            Throw
+        End Try
 
         SetGraph2DSettings(True)
     End Sub 'OnGraphMeasureChanged
