@@ -125,7 +125,8 @@ Partial Public Class FormMain
 
 			' The chart-type menu itself gets image 85, and its entries get 86 to 96 below, so
 			' ImageList16 must hold at least 97 images.
-			If ActiveMeasureDropDown IsNot Nothing Then ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
+			If ActiveMeasureDropDown IsNot Nothing Then
+			ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
 
 			For Each MeasureDropDownMenuItem In ActiveMeasureDropDown.DropDownItems
 				' Icons are picked by the item's display text. Text that matches no case keeps
@@ -144,6 +145,7 @@ Partial Public Class FormMain
 					Case "Radar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(96)
 				End Select
 			Next
+			End If
 
 			' Settings are enabled whenever the measure list has at least one drop-down item, even
 			' if none of them carried a usable tag and no button was added. With zero items they
@@ -244,7 +246,8 @@ Partial Public Class FormMain
 
 			Next
 
-			If ActiveMeasureDropDown IsNot Nothing Then ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
+			If ActiveMeasureDropDown IsNot Nothing Then
+			ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
 
 			For Each MeasureDropDownMenuItem In ActiveMeasureDropDown.DropDownItems
 				Select Case MeasureDropDownMenuItem.Text
@@ -261,6 +264,7 @@ Partial Public Class FormMain
 					Case "Radar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(96)
 				End Select
 			Next
+			End If
 
 			SetGraph2DSettings(True)
 
