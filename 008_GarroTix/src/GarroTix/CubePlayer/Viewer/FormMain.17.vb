@@ -133,12 +133,12 @@ Namespace GarroTix.CubePlayer.Viewer
         End Sub
 
         ''' <summary>
-        ''' This uses the same guard as close-all: there must be no active document, or one whose
-        ''' form has a Tag.
+        ''' There must be an active document whose form has a Tag.
         ''' </summary>
         Friend Sub OnMenuFileSave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFileSave.Click
 
             If Me.DockingManager.ActiveDocument Is Nothing Then
+                Exit Sub
             ElseIf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is Nothing Then
                 Exit Sub
             End If
@@ -208,7 +208,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     sol = ff.mvarQueryDesigner.Solution
                     sourcename = ff.mvarQueryDesigner.ItemName
                 Case CBool(ff.mvarQueryEditor IsNot Nothing)
-                    Dim SourceQuery As QueryEditor = Me.Tag
+                    Dim SourceQuery As QueryEditor = ff.mvarQueryEditor
                     xml = SourceQuery.GetQueryExceptionsInnerXML
 
                     sol = ff.mvarQueryEditor.Solution
