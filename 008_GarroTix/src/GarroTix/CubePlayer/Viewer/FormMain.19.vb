@@ -298,8 +298,11 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' that fails validation or registration stays on disk even though Nothing is
                 ' returned.
                 Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-                xmlDoc.Save(sw)
-                If sw IsNot Nothing Then sw.Close()
+                Try
+                    xmlDoc.Save(sw)
+                Finally
+                    If sw IsNot Nothing Then sw.Close()
+                End Try
 
                 'Now to use the Solution Query Editor to create, verify and complete the new xml file
                 Dim querySolution As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor(MySolution, MyFilename)
@@ -392,8 +395,11 @@ Namespace GarroTix.CubePlayer.Viewer
                 root.AppendChild(element)
 
                 Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-                xmlDoc.Save(sw)
-                If sw IsNot Nothing Then sw.Close()
+                Try
+                    xmlDoc.Save(sw)
+                Finally
+                    If sw IsNot Nothing Then sw.Close()
+                End Try
 
                 'Now to use the Solution Query Editor to create, verify and complete the new xml file
                 Dim querySolution As New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor(MySolution, MyFilename)
