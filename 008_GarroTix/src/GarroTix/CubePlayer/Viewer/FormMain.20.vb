@@ -96,7 +96,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Saves a drill-through result from a dashboard panel as a new dynamic document. The
         ''' editor from CreateEditorDrillThrough gets the drill-through command, exceptions and
         ''' comments, the document is created, and then the source query's values are put back. Any
-        ''' exception reaching the outer handler ends the save without a message.
+        ''' exception reaching the outer handler ends the save and is logged and shown.
         ''' </summary>
         Private Sub SaveDrillThroughPanel(ByVal ff As FormQueryDrillThrough)
 
@@ -278,7 +278,8 @@ Namespace GarroTix.CubePlayer.Viewer
                     Return
                 End If
             Catch ex As Exception
-
+                Orion.Utility.E(ex)
+                MessageBox.Show("1", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
@@ -443,7 +444,8 @@ Namespace GarroTix.CubePlayer.Viewer
                     Return
                 End If
             Catch ex As Exception
-
+                Orion.Utility.E(ex)
+                MessageBox.Show("1", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
     End Class
