@@ -144,7 +144,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' FindNode was cleared before the search, so it is non-null only when
                         ' FindTreeNode found a node during this click; a stale node from an
                         ' earlier search is never scrolled into view.
-                        If Not DCWorkspaceExplorer.WorkspaceExplorerControl.FindNode Is Nothing Then DCWorkspaceExplorer.WorkspaceExplorerControl.FindNode.EnsureVisible()
+                        If Not DCWorkspaceExplorer Is Nothing AndAlso Not DCWorkspaceExplorer.WorkspaceExplorerControl Is Nothing AndAlso Not DCWorkspaceExplorer.WorkspaceExplorerControl.FindNode Is Nothing Then DCWorkspaceExplorer.WorkspaceExplorerControl.FindNode.EnsureVisible()
                 End Select
 
                 ' These checks run for every document type, not only query results: for other
@@ -491,7 +491,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                 End If
                                 ' initializes the Editor control state from the text contained by MDx command query value
                                 ControlQueryMdxCommandSource.InitialiseControlState(MDxCommand, False)
-                                DCQueryEditorExplorer.ViewItem(ControlQueryMdxCommandSource)
+                                If Not DCQueryEditorExplorer Is Nothing Then DCQueryEditorExplorer.ViewItem(ControlQueryMdxCommandSource)
                                 'Re-arranges the tabs 
                                 DirectCast(DockingManager.ActiveDocument, FormQueryDashboardSource).CubePlayerResultsTableSource.IsMDXTabVisibleCPTRS = True
                             End If
@@ -511,8 +511,6 @@ Namespace GarroTix.CubePlayer.Viewer
                                 DCQueryEditorExplorer.ViewItem(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).QueryEditorSource, Nothing)
 
                             End If
-
-                            DCQueryEditorExplorer.ViewItem(DirectCast(DockingManager.ActiveDocument, FormQueryDesignerSource).QueryEditorSource, Nothing)
 
                             ' The MDX tab flag is set only when the designer also has a results
                             ' table.
@@ -541,7 +539,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                 End If
                                 ' initializes the Editor control state from the text contained by MDx command query value
                                 ControlQueryMdxCommandSource.InitialiseControlState(MDxCommand, False)
-                                DCQueryEditorExplorer.ViewItem(ControlQueryMdxCommandSource)
+                                If Not DCQueryEditorExplorer Is Nothing Then DCQueryEditorExplorer.ViewItem(ControlQueryMdxCommandSource)
                                 'Re-arranges the tabs 
                                 DirectCast(DockingManager.ActiveDocument, FormQueryResultsSource).CubePlayerResultsTableSource.IsMDXTabVisibleCPTRS = True
                             End If
