@@ -81,8 +81,10 @@ Partial Public Class FormMain
 
                 ' ZoomPrevious has to be captured before ZoomActual is overwritten. In the reverse
                 ' order both would end up holding Zoom2 and the prior level would be lost.
-                _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
-                _MyQueryTableSource_A.ZoomActual = Zoom2
+                If Not _MyQueryTableSource_A Is Nothing Then
+                    _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
+                    _MyQueryTableSource_A.ZoomActual = Zoom2
+                End If
 
                 ' Static reports are restyled through the helper, which returns quietly on Nothing
                 ' and swallows any exception thrown by the restyle.
@@ -95,8 +97,10 @@ Partial Public Class FormMain
                     _MyQueryTableSource_A = CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource
                 End If
 
-                _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
-                _MyQueryTableSource_A.ZoomActual = Zoom2
+                If Not _MyQueryTableSource_A Is Nothing Then
+                    _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
+                    _MyQueryTableSource_A.ZoomActual = Zoom2
+                End If
 
                 Call LoadTableSettingsForStaticReport_A(_MyQueryTableSource_A)
                 Exit Sub
@@ -163,8 +167,10 @@ Partial Public Class FormMain
                     _MyQueryTableSource_A = CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource
                 End If
 
-                _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
-                _MyQueryTableSource_A.ZoomActual = Zoom3
+                If Not _MyQueryTableSource_A Is Nothing Then
+                    _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
+                    _MyQueryTableSource_A.ZoomActual = Zoom3
+                End If
 
                 Call LoadTableSettingsForStaticReport_A(_MyQueryTableSource_A)
                 Exit Sub
@@ -175,8 +181,10 @@ Partial Public Class FormMain
                     _MyQueryTableSource_A = CType(Me.DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource
                 End If
 
-                _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
-                _MyQueryTableSource_A.ZoomActual = Zoom3
+                If Not _MyQueryTableSource_A Is Nothing Then
+                    _MyQueryTableSource_A.ZoomPrevious = _MyQueryTableSource_A.ZoomActual
+                    _MyQueryTableSource_A.ZoomActual = Zoom3
+                End If
 
                 Call LoadTableSettingsForStaticReport_A(_MyQueryTableSource_A)
                 Exit Sub
