@@ -318,8 +318,8 @@ Namespace GarroTix.CubePlayer.Viewer
         Select Case Me.DockingManager.ActiveDocument.DockHandler.Form.GetType.FullName
           Case "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource"
             ' The test reads the table source's CellSet, but this branch takes the cell set from
-            ' QueryTableResult. Inside the Try, an exception can leave some of the four values
-            ' assigned and others not.
+            ' QueryTableResult. An exception inside the Try is shown and ends the handler, so the
+            ' filter panel is never filled from a partial read.
             If Not CType(Me.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDashboardSource).CubePlayerResultsTableSource.CellSet Is Nothing Then
               Try
                 iCS = CType(Me.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDashboardSource).CubePlayerResultsTableSource.QueryTableResult.CellSet
@@ -327,11 +327,11 @@ Namespace GarroTix.CubePlayer.Viewer
                 aAs = CType(Me.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDashboardSource).CubePlayerResultsTableSource.QueryTableResult.WithClause
                 sWC = CType(Me.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDashboardSource).CubePlayerResultsTableSource.QueryTableResult.WhereClause
 
-                ' The filter tab flag is set only after all four reads succeed. An exception skips
-                ' it.
+                ' The filter tab flag is set only after all four reads succeed.
                 CType(Me.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryDashboardSource).CubePlayerResultsTableSource.IsFilterTabVisibleCPTRS = True
               Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
               End Try
             End If
 
