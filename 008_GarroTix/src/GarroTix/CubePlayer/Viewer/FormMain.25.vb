@@ -235,7 +235,9 @@ Namespace GarroTix.CubePlayer.Viewer
                 If (DocumentTypeName = "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource") Then
                     ' The results table source is cast to CubePlayerTableSource to reach its
                     ' MiniGraph engine.
-                    MiniGraphEngine = CType(CType(Me.DockingManager.ActiveDocument, CubePlayer.Viewer.FormQueryDashboardSource).CPInternalPanel.CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).MiniGraph
+                    If Not (CType(Me.DockingManager.ActiveDocument, CubePlayer.Viewer.FormQueryDashboardSource).CPInternalPanel Is Nothing OrElse CType(Me.DockingManager.ActiveDocument, CubePlayer.Viewer.FormQueryDashboardSource).CPInternalPanel.CubePlayerResultsTableSource Is Nothing) Then
+                        MiniGraphEngine = CType(CType(Me.DockingManager.ActiveDocument, CubePlayer.Viewer.FormQueryDashboardSource).CPInternalPanel.CubePlayerResultsTableSource, Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).MiniGraph
+                    End If
                 ElseIf (DocumentTypeName = "GarroTix.CubePlayer.Viewer.FormQueryDesignerSource") Then
                     MiniGraphEngine = CType(CType(CType(Me.DockingManager.ActiveDocument, CubePlayer.Viewer.FormQueryDesignerSource).CubePlayerResultsTableSource, CubePlayerResultsTableSource), Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).MiniGraph
                 ElseIf (DocumentTypeName = "GarroTix.CubePlayer.Viewer.FormQueryResultsSource") Then
