@@ -34,7 +34,7 @@ Partial Public Class FormMain
         Dim gsavedConf As String = Nothing
         Dim metadataPath As String = Nothing
         Dim graphType As String = Nothing
-        measure = measures(0)
+        measure = measures(measureToReconfigure)
         ' The first item of the measure's ribbon group must be the chart-type gallery, and the
         ' selected item's Tag holds the type name. Without a selection, the caller's
         ' SelectedGraphType is used, then "bar".
