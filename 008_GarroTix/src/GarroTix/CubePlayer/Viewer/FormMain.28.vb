@@ -450,11 +450,12 @@ Partial Public Class FormMain
         ' also reach its first chart group, which the string must contain. Without saved settings,
         ' SavedGraph keeps whatever CreateDefault gave.
         If Not savedGraphSettings Is Nothing Then
-            Dim temp As New C1.Win.C1Chart.C1Chart
-            temp.LoadChartFromString(savedGraphSettings)
-            temp.ChartGroups(0).Stacked = stack
-            temp.ChartArea.Inverted = invert
-            savedGraphSettings = temp.SaveChartToString
+            Using temp As New C1.Win.C1Chart.C1Chart
+                temp.LoadChartFromString(savedGraphSettings)
+                temp.ChartGroups(0).Stacked = stack
+                temp.ChartArea.Inverted = invert
+                savedGraphSettings = temp.SaveChartToString
+            End Using
             cfg.SavedGraph = savedGraphSettings
         End If
 
@@ -519,11 +520,12 @@ Partial Public Class FormMain
         OldCfg.SetValue("cp_graph_type", cmd_graphType)
         OldCfg.SetValue("version", 1)
         If Not savedGraphSettings Is Nothing Then
-            Dim temp As New C1.Win.C1Chart.C1Chart
-            temp.LoadChartFromString(savedGraphSettings)
-            temp.ChartGroups(0).Stacked = stack
-            temp.ChartArea.Inverted = invert
-            savedGraphSettings = temp.SaveChartToString
+            Using temp As New C1.Win.C1Chart.C1Chart
+                temp.LoadChartFromString(savedGraphSettings)
+                temp.ChartGroups(0).Stacked = stack
+                temp.ChartArea.Inverted = invert
+                savedGraphSettings = temp.SaveChartToString
+            End Using
             OldCfg.SavedGraph = savedGraphSettings
         End If
 
