@@ -273,11 +273,11 @@ Partial Public Class FormMain
         SetGraph2DSettings (False)
 
         ' The Try covers the lookups, the toggles and the closing SetGraph2DSettings (True) call.
-        ' Any exception is caught and discarded without a message, and in that case the closing
-        ' call is skipped.
+        ' Any exception is caught and shown in a message box, and in that case the closing
+        ' call is made from the Catch.
         Try
             ' This lookup sits inside the Try, unlike in the other three handlers, so a failure
-            ' here is also swallowed.
+            ' here is also caught and shown.
             sDocumentName = DockingManager.ActiveDocument.DockHandler.Form.GetType.FullName
 
             If sDocumentName = "GarroTix.CubePlayer.Viewer.FormQueryDashboardSource" Then
@@ -340,10 +340,10 @@ Partial Public Class FormMain
                 If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource IsNot Nothing Then
                     If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource.SelectedMeasure IsNot Nothing Then
                         bOldValue = DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource.ShowStacked
-                        If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsTableSource.QueryStaticResult.DoWeHaveTrends = True Then
+                        If DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsTableSource.QueryStaticResult.DoWeHaveTrends = True Then
                             Call Explanation_Messg()
                         Else
-                            DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportSingleSource).CubePlayerResultsGraph2DSource.ShowStacked = Not bOldValue
+                            DirectCast(DockingManager.ActiveDocument, FormQueryStaticReportMultiSource).CubePlayerResultsGraph2DSource.ShowStacked = Not bOldValue
                         End If
                     End If
                 End If
@@ -352,7 +352,8 @@ Partial Public Class FormMain
             SetGraph2DSettings (True)
 
         Catch myExcp
-
+            MessageBox.Show(myExcp.Message)
+            SetGraph2DSettings (True)
         End Try
 
     End Sub
