@@ -122,6 +122,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									' On cancel nothing is written, and the style, the result, its
 									' members and the chart all keep their previous settings.
 									If NewSettings = False Then
+										SetGraph2DSettings(True)
 										Return
 									End If
 
@@ -233,6 +234,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									ChartTrendNew = Nothing
 
 									If newSettings = False Then
+										SetGraph2DSettings(True)
 										Return
 									End If
 
@@ -323,6 +325,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									ChartTrendNew = Nothing
 
 									If newSettings = False Then
+										SetGraph2DSettings(True)
 										Return
 									End If
 
@@ -415,6 +418,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									ChartTrendNew = Nothing
 
 									If newSettings = False Then
+										SetGraph2DSettings(True)
 										Return
 									End If
 
@@ -510,6 +514,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									ChartTrendNew = Nothing
 
 									If newSettings = False Then
+										SetGraph2DSettings(True)
 										Return
 									End If
 
