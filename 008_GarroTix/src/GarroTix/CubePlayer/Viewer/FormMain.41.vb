@@ -202,7 +202,7 @@ Partial Public Class FormMain
                     For Each RibbonButtonDeteleted As C1.Win.C1Ribbon.RibbonItem In RibbonButtonMustBeDeleted
                         ' Removing the last item of the menu would leave a separator dangling at
                         ' the end, so the separator right before it is removed too.
-                        If MenuTGSSelectedCubeView.Items.IndexOf(RibbonButtonDeteleted) = MenuTGSSelectedCubeView.Items.Count - 1 Then
+                        If MenuTGSSelectedCubeView.Items.IndexOf(RibbonButtonDeteleted) = MenuTGSSelectedCubeView.Items.Count - 1 AndAlso MenuTGSSelectedCubeView.Items.IndexOf(RibbonButtonDeteleted) > 0 Then
                             If TypeOf MenuTGSSelectedCubeView.Items(MenuTGSSelectedCubeView.Items.IndexOf(RibbonButtonDeteleted) - 1) Is C1.Win.C1Ribbon.RibbonSeparator Then
                                 MenuTGSSelectedCubeView.Items.RemoveAt(MenuTGSSelectedCubeView.Items.IndexOf(RibbonButtonDeteleted) - 1)
                             End If
@@ -446,6 +446,7 @@ Partial Public Class FormMain
                 catalogFolder = dialogConfigRepository.CatalogFolder
             End If
             RemoveOwnedForm(dialogConfigRepository)
+            dialogConfigRepository.Dispose()
 
             ' An empty value means the dialog was cancelled or nothing was chosen. An unchanged
             ' value needs no work either.
@@ -470,6 +471,7 @@ Partial Public Class FormMain
             If graphColorsDialog.DialogOk Then
             End If
             RemoveOwnedForm(graphColorsDialog)
+            graphColorsDialog.Dispose()
         End Sub
 
         Private Sub OnMenuConfigLocalID(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuConfigLocalID.Click
@@ -492,6 +494,7 @@ Partial Public Class FormMain
 
             If excelFilePathDialog.DialogOk Then rootFolder = excelFilePathDialog.RootFolder
             RemoveOwnedForm(excelFilePathDialog)
+            excelFilePathDialog.Dispose()
 
             ' An empty root folder means cancel. An unchanged path is not written again.
             If rootFolder.Equals(String.Empty) Then Return
@@ -509,6 +512,7 @@ Partial Public Class FormMain
 
             If documentationFilePathDialog.DialogOk Then rootFolder = documentationFilePathDialog.RootFolder
             RemoveOwnedForm(documentationFilePathDialog)
+            documentationFilePathDialog.Dispose()
 
             ' An empty or unchanged documentation path leaves the configuration as it is.
             If rootFolder.Equals(String.Empty) Then Return
