@@ -131,7 +131,8 @@ Partial Public Class FormMain
             Exit Sub
         End If
         Try
-            Dim bitmap As System.Drawing.Bitmap = New System.Drawing.Bitmap(chart.Width, chart.Height, chart.CreateGraphics)
+            Using chartGraphics As System.Drawing.Graphics = chart.CreateGraphics
+            Using bitmap As System.Drawing.Bitmap = New System.Drawing.Bitmap(chart.Width, chart.Height, chartGraphics)
             Dim directoryString As String = ""
             If (Not bitmap Is Nothing) Then
                 ' Each copy goes into a new GUID-named folder under the mail directory. The delete
@@ -144,14 +145,16 @@ Partial Public Class FormMain
                 End If
                 directory.Create()
                 ' The bitmap is saved to disk before it is placed on the clipboard. If anything in
-                ' this block throws, the empty Catch swallows it, so the clipboard is not set and
-                ' no message is shown.
+                ' this block throws, the Catch shows the error message and the clipboard is not set.
                 chart.DrawToBitmap(bitmap, New Rectangle(0, 0, chart.Width, chart.Height))
                 bitmap.Save(directory.FullName & "\CubePlayer.bmp")
                 Clipboard.SetImage(bitmap)
                 bitmap.Dispose()
             End If
+            End Using
+            End Using
         Catch ex As Exception
+            MessageBox.Show(String.Format("Unexpected exception:" & vbCrLf & "{0}", ex.Message), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -238,6 +241,7 @@ Partial Public Class FormMain
                 Clipboard.SetText(clipboardString, TextDataFormat.UnicodeText)
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("Unexpected exception:" & vbCrLf & "{0}", ex.Message), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -267,6 +271,7 @@ Partial Public Class FormMain
         Dim MyCurrentFile As String
         Try
             For Each myFileStr As String In MyCmdArgs
+                Try
                 MyCurrentFile = myFileStr
                 ' Empty arguments and paths that do not exist are skipped without any message.
                 If (MyCurrentFile <> "") Then
@@ -277,12 +282,10 @@ Partial Public Class FormMain
                         ElseIf (MyFileInfo.Extension.ToLower = ".bbk") Then
                             Me.DCWorkspaceExplorer.WorkspaceExplorerControl.AddExistingProclarity(MyCurrentFile)
                         Else
-                            ' Only .mdx and .bbk are compared in lower case. These cases match the
-                            ' extension exactly as written, so "Report.Dashboard-cfg" misses
-                            ' ".dashboard-cfg" and reaches Case Else, where it is handed to the
-                            ' shell. Lowering the extension here would also stop
-                            ' ".abcAnalysis-cfg" from matching.
-                            Select Case MyFileInfo.Extension
+                            ' The extension is compared in lower case, so "Report.Dashboard-cfg"
+                            ' matches ".dashboard-cfg", and every case below is written in lower
+                            ' case.
+                            Select Case MyFileInfo.Extension.ToLower
                                 Case ".designer-cfg"
                                     If (FormMain.MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Backup) Then
                                         FormMain.MainForm.EditionRestrictionMessasge("D")
@@ -303,7 +306,7 @@ Partial Public Class FormMain
                                     Me.DCProjectExplorer.StaticReportExplorerControl.AddExistingStaticReport(MyFileInfo, False, True)
                                 Case ".dyndoc-cfg"
                                     Me.DCProjectExplorer.DynamicDocumentExplorerControl.AddExistingDynamicDocument(MyFileInfo, False, True, False)
-                                Case ".abcAnalysis-cfg"
+                                Case ".abcanalysis-cfg"
                                     ' ABC analysis is refused for the Basic and Standard editions,
                                     ' while designer files are refused for Backup and Basic.
                                     If (FormMain.MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Basic Or FormMain.MainForm.ProductEdition = GarroTix.Common.Licensing.License.ProductLevelEnum.Standard) Then
@@ -314,8 +317,8 @@ Partial Public Class FormMain
                                     End If
                                 Case Else
                                     ' Errors raised by the shell are shown, and the loop then
-                                    ' moves on to the next file. Errors anywhere else in the loop
-                                    ' end it silently through the outer Catch.
+                                    ' moves on to the next file. Errors anywhere else for a file
+                                    ' are shown the same way by the Catch around that file.
                                     Try
                                         GarroTix.Utility.Shell.Execute(MyFileInfo.FullName)
                                     Catch ex As Exception
@@ -325,6 +328,9 @@ Partial Public Class FormMain
                         End If
                     End If
                 End If
+                Catch ex As Exception
+                    MessageBox.Show(String.Format("Unexpected exception:" & vbCrLf & "{0}", ex.Message), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End Try
             Next
         Catch ex As Exception
         End Try
