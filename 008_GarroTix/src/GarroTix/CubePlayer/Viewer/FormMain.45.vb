@@ -31,8 +31,8 @@ Partial Public Class FormMain
 #Region "Export To Masret Catalog"
     ''' <summary>
     ''' The dialog receives the item, its catalog type, its name and the master-catalog folder; the
-    ''' actual writing and registering happen inside the dialog. Every exception is swallowed, so
-    ''' the caller never learns of a failure.
+    ''' actual writing and registering happen inside the dialog. Every exception is shown to the
+    ''' user in a message, but the caller never learns of a failure.
     ''' </summary>
     Friend Sub ExportNamedSetToMasterCatalog(ByRef MyItem As NamedSet)
         Try
@@ -51,6 +51,7 @@ Partial Public Class FormMain
             objForm.Dispose()
             objForm = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -199,8 +200,8 @@ Partial Public Class FormMain
                 Return Nothing
             End If
             Dim d As New Orion.Core.CubePlayerXmlDocument
-            ' Malformed XML makes LoadXml throw. The exception is swallowed by the catch below,
-            ' and the caller receives Nothing with no message shown.
+            ' Malformed XML makes LoadXml throw. The exception is shown by the catch below,
+            ' and the caller receives Nothing.
             d.LoadXml(ItemXml)
             Dim objNodeList As XmlNodeList = d.GetElementsByTagName("QueryTableStyle")
             If objNodeList.Count <= 0 Then Return Nothing
@@ -216,6 +217,7 @@ Partial Public Class FormMain
             If objTemp Is Nothing Then Return Nothing
             Return objTemp
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return objTemp
     End Function
@@ -395,6 +397,7 @@ Partial Public Class FormMain
             If objTemp Is Nothing Then Return Nothing
             Return objTemp
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return objTemp
     End Function
