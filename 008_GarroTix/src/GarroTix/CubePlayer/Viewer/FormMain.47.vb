@@ -129,9 +129,11 @@ Partial Public Class FormMain
                         mastercatalogpath = dialogimport.ItemFolder
                     Else
                         If dialogimport.DialogResult = Windows.Forms.DialogResult.Cancel Then
+                            dialogimport.Dispose()
                             Exit Sub
                         End If
                     End If
+                    dialogimport.Dispose()
 
                     Folder = New IO.DirectoryInfo(mastercatalogpath)
 
@@ -160,7 +162,7 @@ Partial Public Class FormMain
                     DCProjectExplorer.DynamicDocumentExplorerControl.AddExistingDynamicDocument(nostre, True, True, False)
             End Select
         Catch exC As Exception
-
+            MessageBox.Show(exC.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
     End Sub
@@ -284,7 +286,7 @@ Partial Public Class FormMain
                     DCProjectExplorer.StaticReportExplorerControl.AddExistingStaticReport(nostre, True, True)
             End Select
         Catch exC As Exception
-
+            MessageBox.Show(exC.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
     End Sub
@@ -398,6 +400,7 @@ Partial Public Class FormMain
                     DCWorkspaceExplorer.WorkspaceExplorerControl.AddExistingItem(MyFilename)
             End Select
         Catch exC As Exception
+            MessageBox.Show(exC.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
     End Sub
@@ -486,9 +489,11 @@ Partial Public Class FormMain
                         mastercatalogpath = dialogimport.ItemFolder
                     Else
                         If dialogimport.DialogResult = Windows.Forms.DialogResult.Cancel Then
+                            dialogimport.Dispose()
                             Exit Sub
                         End If
                     End If
+                    dialogimport.Dispose()
 
                     Folder = New IO.DirectoryInfo(mastercatalogpath)
 
@@ -574,6 +579,9 @@ Partial Public Class FormMain
             If Not (abcanalysis Is Nothing) Then Call ExecuteItem(abcanalysis)
 
         Catch exC As Exception
+            MainForm.SetPanelStatus("")
+            MainForm.Cursor = System.Windows.Forms.Cursors.Default
+            MessageBox.Show(exC.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
     End Sub
