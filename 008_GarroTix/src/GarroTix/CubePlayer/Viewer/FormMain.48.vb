@@ -350,6 +350,7 @@ Partial Public Class FormMain
 
             Me.DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(NewDashBoard, True)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(Me, ex.Message, MyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
         End Try
 
