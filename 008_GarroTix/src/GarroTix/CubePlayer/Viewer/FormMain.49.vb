@@ -169,12 +169,13 @@ Partial Public Class FormMain
                 End If
             Next
             ' The dashboard is added to TempQueryDashBoards before the explorer is told about it.
-            ' An exception in either step is swallowed, so the user gets no feedback.
+            ' An exception in either step is shown to the user in a message box.
             MyDashboard.Type = Connectors.MSOlap80.AdomdInterop.Solutions.DashBoardType.Dynamic
             MyDashboard.FriendlyName = MyItemName
             SolutionClient.TempQueryDashBoards.Add(MyDashboard)
             DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(MyDashboard, True)
         Catch exc As Exception
+            System.Windows.Forms.MessageBox.Show(exc.Message)
         End Try
     End Sub
 
@@ -306,6 +307,7 @@ Partial Public Class FormMain
             SolutionClient.TempQueryDashBoards.Add(MyDashboard)
             DCWorkspaceExplorer.DashBoardGeneratorControl.AddQueryDashBoard(MyDashboard, True)
         Catch exc As Exception
+            System.Windows.Forms.MessageBox.Show(exc.Message)
         End Try
     End Sub
 
