@@ -307,6 +307,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Me.Refresh()
@@ -494,6 +495,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Me.Refresh()
@@ -559,6 +561,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Me.Refresh()
@@ -622,6 +625,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Me.Refresh()
