@@ -452,8 +452,8 @@ Namespace GarroTix.CubePlayer.Viewer
         Friend ReadOnly Property ReportFieldMeasure(ByVal MyMeasureName As String) As String
             Get
                 ' The result starts with an XML declaration, so it is a complete document, not a
-                ' fragment to embed. The measure name goes into the UniqueName attribute as given.
-                Return "<?xml version=""1.0"" encoding=""utf-8""?>" + "<Field xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xsi:type=""Measure"" UniqueName=""" + MyMeasureName + """ />"
+                ' fragment to embed. The measure name goes into the UniqueName attribute XML-escaped.
+                Return "<?xml version=""1.0"" encoding=""utf-8""?>" + "<Field xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"" xsi:type=""Measure"" UniqueName=""" + System.Security.SecurityElement.Escape(MyMeasureName) + """ />"
 
             End Get
         End Property
