@@ -115,6 +115,7 @@ Partial Public Class FormMain
             ' Revert the tab checking
             IsTabChecking = False
             InitialiseMenuState()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -412,12 +413,12 @@ Partial Public Class FormMain
                     ' repository is used, because of the Exit For below.
                     If LRepository.DisplayLocation.ToUpper.Equals(Me.CPConfiguration.RootFolder.ToUpper) Then
                         If LRepository.LocalRepositoryFolders Is Nothing Then
-                            ' If the matching repository has no folders, the whole method returns
-                            ' here, so the master catalog menus below are not built either.
-                            Exit Sub
+                            ' If the matching repository has no folders, the repository loop ends
+                            ' here and the master catalog menus below are still built.
+                            Exit For
                         End If
                         If LRepository.LocalRepositoryFolders.Count <= 0 Then
-                            Exit Sub
+                            Exit For
                         End If
 
                         For Each LRepositoryFolder As LocalRepositoryFolder In LRepository.LocalRepositoryFolders
