@@ -329,7 +329,6 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' OnMenuRemoveFilter and OnMenuReplaceFilter read it back from the clicked
                         ' button's Tag.
                         SBIParent.Tag = _Filter
-                        SBPanelFilter.Items.Add(SBIParent)
 
                         SBIChild = New C1.Win.C1Ribbon.RibbonButton(My.Resources.CubePlayerLocalization.MENU_FILTER, Nothing)
                         AddHandler SBIChild.Click, AddressOf Me.OnMenuRemoveFilter
