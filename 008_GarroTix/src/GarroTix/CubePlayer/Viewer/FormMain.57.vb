@@ -159,9 +159,10 @@ Partial Public Class FormMain
     ''' and no dialog is shown.
     ''' </summary>
     Public Sub Configure(Optional ByVal ConnectionChange As Boolean = False)
-        Dim Settings As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.FrmSettings
-        OdspojiSve()
-        If Not ConnectionChange Then Settings.ShowDialog(Me)
+        Using Settings As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.FrmSettings
+            OdspojiSve()
+            If Not ConnectionChange Then Settings.ShowDialog(Me)
+        End Using
     End Sub
 
 #End Region
@@ -234,14 +235,13 @@ Partial Public Class FormMain
                     For j = 0 To BatchCommand.Length - 1
                         If j = 0 Then
                             BatchCommand(j) = f.MdxQueryEditor.SelectedText.Substring(0, BatchCommand(j).Length)
-                            ' The offset skips 6 characters after each piece for the separator
-                            ' plus vbCrLf, which matches only a four-character separator. For
-                            ' example, pieces of 10 and 12 characters are read at offsets 0 and
-                            ' 16.
-                            PrevMdxSelectedTextLength += (BatchCommand(j).Length + 6)
+                            ' The offset skips the separator plus vbCrLf after each piece. For
+                            ' example, with a four-character separator, pieces of 10 and 12
+                            ' characters are read at offsets 0 and 16.
+                            PrevMdxSelectedTextLength += (BatchCommand(j).Length + f.BatchJobSeparatorInEditor.Length + vbCrLf.Length)
                         Else
                             BatchCommand(j) = f.MdxQueryEditor.SelectedText.Substring(PrevMdxSelectedTextLength, BatchCommand(j).Length)
-                            PrevMdxSelectedTextLength += (BatchCommand(j).Length + 6)
+                            PrevMdxSelectedTextLength += (BatchCommand(j).Length + f.BatchJobSeparatorInEditor.Length + vbCrLf.Length)
                         End If
                     Next
                     ' A single empty piece falls back to the whole trimmed text.
@@ -254,10 +254,10 @@ Partial Public Class FormMain
                     For i As Integer = 0 To BatchCommand.Length - 1
                         If i = 0 Then
                             BatchCommand(i) = f.MdxQueryEditor.MdxCommand.Substring(0, BatchCommand(i).Length)
-                            PrevMdxSelectedTextLength += (BatchCommand(i).Length + 6)
+                            PrevMdxSelectedTextLength += (BatchCommand(i).Length + f.BatchJobSeparatorInEditor.Length + vbCrLf.Length)
                         Else
                             BatchCommand(i) = f.MdxQueryEditor.MdxCommand.Substring(PrevMdxSelectedTextLength, BatchCommand(i).Length)
-                            PrevMdxSelectedTextLength += (BatchCommand(i).Length + 6)
+                            PrevMdxSelectedTextLength += (BatchCommand(i).Length + f.BatchJobSeparatorInEditor.Length + vbCrLf.Length)
                         End If
                     Next
                     If BatchCommand.Length = 1 AndAlso BatchCommand(0) = "" Then BatchCommand(0) = f.MdxQueryEditor.MdxCommand.Trim
@@ -382,6 +382,9 @@ Partial Public Class FormMain
                             MessageBox.Show(My.Resources.CubePlayerLocalization.Z00085_CREATE_ERROR_2, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Exit Sub
                         End If
+                    Else
+                        MessageBox.Show(My.Resources.CubePlayerLocalization.Z00085_CREATE_ERROR_2, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Exit Sub
                     End If
                 Else
                     MessageBox.Show(My.Resources.CubePlayerLocalization.Z00085_CREATE_ERROR_3, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -424,13 +427,17 @@ Partial Public Class FormMain
             Dim MyConnection As AdomdConnection = New AdomdConnection(connectionString)
             Dim aCmd As String = myMDX
             Dim cmd As New AdomdCommand(aCmd, MyConnection)
-            MyConnection.Open()
-            Me.Cursor = Cursors.WaitCursor
-            cmd.ExecuteNonQuery()
-            Me.Cursor = Cursors.Default
-            MyConnection.Close()
-            MyConnection.Dispose()
-            MyConnection = Nothing
+            Try
+                MyConnection.Open()
+                Me.Cursor = Cursors.WaitCursor
+                cmd.ExecuteNonQuery()
+                Me.Cursor = Cursors.Default
+            Finally
+                cmd.Dispose()
+                MyConnection.Close()
+                MyConnection.Dispose()
+                MyConnection = Nothing
+            End Try
 
             results = ""
             results = My.Resources.CubePlayerLocalization.Z00086_LOCAL_CUBE + vbCrLf
