@@ -67,7 +67,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     Exit Sub
                 End If
 
-                Dim dlgDialogTableSettingsExtended As DialogTableSettingsExtended
+                Dim dlgDialogTableSettingsExtended As DialogTableSettingsExtended = Nothing
 
                 Try
                     If ActiveCubePlayerResultsTableSource Is Nothing Then
@@ -131,7 +131,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         ActiveCubePlayerResultsTableSource.QueryTableResult.IsNormalPlusSubTotalView_PreviousView = True
                     End If
 
-                    ' The dialog is closed and disposed only on the non-cancel path.
+                    ' On the non-cancel path the dialog is closed and disposed here.
                     dlgDialogTableSettingsExtended.Close()
                     dlgDialogTableSettingsExtended.Dispose()
                     dlgDialogTableSettingsExtended = Nothing
@@ -143,6 +143,10 @@ Namespace GarroTix.CubePlayer.Viewer
                     ' returns without reapplying anything.
                     GarroTix.Orion.Utility.E(ex)
                     Exit Sub
+                Finally
+                    If dlgDialogTableSettingsExtended IsNot Nothing Then
+                        dlgDialogTableSettingsExtended.Dispose()
+                    End If
                 End Try
 
                 ActiveCubePlayerResultsTableSource.SetTableExtendedTableProperties()
@@ -188,7 +192,7 @@ Exit_Method:
 
                 If ActiveQueryTableStyle Is Nothing Then : GoTo Exit_Method : End If
 
-                Dim dlgDialogTableSettingsExtended As DialogTableSettingsExtendedStatic
+                Dim dlgDialogTableSettingsExtended As DialogTableSettingsExtendedStatic = Nothing
 
                 Dim oInputSingle_0 As FormQueryStaticReportSingleSource = Nothing
                 Dim oInputMulti_0 As FormQueryStaticReportMultiSource = Nothing
@@ -239,6 +243,10 @@ Exit_Method:
                     ' Failures are logged, and the reapply below is skipped.
                     GarroTix.Orion.Utility.E(ex)
                     Exit Sub
+                Finally
+                    If dlgDialogTableSettingsExtended IsNot Nothing Then
+                        dlgDialogTableSettingsExtended.Dispose()
+                    End If
                 End Try
 
                 ' The reapply order is table properties, then the cell set display, then the
