@@ -506,8 +506,6 @@ Namespace GarroTix.CubePlayer.Viewer
                         End If
                         Me.MenuAddtoDocumentGenerator.Text &= "(" & My.Resources.CubePlayerLocalization.Z00055_ACTIVE_PANEL & ")"
                         Me.MenuAddtoStaticReportGenerator.Text &= "(" & My.Resources.CubePlayerLocalization.Z00055_ACTIVE_PANEL & ")"
-                        Me.MenuAddtoDocumentGenerator.Text &= "(" & My.Resources.CubePlayerLocalization.Z00055_ACTIVE_PANEL & ")"
-                        Me.MenuAddtoStaticReportGenerator.Text &= "(" & My.Resources.CubePlayerLocalization.Z00055_ACTIVE_PANEL & ")"
                         LOCAL_CUBE_Set_Buttons_State(False)
                         AutoExecutionPlaye_Pause_Enabled(False)
                         DASHBOARD_Buttons_State(False)
@@ -552,8 +550,6 @@ Namespace GarroTix.CubePlayer.Viewer
                             Me.MenuAddtoStaticReportGenerator.SmallImage = Me.ImageList16.Images(195)
                         End If
                         Dim panelText As String = "(" & My.Resources.CubePlayerLocalization.Z00055_ACTIVE_PANEL & ")"
-                        Me.MenuAddtoDocumentGenerator.Text &= panelText
-                        Me.MenuAddtoStaticReportGenerator.Text &= panelText
                         Me.MenuAddtoDocumentGenerator.Text &= panelText
                         Me.MenuAddtoStaticReportGenerator.Text &= panelText
 
