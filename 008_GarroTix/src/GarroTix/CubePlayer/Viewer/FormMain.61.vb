@@ -289,7 +289,7 @@ Partial Public Class FormMain
                                     ' measures. The user gets the graph error message instead.
                                     If DoWeHavePairs = True Then
                                         ErrorMessagesGraphs("Pareto", "")
-                                        Exit Sub
+                                        Exit Select
                                     Else : ParetoClicked(.CubePlayerResultsTableSource)
                                     End If
                                 End If
@@ -311,7 +311,7 @@ Partial Public Class FormMain
                                     GraphSetTypes(.CubePlayerResultsTableSource)
                                     If DoWeHavePairs = True Then
                                         ErrorMessagesGraphs("Pareto", "")
-                                        Exit Sub
+                                        Exit Select
                                     Else : ParetoClicked(.CubePlayerResultsTableSource)
                                     End If
                                 End If
@@ -330,7 +330,7 @@ Partial Public Class FormMain
                                     GraphSetTypes(.CubePlayerResultsTableSource)
                                     If DoWeHavePairs = True Then
                                         ErrorMessagesGraphs("Pareto", "")
-                                        Exit Sub
+                                        Exit Select
                                     Else : ParetoClicked(.CubePlayerResultsTableSource)
                                     End If
                                 End If
@@ -349,7 +349,7 @@ Partial Public Class FormMain
                                     GraphSetTypes(.CubePlayerResultsTableSource)
                                     If DoWeHavePairs = True Then
                                         ErrorMessagesGraphs("Pareto", "")
-                                        Exit Sub
+                                        Exit Select
                                     Else : ParetoClicked(.CubePlayerResultsTableSource)
                                     End If
                                 End If
@@ -368,7 +368,7 @@ Partial Public Class FormMain
                                     GraphSetTypes(.CubePlayerResultsTableSource)
                                     If DoWeHavePairs = True Then
                                         ErrorMessagesGraphs("Pareto", "")
-                                        Exit Sub
+                                        Exit Select
                                     Else : ParetoClicked(.CubePlayerResultsTableSource)
                                     End If
                                 End If
