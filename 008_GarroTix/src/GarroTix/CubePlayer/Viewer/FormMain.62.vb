@@ -408,11 +408,13 @@ Namespace GarroTix.CubePlayer.Viewer
                                             ' or its members is changed.
                                             If DoWeHavePairs Then
                                                 ErrorMessagesGraphs("StDev", "")
-                                                ' Returning here skips both the colour reset and
-                                                ' SetGraph2DSettings(True) below, so the graph
-                                                ' settings are left as SetGraph2DSettings(False) put
-                                                ' them. ErrorMessagesGraphs has already un-pressed
+                                                ' Before returning, the colour reset and
+                                                ' SetGraph2DSettings(True) run here as they do below,
+                                                ' so the graph settings are switched back on.
+                                                ' ErrorMessagesGraphs has already un-pressed
                                                 ' the StDev toggle.
+                                                OnMenuGraph2DReset(Me, Nothing)
+                                                SetGraph2DSettings(True)
                                                 Exit Sub
                                             Else
                                                 StDevClicked(.CubePlayerResultsTableSource)
@@ -443,6 +445,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                             GraphSetTypes(.CubePlayerResultsTableSource)
                                             If DoWeHavePairs Then
                                                 ErrorMessagesGraphs("StDev", "")
+                                                OnMenuGraph2DReset(Me, Nothing)
+                                                SetGraph2DSettings(True)
                                                 Exit Sub
                                             Else
                                                 StDevClicked(.CubePlayerResultsTableSource)
@@ -464,6 +468,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                             GraphSetTypes(.CubePlayerResultsTableSource)
                                             If DoWeHavePairs Then
                                                 ErrorMessagesGraphs("StDev", "")
+                                                OnMenuGraph2DReset(Me, Nothing)
+                                                SetGraph2DSettings(True)
                                                 Exit Sub
                                             Else
                                                 StDevClicked(.CubePlayerResultsTableSource)
@@ -486,6 +492,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                             GraphSetTypes(.CubePlayerResultsTableSource)
                                             If DoWeHavePairs Then
                                                 ErrorMessagesGraphs("StDev", "")
+                                                OnMenuGraph2DReset(Me, Nothing)
+                                                SetGraph2DSettings(True)
                                                 Exit Sub
                                             Else
                                                 StDevClicked(.CubePlayerResultsTableSource)
@@ -506,6 +514,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                             GraphSetTypes(.CubePlayerResultsTableSource)
                                             If DoWeHavePairs Then
                                                 ErrorMessagesGraphs("StDev", "")
+                                                OnMenuGraph2DReset(Me, Nothing)
+                                                SetGraph2DSettings(True)
                                                 Exit Sub
                                             Else
                                                 StDevClicked(.CubePlayerResultsTableSource)
