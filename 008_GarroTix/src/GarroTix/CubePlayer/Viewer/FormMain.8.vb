@@ -286,9 +286,13 @@ Namespace GarroTix.CubePlayer.Viewer
                         DCWorkspaceExplorer.ShowHint = DockState.DockRight
                         ' The workspace explorer is placed into the pane of the registered-objects
                         ' explorer, so that explorer must already be shown by the block above. If
-                        ' the registered-objects explorer is Nothing, this call has no pane to
-                        ' join.
-                        DCWorkspaceExplorer.Show(DCProjectExplorer.PanelPane, DCProjectExplorer)
+                        ' the registered-objects explorer is Nothing, the workspace explorer is
+                        ' shown on its own.
+                        If DCProjectExplorer Is Nothing Then
+                            DCWorkspaceExplorer.Show(DockingManager)
+                        Else
+                            DCWorkspaceExplorer.Show(DCProjectExplorer.PanelPane, DCProjectExplorer)
+                        End If
                     End If
 
                 Case CPConfiguration.DWOptionsEnum.ProjectOnly
@@ -344,7 +348,11 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' Mirror of the WorkspaceOnly case: the registered-objects explorer joins
                         ' the workspace explorer's pane, so the workspace explorer must be shown
                         ' first.
-                        DCProjectExplorer.Show(DCWorkspaceExplorer.PanelPane, DCWorkspaceExplorer)
+                        If DCWorkspaceExplorer Is Nothing Then
+                            DCProjectExplorer.Show(DockingManager)
+                        Else
+                            DCProjectExplorer.Show(DCWorkspaceExplorer.PanelPane, DCWorkspaceExplorer)
+                        End If
                     End If
 
             End Select
@@ -397,6 +405,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 CPConfiguration.DWOptions = CPConfiguration.DWOptionsEnum.WSAboveRS
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
@@ -469,11 +478,12 @@ Namespace GarroTix.CubePlayer.Viewer
                 DockingManager.SaveAsXml(mvarDockPanelFile, EncodingUtility.GetDefaultCubePlayerEncoding)
 
                 ' The confirmation appears only when the file exists after saving. Any exception
-                ' above skips it silently.
+                ' above skips it and is reported instead.
                 If File.Exists(mvarDockPanelFile) Then _
 MessageBox.Show(My.Resources.CubePlayerLocalization.MESSAGE_LAYOUT_SAVED, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         End Sub
@@ -498,7 +508,7 @@ MessageBox.Show(My.Resources.CubePlayerLocalization.MESSAGE_LAYOUT_SAVED, "CubeP
                 Else
                     Dim lstText As String = ""
                     lstText = "You have selected to save the window layout." & vbNewLine
-                    lstText = "The window layout will be saved when CubePlayer is closed ." & vbNewLine
+                    lstText = lstText & "The window layout will be saved when CubePlayer is closed ." & vbNewLine
                     lstText = lstText & "Next time CubePlayer starts with the saved window layout."
                     MessageBox.Show(lstText, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
