@@ -70,12 +70,14 @@ Partial Public Class FormMain
 
             Dim sMyFilename As New System.IO.StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding)
 
-            MyNewDocument.Save(sMyFilename)
-
-            ' The writer is closed before QueryEditor opens the same path below.
-            If Not sMyFilename Is Nothing Then
-                sMyFilename.Close()
-            End If
+            Try
+                MyNewDocument.Save(sMyFilename)
+            Finally
+                ' The writer is closed before QueryEditor opens the same path below.
+                If Not sMyFilename Is Nothing Then
+                    sMyFilename.Close()
+                End If
+            End Try
 
             Dim MyNewQueryEditor As New QueryEditor(MySolution, MyFilename)
 
@@ -137,6 +139,21 @@ Partial Public Class FormMain
                 End If
             End If
 
+            OrigGridResultMode = MyEditor.QueryTableResultsMode
+            mOrigmdx4 = MyEditor.ItemComments
+            If Not OrigmoDim Is Nothing AndAlso Not MyEditor.QueryExceptions Is Nothing Then
+                ' Items are removed from the end so that the remaining indexes stay
+                ' valid.
+                For i As Integer = OrigmoDim.Count - 1 To 0 Step -1
+                    OrigmoDim.Remove(OrigmoDim.Item(i))
+                Next
+
+                ' The snapshot holds the same exception objects, not copies.
+                For Each ex As QueryException In MyEditor.QueryExceptions
+                    OrigmoDim.Add(ex)
+                Next
+            End If
+
             ' This is the same reference as MyEditor, not a copy. Every change through
             ' MyQueryEditor changes MyEditor.
             Dim MyQueryEditor As QueryEditor = MyEditor
@@ -172,21 +189,7 @@ Partial Public Class FormMain
                     End If
 
                     Try
-                        OrigGridResultMode = MyQueryEditor.QueryTableResultsMode
                         MyQueryEditor.QueryTableResultsMode = ff.ControlDrillThrough.ResultsMode
-                        If Not OrigmoDim Is Nothing Then
-                            ' Items are removed from the end so that the remaining indexes stay
-                            ' valid.
-                            For i As Integer = OrigmoDim.Count - 1 To 0 Step -1
-                                OrigmoDim.Remove(OrigmoDim.Item(i))
-                            Next
-
-                            ' The snapshot holds the same exception objects, not copies.
-                            For Each ex As QueryException In MyEditor.QueryExceptions
-                                OrigmoDim.Add(ex)
-                            Next
-
-                        End If
 
                         mIsExceptioDefined = MyEditor.IsExceptionDefined
 
@@ -224,7 +227,6 @@ Partial Public Class FormMain
                             End If
 
                         End If
-                        mOrigmdx4 = MyEditor.ItemComments
                         ' The value is pipe-delimited: the original WHERE part, then
                         ' "|1|2|3|4|5|", then the action's MojiFilteri, then "||||". For example,
                         ' a WHERE part "W" and filter "F" give "W|1|2|3|4|5|F||||".
@@ -280,6 +282,8 @@ Partial Public Class FormMain
             End If
 
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
+            MessageBox.Show("1", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
