@@ -667,9 +667,9 @@ Partial Public Class FormMdxIntelliSense
 
             ' Row 0, "_fn", is no element: it is not taken.
             If Not TypeOf ListViewControl.SelectedItems.Item(0).Tag Is VezanaLista Then Exit Sub
-            lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
-
             Try
+
+                lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
                 Dim NodeT As VezanaLista = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
@@ -827,9 +827,9 @@ Partial Public Class FormMdxIntelliSense
 
             ' Row 0, "_fn", is no element: it is not taken.
             If Not TypeOf ListViewControl.SelectedItems.Item(0).Tag Is VezanaLista Then Exit Sub
-            lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
-
             Try
+
+                lastElement = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
                 Dim NodeT As VezanaLista = CType(ListViewControl.SelectedItems.Item(0).Tag, VezanaLista)
 
