@@ -348,7 +348,7 @@ Partial Public Class FormMdxIntelliSense
 
     ''' <summary>
     ''' Deletes the typed prefix (buffer.Length characters left of the caret) and switches the list
-    ''' to measures. Unlike ToJeDimensionsFromCube, it selects and deletes even when buffer is
+    ''' to measures. Like ToJeDimensionsFromCube, it selects and deletes only when buffer is not
     ''' empty.
     ''' </summary>
     Private Sub ToJeMjeraSkocke(ByVal UsePatch As Boolean)
@@ -362,18 +362,21 @@ Partial Public Class FormMdxIntelliSense
         End If
 
 
-        Dim pos2 As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
-        Dim pos As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
-        pos.X = (pos.X - len)
+        If (len > 0) Then
+            Dim pos2 As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
+            Dim pos As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
+            pos.X = (pos.X - len)
 
-        Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.SetSelection(pos, pos2)
+            Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.SetSelection(pos, pos2)
 
 
-        If (UsePatch) Then
-            Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.ExecuteDialogKey(Keys.Back)
-            'code to handle situation
-        Else
-            Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.RemoveSelectedText()
+            If (UsePatch) Then
+                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.ExecuteDialogKey(Keys.Back)
+                'code to handle situation
+            Else
+                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.RemoveSelectedText()
+
+            End If
 
         End If
 
