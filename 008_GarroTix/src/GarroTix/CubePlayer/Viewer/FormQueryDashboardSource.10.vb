@@ -166,8 +166,11 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' Passing False overwrites any existing file at StrEditor rather than
                         ' appending to it.
                         FWriter = New StreamWriter(StrEditor, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding())
-                        XmlFullDoc.Save(FWriter)
-                        If Not FWriter Is Nothing Then FWriter.Close()
+                        Try
+                            XmlFullDoc.Save(FWriter)
+                        Finally
+                            If Not FWriter Is Nothing Then FWriter.Close()
+                        End Try
 
 
                         XEditor = New QueryEditor(XSolution, StrEditor)
