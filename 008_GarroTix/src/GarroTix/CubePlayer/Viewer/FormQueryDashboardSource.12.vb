@@ -217,7 +217,7 @@ Partial Public Class FormQueryDashboardSource
 ' Reached by early exits, after the Catch, and on normal completion. Whatever was added before a
 ' failure stays in the menu.
 EndFlag:
-		If Me.mvarMenuIntersect.DropDownItems.Count <= 0 Then Me.mvarMenuIntersect.Enabled = False
+		Me.mvarMenuIntersect.Enabled = (Me.mvarMenuIntersect.DropDownItems.Count > 0)
 	End Sub
 
 
