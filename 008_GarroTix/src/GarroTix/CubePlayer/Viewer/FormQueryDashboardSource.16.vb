@@ -79,8 +79,8 @@ Partial Public Class FormQueryDashboardSource
             If strCurrentPanelGroupName = "" Then Exit Sub
             If strCurrentGroupName = "" Then Exit Sub
 
-            If strCurrentPanelGroupName.Equals(strGroupName) = True AndAlso
-               strCurrentGroupName.Equals(strPanelGroupName) = True Then Exit Sub
+            If strCurrentPanelGroupName.Equals(strPanelGroupName) = True AndAlso
+               strCurrentGroupName.Equals(strGroupName) = True Then Exit Sub
 
             Dim MyFound As Boolean
 
@@ -307,7 +307,7 @@ Partial Public Class FormQueryDashboardSource
                 ' which is also taken.
                 For MyCounter = 0 To 10000
                     If MyCounter > 0 Then
-                        MySetUniqueName = "[S1-" & MyHeirarchy & "-" & MyCounter.ToString & "]"
+                        MySetUniqueName = "[" & MyPrefix & MyHeirarchy & "-" & MyCounter.ToString & "]"
                     End If
                     If MyQueryTableResult.QueryWithMembers(MySetUniqueName) Is Nothing Then
                         Exit For
