@@ -1827,14 +1827,16 @@ Namespace GarroTix.CubePlayer.Viewer
                                         ' folder after it was recreated.
                                         fi = New FileStream(filePath, FileMode.Create)
 
-                                        ' WriteTo copies the memory stream's whole buffer,
-                                        ' whatever its current position, so there is no need to
-                                        ' rewind after writing.
-                                        xmlString.WriteTo(fi)
-
-                                        ' The file is closed before the path is returned, so the
-                                        ' caller can open or attach it at once.
-                                        fi.Close()
+                                        Try
+                                            ' WriteTo copies the memory stream's whole buffer,
+                                            ' whatever its current position, so there is no need to
+                                            ' rewind after writing.
+                                            xmlString.WriteTo(fi)
+                                        Finally
+                                            ' The file is closed before the path is returned, so the
+                                            ' caller can open or attach it at once.
+                                            fi.Close()
+                                        End Try
                                         xmlString.Close()
 
                                         Return filePath
