@@ -1473,6 +1473,7 @@ Partial Public Class FormQueryDashboardSource
                               .WriteElementString("FontFamily", lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.Font.Name)
                               .WriteElementString("FontSize", CType(lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.Font.Size, String) & "pt")
 
+                              lFontWeight = "Normal"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.Font.Style = FontStyle.Bold Then lFontWeight = "Bold"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.Font.Style = FontStyle.Regular Then lFontWeight = "Normal"
 
@@ -1554,7 +1555,7 @@ Partial Public Class FormQueryDashboardSource
 
                               Dim lLayout As String = "Table"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(0, C1.Win.C1Chart.LegendOrientationEnum) Then lLayout = "Table"
-                              If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.GradientStyle = CType(1, C1.Win.C1Chart.GradientStyleEnum) Then lLayout = "Column"
+                              If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(1, C1.Win.C1Chart.LegendOrientationEnum) Then lLayout = "Column"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(4, C1.Win.C1Chart.LegendOrientationEnum) Then lLayout = "Column"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(2, C1.Win.C1Chart.LegendOrientationEnum) Then lLayout = "Row"
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(3, C1.Win.C1Chart.LegendOrientationEnum) Then lLayout = "Row"
@@ -1629,9 +1630,11 @@ Partial Public Class FormQueryDashboardSource
                               .WriteElementString("Inclination", lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Show3DDepth.ToString)
                             End If
                             If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle.CPGraph2DSetting.CPGraph2DChart.CPGraph2DSetting.CPGraph2DVisualEffects.Enabled = True Then
-                              .WriteElementString("Enabled", "true")
-                              .WriteElementString("Rotation", CType(0, String))
-                              .WriteElementString("Inclination", CType(0, String))
+                              If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Show3D = False Then
+                                .WriteElementString("Enabled", "true")
+                                .WriteElementString("Rotation", CType(0, String))
+                                .WriteElementString("Inclination", CType(0, String))
+                              End If
                               .WriteElementString("DrawingStyle", "Cylinder")
                             End If
                             ' Shading and wall thickness are written whether or not 3D is enabled.
@@ -2009,9 +2012,9 @@ Partial Public Class FormQueryDashboardSource
       ' that name already exists it is deleted with its contents and created again, so the folder
       ' always holds just this file.
       lDirectoryName = FormMain.MainForm.DCWorkspaceExplorer.MailDirectory.FullName & "\" & GarroTix.Strings.GuidHelper.GetGUID(False, True)
-      ' The file is named from ItemName exactly as it stands, with an .xml extension. GetValidName
-      ' is not applied here.
-      lFileName = lDirectoryName & "\" & lValidName & ".xml"
+      ' The file is named from ItemName, with characters not allowed in file names replaced by
+      ' underscores, and an .xml extension. GetValidName is not applied here.
+      lFileName = lDirectoryName & "\" & String.Join("_", lValidName.Split(System.IO.Path.GetInvalidFileNameChars())) & ".xml"
 
       Dim lDirectory As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(lDirectoryName)
       ' Deleting recursively means anything already inside a folder with this name is removed.
