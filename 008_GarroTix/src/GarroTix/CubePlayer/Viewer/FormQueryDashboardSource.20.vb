@@ -73,7 +73,7 @@ Partial Public Class FormQueryDashboardSource
 	End Function
 
 	Private Function GetFontHeight(ByVal MyFont As Font) As String
-		Return MyFont.Height.ToString() & "pt"
+		Return Replace((MyFont.Height * 0.75).ToString(), ",", ".") & "pt"
 	End Function
 
 	''' <summary>
@@ -333,6 +333,7 @@ Partial Public Class FormQueryDashboardSource
 
 		FormMain.MainForm.Cursor = Cursors.WaitCursor
 		FormMain.MainForm.SetPanelStatus(My.Resources.CubePlayerLocalization.STATUS_GENERATING_OBJECT)
+		Try
 
 		Dim MyStaticReport As QueryStaticReport = GetStaticReport(ItemName, ItemComments)
 
@@ -348,7 +349,6 @@ Partial Public Class FormQueryDashboardSource
 
 		Message = ""
 
-		Try
 			SRXML = MyStaticReport.GetOuterXML()
 			If Register Then
 				If AllowReplacing Then
@@ -413,7 +413,7 @@ Partial Public Class FormQueryDashboardSource
 			xmlDec = xmlDoc.CreateXmlDeclaration("1.0", "UTF-16", "")
 			xmlRoot = xmlDoc.CreateElement("StaticReport")
 			Call xmlRoot.SetAttribute("name", ItemName)
-			Call xmlRoot.SetAttribute("description", "")
+			Call xmlRoot.SetAttribute("description", ItemDescription)
 			Call xmlDoc.AppendChild(xmlRoot)
 			Call xmlDoc.InsertBefore(xmlDec, xmlRoot)
 			xmlTmpRoot = xmlDoc.CreateElement("QueryStaticReports")
@@ -450,6 +450,9 @@ Partial Public Class FormQueryDashboardSource
 				Call FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(ItemFile)
 			End If
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+		Finally
+			FormMain.MainForm.Cursor = Cursors.Default
 
 		End Try
 
