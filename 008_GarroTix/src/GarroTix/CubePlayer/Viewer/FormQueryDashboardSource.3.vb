@@ -331,10 +331,11 @@ Partial Public Class FormQueryDashboardSource
             End If
 
         Catch ex As Exception
-            ' Any exception from the steps above skips adding the report. The reset below runs
-            ' again afterwards, which does no harm.
+            ' Any exception from the steps above skips adding the report, and its message is
+            ' shown to the user. The reset below runs again afterwards, which does no harm.
             FormMain.MainForm.SetPanelStatus("")
             FormMain.MainForm.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, str_PanelName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         FormMain.MainForm.SetPanelStatus("")
         FormMain.MainForm.Cursor = Cursors.Default
