@@ -212,6 +212,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
                 Me.RemoveOwnedForm(Dlg)
+                Dlg.Dispose()
                 FormMain.MainForm.FocusEnsure()
                 If (FullName = "") Then
                     Return
@@ -359,6 +360,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End If
 
                 Me.RemoveOwnedForm(Dlg)
+                Dlg.Dispose()
 
                 If (FullName = "") Then
                     Return
