@@ -207,7 +207,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard IsNot Nothing Then
                             ' The hosting panel is renamed only when the names differ.
                             ' mvarIsPanelNameChanged records that a rename took place.
-                            If MyItem.ItemName.Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
+                            If If(MyUseParentName AndAlso MyItem.QueryStaticReport IsNot Nothing, MyItem.QueryStaticReport.ItemName, MyItem.ItemName).Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
                                 Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
                                 ' The parent report name is used only when the dialog asked for it
                                 ' and the panel has a parent report. Otherwise the panel keeps its
@@ -275,6 +275,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' This goes through the DropOnEditor loader, not GetStaticReportFromLRF, which the
             ' file drop above uses.
             MyStaticReport = FormMain.MainForm.DCProjectExplorer.StaticReportExplorerControl.GetStaticReportFromLRF_DropOnEditor(MyLRF)
+            If MyStaticReport Is Nothing Then Return Nothing
             Dim MyDialog As New DialogSelectSingleQuery
             MyDialog.InitialiseControlState(MyStaticReport.ItemName, MyStaticReport)
             ' This dialog is owned by the main form, not by this form, so it is removed from the
