@@ -245,9 +245,11 @@ Namespace GarroTix.CubePlayer.Viewer
                         ' Only one member is requested, and the first result becomes the value.
                         ' UniqueName goes into the MDX and Caption is shown to the user.
                         Dim members = frm.Search(frm.elementFinder.FinderFunction, 1, frm.elementFinder.Criteria, plinked)
-                        Dim caption = members(0).UniqueName
-                        plinked.MdxParameterCurrentValue = caption
-                        plinked.CurrentCaption = members(0).Caption
+                        If members IsNot Nothing AndAlso members.Count > 0 Then
+                            Dim caption = members(0).UniqueName
+                            plinked.MdxParameterCurrentValue = caption
+                            plinked.CurrentCaption = members(0).Caption
+                        End If
                     ElseIf Not plinked.IsHidden Then
                         If String.IsNullOrEmpty(plinked.DefaultDisplayName) Then
                             plinked.CurrentCaption = frm.GetStringCaption(plinked)
@@ -295,8 +297,9 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim dialog2 As New Dialogs.MSOlap80.InteropAdomd.DialogSelectQueryParameters1(paramlist, FormMain.MainForm.SelectedLanguage, False)
             For Each oSmartPanelGroup As Controls.SmartPanel.SmartPanelViewer In MainPanelGroup.SmartPanelGroups
                 For Each oPanel As Controls.SmartPanel.SmartPanel In oSmartPanelGroup.SmartPanels
-                    ' The first control of every panel must be a CubePlayerDashboardDataSource, or
+                    ' The first control of every non-empty panel must be a CubePlayerDashboardDataSource, or
                     ' CType throws an InvalidCastException.
+                    If oPanel.Controls.Count = 0 Then Continue For
                     Dim ovc As CubePlayerDashboardDataSource = CType(oPanel.Controls(0), CubePlayerDashboardDataSource)
                     objPancel = ovc.QueryDashBoardPanel
                     ReplaceHiddenParams(objPancel.QueryParameters, dialog2)
@@ -313,9 +316,9 @@ Namespace GarroTix.CubePlayer.Viewer
             Me.paramDisplay.Height = Me.paramDisplay.GetExpectedHeight
 
             ' After the re-run, the first panel of the first group becomes the active source. At
-            ' least one panel must exist.
-            Dim source = CType(Me.MainPanelGroup.SmartPanelGroups(0).SmartPanels(0).Controls(0), CubePlayerDashboardDataSource)
-            mvarCurrentPanelSource = source
+            ' least one panel must exist; an empty first panel leaves the current source as it was.
+            Dim firstPanel = Me.MainPanelGroup.SmartPanelGroups(0).SmartPanels(0)
+            If firstPanel.Controls.Count > 0 Then mvarCurrentPanelSource = CType(firstPanel.Controls(0), CubePlayerDashboardDataSource)
             Me.SetActivePanel()
             Me.FocusEnsure()
         End Sub
