@@ -16,7 +16,7 @@ Partial Public Class DialogPopupChangeConnection
     ''' Rewrites the server, database and cube that one local dashboard file points to, using the
     ''' FindServer/ReplaceServer, FindDatabase/ReplaceDatabase and FindCube/ReplaceCube pairs.
     ''' Returns True only after WriteMe has run. A missing file, empty or malformed content, an
-    ''' unexpected layout, no panel change or any exception all return False.
+    ''' unexpected layout, no change or any exception all return False.
     ''' </summary>
     Private Function ChangeLocalDashBoard(ByRef MyLocalRepositoryFile As LocalRepositoryFile) As Boolean
 
@@ -108,8 +108,8 @@ Partial Public Class DialogPopupChangeConnection
 
             Dim MyQueryDashBoardGroupIndex As Integer
 
-            ' Set only by the panel-level rewrites further down, while the parameter rewrites set
-            ' bParameterChanged instead. This flag alone decides whether the file is written.
+            ' Set by the panel-level rewrites further down and by any parameter rewrite that sets
+            ' bParameterChanged. This flag alone decides whether the file is written.
             Dim MySolutionChanged As Boolean = False
 
             'ON BOUCLE SUR LES GROUPES
@@ -207,7 +207,7 @@ Partial Public Class DialogPopupChangeConnection
                                             If FindServer = "*" Then
                                                 sServerNameSearch = "*"
                                                 bFoundServer = True
-                                            ElseIf Not MyServerNode Is Nothing Then
+                                            ElseIf Not MyServerPropertyNode Is Nothing Then
                                                 If FindServer.ToUpper.Equals(MyServerPropertyNode.Attributes("value").Value.ToUpper) Then
                                                     bFoundServer = True
                                                 End If
@@ -217,7 +217,7 @@ Partial Public Class DialogPopupChangeConnection
                                             If FindDatabase = "*" Then
                                                 sDatabaseNameSearch = "*"
                                                 bFoundDatabase = True
-                                            ElseIf Not MyDatabaseNode Is Nothing Then
+                                            ElseIf Not MyDatabasePropertyNode Is Nothing Then
                                                 If FindDatabase.ToUpper.Equals(MyDatabasePropertyNode.Attributes("value").Value.ToUpper) Then
                                                     bFoundDatabase = True
                                                 End If
@@ -227,7 +227,7 @@ Partial Public Class DialogPopupChangeConnection
                                             If FindCube = "*" Then
                                                 sCubeNameSearch = "*"
                                                 bFoundCube = True
-                                            ElseIf Not MyCubeNode Is Nothing Then
+                                            ElseIf Not MyCubePropertyNode Is Nothing Then
                                                 If FindCube.ToUpper.Equals(MyCubePropertyNode.Attributes("value").Value.ToUpper) Then
                                                     bFoundCube = True
                                                 End If
@@ -326,7 +326,7 @@ Partial Public Class DialogPopupChangeConnection
                                                                     Dim sConnectionString As String = MyXmlCDataSection.Value
                                                                     If Not sConnectionString = "" Then
 
-                                                                        If Not FindServer = "*" Then
+                                                                        If Not FindServer = "*" AndAlso Not ReplaceServer = "*" Then
                                                                             ' The replace ignores case and leaves the rest of the
                                                                             ' string as it was; the key must appear exactly
                                                                             ' as "DATA SOURCE=" with no spaces. Example: "Data
@@ -349,7 +349,7 @@ Partial Public Class DialogPopupChangeConnection
 
                                             End If
 
-
+                                            If bParameterChanged Then MySolutionChanged = True
                                         Next
 
                                     Catch ex As Exception

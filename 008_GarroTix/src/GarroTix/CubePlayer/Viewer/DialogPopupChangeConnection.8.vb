@@ -107,9 +107,9 @@ Partial Public Class DialogPopupChangeConnection
                                 QueryParameterNodeList = QueryParametersNode.SelectNodes("QueryParameter")
 
                                 For Each QueryParameterNode As XmlNode In QueryParameterNodeList
-                                    ' Reset for each parameter. This flag is separate from
-                                    ' ChangeDone: whether the file is saved at the end depends on
-                                    ' ChangeDone alone.
+                                    ' Reset for each parameter. A parameter it marks changed
+                                    ' sets ChangeDone, which alone decides whether the file is
+                                    ' saved at the end.
                                     ChangeToDafaultDone = False
 
                                     Dim QueryParameterServerNode As XmlNode
@@ -152,7 +152,7 @@ Partial Public Class DialogPopupChangeConnection
                                         ChangeToServer = "*"
                                         FoundToChangeServer = True
                                     Else
-                                        If ((ServerNode IsNot Nothing) AndAlso (FindServer.ToUpper.Equals(QueryParameterServerNode.Attributes("value").Value.ToUpper))) Then
+                                        If ((QueryParameterServerNode IsNot Nothing) AndAlso (FindServer.ToUpper.Equals(QueryParameterServerNode.Attributes("value").Value.ToUpper))) Then
                                             FoundToChangeServer = True
                                         End If
                                     End If
@@ -160,7 +160,7 @@ Partial Public Class DialogPopupChangeConnection
                                         ChangeToDatabase = "*"
                                         FoundToChangeDatabase = True
                                     Else
-                                        If ((DatabaseNode IsNot Nothing) AndAlso (FindDatabase.ToUpper.Equals(QueryParameterDatabaseNode.Attributes("value").Value.ToUpper))) Then
+                                        If ((QueryParameterDatabaseNode IsNot Nothing) AndAlso (FindDatabase.ToUpper.Equals(QueryParameterDatabaseNode.Attributes("value").Value.ToUpper))) Then
                                             FoundToChangeDatabase = True
                                         End If
                                     End If
@@ -168,7 +168,7 @@ Partial Public Class DialogPopupChangeConnection
                                         ChangeToCube = "*"
                                         FoundToChangeCube = True
                                     Else
-                                        If ((CubeNode IsNot Nothing) AndAlso (FindCube.ToUpper.Equals(QueryParameterCubeNode.Attributes("value").Value.ToUpper))) Then
+                                        If ((QueryParameterCubeNode IsNot Nothing) AndAlso (FindCube.ToUpper.Equals(QueryParameterCubeNode.Attributes("value").Value.ToUpper))) Then
                                             FoundToChangeCube = True
                                         End If
                                     End If
@@ -235,10 +235,10 @@ Partial Public Class DialogPopupChangeConnection
                                                 Dim CData As XmlCDataSection = ConnectionStringNode.ChildNodes(0)
                                                 Dim Value As String = CData.Value
                                                 If (Value <> "") Then
-                                                    If (FindServer <> "*") Then
-                                                        ' When FindServer is not "*", the data source is
-                                                        ' replaced, ignoring case; the rest of the string
-                                                        ' stays. For example, with FindServer "srv1" and
+                                                    If (FindServer <> "*") AndAlso (ReplaceServer <> "*") Then
+                                                        ' When neither FindServer nor ReplaceServer is "*", the
+                                                        ' data source is replaced, ignoring case; the rest of
+                                                        ' the string stays. For example, with FindServer "srv1" and
                                                         ' ReplaceServer "srv2", "Provider=MSOLAP;Data
                                                         ' Source=srv1;" becomes "Provider=MSOLAP;DATA
                                                         ' SOURCE=srv2;".
@@ -250,6 +250,9 @@ Partial Public Class DialogPopupChangeConnection
                                                 End If
                                             End If
                                         End If
+                                    End If
+                                    If (ChangeToDafaultDone = True) Then
+                                        ChangeDone = True
                                     End If
                                 Next
                             Catch ex As Exception
