@@ -111,7 +111,7 @@ Partial Public Class DialogPopupChangeConnection
             Dim node2 As XmlNode = mynode.SelectSingleNode("Database")
             Dim node3 As XmlNode = mynode.SelectSingleNode("Cube")
 
-            ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
+            ChangeIt = ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
 
             Return ChangeIt
 
@@ -161,7 +161,7 @@ Partial Public Class DialogPopupChangeConnection
             Dim node2 As XmlNode = mynode.SelectSingleNode("Database")
             Dim node3 As XmlNode = mynode.SelectSingleNode("Cube")
 
-            ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
+            ChangeIt = ReplaceMe(myXMLDoc, mynode, MyLocalRepositoryFile)
 
             Return ChangeIt
 
