@@ -90,10 +90,10 @@ Partial Public Class DocumentExplorer
             ItemStoreResult = False
 
             ' The replace rules: to register and replace, the same-named registered document is
-            ' unregistered. If the client has no registered documents at all, the file on disk is
-            ' deleted instead. Without registering, replacing deletes the file on disk. If the
-            ' name or file to replace is not found, ItemStoreResult stays False and the
-            ' could-not-add message is shown.
+            ' unregistered; an unregistered file of that name is overwritten. If the client has
+            ' no registered documents at all, the file on disk is deleted instead. Without
+            ' registering, replacing deletes the file on disk. If the file to replace is not
+            ' found, ItemStoreResult stays False and the could-not-add message is shown.
             If ItemRegister = True Then
 
                 If ItemAllowReplacing = True Then
@@ -115,6 +115,8 @@ Partial Public Class DocumentExplorer
                                 End If
                                 ItemStoreResult = True
                             End If
+                        Else
+                            ItemStoreResult = True
                         End If
                     Else
                         If File.Exists(ItemFile) = True Then
@@ -337,6 +339,8 @@ Partial Public Class DocumentExplorer
                                 ItemStoreResult = True
                             End If
 
+                        Else
+                            ItemStoreResult = True
                         End If
                     Else
                         If File.Exists(ItemFile) = True Then

@@ -150,9 +150,9 @@ Partial Public Class DocumentExplorer
 
                     ' With AllowReplacing set, the file is written only if something was actually
                     ' replaced. If any dynamic documents are registered, one with this name must
-                    ' exist and unregister; otherwise the error below shows. If none are
-                    ' registered, a file must already exist at RepositoryPath and is deleted; a
-                    ' missing file also ends in the error.
+                    ' unregister, or a file of this name that is not registered is overwritten. If
+                    ' none are registered, a file must already exist at RepositoryPath and is
+                    ' deleted; a missing file also ends in the error.
                     If AllowReplacing Then
                         If FormMain.MainForm.SolutionClient.QueryDynamicDocuments.Count > 0 Then
                             QueryDynamicDocument = FormMain.MainForm.SolutionClient.QueryDynamicDocuments(_DynDocName)
@@ -177,6 +177,8 @@ Partial Public Class DocumentExplorer
 
                                     xmlOK = True
                                 End If
+                            Else
+                                xmlOK = True
                             End If
                         Else
                             If (System.IO.File.Exists(RepositoryPath)) Then
@@ -478,6 +480,8 @@ Partial Public Class DocumentExplorer
 
                                 xmlOK = True
                             End If
+                        Else
+                            xmlOK = True
                         End If
                     Else
                         If (System.IO.File.Exists(RepositoryPath)) Then

@@ -113,7 +113,8 @@ Partial Public Class DocumentExplorer
                 If l_MyCheckRepository Then
                     If l_AllowReplacing Then
                         ' With entries in the repository, replacing means unregistering the entry
-                        ' of the same name. Otherwise the file on disk is deleted.
+                        ' of the same name, or overwriting a file of that name that is not
+                        ' registered. Otherwise the file on disk is deleted.
                         If (FormMain.MainForm.SolutionClient.QueryDynamicDocuments.Count > 0) Then
                             Dim l_MyExistingQDD As QueryDynamicDocument = FormMain.MainForm.SolutionClient.QueryDynamicDocuments.Item(l_MyStoreName)
 
@@ -130,6 +131,8 @@ Partial Public Class DocumentExplorer
                                     End If
                                     l_AlreadyExist = True
                                 End If
+                            Else
+                                l_AlreadyExist = True
                             End If
                         ElseIf File.Exists(l_MyFileName) Then
                             File.Delete(l_MyFileName)
