@@ -127,7 +127,7 @@ Partial Public Class DocumentExplorer
                 End If
             End If
             'checking if limit reached:
-            If counter = myLimit Then Call Me.GetWorkingFileName(MyLocation, MyStartName, MyExtension, (myLimit * 2))
+            If counter = myLimit Then Return Me.GetWorkingFileName(MyLocation, MyStartName, MyExtension, (myLimit * 2))
         Next
         Return MyStartName & "_" & GuidHelper.GetGUID(False, True)
 
@@ -147,7 +147,7 @@ Partial Public Class DocumentExplorer
             Dim mvarFileName As String = FormMain.MainForm.SolutionClient.DynamicProject.ItemLocation & "\" & MyName & ".dyndoc-cfg"
             If Not File.Exists(mvarFileName) Then Return mvarFileName
             'check if end point is finishing:
-            If counter = MyEndPoint Then Call Me.GetDynamicDocumentFileName(MyName, MyEndPoint, (counter * 2))
+            If counter = MyEndPoint Then Return Me.GetDynamicDocumentFileName(MyName, MyEndPoint, (counter * 2))
         Next
         Return "DynamicDocument_" & GuidHelper.GetGUID(False, True)
 
@@ -320,7 +320,7 @@ Partial Public Class DocumentExplorer
     Friend Sub ExecuteItem(ByVal MyItem As QueryDashBoard, ByVal MyNode As TreeNode)
 
         'show workspace explorer if not visible:
-        If Not FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
+        If FormMain.MainForm.DCWorkspaceExplorer.IsHidden Then
             FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
             FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
             FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
