@@ -74,6 +74,7 @@ Partial Public Class FormMain
             objForm.Dispose()
             objForm = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -96,6 +97,7 @@ Partial Public Class FormMain
             objForm.Dispose()
             objForm = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -118,6 +120,7 @@ Partial Public Class FormMain
             objForm.Dispose()
             objForm = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
@@ -310,6 +313,7 @@ Partial Public Class FormMain
             If objTemp Is Nothing Then Return Nothing
             Return objTemp
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return objTemp
     End Function

@@ -175,6 +175,7 @@ Partial Public Class FormMain
             ' Revert the tab checking
             IsTabChecking = False
             InitialiseMenuState()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -245,6 +246,7 @@ Partial Public Class FormMain
             ' Revert the tab checking
             IsTabChecking = False
             InitialiseMenuState()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -310,6 +312,7 @@ Partial Public Class FormMain
             ' Revert the tab checking
             IsTabChecking = False
             InitialiseMenuState()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -374,6 +377,7 @@ Partial Public Class FormMain
             ' Revert the tab checking
             IsTabChecking = False
             InitialiseMenuState()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
