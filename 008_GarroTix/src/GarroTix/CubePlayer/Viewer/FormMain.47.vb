@@ -255,9 +255,11 @@ Partial Public Class FormMain
                         mastercatalogpath = dialogimport.ItemFolder
                     Else
                         If dialogimport.DialogResult = Windows.Forms.DialogResult.Cancel Then
+                            dialogimport.Dispose()
                             Exit Sub
                         End If
                     End If
+                    dialogimport.Dispose()
 
                     Folder = New IO.DirectoryInfo(mastercatalogpath)
 
@@ -371,9 +373,11 @@ Partial Public Class FormMain
                         mastercatalogpath = dialogimport.ItemFolder
                     Else
                         If dialogimport.DialogResult = Windows.Forms.DialogResult.Cancel Then
+                            dialogimport.Dispose()
                             Exit Sub
                         End If
                     End If
+                    dialogimport.Dispose()
 
                     Folder = New IO.DirectoryInfo(mastercatalogpath)
 
