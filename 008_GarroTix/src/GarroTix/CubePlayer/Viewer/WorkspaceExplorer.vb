@@ -190,7 +190,7 @@ Partial Public Class WorkspaceExplorer
         Dim MyQueryDesigner As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryDesigner
         Dim FileExtension As String
 
-        FileExtension = LRFItemFileInfo.Extension()
+        FileExtension = LRFItemFileInfo.Extension().ToLower
 
         ' Only editor and designer files continue. Any other extension ends the import silently,
         ' before a folder is made.
@@ -250,7 +250,7 @@ Partial Public Class WorkspaceExplorer
 
                 If Not System.IO.File.Exists(MyFileNameCopy) Then
 
-                    Select Case LRFItemFileInfo.Extension
+                    Select Case LRFItemFileInfo.Extension.ToLower
                         Case ".editor-cfg"
                             ' Editor copies go to the Editors folder and designer copies to the
                             ' Designers folder. The file name is the report name plus the original
@@ -264,7 +264,7 @@ Partial Public Class WorkspaceExplorer
                     ' catches it.
                     System.IO.File.Copy(MyFileName, MyFileNameCopy)
 
-                    Select Case LRFItemFileInfo.Extension
+                    Select Case LRFItemFileInfo.Extension.ToLower
                         Case ".editor-cfg"
                             'create query
                             MyQueryEditor = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor(MySolution, MyFileNameCopy)
