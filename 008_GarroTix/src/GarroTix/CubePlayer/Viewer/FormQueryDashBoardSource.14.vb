@@ -258,9 +258,8 @@ Partial Public Class FormQueryDashboardSource
 
         End Try
         ' This runs on every path, including each Exit Try and a caught exception, so any early
-        ' exit leaves the difference menu disabled. It only disables the menu; it never enables
-        ' it.
-        If Me.mvarMenuDifference.DropDownItems.Count <= 0 Then Me.mvarMenuDifference.Enabled = False
+        ' exit leaves the difference menu disabled. It is enabled exactly when it holds entries.
+        Me.mvarMenuDifference.Enabled = (Me.mvarMenuDifference.DropDownItems.Count > 0)
     End Sub
 
 End Class

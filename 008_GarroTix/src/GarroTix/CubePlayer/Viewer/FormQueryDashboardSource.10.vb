@@ -549,10 +549,8 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
             ' This sits outside the Try, so it runs after every Exit Try and after a swallowed
-            ' exception. It only disables the union menu and never enables it again.
-            If Me.mvarMenuUnion.DropDownItems.Count <= 0 Then
-                Me.mvarMenuUnion.Enabled = False
-            End If
+            ' exception. The union menu is enabled exactly when it holds entries.
+            Me.mvarMenuUnion.Enabled = (Me.mvarMenuUnion.DropDownItems.Count > 0)
 
 
         End Sub
