@@ -1799,8 +1799,9 @@ Namespace GarroTix.CubePlayer.Viewer
                                         Dim di As DirectoryInfo
                                         Dim fi As FileStream
 
-                                        ' The file takes its name from the dashboard item's name
-                                        ' exactly as it is, not passed through GetValidName.
+                                        ' The file takes its name from the dashboard item's name,
+                                        ' characters not allowed in file names replaced by
+                                        ' underscores, not passed through GetValidName.
                                         ' MyItemName is assigned here, so when the method fails
                                         ' earlier the caller's value is unchanged.
                                         MyItemName = CType(Me.Tag, QueryDashBoard).ItemName
@@ -1810,7 +1811,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                         ' item name.
                                         currentDirectory = FormMain.MainForm.DCWorkspaceExplorer.MailDirectory.FullName & "\" & GuidHelper.GetGUID(False, True)
 
-                                        filePath = currentDirectory & "\" & MyItemName & ".xml"
+                                        filePath = currentDirectory & "\" & String.Join("_", MyItemName.Split(GetInvalidFileNameChars())) & ".xml"
 
                                         ' Determine whether the directory exists.
                                         di = New DirectoryInfo(currentDirectory)
