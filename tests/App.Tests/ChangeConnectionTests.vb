@@ -152,6 +152,86 @@ Public Class ChangeConnectionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A solution with a dashboard but no query editors: Scan lists the dashboard's panel that is on
+    ''' the server searched.
+    ''' </summary>
+    <Fact>
+    Public Sub Scan_ListsTheDashboardPanelOfASolutionWithoutEditors()
+        Const FromServer As String = "http://127.0.0.1:4/xmla"
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyClient As Client = mvarProgram.MainWindow.SolutionClient
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Boards.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Boards"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Assert.True(MyClient.RegisterProject(New Project(MyClient, MyProjectFile), MyError), "project")
+        mvarProject = MyClient.Projects.Cast(Of Project)().Single(Function(p) p.ItemName = "Boards")
+        Dim MySolution As New Solution(mvarProject) With {.ItemName = "Main", .ServerName = FromServer, .DatabaseName = "Sales", .CubeName = "Sales"}
+        Assert.True(mvarProject.RegisterSolution(MySolution, MyError), "solution")
+        Dim MyBoardFile As String = Path.Combine(mvarRoot, "Main", "Dashboards", "Board.dashboard-cfg")
+        Directory.CreateDirectory(Path.GetDirectoryName(MyBoardFile))
+        File.WriteAllText(MyBoardFile, String.Format("<QueryDashBoard name=""Board"" location=""{0}"" Direction=""Horizontal""><QueryDashBoardGroups><QueryDashBoardGroup name=""G""><QueryDashBoardPanels><QueryDashBoardPanel name=""Revenue""><Server name=""{1}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><MdxCommand><![CDATA[SELECT FROM [Sales]]]></MdxCommand></QueryDashBoardPanel></QueryDashBoardPanels></QueryDashBoardGroup></QueryDashBoardGroups></QueryDashBoard>", mvarRoot, FromServer))
+        Assert.True(MySolution.RegisterQueryDashboard(New QueryDashBoard(MyClient, MyBoardFile)), "dashboard")
+
+        Using MyDialog As New DialogPopupChangeConnection()
+            Fill(MyDialog, FromServer, "http://localhost:4/xmla")
+            Click(MyDialog, "ButtonScan_Click")
+            Assert.Contains("Revenue (Board )", CType(Friendly(MyDialog, "ListViewWorkspaces"), ListView).Items.Cast(Of ListViewItem)().Where(Function(i) TypeOf i.Tag Is QueryDashBoardPanel).Select(Function(i) i.Text))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A local dashboard whose panel is on another server but whose query parameter is on the
+    ''' server searched: Accept moves the parameter and saves the file.
+    ''' </summary>
+    <Fact>
+    Public Sub LocalDashboard_SavesTheParametersThatAloneMatch()
+        Assert.Equal("http://localhost:5/xmla", ChangeLocalFile("QueryDashBoards", ".dashboard-cfg", "<QueryDashBoard name=""Board"" location="""" Direction=""Horizontal""><QueryDashBoardGroups><QueryDashBoardGroup name=""G""><QueryDashBoardPanels><QueryDashBoardPanel name=""P""><Server name=""http://127.0.0.1:9/xmla"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryParameters>{0}</QueryParameters></QueryDashBoardPanel></QueryDashBoardPanels></QueryDashBoardGroup></QueryDashBoardGroups></QueryDashBoard>", 5))
+    End Sub
+
+    ''' <summary>
+    ''' The same for a local dynamic document whose editor is on another server.
+    ''' </summary>
+    <Fact>
+    Public Sub LocalDynamicDocument_SavesTheParametersThatAloneMatch()
+        Assert.Equal("http://localhost:6/xmla", ChangeLocalFile("QueryDynamicDocuments", ".dyndoc-cfg", "<QueryDynamicDocument name=""Doc""><Editors><QueryEditor name=""E""><Server name=""http://127.0.0.1:9/xmla"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryParameters>{0}</QueryParameters></QueryEditor></Editors></QueryDynamicDocument>", 6))
+    End Sub
+
+    ''' <summary>
+    ''' Writes a file in a folder of the local repository with one query parameter (the format's
+    ''' {0}) on 127.0.0.1:port, moves it to localhost:port with Tools > Change Connection, and
+    ''' returns the parameter's server as saved.
+    ''' </summary>
+    Private Function ChangeLocalFile(ByVal folder As String, ByVal extension As String, ByVal format As String, ByVal port As Integer) As String
+        Dim FromServer As String = String.Format("http://127.0.0.1:{0}/xmla", port)
+        Dim MyRepository As LocalRepository = mvarProgram.MainWindow.CPConfiguration.LocalRepositories.Cast(Of LocalRepository)().First()
+        Dim MyName As String = "Param" & Guid.NewGuid().ToString("N")
+        Dim MyFile As String = Path.Combine(MyRepository.DisplayLocation, folder, MyName & extension)
+        File.WriteAllText(MyFile, String.Format(format, String.Format("<QueryParameter><QueryParameterSubstitutionMdxCommand><Properties><Property name=""Server"" value=""{0}"" /><Property name=""Database"" value=""Sales"" /><Property name=""Cube"" value=""Sales"" /></Properties></QueryParameterSubstitutionMdxCommand></QueryParameter>", FromServer)))
+        Try
+            Using MyDialog As New DialogPopupChangeConnection()
+                Fill(MyDialog, FromServer, String.Format("http://localhost:{0}/xmla", port))
+                Click(MyDialog, "ButtonScan_Click")
+                AllNodes(CType(Friendly(MyDialog, "TreeViewLocal"), TreeView).Nodes).Single(Function(n) TypeOf n.Tag Is LocalRepositoryFile AndAlso CType(n.Tag, LocalRepositoryFile).DisplayName = MyName).Checked = True
+                Click(MyDialog, "ButtonOk_Click")
+            End Using
+            Dim MyDocument As New XmlDocument()
+            MyDocument.Load(MyFile)
+            Return MyDocument.SelectSingleNode("//Property[@name='Server']/@value").Value
+        Finally
+            File.Delete(MyFile)
+        End Try
+    End Function
+
+    ''' <summary>The servers given, database and cube Sales, the registered connections left as they are.</summary>
+    Private Shared Sub Fill(ByVal dialog As DialogPopupChangeConnection, ByVal fromServer As String, ByVal toServer As String)
+        CType(Friendly(dialog, "TextBoxFindServer"), TextBox).Text = fromServer
+        CType(Friendly(dialog, "TextBoxReplaceServer"), TextBox).Text = toServer
+        For Each MyBox As String In {"TextBoxFindDatabase", "TextBoxReplaceDatabase", "TextBoxFindCube", "TextBoxReplaceCube"}
+            CType(Friendly(dialog, MyBox), TextBox).Text = "Sales"
+        Next
+        CType(Friendly(dialog, "CheckBoxUserdefined"), CheckBox).Checked = False
+    End Sub
+
     Private Shared Function AllNodes(ByVal nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
         Return nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
     End Function
