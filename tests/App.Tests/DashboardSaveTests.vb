@@ -180,6 +180,27 @@ Public Class DashboardSaveTests
         MyOpened.Close()
     End Sub
 
+    ''' <summary>A saved dashboard's file with its extension in other letters, given as on the command line, opens in the program (it went to the shell).</summary>
+    <Fact>
+    Public Sub DashboardFile_WithTheExtensionInOtherLetters_OpensInTheProgram()
+        Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                 "SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].&[Bikes]} ON ROWS FROM [Sales]"}
+        SavedClosedAndOpened(NewDashboard(MyMdx)).Close()
+        Dim MySaved As FileInfo = New DirectoryInfo(mvarMain.SolutionClient.DashBoardDirectory).GetFiles("*.dashboard-cfg").OrderBy(Function(f) f.LastWriteTimeUtc).Last()
+        Dim MyFile As String = Path.Combine(Path.GetTempPath(), "Board " & Guid.NewGuid().ToString("N").Substring(0, 6) & ".Dashboard-cfg")
+        MySaved.CopyTo(MyFile)
+        Dim MyBefore As Form() = mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().ToArray()
+        Answering(Sub(f)
+                      If f.GetType().Name.Contains("MessageBox") Then f.Close()
+                  End Sub, Sub() WorkspaceTests.Run(mvarMain, "ExternalCall", CObj(New String() {MyFile})))
+        Dim MyOpened As FormQueryDashboardSource = Assert.Single(mvarMain.DockingManager.Documents.OfType(Of FormQueryDashboardSource)().Except(MyBefore))
+        Dim MyGrids As C1.Win.C1FlexGrid.C1FlexGrid() = PanelGrids(MyOpened)
+        Assert.True(MyGrids IsNot Nothing, "the opened dashboard's tables")
+        Assert.Equal(Cells(MyMdx(0)), FirstColumn(MyGrids(0)))
+        MyOpened.Close()
+        File.Delete(MyFile)
+    End Sub
+
     <Fact>
     Public Sub StaticAllPanels_GivesEachReportItsOwnPanelsQuery()
         Dim MyMdx As String() = {"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
@@ -212,6 +233,8 @@ Public Class DashboardSaveTests
         MyForm.Activate()
         WorkspaceTests.Run(mvarMain, "InitialiseMenuState")
         Assert.True(CType(WorkspaceTests.Member(mvarMain, "ToolButtonGraphBar"), C1.Win.C1Ribbon.RibbonButton).Enabled)
+        ' The generators' captions name the active panel once.
+        Assert.Equal("Main menu document add to document generator(Active panel)", CType(WorkspaceTests.Member(mvarMain, "MenuAddtoDocumentGenerator"), C1.Win.C1Ribbon.RibbonButton).Text)
         WorkspaceTests.Run(mvarMain, "OnMenuGraphTypeArea", Nothing, EventArgs.Empty)
         Assert.Equal({"Area", "Bar"}, Charts(MyForm).Select(Function(g) g.ChartType.ToString()).ToArray())
 
@@ -355,5 +378,33 @@ Public Class DashboardSaveTests
         Assert.True(MyReport.IsGraphPanelPresent(), "the table panel's graph")
         Assert.True(Bar.Enabled, "Bar on its graph")
         MyReport.Close()
+    End Sub
+
+    ''' <summary>A registered static report whose file was deleted since, dropped on a panel: no panel to pick, the panel keeps its query.</summary>
+    <Fact>
+    Public Sub DropOfARegisteredReportWhoseFileIsGone_LeavesThePanelAsItWas()
+        Dim MyForm As FormQueryDashboardSource = NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                                               "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"})
+        Assert.True(PanelGrids(MyForm) IsNot Nothing, "the dropped queries' tables")
+        Dim MyPanel As QueryDashBoardPanel = Sources(MyForm)(0).QueryDashBoardPanel
+        Dim MyName As String = MyPanel.ItemName
+        Dim MyMdx As String = MyPanel.MdxCommand
+        Dim MyFile As String = Path.Combine(mvarMain.SolutionClient.StaticReportDirectory, "Gone" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".sreport-cfg")
+        File.WriteAllText(MyFile, "<StaticReport name=""" & Path.GetFileNameWithoutExtension(MyFile) & """ description=""""><QueryStaticReports /></StaticReport>")
+        Dim MyReport As New StaticReport(mvarMain.SolutionClient, MyFile)
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Assert.True(mvarMain.SolutionClient.RegisterStaticReport(MyReport, MyError), "registered")
+        File.Delete(MyFile)
+
+        Dim MyData As New DataObject()
+        MyData.SetData(GetType(StaticReport), MyReport)
+        Dim MyDrag As New DragEventArgs(MyData, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        WorkspaceTests.Run(MyForm, "OnSmartDragOver", Panels(MyForm)(0), MyDrag)
+        WorkspaceTests.Run(MyForm, "OnSmartDragDrop", Panels(MyForm)(0), MyDrag)
+        Assert.Same(MyPanel, Sources(MyForm)(0).QueryDashBoardPanel)
+        Assert.Equal(MyName, MyPanel.ItemName)
+        Assert.Equal(MyMdx, MyPanel.MdxCommand)
+        mvarMain.SolutionClient.UnRegisterStaticReport(MyReport, MyError)
+        MyForm.Close()
     End Sub
 End Class

@@ -94,6 +94,45 @@ Public Class ExplorerMenuTests
     End Sub
 
     <Fact>
+    Public Sub DocumentsRun_ShowsTheHiddenWorkspacePanel()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyExplorer As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCProjectExplorer"), "DynamicDocumentExplorerControl")
+        Dim MyTree As TreeView = CType(WorkspaceTests.Member(MyExplorer, "TreeViewControl"), TreeView)
+        Dim MyNode As New TreeNode(MyEditor.ItemName) With {.Tag = MyEditor}
+        MyTree.Nodes.Add(MyNode)
+        Try
+            MyTree.SelectedNode = MyNode
+            Dim MyWorkspace As DockContentWorkspaceExplorer = CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer)
+            MyWorkspace.IsHidden = True
+            OlapServerFixture.WithPasswordAnswered(Function()
+                                                       CType(WorkspaceTests.Member(MyExplorer, "MenuExecuteItem"), ToolStripMenuItem).PerformClick()
+                                                       Return True
+                                                   End Function)
+            Assert.False(MyWorkspace.IsHidden)
+        Finally
+            CType(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer).IsHidden = False
+            MyNode.Remove()
+        End Try
+    End Sub
+
+    ''' <summary>The Workspace panel's Clear on a document generator that lists a query, answered Yes.</summary>
+    <Fact>
+    Public Sub GeneratorClear_PutsOneNewSolutionInPlaceOfTheListedOne()
+        Dim MyWorkspace As Object = WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer")
+        Dim MyGenerator As DocumentGenerator = CType(WorkspaceTests.Member(MyWorkspace, "DocumentGeneratorControl"), DocumentGenerator)
+        Dim MySolutions = CType(WorkspaceTests.Member(WorkspaceTests.Member(MyWorkspace, "WorkspaceExplorerControl"), "Project"), Project).Solutions
+        ' Clear Workspace (run by an earlier test) unregisters the generator's solution with the others; the next start makes it anew, as here.
+        If Not MySolutions.Contains(MyGenerator.Solution) Then WorkspaceTests.Run(MyGenerator, "CreateTempSolution")
+        WorkspaceTests.Run(MyGenerator, "AddDocument", NewEditor(), False)
+        Dim MyOld As Solution = MyGenerator.Solution
+        Dim MyCount As Integer = MySolutions.Count
+        AnsweringMessageBoxes("Yes", Sub() WorkspaceTests.Run(MyWorkspace, "OnLabelClearDynamicDocument", Nothing, EventArgs.Empty))
+        Assert.Equal(0, CType(WorkspaceTests.Member(MyGenerator, "DataItems"), ListView.ListViewItemCollection).Count)
+        Assert.NotSame(MyOld, MyGenerator.Solution)
+        Assert.Equal(MyCount, MySolutions.Count)
+    End Sub
+
+    <Fact>
     Public Sub AddExistingItem_AddsTheChosenQueryToTheWorkspace()
         Dim MyEditor As QueryEditor = NewEditor()
         Dim MyWorkspace As Object = WorkspaceTests.Member(WorkspaceTests.Member(mvarMain, "DCWorkspaceExplorer"), "WorkspaceExplorerControl")
