@@ -97,4 +97,26 @@ Public Class IntelliSenseKeyboardTests
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
+
+    ''' <summary>
+    ''' "M" typed lists the MDX functions; Escape, then Ctrl+Space with nothing typed and Enter on
+    ''' "M - MEASURES from cube": the list goes to the measures and the text stays as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub MeasuresFromCube_WithNothingTyped_KeepsTheText()
+        Dim source As New FormMDXQuerySource(MainWindowTests.NewEditor(mvarRoot, mvarServer, "SELECT {} ON 0 FROM [Sales]" & vbLf))
+        source.Show()
+        Dim area As TextArea = CType(MainWindowTests.Member(source, "MdxQueryEditor"), TextEditorControl).ActiveTextAreaControl.TextArea
+        Dim list As ListView = CType(MainWindowTests.Member(source.IntelliSenseForm, "ListViewControl"), ListView)
+        area.Focus()
+        area.Select(area.TextLength, 0)
+        area.SelectedText = "M"
+        Press(area, Keys.Escape)
+        Press(area, Keys.Control Or Keys.Space)
+        Assert.Equal("M - MEASURES from cube", list.SelectedItems(0).Text)
+        Press(area, Keys.Enter)
+        Assert.Equal({"Amount", "Average Price", "Quantity"}, list.Items.Cast(Of ListViewItem)().Take(3).Select(Function(i) i.Text))
+        Assert.EndsWith("[Sales]" & vbLf & "M", area.Text)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
 End Class

@@ -92,6 +92,13 @@ Public Class PairGraphTests
             Assert.Equal({"Amount", "Quantity"}, {chart.Header.Text, chart.Footer.Text})
             Assert.Contains(C1.Win.C1Chart.ChartRegionEnum.Footer, Enumerable.Range(0, chart.Width).Select(Function(x) chart.ChartRegionFromCoord(x, chart.Height \ 2)))
             Assert.True(Enumerable.Range(0, chart.Height).Count(Function(y) chart.ChartRegionFromCoord(chart.Width \ 2, y) = C1.Win.C1Chart.ChartRegionEnum.Header) > 2 * chart.Font.Height)
+            ' Pareto and StDev are refused on a pair with the program's message; the graph's toggles come back.
+            For Each MyToggle As String In {"RibbonToggleButtonPareto", "RibbonToggleButtonStDev"}
+                Click(Ribbon(MyToggle))
+                Assert.True(CType(Ribbon("MenuGraph2DShowAxisX"), C1.Win.C1Ribbon.RibbonToggleButton).Pressed, MyToggle)
+            Next
+            Assert.Equal(2, MyBoxes.Count)
+            MyBoxes.Clear()
 
             ' Categories on columns: a point for each of them.
             Click(Ribbon("MenuTableChangeAxis"))
@@ -160,6 +167,31 @@ Public Class PairGraphTests
                 MyReport.Close()
                 MyReport.Dispose()
             Next
+            results.Close()
+            Directory.Delete(mvarRoot, True)
+        End Try
+    End Sub
+
+    ''' <summary>Graph > Trend cancelled on a result's graph leaves the graph's toggles as they were.</summary>
+    <Fact>
+    Public Sub Trend_CancelledOnAResultsGraph_LeavesItsTogglesShown()
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, ResultsWindowTests.CategoriesByMeasures)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        Try
+            ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
+            Click(Ribbon("MenuGraph2DDisplay"))
+            ResultsWindowTests.WaitUntil(Function() results.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso results.CubePlayerResultsGraph2DSource.SelectedMeasure IsNot Nothing)
+            Dim toggles = {"MenuGraph2DShowLegends", "MenuGraph2DShowAxisX", "MenuGraph2DShowAxisY", "MenuGraph2DShowGridLinesY"}
+            Dim shown = Function() toggles.Select(Function(t) CType(Ribbon(t), C1.Win.C1Ribbon.RibbonToggleButton).Pressed).ToArray()
+            Dim before As Boolean() = shown()
+            Assert.Contains(True, before)
+            StaticReportTests.Answering(Of GarroTix.Controls.MSOlap80.InteropAdomd.DialogTrendNew)(Sub(d) d.Close(), Sub() Click(Ribbon("MenuGraph2DTrend")))
+            Assert.Equal(before, shown())
+        Finally
             results.Close()
             Directory.Delete(mvarRoot, True)
         End Try

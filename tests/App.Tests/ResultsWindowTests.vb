@@ -1112,6 +1112,19 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
+    ''' <summary>A result sliced on one member offers that filter once in the status bar's filter menu (it was added twice).</summary>
+    <Fact>
+    Public Sub SlicedResult_TheFilterMenuOffersItsFilterOnce()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT [Date].[Date].[Year].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Region].[Region].&[North])", 4)
+        Try
+            Dim MyMenu As C1.Win.C1Ribbon.RibbonMenu = CType(Member(mvarProgram.MainWindow, "SBPanelFilter"), C1.Win.C1Ribbon.RibbonMenu)
+            WaitUntil(Function() MyMenu.Items.Count > 0)
+            Assert.Equal({"North"}, MyMenu.Items.Cast(Of C1.Win.C1Ribbon.RibbonItem)().Select(Function(i) i.Text))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The designer's Cell Properties command opens its dialog; the properties chosen there are
     ''' asked for in the designer's query (its CELL PROPERTIES clause), and the command shows pressed.
