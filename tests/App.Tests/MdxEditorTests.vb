@@ -137,4 +137,27 @@ Public Class MdxEditorTests
         Assert.True(area.Focused)
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
+
+    ''' <summary>
+    ''' Edit > Find with a word selected that is not the one sought: Replace changes the first match,
+    ''' not the selection, and Replace All changes each match once, though the new text holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub Replace_TakesMatchesOnly_AndReplaceAllEachMatchOnce()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {[Measures].[Amount], [Measures].[Amount]} ON 0 FROM [Sales]", area)
+        area.Select(0, 6)
+        MainWindowTests.Invoke(source, "OnMenuFind", Nothing, EventArgs.Empty)
+        Dim finder As FindReplaceMDXEditor = source.FindReplaceMDXEditor
+        CType(MainWindowTests.Member(finder, "txtFind"), TextBox).Text = "Amount"
+        CType(MainWindowTests.Member(finder, "txtReplace"), TextBox).Text = "Qty"
+        ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() MainWindowTests.Invoke(finder, "ButtonReplace_Click", Nothing, EventArgs.Empty))
+        Assert.Equal("SELECT {[Measures].[Qty], [Measures].[Amount]} ON 0 FROM [Sales]", area.Text)
+
+        CType(MainWindowTests.Member(finder, "txtFind"), TextBox).Text = "Measures"
+        CType(MainWindowTests.Member(finder, "txtReplace"), TextBox).Text = "Measures2"
+        ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() MainWindowTests.Invoke(finder, "ButtonReplaceAll_Click", Nothing, EventArgs.Empty))
+        Assert.Equal("SELECT {[Measures2].[Qty], [Measures2].[Amount]} ON 0 FROM [Sales]", area.Text)
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
 End Class
