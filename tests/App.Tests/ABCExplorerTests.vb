@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports GarroTix.BIAnalysis.ABC
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Parser
+Imports Solutions = GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
 Imports GarroTix.CubePlayer.Viewer
 Imports Xunit
@@ -62,7 +63,60 @@ Public Class ABCExplorerTests
         End Try
     End Sub
 
-    ''' <summary>New comes first: on a fresh start no group is registered yet.</summary>
+    ''' <summary>
+    ''' Connect > ABC as a dashboard on a drilled analysis: each segment's query is written to the
+    ''' new solution's Editors folder under its own name, where the solution reads it back, and not
+    ''' all four to one shared file, left behind holding the last. The analysis is on a client of its
+    ''' own, so no group is registered before New runs.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectAsDashboard_WritesEachSegmentEditorToItsOwnFile()
+        Dim MySaved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")
+        Dim MyAnalysis As ABCAnalysisParameter = (New ABCAnalysisClient(mvarServer.AdomdClient, MySaved))(mvarServer.SalesConnection, Nothing)
+        Dim MyRegion As Server.Heirarchy = MyAnalysis.Cube.Dimensions.Cast(Of Server.Dimension)().First(Function(d) d.Name = "Region").Heirarchies(0)
+        Dim MyMembers As New ParserObjects(True, True)
+        MyMembers.Add(New ParserObject(MyRegion.Levels(0).Members.Cast(Of Server.Member)().First()))
+        Dim MyMeasures As New ParserObjects(True, True)
+        MyMeasures.Add(New ParserObject(MyAnalysis.Cube.Measures.ItemByUniqueName("[Measures].[Amount]")))
+        CallFriend(MyAnalysis, "AddMemberMembers", MyMembers)
+        CallFriend(MyAnalysis, "AddMeasureMembers", MyMeasures)
+        Dim MyOpen As Form() = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().ToArray()
+        WithConnectionPicked(Sub() WorkspaceTests.Run(mvarProgram.MainWindow, "ExecuteItem", MyAnalysis))
+        Dim MyDesigner As FormABCAnalysisDesigner = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of FormABCAnalysisDesigner)().Single(Function(d) d.Tag Is MyAnalysis)
+        Dim MyTree As ABCAnalysisControl = MyDesigner.ABCAnalysisTree
+        Try
+            ' The root clicked, the tree drills into the regions, and the segment tables shown: Connect is offered.
+            MyTree.ExecuteSelectedNode(MyTree.RootLevel.ABCAnalysisNodes(0))
+            CType(WorkspaceTests.Member(MyTree, "ToolButtonSegements"), ToolStripMenuItem).PerformClick()
+            Assert.True(CType(WorkspaceTests.Member(MyTree, "ToolButtonConnect"), ToolStripItem).Enabled)
+            Dim MyProject As Solutions.Project = CType(WorkspaceTests.Member(mvarProgram.MainWindow, "DCWorkspaceExplorer"), DockContentWorkspaceExplorer).Project
+            Dim MyBefore As Integer = MyProject.Solutions.Count
+            ' Connect > ABC as a dashboard, laid out vertically; its panels' queries ask for the password.
+            WithConnectionPicked(Sub() StaticReportTests.Answering(Of DialogDocumentDirection)(Sub(d) CType(WorkspaceTests.Member(d, "btnVertikalno"), Button).PerformClick(),
+                                                                     Sub() CType(WorkspaceTests.Member(MyTree, "ToolButtonABCAsDashboard"), ToolStripMenuItem).PerformClick()))
+
+            Assert.Equal(MyBefore + 1, MyProject.Solutions.Count)
+            Dim MySolution As Solutions.Solution = MyProject.Solutions.Cast(Of Solutions.Solution)().Last()
+            Dim MyDashboard As Solutions.QueryDashBoard = mvarProgram.MainWindow.SolutionClient.TempQueryDashBoards.Cast(Of Solutions.QueryDashBoard)().Last()
+            Dim MyPanels As Solutions.QueryDashBoardPanel() = MyDashboard.QueryDashBoardGroups(0).QueryDashBoardPanels.Cast(Of Solutions.QueryDashBoardPanel)().ToArray()
+            ' The four regions fill every segment: a panel each, with its own query.
+            Assert.Equal({"A", "B", "C", "ABC.Aggregate"}, MyPanels.Select(Function(p) p.ItemName))
+            Assert.Equal(4, MyPanels.Select(Function(p) p.MdxCommand).Distinct().Count())
+            ' Each panel's editor reads back from its file as that panel's query, and the Editors folder
+            ' holds a file for each, named after it, as the solution reads them back, and no other.
+            For Each MyPanel As Solutions.QueryDashBoardPanel In MyPanels
+                Dim MyEditor As Solutions.QueryEditor = MySolution.QueryEditors.Cast(Of Solutions.QueryEditor)().Single(Function(q) q.ItemName = MyPanel.ItemName)
+                Assert.Equal(MyPanel.MdxCommand, New Solutions.QueryEditor(MySolution, MyEditor.ItemFile).MdxCommand)
+            Next
+            Dim MyFiles As String() = Directory.GetFiles(Path.Combine(MySolution.Project.ItemLocation, MySolution.ItemName, "Editors")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray()
+            Assert.Equal({"A.editor-cfg", "ABC.Aggregate.editor-cfg", "B.editor-cfg", "C.editor-cfg"}, MyFiles)
+        Finally
+            ExplorerMenuTests.CloseDocuments(mvarProgram.MainWindow, mvarProgram.MainWindow.DockingManager.Documents.OfType(Of Form)().Except(MyOpen))
+            File.Delete(MySaved)
+        End Try
+    End Sub
+
+    ''' <summary>On a fresh start no group is registered yet: the dashboard test before this one registers none.</summary>
     <Fact>
     Public Sub NewWithNoGroupAndImported_OpenOnTheirConnectionAndMember()
         Dim MyClient As ABCAnalysisClient = mvarProgram.MainWindow.ABCAnalysisClient
