@@ -204,31 +204,12 @@ Partial Public Class FormMDXQuerySource
 
                             ElseIf oItem.GetType Is GetType(QueryDashBoardPanel) Then
 
-                                Dim strMDX As String
-                                Dim strServer As String = ""
-                                Dim strDatabase As String = ""
-                                Dim strCube As String = ""
-                                strMDX = CType(oItem, QueryDashBoardPanel).MdxCommand
-                                If strMDX = "" Then
+                                Dim oPanel As QueryDashBoardPanel = CType(oItem, QueryDashBoardPanel)
+                                If oPanel.MdxCommand = "" Then
                                     EmptyMDX()
                                     Exit Function
                                 End If
-                                If CType(oItem, QueryDashBoardPanel).ServerName IsNot Nothing Then strServer = CType(oItem, QueryDashBoardPanel).ServerName
-                                If CType(oItem, QueryDashBoardPanel).DatabaseName IsNot Nothing Then strDatabase = CType(oItem, QueryDashBoardPanel).DatabaseName
-                                If CType(oItem, QueryDashBoardPanel).CubeName IsNot Nothing Then strCube = CType(oItem, QueryDashBoardPanel).CubeName
-
-                                If strServer.ToLower <> Me.mvarQueryEditor.ServerName.ToLower OrElse strDatabase.ToLower <> Me.mvarQueryEditor.DatabaseName.ToLower OrElse strCube.ToLower <> Me.mvarQueryEditor.CubeName.ToLower Then
-                                    Dim oRes As DialogResult = ServerDBCube(strServer, strDatabase, strCube)
-                                    Select Case oRes
-                                        'Stay with command copied
-                                        Case DialogResult.Yes
-                                            strMDX = strMDX
-
-                                        Case DialogResult.No
-                                            Exit Function
-                                    End Select
-                                End If
-                                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
+                                If Not InsertPastedMdx(oPanel.MdxCommand, oPanel.ServerName, oPanel.DatabaseName, oPanel.CubeName) Then Exit Function
                                 bResult = True
 
                             End If
@@ -239,26 +220,11 @@ Partial Public Class FormMDXQuerySource
                             If oSolution.QueryDesigners.Count > 0 Then
                                 Dim strMDX As String = oSolution.QueryDesigners(0).MdxCommand
                                 If strMDX = "" Then Exit Function
-                                Dim strServer As String = ""
-                                Dim strDatabase As String = ""
-                                Dim strCube As String = ""
-                                Dim oQuery As Object = oSolution.QueryDesigners(0)
-                                If CType(oQuery, QueryDesigner).ServerName IsNot Nothing Then strServer = CType(oQuery, QueryDesigner).ServerName
-                                If CType(oQuery, QueryDesigner).DatabaseName IsNot Nothing Then strDatabase = CType(oQuery, QueryDesigner).DatabaseName
-                                If CType(oQuery, QueryDesigner).CubeName IsNot Nothing Then strCube = CType(oQuery, QueryDesigner).CubeName
-
-                                If strServer.ToLower <> Me.mvarQueryEditor.ServerName.ToLower OrElse strDatabase.ToLower <> Me.mvarQueryEditor.DatabaseName.ToLower OrElse strCube.ToLower <> Me.mvarQueryEditor.CubeName.ToLower Then
-                                    Dim oRes As DialogResult = ServerDBCube(strServer, strDatabase, strCube)
-                                    If oRes = DialogResult.No Then Exit Function
-                                End If
-                                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(strMDX)
+                                Dim oQuery As QueryDesigner = oSolution.QueryDesigners(0)
+                                If Not InsertPastedMdx(strMDX, oQuery.ServerName, oQuery.DatabaseName, oQuery.CubeName) Then Exit Function
                                 bResult = True
                             ElseIf oSolution.QueryEditors.Count > 0 Then
                                 Dim strMDX As String = oSolution.QueryEditors(0).MdxCommand
-                                If strMDX = "" Then
-                                    EmptyMDX()
-                                    Exit Function
-                                End If
                                 Dim strServer As String = ""
                                 Dim strDatabase As String = ""
                                 Dim strCube As String = ""
@@ -396,6 +362,21 @@ Partial Public Class FormMDXQuerySource
         Return bResult
     End Function
 
+    ''' <summary>
+    ''' Inserts a pasted query's MDX at the caret. A source server, database or cube that differs
+    ''' from the editor's (ignoring case; Nothing counts as "") asks first, and only No stops the
+    ''' paste, returning False.
+    ''' </summary>
+    Private Function InsertPastedMdx(ByVal MyMdx As String, ByVal MyServer As String, ByVal MyDatabase As String, ByVal MyCube As String) As Boolean
+        If MyServer Is Nothing Then MyServer = ""
+        If MyDatabase Is Nothing Then MyDatabase = ""
+        If MyCube Is Nothing Then MyCube = ""
+        If MyServer.ToLower <> Me.mvarQueryEditor.ServerName.ToLower OrElse MyDatabase.ToLower <> Me.mvarQueryEditor.DatabaseName.ToLower OrElse MyCube.ToLower <> Me.mvarQueryEditor.CubeName.ToLower Then
+            If ServerDBCube(MyServer, MyDatabase, MyCube) = DialogResult.No Then Return False
+        End If
+        Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.InsertString(MyMdx)
+        Return True
+    End Function
 
 #End Region
 
