@@ -347,38 +347,11 @@ Partial Public Class FormMdxIntelliSense
 #Region " Information Hiding "
 
     ''' <summary>
-    ''' Deletes the typed prefix (buffer.Length characters left of the caret) and switches the list
-    ''' to measures. Like ToJeDimensionsFromCube, it selects and deletes only when buffer is not
-    ''' empty.
+    ''' Deletes the typed prefix, if any, and switches the list to measures.
     ''' </summary>
     Private Sub ToJeMjeraSkocke(ByVal UsePatch As Boolean)
 
-        Dim len As Integer = 0
-        Dim len2 As Integer = 0
-        If buffer.Length = 0 Then
-            len = 0
-        Else
-            len = buffer.Length
-        End If
-
-
-        If (len > 0) Then
-            Dim pos2 As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
-            Dim pos As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
-            pos.X = (pos.X - len)
-
-            Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.SetSelection(pos, pos2)
-
-
-            If (UsePatch) Then
-                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.ExecuteDialogKey(Keys.Back)
-                'code to handle situation
-            Else
-                Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.SelectionManager.RemoveSelectedText()
-
-            End If
-
-        End If
+        DeleteTypedPrefix(UsePatch)
 
         ' IsProcessing is False while FunctionMode changes and True afterwards.
         Me.IsProcessing = False
@@ -392,13 +365,20 @@ Partial Public Class FormMdxIntelliSense
     ''' Deletes the typed prefix, if any, and switches the list to cube dimensions.
     ''' </summary>
     Private Sub ToJeDimensionsFromCube(ByVal UsePatch As Boolean)
-        Dim len As Integer = 0
-        Dim len2 As Integer = 0
-        If buffer.Length = 0 Then
-            len = 0
-        Else
-            len = buffer.Length
-        End If
+        DeleteTypedPrefix(UsePatch)
+
+        Me.IsProcessing = False
+
+        Me.FunctionMode = FunctionMode.Elements
+
+        Me.IsProcessing = True
+    End Sub
+    ''' <summary>
+    ''' Deletes the typed prefix (buffer.Length characters left of the caret), if any: with UsePatch
+    ''' through the Backspace key, else by removing the selection.
+    ''' </summary>
+    Private Sub DeleteTypedPrefix(ByVal UsePatch As Boolean)
+        Dim len As Integer = buffer.Length
         If (len > 0) Then
             Dim pos2 As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
             Dim pos As Point = Me.MdxQueryEditor.ActiveTextAreaControl.TextArea.Caret.Position
@@ -414,12 +394,6 @@ Partial Public Class FormMdxIntelliSense
 
             End If
         End If
-
-        Me.IsProcessing = False
-
-        Me.FunctionMode = FunctionMode.Elements
-
-        Me.IsProcessing = True
     End Sub
 #End Region
 
