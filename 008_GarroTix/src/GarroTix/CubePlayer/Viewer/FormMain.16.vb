@@ -36,7 +36,6 @@ Partial Public Class FormMain
 		SetGraph2DSettings(False)
 		MenuGraph2DSelectedMeasure.Items.Clear()
 
-		Dim MeasureDropDownMenuItem As System.Windows.Forms.ToolStripMenuItem = Nothing
 		Dim Button As C1.Win.C1Ribbon.RibbonButton = Nothing
 		Dim QueryGraph2DAllMember As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember = Nothing
 
@@ -123,29 +122,7 @@ Partial Public Class FormMain
 
 			Next
 
-			' The chart-type menu itself gets image 85, and its entries get 86 to 96 below, so
-			' ImageList16 must hold at least 97 images.
-			If ActiveMeasureDropDown IsNot Nothing Then
-			ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
-
-			For Each MeasureDropDownMenuItem In ActiveMeasureDropDown.DropDownItems
-				' Icons are picked by the item's display text. Text that matches no case keeps
-				' whatever image it already had.
-				Select Case MeasureDropDownMenuItem.Text
-					Case "Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(86)
-					Case "Stacked Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(87)
-					Case "Pie" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(88)
-					Case "Area" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(89)
-					Case "Line" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(90)
-					Case "Bubble" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(91)
-					Case "Candle" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(92)
-					Case "HiLo" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(93)
-					Case "HiLoOpenClose" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(94)
-					Case "Polar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(95)
-					Case "Radar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(96)
-				End Select
-			Next
-			End If
+			SetMeasureDropDownImages(ActiveMeasureDropDown)
 
 			' Settings are enabled whenever the measure list has at least one drop-down item, even
 			' if none of them carried a usable tag and no button was added. With zero items they
@@ -157,8 +134,36 @@ Partial Public Class FormMain
 	End Sub
 
 	''' <summary>
+	''' Gives the chart-type menu and its entries their icons, as both measure lists show them.
+	''' </summary>
+	Private Sub SetMeasureDropDownImages(ByVal ActiveMeasureDropDown As ToolStripMenuItem)
+		' The chart-type menu itself gets image 85, and its entries get 86 to 96 below, so
+		' ImageList16 must hold at least 97 images.
+		If ActiveMeasureDropDown Is Nothing Then Exit Sub
+		ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
+
+		For Each MeasureDropDownMenuItem As ToolStripMenuItem In ActiveMeasureDropDown.DropDownItems
+			' Icons are picked by the item's display text. Text that matches no case keeps
+			' whatever image it already had.
+			Select Case MeasureDropDownMenuItem.Text
+				Case "Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(86)
+				Case "Stacked Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(87)
+				Case "Pie" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(88)
+				Case "Area" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(89)
+				Case "Line" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(90)
+				Case "Bubble" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(91)
+				Case "Candle" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(92)
+				Case "HiLo" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(93)
+				Case "HiLoOpenClose" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(94)
+				Case "Polar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(95)
+				Case "Radar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(96)
+			End Select
+		Next
+	End Sub
+
+	''' <summary>
 	''' Runs the same steps as SetGraph2DMeasures, line for line. A change to the list of form
-	''' types, the captions or the icon indices must be made in both.
+	''' types or the captions must be made in both; the icons come from SetMeasureDropDownImages.
 	''' </summary>
 	Private Sub SetGraph2DMeasures_PairMeasures()
 		If MenuGraph2DSelectedMeasure Is Nothing Then Return
@@ -173,7 +178,6 @@ Partial Public Class FormMain
 		SetGraph2DSettings(False)
 		MenuGraph2DSelectedMeasure.Items.Clear()
 
-		Dim MeasureDropDownMenuItem As System.Windows.Forms.ToolStripMenuItem = Nothing
 		Dim Button As C1.Win.C1Ribbon.RibbonButton = Nothing
 		Dim QueryGraph2DAllMember As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember = Nothing
 
@@ -246,25 +250,7 @@ Partial Public Class FormMain
 
 			Next
 
-			If ActiveMeasureDropDown IsNot Nothing Then
-			ActiveMeasureDropDown.Image = ImageList16.Images.Item(85)
-
-			For Each MeasureDropDownMenuItem In ActiveMeasureDropDown.DropDownItems
-				Select Case MeasureDropDownMenuItem.Text
-					Case "Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(86)
-					Case "Stacked Bar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(87)
-					Case "Pie" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(88)
-					Case "Area" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(89)
-					Case "Line" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(90)
-					Case "Bubble" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(91)
-					Case "Candle" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(92)
-					Case "HiLo" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(93)
-					Case "HiLoOpenClose" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(94)
-					Case "Polar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(95)
-					Case "Radar" : MeasureDropDownMenuItem.Image = ImageList16.Images.Item(96)
-				End Select
-			Next
-			End If
+			SetMeasureDropDownImages(ActiveMeasureDropDown)
 
 			SetGraph2DSettings(True)
 
