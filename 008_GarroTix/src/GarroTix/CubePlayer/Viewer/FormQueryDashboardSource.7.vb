@@ -36,7 +36,9 @@ Partial Public Class FormQueryDashboardSource
                 FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindTreeNode(MyPanel, Nothing, True)
             End If
         End If
-        If FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode Is Nothing = False Then
+        If FormMain.MainForm.DCWorkspaceExplorer Is Nothing = False AndAlso _
+            FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl Is Nothing = False AndAlso _
+            FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode Is Nothing = False Then
             FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode.EnsureVisible()
             tmpNode = FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode
         End If
@@ -93,7 +95,8 @@ Partial Public Class FormQueryDashboardSource
                                 tmpDataSource = CType(tmpSmartPanel.Controls(0), CubePlayerDashboardDataSource)
                                 If tmpDataSource.QueryDashBoardPanel Is Nothing = False Then
                                     If ApplyGraph = True Then
-                                        If DirectCast(tmpDataSource.CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult Is Nothing = False Then
+                                        If DirectCast(tmpDataSource.CubePlayerResultsTableSource, CubePlayerTableSource) Is Nothing = False AndAlso _
+                                           DirectCast(tmpDataSource.CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult Is Nothing = False Then
                                             If CType(DirectCast(tmpDataSource.CubePlayerResultsTableSource, CubePlayerTableSource).QueryTableResult, QueryResult).QueryMeasures Is Nothing = False Then
                                                 ' One warning box is shown per failed measure. The
                                                 ' panel is still switched to a chart afterwards.
@@ -188,9 +191,6 @@ Partial Public Class FormQueryDashboardSource
                                     End If
                                 Next
                             End If
-                            ' The flag is always True inside this loop, so the outer loop stops
-                            ' after its first group.
-                            If mvarUserInput = True Then Exit For
                         Next
                     End If
                     ' This cleanup runs whether or not a query was cancelled. It frees results,
