@@ -168,7 +168,7 @@ Partial Public Class FormQueryDashboardSource
 
     ''' <summary>
     ''' Reading this property has side effects. It finds or creates the internal panel for the
-    ''' current panel's ObjectID, registers it, and seeds a first history entry for any panel that
+    ''' current panel's ObjectID, registers it, and seeds a first history entry for it if it
     ''' has none. It returns Nothing only when there is no current panel source or dashboard panel.
     ''' </summary>
     Public ReadOnly Property CPInternalPanel() As CPInternalPanel
@@ -195,13 +195,13 @@ Partial Public Class FormQueryDashboardSource
             End If
 
 
-            ' Seeds every other panel that still has no queries. Errors are swallowed so the
-            ' getter still returns the current panel.
+            ' Seeds only the current panel if it still has no queries; other panels are seeded
+            ' when they become current. Errors are swallowed so the getter still returns the current panel.
             Try
 
                 Dim apanel As CPInternalPanel
                 For Each apanel In Me.CPInternalPanels
-                    If apanel.CPInternalQueries.Count = 0 Then
+                    If apanel Is aCPInternalPanel AndAlso apanel.CPInternalQueries.Count = 0 Then
                         ZabiljeziPrveMjere(apanel)
                     End If
                 Next
