@@ -105,7 +105,7 @@ Partial Public Class FormQueryDashboardSource
 
                 ' The register box starts checked when the dashboard came from the solution's
                 ' dashboard directory. The comparison ignores case.
-                If MyDashBoard.ItemOriginalLocation.ToUpper() = FormMain.MainForm.SolutionClient.DashBoardDirectory.ToUpper Then
+                If Not String.IsNullOrEmpty(MyDashBoard.ItemOriginalLocation) AndAlso MyDashBoard.ItemOriginalLocation.ToUpper() = FormMain.MainForm.SolutionClient.DashBoardDirectory.ToUpper Then
                     .ChkRegister.Checked = True
                 End If
 
@@ -157,6 +157,8 @@ Partial Public Class FormQueryDashboardSource
                                 End If
                                 blnNew = True
                             End If
+                        Else
+                            blnNew = True
                         End If
                     Else
                         If System.IO.File.Exists(strName) Then
@@ -172,8 +174,8 @@ Partial Public Class FormQueryDashboardSource
 
                     If System.IO.File.Exists(strName) Then
                         System.IO.File.Delete(strName)
-                        blnNew = True
                     End If
+                    blnNew = True
                 Else
                     blnNew = True
                 End If
@@ -218,7 +220,7 @@ Partial Public Class FormQueryDashboardSource
             ' Any failure while syncing MDX or clearing nodes is swallowed, and the document is
             ' still written as built so far.
             Try
-                Dim strMdx As String = QueryDashBoard.QueryDashBoardGroups(1).QueryDashBoardPanels(0).DefaultMdxCommand
+                Dim strMdx As String = QueryDashBoard.QueryDashBoardGroups(0).QueryDashBoardPanels(0).DefaultMdxCommand
                 For Each mainGroupImport As QueryDashBoardGroup In QueryDashBoard.QueryDashBoardGroups
                     For Each panelImport As QueryDashBoardPanel In mainGroupImport.QueryDashBoardPanels
                         If Not panelImport.QueryHistories Is Nothing AndAlso panelImport.QueryHistories.Count > 0 Then
@@ -228,6 +230,7 @@ Partial Public Class FormQueryDashboardSource
                         End If
                     Next
                 Next
+                xmlElem1.InnerXml = MyDashBoard.GetInnerXML()
                 For countGrp As Integer = 0 To intMainGourpColl - 1
                     intChildCount = QueryDashBoard.QueryDashBoardGroups(countGrp).QueryDashBoardPanels.Count - 1
                     For countPanel As Integer = 0 To intChildCount
@@ -403,7 +406,7 @@ Partial Public Class FormQueryDashboardSource
                 End If
             End If
 
-            If Not FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode Is Nothing Then
+            If Not FormMain.MainForm.DCWorkspaceExplorer Is Nothing AndAlso Not FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl Is Nothing AndAlso Not FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode Is Nothing Then
                 FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode.EnsureVisible()
                 nodeParameterList = FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.FindNode
             End If
