@@ -395,6 +395,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         FormMain.MainForm.OnMenuGraph2DReset(Nothing, EventArgs.Empty)
 
                     Catch ex As Exception
+                        System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                     End Try
                     Exit Sub
             End Select
