@@ -231,6 +231,7 @@ Namespace GarroTix.CubePlayer.Viewer
             Catch ex As Exception
                 FormMain.MainForm.SetPanelStatus("")
                 FormMain.MainForm.Cursor = Cursors.Default
+                MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             ' Reached after both success and a caught exception, so the cursor and status are
             ' always restored here.
