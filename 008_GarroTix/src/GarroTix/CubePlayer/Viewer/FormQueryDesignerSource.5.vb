@@ -37,8 +37,8 @@ Partial Public Class FormQueryDesignerSource
                 If MyData1.GetType Is GetType(Heirarchy) = False Then Exit Sub
                 Try
                     ' Exit Try jumps past End Try and out of the Select, ending the sub with
-                    ' MyData2 untouched. Any exception inside this block is swallowed the same
-                    ' way.
+                    ' MyData2 untouched. Any exception inside this block is reported and also
+                    ' leaves MyData2 untouched.
                     If FormMain.MainForm.CPConfiguration Is Nothing Then Exit Try
                     If FormMain.MainForm.CPConfiguration.CatalogFolder Is Nothing Then Exit Try
                     '#####################################################
@@ -65,7 +65,7 @@ Partial Public Class FormQueryDesignerSource
                     If FormMain.MainForm.CPConfiguration.CataLogLocalSets.Equals(String.Empty) = True Then Exit Try
                     ' A relative path is resolved against the current working directory, and
                     ' FullName passes the absolute form on. A path the framework cannot parse
-                    ' throws and lands in the empty Catch.
+                    ' throws and lands in the Catch.
                     Dim MyLocalSetsPath As New IO.DirectoryInfo(FormMain.MainForm.CPConfiguration.CataLogLocalSets)
                     ' A configured but missing folder gives no result rather than an error.
                     If MyLocalSetsPath.Exists = False Then Exit Try
@@ -73,6 +73,7 @@ Partial Public Class FormQueryDesignerSource
                     ' incoming value.
                     MyData2 = ImportLocalCalculatedSet(CType(MyData1, Heirarchy), MyLocalSetsPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Measures expect a CPMeasureGroup, unlike sets and members, which take a Heirarchy.
@@ -103,6 +104,7 @@ Partial Public Class FormQueryDesignerSource
                     If MyMeasuresPath.Exists = False Then Exit Try
                     MyData2 = ImportLocalCalculatedMeasure(CType(MyData1, CPMeasureGroup), MyMeasuresPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Members take a Heirarchy like sets, but they are read from the CataLogMembers folder
@@ -132,6 +134,7 @@ Partial Public Class FormQueryDesignerSource
                     If MyMembersPath.Exists = False Then Exit Try
                     MyData2 = ImportLocalCalculatedMember(CType(MyData1, Heirarchy), MyMembersPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Named sets expect a NamedSetGroup.
@@ -162,7 +165,7 @@ Partial Public Class FormQueryDesignerSource
                     If MyNamedSetsPath.Exists = False Then Exit Try
                     MyData2 = ImportLocalNamedSet(CType(MyData1, NamedSetGroup), MyNamedSetsPath.FullName)
                 Catch ex As Exception
-
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' The master cases mirror the local ones. They check MasterCatalogFolder, prompt with
