@@ -37,7 +37,7 @@ Partial Public Class FormQueryDesignerSource
         ' member produced by the editor. It returns Nothing on cancel, on an empty or unreadable
         ' file, or on error. MyLocation is passed ByRef so the caller gets back the chosen folder.
         Dim strMDX As String = "", sFileName As String = ""
-        Dim oDialogXXX As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMemberEditor
+        Dim oDialogXXX As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMemberEditor = Nothing
 
         Dim strLevel As String = ""
         Dim oIXXX As OpenFileDialog
@@ -62,9 +62,12 @@ Partial Public Class FormQueryDesignerSource
                 MyLocation = oDialogImportFromMasterCatalog.ItemFolder
 
             Case DialogResult.Cancel
+                oDialogImportFromMasterCatalog.Dispose()
                 Return Nothing
 
         End Select
+
+        oDialogImportFromMasterCatalog.Dispose()
 
         Try
 
@@ -303,6 +306,11 @@ Partial Public Class FormQueryDesignerSource
                 ' import yields Nothing.
                 System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return Nothing
+            Finally
+                If Not oDialogXXX Is Nothing Then
+                    oDialogXXX.Dispose()
+                    oDialogXXX = Nothing
+                End If
             End Try
 
         Catch ex As Exception
@@ -329,7 +337,7 @@ Partial Public Class FormQueryDesignerSource
         ' shown.
         Dim sFileName As String = ""
         Dim strMDX As String = ""
-        Dim oDialogXXX As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor
+        Dim oDialogXXX As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor = Nothing
         Dim oLocalCalculatedMeasure As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
         oLocalCalculatedMeasure = Nothing
 
@@ -519,6 +527,11 @@ Partial Public Class FormQueryDesignerSource
             Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return Nothing
+            Finally
+                If Not oDialogXXX Is Nothing Then
+                    oDialogXXX.Dispose()
+                    oDialogXXX = Nothing
+                End If
             End Try
 
         Catch ex As Exception
