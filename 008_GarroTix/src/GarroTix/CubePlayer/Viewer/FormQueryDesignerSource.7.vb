@@ -33,8 +33,10 @@ Namespace GarroTix.CubePlayer.Viewer
 				Dim diagResult = 0
 				MyLocation = DialogImportFromMasterCatalog.ItemFolder
 			ElseIf DialogImportFromMasterCatalog.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
+				DialogImportFromMasterCatalog.Dispose()
 				Return Nothing
 			End If
+			DialogImportFromMasterCatalog.Dispose()
 
 			' Exceptions not caught by the inner Try end up here and are dropped silently, so the
 			' method returns Nothing.
@@ -56,6 +58,7 @@ Namespace GarroTix.CubePlayer.Viewer
 					Return Result
 				End If
 
+				Dim CalculatedMeasureDialog As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor = Nothing
 				Try
 					Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
 					Dim MyOlapLevel As Level = Nothing
@@ -109,7 +112,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 					CalculatedMeasureDisplayString = InnerOuterNameCheck(CalculatedMeasureDisplayString, FileName, ".measure-cfg")
 
-					Dim CalculatedMeasureDialog As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor = New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor(MyMeasureGroup, CalculatedMeasureDisplayString, CalculatedMeasureMdxFormula)
+					CalculatedMeasureDialog = New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedMeasureEditor(MyMeasureGroup, CalculatedMeasureDisplayString, CalculatedMeasureMdxFormula)
 					CalculatedMeasureDialog.ImageList16 = Me.ImageList16
 					CalculatedMeasureDialog.ImageList16Olap = Me.ImageList16Olap
 
@@ -150,12 +153,14 @@ Namespace GarroTix.CubePlayer.Viewer
 								Dim ElementExists As Boolean = False
 								' The loop does not stop at the first match, so the warning
 								' appears once per measure with the same name.
-								For Each calculatedMeasure As Measure In MyMeasureGroup.Measures
-									If calculatedMeasure.Name = CalculatedMeasureDisplayString Then
-										ElementExists = True
-										System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00053_ELEMENT_EXISTS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-									End If
-								Next
+								If Not MyMeasureGroup Is Nothing Then
+									For Each calculatedMeasure As Measure In MyMeasureGroup.Measures
+										If calculatedMeasure.Name = CalculatedMeasureDisplayString Then
+											ElementExists = True
+											System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00053_ELEMENT_EXISTS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+										End If
+									Next
+								End If
 								' On a duplicate name the editor is shown so the name can be
 								' changed. Otherwise it saves straight away without being shown,
 								' and DialogOk still decides whether a measure is returned.
@@ -192,6 +197,8 @@ Namespace GarroTix.CubePlayer.Viewer
 					' Nothing.
 					MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
 					Return Nothing
+				Finally
+					If Not CalculatedMeasureDialog Is Nothing Then CalculatedMeasureDialog.Dispose()
 				End Try
 			Catch ex As Exception
 
@@ -219,8 +226,10 @@ Namespace GarroTix.CubePlayer.Viewer
 				Dim diagResult = 0
 				MyLocation = DialogImportFromMasterCatalog.ItemFolder
 			ElseIf DialogImportFromMasterCatalog.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
+				DialogImportFromMasterCatalog.Dispose()
 				Return Nothing
 			End If
+			DialogImportFromMasterCatalog.Dispose()
 
 			Try
 				If MyLocation Is Nothing Then
@@ -332,12 +341,14 @@ Namespace GarroTix.CubePlayer.Viewer
 								Dim ElementExists As Boolean = False
 								' Every set with the same name raises its own warning, because the
 								' loop does not exit early.
-								For Each s As LocalCalculatedSet In MyHeirarchy.LocalCalculatedSets
-									If s.Name = CalculatedSetDisplayString Then
-										ElementExists = True
-										System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00053_ELEMENT_EXISTS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-									End If
-								Next
+								If Not MyHeirarchy Is Nothing Then
+									For Each s As LocalCalculatedSet In MyHeirarchy.LocalCalculatedSets
+										If s.Name = CalculatedSetDisplayString Then
+											ElementExists = True
+											System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00053_ELEMENT_EXISTS, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+										End If
+									Next
+								End If
 								' A duplicate opens the editor for renaming. Otherwise the set is
 								' saved without showing the editor.
 								If ElementExists Then
