@@ -78,7 +78,7 @@ Partial Public Class FormQueryDesignerSource
             'Measures
             thisStyle = "n"
             If Not QM.FormatStringToUse = "" Then
-                thisStyle = QM.FormatString
+                thisStyle = QM.FormatStringToUse
             End If
             ' "n" is the .NET standard numeric format, so 1234.5 prints as "1,234.50" under en-US.
             ThisReportWriter.WriteElementString("Format", thisStyle)
