@@ -264,7 +264,10 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
 
                     ' The bitmap takes its resolution from the panel's own graphics.
-                    Dim image As New Bitmap(Me.MainPanelViewer.Width, Me.MainPanelViewer.Height, Me.MainPanelViewer.CreateGraphics)
+                    Dim image As Bitmap
+                    Using panelGraphics As Graphics = Me.MainPanelViewer.CreateGraphics
+                        image = New Bitmap(Me.MainPanelViewer.Width, Me.MainPanelViewer.Height, panelGraphics)
+                    End Using
                     Me.MainPanelViewer.DrawToBitmap(image, New Rectangle(0, 0, Me.MainPanelViewer.Width, Me.MainPanelViewer.Height))
 
                     Dim ia As New C1.C1Preview.ImageAlign
@@ -429,6 +432,8 @@ Namespace GarroTix.CubePlayer.Viewer
                                     DirectCast(ee.Current, SP2_ADOMD.QueryContextPrintSource).OnClose(Nothing, EventArgs.Empty)
                                 ElseIf b = (ee.Current.GetType Is GetType(FormQueryResultsSource)) Then
                                     DirectCast(ee.Current, FormQueryResultsSource).OnClose(Nothing, EventArgs.Empty)
+                                ElseIf b = (ee.Current.GetType Is GetType(FormQueryKPIResultsSource)) Then
+                                    DirectCast(ee.Current, FormQueryKPIResultsSource).OnClose(Nothing, EventArgs.Empty)
                                 ElseIf b = (ee.Current.GetType Is GetType(FormQueryStaticReportSingleSource)) Then
                                     DirectCast(ee.Current, FormQueryStaticReportSingleSource).OnClose(Nothing, EventArgs.Empty)
                                 ElseIf b = (ee.Current.GetType Is GetType(FormQueryStaticReportMultiSource)) Then
