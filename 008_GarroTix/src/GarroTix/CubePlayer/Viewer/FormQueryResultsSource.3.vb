@@ -106,16 +106,18 @@ Partial Public Class FormQueryResultsSource
 
         Try
 
-            Select Case True
-                Case Me.Tag.GetType Is GetType(QueryDesigner)
-                    itemName = CType(Me.Tag, QueryDesigner).ItemName
-                Case Me.Tag.GetType Is GetType(QueryEditor)
-                    itemName = CType(Me.Tag, QueryEditor).ItemName
-                Case Me.Tag.GetType Is GetType(QueryParameter)
-                    itemName = CType(Me.Tag, QueryParameter).MdxParameterName
-                Case Me.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory)
-                    itemName = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory).ItemName
-            End Select
+            If Not (Me.Tag Is Nothing) Then
+                Select Case True
+                    Case Me.Tag.GetType Is GetType(QueryDesigner)
+                        itemName = CType(Me.Tag, QueryDesigner).ItemName
+                    Case Me.Tag.GetType Is GetType(QueryEditor)
+                        itemName = CType(Me.Tag, QueryEditor).ItemName
+                    Case Me.Tag.GetType Is GetType(QueryParameter)
+                        itemName = CType(Me.Tag, QueryParameter).MdxParameterName
+                    Case Me.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory)
+                        itemName = CType(Me.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory).ItemName
+                End Select
+            End If
 
             GRID_COLUMN_NAME_AND_DESCRIPTION = Nothing
 
@@ -232,6 +234,7 @@ Partial Public Class FormQueryResultsSource
 
             End If
             RemoveOwnedForm(FILE_DIALOG)
+            FILE_DIALOG.Dispose()
             ' An empty file name means the dialog was cancelled, so nothing is written.
             If FILE_NAME = "" Then Return
 
