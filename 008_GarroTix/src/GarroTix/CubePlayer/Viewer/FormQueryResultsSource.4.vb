@@ -113,8 +113,13 @@ Partial Public Class FormQueryResultsSource
             trenutni_index_u_redo_undo_steku = CPInternalQueries.Count
             trenutniHistori = histori
 
-            trenutniHistori.QueryMeasures = CType(QueryTableResult, QueryResult).QueryMeasures.Clone()
-            trenutniHistori.IsExceptionDefined = QueryTableResult.IsExceptionDefined
+            Try
+
+                trenutniHistori.QueryMeasures = CType(QueryTableResult, QueryResult).QueryMeasures.Clone()
+                trenutniHistori.IsExceptionDefined = QueryTableResult.IsExceptionDefined
+            Catch ex As Exception
+
+            End Try
         End If
 
         UpdateHistoryMenus()
@@ -156,7 +161,10 @@ Partial Public Class FormQueryResultsSource
         If histori Is Nothing Then Exit Sub
 
         ' The index moves before the query is re-run. If re-running throws, the exception is
-        ' swallowed and the index and menus still reflect the new entry.
+        ' swallowed and the previous index and current entry are restored.
+        Dim previousIndex As Integer = trenutni_index_u_redo_undo_steku
+        Dim previousHistori As CPInternalQuery = trenutniHistori
+
         trenutni_index_u_redo_undo_steku = histori.Index
 
         trenutniHistori = histori
@@ -188,6 +196,8 @@ Partial Public Class FormQueryResultsSource
                 End If
             End If
         Catch ex As Exception
+            trenutni_index_u_redo_undo_steku = previousIndex
+            trenutniHistori = previousHistori
         End Try
 
         UpdateHistoryMenus()
@@ -399,13 +409,15 @@ Partial Public Class FormQueryResultsSource
         ' Also reached when filters exist but none is user-defined. In that case " (***)" is shown
         ' if a WHERE clause exists. An exception above leaves whatever captions were already
         ' collected.
+        If CubePlayerResultsTableSource Is Nothing Then Exit Sub
+
         If str <> "" Then
 
             CubePlayerResultsTableSource.Caption = My.Resources.CubePlayerLocalization.Z00035_TABLE + " (" + str + ")"
 
         Else
 
-            If CType(QueryTableResult, QueryResult).WhereClause <> "" Then
+            If Not QueryTableResult Is Nothing AndAlso CType(QueryTableResult, QueryResult).WhereClause <> "" Then
 
                 CubePlayerResultsTableSource.Caption = My.Resources.CubePlayerLocalization.Z00035_TABLE + " (***)"
 
