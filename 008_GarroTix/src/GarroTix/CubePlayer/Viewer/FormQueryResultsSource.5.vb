@@ -132,7 +132,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If QM.IsNumeric Then
                 Dim FormatString As String = "n"
 
-                If Not QM.FormatStringToUse = "" Then FormatString = QM.FormatString
+                If Not QM.FormatStringToUse = "" Then FormatString = QM.FormatStringToUse
 
                 ThisReportWriter.WriteElementString("Format", FormatString)
             Else
