@@ -95,7 +95,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' them keeps Table.
             If (Me.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(0, C1.Win.C1Chart.LegendOrientationEnum)) Then
                 GraphDockArea = "Table"
-            ElseIf (Me.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Style.GradientStyle = CType(1, C1.Win.C1Chart.GradientStyleEnum)) Then
+            ElseIf (Me.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(1, C1.Win.C1Chart.LegendOrientationEnum)) Then
                 GraphDockArea = "Column"
             ElseIf (Me.CubePlayerResultsGraph2DSource.Chart2DControl.Legend.Orientation = CType(4, C1.Win.C1Chart.LegendOrientationEnum)) Then
                 GraphDockArea = "Column"
