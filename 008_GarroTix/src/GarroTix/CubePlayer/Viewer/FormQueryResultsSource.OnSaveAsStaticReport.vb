@@ -110,7 +110,11 @@ Partial Public Class FormQueryResultsSource
         ' An empty result here ends the save without a message.
         Dim locQueryStaticReport As QueryStaticReport = GetStaticReport(locMyItemName, locMyComments)
 
-        If locQueryStaticReport Is Nothing Then Return
+        If locQueryStaticReport Is Nothing Then
+            FormMain.MainForm.SetPanelStatus("")
+            FormMain.MainForm.Cursor = Cursors.Default
+            Return
+        End If
 
         Dim locQueryStaticReportXmlNode As String = ""
         Dim locIndex As Integer = -1
@@ -180,7 +184,7 @@ Partial Public Class FormQueryResultsSource
             Dim locXMLForExchangeXmlDeclaration As System.Xml.XmlDeclaration = locSaveXMLDocument.CreateXmlDeclaration("1.0", "UTF-16", "")
             Dim locSaveStaticReportXMLNode As System.Xml.XmlElement = locSaveXMLDocument.CreateElement("StaticReport")
             locSaveStaticReportXMLNode.SetAttribute("name", locMyItemName)
-            locSaveStaticReportXMLNode.SetAttribute("description", "")
+            locSaveStaticReportXMLNode.SetAttribute("description", locDescription)
             locSaveXMLDocument.AppendChild(locSaveStaticReportXMLNode)
             ' The declaration is inserted in front of the root after the root has been appended,
             ' because a declaration must come before the document element.
@@ -223,6 +227,10 @@ Partial Public Class FormQueryResultsSource
             FormMain.MainForm.Cursor = Cursors.Default
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            FormMain.MainForm.SetPanelStatus("")
+            FormMain.MainForm.Cursor = Cursors.Default
         End Try
     End Sub
 
@@ -305,7 +313,11 @@ Partial Public Class FormQueryResultsSource
 
         Dim locQueryStaticReport As QueryStaticReport = GetEmptyStaticReport(locMyItemName, locMyComments)
 
-        If locQueryStaticReport Is Nothing Then Return
+        If locQueryStaticReport Is Nothing Then
+            FormMain.MainForm.SetPanelStatus("")
+            FormMain.MainForm.Cursor = Cursors.Default
+            Return
+        End If
 
         Dim locQueryStaticReportXmlNode As String = ""
         Dim locIndex As Integer = -1
@@ -417,6 +429,10 @@ Partial Public Class FormQueryResultsSource
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            FormMain.MainForm.SetPanelStatus("")
+            FormMain.MainForm.Cursor = Cursors.Default
         End Try
     End Sub
 
