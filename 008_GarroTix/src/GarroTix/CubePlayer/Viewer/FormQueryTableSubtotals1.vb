@@ -135,6 +135,7 @@ Public Class FormQueryTableSubtotals1
             End If
             ' The dialog is detached from this form once its values have been read.
             Me.RemoveOwnedForm(myDialogFileLocation)
+            myDialogFileLocation.Dispose()
             ' A cancelled dialog or an empty path writes nothing.
             If myFileName = "" Then
                 Exit Sub
@@ -154,9 +155,10 @@ Public Class FormQueryTableSubtotals1
             End If
         Catch ex As Exception
             MainForm.SetPanelStatus("")
+            MessageBox.Show(Me, ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
-        ' The status is cleared on every path. Exceptions are swallowed without telling the user.
+        ' The status is cleared on every path. Exceptions are reported to the user in a message box.
         MainForm.SetPanelStatus("")
     End Sub
 
