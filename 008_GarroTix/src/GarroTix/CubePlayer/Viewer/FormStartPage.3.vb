@@ -85,7 +85,7 @@ Partial Public Class FormStartPage
         If MySuperLevel Is Nothing Then Exit Sub
 
         ' Removal runs after both loops have exited. Any failure while removing, repainting or
-        ' saving is swallowed and the caller gets no signal.
+        ' saving is handed to Ostalo.E.
         Try
 
             MySuperLevel.SuperNodes.Remove(MySuperNode)
@@ -94,6 +94,8 @@ Partial Public Class FormStartPage
             ' removed item.
             mvarStartPage.SaveReport(True)
         Catch ex As Exception
+
+            Ostalo.E(ex)
 
         End Try
 
@@ -155,6 +157,8 @@ Partial Public Class FormStartPage
             mvarStartPage.SaveReport(True)
         Catch ex As Exception
 
+            Ostalo.E(ex)
+
         End Try
 
 
@@ -212,6 +216,8 @@ Partial Public Class FormStartPage
             Me.Refresh()
             mvarStartPage.SaveReport(True)
         Catch ex As Exception
+
+            Ostalo.E(ex)
 
         End Try
 
