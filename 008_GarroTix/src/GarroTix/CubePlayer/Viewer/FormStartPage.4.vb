@@ -154,6 +154,9 @@ Partial Public Class FormStartPage
                         End If
                     End If
                 Case MenuDelete.Tag.GetType Is GetType(String)
+                    If mvarSelectedNode Is Nothing Then
+                        Exit Sub
+                    End If
                     Dim oResult As DialogResult = QuestionDelete(mvarSelectedNode.Caption)
                     If oResult = DialogResult.Yes Then
                         If Not mvarSelectedNode Is Nothing Then
@@ -163,6 +166,10 @@ Partial Public Class FormStartPage
                         End If
                     End If
             End Select
+
+            If String.IsNullOrEmpty(strFile) Then
+                Exit Sub
+            End If
 
             Try
                 Dim strApplication As String = ""
@@ -289,6 +296,9 @@ Partial Public Class FormStartPage
                         End If
                     End If
                 Case MenuDelete.Tag.GetType Is GetType(String)
+                    If mvarSelectedNode Is Nothing Then
+                        Exit Sub
+                    End If
                     Dim oResult As DialogResult = QuestionDelete(mvarSelectedNode.Caption)
                     If oResult = DialogResult.Yes Then
                         If Not mvarSelectedNode Is Nothing Then
