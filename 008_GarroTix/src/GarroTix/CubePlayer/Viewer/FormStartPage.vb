@@ -355,7 +355,7 @@ Partial Public Class FormStartPage
                     ' Attribute order matters: name must be the first attribute and account the
                     ' second. Both values are compared with the session's user and account names,
                     ' ignoring case.
-                    If UserNode.Attributes(0).Name.Equals("name") AndAlso UserNode.Attributes(1).Name.Equals("account") Then
+                    If UserNode.Attributes.Count > 1 AndAlso UserNode.Attributes(0).Name.Equals("name") AndAlso UserNode.Attributes(1).Name.Equals("account") Then
                         UserXml = UserNode.InnerXml
                         If UserNode.Attributes(0).Value.ToUpper().Equals(SolutionClient.UserName.ToUpper()) AndAlso UserNode.Attributes(1).Value.ToUpper().Equals(SolutionClient.AccountName.ToUpper()) Then
                             IsReadOnly = False
