@@ -108,15 +108,13 @@ Partial Public Class FrmMiniGraphConfiguration
     ''' left as they are.
     ''' </summary>
     Public Sub GetAndSet(ByVal cfg As IMiniGraphConfiguration, ByVal MF As String, Optional ByVal MGType As String = "", Optional ByVal akmitreba As String = "")
-        ' This call is required by the Windows Form Designer.
-        InitializeComponent()
-
-        ' Add any initialization after the InitializeComponent() call.
+        ' The designer controls were already created by the constructor and are reused here.
 
         cfg_orig = cfg
         ' The measure format is replaced before ShowConfiguration runs.
         QueryMeasureFormat = MF
 
+        cmbType.Items.Clear()
         InitializeControls()
         ' The raised limit must come before ShowConfiguration, for the same reason as in the
         ' constructor.
