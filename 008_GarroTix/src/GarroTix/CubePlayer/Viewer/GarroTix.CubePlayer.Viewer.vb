@@ -48,6 +48,7 @@ Partial Public Class StartPage
             ReportLocation = ""
 
             ReportType = StartPage.ReportType.Unknown
+            ReportTypeRemoteFilesQuery = Nothing
 
             ' Matches on the exact runtime type, so a subclass of any of these types matches no
             ' case and its node is skipped.
@@ -132,7 +133,7 @@ Partial Public Class StartPage
                             ' The extension is cut from the file name, so a tag of
                             ' "C:\Reports\Sales.mdx" gives the name "Sales" and the location
                             ' "C:\Reports\Sales.mdx".
-                            ReportName = MyFile.Name.Replace(MyFile.Extension, "")
+                            ReportName = If(MyFile.Extension = "", MyFile.Name, MyFile.Name.Replace(MyFile.Extension, ""))
                             ReportType = StartPage.ReportType.RemoteFilesQuery
                             ReportLocation = MyFile.FullName
 
@@ -193,7 +194,7 @@ Partial Public Class StartPage
                     SubElement = mvarDocument.CreateElement("ServerName")
                     CurrentElement.AppendChild(SubElement)
 
-                    CDataElement = mvarDocument.CreateCDataSection(RDLNode.Server.Name)
+                    CDataElement = mvarDocument.CreateCDataSection(If(RDLNode.Server Is Nothing, "", RDLNode.Server.Name))
 
                     SubElement.AppendChild(CDataElement)
 
