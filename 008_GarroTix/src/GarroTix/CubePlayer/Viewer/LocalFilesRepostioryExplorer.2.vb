@@ -132,9 +132,9 @@ Partial Public Class LocalFilesRepostioryExplorer
 
                                     ' This underlines the repository whose location is the
                                     ' configured root folder, comparing case-insensitively. A
-                                    ' missing DisplayLocation or RootFolder throws here, and the
-                                    ' outer Catch then drops the remaining repositories.
-                                    If item.DisplayLocation.ToUpper.Equals(FormMain.MainForm.CPConfiguration.RootFolder.ToUpper) Then
+                                    ' missing DisplayLocation or RootFolder counts as no match,
+                                    ' so the node is shown with the regular font.
+                                    If Not item.DisplayLocation Is Nothing AndAlso String.Equals(item.DisplayLocation, FormMain.MainForm.CPConfiguration.RootFolder, System.StringComparison.CurrentCultureIgnoreCase) Then
                                         RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Underline)
                                     Else
                                         RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Regular)
@@ -157,7 +157,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                                 RootNode = New System.Windows.Forms.TreeNode(item.DisplayName, 164, 164)
                                 RootNode.Tag = item
 
-                                If item.DisplayLocation.ToUpper.Equals(FormMain.MainForm.CPConfiguration.RootFolder.ToUpper) Then
+                                If Not item.DisplayLocation Is Nothing AndAlso String.Equals(item.DisplayLocation, FormMain.MainForm.CPConfiguration.RootFolder, System.StringComparison.CurrentCultureIgnoreCase) Then
                                     RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Underline)
                                 Else
                                     RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Regular)
