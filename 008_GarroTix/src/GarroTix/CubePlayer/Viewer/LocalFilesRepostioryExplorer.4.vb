@@ -406,8 +406,10 @@ Namespace GarroTix.CubePlayer.Viewer
         ' the selection stays as it is.
         For Each myNode As TreeNode In myParentNode.Nodes
           If myNode.Text = myFindLabel Then
-            myParentNode.BackColor = TreeViewControl.BackColor
-            myParentNode.ForeColor = TreeViewControl.ForeColor
+            If mvarSelectedNode IsNot Nothing Then
+              mvarSelectedNode.BackColor = TreeViewControl.BackColor
+              mvarSelectedNode.ForeColor = TreeViewControl.ForeColor
+            End If
             Try
               mvarSelectedNode = myNode
             Catch ex As Exception
