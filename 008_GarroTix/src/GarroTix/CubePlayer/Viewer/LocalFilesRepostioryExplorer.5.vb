@@ -29,6 +29,7 @@ Namespace GarroTix.CubePlayer.Viewer
 					Case TreeViewControl.SelectedNode.Tag.GetType() Is GetType(CPCatalogFile)
 						vRepositoryFile = DirectCast(TreeViewControl.SelectedNode.Tag, CPCatalogFile).GetLocalRepositoryFile()
 				End Select
+				If vRepositoryFile Is Nothing Then Exit Sub
 
 				Select Case vRepositoryFile.FileType
 					Case LocalRepositoryFileEnum.QueryDashboard
@@ -118,8 +119,8 @@ Namespace GarroTix.CubePlayer.Viewer
 							End If
 
 							' File.Copy is called without overwrite, so the target must be gone by
-							' now; if it still exists the copy throws and the outer Catch ends the
-							' handler silently.
+							' now; if it still exists the copy throws and the outer Catch reports
+							' the error and ends the handler.
 							System.IO.File.Copy(vFile.FullName, vNewFileName)
 							' Only dashboards get the name inside the XML rewritten to the name
 							' chosen in the dialog. Dynamic documents and static reports keep
@@ -311,9 +312,9 @@ Namespace GarroTix.CubePlayer.Viewer
 				End Select
 
 			Catch ex As Exception
-
+				Ostalo.E(ex)
 			Finally
-				' Any exception above ends the handler without a message; only the cursor is
+				' Any exception above is reported and ends the handler; the cursor is
 				' restored.
 				Me.Cursor = Cursors.Default
 			End Try
@@ -424,7 +425,7 @@ Namespace GarroTix.CubePlayer.Viewer
 				End Select
 
 			Catch ex As Exception
-
+				Ostalo.E(ex)
 			End Try
 		End Sub
 
