@@ -109,10 +109,6 @@ Partial Public Class LocalFilesRepostioryExplorer
                             oParentLocalRepositoryFolder = CType(Me.TreeViewControl.SelectedNode.Parent.Tag, LocalRepositoryFolder)
                         End If
                     End If
-                    If oParentLocalRepositoryFolder IsNot Nothing Then
-
-                        oParentLocalRepositoryFolder.DeleteFolder(oLocalRepositoryFolder)
-                    End If
 
                     ' Shortcut cleanup and the disk delete run only if the directory still exists.
                     ' The tree node below is removed either way.
@@ -172,10 +168,19 @@ Partial Public Class LocalFilesRepostioryExplorer
                         oDirectoryInfo.Delete(True)
                     End If
 
+                    If oParentLocalRepositoryFolder IsNot Nothing Then
+
+                        oParentLocalRepositoryFolder.DeleteFolder(oLocalRepositoryFolder)
+                    End If
+
                     Me.TreeViewControl.SelectedNode.Remove()
 
                 Catch ex As Exception
-
+                    MessageBox.Show( _
+                        "Error: " & ex.Message, _
+                        "CubePlayer", _
+                        MessageBoxButtons.OK, _
+                        MessageBoxIcon.Error)
                 End Try 
             ' Same sequence as the LocalRepositoryFolder case, but parents and shortcuts are
             ' matched on CPCatalogFolder and CPCatalogFile.
@@ -199,10 +204,6 @@ Partial Public Class LocalFilesRepostioryExplorer
                         If Me.TreeViewControl.SelectedNode.Parent.Tag.GetType Is GetType(CPCatalogFolder) Then
                             oParentLocalRepositoryFolder = CType(Me.TreeViewControl.SelectedNode.Parent.Tag, CPCatalogFolder)
                         End If
-                    End If
-                    If oParentLocalRepositoryFolder IsNot Nothing Then
-
-                        oParentLocalRepositoryFolder.DeleteFolder(oLocalRepositoryFolder)
                     End If
 
                     If oDirectoryInfo.Exists Then
@@ -253,10 +254,19 @@ Partial Public Class LocalFilesRepostioryExplorer
                         oDirectoryInfo.Delete(True)
                     End If
 
+                    If oParentLocalRepositoryFolder IsNot Nothing Then
+
+                        oParentLocalRepositoryFolder.DeleteFolder(oLocalRepositoryFolder)
+                    End If
+
                     Me.TreeViewControl.SelectedNode.Remove()
 
                 Catch ex As Exception
-
+                    MessageBox.Show( _
+                        "Error: " & ex.Message, _
+                        "CubePlayer", _
+                        MessageBoxButtons.OK, _
+                        MessageBoxIcon.Error)
                 End Try
 
 
@@ -341,11 +351,11 @@ Partial Public Class LocalFilesRepostioryExplorer
                                 "CubePlayer", _
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Error)
+                            Exit Select
                         End Try
                     End If
 
-                    ' Runs whether or not the file existed or its deletion succeeded, so the model
-                    ' list can lose an entry whose file is still on disk.
+                    ' Runs when the file was missing or its deletion succeeded.
                     If oParentCPCatalogFolder IsNot Nothing Then
 
                         If oParentCPCatalogFolder.CPCatalogFiles.Count > 0 Then
@@ -437,9 +447,10 @@ Partial Public Class LocalFilesRepostioryExplorer
                                 "CubePlayer", _
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Error)
+                            Exit Select
                         End Try 
                     End If
-                    ' Runs regardless of whether the file was found or deleted.
+                    ' Runs when the file was not found or was deleted.
                     If oParentLocalRepositoryFolder IsNot Nothing Then
 
                         If oParentLocalRepositoryFolder.LocalRepositoryFiles.Count > 0 Then
