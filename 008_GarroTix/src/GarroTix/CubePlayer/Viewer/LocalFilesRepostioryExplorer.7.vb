@@ -49,7 +49,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 							Case LocalRepositoryFileEnum.GarroTix_CubePlayer_AbcAnalysis
 								' Any exception from the dialog, the copy or the tree refresh is
-								' swallowed, and the user sees no message.
+								' shown to the user in a message box.
 								Try
 									OpenDialog1 = New OpenFileDialog
 									OpenDialog1.Filter = "CubePlayer ABC+ Analyis (.abcAnalysis-cfg)|*.abcAnalysis-cfg"
@@ -102,11 +102,10 @@ Namespace GarroTix.CubePlayer.Viewer
 
 										msg &= My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT
 										If System.Windows.Forms.MessageBox.Show(msg, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-											' The old file is deleted first because the
-											' two-argument File.Copy throws when the target
-											' already exists.
-											File.Delete(destFile)
-											File.Copy(fullPathFile, destFile)
+											' The copy itself overwrites the existing target. A
+											' file chosen from this very folder is the target, and
+											' stays as it is.
+											If Not sourceFile.FullName.Equals(New FileInfo(destFile).FullName, StringComparison.OrdinalIgnoreCase) Then File.Copy(fullPathFile, destFile, True)
 										Else
 											Exit Sub
 										End If
@@ -123,7 +122,9 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode.Expand()
 
 								Catch ex As Exception
-
+									System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+								Finally
+									If OpenDialog1 IsNot Nothing Then OpenDialog1.Dispose()
 								End Try
 
 							Case LocalRepositoryFileEnum.GarroTix_CubePlayer_DashboardConfiguration
@@ -165,8 +166,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 										msg &= My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT
 										If System.Windows.Forms.MessageBox.Show(msg, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-											File.Delete(destFile)
-											File.Copy(fullPathFile, destFile)
+											If Not sourceFile.FullName.Equals(New FileInfo(destFile).FullName, StringComparison.OrdinalIgnoreCase) Then File.Copy(fullPathFile, destFile, True)
 										Else
 											Exit Sub
 										End If
@@ -181,7 +181,9 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode.Expand()
 
 								Catch ex As Exception
-
+									System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+								Finally
+									If OpenDialog1 IsNot Nothing Then OpenDialog1.Dispose()
 								End Try
 
 							Case LocalRepositoryFileEnum.GarroTix_CubePlayer_DesignerConfiguration
@@ -223,8 +225,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 										msg &= My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT
 										If System.Windows.Forms.MessageBox.Show(msg, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-											File.Delete(destFile)
-											File.Copy(fullPathFile, destFile)
+											If Not sourceFile.FullName.Equals(New FileInfo(destFile).FullName, StringComparison.OrdinalIgnoreCase) Then File.Copy(fullPathFile, destFile, True)
 										Else
 											Exit Sub
 										End If
@@ -239,7 +240,9 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode.Expand()
 
 								Catch ex As Exception
-
+									System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+								Finally
+									If OpenDialog1 IsNot Nothing Then OpenDialog1.Dispose()
 								End Try
 
 							Case LocalRepositoryFileEnum.GarroTix_CubePlayer_DynamicDocument
@@ -281,8 +284,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 										msg &= My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT
 										If System.Windows.Forms.MessageBox.Show(msg, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-											File.Delete(destFile)
-											File.Copy(fullPathFile, destFile)
+											If Not sourceFile.FullName.Equals(New FileInfo(destFile).FullName, StringComparison.OrdinalIgnoreCase) Then File.Copy(fullPathFile, destFile, True)
 										Else
 											Exit Sub
 										End If
@@ -297,7 +299,9 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode.Expand()
 
 								Catch ex As Exception
-
+									System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+								Finally
+									If OpenDialog1 IsNot Nothing Then OpenDialog1.Dispose()
 								End Try
 
 							Case LocalRepositoryFileEnum.GarroTix_CubePlayer_StaticReport
@@ -339,8 +343,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 										msg &= My.Resources.CubePlayerLocalization.Z00032_WANT_TO_REPLACE_OBJECT
 										If System.Windows.Forms.MessageBox.Show(msg, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-											File.Delete(destFile)
-											File.Copy(fullPathFile, destFile)
+											If Not sourceFile.FullName.Equals(New FileInfo(destFile).FullName, StringComparison.OrdinalIgnoreCase) Then File.Copy(fullPathFile, destFile, True)
 										Else
 											Exit Sub
 										End If
@@ -355,7 +358,9 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode.Expand()
 
 								Catch ex As Exception
-
+									System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+								Finally
+									If OpenDialog1 IsNot Nothing Then OpenDialog1.Dispose()
 								End Try
 
 						End Select
@@ -456,16 +461,19 @@ Namespace GarroTix.CubePlayer.Viewer
 				Dim columnLayoutInitialised As Boolean = False
 				Dim dialogQuery As DialogSelectSingleQuery
 				dialogQuery = New DialogSelectSingleQuery
-				dialogQuery.TkoZove = "Static"
-				dialogQuery.InitialiseControlState(lrFile.DisplayName, solStat)
-				' ShowDialog blocks until the user closes the dialog. A form shown modally is not
-				' disposed on close, so it is closed and disposed explicitly afterwards.
-				dialogQuery.ShowDialog(Me)
-				dialogQuery.Close()
-				dialogQuery.Dispose()
+				Try
+					dialogQuery.TkoZove = "Static"
+					dialogQuery.InitialiseControlState(lrFile.DisplayName, solStat)
+					' ShowDialog blocks until the user closes the dialog. A form shown modally is not
+					' disposed on close, so it is closed and disposed explicitly afterwards.
+					dialogQuery.ShowDialog(Me)
+					dialogQuery.Close()
+				Finally
+					dialogQuery.Dispose()
+				End Try
 
 			Catch ex As Exception
-
+				System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			End Try
 
 		End Sub
