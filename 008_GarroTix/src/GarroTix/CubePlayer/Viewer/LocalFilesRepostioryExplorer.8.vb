@@ -288,6 +288,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                         Try
                             If mySelectedFolder.AddItem(mytarget, mynewDisplayName) = True Then
                                 mySelectedFolder.CPCatalogFiles.Clear()
+                                mySelectedFolder.CPCatalogFolders.Clear()
                                 mvarSelectedNode.Nodes.Clear()
                                 AddFolders(mvarSelectedNode)
                                 AddFiles(mvarSelectedNode)
@@ -322,6 +323,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                     Try
 
                         If mySelectedFolder.AddItem(mytarget, mynewdisplayname) = True Then
+                            mySelectedFolder.LocalRepositoryFolders.Clear()
                             mySelectedFolder.LocalRepositoryFiles.Clear()
                             mvarSelectedNode.Nodes.Clear()
                             AddFolders(mvarSelectedNode)
