@@ -273,7 +273,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
             Dim myRepositoryFile As LocalRepositoryFile
 
-            ' An exception raised by the checks or the export ends the command without a message,
+            ' An exception raised by the checks or the export ends the command with an error message,
             ' and control falls through to the cursor reset.
             Try
 
@@ -359,7 +359,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 End Select
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
 
