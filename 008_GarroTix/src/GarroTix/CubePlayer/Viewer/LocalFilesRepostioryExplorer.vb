@@ -93,8 +93,8 @@ Partial Public Class LocalFilesRepostioryExplorer
         InitializeComponent()
         ' Set the Tooltip Object
         mvarTooltip = New GarroTix.Common.Tooltips(Me.TreeViewControl.Handle.ToInt32, "", True, 1000, True, Drawing.Color.Ivory, Drawing.Color.Black)
-        LRFLocalisation = FormMain.MainForm.SelectedLanguage
         mvarLocalisation = Nothing
+        LRFLocalisation = FormMain.MainForm.SelectedLanguage
     End Sub
 
 #End Region
@@ -159,9 +159,9 @@ Partial Public Class LocalFilesRepostioryExplorer
             Application.DoEvents()
 
             ' We are currently checking the location is not below the root (needs checking elsewhere too)
-            If l_strLocation.Contains(FormMain.MainForm.SolutionClient.RootFolder) = True Then
-                ' Reached when the path text contains RootFolder anywhere, using an ordinal
-                ' case-sensitive match; e.g. with root "C:\Sol", "C:\Sol\Data" is refused.
+            If IsAtOrBelowFolder(l_strLocation, FormMain.MainForm.SolutionClient.RootFolder) = True Then
+                ' Reached when the path is RootFolder or lies below it, ignoring case; e.g. with
+                ' root "C:\Sol", "C:\Sol\Data" is refused.
                 l_strMessage = ""
                 l_strMessage = My.Resources.CubePlayerLocalization.Z00063_INVALID_LOCATION
                 MessageBox.Show(l_strMessage, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
@@ -250,8 +250,8 @@ Partial Public Class LocalFilesRepostioryExplorer
             Application.DoEvents()
 
             ' We are currently checking the location is not below the root (needs checking elsewhere too)
-            If l_strLocation.Contains(FormMain.MainForm.SolutionClient.RootFolder) = True Then
-                ' Same rule as in AddLocalRepository: any path whose text contains RootFolder is
+            If IsAtOrBelowFolder(l_strLocation, FormMain.MainForm.SolutionClient.RootFolder) = True Then
+                ' Same rule as in AddLocalRepository: any path at or below RootFolder is
                 ' refused.
                 FormMain.MainForm.ErrorInvalidLocation()
                 Exit Sub
@@ -288,8 +288,18 @@ Partial Public Class LocalFilesRepostioryExplorer
             ' Do not show status bar as long as possibele - PEDIDO 68722
             FormMain.MainForm.StatusBarSetPanelStatusOFF()
 
+            ' Show pointer
+            FormMain.MainForm.Cursor = Cursors.Default
+
         End If ' End of 'Check Product Edition'
     End Sub
+
+    Private Shared Function IsAtOrBelowFolder(ByVal p_strPath As String, ByVal p_strRoot As String) As Boolean
+        Dim l_strPath As String = New System.IO.DirectoryInfo(p_strPath).FullName.TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
+        Dim l_strRoot As String = New System.IO.DirectoryInfo(p_strRoot).FullName.TrimEnd(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
+        Return l_strPath.Equals(l_strRoot, StringComparison.OrdinalIgnoreCase) OrElse _
+            l_strPath.StartsWith(l_strRoot & System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase)
+    End Function
 
 #End Region
 
