@@ -255,7 +255,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                         "                    " & mvarDisplayLocation & ControlChars.CrLf & ControlChars.CrLf & _
                                         "                    " & My.Resources.CubePlayerLocalization.Z00139_LOCAL_REPOSITORY_CREATE_ERROR & "." & ControlChars.CrLf & ControlChars.CrLf & _
                                         ex.Message
-                            MessageBox.Show(MyAnswer, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                            MessageBox.Show(MyAnswer, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     End If
                 End If
