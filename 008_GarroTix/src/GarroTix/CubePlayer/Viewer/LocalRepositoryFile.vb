@@ -317,7 +317,7 @@ Public Class LocalRepositoryFile
                     Return False
                 End If
 
-                MyNewPathFileName = mvarDisplayLocation & "\" & MyNewName & mvarExtension
+                MyNewPathFileName = MyCurrPath.DirectoryName & "\" & MyNewName & mvarExtension
 
 
                 If MyNewPathFileName = "" Then
@@ -416,7 +416,7 @@ Public Class LocalRepositoryFile
     End Function
     ''' <summary>
     ''' Setting this only changes the stored folder. The file is not moved and DisplayFile keeps its
-    ''' value, but RenameItem builds its target path from this folder.
+    ''' value, and RenameItem builds its target path from the file's own folder.
     ''' </summary>
     Public Property Location() As String Implements ILocation.Location
         Get
