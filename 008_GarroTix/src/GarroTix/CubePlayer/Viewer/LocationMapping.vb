@@ -5,9 +5,9 @@ Namespace GarroTix.CubePlayer.Viewer
 Public Class LocationList
     Inherits List(Of LocationMapping)
     Public Overloads Sub Add(ByVal location As LocationMapping)
-        For Each loc As LocationMapping In Me
-            If loc.Key = location.Key Then
-                loc = location
+        For i As Integer = 0 To Count - 1
+            If Me(i).Key = location.Key Then
+                Me(i) = location
                 Exit Sub
             End If
         Next
@@ -59,10 +59,10 @@ Public Class LocationList
         Dim p_path As String = path.ToLower
         Dim rep As LocalRepository = Nothing
         For Each loc As LocationMapping In Me
-            ' Matches when the key appears anywhere in the lower-cased path. The loop does not
+            ' Matches when the lower-cased path equals the key or lies below it. The loop does not
             ' stop, so the last matching entry wins. Entries built from plain paths have no folder
             ' and are skipped.
-            If p_path.Contains(loc.Key) And loc.RepositoryFolder IsNot Nothing Then
+            If (p_path = loc.Key OrElse p_path.StartsWith(loc.Key & "\")) And loc.RepositoryFolder IsNot Nothing Then
                 rep = loc.RepositoryFolder.LocalRepository
             End If
         Next
@@ -125,7 +125,7 @@ Public Class LocationMapping
         Else
             ' Otherwise the caption drops the first folder below the repository. For "C:\R" and
             ' "C:\R\A\B\C" this keeps "B\C", giving "Name ... B\C".
-            b = ItemPath.Substring(RepositoryPath.Length + 1)
+            b = ItemPath.Substring(System.Math.Min(RepositoryPath.Length + 1, ItemPath.Length))
             b = b.Substring(b.IndexOf("\"c) + 1)
             Caption = String.Format("{0} ... {1}", RepositoryFolder.LocalRepository.DisplayName, b)
 
