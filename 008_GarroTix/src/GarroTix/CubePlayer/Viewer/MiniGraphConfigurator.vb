@@ -99,6 +99,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' The chart is serialised here, after the per-kind flags. Anything changed on C1 after
             ' this line is not part of SavedGraph.
             SavedGraph = C1.SaveChartToString()
+            C1.Dispose()
 
 
             ' res and cnf refer to the same object. The constructor and Key get the enum name, so
@@ -286,6 +287,7 @@ Namespace GarroTix.CubePlayer.Viewer
             C1.ChartArea.Inverted = Inverted
             C1.ChartArea.AxisX.AutoOrigin = autoOrigin
             SavedGraph = C1.SaveChartToString()
+            C1.Dispose()
 
 
             res = New C1GraphConfiguration(graphType.ToString())
@@ -401,6 +403,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         c1g.ChartGroups(0).Stacked = IsStacked
                         c1g.ChartArea.Inverted = Inverted
                         savedGraphSettings = c1g.SaveChartToString()
+                        c1g.Dispose()
 
                         cnf.SavedGraph = savedGraphSettings
 
@@ -1032,7 +1035,9 @@ Namespace GarroTix.CubePlayer.Viewer
                     End If
                 End With
             End With
-            Return c.SaveChartToString()
+            Dim savedChart As String = c.SaveChartToString()
+            c.Dispose()
+            Return savedChart
 
         End Function
 
@@ -1140,36 +1145,36 @@ Namespace GarroTix.CubePlayer.Viewer
                 st &= String.Format("17={0};", cgcs.DataPoint17Color.ToArgb())
                 st &= String.Format("18={0};", cgcs.DataPoint18Color.ToArgb())
                 st &= String.Format("19={0};", cgcs.DataPoint19Color.ToArgb())
-                st &= String.Format("10={0};", cgcs.DataPoint20Color.ToArgb())
-                st &= String.Format("11={0};", cgcs.DataPoint21Color.ToArgb())
-                st &= String.Format("12={0};", cgcs.DataPoint22Color.ToArgb())
-                st &= String.Format("13={0};", cgcs.DataPoint23Color.ToArgb())
-                st &= String.Format("14={0};", cgcs.DataPoint24Color.ToArgb())
-                st &= String.Format("15={0};", cgcs.DataPoint25Color.ToArgb())
-                st &= String.Format("16={0};", cgcs.DataPoint26Color.ToArgb())
-                st &= String.Format("17={0};", cgcs.DataPoint27Color.ToArgb())
-                st &= String.Format("18={0};", cgcs.DataPoint28Color.ToArgb())
-                st &= String.Format("19={0};", cgcs.DataPoint29Color.ToArgb())
-                st &= String.Format("20={0};", cgcs.DataPoint30Color.ToArgb())
-                st &= String.Format("21={0};", cgcs.DataPoint31Color.ToArgb())
-                st &= String.Format("22={0};", cgcs.DataPoint32Color.ToArgb())
-                st &= String.Format("23={0};", cgcs.DataPoint33Color.ToArgb())
-                st &= String.Format("24={0};", cgcs.DataPoint34Color.ToArgb())
-                st &= String.Format("25={0};", cgcs.DataPoint35Color.ToArgb())
-                st &= String.Format("26={0};", cgcs.DataPoint36Color.ToArgb())
-                st &= String.Format("27={0};", cgcs.DataPoint37Color.ToArgb())
-                st &= String.Format("28={0};", cgcs.DataPoint38Color.ToArgb())
-                st &= String.Format("29={0};", cgcs.DataPoint39Color.ToArgb())
-                st &= String.Format("30={0};", cgcs.DataPoint40Color.ToArgb())
-                st &= String.Format("31={0};", cgcs.DataPoint41Color.ToArgb())
-                st &= String.Format("32={0};", cgcs.DataPoint42Color.ToArgb())
-                st &= String.Format("33={0};", cgcs.DataPoint43Color.ToArgb())
-                st &= String.Format("34={0};", cgcs.DataPoint44Color.ToArgb())
-                st &= String.Format("35={0};", cgcs.DataPoint45Color.ToArgb())
-                st &= String.Format("36={0};", cgcs.DataPoint46Color.ToArgb())
-                st &= String.Format("37={0};", cgcs.DataPoint47Color.ToArgb())
-                st &= String.Format("38={0};", cgcs.DataPoint48Color.ToArgb())
-                st &= String.Format("39={0};", cgcs.DataPoint49Color.ToArgb())
+                st &= String.Format("20={0};", cgcs.DataPoint20Color.ToArgb())
+                st &= String.Format("21={0};", cgcs.DataPoint21Color.ToArgb())
+                st &= String.Format("22={0};", cgcs.DataPoint22Color.ToArgb())
+                st &= String.Format("23={0};", cgcs.DataPoint23Color.ToArgb())
+                st &= String.Format("24={0};", cgcs.DataPoint24Color.ToArgb())
+                st &= String.Format("25={0};", cgcs.DataPoint25Color.ToArgb())
+                st &= String.Format("26={0};", cgcs.DataPoint26Color.ToArgb())
+                st &= String.Format("27={0};", cgcs.DataPoint27Color.ToArgb())
+                st &= String.Format("28={0};", cgcs.DataPoint28Color.ToArgb())
+                st &= String.Format("29={0};", cgcs.DataPoint29Color.ToArgb())
+                st &= String.Format("30={0};", cgcs.DataPoint30Color.ToArgb())
+                st &= String.Format("31={0};", cgcs.DataPoint31Color.ToArgb())
+                st &= String.Format("32={0};", cgcs.DataPoint32Color.ToArgb())
+                st &= String.Format("33={0};", cgcs.DataPoint33Color.ToArgb())
+                st &= String.Format("34={0};", cgcs.DataPoint34Color.ToArgb())
+                st &= String.Format("35={0};", cgcs.DataPoint35Color.ToArgb())
+                st &= String.Format("36={0};", cgcs.DataPoint36Color.ToArgb())
+                st &= String.Format("37={0};", cgcs.DataPoint37Color.ToArgb())
+                st &= String.Format("38={0};", cgcs.DataPoint38Color.ToArgb())
+                st &= String.Format("39={0};", cgcs.DataPoint39Color.ToArgb())
+                st &= String.Format("40={0};", cgcs.DataPoint40Color.ToArgb())
+                st &= String.Format("41={0};", cgcs.DataPoint41Color.ToArgb())
+                st &= String.Format("42={0};", cgcs.DataPoint42Color.ToArgb())
+                st &= String.Format("43={0};", cgcs.DataPoint43Color.ToArgb())
+                st &= String.Format("44={0};", cgcs.DataPoint44Color.ToArgb())
+                st &= String.Format("45={0};", cgcs.DataPoint45Color.ToArgb())
+                st &= String.Format("46={0};", cgcs.DataPoint46Color.ToArgb())
+                st &= String.Format("47={0};", cgcs.DataPoint47Color.ToArgb())
+                st &= String.Format("48={0};", cgcs.DataPoint48Color.ToArgb())
+                st &= String.Format("49={0};", cgcs.DataPoint49Color.ToArgb())
                 st &= String.Format("40={0};", cgcs.DataPoint40Color.ToArgb())
                 st &= String.Format("41={0};", cgcs.DataPoint41Color.ToArgb())
                 st &= String.Format("42={0};", cgcs.DataPoint42Color.ToArgb())
