@@ -213,10 +213,10 @@ Partial Public Class ObjectExplorer
         MyString += vbNewLine
         If MessageBox.Show(MyString & My.Resources.CubePlayerLocalization.MESSAGE_WILL_BE_DELETED, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then Exit Sub
 
+        ' Nodes are collected first and removed after the loop, because removing from a
+        ' TreeNodeCollection while enumerating it with For Each breaks the enumeration.
+        Dim MyList As New System.Collections.ArrayList
         Try
-            ' Nodes are collected first and removed after the loop, because removing from a
-            ' TreeNodeCollection while enumerating it with For Each breaks the enumeration.
-            Dim MyList As New System.Collections.ArrayList
             For Each MyNode As TreeNode In MyParentNode.Nodes
                 If (Not MyNode.Tag Is Nothing) AndAlso (MyNode.Tag.GetType() Is GetType(QueryEditor)) Then
                     Dim MyEditor As QueryEditor = CType(MyNode.Tag, QueryEditor)
@@ -238,6 +238,10 @@ Partial Public Class ObjectExplorer
                 End If
             Next
         Catch MyException As Exception
+            For Each MyObject As Object In MyList
+                CType(MyObject, TreeNode).Remove()
+            Next
+            MessageBox.Show(MyException.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -280,6 +284,7 @@ Partial Public Class ObjectExplorer
                 MyNode.Remove()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -328,8 +333,8 @@ Partial Public Class ObjectExplorer
         MyString += vbNewLine
         If MessageBox.Show(MyString & My.Resources.CubePlayerLocalization.MESSAGE_WILL_BE_DELETED, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then Exit Sub
 
+        Dim MyList As New System.Collections.ArrayList
         Try
-            Dim MyList As New System.Collections.ArrayList
             For Each MyNode As TreeNode In MyParentNode.Nodes
                 If (Not MyNode.Tag Is Nothing) AndAlso (MyNode.Tag.GetType() Is GetType(QueryEditor)) Then
                     Dim MyEditor As QueryEditor = CType(MyNode.Tag, QueryEditor)
@@ -349,6 +354,10 @@ Partial Public Class ObjectExplorer
                 End If
             Next
         Catch MyException As Exception
+            For Each MyObject As Object In MyList
+                CType(MyObject, TreeNode).Remove()
+            Next
+            MessageBox.Show(MyException.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
