@@ -32,16 +32,17 @@ Namespace GarroTix.CubePlayer.Viewer
                     Exit Sub
                 End If
                 If MessageBox.Show("'" & MyItem.ItemName & "' " & My.Resources.CubePlayerLocalization.MESSAGE_WILL_BE_DELETED, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                    ' The main form is told about the deletion before the history is unregistered
+                    ' The main form is told about the deletion after the history is unregistered
                     ' from its parent.
-                    FormMain.MainForm.DeleteItem(MyItem)
                     MyQueryBase = MyItem.Parent()
                     MyErrorInfo = Nothing
                     ' The tree node is removed only when unregistering succeeds. On failure the
-                    ' node stays and MyErrorInfo is not shown.
+                    ' node stays and a message is shown.
                     If MyQueryBase.UnRegisterHistory(MyItem, MyErrorInfo) = True Then
+                        FormMain.MainForm.DeleteItem(MyItem)
                         MyNode.Remove()
                     Else
+                        MessageBox.Show("'" & MyItem.ItemName & "' could not be deleted" & If(MyErrorInfo Is Nothing, "", ": " & MyErrorInfo.Description), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
                 End If
             End If
@@ -152,13 +153,14 @@ Namespace GarroTix.CubePlayer.Viewer
             FormMain.MainForm.ViewItem(MyItem)
         End Sub
         Friend Overridable Sub ViewItem(ByVal MyItem As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory, ByVal MyNode As System.Windows.Forms.TreeNode)
-            ' Any exception while building or showing the snapshot is swallowed, so a failing
-            ' history shows nothing.
+            ' Any exception while building or showing the snapshot is reported in a message, and
+            ' a failing history shows nothing.
             Try
                 Dim MyCubeInfo As New CPHistory(MyItem)
                 If MyCubeInfo Is Nothing Then Exit Sub
                 ViewItem(MyCubeInfo, MyNode)
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End Sub
         ''' <summary>
