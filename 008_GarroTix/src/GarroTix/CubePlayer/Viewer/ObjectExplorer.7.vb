@@ -203,8 +203,7 @@ Partial Public Class ObjectExplorer
         Dim objTreeNode As TreeNode = Nothing
         Dim nObject As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor
         ' The latch is cleared on every call, recursive ones included, so the guard below never
-        ' exits. After a match, the calling frames go on walking their remaining siblings and
-        ' subtrees.
+        ' exits. After a match, the calling frames stop walking once the recursive call returns.
         mvarFindNode = Nothing
         If Not mvarFindNode Is Nothing Then
             Exit Sub
@@ -221,17 +220,15 @@ Partial Public Class ObjectExplorer
                         If nObject.Project.ItemName.Equals(MyItem.Project.ItemName) AndAlso _
                             nObject.Solution.ItemName.Equals(MyItem.Solution.ItemName) AndAlso _
                             nObject.ItemName.Equals(MyItem.ItemName) Then
+                            ' The new name is applied to the matched node, whether or not it
+                            ' is selected.
+                            If operation = "renamenode" Then
+                                objTreeNode.Text = name
+                            End If
                             If MySelectNode Then
                                 If Not mvarSelectedNode Is Nothing Then
                                     mvarSelectedNode.BackColor = TreeViewControl.BackColor
                                     mvarSelectedNode.ForeColor = TreeViewControl.ForeColor
-                                    ' The new name is applied to the previously selected node,
-                                    ' before the matched node takes the selection. With
-                                    ' MySelectNode False or no earlier selection, no node is
-                                    ' renamed.
-                                    If operation = "renamenode" Then
-                                        mvarSelectedNode.Text = name
-                                    End If
                                     mvarSelectedNode = Nothing
                                 End If
                                 mvarSelectedNode = objTreeNode
@@ -246,6 +243,7 @@ Partial Public Class ObjectExplorer
                 End If
                 If objTreeNode.Nodes.Count > 0 Then
                     TreeNodeOperation(MyItem, operation, name, objTreeNode.Nodes, MySelectNode)
+                    If Not mvarFindNode Is Nothing Then Exit Sub
                 End If
             Next
         End If
