@@ -64,6 +64,7 @@ Namespace GarroTix.CubePlayer.Viewer
 									Me.mvarSelectedNode = Nothing
 								End If
 								Me.mvarSelectedNode = lvarNode
+								Me.TreeViewControl.SelectedNode = Me.mvarSelectedNode
 								Me.OnSelectedNodeChanged()
 								Me.PaintSelectedNode()
 							End If
@@ -200,7 +201,7 @@ Namespace GarroTix.CubePlayer.Viewer
 				Else
 					For Each lvarNode In lvarProjectsNode.Nodes
 						If Not lvarNode.Tag Is Nothing Then
-							If lvarNode.Tag.GetType().FullName = GetType(Solution).FullName Then
+							If lvarNode.Tag.GetType().FullName = GetType(Project).FullName Then
 								If CType(lvarNode.Tag, Project).ObjectID.Equals(MyID) Then
 									Return lvarNode
 								End If
@@ -278,7 +279,7 @@ Namespace GarroTix.CubePlayer.Viewer
 		Protected Overridable Sub OnMenuMoveDown(ByVal sender As Object, ByVal e As EventArgs) Handles MenuMoveDown.Click
 		End Sub
 		Protected Overridable Sub OnMenuExport(ByVal sender As Object, ByVal e As EventArgs) Handles MenuExport.Click
-			' Any exception ends the export with no message to the user.
+			' Any exception ends the export and its message is shown to the user.
 			Try
 				If FormMain.MainForm.CPConfiguration Is Nothing Then Exit Sub
 				If FormMain.MainForm.CPConfiguration.CatalogFolder Is Nothing Then Exit Sub
@@ -315,6 +316,7 @@ Namespace GarroTix.CubePlayer.Viewer
 					End If
 				End If
 			Catch lvarEx As Exception
+				MessageBox.Show(lvarEx.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			End Try
 		End Sub
 
