@@ -336,7 +336,7 @@ Public Class PopuRSExplorer
         If tNode Is Nothing Then
         Else
 
-            If tNode.GetNodeCount(False) = 1 And tNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
+            If tNode.GetNodeCount(False) = 1 AndAlso tNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
 
                 tNode.Collapse()
 
@@ -366,8 +366,8 @@ Public Class PopuRSExplorer
         If mvarSelectedNode Is Nothing Then
         Else
 
-            ' Any exception in creating the folder is caught without a message, and the tree is
-            ' left as it is.
+            ' Any exception in creating the folder is caught and shown in a message, and the tree
+            ' is left as it is.
             If mvarSelectedNode.Tag Is Nothing Then Exit Sub
 
             Dim dialog As New DialogFolder
@@ -446,7 +446,7 @@ Public Class PopuRSExplorer
                 AddFolder(mvarSelectedNode, catalogItemBase)
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, My.Resources.CubePlayerLocalization.ELEMENT_NEW_FOLDER, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
     End Sub
