@@ -219,6 +219,7 @@ Public Class PopupCatalogExplorer
 
         MyDialog.ShowDialog()
         If MyDialog.DialogOk Then MyResult = MyDialog.ItemLocation
+        MyDialog.Dispose()
 
         ' Empty when the create dialog was cancelled or returned no location.
         If MyResult = "" Then Exit Sub
