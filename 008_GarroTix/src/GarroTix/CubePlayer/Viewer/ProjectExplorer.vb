@@ -154,8 +154,7 @@ Public Class ProjectExplorer
         WizardCreateProject.Dispose()
         WizardCreateProject = Nothing
 
-        ' False is also returned when the workspace was registered but no workspace is open to
-        ' clone from, and then no node is added.
+        ' When no workspace is open to clone from, the registered workspace is added as it is.
         If MyNewProject Is Nothing Then
             Return False
         Else
@@ -169,9 +168,15 @@ Public Class ProjectExplorer
                     Return True
                 Else
                     ' Clone not possible
+                    Me.AddProject(MyNewProject)
+
+                    Return True
                 End If
             Else
                 ' Not needed to clone
+                Me.AddProject(MyNewProject)
+
+                Return True
             End If
         End If
 
@@ -193,7 +198,7 @@ Public Class ProjectExplorer
     Friend Overrides Sub DeleteItem(ByVal MyProject As SP.Solutions.Project, ByVal MyNode As TreeNode)
         If MessageBox.Show("'" & MyProject.ItemName & "' " & My.Resources.CubePlayerLocalization.MESSAGE_WILL_BE_DELETED, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
-            ' An exception at any step ends the remaining steps without a message.
+            ' An exception at any step ends the remaining steps and its message is shown.
             Try
                 ' The location and file are read before unregistering, so the paths are at hand
                 ' for deletion after the project is unregistered.
@@ -222,7 +227,7 @@ Public Class ProjectExplorer
                     End If
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
     End Sub
