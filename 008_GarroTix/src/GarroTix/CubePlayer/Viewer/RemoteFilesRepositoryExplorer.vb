@@ -2032,11 +2032,9 @@ Public Partial Class RemoteFilesRepositoryExplorer
 
                 'Load this file into the designer window
                 If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl Is Nothing = False Then
-                    If FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False Then
-                        FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
-                        FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
-                        FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
-                    End If
+                    FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
+                    FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
+                    FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
 
                     FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.LoadItemInWorkspace(myRemoteQueryEditor, True, False, False)
                 End If
@@ -2048,11 +2046,9 @@ Public Partial Class RemoteFilesRepositoryExplorer
                         If myRemoteSolution.QueryEditors.Count > 0 Then
                             'load this file into the designer window
                             If FormMain.MainForm.DCWorkspaceExplorer Is Nothing = False Then
-                                If FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False Then
-                                    FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
-                                    FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
-                                    FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
-                                End If
+                                FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
+                                FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
+                                FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
 
                                 If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl Is Nothing = False Then
                                     ' With more than one query the user picks in a dialog, and
@@ -2417,7 +2413,7 @@ Public Partial Class RemoteFilesRepositoryExplorer
 
                 ''Add the valid Manager4Repository to the node list        
                 ''Try to add the context menu folders
-                If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
+                If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
                     Exit Sub
                 End If
 
