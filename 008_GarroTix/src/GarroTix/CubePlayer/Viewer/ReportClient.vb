@@ -57,6 +57,7 @@ Public Class ReportClient
             ' the server list stays empty.
             If myErrorInfo Is Nothing AndAlso XmlDocument <> "" Then
                 ReadSchedularXML(XmlDocument, myErrorInfo)
+                If Not myErrorInfo Is Nothing Then CreateSchedularFile()
             End If
 
         Else
@@ -241,7 +242,7 @@ Public Class ReportClient
     End Sub
 
     Public Function RegisterCategory(ByRef MyCategory As GarroTix.ReportingServices.ObjectModel.Server, ByRef MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase) As Boolean
-        If Not mvarServers Is Nothing Then
+        If Not Servers Is Nothing Then
             If mvarServers.Count > 0 Then
                 For Each ExistingServer As Server In mvarServers
                     ' Names are compared ignoring case. An existing name returns True without
@@ -266,7 +267,7 @@ Public Class ReportClient
             CdataSection = mvarDocument.CreateCDataSection(MyCategory.Url)
             Element.AppendChild(CdataSection)
 
-            Servers.Add(MyCategory)
+            mvarServers.Add(MyCategory)
             mvarDocument.Save(mvarSchedularFileName)
 
             Return True
@@ -277,7 +278,7 @@ Public Class ReportClient
     End Function
 
     Public Function RegisterCategory(ByRef MyServer As GarroTix.ReportingServices.ObjectModel.Server, ByVal MyServerName As String, ByVal MyURL As String, ByRef MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase) As Boolean
-        If Not mvarServers Is Nothing Then
+        If Not Servers Is Nothing Then
             If mvarServers.Count > 0 Then
                 For Each ExistingServer As Server In mvarServers
                     If ExistingServer.Name.ToUpper.Equals(MyServerName.ToUpper) Then
@@ -302,7 +303,7 @@ Public Class ReportClient
             ' in the list.
             MyServer = Nothing
             MyServer = New Server(MyServerName, MyURL)
-            Servers.Add(MyServer)
+            mvarServers.Add(MyServer)
             mvarDocument.Save(mvarSchedularFileName)
 
             Return True
