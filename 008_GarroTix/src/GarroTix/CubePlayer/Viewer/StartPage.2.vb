@@ -133,7 +133,8 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
                                 Catch ex As Exception
-
+                                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    Exit Sub
                                 End Try
                         End Select
 
@@ -611,7 +612,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                                 End If
                             Catch ex As Exception
-
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             End Try
 
                             'CONNECTIONS Node'
