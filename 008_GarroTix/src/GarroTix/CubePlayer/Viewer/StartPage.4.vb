@@ -537,12 +537,14 @@ Namespace GarroTix.CubePlayer.Viewer
                 Dim tempStreamWriter As New System.IO.StreamWriter(MyFileName, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding())
                 ' Opening the writer with append set to False replaces any existing file at
                 ' MyFileName.
-                tempDocument.Save(tempStreamWriter)
-
-                If tempStreamWriter Is Nothing = False Then
-                    tempStreamWriter.Close()
-                    tempStreamWriter.Dispose()
-                End If
+                Try
+                    tempDocument.Save(tempStreamWriter)
+                Finally
+                    If tempStreamWriter Is Nothing = False Then
+                        tempStreamWriter.Close()
+                        tempStreamWriter.Dispose()
+                    End If
+                End Try
 
                 ' The file is listed and the menus rebuilt before it is opened, so the new panel
                 ' is in the menus by the time it becomes the start page.
@@ -612,11 +614,13 @@ Namespace GarroTix.CubePlayer.Viewer
                 tempUser.InnerXml = mvarUserNode.InnerXml
 
                 Dim sWriter As New System.IO.StreamWriter(MyFileName, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding())
-                tempDocument.Save(sWriter)
-
-                If Not sWriter Is Nothing Then
-                    sWriter.Close()
-                End If
+                Try
+                    tempDocument.Save(sWriter)
+                Finally
+                    If Not sWriter Is Nothing Then
+                        sWriter.Close()
+                    End If
+                End Try
 
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(MyFileName)
 
