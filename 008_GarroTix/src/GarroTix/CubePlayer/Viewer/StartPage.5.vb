@@ -243,7 +243,7 @@ Partial Public Class StartPage
                                     Case SuperNodeTypeEnum.ReportGroup
                                         aSuperNode.ParseString("FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:4194304;BackColor2:16711680;ForeColor:16777215;BorderColor:8454143;GradientMode:BackwardDiagonal;")
                                     Case SuperNodeTypeEnum.Report
-                                        aSuperNode.ParseString("FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:4194304;BackColor2:16711680;ForeColor:16777215;BorderColor:8454143;GradientMode:BackwardDiagonal;")
+                                        aSuperNode.ParseString("FontFamily:Tahoma;FontSize:8;FontStyle:Bold;GraphicsUnit:Point;BackColor1:16711680;BackColor2:4194304;ForeColor:16777215;BorderColor:8454143;GradientMode:BackwardDiagonal;")
                                 End Select
                             Next
                         End If
