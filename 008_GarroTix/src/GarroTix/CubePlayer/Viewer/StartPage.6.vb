@@ -12,7 +12,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Applies the Red theme. The steps run in a fixed order: rewrite the header and body XML
         ''' text, restyle every tree node by type, save connection, workspace and report, record the
         ''' change, show the start page if it is hidden, restyle the two panels, then redraw. An
-        ''' exception at any step ends the method with no message, and the steps after it do not
+        ''' exception at any step ends the method with a message, and the steps after it do not
         ''' run. The XML text can therefore already be changed while the saves have not happened.
         ''' </summary>
         Friend Sub SetAsRed()
@@ -179,7 +179,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' applied after this line is not covered by this redraw.
                 FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 
@@ -331,7 +331,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                   "SuperNodeSize:NodeSizeMedium;")
                 FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 
@@ -479,7 +479,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                   "SuperNodeSize:NodeSizeMedium;")
                 FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 #End Region
@@ -628,7 +628,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                                   "SuperNodeSize:NodeSizeMedium;")
                 FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 #End Region
@@ -779,7 +779,7 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' Last step, so the redraw follows every node and panel style change made above.
                 FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
 
         End Sub
