@@ -20,7 +20,7 @@ Partial Public Class StartPage
     ''' <summary>
     ''' Applies the silver theme in a fixed order. First the stored header and body text, then each
     ''' node by type, then the saves and the change record, then the live header and panel, and
-    ''' finally one redraw. Any exception jumps to the empty Catch and ends the method silently.
+    ''' finally one redraw. Any exception jumps to the Catch, which shows its message and ends the method.
     ''' Steps already done stay applied and later ones are skipped. For example, if a save throws,
     ''' the nodes are recoloured but PanelTop and MainPanel keep their old look and nothing is
     ''' redrawn.
@@ -186,12 +186,13 @@ Partial Public Class StartPage
             ' repaint.
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
     ''' <summary>
     ''' Applies the yellow theme, with the same steps in the same order as SetAsSilver and the same
-    ''' silent stop on any exception. The header gradient here is ForwardDiagonal, while the body
+    ''' message and stop on any exception. The header gradient here is ForwardDiagonal, while the body
     ''' and all nodes use BackwardDiagonal.
     ''' </summary>
     Friend Sub SetAsYellow()
@@ -335,6 +336,7 @@ Partial Public Class StartPage
                                                                         "SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -342,7 +344,7 @@ Partial Public Class StartPage
     ''' Empties the page with ClearPage, then saves connections, workspaces and reports, calls
     ''' RecordChanges with the caller's flag (True by default), and redraws. Unlike the themes, it
     ''' does not activate a hidden start page and does not touch the header or body style text. Any
-    ''' exception ends the method silently, and the steps already done stay applied.
+    ''' exception shows its message and ends the method, and the steps already done stay applied.
     ''' </summary>
     Friend Sub ClearControlPanel(Optional ByVal MyRecordChange As Boolean = True)
         Try
@@ -356,6 +358,7 @@ Partial Public Class StartPage
             ' both cases.
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -372,6 +375,7 @@ Partial Public Class StartPage
             Call RecordChanges(MyRecordChange)
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -516,11 +520,12 @@ Partial Public Class StartPage
                                                                         "SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
     ''' <summary>
-    ''' Applies the blue skin, with the same steps, order and silent stop on exceptions as the other
+    ''' Applies the blue skin, with the same steps, order and stop with a message on exceptions as the other
     ''' themes. Its node styles come from the CP_ constants at the top of the class rather than
     ''' inline strings.
     ''' </summary>
@@ -610,13 +615,14 @@ Partial Public Class StartPage
                                                                         "SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
     ''' <summary>
     ''' Applies the silver skin, which is separate from SetAsSilver. It uses a header font of 16
-    ''' instead of 14, a vertical header gradient and a horizontal body gradient. The steps, order
-    ''' and silent stop on exceptions match the other themes.
+    ''' instead of 14, a vertical header gradient and a horizontal body gradient. The steps and order
+    ''' match the other themes, but any exception here ends the method silently.
     ''' </summary>
     Friend Sub SetAsSilverSkin()
         Try
