@@ -790,7 +790,7 @@ CheckIsValid:
                 mvarFileName = MyFilename
 
                 ' A missing file is created from scratch. An existing file that cannot be read, or
-                ' is empty, loads nothing. Exceptions are swallowed.
+                ' is empty, loads nothing. Exceptions are reported.
                 If System.IO.File.Exists(mvarFileName) = True Then
 
                     Dim CPXMLContentString As String
@@ -809,7 +809,7 @@ CheckIsValid:
                 End If
 
             Catch ex As Exception
-
+                Ostalo.E(ex)
 
             End Try
 
@@ -1021,7 +1021,7 @@ CheckIsValid:
                 End If
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         End Sub
