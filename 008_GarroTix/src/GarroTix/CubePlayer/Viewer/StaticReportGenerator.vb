@@ -120,19 +120,21 @@ Public Class StaticReportGenerator
                     ' Answering No leaves both the list and the folder untouched.
                     If MessageBox.Show(My.Resources.CubePlayerLocalization.Z00031_CLEAR_GENERATOR_STATIC, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Exit Sub
 
-                    ' The list is cleared before the folder is recreated, and any exception is
-                    ' ignored.
+                    ' The folder is recreated before the list is cleared, so a failure leaves the
+                    ' list as it was.
                     Me.Cursor = Cursors.WaitCursor
-                    'Clear / delete all Query
-                    Me.ListViewControl.Items.Clear()
                     'First delete all the file
                     CreateStaticReportFolder()
+                    'Clear / delete all Query
+                    Me.ListViewControl.Items.Clear()
 
                     UpdateButtonStatus()
                     Me.Cursor = Cursors.Default
                 End If
             End If
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -668,6 +670,11 @@ Public Class StaticReportGenerator
                     If MyReport.Rename(MyNewName, MyErrorInfo) Then
                         mvarSelectedListItem.Text = MyNewName
                         mvarSelectedListItem.Tag = MyReport
+                    Else
+                        Rename(MyNewFile, MyOldFile)
+                        MyReport.ItemFile = MyOldFile
+                        MyMessage = "Cannot rename the query."
+                        MessageBox.Show(MyMessage, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
                 Else
                     MyMessage = "Query " & vbCrLf
