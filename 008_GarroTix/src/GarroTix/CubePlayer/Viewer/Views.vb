@@ -232,6 +232,7 @@ Public Class Views
                         mvarCube.CubeViews.XmlRemoveView(CType(Item.Tag, Connectors.MSOlap80.AdomdInterop.Server.CubeView))
 
                         mvarCube.CubeViews.Remove(CType(Item.Tag, Connectors.MSOlap80.AdomdInterop.Server.CubeView))
+                        Changed = True
 
                         ' The index is taken before Remove so the row that moves into its place is
                         ' selected next. Example: with 3 rows, removing row 2 leaves a count of 2,
@@ -336,6 +337,9 @@ Public Class Views
 
                 mvarCtl.SubItems(0).Text = View.GetTypeName(View.CubeView.Type)
                 mvarCtl.SubItems(1).Text = View.CubeView.Name
+                If mvarCtl.Tag Is mvarCube.CubeViews.SelectedCubeView Then
+                    mvarCtl.SubItems(1).Text = mvarCtl.SubItems(1).Text & " (" & My.Resources.CubePlayerLocalization.Z00133_CUBE_VIEW_DEFAULT & ")"
+                End If
 
             End If
 
