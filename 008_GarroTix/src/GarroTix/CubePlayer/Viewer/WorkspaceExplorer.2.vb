@@ -156,10 +156,13 @@ Partial Public Class WorkspaceExplorer
             ' the file's encoding comes from GetDefaultCubePlayerEncoding rather than the UTF-16
             ' given above. An existing file is overwritten.
             Dim sw As New StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding())
-            xmldoc.Save(sw)
-            If Not sw Is Nothing Then
-                sw.Close()
-            End If
+            Try
+                xmldoc.Save(sw)
+            Finally
+                If Not sw Is Nothing Then
+                    sw.Close()
+                End If
+            End Try
 
             ' The file is read back from disk so that validation sees exactly what was written.
             ' When registration fails, MyErrorInfo carries the reason and the method returns
@@ -214,10 +217,13 @@ Partial Public Class WorkspaceExplorer
 
 
             Dim sw As New StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding())
-            xmldoc.Save(sw)
-            If Not sw Is Nothing Then
-                sw.Close()
-            End If
+            Try
+                xmldoc.Save(sw)
+            Finally
+                If Not sw Is Nothing Then
+                    sw.Close()
+                End If
+            End Try
 
             Dim tmpQueryDesigner As New QueryDesigner(MyDestination, MyFilename)
             If tmpQueryDesigner.IsValidDocument = True Then
@@ -250,10 +256,13 @@ Partial Public Class WorkspaceExplorer
 
             _XmlRoot.InnerXml = MyItem.GetInnerXML
             Dim sw As New StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding())
-            xmldoc.Save(sw)
-            If Not sw Is Nothing Then
-                sw.Close()
-            End If
+            Try
+                xmldoc.Save(sw)
+            Finally
+                If Not sw Is Nothing Then
+                    sw.Close()
+                End If
+            End Try
 
             Dim tmpQueryEditor As New QueryEditor(MyDestination, MyFilename)
             If tmpQueryEditor.IsValidDocument = True Then
@@ -301,10 +310,13 @@ Partial Public Class WorkspaceExplorer
 
 
             Dim sw As New StreamWriter(MyFilename, False, EncodingUtility.GetDefaultCubePlayerEncoding())
-            xmldoc.Save(sw)
-            If Not sw Is Nothing Then
-                sw.Close()
-            End If
+            Try
+                xmldoc.Save(sw)
+            Finally
+                If Not sw Is Nothing Then
+                    sw.Close()
+                End If
+            End Try
 
             Dim tmpQueryEditor As New QueryEditor(MyDestination, MyFilename)
             If tmpQueryEditor.IsValidDocument = True Then
