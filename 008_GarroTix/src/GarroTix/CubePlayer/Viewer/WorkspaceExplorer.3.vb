@@ -118,8 +118,8 @@ Partial Public Class WorkspaceExplorer
                     End If
                 End If
             ElseIf MyCheck = (MenuCopy.Tag.GetType() Is GetType(QueryParameter)) Then
-                ' Any exception while pasting a parameter is caught here, and the method continues
-                ' to the reselection below.
+                ' Any exception while pasting a parameter is caught here and reported, and the
+                ' method stops before the reselection below.
                 Try
                     MyMessage = CType(MenuCopy.Tag, QueryParameter).MdxParameterName
                     Dim MyNode As TreeNode = Nothing
@@ -177,11 +177,15 @@ Partial Public Class WorkspaceExplorer
                     End If
 
                 Catch MyException As Exception
-
+                    MessageBox.Show(MyException.Message)
+                    Exit Sub
                 End Try
             End If
             ' Runs whenever something was copied and the branch above did not exit. A paste onto a
             ' node of the wrong type reaches this point too, so the selection still moves.
+            If mvarSelectedNode.Nodes.Count = 0 Then
+                Exit Sub
+            End If
             Me.TreeViewControl.BeginUpdate()
             Dim Mycount As Integer = mvarSelectedNode.Nodes.Count
             ' The last child of the target node becomes the new selection. The pasted item is
@@ -352,7 +356,7 @@ Partial Public Class WorkspaceExplorer
             End If
 
         Catch MyException As Exception
-
+            MessageBox.Show(MyException.Message)
         End Try
 
         If Not (MyCheck1 = True) Then
