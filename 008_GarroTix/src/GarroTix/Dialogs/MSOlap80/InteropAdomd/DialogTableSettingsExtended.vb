@@ -453,6 +453,7 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
                     dtRowColors = gridColors.DataSource
                     Dim rOriginal As DataRow = dtRowColors.Rows(r)
                     rNew = dtRowColors.NewRow
+                    rNew.ItemArray = rOriginal.ItemArray
                     rNew.Item("hierarchy") = rOriginal.Item("hierarchy")
                     rNew.Item("member") = rOriginal.Item("member")
                     rNew.Item("mcaption") = rOriginal.Item("mcaption")
@@ -486,6 +487,7 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
                     dtRowColors = gridColors.DataSource
                     Dim rOriginal As DataRow = dtRowColors.Rows(r)
                     rNew = dtRowColors.NewRow
+                    rNew.ItemArray = rOriginal.ItemArray
                     rNew.Item("hierarchy") = rOriginal.Item("hierarchy")
                     rNew.Item("member") = rOriginal.Item("member")
                     rNew.Item("mcaption") = rOriginal.Item("mcaption")
