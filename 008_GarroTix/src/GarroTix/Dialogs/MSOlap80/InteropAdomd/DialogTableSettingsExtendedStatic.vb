@@ -466,6 +466,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 newrow("fore") = dr("fore")
                 newrow("back") = dr("back")
                 newrow("font") = dr("font")
+                newrow.ItemArray = dr.ItemArray
 
                 dtRowColors.Rows.RemoveAt(selrow)
                 dtRowColors.Rows.InsertAt(newrow, destrow)
@@ -510,6 +511,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 newrow("fore") = dr("fore")
                 newrow("back") = dr("back")
                 newrow("font") = dr("font")
+                newrow.ItemArray = dr.ItemArray
 
                 dtRowColors.Rows.RemoveAt(selrow)
                 dtRowColors.Rows.InsertAt(newrow, destrow)
