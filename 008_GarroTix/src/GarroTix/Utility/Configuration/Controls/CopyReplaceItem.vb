@@ -65,12 +65,14 @@ Public Class CopyReplaceItem
         ' Content is drawn first and the shading after it, so the translucent fill tints the text
         ' and images rather than hiding behind them.
         e.Graphics.DrawImage(mvarArrowImage, New Point(8, 8))
-        e.Graphics.DrawString(mvarTitle, New Font(Me.Font.FontFamily, 12), Brushes.Navy, New Point(24, 8))
-        e.Graphics.DrawString(mvarSubTitle, New Font(Me.Font.FontFamily, 8), Brushes.Navy, New Point(24, 30))
-        ' Without an item image that spot stays empty and the two lines keep their places.
-        If Not (mvarItemImage Is Nothing) Then e.Graphics.DrawImage(mvarItemImage, New Point(36, 60))
-        e.Graphics.DrawString(mvarLine1, New Font(Me.Font.FontFamily, 9, FontStyle.Bold), Brushes.Black, New Point(60, 52))
-        e.Graphics.DrawString(mvarLine2, New Font(Me.Font.FontFamily, 8), Brushes.Navy, New Point(60, 70))
+        Using titleFont As New Font(Me.Font.FontFamily, 12), smallFont As New Font(Me.Font.FontFamily, 8), boldFont As New Font(Me.Font.FontFamily, 9, FontStyle.Bold)
+            e.Graphics.DrawString(mvarTitle, titleFont, Brushes.Navy, New Point(24, 8))
+            e.Graphics.DrawString(mvarSubTitle, smallFont, Brushes.Navy, New Point(24, 30))
+            ' Without an item image that spot stays empty and the two lines keep their places.
+            If Not (mvarItemImage Is Nothing) Then e.Graphics.DrawImage(mvarItemImage, New Point(36, 60))
+            e.Graphics.DrawString(mvarLine1, boldFont, Brushes.Black, New Point(60, 52))
+            e.Graphics.DrawString(mvarLine2, smallFont, Brushes.Navy, New Point(60, 70))
+        End Using
 
         ' Pressed shading wins over hover shading, so a click shows the stronger tint even while
         ' the pointer is over the control.
@@ -78,11 +80,15 @@ Public Class CopyReplaceItem
             ' DrawRectangle draws one pixel beyond width and height, so subtracting 1 keeps the
             ' right and bottom border inside the control.
             Dim layoutRect As Rectangle = New Rectangle(0, 0, Me.Width - 1, Me.Height - 1)
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(47, Color.SteelBlue)), layoutRect)
+            Using shadeBrush As New SolidBrush(Color.FromArgb(47, Color.SteelBlue))
+                e.Graphics.FillRectangle(shadeBrush, layoutRect)
+            End Using
             e.Graphics.DrawRectangle(Pens.LightSteelBlue, layoutRect)
         ElseIf (mvarHowered) Then
             Dim layoutRect As Rectangle = New Rectangle(0, 0, Me.Width - 1, Me.Height - 1)
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(15, Color.SteelBlue)), layoutRect)
+            Using shadeBrush As New SolidBrush(Color.FromArgb(15, Color.SteelBlue))
+                e.Graphics.FillRectangle(shadeBrush, layoutRect)
+            End Using
             e.Graphics.DrawRectangle(Pens.LightSteelBlue, layoutRect)
         End If
     End Sub
