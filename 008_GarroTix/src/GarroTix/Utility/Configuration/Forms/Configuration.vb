@@ -99,6 +99,7 @@ Public Class Configuration
     ''' </summary>
     Private Sub m_Load(ByVal Dialog As ConfigurationLoad)
         Dim tempFile As String = ""
+        Dim defaultMasterCatalog As ListViewItem = Nothing
 
         mvarFilename = ""
         DataCtl.Items.Clear()
@@ -139,7 +140,7 @@ Public Class Configuration
                     If masterCatalogNode.InnerText <> "" Then
                         Dim tempFresh2 As Boolean = True
                         For Each li As ListViewItem In DataCtl.Items
-                            If li.Text = masterCatalogNode.InnerText Then
+                            If li.Text = CheckIfMyDocumentFolderCPfolder(masterCatalogNode.InnerText) Then
                                 mvarDefaultMasterCatalog = li
                                 tempFresh2 = False
                                 Exit For
@@ -158,6 +159,7 @@ Public Class Configuration
                     End If
                     If Not mvarDefaultMasterCatalog Is Nothing Then
                         mvarDefaultMasterCatalog.Font = New Font(mvarDefaultMasterCatalog.Font, FontStyle.Bold)
+                        defaultMasterCatalog = mvarDefaultMasterCatalog
                     End If
                 End If
             End If
@@ -175,7 +177,7 @@ Public Class Configuration
                     ' Listed only when the first child is a CDATA section. A plain text child or
                     ' an element produces no item. An empty CDATA falls back to the default folder
                     ' under the client token.
-                    If mainNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If mainNode.ChildNodes.Count > 0 AndAlso mainNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(mainNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             tempFile = CheckIfMyDocumentFolderCPfolder(cdatanode.Value)
@@ -685,6 +687,7 @@ Public Class Configuration
             End If
         End If
 
+        mvarDefaultMasterCatalog = defaultMasterCatalog
         ' Reached only if every block succeeded. An exception leaves the dialog open with a partly
         ' filled list.
         Dialog.Close()
@@ -994,6 +997,20 @@ Public Class Configuration
                         DataCtl.Items.Add(data)
                     Next
 
+                    m_OpenSingle(rootNode, "ExcelFilePath", Main.ConfigurationTypeEnum.ExcelFilePath)
+                    m_OpenSingle(rootNode, "DocumentationFilePath", Main.ConfigurationTypeEnum.DocumentationFilePath)
+                    m_OpenSingle(rootNode, "Location", Main.ConfigurationTypeEnum.Location)
+                    m_OpenSingle(rootNode, "DefaultGraphSchema", Main.ConfigurationTypeEnum.DefaultGraphSchema)
+                    m_OpenSingle(rootNode, "VisualStyle", Main.ConfigurationTypeEnum.VisualStyle)
+                    m_OpenSingle(rootNode, "QatMenus", Main.ConfigurationTypeEnum.QatMenus)
+                    m_OpenSingle(rootNode, "CPDockingWindows", Main.ConfigurationTypeEnum.CPDockingWindows)
+                    m_OpenSingle(rootNode, "ToolTips", Main.ConfigurationTypeEnum.ToolTips)
+                    m_OpenSingle(rootNode, "QatBelowRibbon", Main.ConfigurationTypeEnum.QatBelowRibbon)
+                    m_OpenSingle(rootNode, "Localization", Main.ConfigurationTypeEnum.Localization)
+                    m_OpenSingle(rootNode, "RibbonMinimized", Main.ConfigurationTypeEnum.RibbonMinimized)
+                    m_OpenSingle(rootNode, "ControlPanel", Main.ConfigurationTypeEnum.ControlPanelDefault)
+                    m_OpenSingle(rootNode, "Designer", Main.ConfigurationTypeEnum.Designer)
+
                     mainNode = Main.GetNode(rootNode, "DesignerSettings")
                     For Each node As XmlNode In mainNode.ChildNodes
                         Dim data As ListViewItem = New ListViewItem(node.Attributes("name").Value)
@@ -1055,6 +1072,27 @@ Public Class Configuration
                 Changed = False
             End If
         End With
+    End Sub
+
+    ''' <summary>
+    ''' Reads back the first entry of a single-valued section written by m_Save. ToolTips is
+    ''' written as the section's value attribute instead of a child.
+    ''' </summary>
+    Private Sub m_OpenSingle(ByVal rootNode As XmlNode, ByVal sectionName As String, ByVal typeValue As Main.ConfigurationTypeEnum)
+        Dim sectionNode As XmlNode = Main.GetNode(rootNode, sectionName)
+        Dim text As String = Nothing
+        If sectionNode.HasChildNodes Then
+            text = sectionNode.FirstChild.InnerXml
+        ElseIf Not sectionNode.Attributes("value") Is Nothing Then
+            text = sectionNode.Attributes("value").Value
+        End If
+        If Not text Is Nothing Then
+            Dim data As ListViewItem = New ListViewItem(text)
+            data.Tag = text
+            data.Group = DataCtl.Groups(Main.GetConfigurationGroupTypeName(typeValue))
+            data.ImageIndex = Main.GetConfigurationImageIndex(typeValue)
+            DataCtl.Items.Add(data)
+        End If
     End Sub
 
     ''' <summary>
@@ -1181,6 +1219,7 @@ Public Class Configuration
                     Else
                         m_Save()
                     End If
+                    e.Cancel = mvarChanged
                 ElseIf Result = DialogResult.Cancel Then
                     e.Cancel = True
                 End If
