@@ -210,8 +210,9 @@ Imports System.ComponentModel
         End Get
         Set(ByVal value As Double)
             If Not mvarValue.Equals(value) Then
+                Dim OldValue As Object = mvarValue
                 mvarValue = value
-                OnPropertyChanged([Property].Caption, value)
+                OnPropertyChanged([Property].Value, OldValue)
             End If
         End Set
     End Property
@@ -222,8 +223,9 @@ Imports System.ComponentModel
         End Get
         Set(ByVal value As Double)
             If Not mvarPercentage.Equals(value) Then
+                Dim OldValue As Object = mvarPercentage
                 mvarPercentage = value
-                OnPropertyChanged([Property].Caption, mvarPercentage)
+                OnPropertyChanged([Property].Percentage, OldValue)
             End If
         End Set
     End Property
