@@ -40,8 +40,8 @@ Friend Class RegistryHelper
 
     Public Shared Function WriteValue(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByVal RegistryValueName As String, ByVal RegistryValue As Object) As Boolean
         Dim worked As Boolean = False
+        Dim rs As RegistryKey = Nothing
         Try
-            Dim rs As RegistryKey
             rs = RegistryKey.OpenSubKey(RegistrySubKey, True)
             If rs Is Nothing Then
                 rs = RegistryKey.CreateSubKey(RegistrySubKey)
@@ -50,14 +50,16 @@ Friend Class RegistryHelper
             worked = True
         Catch ex As Exception
 
+        Finally
+            If Not rs Is Nothing Then rs.Close()
         End Try
         Return worked
     End Function
 
     Public Shared Function ReadValue(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByVal RegistryValueName As String, ByRef RegistryValue As Object) As Boolean
         Dim worked As Boolean = False
+        Dim rs As RegistryKey = Nothing
         Try
-            Dim rs As RegistryKey
             rs = RegistryKey.OpenSubKey(RegistrySubKey, True)
             If rs Is Nothing Then
                 Throw New Exception("The required registry key does not exist")
@@ -66,14 +68,16 @@ Friend Class RegistryHelper
             worked = True
         Catch ex As Exception
 
+        Finally
+            If Not rs Is Nothing Then rs.Close()
         End Try
         Return worked
     End Function
 
     Public Shared Function DeleteValue(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByVal RegistryValueName As String) As Boolean
         Dim worked As Boolean = False
+        Dim rs As RegistryKey = Nothing
         Try
-            Dim rs As RegistryKey
             rs = RegistryKey.OpenSubKey(RegistrySubKey, True)
             If Not rs Is Nothing Then
                 rs.DeleteValue(RegistryValueName)
@@ -81,6 +85,8 @@ Friend Class RegistryHelper
             End If
         Catch ex As Exception
 
+        Finally
+            If Not rs Is Nothing Then rs.Close()
         End Try
         Return worked
     End Function
@@ -99,7 +105,8 @@ Friend Class RegistryHelper
     Public Shared Function CreateSubKey(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String) As Boolean
         Dim worked As Boolean = False
         Try
-            RegistryKey.CreateSubKey(RegistrySubKey)
+            Dim rc As RegistryKey = RegistryKey.CreateSubKey(RegistrySubKey)
+            If Not rc Is Nothing Then rc.Close()
             worked = True
         Catch ex As Exception
 
@@ -109,8 +116,8 @@ Friend Class RegistryHelper
 
     Public Shared Function GetAllValueNames(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByRef ValueNames() As String) As Boolean
         Dim worked As Boolean = False
+        Dim rc As RegistryKey = Nothing
         Try
-            Dim rc As RegistryKey
             rc = RegistryKey.OpenSubKey(RegistrySubKey)
             If Not rc Is Nothing Then
                 ValueNames = rc.GetValueNames
@@ -118,13 +125,15 @@ Friend Class RegistryHelper
             End If
         Catch ex As Exception
 
+        Finally
+            If Not rc Is Nothing Then rc.Close()
         End Try
         Return worked
     End Function
 
     Public Shared Function GetAllValues(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByRef Values As SortedList) As Boolean
         Dim worked As Boolean = False
-        Dim rc As RegistryKey
+        Dim rc As RegistryKey = Nothing
         Dim RegistryRootKey As Object = Nothing
         Dim i As Integer
         Values = New SortedList
@@ -133,21 +142,25 @@ Friend Class RegistryHelper
             If Not rc Is Nothing Then
                 Dim Names() As String = rc.GetValueNames
                 For i = Names.GetLowerBound(0) To Names.GetUpperBound(0)
-                    ReadValue(RegistryKey, RegistrySubKey, Names(i), RegistryRootKey)
+                    If Not ReadValue(RegistryKey, RegistrySubKey, Names(i), RegistryRootKey) Then
+                        Throw New Exception("A registry value could not be read")
+                    End If
                     Values.Add(Names(i), RegistryRootKey)
                 Next
                 worked = True
             End If
         Catch ex As Exception
 
+        Finally
+            If Not rc Is Nothing Then rc.Close()
         End Try
         Return worked
     End Function
 
     Public Shared Function GetAllSubKeys(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByRef SubKeys() As String) As Boolean
         Dim worked As Boolean = False
+        Dim rc As RegistryKey = Nothing
         Try
-            Dim rc As RegistryKey
             rc = RegistryKey.OpenSubKey(RegistrySubKey)
             If Not rc Is Nothing Then
                 SubKeys = rc.GetSubKeyNames
@@ -155,20 +168,22 @@ Friend Class RegistryHelper
             End If
         Catch ex As Exception
 
+        Finally
+            If Not rc Is Nothing Then rc.Close()
         End Try
         Return worked
     End Function
 
     Public Shared Function SubKeyExists(ByVal RegistryKey As RegistryKey, ByVal RegistrySubKey As String, ByVal SubKeyName As String) As Boolean
         Dim worked As Boolean = False
+        Dim rc As RegistryKey = Nothing
         Try
-            Dim rc As RegistryKey
             Dim i As Integer
             rc = RegistryKey.OpenSubKey(RegistrySubKey)
             If Not rc Is Nothing Then
                 Dim SubKeys() As String = rc.GetSubKeyNames
                 For i = SubKeys.GetLowerBound(0) To SubKeys.GetUpperBound(0)
-                    If SubKeys(i) = SubKeyName Then
+                    If String.Equals(SubKeys(i), SubKeyName, StringComparison.OrdinalIgnoreCase) Then
                         worked = True
                         Exit For
                     End If
@@ -176,6 +191,8 @@ Friend Class RegistryHelper
             End If
         Catch ex As Exception
 
+        Finally
+            If Not rc Is Nothing Then rc.Close()
         End Try
         Return worked
     End Function
