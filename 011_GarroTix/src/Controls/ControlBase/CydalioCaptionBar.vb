@@ -115,7 +115,7 @@ Public Class CydalioCaptionBar
         End Get
         Set(ByVal Value As Image)
             mvarImage = Value
-
+            Invalidate()
         End Set
     End Property
 
@@ -222,8 +222,12 @@ Public Class CydalioCaptionBar
             mvarTextBounds.Width, _
             mvarTextBounds.Height)
 
-        g.DrawString(Caption, fnt1, shadow, drawRectF, strdTextFormat)
-        shadow.Dispose()
+        Try
+            g.DrawString(Caption, fnt1, shadow, drawRectF, strdTextFormat)
+        Finally
+            shadow.Dispose()
+            strdTextFormat.Dispose()
+        End Try
 
     End Sub
 
@@ -594,21 +598,20 @@ Public Class CydalioCaptionBar
     ''' or height in bounds makes the Bitmap constructor throw.
     ''' </summary>
     Private Sub DrawImageDisabled(ByVal g As Graphics, ByVal image As Image, ByVal bounds As Rectangle, ByVal backColor As Color)
-        Dim bitmap As New Bitmap(bounds.Width, bounds.Height)
-        Dim bitmapGraphics As Graphics = Graphics.FromImage(bitmap)
-        Dim matrix As New ColorMatrix()
-        ' Matrix33 scales alpha, so an opaque pixel is drawn at about 178 of 255.
-        matrix.Matrix33 = 0.7F
-        Dim attributes As New ImageAttributes()
-        attributes.SetColorMatrix(matrix)
-        ' This draws at the image's own size from the bitmap origin. backColor is the background
-        ' the greyed image is meant to contrast with.
-        ControlPaint.DrawImageDisabled(bitmapGraphics, image, 0, 0, backColor)
-        bitmapGraphics.Dispose()
-        ' The source rectangle equals the bitmap size in pixels, so the bitmap is copied one to
-        ' one into bounds.
-        g.DrawImage(bitmap, bounds, 0, 0, bounds.Width, bounds.Height, GraphicsUnit.Pixel, attributes)
-        bitmap.Dispose()
+        Using bitmap As New Bitmap(bounds.Width, bounds.Height), attributes As New ImageAttributes()
+            Using bitmapGraphics As Graphics = Graphics.FromImage(bitmap)
+                Dim matrix As New ColorMatrix()
+                ' Matrix33 scales alpha, so an opaque pixel is drawn at about 178 of 255.
+                matrix.Matrix33 = 0.7F
+                attributes.SetColorMatrix(matrix)
+                ' This draws at the image's own size from the bitmap origin. backColor is the background
+                ' the greyed image is meant to contrast with.
+                ControlPaint.DrawImageDisabled(bitmapGraphics, image, 0, 0, backColor)
+            End Using
+            ' The source rectangle equals the bitmap size in pixels, so the bitmap is copied one to
+            ' one into bounds.
+            g.DrawImage(bitmap, bounds, 0, 0, bounds.Width, bounds.Height, GraphicsUnit.Pixel, attributes)
+        End Using
     End Sub
 
     ''' <summary>
