@@ -26,6 +26,7 @@ Public Class SuperButton
     ''' Text size drives the layout, so bounds are recalculated before the repaint.
     ''' </summary>
     Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
+        MyBase.OnTextChanged(e)
         Recalculate()
         Invalidate()
     End Sub
@@ -47,6 +48,7 @@ Public Class SuperButton
 
     Protected Overridable Sub DrawButtonImage(ByVal g As Graphics)
         Dim bm As Bitmap
+        Dim ownsBitmap As Boolean = False
 
         ' A directly assigned Image wins over the ImageList entry. CType needs it to be a Bitmap,
         ' or an InvalidCastException is thrown.
@@ -56,7 +58,10 @@ Public Class SuperButton
             If ImageIndex = -1 Then
                 Exit Sub
             End If
-            bm = New Bitmap(mvarImageList.Images(ImageIndex))
+            Using listImage As Image = mvarImageList.Images(ImageIndex)
+                bm = New Bitmap(listImage)
+            End Using
+            ownsBitmap = True
         End If
 
         If Not bm Is Nothing Then
@@ -64,7 +69,13 @@ Public Class SuperButton
             ' offset of 12 - 8 = 4. CInt rounds halves to even, so 2.5 becomes 2 and 3.5 becomes
             ' 4.
             Dim yPoint As Integer = mvarDrawBounds.Y + CInt(mvarImageBounds.Height / 2) - CInt(bm.Height / 2)
-            g.DrawImage(bm, mvarImageBounds.X, yPoint)
+            Try
+                g.DrawImage(bm, mvarImageBounds.X, yPoint)
+            Finally
+                If ownsBitmap Then
+                    bm.Dispose()
+                End If
+            End Try
         End If
     End Sub
 
@@ -113,8 +124,12 @@ Public Class SuperButton
         'Create the bounding rectangle of the text
         Dim FileBounds As New RectangleF(mvarTextBounds.X, yPoint, mvarTextBounds.Width, mvarTextBounds.Height)
 
-        g.DrawString(Text, MyFont, myBrush, FileBounds, myStringFormat)
-        myBrush.Dispose()
+        Try
+            g.DrawString(Text, MyFont, myBrush, FileBounds, myStringFormat)
+        Finally
+            myBrush.Dispose()
+            myStringFormat.Dispose()
+        End Try
     End Sub
 
     <Category("SuperButton")> _
@@ -162,13 +177,16 @@ Public Class SuperButton
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
         mvarMouseDown = True
+        MyBase.OnMouseDown(e)
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         mvarMouseDown = False
+        MyBase.OnMouseUp(e)
     End Sub
 
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseMove(e)
 
         ' While a button is held, hover redraws are skipped until the mouse is released.
         If mvarMouseDown Then
@@ -178,15 +196,18 @@ Public Class SuperButton
             End If
             ' Hover text is drawn straight onto the window without invalidating, so the next full
             ' paint replaces it.
-            Dim g As Graphics = CreateGraphics()
-            DrawButtonText(g, True)
+            Using g As Graphics = CreateGraphics()
+                DrawButtonText(g, True)
+            End Using
         End If
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
+        MyBase.OnMouseLeave(e)
         ' Redraws the text in its normal or inactive colour over the hover colour.
-        Dim g As Graphics = CreateGraphics()
-        DrawButtonText(g)
+        Using g As Graphics = CreateGraphics()
+            DrawButtonText(g)
+        End Using
     End Sub
 
 End Class
