@@ -241,12 +241,12 @@ Namespace Controls.ControlBase
             ' Flooring goes through text, and both ToString and Parse use the current culture.
             ' Negative values move away from zero, so -2.5 gives -3. NaN, infinities and values
             ' outside the Decimal range throw.
-            Return Decimal.ToInt32(Decimal.Floor(Decimal.Parse(value.ToString)))
+            Return Decimal.ToInt32(Decimal.Floor(Decimal.Parse(value.ToString, System.Globalization.NumberStyles.Float)))
         End Function
 
         ''' <summary>
         ''' Draws a sunken edge two pixels thick: dark lines on the top and left, light lines on the
-        ''' bottom and right. The right and bottom lines use Width - 1 and Height - 1 directly as
+        ''' bottom and right. The right and bottom lines use Right - 1 and Bottom - 1 as
         ''' coordinates.
         ''' </summary>
         Protected Overridable Sub DrawBorder3D(ByVal MyGraphics As Graphics, ByVal MyRectangle As Rectangle)
@@ -255,22 +255,22 @@ Namespace Controls.ControlBase
             MyGraphics.SmoothingMode = SmoothingMode.Default
 
             'Draw the outside border
-            MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.Width - 1, MyRectangle.Y)
-            MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.X, MyRectangle.Height - 1)
+            MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.Right - 1, MyRectangle.Y)
+            MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.X, MyRectangle.Bottom - 1)
 
             '2nd border
-            MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.Width - 1, MyRectangle.Y + 1)
-            MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.X + 1, MyRectangle.Height - 1)
+            MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.Right - 1, MyRectangle.Y + 1)
+            MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.X + 1, MyRectangle.Bottom - 1)
 
             '3rd border
-            MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.X + 1, MyRectangle.Height - 2, MyRectangle.Width - 2, MyRectangle.Height - 2)
+            MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.X + 1, MyRectangle.Bottom - 2, MyRectangle.Right - 2, MyRectangle.Bottom - 2)
             ' The light lines are drawn after the dark ones, so they overwrite the shared corner
             ' pixels.
-            MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.Width - 2, MyRectangle.Y + 1, MyRectangle.Width - 2, MyRectangle.Height - 2)
+            MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.Right - 2, MyRectangle.Y + 1, MyRectangle.Right - 2, MyRectangle.Bottom - 2)
 
             'ditto
-            MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.X, MyRectangle.Height - 1, MyRectangle.Width - 1, MyRectangle.Height - 1)
-            MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.Width - 1, MyRectangle.Y, MyRectangle.Width - 1, MyRectangle.Height - 1)
+            MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.X, MyRectangle.Bottom - 1, MyRectangle.Right - 1, MyRectangle.Bottom - 1)
+            MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.Right - 1, MyRectangle.Y, MyRectangle.Right - 1, MyRectangle.Bottom - 1)
         End Sub
 
         Public Overridable Sub InvokePaint(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -295,7 +295,7 @@ Namespace Controls.ControlBase
 
 #Region " Colors "
 
-        <DefaultValue(GetType(Color), "Window")> _
+        <DefaultValue(GetType(Color), "Control")> _
         <Category("SuperComponent")> _
         <Description("The primary background color used to display text and graphics in the control.")> _
         Public Property BackColor1() As Color
@@ -316,7 +316,7 @@ Namespace Controls.ControlBase
 
         <Category("SuperComponent")> _
         <Description("The secondary background color used to paint the control.")> _
-        <DefaultValue(GetType(Color), "Window")> _
+        <DefaultValue(GetType(Color), "Control")> _
         Public Property BackColor2() As Color
             Get
                 Return mvarBackColour2
@@ -421,7 +421,7 @@ Namespace Controls.ControlBase
                 If mvarCurveMode <> Value Then
                     Dim l_MyOldValue As Object = mvarCurveMode
                     mvarCurveMode = Value
-                    OnPropertyChanged(PropertyEnum.Curvature, l_MyOldValue)
+                    OnPropertyChanged(PropertyEnum.CurveMode, l_MyOldValue)
                 End If
             End Set
         End Property
@@ -478,9 +478,8 @@ Namespace Controls.ControlBase
                 Return mvarText
             End Get
             Set(ByVal Value As String)
-                mvarText = Value
-
                 Dim l_MyOldValue As String = mvarText
+
                 mvarText = Value
                 OnPropertyChanged(PropertyEnum.Text, l_MyOldValue)
             End Set
