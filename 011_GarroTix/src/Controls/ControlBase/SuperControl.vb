@@ -151,7 +151,7 @@ Namespace Controls.ControlBase
                 ' This is a reference comparison, so assigning a distinct Font with identical
                 ' settings still redefines and recalculates.
                 If Not (Value Is MyBase.Font) Then
-                    If (Value Is SystemInformation.MenuFont) Then
+                    If (Value.Equals(SystemInformation.MenuFont)) Then
                         mvarDefaultFont = True
                     Else
                         mvarDefaultFont = False
@@ -190,12 +190,12 @@ Namespace Controls.ControlBase
         End Property
 
         ''' <summary>
-        ''' The base call raises the Paint event first, so DoPaint fills the background over
-        ''' anything the Paint handlers drew.
+        ''' DoPaint fills the background first, then the base call raises the Paint event, so
+        ''' anything the Paint handlers draw appears on top.
         ''' </summary>
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-            MyBase.OnPaint(e)
             DoPaint(e)
+            MyBase.OnPaint(e)
         End Sub 'OnPaint() 
 
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
@@ -342,7 +342,7 @@ Namespace Controls.ControlBase
                 If Not mvarCurveMode = Value Then
                     Dim oldValue As Object = mvarCurveMode
                     mvarCurveMode = Value
-                    OnPropertyChanged(PropertyEnum.Curvature, oldValue)
+                    OnPropertyChanged(PropertyEnum.CurveMode, oldValue)
                 End If
             End Set
         End Property
@@ -491,7 +491,7 @@ Namespace Controls.ControlBase
         ''' </summary>
         Protected Overridable Sub SetDefaultControlStyles()
             SetStyle(ControlStyles.DoubleBuffer, True)
-            SetStyle(ControlStyles.AllPaintingInWmPaint, False)
+            SetStyle(ControlStyles.AllPaintingInWmPaint, True)
             SetStyle(ControlStyles.ResizeRedraw, True)
             SetStyle(ControlStyles.UserPaint, True)
             SetStyle(ControlStyles.SupportsTransparentBackColor, True)
