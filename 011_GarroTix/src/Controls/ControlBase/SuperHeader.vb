@@ -506,8 +506,8 @@ Partial Public Class SuperHeader
                 MyPath.AddRectangle(Rectangle.Inflate(MyBounds, -MyBorder, -MyBorder))
             Else
 
-                ' The path is built from the width and height alone, starting at MyBorder, not at
-                ' the bounds' X and Y.
+                ' The path is built from the width and height alone, starting at MyBorder, and is
+                ' then moved to the bounds' X and Y.
                 Dim w, h As Integer
 
                 ' saftey margin, to ensure that bordering does not go outside of shape
@@ -559,6 +559,10 @@ Partial Public Class SuperHeader
                 ' Closes the gap from the top-left arc back to the top-right arc, giving the top
                 ' edge.
                 MyPath.CloseFigure()
+                Using MyMatrix As New Matrix()
+                    MyMatrix.Translate(MyBounds.X, MyBounds.Y)
+                    MyPath.Transform(MyMatrix)
+                End Using
             End If
 
         Catch ex As Exception
@@ -586,7 +590,7 @@ Partial Public Class SuperHeader
         ' ellipsis instead of running past it.
         MyStringFormat.Trimming = StringTrimming.EllipsisCharacter
         MyStringFormat.Alignment = StringAlignment.Near
-        MyStringFormat.HotkeyPrefix = Drawing.Text.HotkeyPrefix.Show
+        MyStringFormat.HotkeyPrefix = Drawing.Text.HotkeyPrefix.None
         Dim r As RectangleF
 
         ' Centres the text vertically in the text area, measured from the top of the draw bounds.
@@ -600,6 +604,7 @@ Partial Public Class SuperHeader
         g.DrawString(mvarText, MyFont, MyBrush, r, MyStringFormat)
 
         MyBrush.Dispose()
+        MyStringFormat.Dispose()
     End Sub
 
     Protected Overrides Sub DrawPicture(ByVal g As System.Drawing.Graphics)
