@@ -229,10 +229,10 @@ Namespace Controls.ControlBase
                     Dim mvarLocation As Drawing.Point
                     Dim mvarPoint As Drawing.Point
 
-                    mvarNum = m.LParam.ToInt32()
+                    mvarNum = CInt((m.LParam.ToInt64() << 32) >> 32)
                     ' The low word of LParam is X and the high word is Y, in client coordinates.
                     ' For example, 1310768 (&H140030) gives X 48 and Y 20.
-                    mvarLocation = New Drawing.Point(mvarNum Mod 65536, mvarNum \ 65536)
+                    mvarLocation = New Drawing.Point((mvarNum << 16) >> 16, mvarNum >> 16)
                     ' This is converted back to screen coordinates only because GetHitTest expects
                     ' them.
                     mvarPoint = mvarOwner.PointToScreen(mvarLocation)
@@ -264,16 +264,16 @@ Namespace Controls.ControlBase
                     Dim mvarLocation As Drawing.Point
                     Dim mvarPoint As Drawing.Point
 
-                    mvarNum = m.LParam.ToInt32()
+                    mvarNum = CInt((m.LParam.ToInt64() << 32) >> 32)
                     ' The decoding is the same as for WM_MOUSEMOVE above.
-                    mvarLocation = New Drawing.Point(mvarNum Mod 65536, mvarNum \ 65536)
+                    mvarLocation = New Drawing.Point((mvarNum << 16) >> 16, mvarNum >> 16)
                     mvarPoint = mvarOwner.PointToScreen(mvarLocation)
 
                     If GetHitTest(mvarPoint) Then
                         ' Swallow the WM_LBUTTONDOWN and handle it ourselves using the 
                         ' correct View.
 
-                        If m.WParam.ToInt32() = 1 Then
+                        If (m.WParam.ToInt32() And 1) = 1 Then
                             ' Mouse button down is something in WParam.
                             mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.Left, 1, mvarLocation.X, mvarLocation.Y, 0))
                         Else
