@@ -181,7 +181,7 @@ Public Class SuperPanelTop
             If mvarCurveMode <> Value Then
                 Dim OldValue As Object = mvarCurveMode
                 mvarCurveMode = Value
-                OnPropertyChanged(PropertyEnum.Curvature, OldValue)
+                OnPropertyChanged(PropertyEnum.CurveMode, OldValue)
             End If
         End Set
     End Property
@@ -193,7 +193,7 @@ Public Class SuperPanelTop
             Return mvarImageList
         End Get
         Set(ByVal value As System.Windows.Forms.ImageList)
-            If value IsNot Nothing Then
+            If value IsNot mvarImageList Then
                 Dim oldValue As Object = mvarImageList
                 mvarImageList = value
                 Invalidate()
