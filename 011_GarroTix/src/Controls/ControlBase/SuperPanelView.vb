@@ -61,6 +61,7 @@ Public Class SuperPanelView
     ''' The gradients stretch to the bounds, so a new size needs a full repaint.
     ''' </summary>
     Protected Overloads Overrides Sub OnResize(ByVal eventargs As System.EventArgs)
+        MyBase.OnResize(eventargs)
         Invalidate()
     End Sub
 
@@ -87,7 +88,7 @@ Public Class SuperPanelView
 
             ' The clip stays on this Graphics for the rest of the paint, so later drawing outside
             ' myRect is cut off.
-            e.Graphics.Clip = New Region(myRect)
+            e.Graphics.SetClip(myRect)
 
             'Set the region to the shape no 1 extra pixel edge
             If mvarGradientMode = LinearGradientMode.None Then
@@ -188,6 +189,7 @@ Public Class SuperPanelView
         g.DrawString(mvarPanelText, mvarFont, mysb, mysRect, mysf)
 
         mysb.Dispose()
+        mysf.Dispose()
 
     End Sub
 
@@ -453,7 +455,7 @@ Public Class SuperPanelView
         'FontFamily:Tahoma;FontSize:8.25;FontStyle:Bold;GraphicsUnit:Point;
 
         Result = Result & "FontFamily:" & PanelFont.FontFamily.Name & ";"
-        ' Size.ToString and the CInt that reads it back both use the current culture, so the
+        ' Size.ToString and the CSng that reads it back both use the current culture, so the
         ' decimal separator depends on the machine.
         Result = Result & "FontSize:" & PanelFont.Size.ToString() & ";"
         Result = Result & "FontStyle:" & PanelFont.Style.ToString() & ";"
@@ -487,7 +489,7 @@ Public Class SuperPanelView
             Return MyString
         End If
         Dim FontFamilyName As String = "Tahoma"
-        Dim FontSize As Integer = 8
+        Dim FontSize As Single = 8
         Dim FontStyleEnum As FontStyle = Font.Style
         Dim MyGraphicUnit As GraphicsUnit = Font.Unit
         Dim BackColor1 As Color = Me.BackColor1
@@ -520,9 +522,9 @@ Public Class SuperPanelView
                             MyParts(CountIn) = MyParts(CountIn).Replace("FontSize:", "")
                             MyParts(CountIn) = MyParts(CountIn).Replace(";", "")
                             If MyParts(CountIn) <> "" Then
-                                ' CInt rounds to a whole number, so the 8.25 size that BuildString
-                                ' writes comes back as 8.
-                                FontSize = CInt(MyParts(CountIn))
+                                ' CSng keeps the fractional part, so the 8.25 size that BuildString
+                                ' writes comes back as 8.25.
+                                FontSize = CSng(MyParts(CountIn))
                             End If
                         Case MyParts(CountIn).Contains("FontStyle:")
                             MyParts(CountIn) = MyParts(CountIn).Replace("FontStyle:", "")
@@ -530,8 +532,8 @@ Public Class SuperPanelView
                             If MyParts(CountIn) <> "" Then
                                 TempString = MyParts(CountIn).ToUpper
 
-                                ' Only a single style matches. A combined value such as "Bold,
-                                ' Italic" equals none of these, and the default style stays.
+                                ' A single style matches one of these. A combined value such as
+                                ' "Bold, Italic" is read as a set of flags.
                                 If TempString = FontStyle.Bold.ToString().ToUpper Then
                                     FontStyleEnum = FontStyle.Bold
                                 ElseIf TempString = FontStyle.Italic.ToString().ToUpper Then
@@ -542,6 +544,8 @@ Public Class SuperPanelView
                                     FontStyleEnum = FontStyle.Strikeout
                                 ElseIf TempString = FontStyle.Underline.ToString().ToUpper Then
                                     FontStyleEnum = FontStyle.Underline
+                                ElseIf TempString.Contains(",") Then
+                                    FontStyleEnum = CType([Enum].Parse(GetType(FontStyle), TempString, True), FontStyle)
                                 End If
                             End If
                         Case MyParts(CountIn).Contains("GraphicsUnit:")
@@ -616,9 +620,9 @@ Public Class SuperPanelView
             'Composition of string
             Dim MyFont As New Font(FontFamilyName, CSng(FontSize), FontStyleEnum, MyGraphicUnit)
 
-            ' The font is stored directly without calling DefinePanelFont, so mvarTextHeight and
-            ' the image gaps keep the values worked out for the previous font.
-            mvarPanelFont = MyFont
+            ' DefinePanelFont stores the font and refreshes mvarTextHeight and the image gaps for
+            ' it.
+            DefinePanelFont(MyFont)
             mvarBackColour1 = BackColor1
             mvarBackColour2 = BackColor2
             mvarPanelForeColor = PanelForeColor
