@@ -175,7 +175,7 @@ Class SuperTabControlDesigner
                 xyPoint = New Point(pt Mod 65536, pt \ 65536)
                 pScreen = mvarOwner.PointToScreen(xyPoint)
                 If GetHitTest(pScreen) Then
-                    If m.WParam.ToInt32 = 1 Then
+                    If (m.WParam.ToInt32 And 1) = 1 Then
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.Left, 1, xyPoint.X, xyPoint.Y, 0))
                     Else
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.None, 1, xyPoint.X, xyPoint.Y, 0))
