@@ -204,19 +204,23 @@ Partial Public Class SuperTabStandard
         If mvarHidetabs = False Then
             Dim myX As Integer = mvarPanelTabsRect.Left
             Dim myY As Integer = mvarPanelTabsRect.Bottom - GetPositioninInt(PositionIndex.BorderTop)
-            Dim myWidth As Integer = mvarPanelTabsRect.Width
+            Dim myWidth As Integer = mvarPanelTabsRect.Right
             Dim myHeight As Integer = mvarPanelTabsRect.Bottom - GetPositioninInt(PositionIndex.BorderTop)
             ' A one-pixel divider separates tabs and pages. It runs along the bottom of the tabs
             ' area when tabs are on top, and along its top when they are at the bottom.
             If mvarPositionTop Then
-                e.Graphics.DrawLine(New Pen(mvarDrawBorderColor), myX, myY, myWidth, myHeight)
+                Using dividerPen As New Pen(mvarDrawBorderColor)
+                    e.Graphics.DrawLine(dividerPen, myX, myY, myWidth, myHeight)
+                End Using
                 DrawTopTabPages(e, e.Graphics)
             Else
                 myX = mvarPanelTabsRect.Left
                 myY = mvarPanelTabsRect.Top - GetPositioninInt(PositionIndex.BorderBottom)
-                myWidth = mvarPanelTabsRect.Width
+                myWidth = mvarPanelTabsRect.Right
                 myHeight = mvarPanelTabsRect.Top - GetPositioninInt(PositionIndex.BorderBottom)
-                e.Graphics.DrawLine(New Pen(mvarDrawBorderColor), myX, myY, myWidth, myHeight)
+                Using dividerPen As New Pen(mvarDrawBorderColor)
+                    e.Graphics.DrawLine(dividerPen, myX, myY, myWidth, myHeight)
+                End Using
                 DrawBottomTabPages(e, e.Graphics)
             End If
         End If
@@ -264,7 +268,9 @@ Partial Public Class SuperTabStandard
                     If Not b Is Nothing Then b.Dispose()
                 End Try
                 ' Try to draw a line for the tabarea
-                g.DrawLine(New Pen(mvarDrawBorderColor), rectTab.Left, rectTab.Bottom - 1, rectTab.Right, rectTab.Bottom - 1)
+                Using borderPen As New Pen(mvarDrawBorderColor)
+                    g.DrawLine(borderPen, rectTab.Left, rectTab.Bottom - 1, rectTab.Right, rectTab.Bottom - 1)
+                End Using
                 ' The separator runs on the right edge of each unselected tab, from two pixels
                 ' below its top to just above the pages gap.
                 If mvarDrawSeperator Then
@@ -282,6 +288,10 @@ Partial Public Class SuperTabStandard
             DrawTabPicture(rectTab, page, g, xMax, xDraw)
             DrawTabText(rectTab, page, g, xMax, xDraw)
         Next
+        LightLight.Dispose()
+        BackPen.Dispose()
+        BackDark.Dispose()
+        BackDarkDark.Dispose()
     End Sub
 
     ' DrawBottomTabPages draws the tab pages on the bottom of the control
@@ -325,6 +335,7 @@ Partial Public Class SuperTabStandard
                 If mvarDrawSeperator Then
                     Dim p As New Pen(mvarTextInactiveColor)
                     g.DrawLine(p, rectTab.Right, rectTab.Top + 2, rectTab.Right, rectTab.Bottom - GetPositioninInt(PositionIndex.PagesGapBottom) - 1)
+                    p.Dispose()
                 End If
             End If
             ' Draw the tab image and text
@@ -333,6 +344,10 @@ Partial Public Class SuperTabStandard
             DrawTabPicture(rectTab, page, g, xMax, xDraw)
             DrawTabText(rectTab, page, g, xMax, xDraw)
         Next
+        LightLight.Dispose()
+        BackPen.Dispose()
+        BackDark.Dispose()
+        BackDarkDark.Dispose()
     End Sub
 
     ' DrawTabPicture draws the tab picture
@@ -438,6 +453,8 @@ Partial Public Class SuperTabStandard
             g.DrawString(page.Title, MyFont, fgBrush, rect, fmt)
         End If
         fgBrush.Dispose()
+        fmt.Dispose()
+        If Not MyFont Is Me.Font Then MyFont.Dispose()
     End Sub
 
     ' Return the index in the position array as defined in enum position index in integer
@@ -748,6 +765,7 @@ Partial Public Class SuperTabStandard
             ' Each page is taken out of the host panel and loses its focus and mouse handlers
             ' before the collection empties.
             For Each page As SuperTabPage In mvarSuperPages
+                RemoveHandler page.PropertyChangeEvent, New SuperTabPage.PropertyChangeDelegate(AddressOf OnPagePropertyChanged)
                 RemoveTabPage(page)
             Next
         End If
@@ -1013,6 +1031,21 @@ Partial Public Class SuperTabStandard
         End If
     End Sub
 
+    ' Take replaced page content out of the host panel and remove its handlers
+    Private Sub RemovePageContent(ByVal MyContent As Control)
+        RecursiveMonitor(MyContent, False)
+        RemoveHandler MyContent.MouseDown, AddressOf OnPageMouseDown
+        RemoveHandler MyContent.GotFocus, AddressOf OnPageEnter
+        RemoveHandler MyContent.LostFocus, AddressOf OnPageLeave
+        RemoveHandler MyContent.MouseEnter, AddressOf OnPageMouseEnter
+        RemoveHandler MyContent.MouseLeave, AddressOf OnPageMouseLeave
+        If TypeOf MyContent Is Form Then
+            ControlHelper.RemoveForm(mvarHostPanel, CType(MyContent, Form))
+        Else
+            ControlHelper.Remove(mvarHostPanel.Controls, MyContent)
+        End If
+    End Sub
+
     ' Change to the given page if it is not already selected
     Protected Overrides Sub ChangePage(ByVal MyPage As SuperTabPage)
         ' IndexOf gives -1 for a page not in the collection, and the SelectedPageIndex setter
@@ -1064,9 +1097,9 @@ Partial Public Class SuperTabStandard
                 ' The page control was replaced
                 Dim oldControl As Control = CType(oldValue, Control)
                 If Not oldControl Is Nothing Then
-                    ControlHelper.Remove(Me.Controls, oldControl)
+                    RemovePageContent(oldControl)
                 Else
-                    ControlHelper.Remove(Me.Controls, MyPage)
+                    RemovePageContent(MyPage)
                 End If
                 AddTabPage(MyPage)
                 If mvarSelectedPageIndex <> -1 Then
@@ -1261,6 +1294,7 @@ Partial Public Class SuperTabStandard
                 MyStart = MyStart + (rectTab.Width + 1)
             Next
         End If
+        g.Dispose()
     End Sub
 
     ' Calculates the visual positions and visual BOUNDS of the tabs on the bottom, mirror image of TOP
@@ -1305,6 +1339,7 @@ Partial Public Class SuperTabStandard
                 MyStart = MyStart + (rectTab.Width + 1)
             Next
         End If
+        g.Dispose()
     End Sub
 
     ' Returns total height needed for displaying the tabs
@@ -1405,14 +1440,18 @@ Partial Public Class SuperTabStandard
                 End If
                 If page.Selected Then
                     ' Draw the box for the selected page
-                    e.Graphics.FillRectangle(New SolidBrush(mvarTabBoxInnerColor), New Rectangle(boxX, boxY, boxWidth, boxHeight))
+                    Using innerBrush As New SolidBrush(mvarTabBoxInnerColor)
+                        e.Graphics.FillRectangle(innerBrush, New Rectangle(boxX, boxY, boxWidth, boxHeight))
+                    End Using
                     ' The four border lines stop short of the corners, by one pixel on the
                     ' horizontal lines and two on the vertical ones, which leaves the corners
                     ' open.
-                    e.Graphics.DrawLine(New Pen(mvarTabBoxLineColor), boxX + 1, 1 + boxY, boxX + boxWidth - 1, 1 + boxY)
-                    e.Graphics.DrawLine(New Pen(mvarTabBoxLineColor), boxX, boxY + 2, boxX, boxHeight + boxY - 2)
-                    e.Graphics.DrawLine(New Pen(mvarTabBoxLineColor), boxX + 1, boxY + boxHeight - 1, boxX + boxWidth - 1, boxY + boxHeight - 1)
-                    e.Graphics.DrawLine(New Pen(mvarTabBoxLineColor), boxX + boxWidth, boxY + 2, boxX + boxWidth, boxHeight + boxY - 2)
+                    Using boxPen As New Pen(mvarTabBoxLineColor)
+                        e.Graphics.DrawLine(boxPen, boxX + 1, 1 + boxY, boxX + boxWidth - 1, 1 + boxY)
+                        e.Graphics.DrawLine(boxPen, boxX, boxY + 2, boxX, boxHeight + boxY - 2)
+                        e.Graphics.DrawLine(boxPen, boxX + 1, boxY + boxHeight - 1, boxX + boxWidth - 1, boxY + boxHeight - 1)
+                        e.Graphics.DrawLine(boxPen, boxX + boxWidth, boxY + 2, boxX + boxWidth, boxHeight + boxY - 2)
+                    End Using
                 Else
                     Dim b As New SolidBrush(mvarTabAreaColor)
                     If Not b Is Nothing Then
@@ -1423,6 +1462,7 @@ Partial Public Class SuperTabStandard
                     If mvarDrawSeperator Then
                         Dim p As New Pen(mvarTextInactiveColor)
                         e.Graphics.DrawLine(p, rectTab.Right, rectTab.Top + 2, rectTab.Right, rectTab.Bottom - GetPositioninInt(PositionIndex.PagesGapBottom) - 1)
+                        p.Dispose()
                     End If
                 End If
                 ' Picture and text are laid out inside the box, one pixel right of its left edge
@@ -1437,6 +1477,10 @@ Partial Public Class SuperTabStandard
                 DrawTabPicture(rectTab, page, e.Graphics, xMax, xDraw)
                 DrawTabText(rectTab, page, e.Graphics, xMax, xDraw)
             Next
+            LightLight.Dispose()
+            BackPen.Dispose()
+            BackDark.Dispose()
+            BackDarkDark.Dispose()
         End If
     End Sub
 
@@ -1674,6 +1718,8 @@ Partial Public Class SuperTabStandard
             g.DrawString(page.Title, MyFont, fgBrush, rect, fmt)
         End If
         fgBrush.Dispose()
+        fmt.Dispose()
+        If Not MyFont Is Me.Font Then MyFont.Dispose()
     End Sub
 
     ' Draws the picture of a navigator page, centred vertically
@@ -2156,10 +2202,10 @@ Partial Public Class SuperTabStandard
     Protected Overridable Function StartResizeOperation(ByVal e As MouseEventArgs) As Boolean
         If mvarSuperPages Is Nothing Then Return False
         If mvarSuperPages.Count <= 0 Then Return False
-        mvarPointStart = Me.PointToClient(New Point(e.X, e.Y))
+        mvarPointStart = Me.PointToScreen(New Point(e.X, e.Y))
         ' A resize only starts from inside the thumb and needs at least one page. The start point
         ' is kept for the deltas in ApplyBoundaryToPoint.
-        If mvarPanelThumbRect.Contains(mvarPointStart.X, mvarPointStart.Y) Then
+        If mvarPanelThumbRect.Contains(e.X, e.Y) Then
             mvarPointCurrent = mvarPointStart
             Return True
         Else
@@ -2188,15 +2234,14 @@ Partial Public Class SuperTabStandard
     ' Resize and set boundaries for the Resizable Panel so that it does not go beyond the sides.
     Protected Overridable Sub ApplyBoundaryToPoint(ByRef newCurrent As Point)
         Dim delta As New Point(newCurrent.X - mvarPointStart.X, newCurrent.Y - mvarPointStart.Y)
-        Dim rect As Rectangle = Me.RectangleToScreen(Me.ClientRectangle)
-        ' The client rectangle, in screen coordinates, is shifted by the vertical drag distance to
-        ' test it against the limits.
+        Dim rect As Rectangle = Me.ClientRectangle
+        ' The client rectangle is shifted by the vertical drag distance to test it against the limits.
         rect.Offset(0, delta.Y)
         Dim maxY As Integer = mvarPanelTabsRect.Y - mvarPanelThumbRect.Height
         ' All pages are taken to be as tall as the first one. Item(0) needs a non-empty
         ' collection.
         Dim pagesHeight As Integer = mvarSuperPages.Count * mvarSuperPages.Item(0).DrawBounds.Height
-        Dim minY As Integer = maxY + pagesHeight
+        Dim minY As Integer = maxY - pagesHeight
         ' The top limit is never above the bottom of the header.
         If minY < mvarPanelHeadRect.Bottom Then minY = mvarPanelHeadRect.Bottom
         If rect.Y < minY Then newCurrent.Y = newCurrent.Y + (minY - rect.Y)
