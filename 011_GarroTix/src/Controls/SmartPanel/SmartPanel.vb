@@ -164,7 +164,7 @@ Friend Class SmartPanelDesigner : Inherits ControlDesigner
     Protected Overrides Function GetHitTest(ByVal point As Point) As Boolean
         point = mvarOwner.PointToClient(point)
         For Each panel As SmartPanel In mvarOwner.SmartPanels
-            If panel.ClientRectangle.Contains(point) Then Return True
+            If panel.ClientRectangle.Contains(panel.PointToClient(mvarOwner.PointToScreen(point))) Then Return True
         Next
         Return False
     End Function
