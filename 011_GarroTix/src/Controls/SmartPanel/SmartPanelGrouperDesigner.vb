@@ -154,7 +154,7 @@ Friend Class SmartPanelGrouperDesigner
         point = mvarOwner.PointToClient(point)
 
         For Each a As SmartPanelViewer In mvarOwner.SmartPanelGroups
-            Dim rc As Rectangle = a.ClientRectangle
+            Dim rc As Rectangle = a.Bounds
 
             If rc.Contains(point) Then
                 Return True
@@ -194,7 +194,7 @@ Friend Class SmartPanelGrouperDesigner
                 mousepoint = New Point(coords Mod 65536, coords \ 65536)
                 Dim oScreenPoint As Point = mvarOwner.PointToScreen(mousepoint)
                 If GetHitTest(oScreenPoint) Then
-                    If m.WParam.ToInt32() = 1 Then
+                    If (m.WParam.ToInt32() And 1) = 1 Then
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.Left, 1, mousepoint.X, mousepoint.Y, 0))
                     Else
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.None, 1, mousepoint.X, mousepoint.Y, 0))
