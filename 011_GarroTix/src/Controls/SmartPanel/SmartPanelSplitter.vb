@@ -41,18 +41,24 @@ Public Class SmartPanelSplitter
                 Dim darkdarkPen As New Pen(ControlPaint.DarkDark(baseColor))
                 e.Graphics.DrawLine(darkPen, Width - 2, 0, Width - 2, Height)
                 e.Graphics.DrawLine(darkdarkPen, Width - 1, 0, Width - 1, Height)
+                darkPen.Dispose()
+                darkdarkPen.Dispose()
             Case DockStyle.Left
                 Dim myPen As New Pen(ControlPaint.LightLight(baseColor))
                 e.Graphics.DrawLine(myPen, 1, 0, 1, Height)
+                myPen.Dispose()
             Case DockStyle.Bottom
                 Dim darkPen As New Pen(ControlPaint.Dark(baseColor))
                 Dim darkdarkPen As New Pen(ControlPaint.DarkDark(baseColor))
 
                 e.Graphics.DrawLine(darkPen, 0, Height - 2, Width, Height - 2)
                 e.Graphics.DrawLine(darkdarkPen, 0, Height - 1, Width, Height - 1)
+                darkPen.Dispose()
+                darkdarkPen.Dispose()
             Case DockStyle.Top
                 Dim myPen As New Pen(ControlPaint.LightLight(baseColor))
                 e.Graphics.DrawLine(myPen, 0, 1, Width, 1)
+                myPen.Dispose()
             Case Else
         End Select
 
