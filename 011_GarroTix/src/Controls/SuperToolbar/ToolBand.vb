@@ -279,7 +279,7 @@ Namespace Controls.SuperToolbar
 
             'draw ide border
             If Me.mvarDrawIDEBorder Then
-                ControlPaint.DrawBorder(e.Graphics, Me.mvarClientBounds, Me.mvarDrawIDEBorderColor, CType(16394, ButtonBorderStyle))
+                ControlPaint.DrawBorder(e.Graphics, Me.mvarClientBounds, Me.mvarDrawIDEBorderColor, ButtonBorderStyle.Solid)
             End If
 
             'draw button
@@ -382,7 +382,9 @@ Namespace Controls.SuperToolbar
                             ' Text starts 2 pixels right of the image rectangle. All horizontal
                             ' image and text rectangles share y = 5, inside an outline at y = 3
                             ' that is 4 pixels taller.
-                            buttonBounds = New Rectangle(MyButton.ImageBounds.X + MyButton.ImageBounds.Width + 2, 5, MyButtonTextWidth, MyButtonHeight)
+                            Dim textStart As Integer = MyButton.ImageBounds.X + MyButton.ImageBounds.Width + 2
+                            If MyButtonWidth = 0 Then textStart = MyStart
+                            buttonBounds = New Rectangle(textStart, 5, MyButtonTextWidth, MyButtonHeight)
                             MyButton.TextBounds = buttonBounds
                         End If
 
@@ -487,7 +489,9 @@ Namespace Controls.SuperToolbar
             ' The image is copied into a new Bitmap because MakeTransparent and RotateFlip change
             ' the bitmap they are called on, so the ImageList image stays untouched. The index is
             ' not range-checked here, so callers must check HasImage first.
-            Bitmap = New Bitmap(Me.mvarImageList.Images(MyButton.ImageIndex))
+            Using listImage As Image = Me.mvarImageList.Images(MyButton.ImageIndex)
+                Bitmap = New Bitmap(listImage)
+            End Using
             If Not (Bitmap Is Nothing) Then
                 Bitmap.MakeTransparent()
                 ' Both vertical docks rotate 90 degrees clockwise, matching the vertical text
@@ -504,6 +508,7 @@ Namespace Controls.SuperToolbar
                 Else
                     Me.mvarColors.DrawImageDisabled(g, Bitmap, MyButton.ImageBounds, Me.BackColor)
                 End If
+                Bitmap.Dispose()
             End If
         End Sub
 
@@ -559,6 +564,7 @@ Namespace Controls.SuperToolbar
             End If
 
             textBrush.Dispose()
+            format.Dispose()
         End Sub
 
         ''' <summary>
