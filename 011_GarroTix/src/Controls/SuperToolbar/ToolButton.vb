@@ -19,6 +19,9 @@ Namespace Controls.SuperToolbar
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso mvarPopupMenu IsNot Nothing Then
+                mvarPopupMenu.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
