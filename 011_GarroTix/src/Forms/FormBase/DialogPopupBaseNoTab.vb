@@ -32,7 +32,7 @@ Public Class DialogPopupBaseNoTab
                     Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2010Blue
                 Case ToolStripManager.Renderer.GetType() Is GetType(CubesPlayer.Office2007Renderer.Silver.Office2007Renderer)
                     strAssemblyFile = "Banner_Silver.bmp"
-                    Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2010Blue
+                    Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Silver
                     Me.BackColor = Color.White
             End Select
 
