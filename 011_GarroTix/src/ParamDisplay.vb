@@ -50,7 +50,16 @@ Public Class ParamDisplay
       If rowCount = 1 Then
         TableLayoutPanelParams.RowCount = 1
       End If
+      Dim oldControls(TableLayoutPanelParams.Controls.Count - 1) As Control
+      TableLayoutPanelParams.Controls.CopyTo(oldControls, 0)
       TableLayoutPanelParams.Controls.Clear()
+      For Each oldControl As Control In oldControls
+        Dim oldCell As ParamCell = TryCast(oldControl, ParamCell)
+        If oldCell IsNot Nothing Then
+          RemoveHandler oldCell.ParamButtonClicked, AddressOf OnParamButtonClicked
+          oldCell.Dispose()
+        End If
+      Next
       TableLayoutPanelParams.RowStyles.Clear()
       'asign values to first two cells
       For rownr = 0 To rowCount - 1
