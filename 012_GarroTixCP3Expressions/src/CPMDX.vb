@@ -127,6 +127,7 @@ Public Class CPMDX
                     If Not m_ParametersCheckFor(Dictionary, mvarParameters.Item(Expression.Expression.ToLower).DefaultValue) Then
                         Return False
                     End If
+                    Dictionary.Remove(Expression.Expression.ToLower)
                 End If
             End If
         End If
