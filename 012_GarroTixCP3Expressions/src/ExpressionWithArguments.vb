@@ -579,8 +579,10 @@ Public Class ExpressionWithArguments
       Case "[", """" : SequenceKind = "identifier"
       Case Else : SequenceKind = "bracket"
     End Select
+    ' A line comment may end with the text. The tag's case depends on the rule set: "rem" or "REM".
+    Dim LineComment As Boolean = (Sequence.StartTag = "//" Or Sequence.StartTag = "--" Or UCase(Sequence.StartTag) = "REM")
     If Index > Expression.Length Then
-      If Not (Sequence.StartTag = "//" Or Sequence.StartTag = "--" Or Sequence.StartTag = "rem") Then
+      If Not LineComment Then
         DocumentRuleSet.Messages.Add(New ErrorUnclosedSequence(SequenceKind, Sequence.StartTag, Start + Sequence.StartTag.Length, Mid(Expression, Start + Sequence.StartTag.Length, 100), MyExpression))
       End If
     End If
@@ -624,7 +626,7 @@ Public Class ExpressionWithArguments
           Index += Sequence.EndTag.Length - 1
         End If
         Index += 1
-        If (Index > Expression.Length) And (Level > 0) Then
+        If (Index > Expression.Length) And (Level > 0) And Not LineComment Then
           DocumentRuleSet.Messages.Add(New ErrorUnclosedSequence(SequenceKind, Sequence.StartTag, Start, Mid(Expression, Start + Sequence.StartTag.Length, 100), MyExpression))
         End If
       Loop
