@@ -366,7 +366,7 @@ Public Class WhereExpression
     End Property
     ''' <summary>
     ''' Same search as the axis version: the first function before "on", or else the last word
-    ''' or member wrapped in brackets. Here the wrapped argument's parent is not restored after
+    ''' or member wrapped in brackets. Here too the wrapped argument's parent is restored after
     ''' the add.
     ''' </summary>
     Public ReadOnly Property FirstFunction() As FunctionExpression
@@ -391,7 +391,10 @@ Public Class WhereExpression
             Dim Function1 As New FunctionExpression()
 
             Function1.Arguments.Add(New BracketExpression("("))
+            Dim ParentExpressionTmp As ExpressionWithArguments
+            ParentExpressionTmp = index.ParentExpression
             Function1.Arguments.Add(index)
+            index.ParentExpression = ParentExpressionTmp
             Function1.Arguments.Add(New BracketExpression(")"))
             Return Function1
         End Get
