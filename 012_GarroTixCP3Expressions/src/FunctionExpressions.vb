@@ -284,6 +284,7 @@ End Class
 Public Class VirtualFunctionExpression : Inherits FunctionExpression
     Dim mvarOperand1 As Expression
     Dim mvarOperand2 As Expression
+    Dim mvarIsUnary As Boolean
 
     Public Sub New()
 
@@ -292,6 +293,7 @@ Public Class VirtualFunctionExpression : Inherits FunctionExpression
         ' FunctionExpression(True) adds none of the name and bracket rules, so only the
         ' operand and operator rules below apply.
         MyBase.New(True)
+        mvarIsUnary = IsUnary
         Dim Rule As Rule
         If IsUnary = False Then
             Rule = New Rule("Argument 1", False, -1, False)
@@ -331,7 +333,11 @@ Public Class VirtualFunctionExpression : Inherits FunctionExpression
         MyBase.New(True)
     End Sub
     Friend Overrides Function OnRuleOk(RuleIndex As Integer, Expression As Expression) As Boolean
-        If RuleIndex = 0 Then
+        If mvarIsUnary Then
+            If RuleIndex = 1 Then
+                mvarOperand2 = Expression
+            End If
+        ElseIf RuleIndex = 0 Then
             mvarOperand1 = Expression
         ElseIf RuleIndex = 2 Then
             mvarOperand2 = Expression
