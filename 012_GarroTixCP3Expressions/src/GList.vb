@@ -24,7 +24,7 @@ Public Class GList
     End Sub
 
     Public Function Contains(item As Expression) As Boolean Implements ICollection(Of Expression).Contains
-        Return mvarParentExpression.Arguments.Contains(item)
+        Return item IsNot Nothing AndAlso item.GetType Is mvarType AndAlso mvarParentExpression.Arguments.Contains(item)
     End Function
 
     Public Sub CopyTo(array() As Expression, arrayIndex As Integer) Implements ICollection(Of Expression).CopyTo
@@ -127,9 +127,11 @@ Public Class GList
     ''' Reset puts it back before the first item.
     ''' </summary>
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Reset()
         Return Me
     End Function
     Public Function GetEnumerator1() As IEnumerator(Of Expression)
+        Reset()
         Return Me
     End Function
     Private Function GetEnumerator2() As IEnumerator(Of Expression) Implements IEnumerable(Of Expression).GetEnumerator
