@@ -99,7 +99,7 @@ Public Class MDXDocumentRuleSet
 		crFunctionDefintion = New GarroTix.CP3.Expressions.FunctionDeclaration("sum")
 		crFunctionDefintion.Rules.Add(m_GetNameRule(crFunctionDefintion.Name))
 		crFunctionDefintion.Rules.Add(m_GetOpenFunctionRule())
-		' m_GetMemberRule accepts only a numeric expression.
+		' m_GetMemberRule accepts a numeric expression, a word, a member or a set.
 		crFunctionDefintion.Rules.Add(m_GetMemberRule("Argument 1"))
 		crFunctionDefintion.Rules.Add(m_GetSeparatorRule())
 		crFunctionDefintion.Rules.Add(m_GetMemberRule("Argument 2"))
@@ -162,6 +162,10 @@ Public Class MDXDocumentRuleSet
 		Dim crRule As Rule
 		crRule = New Rule(Name)
 		crRule.Add(New NumericExpression)
+		crRule.Add(New WordExpression(""))
+		crRule.Add(New MemberExpression(True))
+		crRule.Add(New FunctionExpression(True))
+		crRule.Add(New SetFunctionExpression(True))
 		Return crRule
 	End Function
 
@@ -675,10 +679,10 @@ Public Class MDXDocumentRuleSet
 				Case "where"
 					Dim crWhere As WhereExpression
 					crParent = Argument
-					Do Until crParent Is Nothing OrElse TypeOf Argument Is Expressions.FromExpression
+					Do Until crParent Is Nothing OrElse TypeOf crParent Is Expressions.FromExpression
 						crParent = crParent.ParentExpression
 					Loop
-					If TypeOf Argument Is Expressions.FromExpression Then
+					If TypeOf crParent Is Expressions.FromExpression Then
 						If TypeOf crParent.ParentExpression Is Expressions.MDXDocumentExpression Then
 							crWhere = CType(crParent.ParentExpression, MDXDocumentExpression).WhereExpression
 						End If
