@@ -2302,7 +2302,7 @@ Public Partial Class RemoteFilesRepositoryExplorer
         ' A node that still has only the dummy after expanding, such as a repository that could
         ' not be reached, is collapsed again. It then shows its expander rather than the
         ' placeholder line.
-        If myNode.GetNodeCount(False) = 1 And myNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
+        If myNode.GetNodeCount(False) = 1 AndAlso myNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
             'hide the "+" sign
             myNode.Collapse()
         End If
