@@ -92,12 +92,9 @@ Public Class ProjectExplorer
         If FormMain.MainForm.DCWorkspaceExplorer Is Nothing Then Exit Sub
         If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl Is Nothing Then Exit Sub
 
-        ' Page index 3 of TabMain is selected only when the workspace explorer is not hidden.
-        If FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False Then
-            FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
-            FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
-            FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
-        End If
+        FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
+        FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
+        FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
 
         FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.LoadItemInWorkspace(MyItem, MyCreateDesigner)
     End Sub
@@ -106,11 +103,9 @@ Public Class ProjectExplorer
         If FormMain.MainForm.DCWorkspaceExplorer Is Nothing Then Exit Sub
         If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl Is Nothing Then Exit Sub
 
-        If FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False Then
-            FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
-            FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
-            FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
-        End If
+        FormMain.MainForm.DCWorkspaceExplorer.IsHidden = False
+        FormMain.MainForm.DCWorkspaceExplorer.BringToFront()
+        FormMain.MainForm.DCWorkspaceExplorer.TabMain.SelectedPageIndex = 3
 
         FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.LoadItemInWorkspace(MyItem, MyCreateDesigner, False, False, False)
     End Sub
