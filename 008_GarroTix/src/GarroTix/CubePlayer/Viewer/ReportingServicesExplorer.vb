@@ -540,8 +540,8 @@ Cleanup:
         MyForm = Nothing
         If MyName = "" Then Exit Sub
 
-        ' Any error from the server or the lookups below is swallowed without a message, and the
-        ' tree stays as it was.
+        ' Any error from the server or the lookups below is shown in a message, and the tree stays
+        ' as it was.
         Try
 
             Dim MyProperties(0) As ReportingServices.ReportingServices2005.Property
@@ -607,7 +607,7 @@ Cleanup:
 
             Me.AddFolder(Me.SelectedNode, DirectCast(MyFolder, ReportingServices.ObjectModel.Folder))
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, My.Resources.CubePlayerLocalization.ELEMENT_NEW_FOLDER, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
