@@ -34,9 +34,9 @@ Public Class SuperButton
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         'When the control is repainted, repaint the parent header
         'then draw the text over the top
+        ' The base draws the surface and then raises Paint, so the image and text land on top of
+        ' both.
         MyBase.OnPaint(e)
-        ' The surface is drawn first so the image and text land on top of it.
-        DoPaint(e)
 
         If HasImage() Then
             DrawButtonImage(e.Graphics)
