@@ -235,7 +235,7 @@ Namespace Controls.ControlBase
             Invalidate()
         End Sub
 
-        <Category("SuperControl"), Description("The primary background color used to display text and graphics in the control."), DefaultValue(GetType(Color), "Window")> _
+        <Category("SuperControl"), Description("The primary background color used to display text and graphics in the control."), DefaultValue(GetType(Color), "Control")> _
         Public Overridable Property BackColor1() As Color
             Get
                 Return mvarBackColour1
@@ -249,7 +249,7 @@ Namespace Controls.ControlBase
             End Set
         End Property
 
-        <Category("SuperControl"), Description("The secondary background color used to paint the control."), DefaultValue(GetType(Color), "Window")> _
+        <Category("SuperControl"), Description("The secondary background color used to paint the control."), DefaultValue(GetType(Color), "Control")> _
         Public Overridable Property BackColor2() As Color
             Get
                 Return mvarBackColour2
@@ -508,7 +508,7 @@ Namespace Controls.ControlBase
         ''' Floors rather than rounds, so 30.5 gives 30 and -0.5 gives -1.
         ''' </summary>
         Protected Overridable Function DoubleToInt(ByVal value As Double) As Integer
-            Return Decimal.ToInt32(Decimal.Floor(Decimal.Parse(value.ToString)))
+            Return Decimal.ToInt32(Decimal.Floor(Decimal.Parse(value.ToString, System.Globalization.NumberStyles.Float)))
         End Function
 
         ''' <summary>
