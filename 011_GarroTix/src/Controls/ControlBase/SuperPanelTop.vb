@@ -281,7 +281,7 @@ Public Class SuperPanelTop
         ' with the same culture. Decimal.Floor rounds toward negative infinity: 7.5 gives 7, -7.5
         ' gives -8.
         Dim MyDecimal As Decimal
-        MyDecimal = Decimal.Parse(value.ToString())
+        MyDecimal = Decimal.Parse(value.ToString(), System.Globalization.NumberStyles.Float)
         Return Decimal.ToInt32(Decimal.Floor(MyDecimal))
     End Function
 
@@ -289,14 +289,14 @@ Public Class SuperPanelTop
     Shared Sub DrawBorder3D(ByVal MyGraphics As Graphics, ByVal MyRectangle As Rectangle)
         ' Default smoothing keeps the one-pixel lines from being antialiased across two pixels.
         MyGraphics.SmoothingMode = SmoothingMode.Default
-        MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.Width - 1, MyRectangle.Y)
-        MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.X, MyRectangle.Height - 1)
-        MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.Width - 1, MyRectangle.Y + 1)
-        MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.X + 1, MyRectangle.Height - 1)
-        MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.X + 1, MyRectangle.Height - 2, MyRectangle.Width - 2, MyRectangle.Height - 2)
-        MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.Width - 2, MyRectangle.Y + 1, MyRectangle.Width - 2, MyRectangle.Height - 2)
-        MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.X, MyRectangle.Height - 1, MyRectangle.Width - 1, MyRectangle.Height - 1)
-        MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.Width - 1, MyRectangle.Y, MyRectangle.Width - 1, MyRectangle.Height - 1)
+        MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.Right - 1, MyRectangle.Y)
+        MyGraphics.DrawLine(SystemPens.ControlDark, MyRectangle.X, MyRectangle.Y, MyRectangle.X, MyRectangle.Bottom - 1)
+        MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.Right - 1, MyRectangle.Y + 1)
+        MyGraphics.DrawLine(SystemPens.ControlDarkDark, MyRectangle.X + 1, MyRectangle.Y + 1, MyRectangle.X + 1, MyRectangle.Bottom - 1)
+        MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.X + 1, MyRectangle.Bottom - 2, MyRectangle.Right - 2, MyRectangle.Bottom - 2)
+        MyGraphics.DrawLine(SystemPens.ControlLight, MyRectangle.Right - 2, MyRectangle.Y + 1, MyRectangle.Right - 2, MyRectangle.Bottom - 2)
+        MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.X, MyRectangle.Bottom - 1, MyRectangle.Right - 1, MyRectangle.Bottom - 1)
+        MyGraphics.DrawLine(SystemPens.ControlLightLight, MyRectangle.Right - 1, MyRectangle.Y, MyRectangle.Right - 1, MyRectangle.Bottom - 1)
     End Sub
 
     'This method uses the Graphics and ClipRegion parameters from the
