@@ -151,10 +151,10 @@ Class SuperTabControlDesigner
 
         Select Case m.Msg
             Case WM_MOUSEMOVE
-                pt = m.LParam.ToInt32
-                ' lParam packs x in the low 16 bits and y in the high 16 bits. For example, x=30
-                ' and y=5 give 5*65536+30 = 327710; Mod gives 30 and \ gives 5.
-                xyPoint = New Point(pt Mod 65536, pt \ 65536)
+                pt = CInt((m.LParam.ToInt64() << 32) >> 32)
+                ' lParam packs x in the low 16 bits and y in the high 16 bits, each signed. For
+                ' example, x=30 and y=5 give 5*65536+30 = 327710.
+                xyPoint = New Point((pt << 16) >> 16, pt >> 16)
                 ' Converted back to screen coordinates because GetHitTest expects them.
                 pScreen = mvarOwner.PointToScreen(xyPoint)
                 If GetHitTest(pScreen) Then 'handle by ourselves
@@ -171,8 +171,8 @@ Class SuperTabControlDesigner
                     MyBase.WndProc(m)
                 End If
             Case WM_LBUTTONDOWN
-                pt = m.LParam.ToInt32
-                xyPoint = New Point(pt Mod 65536, pt \ 65536)
+                pt = CInt((m.LParam.ToInt64() << 32) >> 32)
+                xyPoint = New Point((pt << 16) >> 16, pt >> 16)
                 pScreen = mvarOwner.PointToScreen(xyPoint)
                 If GetHitTest(pScreen) Then
                     If (m.WParam.ToInt32 And 1) = 1 Then

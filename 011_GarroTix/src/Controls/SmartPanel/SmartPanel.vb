@@ -174,11 +174,11 @@ Friend Class SmartPanelDesigner : Inherits ControlDesigner
         ' and is not passed to the base designer.
         Select Case m.Msg
             Case 512
-                Dim lParam As Integer = m.LParam.ToInt32()
+                Dim lParam As Integer = CInt((m.LParam.ToInt64() << 32) >> 32)
                 ' Win32 packs the x position in the low 16 bits of lParam and y in the high 16
                 ' bits, so lParam &H00320014 gives x 20, y 50. GetHitTest expects screen
                 ' coordinates, so the client point is converted first.
-                Dim ptClient As New Point(lParam Mod 65536, lParam \ 65536)
+                Dim ptClient As New Point((lParam << 16) >> 16, lParam >> 16)
                 Dim ptScreen As Point = mvarOwner.PointToScreen(ptClient)
                 If GetHitTest(ptScreen) Then
                     ' A WParam of exactly 1 means only the left button is held with no other key
@@ -192,8 +192,8 @@ Friend Class SmartPanelDesigner : Inherits ControlDesigner
                     MyBase.WndProc(m)
                 End If
             Case 513
-                Dim lParam As Integer = m.LParam.ToInt32()
-                Dim ptClient As New Point(lParam Mod 65536, lParam \ 65536)
+                Dim lParam As Integer = CInt((m.LParam.ToInt64() << 32) >> 32)
+                Dim ptClient As New Point((lParam << 16) >> 16, lParam >> 16)
                 Dim ptScreen As Point = mvarOwner.PointToScreen(ptClient)
                 If GetHitTest(ptScreen) Then
                     If m.WParam.ToInt32() = 1 Then

@@ -172,10 +172,10 @@ Friend Class SmartPanelGrouperDesigner
 
         Select Case m.Msg
             Case 512  'WM_MOUSEMOVE
-                coords = m.LParam.ToInt32
+                coords = CInt((m.LParam.ToInt64() << 32) >> 32)
                 ' LParam holds x in the low word and y in the high word. For example, 2621456
                 ' gives x = 16 and y = 40.
-                mousepoint = New Point(coords Mod 65536, coords \ 65536)
+                mousepoint = New Point((coords << 16) >> 16, coords >> 16)
                 ' Converted to screen coordinates because GetHitTest expects them.
                 Dim oScreenPoint As Point = mvarOwner.PointToScreen(mousepoint)
                 If GetHitTest(oScreenPoint) Then
@@ -190,8 +190,8 @@ Friend Class SmartPanelGrouperDesigner
                     MyBase.WndProc(m)
                 End If
             Case 513  'WM_LBUTTONDOWN
-                coords = m.LParam.ToInt32
-                mousepoint = New Point(coords Mod 65536, coords \ 65536)
+                coords = CInt((m.LParam.ToInt64() << 32) >> 32)
+                mousepoint = New Point((coords << 16) >> 16, coords >> 16)
                 Dim oScreenPoint As Point = mvarOwner.PointToScreen(mousepoint)
                 If GetHitTest(oScreenPoint) Then
                     If (m.WParam.ToInt32() And 1) = 1 Then
