@@ -196,7 +196,7 @@ Friend Class SmartPanelDesigner : Inherits ControlDesigner
                 Dim ptClient As New Point((lParam << 16) >> 16, lParam >> 16)
                 Dim ptScreen As Point = mvarOwner.PointToScreen(ptClient)
                 If GetHitTest(ptScreen) Then
-                    If m.WParam.ToInt32() = 1 Then
+                    If (m.WParam.ToInt32() And 1) = 1 Then
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.Left, 1, ptClient.X, ptClient.Y, 0))
                     Else
                         mvarOwner.DoMouseDown(New MouseEventArgs(MouseButtons.None, 1, ptClient.X, ptClient.Y, 0))
