@@ -2195,6 +2195,7 @@ Partial Public Class SuperTabStandard
         ' Draw the text
         g.DrawString(page.Title, MyFont, fgBrush, rectTab, fmt)
         fgBrush.Dispose()
+        fmt.Dispose()
     End Sub
 
     '================================================================================================================================
