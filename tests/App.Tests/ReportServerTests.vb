@@ -140,6 +140,29 @@ Public Class ReportServerTests
         Assert.Contains("[Measures].[Amount]", MyRdl)
     End Sub
 
+    ''' <summary>
+    ''' The registered servers' file as the next start reads it: a name it holds, registered again
+    ''' before the list was read, is not written twice; a damaged file is made anew and takes a
+    ''' server.
+    ''' </summary>
+    <Fact>
+    Public Sub RegisterServer_AtANewStart_WritesEachNameOnce_AndMendsADamagedFile()
+        Dim MyFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer", "MyReportingServices", "CPReportingServices.spm-cfg")
+        Dim MyServer As RS.Server = Nothing
+        Assert.True(New GarroTix.CubePlayer.Viewer.ReportClient().RegisterCategory(MyServer, mvarName, mvarReports.Url, Nothing))
+        Dim MyDocument As New System.Xml.XmlDocument()
+        MyDocument.Load(MyFile)
+        Assert.Equal(1, MyDocument.SelectNodes("/Root/Servers/Server/DisplayName").Cast(Of System.Xml.XmlNode)().Count(Function(n) n.InnerText = mvarName))
+
+        Dim MySaved As Byte() = File.ReadAllBytes(MyFile)
+        Try
+            File.WriteAllText(MyFile, "<Root><Servers>")
+            Assert.True(New GarroTix.CubePlayer.Viewer.ReportClient().RegisterCategory(MyServer, mvarName, mvarReports.Url, Nothing))
+        Finally
+            File.WriteAllBytes(MyFile, MySaved)
+        End Try
+    End Sub
+
     Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
