@@ -31,6 +31,24 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub TabPageContentLeavesTheHostPanelWhenReplacedOrCleared()
+        Using tabs As New SuperTabStandard()
+            tabs.Size = New Drawing.Size(300, 200)
+            Dim oldContent As New Panel(), newContent As New Panel()
+            Dim page As New SuperTabPage("A", oldContent)
+            tabs.SuperTabPages.Add(page)
+            Dim host As Control = oldContent.Parent
+            page.Control = newContent
+            Assert.Null(oldContent.Parent)
+            Assert.Same(host, newContent.Parent)
+            ' A cleared page no longer places its content in the control.
+            tabs.SuperTabPages.Clear()
+            page.Control = oldContent
+            Assert.Null(oldContent.Parent)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DimensionTreeHidesEmptyParentsAndRestoresOrder()
         Dim root As New VisibilitySupportedNode("Cube")
         Dim dimension As New VisibilitySupportedNode("Product")
