@@ -248,6 +248,7 @@ Namespace GarroTix.CubePlayer.Viewer
 				If FileName = "" Then
 					Return Result
 				End If
+				Dim CalculatedSetDialog As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor = Nothing
 				Try
 					Dim MyErrorInfo As VirtualErrorInfoBase = Nothing
 					Dim MyOlapLevel As Level = Nothing
@@ -303,7 +304,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
 					CalculatedSetDisplayString = InnerOuterNameCheck(CalculatedSetDisplayString, FileName, ".localset-cfg")
 
-					Dim CalculatedSetDialog As GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor = New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor(MyHeirarchy, CalculatedSetDisplayString, CalculatedSetMdxFormula)
+					CalculatedSetDialog = New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCalculatedSetEditor(MyHeirarchy, CalculatedSetDisplayString, CalculatedSetMdxFormula)
 					CalculatedSetDialog.ImageList16 = Me.ImageList16
 					CalculatedSetDialog.ImageList16Olap = Me.ImageList16Olap
 
@@ -380,6 +381,8 @@ Namespace GarroTix.CubePlayer.Viewer
 				Catch ex As Exception
 					MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
 					Return Nothing
+				Finally
+					If Not CalculatedSetDialog Is Nothing Then CalculatedSetDialog.Dispose()
 				End Try
 			Catch ex As Exception
 
