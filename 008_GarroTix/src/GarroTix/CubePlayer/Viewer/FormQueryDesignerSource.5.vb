@@ -199,6 +199,7 @@ Partial Public Class FormQueryDesignerSource
                     ' differs.
                     MyData2 = ImportLocalCalculatedSet(CType(MyData1, Heirarchy), MyLocalSetsPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Same checks as the local measures case, read from MasterCataLogMeasures.
@@ -229,6 +230,7 @@ Partial Public Class FormQueryDesignerSource
                     ' differs.
                     MyData2 = ImportLocalCalculatedMeasure(CType(MyData1, CPMeasureGroup), MyMeasuresPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Same checks as the local members case, read from MasterCataLogMembers.
@@ -257,6 +259,7 @@ Partial Public Class FormQueryDesignerSource
                     If MyMembersPath.Exists = False Then Exit Try
                     MyData2 = ImportLocalCalculatedMember(CType(MyData1, Heirarchy), MyMembersPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ' Same checks as the local named sets case, read from MasterCataLogNamedSets.
@@ -285,6 +288,7 @@ Partial Public Class FormQueryDesignerSource
                     If MyNamedSetsPath.Exists = False Then Exit Try
                     MyData2 = ImportLocalNamedSet(CType(MyData1, NamedSetGroup), MyNamedSetsPath.FullName)
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
         End Select
     End Sub
