@@ -44,9 +44,10 @@ Partial Public Class FormQueryDesignerSource
     ''' the chosen folder.
     ''' </summary>
     Private Function ImportLocalNamedSet(ByRef MyNamedSetGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSetGroup, ByRef MyLocation As String) As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet
-        Dim MyCatalogDialog As New DialogImportFromMasterCatalog(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CatalogItemTypeEnum.NamedSet)
-        If MyCatalogDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
-        MyLocation = MyCatalogDialog.ItemFolder
+        Using MyCatalogDialog As New DialogImportFromMasterCatalog(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.CatalogItemTypeEnum.NamedSet)
+            If MyCatalogDialog.ShowDialog() <> DialogResult.OK Then Return Nothing
+            MyLocation = MyCatalogDialog.ItemFolder
+        End Using
         If MyLocation Is Nothing OrElse MyLocation = "" Then Return Nothing
         Dim MyFileDialog As New OpenFileDialog()
         MyFileDialog.Filter = "Named Set (.namedset-cfg)|*.namedset-cfg"
