@@ -143,10 +143,10 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' </summary>
         Protected Overloads Overrides Sub DropItemOnSmartPanel(ByRef MySolution As Solution)
             Dim MyHavePanels As Boolean
-            ' This runs for every panel that has no queries, before the null check, so it still
-            ' happens when MySolution is Nothing.
+            ' This seeds the current panel when it has no queries (the others are seeded when they
+            ' become current), before the null check, so it still happens when MySolution is Nothing.
             For Each MyPanel2 As CPInternalPanel In Me.CPInternalPanels
-                If MyPanel2.CPInternalQueries.Count = 0 Then
+                If MyPanel2.CPInternalQueries.Count = 0 AndAlso Not CurrentPanelSource Is Nothing AndAlso Not CurrentPanelSource.QueryDashBoardPanel Is Nothing AndAlso MyPanel2.ID = CurrentPanelSource.QueryDashBoardPanel.ObjectID Then
                     ZabiljeziPrveMjere(MyPanel2)
                 End If
             Next
