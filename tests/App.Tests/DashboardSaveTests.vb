@@ -407,4 +407,34 @@ Public Class DashboardSaveTests
         mvarMain.SolutionClient.UnRegisterStaticReport(MyReport, MyError)
         MyForm.Close()
     End Sub
+
+    ''' <summary>
+    ''' Saved with Register ticked under the name of a dashboard file that is not registered, while
+    ''' another dashboard is: the replace question answered Yes, the file is replaced and registered.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedRegisteredOverAFileNotRegistered_ReplacesItAndRegisters()
+        Dim MyOpened As FormQueryDashboardSource = SavedClosedAndOpened(NewDashboard({"SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]",
+                                                                                    "SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"}))
+        Dim MyName As String = "Board" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim MyFile As String = Path.Combine(mvarMain.SolutionClient.DashBoardDirectory, MyName & ".dashboard-cfg")
+        File.WriteAllText(MyFile, "<QueryDashBoard name=""" & MyName & """ />")
+        Dim MyAsked As Boolean = False
+        Answering(Sub(f)
+                      If TypeOf f Is DialogCreateFile AndAlso Not MyAsked Then
+                          MyAsked = True
+                          CType(Find(f, "txtItemName"), TextBox).Text = MyName
+                          CType(Find(f, "ChkRegister"), CheckBox).CheckState = CheckState.Unchecked
+                          CType(Find(f, "ChkRegister"), CheckBox).CheckState = CheckState.Checked
+                          ' After this tick, so the replace question is answered by the next one.
+                          f.BeginInvoke(New MethodInvoker(Sub() CType(Find(f, "ButtonOk"), Button).PerformClick()))
+                      ElseIf f.GetType().Name.Contains("MessageBox") Then
+                          Dim MyYes As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                          If MyYes IsNot Nothing Then MyYes.PerformClick() Else f.Close()
+                      End If
+                  End Sub, Sub() MyOpened.Save(GarroTix.Utility.Management.DocumentType.MDox))
+        Assert.True(mvarMain.SolutionClient.QueryDashBoards.Item(MyName) IsNot Nothing, "registered")
+        Assert.Contains("QueryDashBoardPanel", File.ReadAllText(MyFile))
+        MyOpened.Close()
+    End Sub
 End Class
