@@ -64,4 +64,25 @@ Public Class KpiResultsTests
         results.OnClose(Nothing, EventArgs.Empty)
         document.OnClose(Nothing, EventArgs.Empty)
     End Sub
+
+    ''' <summary>View KPIs twice, then Close All But This on the second results tab: the first closes.</summary>
+    <Fact>
+    Public Sub KpiResults_CloseAllButThis_ClosesTheOtherKpiResults()
+        Dim window As FormMain = mvarProgram.MainWindow
+        MainWindowTests.Invoke(window, "ViewItem", MainWindowTests.NewDesigner(mvarRoot, mvarServer))
+        Dim document As FormQueryDesignerSource = CType(window.DockingManager.ActiveDocument, FormQueryDesignerSource)
+        Dim tree As TreeView = document.KPIDimensionSource.TreeViewControl
+        tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) TypeOf n.Tag Is GarroTix.Connectors.MSOlap80.AdomdInterop.Server.KPIs)
+        Dim before As FormQueryKPIResultsSource() = window.DockingManager.Documents.OfType(Of FormQueryKPIResultsSource)().ToArray()
+        For i As Integer = 1 To 2
+            MainWindowTests.Invoke(document.KPIDimensionSource, "OnTreeViewMouseDown", tree, New MouseEventArgs(MouseButtons.Right, 1, tree.SelectedNode.Bounds.X + 2, tree.SelectedNode.Bounds.Y + 2, 0))
+            CType(MainWindowTests.Member(document.KPIDimensionSource, "menuViewKPIs"), ToolStripMenuItem).PerformClick()
+        Next
+        Dim results As FormQueryKPIResultsSource() = window.DockingManager.Documents.OfType(Of FormQueryKPIResultsSource)().Except(before).ToArray()
+        Assert.Equal(2, results.Length)
+        ExplorerMenuTests.AnsweringMessageBoxes("No", Sub() MainWindowTests.Invoke(results(1), "MenuCloseAllExceptMe_Click", Nothing, EventArgs.Empty))
+        Assert.DoesNotContain(results(0), window.DockingManager.Documents.OfType(Of FormQueryKPIResultsSource)())
+        results(1).OnClose(Nothing, EventArgs.Empty)
+        document.OnClose(Nothing, EventArgs.Empty)
+    End Sub
 End Class
