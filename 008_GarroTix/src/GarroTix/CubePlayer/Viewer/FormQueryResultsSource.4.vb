@@ -217,6 +217,9 @@ Partial Public Class FormQueryResultsSource
         Dim histori As CPInternalQuery = CPInternalQueries(trenutni_index_u_redo_undo_steku - 2)
         If histori Is Nothing Then Exit Sub
 
+        Dim previousIndex As Integer = trenutni_index_u_redo_undo_steku
+        Dim previousHistori As CPInternalQuery = trenutniHistori
+
         trenutni_index_u_redo_undo_steku = histori.Index
 
         trenutniHistori = histori
@@ -245,6 +248,8 @@ Partial Public Class FormQueryResultsSource
                 End If
             End If
         Catch ex As Exception
+            trenutni_index_u_redo_undo_steku = previousIndex
+            trenutniHistori = previousHistori
         End Try
 
         UpdateHistoryMenus()
@@ -261,6 +266,9 @@ Partial Public Class FormQueryResultsSource
         ' while the index is below Count, which is when Redo is enabled.
         Dim histori As CPInternalQuery = CPInternalQueries(trenutni_index_u_redo_undo_steku)
         If histori Is Nothing Then Exit Sub
+
+        Dim previousIndex As Integer = trenutni_index_u_redo_undo_steku
+        Dim previousHistori As CPInternalQuery = trenutniHistori
 
         trenutni_index_u_redo_undo_steku = histori.Index
 
@@ -290,6 +298,8 @@ Partial Public Class FormQueryResultsSource
                 End If
             End If
         Catch ex As Exception
+            trenutni_index_u_redo_undo_steku = previousIndex
+            trenutniHistori = previousHistori
         End Try
 
         UpdateHistoryMenus()
@@ -304,6 +314,9 @@ Partial Public Class FormQueryResultsSource
 
         Dim histori As CPInternalQuery = CPInternalQueries(CPInternalQueries.Count - 1)
         If histori Is Nothing Then Exit Sub
+
+        Dim previousIndex As Integer = trenutni_index_u_redo_undo_steku
+        Dim previousHistori As CPInternalQuery = trenutniHistori
 
         trenutni_index_u_redo_undo_steku = histori.Index
 
@@ -333,6 +346,8 @@ Partial Public Class FormQueryResultsSource
                 End If
             End If
         Catch ex As Exception
+            trenutni_index_u_redo_undo_steku = previousIndex
+            trenutniHistori = previousHistori
         End Try
 
         UpdateHistoryMenus()
