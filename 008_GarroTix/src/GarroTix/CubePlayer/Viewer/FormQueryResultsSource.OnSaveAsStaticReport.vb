@@ -372,7 +372,7 @@ Partial Public Class FormQueryResultsSource
             Dim locXMLForExchangeXmlDeclaration As System.Xml.XmlDeclaration = locSaveXMLDocument.CreateXmlDeclaration("1.0", "UTF-16", "")
             Dim locSaveStaticReportXMLNode As System.Xml.XmlElement = locSaveXMLDocument.CreateElement("StaticReport")
             locSaveStaticReportXMLNode.SetAttribute("name", locMyItemName)
-            locSaveStaticReportXMLNode.SetAttribute("description", "")
+            locSaveStaticReportXMLNode.SetAttribute("description", locDescription)
             locSaveXMLDocument.AppendChild(locSaveStaticReportXMLNode)
             locSaveXMLDocument.InsertBefore(locXMLForExchangeXmlDeclaration, locSaveStaticReportXMLNode)
             Dim locSaveStaticReportNode As System.Xml.XmlElement = CType(locSaveXMLDocument.CreateElement("QueryStaticReports"), System.Xml.XmlElement)
