@@ -309,6 +309,10 @@ Partial Public Class FormStartPage
                     End If
             End Select
 
+            If String.IsNullOrEmpty(strFolder) Then
+                Exit Sub
+            End If
+
             Try
                 Dim strApplication As String = ""
                 strApplication = FormMain.MainForm.CPConfiguration.Designer.SX4.Trim()
