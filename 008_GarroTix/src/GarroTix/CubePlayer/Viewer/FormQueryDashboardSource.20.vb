@@ -453,6 +453,7 @@ Partial Public Class FormQueryDashboardSource
 			MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 		Finally
 			FormMain.MainForm.Cursor = Cursors.Default
+			FormMain.MainForm.SetPanelStatus("")
 
 		End Try
 
