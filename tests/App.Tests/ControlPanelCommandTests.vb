@@ -100,4 +100,27 @@ Public Class ControlPanelCommandTests
                                                                Sub() CType(WorkspaceTests.Member(MyPanel, "MenuOptionsMore"), ToolStripMenuItem).PerformClick())
         Assert.Equal(MyStyle, MyTile.BuildString())
     End Sub
+
+    ''' <summary>
+    ''' A control panel whose user list starts with an entry of a name only (no account) is still
+    ''' read-only to a user the list does not name.
+    ''' </summary>
+    <Fact>
+    Public Sub PanelOfOtherUsers_StartingWithANameOnly_IsReadOnly()
+        Dim MyPanel As FormStartPage = CType(WorkspaceTests.Member(mvarMain, "DCStartPage"), FormStartPage)
+        Dim MyConfiguration As CPConfiguration = CType(WorkspaceTests.Member(mvarMain, "CPConfiguration"), CPConfiguration)
+        Dim MyFile As String = Path.Combine(Path.GetTempPath(), "R" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".controlPanel-cfg")
+        File.WriteAllText(MyFile, "<Root><Users><User name=""nobody"" /><User name=""nobody"" account=""nowhere"" /></Users></Root>")
+        Dim MyOwn As String = MyConfiguration.ControlPanel
+        Dim MyAnswer As String = MyPanel.StartPage.IsReadOnlyPanel_str
+        Try
+            MyConfiguration.ControlPanel = MyFile
+            MyPanel.StartPage.IsReadOnlyPanel_str = ""
+            Assert.True(CBool(WorkspaceTests.Run(MyPanel, "IsControlPanelReadOnly", MyFile, Nothing, "False")))
+        Finally
+            MyConfiguration.ControlPanel = MyOwn
+            MyPanel.StartPage.IsReadOnlyPanel_str = MyAnswer
+            File.Delete(MyFile)
+        End Try
+    End Sub
 End Class
