@@ -413,9 +413,9 @@ Partial Public Class FormMain
             If Not CPConfiguration.LocalRepositories Is Nothing _
             AndAlso CPConfiguration.LocalRepositories.Count > 0 Then
                 For Each LRepository As LocalRepository In MainForm.CPConfiguration.LocalRepositories
-                    ' The match is case-insensitive through ToUpper. Only the first matching
-                    ' repository is used, because of the Exit For below.
-                    If LRepository.DisplayLocation.ToUpper.Equals(Me.CPConfiguration.RootFolder.ToUpper) Then
+                    ' The match ignores case; a missing location or root folder is no match. Only the
+                    ' first matching repository is used, because of the Exit For below.
+                    If Not LRepository.DisplayLocation Is Nothing AndAlso String.Equals(LRepository.DisplayLocation, Me.CPConfiguration.RootFolder, System.StringComparison.CurrentCultureIgnoreCase) Then
                         If LRepository.LocalRepositoryFolders Is Nothing Then
                             ' If the matching repository has no folders, the repository loop ends
                             ' here and the master catalog menus below are still built.

@@ -303,7 +303,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                                     RootNode = New System.Windows.Forms.TreeNode(item.DisplayName, 164, 164)
                                     RootNode.Tag = item
 
-                                    If item.DisplayLocation.ToUpper.Equals(FormMain.MainForm.CPConfiguration.RootFolder.ToUpper) Then
+                                    If Not item.DisplayLocation Is Nothing AndAlso String.Equals(item.DisplayLocation, FormMain.MainForm.CPConfiguration.RootFolder, System.StringComparison.CurrentCultureIgnoreCase) Then
                                         RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Underline)
                                     Else
                                         RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Regular)
@@ -324,7 +324,7 @@ Partial Public Class LocalFilesRepostioryExplorer
                                 RootNode = New System.Windows.Forms.TreeNode(item.DisplayName, 164, 164)
                                 RootNode.Tag = item
 
-                                If item.DisplayLocation.ToUpper.Equals(FormMain.MainForm.CPConfiguration.RootFolder.ToUpper) Then
+                                If Not item.DisplayLocation Is Nothing AndAlso String.Equals(item.DisplayLocation, FormMain.MainForm.CPConfiguration.RootFolder, System.StringComparison.CurrentCultureIgnoreCase) Then
                                     RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Underline)
                                 Else
                                     RootNode.NodeFont = New System.Drawing.Font(TreeViewControl.Font, Drawing.FontStyle.Regular)
