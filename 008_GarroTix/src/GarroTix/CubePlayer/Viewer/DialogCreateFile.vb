@@ -530,8 +530,8 @@ Public Class DialogCreateFile
 
                 End If
 
-                ' A folder that is already listed is not added twice, and FillCombobox then
-                ' selects the existing entry by path.
+                ' A folder that is already listed is not added twice (its entry is replaced), and
+                ' FillCombobox then selects it by path.
                 Me.locations.Add(loc)
                 Me.mvarItemLocation = loc.ItemPath
                 Me.FillCombobox()
@@ -648,11 +648,11 @@ Public Class DialogCreateFile
         Inherits Generic.List(Of LocationMapping)
         Public Shared Source1 As String = ""
         Public Overloads Sub Add(ByVal location As LocationMapping)
-            ' An entry whose key (the lower-cased path) is already listed is not added again, and
-            ' the existing entry stays in the list unchanged.
-            For Each loc As LocationMapping In Me
-                If loc.Key = location.Key Then
-                    loc = location
+            ' An entry whose key (the lower-cased path) is already listed is not added again; the
+            ' new entry takes the existing one's place.
+            For i As Integer = 0 To Count - 1
+                If Me(i).Key = location.Key Then
+                    Me(i) = location
                     Return
                 End If
             Next
@@ -734,10 +734,10 @@ Public Class DialogCreateFile
             Dim key As String = path.ToLower
             Dim found As LocalRepository = Nothing
             For Each loc As LocationMapping In Me
-                ' This matches by substring containment of the lower-cased key, and the loop does
-                ' not stop on a match. The last matching entry that has a repository folder wins,
-                ' and the result is Nothing when none matches.
-                If (key.Contains(loc.Key) And (Not loc.RepositoryFolder Is Nothing)) Then found = loc.RepositoryFolder.LocalRepository
+                ' This matches when the lower-cased path equals the key or lies below it, and the
+                ' loop does not stop on a match. The last matching entry that has a repository
+                ' folder wins, and the result is Nothing when none matches.
+                If ((key = loc.Key OrElse key.StartsWith(loc.Key & "\")) And (Not loc.RepositoryFolder Is Nothing)) Then found = loc.RepositoryFolder.LocalRepository
             Next
             Return found
         End Function
@@ -813,7 +813,7 @@ Public Class DialogCreateFile
                 ' item "D:\Repo\Objects\Dashboards\Q1" the tail is "Objects\Dashboards\Q1". The
                 ' next line drops the first segment, so the caption reads "<repository name> ...
                 ' Dashboards\Q1".
-                Dim ct As String = ItemPath.Substring(Me.RepositoryPath.Length + 1) 'the tail of the path
+                Dim ct As String = ItemPath.Substring(System.Math.Min(Me.RepositoryPath.Length + 1, ItemPath.Length)) 'the tail of the path
                 ct = ct.Substring(ct.IndexOf("\"c) + 1)
                 Me.Caption = String.Format("{0} ... {1}", Me.RepositoryFolder.LocalRepository.DisplayName, ct)
             End If
