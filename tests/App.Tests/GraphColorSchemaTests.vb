@@ -36,4 +36,28 @@ Public Class GraphColorSchemaTests
             MyDialog.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A mini graph's Schema..., the first scheme clicked and accepted: the scheme string gives
+    ''' each data point's colour under its own number, 1 to 50.
+    ''' </summary>
+    <Fact>
+    Public Sub SchemaChosenForAMiniGraph_KeysEachDataPointsColourByItsNumber()
+        Dim MySchema As QueryGraphColorSchema = Nothing
+        Dim MyText As String = Nothing
+        StaticReportTests.Answering(Of DialogLoadGraphSchema)(
+            Sub(f)
+                Dim MyList As ListView = CType(f.Controls.Find("ListViewControl", True)(0), ListView)
+                Dim MyBounds As Rectangle = MyList.Items(0).Bounds
+                MySchema = CType(MyList.Items(0).Tag, QueryGraphColorSchema)
+                WorkspaceTests.Run(f, "OnListViewControlMouseDown", MyList, New MouseEventArgs(MouseButtons.Left, 1, MyBounds.X + 2, MyBounds.Y + MyBounds.Height \ 2, 0))
+                WorkspaceTests.Run(f, "OnButtonOkClick", Nothing, EventArgs.Empty)
+            End Sub,
+            Sub() MyText = MiniGraphConfigurator.LoadSchema(mvarProgram.MainWindow))
+        Dim MyPairs As String()() = MyText.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(p) p.Split("="c)).ToArray()
+        For n As Integer = 1 To 50
+            Dim MyColour As Integer = CType(GetType(QueryGraphColorSchema).GetProperty("DataPoint" & n & "Color").GetValue(MySchema, Nothing), Drawing.Color).ToArgb()
+            Assert.All(MyPairs.Where(Function(p) p(0) = n.ToString()), Sub(p) Assert.Equal(MyColour.ToString(), p(1)))
+        Next
+    End Sub
 End Class

@@ -598,6 +598,32 @@ Public Class WorkspaceTests
         Assert.True(MyCubeExplorer.IsHidden)
         Assert.True(MyMemberData.IsHidden)
     End Sub
+    ''' <summary>
+    ''' Import... on the designers' folder of the local repository, choosing a file that already
+    ''' lies in that folder and answering Yes to replacing it: the file is still there, unchanged.
+    ''' </summary>
+    <Fact>
+    Public Sub LocalRepository_ImportOfAFileFromItsOwnFolder_KeepsTheFile()
+        Dim MyExplorer As Object = Member(Member(mvarMain, "DCProjectExplorer"), "LFRepostioryExplorer")
+        Dim MyTree As TreeView = CType(Member(MyExplorer, "TreeViewControl"), TreeView)
+        Dim MyRepository As LocalRepository = MyTree.Nodes.Cast(Of TreeNode)().Select(Function(n) TryCast(n.Tag, LocalRepository)).First(Function(r) r IsNot Nothing)
+        Dim MyDesigners As LocalRepositoryFolder = MyRepository.LocalRepositoryFolders.Cast(Of LocalRepositoryFolder)().Single(Function(f) f.FolderType = LocalRepositoryFileEnum.Designers)
+        Dim MyFile As String = Path.Combine(MyDesigners.DisplayLocation.Replace("\"c, "/"c), "Import" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".designer-cfg")
+        File.WriteAllText(MyFile, "<QueryDesigner />")
+        Try
+            Press(MyExplorer, MyTree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Tag Is MyDesigners))
+            ' The file dialog answered as a user answers it: the file's path typed, then Open.
+            Answering(Sub(f)
+                          Dim MyDialog As Object = Member(f, "owner")
+                          CType(Member(MyDialog, "fileNameComboBox"), ComboBox).Text = MyFile
+                          CType(Member(MyDialog, "openSaveButton"), Button).PerformClick()
+                      End Sub, Sub() Choose(MyExplorer, "MenuImport"))
+            Assert.True(File.Exists(MyFile))
+            Assert.Equal("<QueryDesigner />", File.ReadAllText(MyFile))
+        Finally
+            File.Delete(MyFile)
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Of two nodes of one connection (Copy, Paste), Delete on the second removes that node and
