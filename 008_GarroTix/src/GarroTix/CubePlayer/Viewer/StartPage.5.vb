@@ -136,7 +136,7 @@ Partial Public Class StartPage
     ''' page and applies the same header and body styles to the live controls before redrawing.
     ''' </summary>
     Friend Sub SetAsDefault()
-        ' Any exception ends the theme change without a message, and steps already done are not
+        ' Any exception ends the theme change with its message, and steps already done are not
         ' undone. For example, a failure in the tile loop leaves the header and body XML changed
         ' but never saved or redrawn.
         Try
@@ -198,6 +198,7 @@ Partial Public Class StartPage
             ' Redraw comes last so it draws the body and tile styles applied above.
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -263,6 +264,7 @@ Partial Public Class StartPage
             FormMain.MainForm.DCStartPage.MainPanel.ParseString("BackColor1:-2147483645;BackColor2:-2147483629;GradientMode:Vertical;SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -328,6 +330,7 @@ Partial Public Class StartPage
             FormMain.MainForm.DCStartPage.MainPanel.ParseString("BackColor1:8421440;BackColor2:13487516;GradientMode:Vertical;SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -393,6 +396,7 @@ Partial Public Class StartPage
             FormMain.MainForm.DCStartPage.MainPanel.ParseString("BackColor1:8421504;BackColor2:12632256;GradientMode:BackwardDiagonal;SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub

@@ -621,8 +621,8 @@ Partial Public Class StartPage
 
     ''' <summary>
     ''' Applies the silver skin, which is separate from SetAsSilver. It uses a header font of 16
-    ''' instead of 14, a vertical header gradient and a horizontal body gradient. The steps and order
-    ''' match the other themes, but any exception here ends the method silently.
+    ''' instead of 14, a vertical header gradient and a horizontal body gradient. The steps, order
+    ''' and stop with a message on exceptions match the other themes.
     ''' </summary>
     Friend Sub SetAsSilverSkin()
         Try
@@ -766,6 +766,7 @@ Partial Public Class StartPage
                                                                         "SuperNodeSize:NodeSizeMedium;")
             FormMain.MainForm.DCStartPage.MainPanel.Redraw(True)
         Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 #End Region
