@@ -518,7 +518,7 @@ Partial Public Class WorkspaceExplorer
             End If
 
         Catch MyException As Exception
-
+            MessageBox.Show(MyException.Message)
         End Try
 
         If Not (MyCheck = True) Then
@@ -698,7 +698,7 @@ Partial Public Class WorkspaceExplorer
             End If
 
         Catch MyException As Exception
-
+            MessageBox.Show(MyException.Message)
         End Try
 
         If Not (MyCheck = True) Then
