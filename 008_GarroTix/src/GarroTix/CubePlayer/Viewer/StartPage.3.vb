@@ -182,10 +182,13 @@ Partial Public Class StartPage
 
             ' Encoding comes from EncodingUtility, and ReadFile reads back with the same encoding.
             Dim objStreamWriter As New System.IO.StreamWriter(mvarFileName, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            objDocument.Save(objStreamWriter)
-            If Not objStreamWriter Is Nothing Then
-                objStreamWriter.Close()
-            End If
+            Try
+                objDocument.Save(objStreamWriter)
+            Finally
+                If Not objStreamWriter Is Nothing Then
+                    objStreamWriter.Close()
+                End If
+            End Try
 
             Dim objErrorInfo As VirtualErrorInfoBase = Nothing
             ' ReadStartPageXML loads the document from mvarFileName, so it reads the file saved
@@ -362,10 +365,13 @@ Partial Public Class StartPage
             ' dropped, the reload reads whatever path was set before.
             mvarFileName = Name
             Dim objStreamWriter As New System.IO.StreamWriter(Name, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            objDocument.Save(objStreamWriter)
-            If Not objStreamWriter Is Nothing Then
-                objStreamWriter.Close()
-            End If
+            Try
+                objDocument.Save(objStreamWriter)
+            Finally
+                If Not objStreamWriter Is Nothing Then
+                    objStreamWriter.Close()
+                End If
+            End Try
 
             Dim objErrorInfo As VirtualErrorInfoBase = Nothing
             Dim strBuffer As String = ReadFile(Name, objErrorInfo)

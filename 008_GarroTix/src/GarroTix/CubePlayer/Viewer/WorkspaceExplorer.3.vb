@@ -325,10 +325,13 @@ Partial Public Class WorkspaceExplorer
             MyRoot.AppendChild(MyCommand)
             ' False means an existing file at this path is overwritten, not appended to.
             objSw = New StreamWriter(MyFullFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            MyXmlDocument.Save(objSw)
-            If Not (objSw Is Nothing) Then
-                objSw.Close()
-            End If
+            Try
+                MyXmlDocument.Save(objSw)
+            Finally
+                If Not (objSw Is Nothing) Then
+                    objSw.Close()
+                End If
+            End Try
 
             MyEditor = New QueryEditor(MySolution, MyFullFileName)
 
@@ -495,10 +498,13 @@ Partial Public Class WorkspaceExplorer
             MyCommand = MyXmlDocument.CreateElement("QueryProperties")
             MyRoot.AppendChild(MyCommand)
             objSw = New StreamWriter(MyFullFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            MyXmlDocument.Save(objSw)
-            If Not (objSw Is Nothing) Then
-                objSw.Close()
-            End If
+            Try
+                MyXmlDocument.Save(objSw)
+            Finally
+                If Not (objSw Is Nothing) Then
+                    objSw.Close()
+                End If
+            End Try
 
             MyEditor = New QueryEditor(MySolution, MyFullFileName)
 
@@ -678,10 +684,13 @@ Partial Public Class WorkspaceExplorer
             MyCommand = MyXmlDocument.CreateElement("QueryProperties")
             MyRoot.AppendChild(MyCommand)
             objSw = New StreamWriter(MyFullFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            MyXmlDocument.Save(objSw)
-            If Not (objSw Is Nothing) Then
-                objSw.Close()
-            End If
+            Try
+                MyXmlDocument.Save(objSw)
+            Finally
+                If Not (objSw Is Nothing) Then
+                    objSw.Close()
+                End If
+            End Try
 
             MyEditor = New QueryEditor(MySolution, MyFullFileName)
 
