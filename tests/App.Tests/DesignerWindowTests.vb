@@ -299,4 +299,40 @@ Public Class DesignerWindowTests
         Assert.Contains("Generate", MyWindow.QueryDesigner.MdxCommand)
         Assert.True(MyMenu.Checked)
     End Sub
+
+    ''' <summary>
+    ''' Manage Cube Views on the ribbon: a view added, made the default and then renamed keeps its
+    ''' default mark in the dialog's list.
+    ''' </summary>
+    <Fact>
+    Public Sub ManageCubeViews_RenamingTheDefaultView_KeepsItsDefaultMark()
+        Open(NewDesigner())
+        ResultsWindowTests.Click(CType(GetType(FormMain).GetProperty("MenuTGSManageCubeViews", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mvarProgram.MainWindow, Nothing), C1.Win.C1Ribbon.RibbonItem), "MenuTGSManageCubeViews")
+        Dim MyViews As Views = Application.OpenForms.OfType(Of Views)().Last()
+        Dim MyName As String = "V" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        ' The view's window the button opened, named and accepted with OK.
+        Dim Accept As Action(Of String) = Sub(name)
+                                              Dim MyView As GarroTix.CubePlayer.Viewer.View = Application.OpenForms.OfType(Of GarroTix.CubePlayer.Viewer.View)().Last()
+                                              CType(WorkspaceTests.Member(MyView, "NameCtl"), TextBox).Text = name
+                                              CType(WorkspaceTests.Member(MyView, "ButtonOk"), Button).PerformClick()
+                                          End Sub
+        Dim MyButton As Func(Of String, Button) = Function(name) CType(WorkspaceTests.Member(MyViews, name), Button)
+        Dim MyList As ListView = CType(WorkspaceTests.Member(MyViews, "ViewsCtl"), ListView)
+        MyButton("AddCtl").PerformClick()
+        Accept(MyName)
+        Dim MyItem As ListViewItem = MyList.Items.Cast(Of ListViewItem)().Single(Function(i) CType(i.Tag, Server.CubeView).Name = MyName)
+        Try
+            MyItem.Selected = True
+            MyButton("DefaultCtl").PerformClick()
+            Dim MyMark As String = MyItem.SubItems(1).Text.Substring(MyName.Length)
+            Assert.NotEqual("", MyMark)
+            MyButton("EditCtl").PerformClick()
+            Accept(MyName & "b")
+            Assert.Equal(MyName & "b" & MyMark, MyItem.SubItems(1).Text)
+        Finally
+            MyItem.Selected = True
+            ExplorerMenuTests.AnsweringMessageBoxes("Yes", Sub() MyButton("RemoveCtl").PerformClick())
+            MyViews.Close()
+        End Try
+    End Sub
 End Class
