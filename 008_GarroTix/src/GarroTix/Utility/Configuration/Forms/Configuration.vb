@@ -206,7 +206,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim mainNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "Location")
                     Dim strText As String = ""
-                    If mainNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If mainNode.ChildNodes.Count > 0 AndAlso mainNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(mainNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             tempFile = CheckIfMyDocumentFolderCPfolder(cdatanode.Value)
@@ -295,7 +295,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim controlPanelNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "ControlPanel")
                     Dim tempText As String = ""
-                    If controlPanelNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If controlPanelNode.ChildNodes.Count > 0 AndAlso controlPanelNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(controlPanelNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             tempFile = CheckIfMyDocumentFolderCPfolder(cdatanode.Value)
@@ -355,7 +355,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim localizationNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "Localization")
                     Dim strText As String = ""
-                    If localizationNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If localizationNode.ChildNodes.Count > 0 AndAlso localizationNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(localizationNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             strText = cdatanode.Value
@@ -383,7 +383,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim controlPanelNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "VisualStyle")
                     Dim strText As String = ""
-                    If controlPanelNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If controlPanelNode.ChildNodes.Count > 0 AndAlso controlPanelNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(controlPanelNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             strText = cdatanode.Value
@@ -411,7 +411,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim qatBelowribbonNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "QatBelowRibbon")
                     Dim strText As String = ""
-                    If qatBelowribbonNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If qatBelowribbonNode.ChildNodes.Count > 0 AndAlso qatBelowribbonNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(qatBelowribbonNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             strText = cdatanode.Value
@@ -439,7 +439,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim qatMenusNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "QatMenus")
                     Dim strText As String = ""
-                    If qatMenusNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If qatMenusNode.ChildNodes.Count > 0 AndAlso qatMenusNode.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(qatMenusNode.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             strText = cdatanode.Value
@@ -467,7 +467,7 @@ Public Class Configuration
                     Dim userNode As XmlNode = Main.GetUserNode(rootNode)
                     Dim ribbonMinimized As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "RibbonMinimized")
                     Dim strText As String = ""
-                    If ribbonMinimized.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
+                    If ribbonMinimized.ChildNodes.Count > 0 AndAlso ribbonMinimized.ChildNodes(0).GetType Is GetType(XmlCDataSection) Then
                         Dim cdatanode As XmlCDataSection = CType(ribbonMinimized.ChildNodes(0), XmlCDataSection)
                         If Not cdatanode.Value.Equals(String.Empty) Then
                             strText = cdatanode.Value
