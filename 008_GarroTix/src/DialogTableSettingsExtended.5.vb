@@ -143,6 +143,7 @@ Partial Public Class DialogTableSettingsExtended
                 ' The rule is rebuilt as a fresh row, then the old one is removed and the copy
                 ' inserted at the new index.
                 rRowTemp = dtColumnColors.NewRow
+                rRowTemp.ItemArray = iRow.ItemArray
                 rRowTemp("hierarchy") = iRow("hierarchy")
                 rRowTemp("member") = iRow("member")
                 rRowTemp("mcaption") = iRow("mcaption")
@@ -179,6 +180,7 @@ Partial Public Class DialogTableSettingsExtended
                 Dim iRow As DataRow
                 iRow = dtColumnColors.Rows(nRowOld)
                 rRowTemp = dtColumnColors.NewRow
+                rRowTemp.ItemArray = iRow.ItemArray
                 rRowTemp("hierarchy") = iRow("hierarchy")
                 rRowTemp("member") = iRow("member")
                 rRowTemp("mcaption") = iRow("mcaption")

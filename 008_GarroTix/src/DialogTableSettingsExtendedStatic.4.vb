@@ -136,9 +136,10 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 GridColorsColumns.Redraw = False
                 dtColumnColors = GridColorsColumns.DataSource
                 ' The row is copied into a new DataRow because the original is detached by
-                ' RemoveAt. Only the six fields named here are carried over.
+                ' RemoveAt.
                 Dim drr As DataRow = dtColumnColors.Rows(n)
                 Dim drrx As DataRow = dtColumnColors.NewRow
+                drrx.ItemArray = drr.ItemArray
                 drrx.Item("hierarchy") = drr.Item("hierarchy")
                 drrx.Item("member") = drr.Item("member")
                 drrx.Item("mcaption") = drr.Item("mcaption")
@@ -170,6 +171,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 dtColumnColors = GridColorsColumns.DataSource
                 Dim drr As DataRow = dtColumnColors.Rows(n)
                 Dim drrx As DataRow = dtColumnColors.NewRow
+                drrx.ItemArray = drr.ItemArray
                 drrx.Item("hierarchy") = drr.Item("hierarchy")
                 drrx.Item("member") = drr.Item("member")
                 drrx.Item("mcaption") = drr.Item("mcaption")
