@@ -56,4 +56,34 @@ Public Class CPMDXTests
         Assert.All(Looping.DocumentRuleSet.Errors, Sub(E) Assert.IsType(Of ErrorInfiniteLoop)(E))
     End Sub
 
+    <Fact>
+    Public Sub AParameterReferencedTwiceIsNoLoop()
+        Dim Document = Load("cp_mdx @Year as Integer = 2004, @Y2 as Integer = @Year + @Year as " & Query)
+
+        Assert.Empty(Document.DocumentRuleSet.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub ACommentMayEndTheText()
+        Assert.Empty(Load(Query & " REM last year").DocumentRuleSet.Errors)
+        Assert.Empty(Load(Query & " rem").DocumentRuleSet.Errors)
+    End Sub
+
+    <Fact>
+    Public Sub TheAxesCanBeWalkedTwice()
+        Dim Axes = Load(Query).Document.SelectExpression.Axes
+
+        For Each Walk In {1, 2}
+            Assert.Equal({"Columns", "Rows"}, Axes.Select(Function(A) DirectCast(A, AxisExpression).AxisName))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ReadingTheSlicersFirstFunctionKeepsTheSlicerInItsClause()
+        Dim Where = Load("SELECT {[Measures].[Sales]} ON COLUMNS FROM [Sales] WHERE [Time].[2004]").Document.WhereExpression
+
+        Assert.Equal("([Time].[2004])", Where.FirstFunction.Expression)
+        Assert.Same(Where, Where.SlicerSpecification.ParentExpression)
+    End Sub
+
 End Class
