@@ -83,4 +83,30 @@ Public Class ConfigurationFileTests
         mvarProgram.MainWindow.ResetConfiguration()
         Assert.True(mvarProgram.MainWindow.CPConfiguration.Designer.UseHeirarchyShortName)
     End Sub
+
+    ''' <summary>
+    ''' Two master catalogs under the client folder, the first the default: a configuration file
+    ''' lists both once, and the file created from the list marks the default (the stored default was
+    ''' compared untokenized and listed again, and the settings after it dropped the mark).
+    ''' </summary>
+    <Fact>
+    Public Sub TheDefaultMasterCatalog_IsMarkedInAConfigurationFile()
+        Dim MyDoc As New XmlDocument()
+        MyDoc.Load(mvarFile)
+        Dim MyConfiguration As XmlNode = Main.GetNode(Main.GetUserNode(MyDoc.DocumentElement), "Configuration")
+        Main.GetNode(MyConfiguration, "MasterCatalogs").InnerXml = "<MasterCatalog><![CDATA[" & Main.CubePlayerClientFolder & "\A]]></MasterCatalog><MasterCatalog><![CDATA[" & Main.CubePlayerClientFolder & "\B]]></MasterCatalog>"
+        Main.GetNode(MyConfiguration, "MasterCatalog").InnerXml = "<![CDATA[" & Main.CubePlayerClientFolder & "\A]]>"
+        MyDoc.Save(mvarFile)
+        Dim MyForm As New Forms.Configuration()
+        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
+        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
+        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
+        Dim MyListed As Integer = CType(MyForm.Controls.Find("DataCtl", True)(0), ListView).Items.Cast(Of ListViewItem)().Count(Function(i) i.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.MasterCatalog))
+        MyForm.Dispose()
+
+        Assert.Equal(2, MyListed)
+        Dim MySource As New XmlDocument()
+        MySource.Load(mvarExport)
+        Assert.Equal("||U||N||CP||CLI||\A", Main.GetAttribute(MySource.DocumentElement("MasterCatalogs"), "default").Value)
+    End Sub
 End Class

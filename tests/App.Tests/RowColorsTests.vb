@@ -203,4 +203,27 @@ Partial Public Class ResultsWindowTests
                 End Sub)
         Next
     End Sub
+
+    ''' <summary>
+    ''' Row and column colors with a rule for each member, the second given the second condition: Move
+    ''' Up takes the condition along with the rule (the moved row was made again from six of its fields).
+    ''' </summary>
+    <Fact>
+    Public Sub RuleGrids_MoveUp_KeepsTheRulesCondition()
+        For Each MyGrid As String() In {New String() {"gridColors", "ButtonColors", "ButtonMoveUp"}, New String() {"GridColorsColumns", "ButtonColorsColumn", "ButtonMoveUpColumns"}}
+            Dim MyMoved As Object = Nothing
+            InExtendedSettings(MyGrid(0),
+                Sub(f, MyRules) StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeAllDimensionMembersColors)(
+                                    Sub(d) CType(d.Controls.Find("ButtonOk", True)(0), Button).PerformClick(),
+                                    Sub() CType(f.Controls.Find(MyGrid(1), True)(0), Button).PerformClick()),
+                Sub(f, MyRules)
+                    MyRules(2, MyRules.Cols("conditions").Index) = "2 - starts with ..."
+                    MyRules(2, MyRules.Cols("conditions_string").Index) = "B"
+                    MyRules.Select(2, 1)
+                    CType(f.Controls.Find(MyGrid(2), True)(0), Button).PerformClick()
+                    MyMoved = MyRules(1, MyRules.Cols("conditions").Index)
+                End Sub,
+                Sub(table) Assert.Equal("2 - starts with ...", Convert.ToString(MyMoved)))
+        Next
+    End Sub
 End Class
