@@ -998,40 +998,16 @@ Partial Public Class SuperTabStandard
         ' Check parameters
         If MyPage Is Nothing Then Exit Sub
         If Not MyPage.Control Is Nothing Then
-            ' Every handler attached in AddTabPage is detached here. A handler left behind would
-            ' keep calling into this control from the removed content.
-            RecursiveMonitor(MyPage.Control, False)
-            If TypeOf MyPage.Control Is Form Or TypeOf MyPage.Control Is Panel Then
-                RemoveHandler MyPage.Control.MouseDown, AddressOf OnPageMouseDown
-            End If
-            If TypeOf MyPage.Control Is Form Then
-                Dim frm As Form = CType(MyPage.Control, Form)
-                RemoveHandler frm.GotFocus, AddressOf OnPageEnter
-                RemoveHandler frm.LostFocus, AddressOf OnPageLeave
-                RemoveHandler frm.MouseEnter, AddressOf OnPageMouseEnter
-                RemoveHandler frm.MouseLeave, AddressOf OnPageMouseLeave
-                ' Forms and other controls are taken out through different ControlHelper calls,
-                ' matching how AddTabPage placed them.
-                ControlHelper.RemoveForm(mvarHostPanel, frm)
-            Else
-                RemoveHandler MyPage.Control.GotFocus, AddressOf OnPageEnter
-                RemoveHandler MyPage.Control.LostFocus, AddressOf OnPageLeave
-                RemoveHandler MyPage.Control.MouseEnter, AddressOf OnPageMouseEnter
-                RemoveHandler MyPage.Control.MouseLeave, AddressOf OnPageMouseLeave
-                ControlHelper.Remove(mvarHostPanel.Controls, MyPage.Control)
-            End If
+            RemovePageContent(MyPage.Control)
         Else
-            RecursiveMonitor(MyPage, False)
-            RemoveHandler MyPage.MouseDown, AddressOf OnPageMouseDown
-            RemoveHandler MyPage.GotFocus, AddressOf OnPageEnter
-            RemoveHandler MyPage.LostFocus, AddressOf OnPageLeave
-            RemoveHandler MyPage.MouseEnter, AddressOf OnPageMouseEnter
-            RemoveHandler MyPage.MouseLeave, AddressOf OnPageMouseLeave
-            ControlHelper.Remove(mvarHostPanel.Controls, MyPage)
+            RemovePageContent(MyPage)
         End If
     End Sub
 
-    ' Take replaced page content out of the host panel and remove its handlers
+    ' Take page content (a page's control, or the page itself) out of the host panel. Every handler
+    ' attached in AddTabPage is detached here; a handler left behind would keep calling into this
+    ' control from the removed content. Forms and other controls are taken out through different
+    ' ControlHelper calls, matching how AddTabPage placed them.
     Private Sub RemovePageContent(ByVal MyContent As Control)
         RecursiveMonitor(MyContent, False)
         RemoveHandler MyContent.MouseDown, AddressOf OnPageMouseDown
