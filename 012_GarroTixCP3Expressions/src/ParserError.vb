@@ -82,10 +82,10 @@ Public MustInherit Class ParserMessage
                 If vKey = "i" Then
                     ' Rounds to no decimals with the current culture's grouping, e.g. 1234.6 gives
                     ' "1,235" under en-US.
-                    vMessage = Left(vMessage, vIndex - 1) & FormatNumber(vParameter, 0) & Mid(vMessage, vIndex + 2)
+                    vMessage = Left(vMessage, vIndex - 1) & If(IsNumeric(vParameter), FormatNumber(vParameter, 0), "") & Mid(vMessage, vIndex + 2)
                     ' Scanning resumes after the inserted text, so a % inside an argument is not
                     ' expanded.
-                    vIndex += FormatNumber(vParameter, 0).Length
+                    vIndex += If(IsNumeric(vParameter), FormatNumber(vParameter, 0), "").Length
                     vParamIndex += 1
                 ElseIf vKey = "n" Then
                     vMessage = Left(vMessage, vIndex - 1) & Format(vParameter, "n") & Mid(vMessage, vIndex + 2)
@@ -100,8 +100,10 @@ Public MustInherit Class ParserMessage
                     vMessage = Left(vMessage, vIndex - 1) & vParameter.ToString & Mid(vMessage, vIndex + 2)
                     vIndex += vParameter.ToString.Length
                     vParamIndex += 1
+                Else
+                    vIndex += 1
                 End If
-                vIndex = InStr(vIndex + 1, vMessage, "%")
+                vIndex = InStr(vIndex, vMessage, "%")
             Loop
             Return vMessage
         End Get
