@@ -26,17 +26,16 @@ Public Class SQLDocumentRuleSet
         SequenceDeclarations.Add(New SequenceDeclaration("REM", Chr(10), SequenceDeclaration.NestingBehaviourEnum.Stack), "REM")
 
         ' Keywords are given in lower case, and "group by" and "order by" are two-word keys.
-        KeywordDeclarations.Add("as", "as")
-        KeywordDeclarations.Add("calculate", "calculate")
-        KeywordDeclarations.Add("top", "top")
-        KeywordDeclarations.Add("select", "select")
-        KeywordDeclarations.Add("from", "from")
-        KeywordDeclarations.Add("where", "where")
-        KeywordDeclarations.Add("group by", "group by")
-        KeywordDeclarations.Add("order by", "order by")
-        KeywordDeclarations.Add("having", "having")
-        KeywordDeclarations.Add("where", "where")
-        KeywordDeclarations.Add("rem", "rem")
+        KeywordDeclarations.Add(New KeywordDeclaration("as"), "as")
+        KeywordDeclarations.Add(New KeywordDeclaration("calculate"), "calculate")
+        KeywordDeclarations.Add(New KeywordDeclaration("top"), "top")
+        KeywordDeclarations.Add(New KeywordDeclaration("select"), "select")
+        KeywordDeclarations.Add(New KeywordDeclaration("from"), "from")
+        KeywordDeclarations.Add(New KeywordDeclaration("where"), "where")
+        KeywordDeclarations.Add(New KeywordDeclaration("group by"), "group by")
+        KeywordDeclarations.Add(New KeywordDeclaration("order by"), "order by")
+        KeywordDeclarations.Add(New KeywordDeclaration("having"), "having")
+        KeywordDeclarations.Add(New KeywordDeclaration("rem"), "rem")
 
         ' Each symbol maps to the function name used when operators are converted, so a * b
         ' becomes a crossjoin call.
