@@ -561,11 +561,15 @@ Public Class WithCacheExpression
     Friend Overloads Overrides Sub OnArgument(ByVal Argument As Expression)
 
         ' A WithBaseExpression starts the next WITH definition, so it is passed to the parent,
-        ' which becomes current.
+        ' which becomes current. Without a parent it is kept here.
         If TypeOf Argument Is WithBaseExpression Then
 
             CurrentArgument = ParentExpression
-            ParentExpression.OnArgument(Argument)
+            If Not ParentExpression Is Nothing Then
+                ParentExpression.OnArgument(Argument)
+            Else
+                MyBase.OnArgument(Argument)
+            End If
 
         ElseIf TypeOf Argument Is DelimiterExpression Then
             'if the argument is a comma then create a new member properties expression
