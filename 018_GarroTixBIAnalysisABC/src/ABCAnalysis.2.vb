@@ -685,6 +685,11 @@ Friend Class SuperNodeIconEditor
 
     Public Overrides Sub PaintValue(e As PaintValueEventArgs)
 
+        ' The list is taken from the node being painted, so each node previews its own icons.
+        If Not e.Context Is Nothing AndAlso TypeOf e.Context.Instance Is ABCAnalysisNode Then
+            il = CType(e.Context.Instance, ABCAnalysisNode).ImageList
+        End If
+
         ' No image list, or an empty one, means there is nothing to preview.
         If il Is Nothing Then
             Return
@@ -711,9 +716,9 @@ Friend Class SuperNodeIconEditor
 
     Public Overrides Function GetEditStyle(context As System.ComponentModel.ITypeDescriptorContext) As System.Drawing.Design.UITypeEditorEditStyle
 
-        ' This is the only place il is set. Painting shows nothing until the grid has asked for
-        ' the edit style. The list kept is that of the last node edited. context.Instance must be
-        ' a single ABCAnalysisNode, or the cast throws.
+        ' il is also set in PaintValue from the node being painted. Here the list kept is that
+        ' of the node being edited. context.Instance must be a single ABCAnalysisNode, or the
+        ' cast throws.
         il = CType(context.Instance, ABCAnalysisNode).ImageList
 
         Return imageEditor.GetEditStyle(context)
