@@ -940,6 +940,7 @@ Partial Public Class ABCAnalysisControl
                 MyNodeBound.Height - 2)
 
             ' The gradient is built on the front face, so it spans the visible part only.
+            MyBackgroundBrush.Dispose()
             If MySuperNode.GradientMode <> LinearGradientMode.None Then
                 MyBackgroundBrush = _
                     New LinearGradientBrush(MyFrontBound, _
@@ -1010,7 +1011,6 @@ Partial Public Class ABCAnalysisControl
 
         Dim MyX1, MyX2, MyY1, MyY2 As Integer
 
-        MyPen = New Pen(Color.FromKnownColor(KnownColor.ActiveCaption))
         If (MySuperNode.BorderColor.Equals(Drawing.Color.Empty)) Then
             MyPen = New Pen(Color.FromKnownColor(KnownColor.ActiveCaption))
         Else
@@ -1086,6 +1086,8 @@ Partial Public Class ABCAnalysisControl
 
             'Clean up
             MyBrush.Dispose()
+            MyFormat.Dispose()
+            If MyFont IsNot Me.Font AndAlso MyFont IsNot MySuperNode.Font Then MyFont.Dispose()
             Exit Sub
         Else
             MyFormat.FormatFlags = StringFormatFlags.NoWrap Or StringFormatFlags.NoClip
@@ -1101,6 +1103,8 @@ Partial Public Class ABCAnalysisControl
 
             'Clean up
             MyBrush.Dispose()
+            MyFormat.Dispose()
+            If MyFont IsNot Me.Font AndAlso MyFont IsNot MySuperNode.Font Then MyFont.Dispose()
         End If
     End Sub
 
@@ -1118,7 +1122,9 @@ Partial Public Class ABCAnalysisControl
         Else
             ' An ImageIndex of -1 means there is no image, so nothing is drawn.
             If MySuperNode.ImageIndex = -1 Then Exit Sub
-            MyBitmap = New Bitmap(MySuperNode.ImageList.Images(MySuperNode.ImageIndex))
+            Using MyListImage As Image = MySuperNode.ImageList.Images(MySuperNode.ImageIndex)
+                MyBitmap = New Bitmap(MyListImage)
+            End Using
         End If
 
         If MyBitmap IsNot Nothing Then
@@ -1181,6 +1187,8 @@ Partial Public Class ABCAnalysisControl
 
         'Clean up
         MyBrush.Dispose()
+        MyFormat.Dispose()
+        If MyFont IsNot Me.Font AndAlso MyFont IsNot MySuperNode.Font Then MyFont.Dispose()
     End Sub
 
     Protected Overridable Sub DrawSuperNodePercentage(ByVal MySuperNode As ABCAnalysisNode, _
@@ -1227,6 +1235,8 @@ Partial Public Class ABCAnalysisControl
 
         'Clean up
         MyBrush.Dispose()
+        MyFormat.Dispose()
+        If MyFont IsNot Me.Font AndAlso MyFont IsNot MySuperNode.Font Then MyFont.Dispose()
     End Sub
 
     Protected Overridable Sub DrawSuperLines(ByRef MyParentNode As ABCAnalysisNode, _
@@ -1241,7 +1251,7 @@ Partial Public Class ABCAnalysisControl
 
         If MyParentNode Is Nothing Then Exit Sub
         If MyDestinationNode Is Nothing Then Exit Sub
-        MyParentX1 = CInt((MyParentNode.DrawBounds.Right - MyParentNode.DrawBounds.Left) / 2) + MyParentNode.Bounds.Left
+        MyParentX1 = CInt((MyParentNode.DrawBounds.Right - MyParentNode.DrawBounds.Left) / 2) + MyParentNode.DrawBounds.Left
         MyParentY1 = MyParentNode.DrawBounds.Bottom + 2
         Dim MyStep As Integer
         MyNumberOfDegree = 0
@@ -1436,7 +1446,7 @@ Partial Public Class ABCAnalysisControl
                 End If
             End If
         Catch ex As Exception
-
+            RaiseEvent PropertyChanged(Me, ABCAnalysisProperty.ErrorExecuteAbcAnalysis, Nothing)
         End Try
     End Sub
 
@@ -1683,7 +1693,9 @@ Partial Public Class ABCAnalysisControl
                 mvarABCAnalysisSummary.SegmentValue_C = mvarABCAnalysisSummary.RunningSum - (mvarABCAnalysisSummary.SegmentValue_A + mvarABCAnalysisSummary.SegmentValue_B)
             End If
         Catch ex As Exception
-
+            mvarDataArray = Array.CreateInstance(GetType(ABCAnalysisTableCell), 0)
+            If mvarABCAnalysisSummary IsNot Nothing Then mvarABCAnalysisSummary.Reset()
+            RaiseEvent PropertyChanged(Me, ABCAnalysisProperty.ErrorExecuteAbcAnalysis, Nothing)
         End Try
 
 
