@@ -142,6 +142,7 @@ Public Class ABCAnalysisDataSource
         ' MyFireEvent is False when the list is filled from stored parameters, so the host gets no
         ' ItemAdded for those items.
         If MyDataObject Is Nothing Then Exit Sub
+        Dim MyCountBefore As Integer = Me.ListViewControl.Items.Count
 
         Select Case mvarDataType
 
@@ -196,7 +197,7 @@ Public Class ABCAnalysisDataSource
         End Select
 
         ' fire event
-        If MyFireEvent Then
+        If MyFireEvent AndAlso Me.ListViewControl.Items.Count > MyCountBefore Then
             RaiseEvent PropertyChanged(Me, PropertyEnum.ItemAdded, Nothing)
         End If
 
