@@ -34,8 +34,8 @@ Public Class ABCAnalysisDescendantLevel
     Public Function Clone(ByRef MyABCAnalysisLevel As ABCAnalysisLevel) As ABCAnalysisDescendantLevel
         ' The clone gets the level passed in as its owner, not this object's owner.
         Clone = New ABCAnalysisDescendantLevel(MyABCAnalysisLevel)
-        ' This goes through the Level setter, which reads Name and UniqueName, so a level must
-        ' already be set before Clone is called.
+        ' This goes through the Level setter, which copies Name and UniqueName, or clears them
+        ' when no level is set.
         Clone.Level = mvarLevel
     End Function
 
@@ -130,10 +130,15 @@ Public Class ABCAnalysisDescendantLevel
         End Get
         Set(ByVal Value As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
             mvarLevel = Value
-            ' Name and UniqueName are copied from the level here, so Value must not be Nothing.
+            ' Name and UniqueName are copied from the level here, or cleared when Value is Nothing.
             ' The collection's duplicate check uses the copied UniqueName.
-            mvarName = Value.Name
-            mvarUniqueName = Value.UniqueName
+            If Value Is Nothing Then
+                mvarName = String.Empty
+                mvarUniqueName = String.Empty
+            Else
+                mvarName = Value.Name
+                mvarUniqueName = Value.UniqueName
+            End If
         End Set
     End Property
     ''' <summary>
