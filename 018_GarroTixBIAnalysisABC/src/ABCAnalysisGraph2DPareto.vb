@@ -217,9 +217,10 @@ Public Class ABCAnalysisGraph2DPareto
         If Chart2DControl.ChartArea.AxisY.ValueLabels.Count > 0 Then _
         Chart2DControl.ChartArea.AxisY.ValueLabels.Clear()
 
-        ' AddNewSeries appends, so any series already in group 0 stay in its list. The styling
-        ' loop below restyles all of them.
+        ' Series from an earlier call are removed from group 0 before the new ones are appended.
+        ' The styling loop below styles all of them.
         Chart2DControl.ChartGroups(0).ChartType = Chart2DTypeEnum.Bar
+        Chart2DControl.ChartGroups(0).ChartData.SeriesList.Clear()
         For RowCounter = 1 To mvarDataSeries
 
             'Create a new chart series to add the associated dataseries data to
@@ -286,6 +287,7 @@ Public Class ABCAnalysisGraph2DPareto
         ' Group 1 is made visible here. It draws the cumulative percentages over the bars.
         Chart2DControl.ChartGroups(1).ChartType = Chart2DTypeEnum.XYPlot
         Chart2DControl.ChartGroups(1).Visible = True
+        Chart2DControl.ChartGroups(1).ChartData.SeriesList.Clear()
 
         If Chart2DControl.ChartArea.AxisY2.ValueLabels.Count > 0 Then _
         Chart2DControl.ChartArea.AxisY2.ValueLabels.Clear()
@@ -456,7 +458,7 @@ Public Class ABCAnalysisGraph2DPareto
             .AutoMin = True               ' Automatically compute minimum.
             .AutoMax = True               ' Automatically compute maximum.
             .Origin = 0.0#                  ' Origin position.
-            .Compass = CompassEnum.West    ' Compass position.
+            .Compass = CompassEnum.East    ' Compass position.
             .Min = 0.0#                     ' Minimum value.
             .AnnoFormatString = "n"
             .Thickness = 1                ' Axis line thickness.
