@@ -129,6 +129,7 @@ Public Class ABCAnalysisGraph2DSegments
         If (Chart2DControl.ChartArea.AxisY.ValueLabels.Count > 0) Then Chart2DControl.ChartArea.AxisY.ValueLabels.Clear()
 
         Chart2DControl.ChartGroups(0).ChartType = Chart2DTypeEnum.XYPlot
+        Chart2DControl.ChartGroups(0).ChartData.SeriesList.Clear()
 
         For c1 = 1 To mvarDataSeries
 
@@ -138,8 +139,8 @@ Public Class ABCAnalysisGraph2DSegments
             Dim dblX() As Double
             Dim dblY() As Double
 
-            ' A new series is appended on every call. The styling loop below restyles every
-            ' series in the group, earlier ones included.
+            ' Earlier series are removed before this loop, so each call draws only the new
+            ' series. The styling loop below restyles every series in the group.
             rwDataSeries = Chart2DControl.ChartGroups(0).ChartData.SeriesList.AddNewSeries
 
             ReDim dblX(mvarDataPoints - 1)
@@ -367,9 +368,9 @@ Public Class ABCAnalysisGraph2DSegments
     End Sub
 
     ''' <summary>
-    ''' Zone A is always added; B and C only when their segment counts are above 0. Every zone
-    ''' starts at 0 and the upper extents are cumulative, so later zones cover the range of
-    ''' earlier ones. Example: A = 700, B = 200, RunningSum = 1000 give extents 700, 900 and
+    ''' Zone A is always added; B and C only when their segment counts are above 0. Each zone
+    ''' starts where the previous one ends and the upper extents are cumulative, so the zones
+    ''' do not overlap. Example: A = 700, B = 200, RunningSum = 1000 give extents 700, 900 and
     ''' 1000.
     ''' </summary>
     Private Sub SetAlarmZones()
@@ -402,7 +403,7 @@ Public Class ABCAnalysisGraph2DSegments
                 oAlarmZone.PatternStyle = Drawing2D.HatchStyle.Percent25
                 oAlarmZone.ForeColor = Color.White
                 oAlarmZone.BackColor = Color.Moccasin
-                oAlarmZone.LowerExtent = 0
+                oAlarmZone.LowerExtent = ABCAnalysisSummary.SegmentValue_A
                 oAlarmZone.UpperExtent = ABCAnalysisSummary.SegmentValue_A + ABCAnalysisSummary.SegmentValue_B
             End If
 
@@ -414,7 +415,7 @@ Public Class ABCAnalysisGraph2DSegments
                 oAlarmZone.PatternStyle = Drawing2D.HatchStyle.Percent25
                 oAlarmZone.ForeColor = Color.White
                 oAlarmZone.BackColor = Color.LightGray
-                oAlarmZone.LowerExtent = 0
+                oAlarmZone.LowerExtent = ABCAnalysisSummary.SegmentValue_A + ABCAnalysisSummary.SegmentValue_B
                 oAlarmZone.UpperExtent = ABCAnalysisSummary.RunningSum
             End If
         End With
