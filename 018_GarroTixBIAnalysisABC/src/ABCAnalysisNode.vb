@@ -317,7 +317,7 @@ Partial Public Class ABCAnalysisNode
         Set(ByVal Value As Double)
             If Not mvarValue.Equals(Value) Then
                 mvarValue = Value
-                OnPropertyChanged([Property].Caption, Value)
+                OnPropertyChanged([Property].Value, Value)
             End If
         End Set
     End Property
@@ -329,7 +329,7 @@ Partial Public Class ABCAnalysisNode
         Set(ByVal Value As Double)
             If Not mvarPercentage.Equals(Value) Then
                 mvarPercentage = Value
-                OnPropertyChanged([Property].Caption, mvarPercentage)
+                OnPropertyChanged([Property].Percentage, mvarPercentage)
             End If
         End Set
     End Property
@@ -644,7 +644,7 @@ Partial Public Class ABCAnalysisNode
     ''' </summary>
     Public Function ParseString(ByVal MyString As String) As String
         Dim MyFontFamilyString As String = "Tahoma"
-        Dim MyFontSize As Integer = 8
+        Dim MyFontSize As Single = 8
         ' Me.Font is read here, before the Try, so a node with no font throws from this method
         ' instead of falling back.
         Dim MyFontStyle As FontStyle = Me.Font.Style
@@ -684,7 +684,7 @@ Partial Public Class ABCAnalysisNode
                             MyStrings(i) = MyStrings(i).Replace("FontSize:", "")
                             MyStrings(i) = MyStrings(i).Replace(";", "")
                             If MyStrings(i) <> vbNullString Then
-                                MyFontSize = CInt(MyStrings(i))
+                                MyFontSize = CSng(MyStrings(i))
                             End If
                         Case MyStrings(i).Contains("FontStyle:")
                             MyStrings(i) = MyStrings(i).Replace("FontStyle:", "")
