@@ -2252,8 +2252,9 @@ Public Class ABCAnalysisParameter
 
     ''' <summary>
     ''' Points the saved parameter at another server, database or cube. An empty argument keeps that
-    ''' part. The comparison ignores case, so a change of case alone is not written. Only the XML
-    ''' CDATA values are updated here, and the document is saved once if any of them changed.
+    ''' part. The comparison ignores case, so a change of case alone is not written. The XML CDATA
+    ''' values and the name fields are updated here, and the document is saved once if any of them
+    ''' changed.
     ''' </summary>
     Public Sub ChangeConnection(Optional ByRef MyServerName As String = "", Optional ByRef MyDatabaseName As String = "", Optional ByRef MyCubeName As String = "")
         If mvarItemServer Is Nothing Then Exit Sub
@@ -2268,6 +2269,7 @@ Public Class ABCAnalysisParameter
                 If MyServerName.ToUpper.Equals(mvarServerName.ToUpper) = False Then
                     If Not mvarItemServer Is Nothing Then
                         mvarItemServer.Value = MyServerName
+                        mvarServerName = MyServerName
                         exIsChanged = True
                     End If
                 End If
@@ -2278,6 +2280,7 @@ Public Class ABCAnalysisParameter
                 If MyDatabaseName.ToUpper.Equals(mvarDatabaseName.ToUpper) = False Then
                     If Not mvarItemDatabase Is Nothing Then
                         mvarItemDatabase.Value = MyDatabaseName
+                        mvarDatabaseName = MyDatabaseName
                         exIsChanged = True
                     End If
                 End If
@@ -2288,6 +2291,7 @@ Public Class ABCAnalysisParameter
                 If MyCubeName.ToUpper.Equals(mvarCubeName.ToUpper) = False Then
                     If Not mvarItemCube Is Nothing Then
                         mvarItemCube.Value = MyCubeName
+                        mvarCubeName = MyCubeName
                         exIsChanged = True
                     End If
                 End If
