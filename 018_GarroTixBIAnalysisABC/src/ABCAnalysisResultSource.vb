@@ -621,8 +621,6 @@ Partial Public Class ABCAnalysisResultSource
             End If
         End If
 
-        MeasureFormat = ABCAnalysisParameter.ABCAnalysisMeasure.Measure.FormatString
-
         ' Any slice or move of the tree clears both charts, so they never show data from an
         ' earlier layout.
         Select Case MyProperty
@@ -910,7 +908,7 @@ Partial Public Class ABCAnalysisResultSource
             If _isItemMember = True Then _isAllowMember = False
         End If
 
-        SetMemberFilterMenu(MySender, _isAllowFilter, _isAllowMember, MyData)
+        SetMemberFilterMenu(MySender, _isAllowMember, _isAllowFilter, MyData)
     End Sub
 
     ''' <summary>
