@@ -194,8 +194,8 @@ Public Class ABCAnalysisTableSource
             .BeginUpdate()
 
 
-            ' An exception stops the fill without a message; merging, subtotals and sizing still
-            ' run on whatever rows were filled.
+            ' An exception stops the fill, ends the update and is passed on to the caller; merging,
+            ' subtotals and sizing do not run.
             Try
                 .Item(0, FIELD_SEGMENT) = "Segment"
                 .Item(0, FIELD_NAME) = "Display Name"
@@ -252,6 +252,8 @@ Public Class ABCAnalysisTableSource
                     End If
                 Next
             Catch ex As Exception
+                .EndUpdate()
+                Throw
             End Try
 
             .AllowSorting = C1.Win.C1FlexGrid.AllowSortingEnum.None
