@@ -204,7 +204,6 @@ Namespace Controls.MSOlap80.AdomdControlBase
 
         <Category("GarroTix")> Public Overridable ReadOnly Property InActiveNodeBackColor() As Color
             Get
-                mvarInActiveNodeBackColor = Color.Yellow
                 Return mvarInActiveNodeBackColor
             End Get
         End Property
