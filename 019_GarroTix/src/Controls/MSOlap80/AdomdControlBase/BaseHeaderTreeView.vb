@@ -97,6 +97,10 @@ Namespace Controls.MSOlap80.AdomdControlBase
         Protected Overridable Sub OnTreeViewAfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewControl.AfterSelect
             ' Kept so that PaintSelectedNode and the SelectedNode property can reach the node
             ' without asking the tree again.
+            If Not mvarSelectedNode Is Nothing Then
+                mvarSelectedNode.BackColor = Color.Empty
+                mvarSelectedNode.ForeColor = Color.Empty
+            End If
             mvarSelectedNode = Me.TreeViewControl.SelectedNode
         End Sub
 
