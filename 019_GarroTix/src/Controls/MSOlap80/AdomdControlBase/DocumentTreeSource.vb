@@ -37,12 +37,14 @@ Namespace Controls.MSOlap80.AdomdControlBase
 
             AlphaImagelist.AddFromImage(iIcon, Me.ImageList16)
             iIcon.Dispose()
+            aStream.Dispose()
 
             aStream = aAssembly.GetManifestResourceStream("Documents.Window.ico")
             iIcon = New Icon(aStream)
 
             AlphaImagelist.AddFromImage(iIcon, Me.ImageList16)
             iIcon.Dispose()
+            aStream.Dispose()
 
             Me.TreeViewControl.ImageList = Me.ImageList16
         End Sub
