@@ -31,11 +31,13 @@ Public Class QueryTableStyeSource
         objIcon = New Icon(objStream)
         GarroTix.Common.AlphaImagelist.AddFromImage(objIcon, objImageList)
         objIcon.Dispose()
+        objStream.Dispose()
 
         objStream = objAssembly.GetManifestResourceStream("Edit.Properties.ico")
         objIcon = New Icon(objStream)
         GarroTix.Common.AlphaImagelist.AddFromImage(objIcon, objImageList)
         objIcon.Dispose()
+        objStream.Dispose()
 
     End Sub
 
