@@ -285,6 +285,7 @@ Partial Public Class DialogSelectServer
         Dim _Return As Integer
 
         Dim _hEnum As IntPtr = New System.IntPtr()
+        Dim _Buffer As IntPtr = IntPtr.Zero
         ' Any exception ends the enumeration of this level without adding more nodes. A failure in
         ' a nested call ends only that call.
         Try
@@ -301,7 +302,6 @@ Partial Public Class DialogSelectServer
             If (_Return <> 0) Then Exit Sub
 
             Dim _MemberCount As Integer
-            Dim _Buffer As IntPtr
             Dim _BufferSize As Integer = 16384
 
             'Allocate initial buffer
@@ -327,11 +327,11 @@ Partial Public Class DialogSelectServer
 
 
                 'Calculate offset
-                Dim _Offset As Integer
+                Dim _Offset As Long
                 ' Entries lie back to back at the start of the buffer, so entry i is at _Buffer
                 ' plus i times the size of NETRESOURCE; with a 32-byte size the third entry is at
                 ' offset 64.
-                _Offset = _Buffer.ToInt32
+                _Offset = _Buffer.ToInt64
 
                 'New resource
                 Dim _Resource As Network.NETRESOURCE
@@ -400,14 +400,14 @@ Partial Public Class DialogSelectServer
                 Next Index
                 'Continue until entire buffer is read
             Loop
-
-            'Free the block
-            Runtime.InteropServices.Marshal.FreeHGlobal(_Buffer)
-
-            'Close handle
-            _Return = Network.Mprdll.WNetCloseEnum(_hEnum)
         Catch ex As Exception
             'Ignore
+        Finally
+            'Free the block
+            If (_Buffer <> IntPtr.Zero) Then Runtime.InteropServices.Marshal.FreeHGlobal(_Buffer)
+
+            'Close handle
+            If (_hEnum <> IntPtr.Zero) Then _Return = Network.Mprdll.WNetCloseEnum(_hEnum)
         End Try
 
     End Sub
