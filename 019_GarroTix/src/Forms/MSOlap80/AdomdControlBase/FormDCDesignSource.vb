@@ -66,61 +66,73 @@ Public Class FormDCDesignSource
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Olap.DimensionTime.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Olap.DimensionMeasures.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Olap.NamedSet.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.Properties.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Table.Normal.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Olap.GraphDisplay.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.Copy.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.Paste.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.Refresh.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.Properties.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
         StrmManifestIcon = CurAssembly.GetManifestResourceStream("Edit.New.ico")
         ico = New Icon(StrmManifestIcon)
         AddFromImage(ico, ImageList16)
         ico.Dispose()
+        StrmManifestIcon.Dispose()
 
     End Sub
 
