@@ -67,26 +67,31 @@ Public Class FormDCResultsSource
         _icon = New System.Drawing.Icon(_stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(_icon, Me.ImageList16)
         _icon.Dispose()
+        _stream.Dispose()
 
         _stream = _assembly.GetManifestResourceStream("Olap.DimensionTime.ico")
         _icon = New System.Drawing.Icon(_stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(_icon, Me.ImageList16)
         _icon.Dispose()
+        _stream.Dispose()
 
         _stream = _assembly.GetManifestResourceStream("Olap.DimensionMeasures.ico")
         _icon = New System.Drawing.Icon(_stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(_icon, Me.ImageList16)
         _icon.Dispose()
+        _stream.Dispose()
 
         _stream = _assembly.GetManifestResourceStream("Olap.NamedSet.ico")
         _icon = New System.Drawing.Icon(_stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(_icon, Me.ImageList16)
         _icon.Dispose()
+        _stream.Dispose()
 
         _stream = _assembly.GetManifestResourceStream("Edit.Properties.ico")
         _icon = New System.Drawing.Icon(_stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(_icon, Me.ImageList16)
         _icon.Dispose()
+        _stream.Dispose()
 
     End Sub
 
