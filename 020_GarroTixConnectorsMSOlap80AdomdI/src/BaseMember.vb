@@ -36,6 +36,7 @@ Public Class BaseMember
 
     Public Sub New(ByRef MyLevel As Level)
         MyBase.New()
+        Me.mvarLevel = MyLevel
     End Sub
 
     Public Sub New()
