@@ -648,16 +648,18 @@ Public Class NamedSetGroup
             ' lets registration go ahead.
             Try
                 Dim MyGroup As NamedSetGroup = Nothing
-                If Not Me.Cube Is Nothing AndAlso Not Me.Cube.DefaultNamedSetGroups Is Nothing AndAlso Me.Cube.DefaultNamedSetGroups.Count > 0 Then
-                    MyGroup = Me.Cube.DefaultNamedSetGroups.Item("Default Group")
-                    If Not MyGroup Is Nothing Then
-                        If MyGroup.NamedSets.Count > 0 Then
-                            For Each MyObject As NamedSet In MyGroup.NamedSets
-                                If MyObject.Name.ToUpper.Equals(MyNamedSet.Name.ToUpper) Then
-                                    MessageBox.Show(String.Format("Named Set by this name already defined in the cube."), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                                    Return False
-                                End If
-                            Next
+                If Not Me.Cube Is Nothing Then
+                    If Not Me.Cube.DefaultNamedSetGroups Is Nothing AndAlso Me.Cube.DefaultNamedSetGroups.Count > 0 Then
+                        MyGroup = Me.Cube.DefaultNamedSetGroups.Item("Default Group")
+                        If Not MyGroup Is Nothing Then
+                            If MyGroup.NamedSets.Count > 0 Then
+                                For Each MyObject As NamedSet In MyGroup.NamedSets
+                                    If MyObject.Name.ToUpper.Equals(MyNamedSet.Name.ToUpper) Then
+                                        MessageBox.Show(String.Format("Named Set by this name already defined in the cube."), "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                        Return False
+                                    End If
+                                Next
+                            End If
                         End If
                     End If
                     MyGroup = Nothing
