@@ -337,8 +337,9 @@ NextItem:
 		Try
 			MyExecutionTree = "NO"
 
-			' The scan stops at the first record whose ISSERVERDEFINED is missing, empty or
-			' "NO", or that has no UNIQUENAME. Records after such a record are never compared.
+			' Records whose ISSERVERDEFINED is missing, empty or "NO" are skipped. The scan
+			' stops at the first other record that has no UNIQUENAME, and records after it are
+			' never compared.
 			For Each MyString In MyFunctionHelperExpressions
 				MyExpressionItems = Split(MyString, "€€||€€||€€")
 
@@ -360,7 +361,7 @@ NextItem:
 				Next
 
 				If MyExecutionTree = "NO" Then
-					Return Nothing
+					Continue For
 				End If
 
 				MyItemToCompare = ""
@@ -452,6 +453,10 @@ NextItem:
 					Continue For
 				End If
 
+				MyHeirarchy = Nothing
+				MyType = ""
+				MyItemToCompare = ""
+
 				For Each MyAttributeString In MyExpressionItems
 					MyTupleExpression = Split(MyAttributeString, "|=|;")
 
@@ -524,7 +529,7 @@ NextItem:
 
 		End Try
 
-		Return MyCalculatedMember
+		Return Nothing
 	End Function
 
 	Private Function ExtractDefinitionFromHelperString_Newversion_LCS(ByVal NameString As String, ByVal MyCube As Cube) As LocalCalculatedSet
@@ -651,7 +656,7 @@ NextItem:
 
 		End Try
 
-		Return MyCalculatedMember
+		Return Nothing
 	End Function
 
 
