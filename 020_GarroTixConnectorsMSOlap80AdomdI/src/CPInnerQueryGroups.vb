@@ -18,7 +18,7 @@ Public Class CPInnerQueryGroups
                 MyBase.Insert(Count, MyCategory)
                 Return Count - 1
             Else
-                Return IndexOf(MyCategory)
+                Return FindIndex(Function(g) g.Name.Equals(MyCategory.Name))
             End If
         End If
 
