@@ -109,7 +109,7 @@ Partial Public Class CPLevel
                     If CPInnerFunction.FunctionName.ToUpper = "ITEM" Then
                         outputString = "(" & outputString & ")" & GetFunctionTemplate(CPInnerFunction)
                     Else
-                        outputString = outputString & "(" & outputString & ")" & CPInnerFunction.FunctionName & "(" & GetFunctionTemplate(CPInnerFunction) & ")"
+                        outputString = outputString & " , " & CPInnerFunction.FunctionName & "(" & GetFunctionTemplate(CPInnerFunction) & ")"
                     End If
                 End If
 
@@ -561,7 +561,7 @@ Partial Public Class CPLevel
                         Return outputString
                     End If
                     outputString = outputString & MyParserFunction.FunctionParameters(0).ParameterTupleExpression
-                    outputString = outputString & GetParameterOperator(Me.CPInnerFunction)
+                    outputString = outputString & GetParameterOperator(MyParserFunction)
                     If MyParserFunction.FunctionParameters(0).ParameterValueExpression = "" Then
                         outputString = outputString & MyParserFunction.FunctionParameters(0).ParameterValueNumeric
                     Else
@@ -588,7 +588,7 @@ Partial Public Class CPLevel
                         Return outputString
                     End If
                     outputString = outputString & MyParserFunction.FunctionParameters(0).ParameterTupleExpression
-                    outputString = outputString & GetParameterOperator(Me.CPInnerFunction)
+                    outputString = outputString & GetParameterOperator(MyParserFunction)
                     If MyParserFunction.FunctionParameters(0).ParameterValueExpression = "" Then
                         outputString = outputString & MyParserFunction.FunctionParameters(0).ParameterValueNumeric
                     Else
