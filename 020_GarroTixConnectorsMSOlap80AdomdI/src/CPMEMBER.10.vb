@@ -441,6 +441,7 @@ Partial Public Class CPMember
                 parentMember = mCP.Parent
                 Exit Do
             End If
+            Exit Do
         Loop
         If parentMember Is Nothing Then
             MessageBox.Show("No parent member for selected CPmember. Clone operation aborted.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -537,6 +538,7 @@ Partial Public Class CPMember
                 newParentMember = mCP.Parent
                 Exit Do
             End If
+            Exit Do
         Loop
 
         If newParentMember Is Nothing Then
@@ -620,6 +622,7 @@ Partial Public Class CPMember
                 newParentMember = mCP.Parent
                 Exit Do
             End If
+            Exit Do
         Loop
 
         tCP = mCP.ParentCPMember
