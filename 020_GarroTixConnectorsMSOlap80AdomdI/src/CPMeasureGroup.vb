@@ -338,6 +338,7 @@ Public Class CPMeasureGroup
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
         End Try
         Return Nothing
@@ -467,6 +468,7 @@ Public Class CPMeasureGroup
                 Return MyMeasure 'Not registered measure
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
         End Try
         Return Nothing
