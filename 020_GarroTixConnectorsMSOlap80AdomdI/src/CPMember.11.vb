@@ -99,6 +99,7 @@ Partial Public Class CPMember
                     Case lview.Items(0).Tag.GetType Is GetType(RangeMember)
                         Dim myRangemember As RangeMember = CType(lview.Items(0).Tag, RangeMember)
                         Try
+                            myMember = CreateCPRangeMember(myRangemember)
                             myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
                             s = myMember
                             If s Is Nothing Then
@@ -111,6 +112,7 @@ Partial Public Class CPMember
                     Case lview.Items(0).Tag.GetType Is GetType(TimeMember)
                         Dim mytimemember As TimeMember = CType(lview.Items(0).Tag, TimeMember)
                         Try
+                            myMember = CreateCPTimeMember(mytimemember)
 
                             myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
                             s = myMember
@@ -277,6 +279,7 @@ Partial Public Class CPMember
                                 nom.MathAddedMemberCaption = CType(lv.Tag, CPMember).Caption
                                 nom.MathAddedMemberUniqueName = CType(lv.Tag, CPMember).UniqueName
                                 nom.MathAddedMemberWithExpression = CType(lv.Tag, CPMember).WithMemberExpression
+                                myCPmember = nom
                             End If
                         Case lv.Tag.GetType Is GetType(LocalCalculatedMember)
                             s = CreateCPMemberLCM(CType(lv.Tag, LocalCalculatedMember))
@@ -288,11 +291,10 @@ Partial Public Class CPMember
 
                 Next
             Catch ex As Exception
-
+                Return Nothing
             End Try
             ' Returns the last Math member built, or Nothing when the list has a single item or no
-            ' later item produced one. If an exception stops the loop, the member built before it
-            ' is returned.
+            ' later item produced one. If an exception stops the loop, Nothing is returned.
             Return nom
         End Function
 
@@ -630,9 +632,8 @@ Public Class CPMembers
 				Insert(List.Count, MyCategory)
 				Add = List.Count - 1
 			Else
-				' The index is found by List.IndexOf on the passed instance, not by ObjectID. If
-				' an equal ObjectID belongs to a different stored instance, the result can be -1.
-				Add = IndexOf(MyCategory)
+				' The index is that of the stored item with the same ObjectID.
+				Add = IndexOf(Item(MyCategory.ObjectID))
 			End If
 		Else
 			Insert(List.Count, MyCategory)
