@@ -494,7 +494,7 @@ Partial Public Class CPMember
                         End If
                     ElseIf mvarCPOption = CPMember.CPOption.CPOption_LastPeriods Then
 
-                        If CPMemberOption = CPMember.CPOption.CPOption_Children Then
+                        If ParentCPMember.CPMemberOption = CPMember.CPOption.CPOption_Children Then
 
                             CPmemberUniqueName = CPmemberUniqueName & "Generate (|"
                             CPmemberUniqueName = CPmemberUniqueName & "{" & ParentMemberUniqueName & "},|"
@@ -506,7 +506,7 @@ Partial Public Class CPMember
 
                         Else
 
-                            If CPMemberOption = CPMember.CPOption.CPOption_Descendants Then
+                            If ParentCPMember.CPMemberOption = CPMember.CPOption.CPOption_Descendants Then
 
                                 CPmemberUniqueName = CPmemberUniqueName & "Generate (|"
                                 CPmemberUniqueName = CPmemberUniqueName & "{" & ParentMemberUniqueName & "},|"
