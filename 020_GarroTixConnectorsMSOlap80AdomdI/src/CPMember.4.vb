@@ -423,7 +423,7 @@ Partial Public Class CPMember
         End If
 
         ' Ova godina
-        If MyNameArray(0) = "+0" AndAlso MyNameArray(1) = "+0" AndAlso MyNameArray(2) = "+0" AndAlso MyNameArray(3) = "+0" AndAlso MyNameArray(4) = "+0" Then
+        If MyNameArray(0) = "-0" AndAlso MyNameArray(1) = "+0" AndAlso MyNameArray(2) = "+0" AndAlso MyNameArray(3) = "+0" AndAlso MyNameArray(4) = "+0" Then
             Return My.Resources.CubePlayerLocalization.Z00002_DATE & "(" & My.Resources.CubePlayerLocalization.Z00002_THIS_YEAR & ")"
         End If
 
