@@ -168,7 +168,7 @@ Partial Public Class CPMember
                 cStrToMember = cStrToMember & mStrPomakTemp
                 cStrToMember = cStrToMember & """"
                 cStrToMember = cStrToMember & ")"
-            ElseIf intPozicijaKvot = arF.Length - 2 Then
+            ElseIf intPozicijaKvot - intPointer = arF.Length - 1 - If(String.IsNullOrEmpty(arF(arF.Length - 1)), 1, 0) Then
                 mStrPomakTemp = ""
                 For i As Integer = 0 To arF.Length - 2
                     mStrPomakTemp = mStrPomakTemp & arF(i)
@@ -464,8 +464,7 @@ Partial Public Class CPMember
                 intPointer = -1
             End If
 
-            ' Because of this step, the last-position test below is Length - 1, not Length - 2 as
-            ' in DajYMD.
+            ' Because of this step, the last-position test below is Length - 1.
             If String.IsNullOrEmpty(arF(arF.Length - 1)) Then
                 intPointer = intPointer + 1
             End If
