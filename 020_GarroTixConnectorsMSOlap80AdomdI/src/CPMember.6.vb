@@ -124,7 +124,7 @@ Partial Public Class CPMember
                         Return MyCPFunctionTemplate
                     End If
                     MyCPFunctionTemplate &= MyCPInnerFunction.FunctionParameters(0).ParameterTupleExpression
-                    MyCPFunctionTemplate &= GetParameterOperator(Me.CPInnerFunction)
+                    MyCPFunctionTemplate &= GetParameterOperator(MyCPInnerFunction)
                     If MyCPInnerFunction.FunctionParameters(0).ParameterValueExpression = "" Then
                         MyValueExpression = ""
                         MyValueExpression = CType(MyCPInnerFunction.FunctionParameters(0).ParameterValueNumeric, String)
@@ -148,7 +148,7 @@ Partial Public Class CPMember
                     End If
                     MyCPFunctionTemplate &= MyCPInnerFunction.FunctionParameters(0).ParameterTupleExpression
 
-                    MyCPFunctionTemplate &= GetParameterOperator(Me.CPInnerFunction)
+                    MyCPFunctionTemplate &= GetParameterOperator(MyCPInnerFunction)
                     If MyCPInnerFunction.FunctionParameters(0).ParameterValueExpression = "" Then
                         MyValueExpression = ""
                         MyValueExpression = CType(MyCPInnerFunction.FunctionParameters(0).ParameterValueNumeric, String)
@@ -258,7 +258,6 @@ Partial Public Class CPMember
                                 End If
 
                             Case 1
-                                MyFunctionTemplate &= MyParserFunction.FunctionParameters(0).ParameterExpression
                                 MyFunctionTemplate = MyFunctionTemplate & " ," & MyParserFunction.FunctionParameters(1).ParameterValueExpression
                         End Select
                     End If
