@@ -85,7 +85,7 @@ Partial Public Class CPMember
         Dim tupleCaptions As New GarroTix.Strings.CPStrings
         tupleCaptions.Add(lvlDestination & destinationH.Caption)
         ' A LocalCalculatedMember with an empty caption uses its Name instead. cptSingle_Source
-        ' only feeds TupleCaption below.
+        ' feeds the caption list and TupleCaption below.
         If TypeOf inputH Is LocalCalculatedMember Then
             If inputH.Caption = "" Then
                 cptSingle_Source = inputH.Name
@@ -95,7 +95,7 @@ Partial Public Class CPMember
         Else
             cptSingle_Source = inputH.Caption
         End If
-        tupleCaptions.Add(lvlSource & inputH.Caption)
+        tupleCaptions.Add(lvlSource & cptSingle_Source)
 
         Dim tupleHierarchies As New GarroTix.Strings.CPStrings
         tupleHierarchies.Add(destinationH.Heirarchy.UniqueName)
