@@ -33,6 +33,7 @@ Partial Public Class CPMember
         ' original object.
         If TypeOf inputH Is Level Then
             LevelInputMember = CreateLevel(inputH, AllMembers)
+            If LevelInputMember Is Nothing Then Throw New System.Exception("CPMember.CreateSet failed!")
             inputH = LevelInputMember
         ElseIf TypeOf inputH Is RangeMember Then
             LevelInputMember = CreateCPRangeMember(inputH)
@@ -191,8 +192,12 @@ Partial Public Class CPMember
             ' the joined strings from the updated lists.
             TupleCopyStrings(CPm)
 
-            ' Only the member and caption lists receive the new element here.
+            ' The member and caption lists receive the new element here, then the hierarchy,
+            ' dimension and expression lists.
             SetInsertIntoStrings(CPm, position, element)
+            TupleHierarchiesStrings.Insert(position, element.Heirarchy.UniqueName)
+            TupleDimensionsStrings.Insert(position, element.Heirarchy.Dimension.UniqueName)
+            TupleWithMemberExpressionStrings.Insert(position, element.WithMemberExpression)
 
             SetCreateElements()
 
