@@ -260,11 +260,11 @@ Partial Public Class CPMember
                             nCPRangeMemberDefinitionString &= "LUname|\=|" & destT.Level.UniqueName & "|\|"
                             nCPRangeMemberDefinitionString &= "IsIncluded|\=|" & destT.IsIncluded.ToString & "|\|"
                             nCPRangeMemberDefinitionString &= "SMemberServer|\=|YES|\|"
-                            nCPRangeMemberDefinitionString &= "SMemberUName|\=|null|\|"
-                            nCPRangeMemberDefinitionString &= "SMemberCaption|\=|>>>|\|"
+                            nCPRangeMemberDefinitionString &= "SMemberUName|\=|" & destT.UniqueName & "|\|"
+                            nCPRangeMemberDefinitionString &= "SMemberCaption|\=|" & destT.Caption & "|\|"
                             nCPRangeMemberDefinitionString &= "EMemberServer|\=|YES|\|"
-                            nCPRangeMemberDefinitionString &= "EMemberUName|\=|" & destT.UniqueName & "|\|"
-                            nCPRangeMemberDefinitionString &= "EMemberCaption|\=|" & destT.Caption & "|\|"
+                            nCPRangeMemberDefinitionString &= "EMemberUName|\=|null|\|"
+                            nCPRangeMemberDefinitionString &= "EMemberCaption|\=|<<<|\|"
                     End Select
                 End If
             Case TypeOf destinationH Is CPMember
@@ -305,11 +305,11 @@ Partial Public Class CPMember
                             nCPRangeMemberDefinitionString &= "LUname|\=|" & destT.Level.UniqueName & "|\|"
                             nCPRangeMemberDefinitionString &= "IsIncluded|\=|" & destT.IsIncluded.ToString & "|\|"
                             nCPRangeMemberDefinitionString &= "SMemberServer|\=|YES|\|"
-                            nCPRangeMemberDefinitionString &= "SMemberUName|\=|null|\|"
-                            nCPRangeMemberDefinitionString &= "SMemberCaption|\=|>>>|\|"
+                            nCPRangeMemberDefinitionString &= "SMemberUName|\=|" & destT.UniqueName & "|\|"
+                            nCPRangeMemberDefinitionString &= "SMemberCaption|\=|" & destT.Caption & "|\|"
                             nCPRangeMemberDefinitionString &= "EMemberServer|\=|YES|\|"
-                            nCPRangeMemberDefinitionString &= "EMemberUName|\=|" & destT.UniqueName & "|\|"
-                            nCPRangeMemberDefinitionString &= "EMemberCaption|\=|" & destT.Caption & "|\|"
+                            nCPRangeMemberDefinitionString &= "EMemberUName|\=|null|\|"
+                            nCPRangeMemberDefinitionString &= "EMemberCaption|\=|<<<|\|"
                     End Select
                 End If
         End Select
@@ -464,8 +464,8 @@ Partial Public Class CPMember
                                 nCPMemberDefinitionString &= "IsIncluded|\=|" & td.IsIncluded.ToString & "|\|"
                                 nCPMemberDefinitionString &= "IsVisible|\=|" & td.IsVisible.ToString & "|\|"
                                 nCPMemberDefinitionString &= "SMemberServer|\=|YES|\|"
-                                nCPMemberDefinitionString &= "SMemberUName|\=|" & td.Member.UniqueName & "|\|"
-                                nCPMemberDefinitionString &= "SMemberCaption|\=|" & td.Member.Caption & "|\|"
+                                nCPMemberDefinitionString &= "SMemberUName|\=|" & destT.UniqueName & "|\|"
+                                nCPMemberDefinitionString &= "SMemberCaption|\=|" & destT.Caption & "|\|"
                                 nCPMemberDefinitionString &= "CPPeriodsToDates|\=|" & td.CPPeriodsToDates.ToString & "|\|"
                                 nCPMemberDefinitionString &= "CPParallelPeriodOption|\=|" & td.CPParallelPeriodOption.ToString & "|\|"
                                 nCPMemberDefinitionString &= "DefaultAggregateCaption|\=|" & td.DefaultAggregateCaption & "|\|"
@@ -509,10 +509,10 @@ Partial Public Class CPMember
                             nCPMemberDefinitionString &= "IsIncluded|\=|" & td.IsIncluded.ToString & "|\|"
                             nCPMemberDefinitionString &= "IsVisible|\=|" & td.IsVisible.ToString & "|\|"
                             nCPMemberDefinitionString &= "SMemberServer|\=|YES|\|"
-                            ' td.Member is read again here for the start-member fields,
-                            ' independent of the placeholder chosen above.
-                            nCPMemberDefinitionString &= "SMemberUName|\=|" & td.Member.UniqueName & "|\|"
-                            nCPMemberDefinitionString &= "SMemberCaption|\=|" & td.Member.Caption & "|\|"
+                            ' The start-member fields come from the placeholder chosen above,
+                            ' which is td.Member whenever it is set.
+                            nCPMemberDefinitionString &= "SMemberUName|\=|" & destT.UniqueName & "|\|"
+                            nCPMemberDefinitionString &= "SMemberCaption|\=|" & destT.Caption & "|\|"
                             nCPMemberDefinitionString &= "CPPeriodsToDates|\=|" & td.CPPeriodsToDates.ToString & "|\|"
                             nCPMemberDefinitionString &= "CPParallelPeriodOption|\=|" & td.CPParallelPeriodOption.ToString & "|\|"
                             nCPMemberDefinitionString &= "DefaultAggregateCaption|\=|" & td.DefaultAggregateCaption & "|\|"
