@@ -75,7 +75,7 @@ Partial Public Class CPMember
     Public Sub New(ByRef MyParent As Member, ByRef MyParentCPMember As CPMember, Optional ByVal useAllMembers As Boolean = True, Optional ByVal useShortName As Boolean = True)
         ' All defaults are set up through the first constructor, and then the parent selection is
         ' linked so ParentCPMemberLevel can follow it when the chain has entries.
-        Call Me.New(MyParent)
+        Call Me.New(MyParent, useAllMembers, useShortName)
         mvarParentCPMember = MyParentCPMember
         mvarTupleHierarchiesStrings = New CPStrings()
         mvarTupleMembersStrings = New CPStrings()
