@@ -319,7 +319,6 @@ Public Class CPParallelPeriods
 	Public Function Clone() As CPParallelPeriods
 		Dim i As Integer
 		Clone = New CPParallelPeriods
-		If Me.Count <= 0 Then Return Clone
 		For i = 0 To Me.Count - 1
 			Clone.Add(Me.Item(i).Clone)
 		Next
