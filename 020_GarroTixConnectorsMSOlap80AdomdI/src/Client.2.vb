@@ -315,10 +315,9 @@ Partial Public Class Client
                 ' password is removed.
                 If MyNetworkName.StartsWith("ORACLE:") Then
                     For i = 0 To mvarServers.Count - 1
-                        ' This strips the password length whenever a password is set, without
-                        ' checking that the name contains it. A name shorter than the password
-                        ' throws and the lookup ends as Nothing.
-                        If Not String.IsNullOrEmpty(mvarServers(i).PassWordstring) Then
+                        ' This strips the password length when a password is set and the name
+                        ' contains it.
+                        If Not String.IsNullOrEmpty(mvarServers(i).PassWordstring) AndAlso mvarServers(i).NetworkName.ToUpper.Contains(mvarServers(i).PassWordstring.ToUpper) Then
                             curServer = mvarServers(i).NetworkName.Substring(0, mvarServers(i).NetworkName.Length - mvarServers(i).PassWordstring.Length)
                         Else
                             curServer = mvarServers(i).NetworkName
@@ -419,7 +418,7 @@ Partial Public Class Client
     End Property
 
     ''' <summary>
-    ''' Same as Server_Oracle but for the case-sensitive "MONDRIAN:" prefix of 9 characters.
+    ''' Same as Server_Oracle but for the case-insensitive "MONDRIAN:" prefix of 9 characters.
     ''' </summary>
     Private ReadOnly Property Server_Mondrian(ByVal MyNetworkName As String, Optional ByVal MyDBName As String = "", Optional ByVal MyCubeName As String = "") As Server
         Get
@@ -428,7 +427,7 @@ Partial Public Class Client
             Dim curServer As String = ""
             Dim Connected As Boolean = False
             Try
-                If MyNetworkName.StartsWith("MONDRIAN:") Then
+                If MyNetworkName.ToUpper.StartsWith("MONDRIAN:") Then
                     For i = 0 To mvarServers.Count - 1
                         If Not String.IsNullOrEmpty(mvarServers(i).PassWordstring) AndAlso mvarServers(i).NetworkName.ToUpper.Contains(mvarServers(i).PassWordstring.ToUpper) Then
                             curServer = mvarServers(i).NetworkName.Substring(0, mvarServers(i).NetworkName.Length - mvarServers(i).PassWordstring.Length)
@@ -466,7 +465,7 @@ Partial Public Class Client
     End Property
 
     ''' <summary>
-    ''' Same as Server_Oracle but for the case-sensitive "ESSBASE:" prefix of 8 characters.
+    ''' Same as Server_Oracle but for the case-insensitive "ESSBASE:" prefix of 8 characters.
     ''' </summary>
     Private ReadOnly Property Server_Essbase(ByVal MyNetworkName As String, Optional ByVal MyDBName As String = "", Optional ByVal MyCubeName As String = "") As Server
         Get
@@ -475,7 +474,7 @@ Partial Public Class Client
             Dim curServer As String = ""
             Dim Connected As Boolean = False
             Try
-                If MyNetworkName.StartsWith("ESSBASE:") Then
+                If MyNetworkName.ToUpper.StartsWith("ESSBASE:") Then
                     For i = 0 To mvarServers.Count - 1
                         If Not String.IsNullOrEmpty(mvarServers(i).PassWordstring) AndAlso mvarServers(i).NetworkName.ToUpper.Contains(mvarServers(i).PassWordstring.ToUpper) Then
                             curServer = mvarServers(i).NetworkName.Substring(0, mvarServers(i).NetworkName.Length - mvarServers(i).PassWordstring.Length)
@@ -513,7 +512,7 @@ Partial Public Class Client
     End Property
 
     ''' <summary>
-    ''' Same as Server_Oracle but for the case-sensitive "TM1COGNOS:" prefix of 10 characters.
+    ''' Same as Server_Oracle but for the case-insensitive "TM1COGNOS:" prefix of 10 characters.
     ''' </summary>
     Private ReadOnly Property Server_TM1Cognos(ByVal MyNetworkName As String, Optional ByVal MyDBName As String = "", Optional ByVal MyCubeName As String = "") As Server
         Get
@@ -522,7 +521,7 @@ Partial Public Class Client
             Dim curServer As String = ""
             Dim Connected As Boolean = False
             Try
-                If MyNetworkName.StartsWith("TM1COGNOS:") Then
+                If MyNetworkName.ToUpper.StartsWith("TM1COGNOS:") Then
                     For i = 0 To mvarServers.Count - 1
                         If Not String.IsNullOrEmpty(mvarServers(i).PassWordstring) AndAlso mvarServers(i).NetworkName.ToUpper.Contains(mvarServers(i).PassWordstring.ToUpper) Then
                             curServer = mvarServers(i).NetworkName.Substring(0, mvarServers(i).NetworkName.Length - mvarServers(i).PassWordstring.Length)
