@@ -119,7 +119,7 @@ Partial Public Class Client
                     MyErrorInfo = New ApplicationError(ErrorTypeEnum.SystemDbError, _
                                                        ErrorSeverityEnum.Error, _
                                                        1000, _
-                                                       "Could not find the server.", _
+                                                       errDesc, _
                                                        "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", _
                                                        "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
                     Return Nothing
@@ -252,7 +252,7 @@ Partial Public Class Client
                                 userName = ""
                                 Dim passwdForm As New DialogPassword
                                 passwdForm.ServerName = MyNetworkName
-                                passwdForm.InstanceName = dsConnection.InstanceName
+                                passwdForm.InstanceName = String.Empty
                                 userName = ReturnUserID(MyNetworkName)
                                 passwdForm.UserName = userName
                                 passwdForm.InitMe()
@@ -265,6 +265,8 @@ Partial Public Class Client
                                     userName = ""
 
                                     canceldByUser = True
+                                    passwdForm.Close()
+                                    passwdForm.Dispose()
                                     Return Nothing
                                 End If
                                 passwdForm.Close()
@@ -649,7 +651,7 @@ Partial Public Class Client
                                 userName = ""
                                 Dim passwdForm As New DialogPassword
                                 passwdForm.ServerName = MyNetworkName
-                                passwdForm.InstanceName = dsConnection.InstanceName
+                                passwdForm.InstanceName = String.Empty
                                 userName = ReturnUserID(MyNetworkName)
                                 passwdForm.UserName = userName
                                 passwdForm.InitMe()
@@ -662,6 +664,8 @@ Partial Public Class Client
                                     userName = ""
 
                                     canceldByUser = True
+                                    passwdForm.Close()
+                                    passwdForm.Dispose()
                                     Return Nothing
                                 End If
                                 passwdForm.Close()
