@@ -198,7 +198,7 @@ Partial Public Class Client
                             MyDialogPassword = New DialogPassword
                             With MyDialogPassword
                                 .ServerName = MyNetworkName
-                                .InstanceName = myConnection.InstanceName
+                                .InstanceName = String.Empty
                                 ' The dialog is prefilled with the user name from ReturnUserID.
                                 userID = ReturnUserID(MyNetworkName)
                                 .UserName = userID
@@ -211,12 +211,12 @@ Partial Public Class Client
                                 Else
                                     userID = ""
                                     canceldByUser = True
-                                    Return Nothing
                                 End If
                                 .Close()
                                 .Dispose()
                             End With
                             MyDialogPassword = Nothing
+                            If canceldByUser Then Return Nothing
                         End If
                     End If
                 Catch ex As Exception
