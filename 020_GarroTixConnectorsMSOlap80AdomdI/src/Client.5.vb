@@ -223,7 +223,7 @@ Partial Public Class Client
                                 MyUser = ""
                                 Dim passwd As New DialogPassword
                                 passwd.ServerName = MyNetworkName
-                                passwd.InstanceName = MyConnection.InstanceName
+                                passwd.InstanceName = ""
                                 MyUser = ReturnUserID(MyNetworkName)
                                 passwd.UserName = MyUser
                                 passwd.InitMe()
@@ -236,6 +236,8 @@ Partial Public Class Client
                                 Else
                                     MyUser = ""
                                     canceldByUser = True
+                                    passwd.Close()
+                                    passwd.Dispose()
                                     Return Nothing
                                 End If
 
