@@ -452,11 +452,14 @@ Partial Public Class Client
             ' The root User entry carries upper-cased name and account, matching the
             ' case-insensitive lookup in ReadConnectionXML.
             Dim xSW As StreamWriter = New StreamWriter(mvarConnectionFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            xdoc.Save(xSW)
-            If Not xSW Is Nothing Then
+            Try
+                xdoc.Save(xSW)
+            Finally
+                If Not xSW Is Nothing Then
 
-                xSW.Close()
-            End If
+                    xSW.Close()
+                End If
+            End Try
             Dim xsm As VirtualErrorInfoBase = Nothing
             xValue = ReadFile(mvarConnectionFileName, xsm)
             ' The file just written is read back, so ReadConnectionXML sets
@@ -464,7 +467,7 @@ Partial Public Class Client
             ' existing file.
             ReadConnectionXML(xValue)
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
 
     End Sub
@@ -524,7 +527,7 @@ Partial Public Class Client
 
             End If
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
@@ -550,7 +553,7 @@ Partial Public Class Client
             If xNode.ChildNodes Is Nothing Then Exit Sub
             If xNode.ChildNodes.Count <= 0 Then Exit Sub
             For Each p As Xml.XmlNode In xNode.ChildNodes
-                If p.Name = "User" AndAlso p.Attributes.Count > 0 Then
+                If p.Name = "User" AndAlso p.Attributes.Count > 1 Then
                     If p.Attributes(0).Name = "name" AndAlso p.Attributes(1).Name = "account" Then
                         ' Users match by name and account, both case-insensitive, and the
                         ' first match wins. Attribute positions matter: "name" must be first
@@ -582,7 +585,7 @@ Partial Public Class Client
             ' added. So loading the configuration also rewrites it.
             mvarConnectionDocument.Save(mvarConnectionFileName)
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
