@@ -15,6 +15,7 @@ Partial Public Class Client
     Public Function RegisterConnection(ByRef MyConnection As Connection, ByRef MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase) As Boolean
         If mvarConnections Is Nothing Then Return False
         If mvarConnectionsNode Is Nothing Then Return False
+        If MyConnection.DisplayName Is Nothing Then Return False
 
         If mvarConnections.Count > 0 Then
             For Each singleConnection As Connection In mvarConnections
@@ -40,8 +41,9 @@ Partial Public Class Client
         If MyConnection.DatabaseName.Length <= 0 Then Return False
         If MyConnection.CubeName.Length <= 0 Then Return False
 
+        Dim mvarFormulaNode As Xml.XmlElement = Nothing
         Try
-            Dim mvarFormulaNode As Xml.XmlElement = mvarConnectionDocument.CreateElement("RegisteredConnection")
+            mvarFormulaNode = mvarConnectionDocument.CreateElement("RegisteredConnection")
             mvarConnectionsNode.AppendChild(mvarFormulaNode)
             'Display Name
             Dim mvarDn As Xml.XmlElement = mvarConnectionDocument.CreateElement("DisplayName")
@@ -87,6 +89,9 @@ Partial Public Class Client
             mvarConnections.Add(MyConnection)
             Return True
         Catch ex As Exception
+            If mvarFormulaNode IsNot Nothing AndAlso mvarFormulaNode.ParentNode Is mvarConnectionsNode Then
+                mvarConnectionsNode.RemoveChild(mvarFormulaNode)
+            End If
             MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError( _
             GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.Config, _
             GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorSeverityEnum.Error, _
@@ -146,7 +151,13 @@ Partial Public Class Client
             mvarConnections.Remove(MyConnection)
             Return True
         Catch ex As Exception
-
+            If mvarNode IsNot Nothing AndAlso mvarNode.ParentNode Is Nothing Then
+                mvarConnectionsNode.AppendChild(mvarNode)
+            End If
+            MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError( _
+            GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.Config, _
+            GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorSeverityEnum.Error, _
+            ex, Me.GetType.FullName)
         End Try
         Return False
 
@@ -156,6 +167,7 @@ Partial Public Class Client
     Optional ByVal NewDBName As String = "", _
     Optional ByVal NewCubeName As String = "") As Boolean
 
+        Dim mvarBackupNode As Xml.XmlNode = Nothing
         Dim newDisplayName As String = MyConnection.DisplayName
         Dim targetServerName As String = MyConnection.ServerName
         Dim targetDBName As String = MyConnection.DatabaseName
@@ -206,6 +218,7 @@ Partial Public Class Client
                     If Not mvarConnectionsFound Then Return False
                     If mvarNode Is Nothing Then Return False
 
+                    mvarBackupNode = mvarNode.CloneNode(True)
                     mvarConnectionsFound = False
                     For Each mvarNameNode In mvarNode.ChildNodes
                         Select Case mvarNameNode.Name
@@ -236,7 +249,13 @@ Partial Public Class Client
 
                     Return True
                 Catch ex As Exception
-
+                    If mvarBackupNode IsNot Nothing AndAlso mvarNode IsNot Nothing AndAlso mvarNode.ParentNode Is mvarConnectionsNode Then
+                        mvarConnectionsNode.ReplaceChild(mvarBackupNode, mvarNode)
+                    End If
+                    MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError( _
+                    GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.Config, _
+                    GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorSeverityEnum.Error, _
+                    ex, Me.GetType.FullName)
                 End Try
                 Exit For
             End If
@@ -253,6 +272,7 @@ Partial Public Class Client
     Optional ByVal ReplaceDB As String = "", _
     Optional ByVal ReplaceC As String = "") As Boolean
 
+        Dim mvarBackupNode As Xml.XmlNode = Nothing
         Dim newDisplayName As String = MyConnection.DisplayName
         Dim targetServerName As String = MyConnection.ServerName
         Dim targetDBName As String = MyConnection.DatabaseName
@@ -303,6 +323,7 @@ Partial Public Class Client
                     If Not mvarConnectionsFound Then Return False
                     If mvarNode Is Nothing Then Return False
 
+                    mvarBackupNode = mvarNode.CloneNode(True)
                     mvarConnectionsFound = False
                     For Each mvarNameNode In mvarNode.ChildNodes
                         Select Case mvarNameNode.Name
@@ -339,7 +360,13 @@ Partial Public Class Client
 
                     Return True
                 Catch ex As Exception
-
+                    If mvarBackupNode IsNot Nothing AndAlso mvarNode IsNot Nothing AndAlso mvarNode.ParentNode Is mvarConnectionsNode Then
+                        mvarConnectionsNode.ReplaceChild(mvarBackupNode, mvarNode)
+                    End If
+                    MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError( _
+                    GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.Config, _
+                    GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorSeverityEnum.Error, _
+                    ex, Me.GetType.FullName)
                 End Try
                 Exit For
             End If
@@ -474,6 +501,7 @@ Partial Public Class Client
 
             Return True
         Catch ex As Exception
+            Ostalo.E(ex)
         End Try
         Return False
     End Function
@@ -534,7 +562,9 @@ Partial Public Class Client
             End Try
 
             Return True
-        Catch ex As Exception : End Try
+        Catch ex As Exception
+            Ostalo.E(ex)
+        End Try
         Return False
     End Function
 
