@@ -111,10 +111,13 @@ Partial Public Class Client
             ' Passing False for append replaces any existing file at MyItemFile instead of
             ' adding to it.
             Dim s As New StreamWriter(MyItemFile, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            CPXmlDoc.Save(s)
-            If Not s Is Nothing Then
-                s.Close()
-            End If
+            Try
+                CPXmlDoc.Save(s)
+            Finally
+                If Not s Is Nothing Then
+                    s.Close()
+                End If
+            End Try
             Return True
 
         Catch ex As Exception
@@ -198,10 +201,13 @@ Partial Public Class Client
             ' Overwrites any existing file and uses the same encoding helper as the member
             ' export.
             Dim s As New StreamWriter(MyItemFile, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            CPXmlDoc.Save(s)
-            If Not s Is Nothing Then
-                s.Close()
-            End If
+            Try
+                CPXmlDoc.Save(s)
+            Finally
+                If Not s Is Nothing Then
+                    s.Close()
+                End If
+            End Try
             Return True
 
         Catch ex As Exception
