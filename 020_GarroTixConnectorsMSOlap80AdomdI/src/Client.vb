@@ -284,7 +284,11 @@ Partial Public Class Client
             Case ProtocolFormat.Xml
                 connectstring_local += "Protocol Format=XML;"
         End Select
-        connectstring_local += GetLocaleIdentifierFragment()
+        If Not String.IsNullOrEmpty(MyLocaleIdentifier) AndAlso MyLocaleIdentifier <> "-1" Then
+            connectstring_local += "LocaleIdentifier=" & MyLocaleIdentifier & ";"
+        Else
+            connectstring_local += GetLocaleIdentifierFragment()
+        End If
         connectstring_local += "Timeout=0;"
 
         'Make Connection
