@@ -363,20 +363,24 @@ Public Class Connection
     Friend Sub ChangeSettings(Optional ByVal DisplayName As String = "", Optional ByVal ServerName As String = "", Optional ByVal DatabaseName As String = "", Optional ByVal CubeName As String = "")
 
         ' An empty or Nothing argument leaves its field unchanged, so this method cannot clear
-        ' a value. The cached cube, instance, user name and password are not touched.
+        ' a value. A new server, database or cube name drops the cached cube; the instance,
+        ' user name and password are not touched.
         If Not String.IsNullOrEmpty(DisplayName) Then
             Me.mvarDisplayName = DisplayName
         End If
 
         If Not String.IsNullOrEmpty(ServerName) Then
+            If ServerName <> Me.mvarServerName Then Me.mvarCube = Nothing
             Me.mvarServerName = ServerName
         End If
 
         If Not String.IsNullOrEmpty(DatabaseName) Then
+            If DatabaseName <> Me.mvarDatabaseName Then Me.mvarCube = Nothing
             Me.mvarDatabaseName = DatabaseName
         End If
 
         If Not String.IsNullOrEmpty(CubeName) Then
+            If CubeName <> Me.mvarCubeName Then Me.mvarCube = Nothing
             Me.mvarCubeName = CubeName
         End If
 
