@@ -25,8 +25,8 @@ Partial Public Class Cube
 #Region "Private Method: ExecuteInternalCellSetWithParameters"
   ''' <summary>
   ''' Oracle path. When this cube has no DataService, it first builds a new cube through Client
-  ''' and runs the query there. Otherwise, or if that fails, it runs the query on this cube's
-  ''' DataService.
+  ''' and runs the query there. Otherwise, or if that fails once this cube has a DataService,
+  ''' it runs the query on this cube's DataService; a failure with none is passed on.
   ''' </summary>
   Private Function ExecuteInternalCellSetWithParameters3_Oracle( _
                      ByVal MDXCommandText As String, _
@@ -50,8 +50,8 @@ Partial Public Class Cube
       CurrentConnectionString = Database.ConnectionString
     End If
 
-    ' Any exception in this block is swallowed and execution falls through to the attempt below.
-    ' So a query that throws on the new cube is sent a second time on this cube's DataService.
+    ' An exception in this block is swallowed only when this cube has a DataService by then, and
+    ' execution falls through to the attempt below. Otherwise the exception is passed on.
     Try
       If DataService Is Nothing Then
         Dim MyLastError As VirtualErrorInfoBase = New ApplicationError(ErrorTypeEnum.ettApplicationError, ErrorSeverityEnum.essCritical, 1000, "GetOlapConenction DataService Empty on Cube (2152)", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
@@ -101,7 +101,7 @@ Partial Public Class Cube
           Return ReturnValue
         End With
       End If
-    Catch
+    Catch When DataService IsNot Nothing
     End Try
 
     ' A failure to add the pooled connection is ignored, and the command is still created.
@@ -253,7 +253,7 @@ Partial Public Class Cube
           Return ReturnValue
         End With
       End If
-    Catch
+    Catch When DataService IsNot Nothing
     End Try
 
     oCmd = DataService.CreateCommand(Database.SessionID, DataService, CurrentConnectionString, MDXCommandText, CommandType.Text, False, CommandTimeout, 250, False, UpdateRowSource.None, UseTransaction, True, Nothing, Nothing)
@@ -364,11 +364,9 @@ Partial Public Class Cube
                         ReinitializeCube = True
                       Else
                         ' The connection still serves this cube, so the query is simply run
-                        ' again. This call uses a fixed 300 for timeout and lifetime, with no
-                        ' transaction, whatever the caller passed. HasErrors is passed as a
-                        ' literal, so the caller's flag is not updated on this path, only
-                        ' ErrorInfo.
-                        ReturnValue = ExecuteInternalCellSetWithParameters2(MDXCommandText, "", False, ErrorInfo, 300, False, 300, MyParameters)
+                        ' again. This call passes the caller's HasErrors, ErrorInfo, timeout,
+                        ' transaction and lifetime through.
+                        ReturnValue = ExecuteInternalCellSetWithParameters2(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime, MyParameters)
                         Return ReturnValue
                       End If
                     End If
@@ -379,11 +377,10 @@ Partial Public Class Cube
               ReinitializeCube = True
             End Try
 
-            ' This call uses the same fixed arguments as the one above, and the caller's
-            ' HasErrors is again left untouched.
+            ' This call passes the same caller arguments as the one above.
             If ReinitializeCube Then
               '' Próbáljunk meg újat kérni és vele megpróbálni!! Bad Idea!
-              ReturnValue = ExecuteInternalCellSetWithParameters3(MDXCommandText, "", False, ErrorInfo, 300, False, 300, MyParameters)
+              ReturnValue = ExecuteInternalCellSetWithParameters3(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime, MyParameters)
               Return ReturnValue
             End If
           End If
