@@ -206,11 +206,12 @@ runasync:
 
             End If
         Catch ex As Exception
+            If DataService Is Nothing Then Throw
         End Try
 
         ' Reached when DataService was already set, or when any step of the branch above
-        ' threw. In that second case the exception is dropped and the query is built and
-        ' executed again here.
+        ' threw. In that second case, if DataService is set by then, the exception is dropped
+        ' and the query is built and executed again here; otherwise it is rethrown.
         MyDataService = DataService
         MyCommand = DataService.CreateCommand( _
                                                     Me.Database.SessionID, _
@@ -474,10 +475,11 @@ runasync2:
                     MyParameters(3) = Nothing 'actionName
                     MyParameters(4) = Nothing 'actionType
                     MyParameters(5) = MyCoordinateName 'coordinate name
-                    ' ToString gives the enum member's name, so renaming the member changes
-                    ' the restriction text sent to the server.
-                    MyParameters(6) = ActionCoordinateTypeEnum.Member.ToString 'coordinateType
-                    MyParameters(7) = ActionInvocationTypeEnum.Interactive.ToString 'invocation
+                    ' The enum's numeric code is sent as the restriction text, so renaming
+                    ' the member does not change what the server receives. The invocation
+                    ' code comes from ActionInvocationType2000Enum, where Interactive is 1.
+                    MyParameters(6) = CInt(ActionCoordinateTypeEnum.Member).ToString 'coordinateType
+                    MyParameters(7) = CInt(ActionInvocationType2000Enum.Interactive).ToString 'invocation
                     ' Checked inside the loop, so a missing connection returns whatever
                     ' earlier coordinates produced.
                     If Me.Database.ActiveConnection Is Nothing Then Return MyReturnActions
@@ -551,8 +553,8 @@ runasync2:
                     MyParameters(3) = Nothing 'actionName
                     MyParameters(4) = Nothing 'actionType
                     MyParameters(5) = MyCoordinateName 'coordinate name
-                    MyParameters(6) = ActionCoordinateTypeEnum.Level.ToString 'coordinateType
-                    MyParameters(7) = ActionInvocationTypeEnum.Interactive.ToString 'invocation
+                    MyParameters(6) = CInt(ActionCoordinateTypeEnum.Level).ToString 'coordinateType
+                    MyParameters(7) = CInt(ActionInvocationType2000Enum.Interactive).ToString 'invocation
                     If Me.Database.ActiveConnection Is Nothing Then Return MyReturnActions
                     MySchemaDataTable = Me.Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, MyParameters).Tables(0)
                     If MySchemaDataTable Is Nothing Then Continue For
