@@ -53,6 +53,7 @@ Partial Public Class Cube
                                     Return myActions
                                 Else
                                     objTable = Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, objRestrictions2000).Tables(0)
+                                    ExtractActions(objTable, myMember)
                                 End If
                             Catch ex1 As Exception
                             End Try
@@ -70,6 +71,7 @@ Partial Public Class Cube
                                     Return myActions
                                 Else
                                     objTable = Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, objRestrictions2000).Tables(0)
+                                    ExtractActions(objTable, myMember)
                                 End If
                             Catch ex1 As Exception
                             End Try
@@ -86,6 +88,7 @@ Partial Public Class Cube
                                     Return myActions
                                 Else
                                     objTable = Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, objRestrictions2000).Tables(0)
+                                    ExtractActions(objTable, myMember)
                                 End If
                             Catch ex1 As Exception
                             End Try
@@ -101,11 +104,13 @@ Partial Public Class Cube
                                     Return myActions
                                 Else
                                     objTable = Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, objRestrictions2000).Tables(0)
+                                    ExtractActions(objTable, myMember)
                                 End If
                             Catch ex1 As Exception
 
                             End Try
 
+                            objTable = Nothing
                             'at last times try cube-wide actions
                             Try
                                 Dim objRestrictions2000() As Object = New Object() _
@@ -446,7 +451,7 @@ Partial Public Class Cube
                         ' non-placeholder child or at a member with no children.
                         ExtractCascadeLevel(CascadeMember, MyLevelUniqueName)
                     Else
-                        MyLevelUniqueName = MyMember.LevelName
+                        MyLevelUniqueName = CascadeMember.LevelName
                         Exit Sub
                     End If
 
@@ -707,7 +712,7 @@ Partial Public Class Cube
                 Return Nothing
             End If
 
-            If Not mvarCPInnerQueryGroups Is Nothing Then
+            If Not Me.CPInnerQueryGroups Is Nothing Then
                 If mvarCPInnerQueryGroups.Count > 0 Then
                     Dim tempGroup As CPInnerQueryGroup
                     For Each tempGroup In mvarCPInnerQueryGroups
