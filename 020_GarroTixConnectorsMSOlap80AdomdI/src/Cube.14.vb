@@ -66,7 +66,7 @@ Partial Public Class Cube
             If ocellset.Axes IsNot Nothing Then
                 ' Returns Nothing, not an empty list, when there is no cell set, no axes or no
                 ' positions.
-                If ocellset.Axes.Count >= axisIx Then
+                If ocellset.Axes.Count > axisIx Then
                     If ocellset.Axes.Item(axisIx).Positions IsNot Nothing Then
                         oRet = New List(Of IBaseOlapElement)
                         ' Members are flattened across positions in axis order, so a position
