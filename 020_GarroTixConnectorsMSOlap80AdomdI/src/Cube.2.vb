@@ -287,9 +287,9 @@ Partial Public Class Cube
                                                         Me.mvarDefaultMeasure = mjera
                                                         Me.DefaultMeasureFormat = mjera.FormatString
                                                         ' This Exit For leaves only the measure loop, and
-                                                        ' the check at 265 then leaves the group loop. The
-                                                        ' level loop keeps going, so a default measure on a
-                                                        ' later level replaces one found earlier.
+                                                        ' the check at 265 then leaves the group loop. A
+                                                        ' further check then leaves the level loop, so the
+                                                        ' first default measure found is kept.
                                                         Exit For
                                                     End If
                                                 Next
@@ -300,6 +300,8 @@ Partial Public Class Cube
                                         Next
 
                                     End If
+
+                                    If Not Me.mvarDefaultMeasure Is Nothing Then Exit For
 
                                 Next
                             End If
@@ -494,9 +496,8 @@ Partial Public Class Cube
 
             ojMeasureLevel = Me.MeasureLevel
             If ojMeasureLevel Is Nothing Then Return ojCmd
-            ' A level with no default groups returns "" here, so user groups are searched only
-            ' when default groups exist.
-            If ojMeasureLevel.DefaultMeasureGroups.Count = 0 Then Return ojCmd
+            ' A level with neither default nor user groups returns "" here.
+            If ojMeasureLevel.DefaultMeasureGroups.Count = 0 AndAlso ojMeasureLevel.UserMeasureGroups.Count = 0 Then Return ojCmd
 
             mjera = Nothing
 
