@@ -596,7 +596,8 @@ Implements ILocalization
 
     ''' <summary>
     ''' Restriction positions are catalog, schema, cube, action name, action type, coordinate,
-    ''' coordinate type and invocation. The enums are sent as their names, not their numeric values.
+    ''' coordinate type and invocation. The enums are sent as their numeric values, not their names;
+    ''' the invocation as the server's code, Interactive 1, CubeOpen 2 and Batch 4.
     ''' </summary>
     Friend Sub ExtractActions( _
                                ByVal CoordinateUniqueName As String, _
@@ -606,7 +607,7 @@ Implements ILocalization
         Dim MyDataTable As DataTable = Nothing
         Dim Restrictions() As String
         Try
-            Restrictions = New String() {Nothing, Nothing, Me.Name, Nothing, Nothing, CoordinateUniqueName, CoordinateType.ToString, InvocationType.ToString}
+            Restrictions = New String() {Nothing, Nothing, Me.Name, Nothing, Nothing, CoordinateUniqueName, CInt(CoordinateType).ToString, (1 << InvocationType).ToString}
             If Me.Database.ActiveConnection Is Nothing Then Exit Sub
 
             MyDataTable = Me.Database.ActiveConnection.GetSchemaDataSet(AdomdSchemaGuid.Actions, Restrictions).Tables(0)
