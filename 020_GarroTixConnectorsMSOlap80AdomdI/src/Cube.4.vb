@@ -13,8 +13,8 @@ Partial Public Class Cube
 #Region " Dimensions & Hierarchies & Levels Metadata "
 
     ''' <summary>
-    ''' Fills the dimension collection from the dimensions schema rowset. Exceptions are swallowed:
-    ''' a bad conversion in any row ends the loop silently, and dimensions added before that row
+    ''' Fills the dimension collection from the dimensions schema rowset. Exceptions are passed on
+    ''' to the caller: a bad conversion in any row ends the loop, and dimensions added before that row
     ''' stay in the collection.
     ''' </summary>
     Friend Sub ExtractDimensions()
@@ -106,9 +106,10 @@ Partial Public Class Cube
             End If
 
         Catch ex As Exception
+            Throw
         Finally
             ' Exit Sub inside the Try still runs this Finally, so after any call, including an
-            ' early return or a swallowed exception, mvarDimensions is never Nothing.
+            ' early return or an exception, mvarDimensions is never Nothing.
             If mvarDimensions Is Nothing Then mvarDimensions = New Dimensions(Me)
             ' Rows are cleared whether or not the loop finished.
             If AdomdDimensions IsNot Nothing Then AdomdDimensions.Clear()
