@@ -329,7 +329,6 @@ Partial Public Class Cube
 	Private Sub CreateKPISubGroups(ByVal MinLevelDepth As Int32, ByVal MaxLevelDepth As Int32)
 		Dim KpiIndex As Int32
 		Dim myKpi As KPI
-		Dim myKpiGroup As KPIGroup
 		Dim myLevelDepth As Int32
 
 		' The shallowest KPIs create the top-level groups and their full sub-chain. A minimum
@@ -351,9 +350,8 @@ Partial Public Class Cube
 				For KpiIndex = 0 To Me.KPIs.Count - 1
 					myKpi = Me.KPIs(KpiIndex)
 					If (myKpi.GroupLevelDepth = myLevelDepth) Then
-						Dim myPathElement As String = myKpi.GetPathElement(myLevelDepth)
-						myKpiGroup = FindKPIGroup(myKpi)
-						CreateKPISubGroup(myKpiGroup.KpiSubGroups, myKpi, myPathElement, myLevelDepth)
+						' The chain is built from the top, as above: groups that exist are reused.
+						CreateKPISubGroup(mvarKPIGroups, myKpi, myKpi.GetPathElement(1), 1)
 					End If
 				Next
 			Next
@@ -412,7 +410,7 @@ Partial Public Class Cube
 				Return SearchedKPIGroup
 			End If
 			If (SearchedKPIGroup.HasSubgroups = True) Then
-				FoundKPIGroup = FindKPIGroup(SearchedKPIGroup, DisplayFolder, GroupLevelDepth + 1)
+				FoundKPIGroup = FindKPIGroup(SearchedKPIGroup, DisplayFolder, GroupLevelDepth)
 				If (Not (FoundKPIGroup Is Nothing)) Then
 					Return FoundKPIGroup
 				End If
