@@ -336,10 +336,10 @@ Partial Public Class Cube
                         ' A prefix-matching hierarchy with no local calculations ends the whole
                         ' search. Later hierarchies that also match the prefix are not tried.
                         If MyLocalCalcMembers Is Nothing Then
-                            Return MyLocalCalcMember
+                            Return Nothing
                         End If
                         If MyLocalCalcMembers.Count <= 0 Then
-                            Return MyLocalCalcMember
+                            Return Nothing
                         End If
 
                         For Each MyLocalCalcMember In MyLocalCalcMembers
@@ -383,10 +383,10 @@ Partial Public Class Cube
                         'GO THROUGH LOCAL CALCULATIONS
                         MyLocalCalcMembers = MyHeirarchy.GetLocalCalculatedSets
                         If MyLocalCalcMembers Is Nothing Then
-                            Return MyLocalCalcMember
+                            Return Nothing
                         End If
                         If MyLocalCalcMembers.Count <= 0 Then
-                            Return MyLocalCalcMember
+                            Return Nothing
                         End If
 
                         For Each MyLocalCalcMember In MyLocalCalcMembers
