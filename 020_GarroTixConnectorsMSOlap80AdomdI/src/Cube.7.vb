@@ -30,11 +30,10 @@ Partial Public Class Cube
         Dim objLevel As Level = Nothing
         Dim objErr As VirtualErrorInfoBase
 
-        ' Quotes are first collapsed and then doubled, so a name that already arrives escaped is
-        ' not escaped twice: "a''b" and "a'b" both become "a''b". Only the upper-case ".CHILDREN"
+        ' Doubled quotes are collapsed, so a name that arrives escaped still names the member:
+        ' "a''b" and "a'b" both become "a'b". Only the upper-case ".CHILDREN"
         ' is removed, which leaves a single member rather than a set.
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
         strSQL = ""
@@ -113,7 +112,6 @@ Partial Public Class Cube
         strAxis &= "[" & Me.Name & "]"
 
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
         strSQL = ""
@@ -410,7 +408,7 @@ Partial Public Class Cube
             End If
             strSQL &= "SELECT" & vbNewLine
             strSQL &= "{" & vbNewLine
-            strSQL &= MemberUniqueName & vbNewLine
+            strSQL &= Replace(MemberUniqueName, "''", "'") & vbNewLine
             strSQL &= "}" & vbNewLine
             strSQL &= "ON AXIS(0)" & vbNewLine
             strSQL &= "FROM" & vbNewLine
