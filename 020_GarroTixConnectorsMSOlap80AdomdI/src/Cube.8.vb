@@ -45,7 +45,7 @@ Partial Public Class Cube
 
         Else
 
-            Dim MyCube As ADOMD.CubeDef = MyOlapConnection.Cubes.Item(Name)
+            Dim MyCube As ADOMD.CubeDef = MyOlapConnection.Cubes.Find(Name)
 
             If Not MyCube Is Nothing Then
 
@@ -542,8 +542,8 @@ Partial Public Class Cube
             _connectionString = Me.Database.ConnectionString
         End If
 
-        ' Any exception in this block is discarded, and execution continues with the pooled path
-        ' below.
+        ' An exception in this block is rethrown when there is no data service. Otherwise it is
+        ' discarded, and execution continues with the pooled path below.
         Try
 
             ' With no data service, a new Cube for the same database and cube name is obtained
@@ -596,6 +596,9 @@ Partial Public Class Cube
             End If
 
         Catch ex As Exception
+            If Me.DataService Is Nothing Then
+                Throw
+            End If
         End Try
 
         Try
