@@ -41,9 +41,8 @@ Partial Public Class Cube
             LocalConnectionString = Me.Database.ConnectionString
         End If
 
-        ' Any exception in the rebuild branch, including one from Execute, is swallowed here.
-        ' Control then falls through to the ordinary DataService path below, so the query can
-        ' run a second time.
+        ' Any exception in the rebuild branch, including one from Execute, is passed on to the
+        ' caller. Control does not fall through to the ordinary DataService path below.
         Try
             If Me.DataService Is Nothing Then
                 Dim ErrInfo As New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError(GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorTypeEnum.ParameterValueError, GarroTix.Connectors.MSOlap80.ErrorInfo.ErrorSeverityEnum.Exclamation, 1000, "GetOlapConenction DataService Empty on Cube (2152)", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
@@ -78,6 +77,7 @@ Partial Public Class Cube
                 Return LocalCS
             End If
         Catch ex As Exception
+            Throw
         End Try
 
         LocalCommand = DataService.CreateCommand(Me.Database.SessionID, DataService, LocalConnectionString, MDXCommandText, CommandType.Text, False, CommandTimeout, 250, False, UpdateRowSource.None, UseTransaction, True, Nothing, Nothing)
@@ -185,7 +185,7 @@ Partial Public Class Cube
                 Me.Client.Servers.Remove(Me.Server)
             Catch ex As Exception
             End Try
-            MyLocalCommand = DependentCube.Server.DataService.CreateCommand(Me.Database.SessionID, Me.Server.DataService, LocalConnectionString, MDXCommandText, CommandType.Text, False, CommandTimeout, 250, False, UpdateRowSource.None, UseTransaction, True, Nothing, Nothing)
+            MyLocalCommand = DependentCube.Server.DataService.CreateCommand(Me.Database.SessionID, DependentCube.Server.DataService, LocalConnectionString, MDXCommandText, CommandType.Text, False, CommandTimeout, 250, False, UpdateRowSource.None, UseTransaction, True, Nothing, Nothing)
         Else
             MyLocalCommand = DataService.CreateCommand(Me.Database.SessionID, DataService, LocalConnectionString, MDXCommandText, CommandType.Text, False, CommandTimeout, 250, False, UpdateRowSource.None, UseTransaction, True, Nothing, Nothing)
         End If
