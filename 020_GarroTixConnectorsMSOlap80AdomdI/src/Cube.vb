@@ -721,12 +721,11 @@ izadji:
                 ' A level that reports no members returns Nothing without asking for members.
                 If CurrentLevel.MemberCount <= 0 Then Return Nothing
 
-                ' A single Name filter of type BeginsWith, so a partial name matches. "Ja"
-                ' returns the first member whose name starts with "Ja", which may be "January"
-                ' rather than an exact "Ja".
+                ' A single Name filter of type Equals, so only a member whose name matches
+                ' exactly is returned. "Ja" does not match "January".
                 Dim Filter As Microsoft.AnalysisServices.AdomdClient.MemberFilter() = New Microsoft.AnalysisServices.AdomdClient.MemberFilter(0) {}
                 Filter(0) = New Microsoft.AnalysisServices.AdomdClient.MemberFilter("Name", MyMemberName)
-                Filter(0).FilterType = Microsoft.AnalysisServices.AdomdClient.MemberFilterType.BeginsWith
+                Filter(0).FilterType = Microsoft.AnalysisServices.AdomdClient.MemberFilterType.Equals
 
                 Dim CurrentMemberCollection As Microsoft.AnalysisServices.AdomdClient.MemberCollection
                 ' Start index 0 and count 1: at most one member is fetched, the first that
