@@ -40,7 +40,7 @@ Public Class CubeViews
                                     For Each Group As CPMeasureGroup In mg
                                         ' Groups without measures, or named "Default Group" in
                                         ' any letter case, get no view.
-                                        If (Group.Measures Is Nothing) Or (Group.Measures.Count <= 0) Or (Group.Name.ToUpper = "DEFAULT GROUP") Then
+                                        If (Group.Measures Is Nothing) OrElse (Group.Measures.Count <= 0) OrElse (Group.Name.ToUpper = "DEFAULT GROUP") Then
                                             'do nothing
                                         Else
                                             NewView = New CubeView(Cube, CubeView.CubeViewTypeEnum.MeasureGroup, Group.Name)
