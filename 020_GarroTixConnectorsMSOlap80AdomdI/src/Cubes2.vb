@@ -92,7 +92,7 @@ Public Class Cubes2
     End Property
     ReadOnly Property ObjectType() As ObjectTypeEnum
         Get
-            Return ObjectTypeEnum.Databases
+            Return ObjectTypeEnum.Cubes
         End Get
     End Property
     ReadOnly Property ModuleName() As String
