@@ -584,11 +584,11 @@ Public Class Database
 					' Disposed handler to the new object.
 					mvarConnection = MySess.OlapConnection
 					' Only a pooled connection that exists and is Closed gets opened here.
-					' Otherwise the field is replaced, so mvarConnection is never left
+					' An unusable one is replaced, so mvarConnection is never left
 					' Nothing.
 					If ((mvarConnection Is Nothing) OrElse (mvarConnection.State <> ConnectionState.Closed)) = False Then
 						mvarConnection.Open()
-					Else
+					ElseIf IsServerConnected(mvarConnection) = False Then
 						mvarConnection = New AdomdConnection
 					End If
 				End If
@@ -630,7 +630,7 @@ Public Class Database
 
 	Public Function ReConnect(ByRef MyErrorInfo As VirtualErrorInfoBase) As Boolean
 		' Connect proceeds only from Closed, so the current connection is closed first.
-		' Disconnect closes only one that IsServerConnected reports as open.
+		' Disconnect closes one that IsServerConnected reports as open, or one that is Broken.
 		Disconnect()
 		Return Connect(MyErrorInfo)
 	End Function
@@ -670,7 +670,7 @@ Public Class Database
 			If mvarIsDisposed = True Then Exit Sub
 			' IsAvaliable stays True, so a later read of IsConnected may reopen the connection
 			' through the pool.
-			If IsServerConnected(mvarConnection) = True Then mvarConnection.Close()
+			If IsServerConnected(mvarConnection) = True OrElse mvarConnection.State = ConnectionState.Broken Then mvarConnection.Close()
 
 		Catch Ex As Exception
 			Dim Err As New ApplicationError(ErrorTypeEnum.Fatal, ErrorSeverityEnum.Critical, Ex, Me.GetType.FullName)
