@@ -168,7 +168,12 @@ Public Class Databases
             If mvarServer.ServerType = OlapServerType.ORACLE Then ServerName = mvarServer.OracleNetworkName
             Dim k2 As New AdomdConnection(AdomdConnStr)
             k2.Open()
-            MyDataSet = k2.GetSchemaDataSet(MyDatabaseGuid, Nothing, False)
+            Try
+              MyDataSet = k2.GetSchemaDataSet(MyDatabaseGuid, Nothing, False)
+            Catch
+              k2.Close()
+              Throw
+            End Try
             Try
               ' The new connection replaces the stored one for later lookups.
               PostaviKonekciju(k2)
