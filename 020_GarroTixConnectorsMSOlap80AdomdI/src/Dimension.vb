@@ -663,6 +663,7 @@ Public Class Dimension
                 ' Rows are appended without clearing the collection first. The Heirarchies
                 ' property calls this only when the collection is empty.
                 For Each Row In Table.Rows
+                    Try
                     MyHeirarchy = New Heirarchy(Me)
                     If Not IsDBNull(Row("HIERARCHY_NAME")) Then MyHeirarchy.Name = Row("HIERARCHY_NAME")
                     If Not IsDBNull(Row("HIERARCHY_UNIQUE_NAME")) Then MyHeirarchy.UniqueName = Row("HIERARCHY_UNIQUE_NAME")
@@ -685,11 +686,13 @@ Public Class Dimension
                     If ServerType = OlapServerType.MSOLAPServer_2005 Then
                         If Not IsDBNull(Row("HIERARCHY_DISPLAY_FOLDER")) Then MyHeirarchy.DisplayFolder = CStr(Row("HIERARCHY_DISPLAY_FOLDER"))
                     End If
-                    ' Levels are loaded before the hierarchy is added. An exception here stops the
-                    ' whole loop, and the rows after it are not loaded.
+                    ' Levels are loaded before the hierarchy is added. A row that fails is skipped,
+                    ' and the rows after it are still loaded.
                     MyHeirarchy.ExtractLevels()
 
                     mvarHeirarchies.Add(MyHeirarchy)
+                    Catch ex As Exception
+                    End Try
                 Next
             End If
 
@@ -838,7 +841,7 @@ Public Class Dimension
             ' This drops the final " || ". For example, "[D].[A] || [D].[B] || " becomes "[D].[A]
             ' || [D].[B]".
             DimensionAllHierarchies = strUniqueNames.Substring(0, strUniqueNames.Length - 4)
-            DimensionAllLevels = strAllLevels.Substring(0, strAllLevels.Length - 4)
+            DimensionAllLevels = If(strAllLevels.Length >= 4, strAllLevels.Substring(0, strAllLevels.Length - 4), "")
         End If
 
     End Sub
