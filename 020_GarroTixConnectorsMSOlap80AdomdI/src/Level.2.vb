@@ -60,7 +60,6 @@ Partial Public Class Level
                             MyConnection.ConnectionString = Me.Database.ConnectionString
                             MyConnection.Open()
                             MyDataSet = MyConnection.GetSchemaDataSet("MDSCHEMA_MEASUREGROUPS", MyRestrictions)
-                            MyConnection.Close()
 
                             For Each MyDataRow In MyDataSet.Tables(0).Rows
                                 MyGroupName = MyDataRow.Item("MEASUREGROUP_NAME").ToString()
@@ -73,6 +72,8 @@ Partial Public Class Level
 
                         Catch ex As System.Exception
                             Ostalo.E(ex)
+                        Finally
+                            If Not MyConnection Is Nothing Then MyConnection.Close()
                         End Try
                     End If
 
@@ -89,7 +90,7 @@ Partial Public Class Level
 
                         For Each MyGroupPair In MyMeasureGroupNames
                             MyMeasureGroup = New CPMeasureGroup(Me, MeasureGroupEnum.DefaultGroup)
-                            MyMeasureGroup.Name = MyGroupPair.Key
+                            MyMeasureGroup.Name = MyGroupPair.Value
                             MyMeasureGroup.UniqueName = UniqueName & ".[" & MyMeasureGroup.Name & "]"
                             mvarDefaultMeasureGroups.Add(MyMeasureGroup)
                         Next
@@ -566,12 +567,10 @@ ExtractMemberProperties_from_mycube:
         End If
 
         Try
-            ' Collapsing doubled quotes before doubling every quote keeps input that is
-            ' already escaped from being escaped twice: "a''b" becomes "a'b" then "a''b", and
-            ' "a'b" also ends as "a''b". Removing ".CHILDREN" is case-sensitive, so
-            ' ".Children" stays in the name.
+            ' Doubled quotes are collapsed, so a name that arrives escaped still names the
+            ' member: "a''b" and "a'b" both become "a'b". Removing ".CHILDREN" is
+            ' case-sensitive, so ".Children" stays in the name.
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
             Dim C As Integer
