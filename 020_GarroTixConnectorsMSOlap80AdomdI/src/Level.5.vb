@@ -608,7 +608,11 @@ Partial Public Class Level
         Dim MySearchLowerBound As Long
         ' Start of the last N by position. With 100 members and N 10 the start is 90, fetching
         ' members 90 to 99. When N exceeds the count, the start is clamped to 0.
-        MySearchLowerBound = Me.AdomdLevel.MemberCount - MyTotalMembers
+        If Me.AdomdLevel Is Nothing Then
+            MySearchLowerBound = Me.Members.Count - MyTotalMembers
+        Else
+            MySearchLowerBound = Me.AdomdLevel.MemberCount - MyTotalMembers
+        End If
         If MySearchLowerBound < 0 Then MySearchLowerBound = 0
         Return GetMembers(MySearchLowerBound, MyTotalMembers)
     End Function
