@@ -226,7 +226,7 @@ Partial Public Class Level
         ' must stay in step or the axis expression is unbalanced. With no numeric argument,
         ' TopCount keeps the first MaxMemberCount members of the filtered set in their sorted
         ' order.
-        If mvarMembers.Count > 0 Then
+        If MaxMemberCount > 0 Then
             strMDX = strMDX & "TopCount" & vbCrLf
             strMDX = strMDX & "(" & vbCrLf
         End If
@@ -239,7 +239,7 @@ Partial Public Class Level
         strMDX = strMDX & ")" & vbCrLf
         strMDX = strMDX & "}" & vbCrLf
 
-        If mvarMembers.Count > 0 Then
+        If MaxMemberCount > 0 Then
             strMDX = strMDX & vbCrLf & "," & vbCrLf
             strMDX = strMDX & MaxMemberCount.ToString & vbCrLf
             strMDX = strMDX & ")" & vbCrLf
@@ -421,7 +421,7 @@ Partial Public Class Level
 
                 For Each xDataRow In xSchema.Rows
                     Measure = New Member(Me)
-                    Measure.OlapType = OlapType.Member
+                    Measure.OlapType = OlapType.Measure
 
                     ' A null column leaves the matching field at its default.
                     If Not IsDBNull(xDataRow("MEASURE_NAME")) Then
@@ -500,8 +500,8 @@ Partial Public Class Level
                                                                 Member.MemberCaption = adomdMember.Caption
                                                                 ' ChildCount is a Long. CInt throws above
                                                                 ' Integer.MaxValue, and the outer Catch then returns
-                                                                ' Nothing while the members already added stay in
-                                                                ' mvarMembers.
+                                                                ' Nothing and mvarMembers is emptied of the members
+                                                                ' already added.
                                                                 Member.MemberChildrenCardinality = CInt(adomdMember.ChildCount)
 
                                                                 If Member.UniqueName = Heirarchy.DefaultMember Then
@@ -554,6 +554,7 @@ Partial Public Class Level
             ' No matching level was found, so the cache is returned unchanged, possibly empty.
             Return (mvarMembers)
         Catch ex As Exception
+            mvarMembers = New Members(Me, Nothing)
 
         End Try
         Return Nothing
