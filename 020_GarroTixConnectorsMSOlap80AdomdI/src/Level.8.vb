@@ -536,9 +536,9 @@ GoToReturnNothing:
             MyFullNameOfMember = Nothing
             MyMDX = String.Empty
 
-            ' With Depth 0, or a cell set with no positions, MyFullName stays empty. The
+            ' With a cell set with no positions, MyFullName stays empty. The
             ' method then returns an empty string and caches nothing.
-            If Depth > 0 Then
+            If Depth >= 0 Then
                 MyMDX = "SELECT" & vbNewLine
                 MyMDX = MyMDX & "{" & vbNewLine
                 For Index1 = Depth To 0 Step -1
@@ -616,9 +616,8 @@ GoToReturnValue:
         Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
         Dim MyOlapObject As Member
         Try
-            ' Any exception ends the loop with no report, and the members added so far stay in
-            ' the collection. Because Count is then above zero, the early exit above stops
-            ' later calls from reloading.
+            ' Any exception ends the loop with no report, and the members added so far are
+            ' dropped so that a later call loads the level again.
             For Each MyMember In MyAdomdMembers
                 ' For an ORACLE server the member is built without the ADOMD object and
                 ' carries only the values set below.
@@ -641,6 +640,7 @@ GoToReturnValue:
                 mvarMembers.Add(MyOlapObject)
             Next
         Catch ex As Exception
+            mvarMembers = New Members(Me, Nothing)
         End Try
     End Sub
 
