@@ -131,14 +131,16 @@ Public Class LevelSearch
                 LevelName = LevelName & "Filter" & vbCrLf & "(" & vbCrLf
             End If
             LevelName = LevelName & startLevel.UniqueName & ".ALLMEMBERS"
+            Dim bolConditionWritten As Boolean = False
             For i = 0 To SearchConditions.Count - 1
                 If SearchConditions.Item(i).ConditionType <> SearchConditionTypeEnum.Unlimited Then
-                    ' Condition 0 is separated from the member set by a comma. Later
-                    ' conditions are always joined with AND, and their own OperatorType is not
-                    ' read here.
-                    If i > 0 Then
+                    ' The first written condition is separated from the member set by a
+                    ' comma. Later conditions are always joined with AND, and their own
+                    ' OperatorType is not read here.
+                    If bolConditionWritten Then
                         LevelName = LevelName & " AND" & vbCrLf
                     Else
+                        bolConditionWritten = True
                         LevelName = LevelName & "," & vbCrLf
 
                         'For first condition only return OperatorTypeEnum.Unlimited
@@ -709,14 +711,16 @@ Public Class LevelSearch
             ' ALLMEMBERS covers every level of the hierarchy, so the results can come from
             ' different levels.
             MemberName = MemberName & SearchHeirarchyName & ".ALLMEMBERS"
+            Dim bolConditionWritten As Boolean = False
 
             For i = 0 To SearchConditions.Count - 1
                 If SearchConditions.Item(i).ConditionType <> SearchConditionTypeEnum.Unlimited Then
-                    If i > 0 Then
+                    If bolConditionWritten Then
                         ' Later conditions are always joined with AND, and their OperatorType
                         ' is not read.
                         MemberName = MemberName & " AND" & vbCrLf
                     Else
+                        bolConditionWritten = True
                         MemberName = MemberName & "," & vbCrLf
 
                         'For first condition only return OperatorTypeEnum.Unlimited
@@ -1282,10 +1286,9 @@ Public Class LevelSearch
 
                     For k = 0 To mbrs.Count - 1
                         cm = mbrs.Item(k)
-                        ' The first condition's start level must be set. If it is Nothing and
-                        ' a member is returned, the exception is caught and Nothing is
-                        ' returned.
-                        If startLevel.ServerType = OlapServerType.ORACLE Then
+                        ' The server type is read from the hierarchy's first level because
+                        ' startLevel may be Nothing in this method.
+                        If SearchConditions.Item(0).StartHeirarchy.Levels.Item(0).ServerType = OlapServerType.ORACLE Then
                             mbr = New Member(SearchConditions.Item(0).StartHeirarchy.Levels.Item(cm.LevelDepth))
                             mbr.UniqueName = cm.UniqueName
                         Else
@@ -1386,9 +1389,9 @@ Public Class LevelSearch
 
                     For k = 0 To mbrs.Count - 1
                         cm = mbrs.Item(k)
-                        ' As in SearchHeirarchyFirstX, the first condition's start level must
-                        ' be set for any returned member to be built.
-                        If startLevel.ServerType = OlapServerType.ORACLE Then
+                        ' As in SearchHeirarchyFirstX, the server type is read from the
+                        ' hierarchy's first level because startLevel may be Nothing.
+                        If SearchConditions.Item(0).StartHeirarchy.Levels.Item(0).ServerType = OlapServerType.ORACLE Then
                             mbr = New Member(SearchConditions.Item(0).StartHeirarchy.Levels.Item(cm.LevelDepth))
                             mbr.UniqueName = cm.UniqueName
                         Else
@@ -1505,12 +1508,20 @@ Public Class LevelSearch
             LevelName = LevelName & "AddCalculatedMembers" & vbCrLf & "(" & vbCrLf
             LevelName = LevelName & startLevel.UniqueName & ".MEMBERS"
             LevelName = LevelName & vbCrLf & ")" & vbCrLf
+            Dim bolConditionWritten As Boolean = False
             For i = 0 To SearchConditions.Count - 1
                 If SearchConditions.Item(i).ConditionType <> SearchConditionTypeEnum.Unlimited Then
-                    ' Every condition writes its own OperatorType after the separator, and
-                    ' Unlimited writes nothing. No Lcase wrapping is used, so every comparison
-                    ' here is case sensitive.
-                    LevelName = LevelName & "," & vbCrLf
+                    ' The first written condition follows a comma; every condition writes its
+                    ' own OperatorType, and a later one with OperatorNone is joined with AND.
+                    ' No Lcase wrapping is used, so every comparison here is case sensitive.
+                    If bolConditionWritten Then
+                        If SearchConditions.Item(i).OperatorType = SearchOperatorTypeEnum.OperatorNone Then
+                            LevelName = LevelName & "AND" & vbCrLf
+                        End If
+                    Else
+                        LevelName = LevelName & "," & vbCrLf
+                    End If
+                    bolConditionWritten = True
 
                     'For first condition only return OperatorTypeEnum.Unlimited
                     Select Case SearchConditions.Item(i).OperatorType
