@@ -2114,7 +2114,7 @@ Partial Public Class Measure
 
                                 Catch ex As Exception
                                 End Try
-                                relativeStringMeasure = relativeStringTuple(1) & ", " & SimpleCalculationMeasure1
+                                relativeStringMeasure = If(relativeStringTuple.Length > 1, relativeStringTuple(1), "") & ", " & SimpleCalculationMeasure1
 
 
                                 relativeTemplateMDX = Replace(relativeTemplateMDX, "TOTAL_SET_|", CategoryOnAxisNamedSet)
@@ -2140,9 +2140,10 @@ Partial Public Class Measure
 
 
                         ' When an Axis(0) measure has no row part, the row set definition is
-                        ' dropped from the WITH text.
+                        ' dropped from the WITH text and the rank becomes the constant 1.
                         If RelativeMeasureAxis = "Axis(0)" AndAlso relativeStringTuple.Length = 2 AndAlso String.IsNullOrEmpty(relativeStringTuple(1)) Then
                             rowNamedSet = ""
+                            newMeasure.MemberExpression = Replace("'|1|'", "|", vbCrLf)
                         End If
 
                         newMeasure.SimpleCalculationMeasure2withexpression = relativeNamedSet & rowNamedSet
@@ -2234,7 +2235,7 @@ Partial Public Class Measure
                                         relativeTemplateMDX = Replace(relativeTemplateMDX, "TOTAL_SET_|", RowSetName)
                                         relativeTemplateMDX = Replace(relativeTemplateMDX, "MEASURE_|", SimpleCalculationMeasure1)
                                         relativeTemplateMDX = Replace(relativeTemplateMDX, "TUPLE_|", "(" & relativeStringMeasure & ")")
-                                    ElseIf MemberString = "" AndAlso Not relativeStringTuple(1) = "" Then
+                                    ElseIf MemberString = "" AndAlso relativeStringTuple.Length > 1 AndAlso Not relativeStringTuple(1) = "" Then
                                         relativeStringMeasure = SimpleCalculationMeasure1
                                         relativeTemplateMDX = Replace(relativeTemplateMDX, "TOTAL_SET_|", RowSetName)
                                         relativeTemplateMDX = Replace(relativeTemplateMDX, "MEASURE_|", SimpleCalculationMeasure1)
@@ -2256,7 +2257,7 @@ Partial Public Class Measure
 
 
                                 Try
-                                    MemberString = relativeStringTuple(1)
+                                    If relativeStringTuple.Length > 1 Then MemberString = relativeStringTuple(1)
 
                                     ' The Axis(1) rules mirror Axis(0): the row part pairs
                                     ' with the measure, and the total runs over the Axis(0)
@@ -2327,8 +2328,9 @@ Partial Public Class Measure
                         RowSetName = "CubePlayerRowSet"
 
                         ' Index 1 is read directly below. A name without the ten-"|" separator
-                        ' therefore makes this case throw instead of returning Nothing.
+                        ' is padded to two parts, so index 1 then reads as empty.
                         Dim relativeStringTuplAndOther() As String = Split(RelativeHierarchyName, "||||||||||")
+                        If relativeStringTuplAndOther.Length < 2 Then ReDim Preserve relativeStringTuplAndOther(1)
                         Dim RelativeExpression As String
                         RelativeExpression = ""
 
@@ -2473,7 +2475,15 @@ Partial Public Class Measure
                                         totalNamedSet = Replace(totalNamedSet, ".currentmember", "", , -1, CompareMethod.Text)
                                         relativeStringMeasure = SimpleCalculationMeasure1
                                     ElseIf Not MemberString = "" AndAlso relativeStringTuplAndOther(0) = "" Then
-                                        totalNamedSet = ""
+                                        relativeStringMeasure = relativeStringTuplAndOther(1) & ", " & SimpleCalculationMeasure1
+                                        totalNamedSet = totalNamedSet & "SET|"
+                                        totalNamedSet = totalNamedSet & TotalSetMeas & "|"
+                                        totalNamedSet = totalNamedSet & "AS|"
+                                        totalNamedSet = totalNamedSet & "'|"
+                                        totalNamedSet = totalNamedSet & "Extract(Axis(1), (" & relativeStringTuplAndOther(1) & "))|"
+                                        totalNamedSet = totalNamedSet & "'|"
+                                        totalNamedSet = Replace(totalNamedSet, ".currentmember", "", , -1, CompareMethod.Text)
+                                        totalNamedSet = Replace(totalNamedSet, "|", vbCrLf)
                                     Else
                                         ' With both parts present, the cell tuple is (row
                                         ' part, measure) and the total runs over
