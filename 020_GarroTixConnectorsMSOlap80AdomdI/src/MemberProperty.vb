@@ -93,6 +93,9 @@ Public Class MemberPropertyValueConverter
         If destinationType.Equals(GetType(String)) = True Then
             Return value.ToString()
         End If
+        If destinationType.Equals(GetType(Object)) = True Then
+            Return value
+        End If
 
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
