@@ -29,7 +29,7 @@ Public Class Members
                 Me.Insert(Me.Count, DirectCast(MyCategory, IBaseOlapElement))
                 Return Me.Count - 1
             Else
-                Return Me.IndexOf(DirectCast(MyCategory, IBaseOlapElement))
+                Return Me.IndexOf(Me.Find(AddressOf FindByUniqueName))
             End If
         Else
             Me.Insert(Me.Count, DirectCast(MyCategory, IBaseOlapElement))
@@ -43,7 +43,7 @@ Public Class Members
             Me.Insert(Me.Count, m)
             Return Me.Count - 1
         Else
-            Return Me.IndexOf(m)
+            Return Me.IndexOf(Me.Find(AddressOf FindByUniqueName))
         End If
     End Function
 
@@ -67,12 +67,12 @@ Public Class Members
         Return Not existingMember Is Nothing
     End Function
 
-    Private Shared Function FindByName(ByVal m As IBaseOlapElement) As Boolean
+    Private Function FindByName(ByVal m As IBaseOlapElement) As Boolean
         If m.Name.Equals(mvarN) Then Return True
         Return False
     End Function
 
-    Private Shared Function FindByUniqueName(ByVal m As IBaseOlapElement) As Boolean
+    Private Function FindByUniqueName(ByVal m As IBaseOlapElement) As Boolean
         If m.UniqueName.Equals(mvarUN) Then Return True
         Return False
     End Function
@@ -114,8 +114,8 @@ Public Class Members
         End Get
     End Property
 
-    Private Shared mvarN As String
-    Private Shared mvarUN As String
+    Private mvarN As String
+    Private mvarUN As String
 
 
 End Class
