@@ -394,11 +394,11 @@ Public Class LevelSearch
                             LevelName = LevelName & "<="
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
-                            LevelName = LevelName & ">"
+                            LevelName = LevelName & If(SearchConditions.Item(i).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
                     End Select
@@ -491,12 +491,12 @@ Public Class LevelSearch
                                 LevelName = LevelName & "<="
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                            Case SearchConditionTypeEnum.Greater
+                            Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                 LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                 LevelName = LevelName & ".CurrentMember."
                                 LevelName = LevelName & "Properties" & "("
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.MemberPropertyName) & """" & ")"
-                                LevelName = LevelName & ">"
+                                LevelName = LevelName & If(mbrpropsearchcond.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                 LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
                         End Select
@@ -980,11 +980,11 @@ Public Class LevelSearch
                             MemberName = MemberName & "<="
                             MemberName = MemberName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             MemberName = MemberName & SearchHeirarchyName
                             MemberName = MemberName & ".CurrentMember."
                             MemberName = MemberName & SearchConditions.Item(i).PropertyName
-                            MemberName = MemberName & ">"
+                            MemberName = MemberName & If(SearchConditions.Item(i).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             MemberName = MemberName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
                     End Select
                 End If
@@ -1079,13 +1079,13 @@ Public Class LevelSearch
                                     MemberName = MemberName & "<="
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Greater
+                                Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                     MemberName = MemberName & SearchHeirarchyName
                                     MemberName = MemberName & ".CurrentMember."
                                     MemberName = MemberName & "Properties" & "("
                                     MemberName = MemberName & """" & EscapeMdxString(.MemberPropertyName) & """"
                                     MemberName = MemberName & ")"
-                                    MemberName = MemberName & ">"
+                                    MemberName = MemberName & If(.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                     MemberName = MemberName & """" & EscapeMdxString(.SearchValue) & """" & vbCrLf
                             End Select
                         End With
@@ -1600,11 +1600,11 @@ Public Class LevelSearch
                             LevelName = LevelName & "<="
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             LevelName = LevelName & startLevel.Heirarchy.UniqueName
                             LevelName = LevelName & ".CurrentMember."
                             LevelName = LevelName & SearchConditions.Item(i).PropertyName
-                            LevelName = LevelName & ">"
+                            LevelName = LevelName & If(SearchConditions.Item(i).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             LevelName = LevelName & """" & EscapeMdxString(SearchConditions.Item(i).SearchValue) & """"
 
                     End Select
@@ -1703,13 +1703,13 @@ Public Class LevelSearch
                                     LevelName = LevelName & "<="
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Greater
+                                Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                     LevelName = LevelName & startLevel.Heirarchy.UniqueName
                                     LevelName = LevelName & ".CurrentMember."
                                     LevelName = LevelName & "Properties" & "("
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.MemberPropertyName) & """"
                                     LevelName = LevelName & ")"
-                                    LevelName = LevelName & ">"
+                                    LevelName = LevelName & If(mbrpropsearchcond.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                     LevelName = LevelName & """" & EscapeMdxString(mbrpropsearchcond.SearchValue) & """" & vbCrLf
 
                             End Select

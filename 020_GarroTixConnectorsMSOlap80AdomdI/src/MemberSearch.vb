@@ -386,10 +386,10 @@ Public Class MemberSearch
                             SearchMdx &= SearchConditions(i).PropertyName & "<="
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """"
 
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
-                            SearchMdx &= SearchConditions(i).PropertyName & ">"
+                            SearchMdx &= SearchConditions(i).PropertyName & If(SearchConditions(i).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """"
 
                     End Select
@@ -505,13 +505,13 @@ Public Class MemberSearch
                                     SearchMdx &= "<="
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Greater
+                                Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.MemberPropertyName) & """"
                                     SearchMdx &= ")"
-                                    SearchMdx &= ">"
+                                    SearchMdx &= If(CurrentMemberPropertySearchCondition.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
                             End Select
@@ -843,10 +843,10 @@ GET_OUT:
                             SearchMdx &= ".CurrentMember."
                             SearchMdx &= SearchConditions(lEnumScan).PropertyName & "<="
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             SearchMdx &= StartMember.Heirarchy.UniqueName
                             SearchMdx &= ".CurrentMember."
-                            SearchMdx &= SearchConditions(lEnumScan).PropertyName & ">"
+                            SearchMdx &= SearchConditions(lEnumScan).PropertyName & If(SearchConditions(lEnumScan).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             SearchMdx &= """" & EscapeMdxString(SearchConditions(lEnumScan).SearchValue) & """"
                     End Select
                 End If
@@ -948,13 +948,13 @@ GET_OUT:
                                     SearchMdx &= "<="
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Greater
+                                Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                     SearchMdx &= StartMember.Heirarchy.UniqueName
                                     SearchMdx &= ".CurrentMember." & "Properties"
                                     SearchMdx &= "("
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.MemberPropertyName) & """"
                                     SearchMdx &= ")"
-                                    SearchMdx &= ">"
+                                    SearchMdx &= If(CurrentMemberPropertySearchCondition.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                     SearchMdx &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
                             End Select
@@ -1790,10 +1790,10 @@ GET_OUT:
                             MdxCommand &= ".CurrentMember."
                             MdxCommand &= MySearchConditions(lEnumScan).PropertyName & "<="
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """"
-                        Case SearchConditionTypeEnum.Greater
+                        Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                             MdxCommand &= StartMember.Heirarchy.UniqueName
                             MdxCommand &= ".CurrentMember."
-                            MdxCommand &= MySearchConditions(lEnumScan).PropertyName & ">"
+                            MdxCommand &= MySearchConditions(lEnumScan).PropertyName & If(MySearchConditions(lEnumScan).ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                             MdxCommand &= """" & EscapeMdxString(MySearchConditions(lEnumScan).SearchValue) & """"
                     End Select
                 End If
@@ -1895,13 +1895,13 @@ GET_OUT:
                                     MdxCommand &= "<="
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
-                                Case SearchConditionTypeEnum.Greater
+                                Case SearchConditionTypeEnum.Greater, SearchConditionTypeEnum.GreaterOrEqual
                                     MdxCommand &= StartMember.Heirarchy.UniqueName
                                     MdxCommand &= ".CurrentMember." & "Properties"
                                     MdxCommand &= "("
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.MemberPropertyName) & """"
                                     MdxCommand &= ")"
-                                    MdxCommand &= ">"
+                                    MdxCommand &= If(CurrentMemberPropertySearchCondition.ConditionType = SearchConditionTypeEnum.GreaterOrEqual, ">=", ">")
                                     MdxCommand &= """" & EscapeMdxString(CurrentMemberPropertySearchCondition.SearchValue) & """" & vbCrLf
 
                             End Select

@@ -335,8 +335,9 @@ Public Enum SearchConditionTypeEnum
     Smaller
     SmallerOrEqual
     Greater
-    GreaterOrEqual = 7
-    First
+    ' A value of its own (10 is MemberKeyClass), so the searches write ">=" for it.
+    GreaterOrEqual = 11
+    First = 8
     Last
     ' A search by the member's key, which had no value here.
     MemberKeyClass = 10
