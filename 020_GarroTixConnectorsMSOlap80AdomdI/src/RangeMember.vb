@@ -691,7 +691,7 @@ Public Class RangeMember
             If (Me.mvarStartMember Is Nothing) Then Return ""
             If (Me.mvarEndMember Is Nothing) Then Return ""
             Return Me.StartMember.Heirarchy.UniqueName + ".[PP_" + _
-                Me.mvarStartMember.MemberCaption + "_" + Me.mvarEndMember.MemberCaption + "]"
+                CheckCaption(Me.mvarStartMember.MemberCaption) + "_" + CheckCaption(Me.mvarEndMember.MemberCaption) + "]"
 
         End Get
     End Property
