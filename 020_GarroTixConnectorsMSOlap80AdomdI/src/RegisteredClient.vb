@@ -27,8 +27,8 @@ Friend Class RegisteredClient
     Public Sub New()
         Me.ReadMeasureConfiguration()
         ' Reading the property fills the server collection from the XML. The default
-        ' RegisteredServer property checks only that collection, so without this step a lookup
-        ' would append a second Server node for a server already in the file.
+        ' RegisteredServer property searches that collection and fills it the same way when it
+        ' is empty.
         Dim RS As RegisteredServers = Me.RegisteredServers
     End Sub
 
@@ -295,7 +295,8 @@ Friend Class RegisteredClient
     ''' <summary>
     ''' Get-or-create. A name not in the collection appends a Server node with a DisplayName CDATA
     ''' and an empty Databases container, saves the file, and returns the new wrapper. Reading this
-    ''' property can therefore change the file. Only the collection is searched, not the XML.
+    ''' property can therefore change the file. The collection is searched, filled from the XML first
+    ''' when it is empty.
     ''' </summary>
     Default ReadOnly Property RegisteredServer(ByVal MyServerName As String) As RegisteredServer
         Get
@@ -304,8 +305,8 @@ Friend Class RegisteredClient
 
                 ' Attempt to find the servername in the collection
                 Dim MyItem As RegisteredServer = Nothing
-                If mvarRegisteredServers Is Nothing Then mvarRegisteredServers = New RegisteredServers(Me)
-                If mvarRegisteredServers.Count > 0 Then MyItem = mvarRegisteredServers.Item(MyServerName)
+                Dim MyServers As RegisteredServers = Me.RegisteredServers
+                If MyServers.Count > 0 Then MyItem = MyServers.Item(MyServerName)
                 If (MyItem Is Nothing) = True Then
 
                     If (mvarMeasuresDocument Is Nothing) = True Then Return Nothing
@@ -330,7 +331,7 @@ Friend Class RegisteredClient
 
                     Dim NewServer As New RegisteredServer(Me, MyServerNode)
                     If NewServer.IsValidDocument = True Then
-                        Me.RegisteredServers.Add(NewServer)
+                        mvarRegisteredServers.Add(NewServer)
                         Return NewServer
                     End If
 
