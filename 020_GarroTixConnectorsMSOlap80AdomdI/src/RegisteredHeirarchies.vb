@@ -27,7 +27,13 @@ Friend Class RegisteredHeirarchies
 			Me.Insert(Me.List.Count, MyCategory)
 			Add = Me.List.Count - 1
 		Else
-			Add = Me.IndexOf(MyCategory)
+			Add = -1
+			For MyPosition As Integer = 0 To Me.Count - 1
+				If Me(MyPosition).Name.Equals(MyCategory.Name) Then
+					Add = MyPosition
+					Exit For
+				End If
+			Next
 		End If
 	End Function
 	
