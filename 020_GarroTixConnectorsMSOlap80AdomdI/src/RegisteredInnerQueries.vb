@@ -28,7 +28,7 @@ Friend Class RegisteredInnerQueries
                 Me.Insert(Me.Count, MyCategory)
                 Add = Me.Count - 1
             Else
-                Add = Me.IndexOf(MyCategory)
+                Add = Me.FindIndex(Function(q As RegisteredInnerQuery) q.Name.Equals(MyCategory.Name))
             End If
         Else
             Me.Insert(Me.Count, MyCategory)
