@@ -31,7 +31,7 @@ Friend Class RegisteredInnerQueryGroups
                 Me.Insert(Me.Count, MyCategory)
                 Add = Me.Count - 1
             Else
-                Add = Me.IndexOf(MyCategory)
+                Add = Me.FindIndex(Function(MyItem As RegisteredInnerQueryGroup) MyItem.Name.Equals(MyCategory.Name))
             End If
         Else
             Me.Insert(Me.Count, MyCategory)
