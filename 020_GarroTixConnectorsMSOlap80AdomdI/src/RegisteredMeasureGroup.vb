@@ -142,10 +142,10 @@ Friend Class RegisteredMeasureGroup
             If mvarItemMeasures.ChildNodes Is Nothing Then Return mvarRegisteredMeasures
             If mvarItemMeasures.ChildNodes.Count <= 0 Then Return mvarRegisteredMeasures
 
-            ' This loop has no Try, so a child of Measures that is not an element throws out
-            ' of the getter.
-            For Each tmpItem As XmlElement In mvarItemMeasures.ChildNodes
-                If tmpItem.Name.Equals("Measure") = True Then
+            ' Children of Measures that are not elements are skipped.
+            For Each tmpNode As XmlNode In mvarItemMeasures.ChildNodes
+                Dim tmpItem As XmlElement = TryCast(tmpNode, XmlElement)
+                If tmpItem IsNot Nothing AndAlso tmpItem.Name.Equals("Measure") = True Then
                     Dim NewCategory As New RegisteredMeasure(Me, tmpItem)
                     ' Invalid entries are dropped without notice, and an entry whose name is
                     ' already in the list is not added again.
