@@ -126,11 +126,10 @@ Friend Class RegisteredNamedSetGroup
             If mvarItemNamedSets Is Nothing = True Then Return mvarRegisteredNamedSets
             If mvarItemNamedSets.ChildNodes Is Nothing = True Then Return mvarRegisteredNamedSets
             If mvarItemNamedSets.ChildNodes.Count <= 0 Then Return mvarRegisteredNamedSets
-            ' A comment or text node directly inside NamedSets makes this loop throw
-            ' InvalidCastException to the caller, because nothing here catches it. Elements
-            ' with other names are skipped.
-            For Each MyElement In mvarItemNamedSets.ChildNodes
-                If MyElement.Name.Equals("NamedSet") = True Then
+            ' Nodes that are not elements, and elements with other names, are skipped.
+            For Each MyNode As XmlNode In mvarItemNamedSets.ChildNodes
+                MyElement = TryCast(MyNode, XmlElement)
+                If MyElement IsNot Nothing AndAlso MyElement.Name.Equals("NamedSet") = True Then
                     ' Building each set may add a GUID and save the document. Invalid sets are
                     ' dropped without notice.
                     MyRegisteredNamedSet = New RegisteredNamedSet(Me, MyElement)
