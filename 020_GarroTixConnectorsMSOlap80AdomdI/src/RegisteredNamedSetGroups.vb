@@ -15,14 +15,14 @@ Friend Class RegisteredNamedSetGroups
 	End Sub
 
 	Public Function Add(ByVal MyCategory As RegisteredNamedSetGroup) As Integer
-		' This duplicate check is case-sensitive, so "Sales" and "SALES" are both added, and
-		' lookup by name then returns only the first.
+		' This duplicate check ignores case, as the lookup by name does, so "Sales" and "SALES"
+		' are treated as the same group.
 		If Not CheckingExistingItem(MyCategory.Name) Then
 			Insert(List.Count, MyCategory)
 			' Appending puts the new item last: with two items already held, it lands at 2.
 			Return List.Count - 1
 		Else
-			Return IndexOf(MyCategory)
+			Return IndexOf(Me.Item(MyCategory.Name))
 		End If
 	End Function
 
@@ -67,7 +67,7 @@ Friend Class RegisteredNamedSetGroups
 			Dim mc As RegisteredNamedSetGroup
 			For i = 0 To Me.Count - 1
 				mc = Me(i)
-				If mc.Name.Equals(Key) Then
+				If mc.Name.ToUpper.Equals(Key.ToUpper) Then
 					Return True
 				End If
 			Next
