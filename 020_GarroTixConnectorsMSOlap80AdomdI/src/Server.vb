@@ -159,7 +159,7 @@ Public Class Server
                 Dim mydbs As Databases = Me.Databases
 
             Else
-                errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, 1000, String.Format("Could not connect to the server '{0}{1}'.", mvarDisplayName, IIf(mvarInstanceName = "", "", String.Format("{0}\", mvarInstanceName))), Me.ModuleName, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
+                errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, 1000, String.Format("Could not connect to the server '{0}{1}'.", mvarDisplayName, IIf(mvarInstanceName = "", "", String.Format("\{0}", mvarInstanceName))), Me.ModuleName, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
                 Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
             End If
         Catch comEx As System.Runtime.InteropServices.COMException
@@ -167,8 +167,10 @@ Public Class Server
             Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
         Catch connEx As Microsoft.AnalysisServices.AdomdClient.AdomdConnectionException
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, connEx, Me.ModuleName)
+            Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
         Catch adomdEx As Microsoft.AnalysisServices.AdomdClient.AdomdException
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, adomdEx, Me.ModuleName)
+            Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
         Catch ex As Exception
             errInfo = New ApplicationError(ErrorTypeEnum.Connecting, ErrorSeverityEnum.Err, ex, Me.ModuleName)
             Me.OnConnectionStatus(ConnectionEnum.ConnectionFailed, errInfo)
