@@ -76,7 +76,8 @@ Public Class Servers
         If Count <= 0 Then Return False
         For i As Integer = 0 To Count - 1
             Dim tmp As Server = Item(i)
-            Dim s As String = tmp.NetworkName & ";" & tmp.UserIDstring
+            Dim s As String = tmp.NetworkName
+            If tmp.UserID <> "" AndAlso Not tmp.NetworkName.ToUpper.Contains("USER ID=") Then s &= ";" & tmp.UserIDstring
             If s.ToUpper.Equals(Key.ToUpper) Then Return True
         Next
         Return False
