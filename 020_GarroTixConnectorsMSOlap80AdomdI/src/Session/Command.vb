@@ -137,6 +137,7 @@ Namespace Session
             mvarFireEvents = FireEvents
             mvarCommandTimeout = CommandTimeout
             mvarWaitOnRetry = WaitOnRetry
+            mvarUpdateRowSourceType = UpdateRowSourceType
             ' Initialize the underlying Olap Command
             mvarOlapCommand = New AdomdCommand(mvarCommandText)
             mvarOlapCommand.CommandType = mvarCommandType
@@ -317,6 +318,7 @@ Namespace Session
                 mvarFireEvents = True
                 ' Terminate running execute command thread
                 If mvarExecuteThread.IsAlive Then mvarExecuteThread.CancelThread()
+                mvarCommandTimeout = CommandTimeout
                 ' Run Command thread
                 mvarExecuteThread.RunThread(CloseOlapConnection, ReleaseOlapConnection, LifetimeInMinutes)
             Else
@@ -376,6 +378,7 @@ Namespace Session
 
                 ' We need to terminate the thread, which in turn will cancel the underlying OLEDB command:
                 mvarExecuteThread.CancelThread()
+                ReleaseConnection(CloseOlapConnection)
                 ' CancelThread joins the aborted thread first, so IsThreadActive is False when
                 ' this event is raised.
                 If mvarFireEvents Then
@@ -387,14 +390,13 @@ Namespace Session
         End Function
 
         ''' <summary>
-        ''' Returns False while the execute thread is alive. That includes calls made from inside
-        ''' the background run itself, because the thread is still alive while ExecuteCommand runs.
-        ''' In that case the connection stays locked.
+        ''' Returns False while the execute thread is alive and the call comes from another
+        ''' thread. Calls made from inside the background run itself release the connection.
         ''' </summary>
         Public Function ReleaseConnection(ByVal CloseOlapConnection As Boolean) As Boolean
 
             ' Check the thread first:
-            If mvarExecuteThread.IsAlive Then
+            If mvarExecuteThread.IsAlive AndAlso Not mvarExecuteThread.IsCurrentThread Then
                 Return False
             Else
                 If mvarConnection IsNot Nothing Then
@@ -508,8 +510,7 @@ Namespace Session
                         Case OlapExecuteTypeEnum.ExecuteXMLData
                             ' This path takes its own connection through GetOlapConnection, which
                             ' overwrites mvarConnection. It also releases that connection itself.
-                            ' An AdomdException during Fill is swallowed there, so the XML of an
-                            ' empty DataSet can come back with no error recorded.
+                            ' An AdomdException during Fill is recorded there as LastError.
                             Dim Dataset As Data.DataSet = CreateDatasetWithSelectDataAdapter(CloseOlapConnection, LifetimeInMinutes)
                             If Not Me.HasErrors Then
                                 mvarLastResult = Dataset.GetXml()
@@ -537,6 +538,7 @@ Namespace Session
                         Try
                             If ExecutionType = OlapExecuteTypeEnum.ExecuteCellset Then
                                 mvarLastResult = mvarOlapCommand.ExecuteCellSet()
+                                ResetErrors()
                             End If
                         Catch ex2 As Exception
                             mvarLastError = New ApplicationError(ErrorTypeEnum.Warning, ErrorSeverityEnum.High, ex2, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command")
@@ -587,8 +589,8 @@ Namespace Session
                             'Therefore, an application can release the ADO connection to the pool, if allowed by the caller.
                             mvarConnection.OlapConnection.Close(False)
                         End If
-                        ' ReleaseConnection is skipped while a background thread is alive, so a
-                        ' threaded run keeps its connection locked after it finishes.
+                        ' ReleaseConnection also works from inside the background thread, so a
+                        ' threaded run hands its connection back when it finishes.
                         If ReleaseOlapConnection Then
                             ' The caller can require that we release the connection locked by this instance.
                             ' However we may want to throw an error if requesting to close the Olap Connection and release it from the pool at a single stroke.
@@ -596,15 +598,27 @@ Namespace Session
                         End If
                 End Select
 
+            Else
+                mvarIsActive = False
+                If mvarLastError Is Nothing Then
+                    mvarLastError = New ApplicationError(ErrorTypeEnum.Warning, ErrorSeverityEnum.High, 1000, "Could not connect to the server", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command")
+                End If
+                ' Are we throwing events?
+                If mvarFireEvents Then
+                    RaiseEvent ExecuteError(Me, Me.IsThreadActive, mvarLastError)
+                End If
             End If
 
             ' Release resources
             Try
                 ' The AdomdCommand is disposed at the end of every execution, whether it
-                ' succeeded, failed or had no connection. Afterwards OlapCommand returns Nothing.
+                ' succeeded, failed or had no connection. It is then replaced by a new command
+                ' with the same text, type and timeout.
                 If mvarOlapCommand IsNot Nothing Then
                     mvarOlapCommand.Dispose()
-                    mvarOlapCommand = Nothing
+                    mvarOlapCommand = New AdomdCommand(mvarCommandText)
+                    mvarOlapCommand.CommandType = mvarCommandType
+                    mvarOlapCommand.CommandTimeout = mvarCommandTimeout
                 End If
             Catch ex As Exception
             End Try
@@ -708,11 +722,13 @@ Namespace Session
                 ' Instantiate the DataAdapter
                 DA = New AdomdDataAdapter(mvarOlapCommand)
                 ' Fill runs on the connection attached by GetOlapConnection. ReleaseConnection is
-                ' reached only if Fill does not throw.
+                ' reached when Fill succeeds or throws an AdomdException.
                 DA.Fill(DS)
                 ' Release the connection
                 ReleaseConnection(CloseOlapConnection)
             Catch ex As AdomdException
+                mvarLastError = New ApplicationError(ErrorTypeEnum.Warning, ErrorSeverityEnum.High, 1000, ex.Message, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command")
+                ReleaseConnection(CloseOlapConnection)
             Catch ex As Exception
                 ' Port the exception  
                 mvarLastError = New ApplicationError(ErrorTypeEnum.Warning, ErrorSeverityEnum.High, 1000, ex.Message, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Command")
@@ -782,6 +798,12 @@ Namespace Session
                 End Get
             End Property
 
+            Friend ReadOnly Property IsCurrentThread() As Boolean
+                Get
+                    Return mvarThread IsNot Nothing AndAlso mvarThread Is Thread.CurrentThread
+                End Get
+            End Property
+
             Friend ReadOnly Property IsCancelled() As Boolean
                 Get
                     Return mvarIsCancelled
@@ -821,8 +843,8 @@ Namespace Session
 
             Private Sub RunCommand()
                 ' The background thread reads the stored ExecutionType, CommandTimeout and
-                ' FireEvents. It does not see the CommandTimeout and FireEvents arguments given to
-                ' Execute.
+                ' FireEvents. Execute stores its CommandTimeout argument before starting the
+                ' thread, and forces FireEvents to True.
                 mvarCommand.ExecuteCommand(mvarCommand.ExecutionType, mvarCommand.CommandTimeout, mvarCommand.FireEvents, mvarCloseOlapConnection, mvarReleaseOlapConnection, mvarLifetimeInMilliseconds)
             End Sub
 
