@@ -71,10 +71,12 @@ Namespace Session
         Public Shared Function CreateInstance() As ConnectionPool
 
             ' The first call creates the pool; every later call returns that same instance.
-            If mvarConnectionPool Is Nothing Then
-                mvarConnectionPool = New ConnectionPool
+            SyncLock GetType(ConnectionPool)
+                If mvarConnectionPool Is Nothing Then
+                    mvarConnectionPool = New ConnectionPool
 
-            End If
+                End If
+            End SyncLock
 
             Return mvarConnectionPool
 
@@ -301,7 +303,11 @@ Namespace Session
                     End If
 
                 Catch ex As Exception
-                    ErrorInfo = mvarConnection.LastError
+                    If mvarConnection Is Nothing Then
+                        ErrorInfo = New ApplicationError(ErrorTypeEnum.General, ErrorSeverityEnum.Severe, ERROR_CODE_POOL_UNDEFINED, ERROR_DESCRIPTION_POOL_UNDEFINED, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.ConnectionPool", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.ConnectionPool")
+                    Else
+                        ErrorInfo = mvarConnection.LastError
+                    End If
                     mvarConnection = Nothing
 
                 Finally
@@ -433,7 +439,7 @@ Namespace Session
             Public Shared Function CreateInstance() As SynchronizingObject
                 ' A Static local keeps its value between calls, so every caller locks the same
                 ' instance.
-                Static objInstance As SynchronizingObject
+                Static objInstance As SynchronizingObject = New SynchronizingObject
 
                 If objInstance Is Nothing Then objInstance = New SynchronizingObject
 
