@@ -159,7 +159,7 @@ Namespace Session
                     ' Try returns Nothing even if the instance already exists.
                     Result = True
                 Catch ex As Exception
-                    LastError = New ApplicationError(ErrorTypeEnum.ServiceError, ErrorSeverityEnum.Critical, ERROR_CODE_SERVICE_THREAD_TIMEOUT, ERROR_DESCRIPTION_SERVICE_THREAD_TIMEOUT, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Service", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Service")
+                    LastError = New ApplicationError(ErrorTypeEnum.ServiceError, ErrorSeverityEnum.Critical, ex, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Service.Service")
                 Finally
                     Monitor.PulseAll(CurrentSynchronizationObject)
                     ' Exit sits in Finally so the shared lock is released on every path, including
@@ -395,7 +395,7 @@ Namespace Session
             ''' There is one instance for the whole process. Every Service member locks on it, so
             ''' all sessions share one lock and their operations run one at a time.
             ''' </summary>
-            Private Shared s_instance As SynchronizingObject
+            Private Shared s_instance As SynchronizingObject = New SynchronizingObject()
             '******************************************************************************************
             '* Constructor of the singleton - will do nothing
             '******************************************************************************************
