@@ -191,7 +191,7 @@ Public Class TimeMember
                     For Each MyCPParallelPeriod In mvarCPParallelPeriods
                         Select Case MyCPParallelPeriod.CPParallelPeriodOption
                             Case CPParallelPeriod.CPOption.CPOption_Single
-                                If tmpMDX <> "" Then tmpMDX &= "," & vbNewLine
+                                If tmpMDX <> "" AndAlso Not tmpMDX.EndsWith(vbNewLine) Then tmpMDX &= "," & vbNewLine
                                 tmpMDX &= "PeriodsToDate ( " & MyCPPeriodsToDates.Level.UniqueName & " ,  " & MyCPParallelPeriod.GetSingleMDX & " )"
                                 mvarCPOption = CPParallelPeriod.CPOption.CPOption_Single
                             Case CPParallelPeriod.CPOption.CPOption_Aggregate
@@ -741,7 +741,8 @@ Public Class TimeMember
                         mvarShortTooltip &= "Type           : Aggregate" & vbNewLine
 
                         mvarShortTooltip &= "Expression : " & vbNewLine
-                        If PTDWithMemberExpression.Length > 500 Then
+                        If Me.CPPeriodsToDates.Count = 0 Then
+                        ElseIf PTDWithMemberExpression.Length > 500 Then
                             mvarShortTooltip &= PTDWithMemberExpression.Substring(0, System.Math.Min(500, PTDWithMemberExpression.Length)) & "..."
                         Else
                             mvarShortTooltip &= PTDWithMemberExpression
