@@ -247,6 +247,8 @@ Partial Public Class Level
         lMbrs = lMbrs & "{|"
         lMbrs = lMbrs & Me.UniqueName & ".AllMembers|"
         lMbrs = lMbrs & "}|"
+        lMbrs = lMbrs & "DIMENSION PROPERTIES|"
+        lMbrs = lMbrs & strProperty & "|"
         lMbrs = lMbrs & "ON AXIS(1)|"
         lMbrs = lMbrs & "FROM|"
         lMbrs = lMbrs & "[" & Me.Cube.Name & "]"
