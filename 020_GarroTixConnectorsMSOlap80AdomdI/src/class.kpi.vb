@@ -645,7 +645,9 @@ Public Class KPI
         Next
 
         ' Drops the trailing backslash left by the last prepend.
-        MyDisplayFolder = Left(MyDisplayFolder, MyDisplayFolder.Length - 1)
+        If MyDisplayFolder.Length > 0 Then
+            MyDisplayFolder = Left(MyDisplayFolder, MyDisplayFolder.Length - 1)
+        End If
         Return MyDisplayFolder
     End Function
 
@@ -775,8 +777,8 @@ Public Class KPI
         MyMdxExpression = MyMdxExpression & "FROM" & vbCrLf
         MyMdxExpression = MyMdxExpression & "[" & Cube.Name & "]" & vbCrLf
         MyMdxExpression = MyMdxExpression & "WHERE" & vbCrLf
-        ' The filter text is inserted verbatim inside one pair of square brackets.
-        MyMdxExpression = MyMdxExpression & "[" & MyFilterExpression & "]"
+        ' The filter text is inserted verbatim.
+        MyMdxExpression = MyMdxExpression & MyFilterExpression
 
         ' No error info object is passed here, so mvarErrorInfo stays Nothing after a filtered
         ' call.
@@ -891,7 +893,7 @@ Public Class KPI
                 mvarKPIMembers.Add(MyKPIMember)
 
             Catch ex As Exception
-
+                mvarKPIMembers = New KPIMembers
             End Try
 
             Return mvarKPIMembers
