@@ -479,7 +479,7 @@ Public Class ABCAnalysisTable
                 .Font = New Font(GridQueryResults.Font, FontStyle.Regular)
                 .BackColor = Color.LightBlue
                 .ForeColor = SystemColors.ControlText
-                myStyleA.Border.Color = SystemColors.ControlDark
+                .Border.Color = SystemColors.ControlDark
                 .Format = "0.00%"
             End With
 
