@@ -936,9 +936,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         End Sub
 
         ''' <summary>
-        ''' Zones are rebuilt on every draw. Every zone starts at 0, so they nest: with
-        ''' SegmentValue_A 70, SegmentValue_B 20 and RunningSum 100, A covers 0 to 70, B covers 0 to
-        ''' 90 and C covers 0 to 100.
+        ''' Zones are rebuilt on every draw. Each zone starts where the previous one ends: with
+        ''' SegmentValue_A 70, SegmentValue_B 20 and RunningSum 100, A covers 0 to 70, B covers 70 to
+        ''' 90 and C covers 90 to 100.
         ''' </summary>
         Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As ABCAnalysisMeasure)
 
@@ -971,7 +971,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     AlarmZone.PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                     AlarmZone.ForeColor = Color.White
                     AlarmZone.BackColor = MyABCAnalysisMeasure.BackColorB
-                    AlarmZone.LowerExtent = 0
+                    AlarmZone.LowerExtent = Me.ABCAnalysisSummary.SegmentValue_A
                     AlarmZone.UpperExtent = Me.ABCAnalysisSummary.SegmentValue_A + Me.ABCAnalysisSummary.SegmentValue_B
 
                 End If
@@ -983,7 +983,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                     AlarmZone.PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                     AlarmZone.ForeColor = Color.White
                     AlarmZone.BackColor = MyABCAnalysisMeasure.BackColorC
-                    AlarmZone.LowerExtent = 0
+                    AlarmZone.LowerExtent = Me.ABCAnalysisSummary.SegmentValue_A + Me.ABCAnalysisSummary.SegmentValue_B
                     AlarmZone.UpperExtent = Me.ABCAnalysisSummary.RunningSum
 
                 End If

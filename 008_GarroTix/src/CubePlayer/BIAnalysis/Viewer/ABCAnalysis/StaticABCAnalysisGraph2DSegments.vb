@@ -746,8 +746,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
     ''' <summary>
     ''' Reads the summary through StaticABCAnalysisSummary, so each caller must set
     ''' mvarABCAnalysisSummary first. Zone A is always drawn, while B and C are drawn only when
-    ''' their segment has members. Every zone starts at 0, so each later zone spans the earlier
-    ''' ones. For example, A = 70, B = 20 and RunningSum = 100 give A 0–70, B 0–90 and C 0–100.
+    ''' their segment has members. Each zone starts where the previous one ends. For example,
+    ''' A = 70, B = 20 and RunningSum = 100 give A 0–70, B 70–90 and C 90–100.
     ''' </summary>
     Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As StaticABCAnalysisMeasure)
       With Chart2DControl
@@ -772,7 +772,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
           z.PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
           z.ForeColor = System.Drawing.Color.White
           z.BackColor = MyABCAnalysisMeasure.BackColorB
-          z.LowerExtent = 0
+          z.LowerExtent = StaticABCAnalysisSummary.SegmentValue_A
           ' B's upper extent is the combined value of A and B, not B alone.
           z.UpperExtent = StaticABCAnalysisSummary.SegmentValue_A + StaticABCAnalysisSummary.SegmentValue_B
         End If
@@ -784,7 +784,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
           z.PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
           z.ForeColor = System.Drawing.Color.White
           z.BackColor = MyABCAnalysisMeasure.BackColorC
-          z.LowerExtent = 0
+          z.LowerExtent = StaticABCAnalysisSummary.SegmentValue_A + StaticABCAnalysisSummary.SegmentValue_B
           z.UpperExtent = StaticABCAnalysisSummary.RunningSum
         End If
       End With
