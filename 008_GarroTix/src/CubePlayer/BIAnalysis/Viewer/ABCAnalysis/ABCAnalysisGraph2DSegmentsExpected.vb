@@ -366,10 +366,10 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         End Sub
 
         ''' <summary>
-        ''' Adds one background band per class. Every band starts at 0 and reaches the cumulative
-        ''' sum of the segment values up to its class, so the bands overlap and each one is wider
-        ''' than the one before. For example, with SegmentValue_A = 70 and SegmentValue_B = 20, zone
-        ''' A spans 0–70 and zone B spans 0–90. The last class of each setup always extends to the
+        ''' Adds one background band per class. Every band starts where the band before ends and
+        ''' reaches the cumulative sum of the segment values up to its class, so the bands do not
+        ''' overlap. For example, with SegmentValue_A = 70 and SegmentValue_B = 20, zone A spans
+        ''' 0–70 and zone B spans 70–90. The last class of each setup always extends to the
         ''' simulation's RunningSum.
         ''' </summary>
         Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As ABCAnalysisMeasure)
@@ -409,7 +409,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                         End If
 
@@ -421,7 +421,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                             ' The last class goes up to the simulation's total rather than to a
                             ' sum of segment values, so the bands cover the whole range even if
                             ' the segment values do not add up to it.
@@ -449,7 +449,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                         End If
 
@@ -461,7 +461,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                         End If
 
@@ -473,7 +473,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.RunningSum
                         End If
 
@@ -498,7 +498,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                         End If
 
@@ -510,7 +510,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                         End If
 
@@ -522,7 +522,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D
                         End If
 
@@ -534,7 +534,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorE
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.RunningSum
                         End If
 
@@ -559,7 +559,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                         End If
 
@@ -571,7 +571,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                         End If
 
@@ -583,7 +583,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D
                         End If
 
@@ -595,7 +595,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorE
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D + Me.ABCAnalysisSimulation.SegmentValue_E
                         End If
 
@@ -607,7 +607,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             AZ.PatternStyle = Drawing2D.HatchStyle.Percent25
                             AZ.ForeColor = Color.White
                             AZ.BackColor = MyABCAnalysisMeasure.BackColorF
-                            AZ.LowerExtent = 0
+                            AZ.LowerExtent = Me.ABCAnalysisSimulation.SegmentValue_A + Me.ABCAnalysisSimulation.SegmentValue_B + Me.ABCAnalysisSimulation.SegmentValue_C + Me.ABCAnalysisSimulation.SegmentValue_D + Me.ABCAnalysisSimulation.SegmentValue_E
                             AZ.UpperExtent = Me.ABCAnalysisSimulation.RunningSum
                         End If
 

@@ -257,8 +257,8 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         End Sub
 
         ''' <summary>
-        ''' Rebuilds one hatched zone per segment for the stored simulation. Every zone starts at 0,
-        ''' and its upper edge is the running total through that segment, so the zones are nested.
+        ''' Rebuilds one hatched zone per segment for the stored simulation. Every zone starts where
+        ''' the zone before ends, and its upper edge is the running total through that segment.
         ''' </summary>
         Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As ABCAnalysisMeasure)
             With Chart2DControl
@@ -282,7 +282,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         CAZ.LowerExtent = 0
                         ' The upper extent is in the same units as the running total. For example,
                         ' with SegmentValue_A 70, SegmentValue_B 20 and RunningSum 100, zone A
-                        ' spans 0 to 70, zone B 0 to 90 and zone C 0 to 100.
+                        ' spans 0 to 70, zone B 70 to 90 and zone C 90 to 100.
                         CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A
                         If ABCAnalysisSimulation.SegmentNumber_B > 0 Then
                             CAZ = .ChartArea.PlotArea.AlarmZones.AddNewZone
@@ -291,7 +291,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_C > 0 Then
@@ -301,7 +301,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                             ' The last segment of each simulation ends at RunningSum instead of a
                             ' summed segment value, so its zone reaches the simulation's full
                             ' total.
@@ -323,7 +323,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_C > 0 Then
@@ -333,7 +333,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                             ' Each middle zone's upper edge is the sum of its own segment value
                             ' and all earlier ones.
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
@@ -345,7 +345,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
                             CAZ.UpperExtent = ABCAnalysisSimulation.RunningSum
                         End If
                     Case SimulationType.ABCDE
@@ -364,7 +364,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_C > 0 Then
@@ -374,7 +374,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_D > 0 Then
@@ -384,7 +384,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_E > 0 Then
@@ -394,7 +394,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorE
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D
                             CAZ.UpperExtent = ABCAnalysisSimulation.RunningSum
                         End If
                     Case SimulationType.ABCDEF
@@ -413,7 +413,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorB
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_C > 0 Then
@@ -423,7 +423,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorC
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_D > 0 Then
@@ -433,7 +433,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorD
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_E > 0 Then
@@ -443,7 +443,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorE
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D
                             CAZ.UpperExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D + ABCAnalysisSimulation.SegmentValue_E
                         End If
                         If ABCAnalysisSimulation.SegmentNumber_F > 0 Then
@@ -453,7 +453,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             CAZ.PatternStyle = HatchStyle.Percent25
                             CAZ.ForeColor = Color.White
                             CAZ.BackColor = MyABCAnalysisMeasure.BackColorF
-                            CAZ.LowerExtent = 0
+                            CAZ.LowerExtent = ABCAnalysisSimulation.SegmentValue_A + ABCAnalysisSimulation.SegmentValue_B + ABCAnalysisSimulation.SegmentValue_C + ABCAnalysisSimulation.SegmentValue_D + ABCAnalysisSimulation.SegmentValue_E
                             ' In ABCDEF, zone F takes the place of the RunningSum zone that the
                             ' shorter simulations give to their last letter.
                             CAZ.UpperExtent = ABCAnalysisSimulation.RunningSum

@@ -346,12 +346,11 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         End Sub
 
         ''' <summary>
-        ''' Clears any existing bands and adds one band per segment. Every band starts at 0.0 and
-        ''' ends at the running total of the segment values up to and including its own, so each
-        ''' later band reaches past the earlier ones. The last segment of each layout ends at the
-        ''' simulation's RunningSum rather than at the sum of its segment values. For example, by3
-        ''' with SegmentValue_A 70, SegmentValue_B 20 and RunningSum 100 gives A 0 to 70, B 0 to 90
-        ''' and C 0 to 100.
+        ''' Clears any existing bands and adds one band per segment. Every band starts where the band
+        ''' before ends and ends at the running total of the segment values up to and including its
+        ''' own. The last segment of each layout ends at the simulation's RunningSum rather than at
+        ''' the sum of its segment values. For example, by3 with SegmentValue_A 70, SegmentValue_B 20
+        ''' and RunningSum 100 gives A 0 to 70, B 70 to 90 and C 90 to 100.
         ''' </summary>
         Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As StaticABCAnalysisMeasure)
             Dim AlarmZone As AlarmZone
@@ -386,7 +385,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorB
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             End With
 
@@ -399,7 +398,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorC
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                             End With
                         End If
@@ -424,7 +423,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorB
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             End With
                         End If
@@ -437,7 +436,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorC
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             End With
                         End If
@@ -449,7 +448,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorD
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                             End With
                         End If
@@ -474,7 +473,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorB
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             End With
                         End If
@@ -486,7 +485,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorC
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             End With
                         End If
@@ -498,7 +497,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorD
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D
                             End With
                         End If
@@ -510,7 +509,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorE
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                             End With
                         End If
@@ -535,7 +534,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorB
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             End With
                         End If
@@ -547,7 +546,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorC
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             End With
                         End If
@@ -559,7 +558,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorD
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D
                             End With
                         End If
@@ -571,7 +570,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorE
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D + Me.StaticABCAnalysisSimulation.SegmentValue_E
                             End With
                         End If
@@ -583,7 +582,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                                 .PatternStyle = System.Drawing.Drawing2D.HatchStyle.Percent25
                                 .ForeColor = Color.White
                                 .BackColor = MyABCAnalysisMeasure.BackColorF
-                                .LowerExtent = 0.0
+                                .LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + Me.StaticABCAnalysisSimulation.SegmentValue_D + Me.StaticABCAnalysisSimulation.SegmentValue_E
                                 .UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                             End With
                         End If

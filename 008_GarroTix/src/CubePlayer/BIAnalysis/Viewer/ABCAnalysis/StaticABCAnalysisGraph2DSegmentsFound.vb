@@ -295,9 +295,9 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
         End Sub
 
         ''' <summary>
-        ''' Builds one band per segment present, each starting at 0 and ending at the cumulative
-        ''' value up to that segment. The bands therefore overlap and grow outward. With A = 70, B =
-        ''' 20 and RunningSum = 100 in an ABC simulation, the bands are 0-70, 0-90 and 0-100.
+        ''' Builds one band per segment present, each starting where the band before ends and ending
+        ''' at the cumulative value up to that segment. With A = 70, B = 20 and RunningSum = 100 in
+        ''' an ABC simulation, the bands are 0-70, 70-90 and 90-100.
         ''' </summary>
         Private Sub SetAlarmZones(ByRef MyABCAnalysisMeasure As StaticABCAnalysisMeasure)
 
@@ -338,7 +338,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorB
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                         End If
                         '-------------------------------------------------------------------------------
@@ -351,7 +351,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorC
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             ' The last segment of each simulation type ends at RunningSum rather
                             ' than at the sum of the segment values.
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
@@ -380,7 +380,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorB
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                         End If
                         '-------------------------------------------------------------------------------
@@ -393,7 +393,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorC
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                         End If
                         '-------------------------------------------------------------------------------
@@ -406,7 +406,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorD
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                         End If
 
@@ -433,7 +433,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorB
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                         End If
                         '-------------------------------------------------------------------------------
@@ -446,7 +446,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorC
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                         End If
                         '-------------------------------------------------------------------------------
@@ -459,7 +459,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorD
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             ' "+ +" is a binary plus followed by a unary plus, so this is still
                             ' the plain sum of A to D.
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D
@@ -474,7 +474,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorE
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                         End If
 
@@ -501,7 +501,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorB
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                         End If
                         '-------------------------------------------------------------------------------
@@ -514,7 +514,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorC
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                         End If
                         '-------------------------------------------------------------------------------
@@ -527,7 +527,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorD
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D
                         End If
                         '-------------------------------------------------------------------------------
@@ -540,7 +540,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorE
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D + +Me.StaticABCAnalysisSimulation.SegmentValue_E
                         End If
                         '-------------------------------------------------------------------------------
@@ -553,7 +553,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                             alarm.PatternStyle = Drawing2D.HatchStyle.Percent25
                             alarm.ForeColor = Color.White
                             alarm.BackColor = MyABCAnalysisMeasure.BackColorF
-                            alarm.LowerExtent = 0
+                            alarm.LowerExtent = Me.StaticABCAnalysisSimulation.SegmentValue_A + Me.StaticABCAnalysisSimulation.SegmentValue_B + Me.StaticABCAnalysisSimulation.SegmentValue_C + +Me.StaticABCAnalysisSimulation.SegmentValue_D + +Me.StaticABCAnalysisSimulation.SegmentValue_E
                             alarm.UpperExtent = Me.StaticABCAnalysisSimulation.RunningSum
                         End If
 
