@@ -98,4 +98,38 @@ Public Class ABCTests
         Assert.Null(tree.RootLevel)
         Assert.Equal(0, tree.SuperLevels.Count)
     End Sub
+
+    ''' <summary>
+    ''' The segment graph of the drilled root shades A, B and C as bands that follow one another, so
+    ''' the last one painted covers only its own range.
+    ''' </summary>
+    <Fact>
+    Public Sub SegmentGraph_ZonesFollowOneAnother()
+        Dim parameter As ABCAnalysisParameter = Nothing
+        Dim tree As ABCAnalysisControl = PrepareAnalysis("[Region].[Region]", 0, "All", parameter)
+        tree.ExecuteAnalyis(parameter)
+        tree.ExecuteSelectedNode(tree.RootLevel.ABCAnalysisNodes(0))
+        Dim graph As New ABCAnalysisGraph2DSourceSegments()
+        graph.GetType().GetMethod("PrepareGraph", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(Array).MakeByRefType(), GetType(ABCAnalysisSummary).MakeByRefType()}, Nothing).Invoke(graph, {tree.DataArray, tree.ABCAnalysisSummary})
+        Dim zones = graph.Graph2DControl.ChartArea.PlotArea.AlarmZones.Cast(Of C1.Win.C1Chart.AlarmZone)().ToArray()
+        Assert.Equal({"Zone A", "Zone B", "Zone C"}, zones.Select(Function(z) z.Name).ToArray())
+        Assert.Equal({0, tree.ABCAnalysisSummary.SegmentValue_A, tree.ABCAnalysisSummary.SegmentValue_A + tree.ABCAnalysisSummary.SegmentValue_B}, zones.Select(Function(z) z.LowerExtent).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Change Connection to another cube points the analysis's query at that cube, and a root node
+    ''' style saved with a fractional font size (the dialog's usual 8.25) comes back with that size.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangedCubeAndRootStyle_ReachTheQueryAndTheTree()
+        Dim parameter As ABCAnalysisParameter = Nothing
+        Dim tree As ABCAnalysisControl = PrepareAnalysis("[Region].[Region]", 0, "All", parameter)
+        Dim style As New ABCAnalysisNode With {.Font = New Drawing.Font("Tahoma", 8.25F)}
+        parameter.ItemRootNode = style.BuildString()
+        tree.ExecuteAnalyis(parameter)
+        Assert.Equal(8.25F, tree.RootLevel.ABCAnalysisNodes(0).Font.Size)
+
+        parameter.ChangeConnection("", "", "Sales Copy")
+        Assert.Contains("[Sales Copy]", parameter.MDXCommand)
+    End Sub
 End Class
