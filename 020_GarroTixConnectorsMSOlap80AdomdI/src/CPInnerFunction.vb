@@ -588,6 +588,10 @@ NextItem:
 					Continue For
 				End If
 
+				MyHeirarchy = Nothing
+				MyType = ""
+				MyItemToCompare = ""
+
 				For Each MyAttributeString In MyExpressionItems
 					MyTupleExpression = Split(MyAttributeString, "|=|;")
 
