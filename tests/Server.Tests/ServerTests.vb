@@ -67,4 +67,37 @@ Public Class ServerTests
         Assert.Null(errorInfo)
         Assert.Equal(428000.0 / 390, CDbl(cs.Cells(0).Value), 6)
     End Sub
+
+    <Fact>
+    Public Sub LevelCaption_ShowsEachLevelsOwnFunction()
+        Dim oCategory As Level = mvarServer.SalesCube.LevelFromUniqueName("[Product].[Product].[Category]")
+        Dim oTopTwo As New CPInnerFunction With {.FunctionName = "TopCount"}
+        oTopTwo.FunctionParameters.Add(New CPInnerFunctionParameter With {.ParameterValueNumeric = 2, .ParameterExpression = "[Measures].[Amount]"})
+        Assert.Equal("Category , TopCount(2, Amount)", New CPLevel(oCategory) With {.CPInnerFunction = oTopTwo}.Caption)
+
+        Dim oOverHundred As New CPInnerFunction With {.FunctionName = "Filter"}
+        oOverHundred.FunctionParameters.Add(New CPInnerFunctionParameter With {.ParameterValueNumeric = 100, .ParameterExpression = "[Measures].[Amount]",
+                                                                               .ParameterOperator = CPInnerFunction.CPInnerFunctionOperator.OperatorMore})
+        Dim oFiltered As New CPLevel(oCategory) With {.CPInnerFunction = oOverHundred}
+        Assert.Equal("Category , Filter(Amount > 100)", New CPLevel(oFiltered).Caption)
+        Assert.Equal("Category , Filter(Amount > 100) , TopCount(2, Amount)", New CPLevel(oFiltered) With {.CPInnerFunction = oTopTwo}.Caption)
+    End Sub
+
+    <Fact>
+    Public Sub InnerFunctionWithMembers_TakeOnlyTheHelperRecordsTheParameterNames()
+        Dim oFunction As New CPInnerFunction With {.FunctionName = "TopCount"}
+        oFunction.FunctionHelperExpression = "UNIQUENAME|=|;[Two Bikes]€€||€€||€€UNIQUENAMETOCOMPARE|=|;[Two Bikes].Item(0)€€||€€||€€ISSERVERDEFINED|=|;NO€€||€€||€€" &
+            "EXPRESSION|=|;{[Product].[Product].[Category].&[Bikes]}€€||€€||€€HIERARCHY|=|;[Product].[Product]€€||€€||€€NAME|=|;Two Bikes€€||€€||€€TYPE|=|;LCS" &
+            "€$€$€$€$€UNIQUENAME|=|;[Product].[Product].[All].[Extra]€€||€€||€€UNIQUENAMETOCOMPARE|=|;[Product].[Product].[All].[Extra]€€||€€||€€" &
+            "ISSERVERDEFINED|=|;NO€€||€€||€€EXPRESSION|=|;1€€||€€||€€HIERARCHY|=|;[Product].[Product]€€||€€||€€NAME|=|;Extra€€||€€||€€TYPE|=|;LCM"
+        Dim oParameter As New CPInnerFunctionParameter With {.ParameterValueNumeric = 2, .ParameterExpression = "[Measures].[Amount]",
+                                                             .ParameterMembersExpression = "[Product].[Product].[Category].&[Clothing]"}
+        oFunction.FunctionParameters.Add(oParameter)
+        oFunction.PrepareWithMembers(mvarServer.SalesCube)
+        Assert.Equal("", oFunction.WithExpression)
+
+        oParameter.ParameterMembersExpression = "[Product].[Product].[Category].&[Clothing]|[Two Bikes].Item(0)"
+        oFunction.PrepareWithMembers(mvarServer.SalesCube)
+        Assert.Equal("SET|[Two Bikes]|AS|'|{[Product].[Product].[Category].&[Bikes]}|'||", oFunction.WithExpression)
+    End Sub
 End Class
