@@ -1594,15 +1594,15 @@ nextItem:
 		Inherits CollectionBase
 
 		''' <summary>
-		''' Deduplicates by UniqueName, case-sensitively. For an existing name, the index is
-		''' looked up by reference, so a different instance with the same name returns -1.
+		''' Deduplicates by UniqueName, case-sensitively. For an existing name, the index of the
+		''' item already held is returned.
 		''' </summary>
 		Public Function Add(ByVal MyCategory As Measure) As Integer
 			If Not CheckingExistingItem(MyCategory.UniqueName) Then
 				Me.Insert(List.Count, MyCategory)
 				Return List.Count - 1
 			Else
-				Return IndexOf(MyCategory)
+				Return IndexOf(Me.Item(MyCategory.UniqueName))
 			End If
 		End Function
 

@@ -228,8 +228,7 @@ Public Class CPParallelPeriods
 	End Property
 	''' <summary>
 	''' An item with the same level unique name, ignoring case, and the same lag is not added. The
-	''' returned index then comes from List.IndexOf on the passed instance and is -1 unless that
-	''' exact instance is stored.
+	''' index of the item already held is then returned.
 	''' </summary>
 	Public Function Add(ByVal MyCategory As CPParallelPeriod) As Integer
 		If CheckingExistingItem(MyCategory) = False Then
@@ -237,7 +236,7 @@ Public Class CPParallelPeriods
 			Add = List.Count - 1
 		Else
 
-			Add = IndexOf(MyCategory)
+			Add = IndexOf(Item(MyCategory.Level.UniqueName, MyCategory.Lag))
 		End If
 	End Function
 	Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As CPParallelPeriod)
