@@ -221,9 +221,9 @@ Friend Class RegisteredMembers
 			Insert(List.Count, MyCategory)
 			Return List.Count - 1 ' index
 		Else
-			' For a duplicate, the new instance is not stored. The index asked for is that of
-			' the passed object, not of the member already held.
-			Return IndexOf(MyCategory)
+			' For a duplicate, the new instance is not stored, and the index of the member
+			' already held is returned.
+			Return IndexOf(Me.Item(MyCategory.Name))
 		End If
 	End Function
 	Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As RegisteredMember)
@@ -421,7 +421,7 @@ Friend Class RegisteredServers
 			Insert(List.Count, MyCategory)
 			Return List.Count - 1 ' index
 		Else
-			Return IndexOf(MyCategory)
+			Return IndexOf(Me.Item(MyCategory.Name))
 		End If
 	End Function
 	Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As RegisteredServer)
@@ -627,7 +627,7 @@ Friend Class RegisteredSets
 			Insert(List.Count, MyCategory)
 			Return List.Count - 1 ' index
 		Else
-			Return IndexOf(MyCategory)
+			Return IndexOf(Me.Item(MyCategory.Name))
 		End If
 	End Function
 	Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As RegisteredSet)

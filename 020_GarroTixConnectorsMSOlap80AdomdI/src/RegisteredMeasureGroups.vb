@@ -19,7 +19,7 @@ Friend Class RegisteredMeasureGroups
     ''' <summary>
     ''' Duplicates are found by exact, case-sensitive name, but the string Item lookup ignores
     ''' case. So "Sales" and "SALES" can both be added, and only the first is found by name. For
-    ''' a duplicate, the index of the passed object is returned, not that of the stored entry.
+    ''' a duplicate, the index of the entry found by that name is returned.
     ''' </summary>
     Public Function Add(ByVal MyCategory As RegisteredMeasureGroup) As Integer
         If CheckingExistingItem(MyCategory.Name) = False Then
@@ -27,7 +27,7 @@ Friend Class RegisteredMeasureGroups
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
         Else
-            Return IndexOf(MyCategory)
+            Return IndexOf(Me.Item(MyCategory.Name))
         End If
     End Function
     Public Overloads Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As RegisteredMeasureGroup)

@@ -20,7 +20,7 @@ Friend Class RegisteredMeasures
     ''' <summary>
     ''' Names are compared exactly and with case, unlike the string Item lookup, so "Margin" and
     ''' "margin" are both added. A duplicate is not stored, and the index returned is that of
-    ''' the passed object rather than of the existing measure.
+    ''' the existing measure.
     ''' </summary>
     Public Function Add(ByVal MyCategory As RegisteredMeasure) As Integer
         If CheckingExistingItem(MyCategory.Name) = False Then
@@ -29,7 +29,7 @@ Friend Class RegisteredMeasures
             Insert(List.Count, MyCategory)
             Return (List.Count - 1)
         Else
-            Return IndexOf(MyCategory)
+            Return IndexOf(Me.Item(MyCategory.Name))
         End If
     End Function
     Public Overloads Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As RegisteredMeasure)

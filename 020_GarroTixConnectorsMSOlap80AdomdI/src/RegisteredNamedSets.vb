@@ -22,7 +22,7 @@ Friend Class RegisteredNamedSets
 			' Appended at the end, so the new index is Count - 1: a third item gets 2.
 			Return List.Count - 1
 		Else
-			Return IndexOf(MyCategory)
+			Return IndexOf(Me.Item(MyCategory.Name))
 		End If
 	End Function
 
