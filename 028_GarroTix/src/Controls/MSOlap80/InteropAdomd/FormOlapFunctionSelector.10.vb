@@ -215,9 +215,8 @@ Partial Public Class FormOlapFunctionSelector
                         End If
                     End If
                 Next
-                ' Records are checked in stored order, and the first record marked "NO" ends the
-                ' whole search with Nothing, even if a later record would match.
-                If strISSERVERDEFINED = "NO" Then Return Nothing
+                ' Records marked "NO" are skipped.
+                If strISSERVERDEFINED = "NO" Then Continue For
 
                 strUniqueName = ""
                 For Each itm In oStringPartItems
@@ -272,6 +271,8 @@ Partial Public Class FormOlapFunctionSelector
 
                 Dim strHierarchyNameString As String = ""
                 TracedAtLeastOneProperty = False
+                strUniqueNameToCompare = ""
+                strTypeString = ""
                 For Each itm In oStringPartItems
                     Dim oInnerItems() As String = Split(itm, "|=|;")
                     If oInnerItems.Length = 2 Then
@@ -302,7 +303,7 @@ Partial Public Class FormOlapFunctionSelector
                             End If
                         End If
                     Next
-                    Dim oMyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
+                    Dim oMyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
                     ' With no HIERARCHY field, oMyHeirarchy stays Nothing and the record is
                     ' skipped.
                     If strHierarchyNameString <> "" Then oMyHeirarchy = MyCube.HeirarchyFromUniqueName(strHierarchyNameString)
@@ -344,10 +345,10 @@ MySkip:
                 End If
             Next
         Catch ex As Exception
-            ' On error a message is shown and oResponse is returned as built so far.
+            ' On error a message is shown and Nothing is returned.
             MessageBox.Show("Failed to reconstruct calculated member inside function.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        Return oResponse
+        Return Nothing
     End Function
 
 #End Region

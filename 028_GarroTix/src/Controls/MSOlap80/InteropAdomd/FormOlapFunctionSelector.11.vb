@@ -44,6 +44,9 @@ Partial Public Class FormOlapFunctionSelector
                 l_strSplitItems = Split(l_strSplitMember, "€€||€€||€€")
                 l_strSplitHierarchy = ""
                 l_bIsServerDefined = False
+                l_Hierarchy = Nothing
+                l_strType = ""
+                l_strUniqueNameToCompare = ""
                 ' First pass: read only the ISSERVERDEFINED flag. Entries flagged YES are skipped
                 ' entirely, so only locally defined sets are rebuilt.
                 For Each l_strSplitItem In l_strSplitItems
@@ -122,7 +125,7 @@ ContinueHere:
         Catch ex As Exception
             MessageBox.Show("Failed to reconstruct calculated member inside function.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        Return l_LocalCalculatedSet
+        Return Nothing
     End Function
 
 

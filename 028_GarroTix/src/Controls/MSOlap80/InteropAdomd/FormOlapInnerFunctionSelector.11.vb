@@ -259,6 +259,9 @@ Partial Public Class FormOlapInnerFunctionSelector
                 Dim TempSplit() As String = Split(MyString, "€€||€€||€€")
                 Dim TempHieUniqueName As String = ""
                 Dim TempIsServerDefined As Boolean = False
+                Hierarchy = Nothing
+                ReturnSetType = ""
+                ReturnUniqueNameToCompare = ""
                 ' ISSERVERDEFINED is read first so that server-defined records are skipped before
                 ' any cube lookup.
                 For Each MyCouple In TempSplit
@@ -378,7 +381,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                     End If
 
                 Next
-                If IsServerDefined = "NO" Then Return Nothing
+                If IsServerDefined = "NO" Then Continue For
 
                 Dim TempUniqueName As String = ""
                 For Each MyCouple In TempSplit

@@ -39,6 +39,8 @@ Partial Public Class FormOlapInnerFunctionSelector
                 Dim FirstLevelArray As String() = Split(l, "€€||€€||€€")
                 Dim StringHeirarchy As String = ""
                 Dim ISSERVERDEFINED As Boolean = False
+                StoredNameToCompare = ""
+                MemberType = ""
 
                 For Each s As String In FirstLevelArray
 
@@ -79,7 +81,7 @@ Partial Public Class FormOlapInnerFunctionSelector
 
                     Next
 
-                    Dim myHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
+                    Dim myHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
                     ' The HIERARCHY key is required. If it is missing or unknown to the cube, the
                     ' block is skipped through Jump.
                     If Not StringHeirarchy = "" Then myHeirarchy = MyCube.HeirarchyFromUniqueName(StringHeirarchy)
@@ -151,7 +153,7 @@ Jump:
         End Try
 
 
-        Return LocalCalculatedMember
+        Return Nothing
     End Function
 
     Public Sub SetText(ByVal MyText As String)
