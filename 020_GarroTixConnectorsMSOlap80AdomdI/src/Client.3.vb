@@ -495,7 +495,7 @@ Partial Public Class Client
                     MyErrorInfo = New ApplicationError(ErrorTypeEnum.SystemDbError, _
                                                        ErrorSeverityEnum.Error, _
                                                        1000, _
-                                                       "Could not find the server.", _
+                                                       errDesc, _
                                                        "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", _
                                                        "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
                     Return Nothing
