@@ -100,4 +100,40 @@ Public Class ServerTests
         oFunction.PrepareWithMembers(mvarServer.SalesCube)
         Assert.Equal("SET|[Two Bikes]|AS|'|{[Product].[Product].[Category].&[Bikes]}|'||", oFunction.WithExpression)
     End Sub
+
+    ''' <summary>
+    ''' An Oracle-style server name that no registered connection names: the program asks for the
+    ''' password (the user from the name), connects with it, and then finds that server connected.
+    ''' </summary>
+    <Fact>
+    Public Sub OracleNameWithoutConnection_AsksThePassword_AndFindsTheServerConnected()
+        Dim MyClient As New Client()
+        Dim MyName As String = "ORACLE:Data Source=http://127.0.0.1:" & mvarServer.Port & "/xmla;User ID=u"
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCube As Cube = OlapServerFixture.WithPasswordAnswered(Function() MyClient.Cube(MyName, "Sales", "Sales", MyError))
+        Assert.Equal("Sales", MyCube.Name)
+        Assert.Same(MyCube.Server, MyClient.Server(MyName))
+    End Sub
+
+    ''' <summary>
+    ''' A registration whose file cannot be written is not saved with the next registration.
+    ''' </summary>
+    <Fact>
+    Public Sub RegistrationThatCouldNotBeSaved_IsNotSavedLater()
+        Dim MyClient As New Client()
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyFile As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "RegisteredConnections.spm-cfg")
+        IO.File.Move(MyFile, MyFile & ".bak")
+        IO.Directory.CreateDirectory(MyFile)
+        Try
+            Assert.False(MyClient.RegisterConnection(New Connection(MyClient, "Failed", "", "http://127.0.0.1:1/xmla", "", "Sales", "Sales", Date.Now), MyError))
+        Finally
+            IO.Directory.Delete(MyFile)
+            IO.File.Move(MyFile & ".bak", MyFile)
+        End Try
+        Assert.True(MyClient.RegisterConnection(New Connection(MyClient, "Saved", "", "http://127.0.0.1:1/xmla", "", "Sales", "Sales", Date.Now), MyError))
+        Dim MyText As String = IO.File.ReadAllText(MyFile)
+        Assert.Contains("Saved", MyText)
+        Assert.DoesNotContain("Failed", MyText)
+    End Sub
 End Class
