@@ -158,7 +158,7 @@ Partial Public Class CPMember
                                 ElseIf adsa(0) = "Q" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_QUARTER + ")"
 
-                                ElseIf adsa(0) = "+0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf adsa(0) = "-0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_YEAR + ")"
 
                                 Else
