@@ -615,7 +615,7 @@ Public Class RangeMember
                     Else
                         MyResult += "PP_"
                         MyResult += Myi.ToString + "_"
-                        MyResult += Me.mvarStartMember.MemberCaption + "_" + Me.mvarEndMember.MemberCaption()
+                        MyResult += CheckCaption(Me.mvarStartMember.MemberCaption) + "_" + CheckCaption(Me.mvarEndMember.MemberCaption())
                     End If
                     MyResult += "]"
 
@@ -653,7 +653,7 @@ Public Class RangeMember
                     Else
                         MyResult += "PP_"
                         MyResult += Myi.ToString + "_"
-                        MyResult += Me.mvarStartMember.MemberCaption + "_" + Me.mvarEndMember.MemberCaption()
+                        MyResult += CheckCaption(Me.mvarStartMember.MemberCaption) + "_" + CheckCaption(Me.mvarEndMember.MemberCaption())
                     End If
                     MyResult += "]|"
                     MyResult += "AS|"
@@ -722,7 +722,7 @@ Public Class RangeMember
         Get
             If Me.mvarStartMember Is Nothing Then Return ""
             If Me.mvarEndMember Is Nothing Then Return ""
-            Return "[" + Me.mvarStartMember.MemberCaption + "_" + Me.mvarEndMember.MemberCaption + "]"
+            Return "[" + CheckCaption(Me.mvarStartMember.MemberCaption) + "_" + CheckCaption(Me.mvarEndMember.MemberCaption) + "]"
         End Get
     End Property
     Public ReadOnly Property AggregateUniqueName() As String
