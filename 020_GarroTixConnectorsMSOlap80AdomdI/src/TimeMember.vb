@@ -244,7 +244,7 @@ Public Class TimeMember
                     Else
                         tmpMDX &= "PP_"
                         tmpMDX &= MyCount.ToString & "_"
-                        tmpMDX &= mvarMember.MemberCaption
+                        tmpMDX &= Replace(mvarMember.MemberCaption, "]", "]]")
                     End If
                     tmpMDX &= "]"
                     MyCount -= 1
@@ -279,7 +279,7 @@ Public Class TimeMember
                     Else
                         tmpMDX &= "PP_"
                         tmpMDX &= MyCount.ToString & "_"
-                        tmpMDX &= mvarMember.MemberCaption
+                        tmpMDX &= Replace(mvarMember.MemberCaption, "]", "]]")
                     End If
                     tmpMDX &= "]"
                     MyCount -= 1
@@ -333,7 +333,7 @@ Public Class TimeMember
                         Else
                             tmpMDX &= "PP_"
                             tmpMDX &= MyCount.ToString & "_"
-                            tmpMDX &= mvarMember.MemberCaption
+                            tmpMDX &= Replace(mvarMember.MemberCaption, "]", "]]")
                         End If
                         tmpMDX &= "]|"
                         tmpMDX &= "AS|"
@@ -372,7 +372,7 @@ Public Class TimeMember
                         Else
                             tmpMDX &= "PP_"
                             tmpMDX &= MyCount.ToString & "_"
-                            tmpMDX &= mvarMember.MemberCaption
+                            tmpMDX &= Replace(mvarMember.MemberCaption, "]", "]]")
                         End If
                         tmpMDX &= "]|"
                         tmpMDX &= "AS|"
@@ -431,7 +431,7 @@ Public Class TimeMember
             If mvarMember Is Nothing Then Return ""
             ' For example, hierarchy [Time].[Calendar] and caption 2010 give
             ' "[Time].[Calendar].[PP_2010]".
-            Return mvarMember.Heirarchy.UniqueName & ".[" & "PP_" & mvarMember.MemberCaption & "]"
+            Return mvarMember.Heirarchy.UniqueName & ".[" & "PP_" & Replace(mvarMember.MemberCaption, "]", "]]") & "]"
         End Get
     End Property
 
@@ -440,7 +440,7 @@ Public Class TimeMember
             If mvarMember Is Nothing Then Return ""
             ' Assumes at least one periods-to-date entry; only the first entry's level caption is
             ' used.
-            Return mvarMember.Heirarchy.UniqueName & ".[" & "PTD_" & CPPeriodsToDates(0).Level.Caption & "_" & mvarMember.MemberCaption & "]"
+            Return mvarMember.Heirarchy.UniqueName & ".[" & "PTD_" & CPPeriodsToDates(0).Level.Caption & "_" & Replace(mvarMember.MemberCaption, "]", "]]") & "]"
         End Get
     End Property
 
