@@ -749,9 +749,9 @@ Partial Public Class CPMember
 
             If Not ParentCPMember Is Nothing Then
                 ' The CP parent's caption takes precedence over the underlying member's caption.
-                Return Parent.Heirarchy.UniqueName & ".[Agg(" & ParentCPMember.Caption & ")]"
+                Return Parent.Heirarchy.UniqueName & ".[Agg(" & Replace(ParentCPMember.Caption, "]", "]]") & ")]"
             Else
-                Return Parent.Heirarchy.UniqueName & ".[Agg(" & Parent.MemberCaption & ")]"
+                Return Parent.Heirarchy.UniqueName & ".[Agg(" & Replace(Parent.MemberCaption, "]", "]]") & ")]"
 
             End If
 
