@@ -136,4 +136,44 @@ Public Class ServerTests
         Assert.Contains("Saved", MyText)
         Assert.DoesNotContain("Failed", MyText)
     End Sub
+
+    <Fact>
+    Public Sub CPMember_LastPeriodsOfAMembersChildren_IsTakenPerChild()
+        Dim oYear As Member = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Year]").Members.Cast(Of Member)().First()
+        Dim oChildren As New CPMember(oYear) With {.CPMemberOption = CPMember.CPOption.CPOption_Children}
+        Dim oLastPeriods As New CPMember(oYear, oChildren) With {.CPMemberOption = CPMember.CPOption.CPOption_LastPeriods, .Lag = 2}
+        Assert.StartsWith("Generate (|{" & oYear.UniqueName & ".CHILDREN},|", oLastPeriods.UniqueName)
+    End Sub
+
+    <Fact>
+    Public Sub CPMember_SetWithAThirdMember_ListsItsHierarchyAndExpression()
+        Dim oQuarters As List(Of Member) = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Quarter]").Members.Cast(Of Member)().ToList()
+        Dim oSet As CPMember = CPMember.CreateSet(oQuarters(0), oQuarters(1), True)
+        Dim oNewSet As New CPMember(oSet.Parent)
+        Assert.True(oNewSet.CloneSet_AddToSet(oSet, oSet.TupleMembersStrings.Count, oQuarters(2)))
+        Assert.Equal(3, oNewSet.TupleHierarchiesCount)
+        Assert.Equal(oSet.TupleHierarchiesUN & "||[Date].[Date]", oNewSet.TupleHierarchiesUN)
+        Assert.Equal(3, oNewSet.SetWithExpressionUnPack(oNewSet.SetWithExpressionPack()).Count)
+    End Sub
+
+    <Fact>
+    Public Sub TimeMember_ParallelPeriodToDateOfTwoLevels_ListsEveryExpressionOnce()
+        Dim oYear As Level = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Year]")
+        Dim oQuarter As Level = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Quarter]")
+        Dim oMember As Member = oQuarter.Members.Cast(Of Member)().First()
+        Dim oTime As New TimeMember(oMember)
+        oTime.CPPeriodsToDates.Add(New CPPeriodsToDate(oMember, oYear))
+        oTime.CPPeriodsToDates.Add(New CPPeriodsToDate(oMember, oQuarter))
+        oTime.CPParallelPeriods.Add(New CPParallelPeriod(oMember, oYear))
+        Dim sExpressions As String() = oTime.GetMdx(False, False).Split(New String() {"," & vbNewLine}, StringSplitOptions.None)
+        Assert.Equal(4, sExpressions.Length)
+        Assert.DoesNotContain("", sExpressions)
+    End Sub
+
+    <Fact>
+    Public Sub TimeMember_AggregateWithoutPeriods_ShowsItsTooltip()
+        Dim oMember As Member = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Quarter]").Members.Cast(Of Member)().First()
+        Dim oTime As New TimeMember(oMember) With {.DefaultAction = CPParallelPeriod.CPOption.CPOption_Aggregate}
+        Assert.Contains("Aggregate", oTime.ShortTooltip)
+    End Sub
 End Class
