@@ -57,6 +57,13 @@ Public Class CPMDXTests
     End Sub
 
     <Fact>
+    Public Sub AMessageReplacesEachPlaceholderOfItsText()
+        ' %i without a number becomes "", and so does a placeholder right after a replaced one.
+        Assert.Equal("Infinite loop detected: a mod tem", New ErrorInfiniteLoop("a mod %item").Message)
+        Assert.Equal("Rows , ", New ErrorException(New Exception("Rows %s%s, %s")).Message)
+    End Sub
+
+    <Fact>
     Public Sub AParameterReferencedTwiceIsNoLoop()
         Dim Document = Load("cp_mdx @Year as Integer = 2004, @Y2 as Integer = @Year + @Year as " & Query)
 
