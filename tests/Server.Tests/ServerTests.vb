@@ -176,4 +176,36 @@ Public Class ServerTests
         Dim oTime As New TimeMember(oMember) With {.DefaultAction = CPParallelPeriod.CPOption.CPOption_Aggregate}
         Assert.Contains("Aggregate", oTime.ShortTooltip)
     End Sub
+
+    ''' <summary>
+    ''' The registered connections file holds another user's entry with a name only, before this
+    ''' user's entry: this user's connection is still listed.
+    ''' </summary>
+    <Fact>
+    Public Sub RegisteredConnections_AreListedPastAnotherUsersEntryWithANameOnly()
+        Dim MyFile As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "RegisteredConnections.spm-cfg")
+        Dim MySaved As Byte() = If(System.IO.File.Exists(MyFile), System.IO.File.ReadAllBytes(MyFile), Nothing)
+        Try
+            ' A client started without the file writes it with this user's entry.
+            System.IO.File.Delete(MyFile)
+            Dim MyFirst As New Client()
+            Dim MyDocument As New Xml.XmlDocument()
+            MyDocument.Load(MyFile)
+            Dim MyUser As Xml.XmlElement = CType(MyDocument.SelectSingleNode("/Root/Users/User"), Xml.XmlElement)
+            Dim MyOther As Xml.XmlElement = MyDocument.CreateElement("User")
+            MyOther.SetAttribute("name", "SOMEONE ELSE")
+            MyUser.ParentNode.InsertBefore(MyOther, MyUser)
+            Dim MyEntry As Xml.XmlElement = MyDocument.CreateElement("RegisteredConnection")
+            For Each MyValue As String() In {({"DisplayName", "Sales"}), ({"ServerName", "http://127.0.0.1:1/xmla"}), ({"DatabaseName", "Sales"}), ({"CubeName", "Sales"})}
+                MyEntry.AppendChild(MyDocument.CreateElement(MyValue(0))).InnerText = MyValue(1)
+            Next
+            MyUser("RegisteredConnections").AppendChild(MyEntry)
+            MyDocument.Save(MyFile)
+
+            Dim MyClient As New Client()
+            Assert.Equal({"Sales"}, MyClient.Connections.Cast(Of Connection)().Select(Function(c) c.DisplayName).ToArray())
+        Finally
+            If MySaved IsNot Nothing Then System.IO.File.WriteAllBytes(MyFile, MySaved) Else System.IO.File.Delete(MyFile)
+        End Try
+    End Sub
 End Class
