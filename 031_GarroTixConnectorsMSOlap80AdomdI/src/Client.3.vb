@@ -713,10 +713,13 @@ AppDataEnds:
             ' The file is written with the application's default encoding. The UTF-16 in the
             ' declaration is only text written into the document.
             Dim writer1 As New StreamWriter(mvarRegisteredProjectsFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding())
-            projectConfigurationDocument.Save(writer1)
-            If Not writer1 Is Nothing Then
-                writer1.Close()
-            End If
+            Try
+                projectConfigurationDocument.Save(writer1)
+            Finally
+                If Not writer1 Is Nothing Then
+                    writer1.Close()
+                End If
+            End Try
 
             Dim myErrorInfo As VirtualErrorInfoBase = Nothing
 

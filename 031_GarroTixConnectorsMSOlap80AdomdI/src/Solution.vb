@@ -1444,8 +1444,11 @@ Public Class Solution
                 ' the writer's encoding, so the "UTF-16" set above is not what ends up in the
                 ' file.
                 Dim xmlDocSW As New StreamWriter(mvarFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-                mvarXmlDoc.Save(xmlDocSW)
-                If Not xmlDocSW Is Nothing Then xmlDocSW.Close()
+                Try
+                    mvarXmlDoc.Save(xmlDocSW)
+                Finally
+                    If Not xmlDocSW Is Nothing Then xmlDocSW.Close()
+                End Try
             Catch eex As Exception
             End Try
 

@@ -248,11 +248,13 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' Passing False overwrites an existing file at this path instead of appending to
                 ' it. The text encoding comes from the writer.
                 Dim vStreamWriter As New StreamWriter(MyFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-                vCP3Document.Save(vStreamWriter)
-
-                ' Closing the writer flushes the content to disk. That has to happen before the
-                ' File.Exists check below and before the path is handed to ControlPanel.
-                If Not vStreamWriter Is Nothing Then vStreamWriter.Close()
+                Try
+                    vCP3Document.Save(vStreamWriter)
+                Finally
+                    ' Closing the writer flushes the content to disk. That has to happen before the
+                    ' File.Exists check below and before the path is handed to ControlPanel.
+                    If Not vStreamWriter Is Nothing Then vStreamWriter.Close()
+                End Try
 
 
                 ' ControlPanel is only set when the file exists. All errors above are swallowed,

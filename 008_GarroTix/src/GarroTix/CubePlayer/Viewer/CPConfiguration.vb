@@ -200,8 +200,11 @@ Namespace GarroTix.CubePlayer.Viewer
                 ' The document is written to disk and then read back, so the same
                 ' ReadConfigurationXML path fills the fields whether the file was new or existing.
                 Dim sw As New StreamWriter(mvarConfigurationFileName, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-                MyDocument.Save(sw)
-                If sw IsNot Nothing Then sw.Close()
+                Try
+                    MyDocument.Save(sw)
+                Finally
+                    If sw IsNot Nothing Then sw.Close()
+                End Try
 
                 'Reading again input file
                 Dim MyErrorInfo As VirtualErrorInfoBase = Nothing

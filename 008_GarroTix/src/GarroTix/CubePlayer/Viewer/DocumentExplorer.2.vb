@@ -208,8 +208,11 @@ Partial Public Class DocumentExplorer
 
             ' Append is False, so the file is written from the start.
             Dim SW As StreamWriter = New StreamWriter(ItemFile, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            DocumentXml.Save(SW)
-            If Not SW Is Nothing Then SW.Close()
+            Try
+                DocumentXml.Save(SW)
+            Finally
+                If Not SW Is Nothing Then SW.Close()
+            End Try
 
             If ItemRegister = True Then
                 Dim DynamicDocumentClient As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client = FormMain.MainForm.SolutionClient
@@ -431,8 +434,11 @@ Partial Public Class DocumentExplorer
 
             ' Append is False, so the file is written from the start.
             Dim SW As StreamWriter = New StreamWriter(ItemFile, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            DocumentXml.Save(SW)
-            If Not SW Is Nothing Then SW.Close()
+            Try
+                DocumentXml.Save(SW)
+            Finally
+                If Not SW Is Nothing Then SW.Close()
+            End Try
 
             If ItemRegister = True Then
                 Dim DynamicDocumentClient As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.Client = FormMain.MainForm.SolutionClient

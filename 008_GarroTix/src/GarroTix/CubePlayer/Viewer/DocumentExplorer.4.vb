@@ -496,8 +496,11 @@ Partial Public Class DocumentExplorer
             ' declaration, so the "UTF-16" given above does not decide the file's encoding. False
             ' overwrites any existing file.
             Dim cpStreamWriter As New StreamWriter(mvarFile, False, EncodingUtility.GetDefaultCubePlayerEncoding)
-            Call cpXmlDocument.Save(cpStreamWriter)
-            If cpStreamWriter IsNot Nothing Then cpStreamWriter.Close()
+            Try
+                Call cpXmlDocument.Save(cpStreamWriter)
+            Finally
+                If cpStreamWriter IsNot Nothing Then cpStreamWriter.Close()
+            End Try
 
             'register file if required:
             If mvarRegister Then

@@ -249,10 +249,13 @@ Partial Public Class FormQueryDashboardSource
             ' TextWriter, XmlDocument writes the writer's encoding in the declaration instead of
             ' the UTF-16 given above.
             Dim sw_ As New StreamWriter(strName, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            objDoc1.Save(sw_)
-            If Not sw_ Is Nothing Then
-                sw_.Close()
-            End If
+            Try
+                objDoc1.Save(sw_)
+            Finally
+                If Not sw_ Is Nothing Then
+                    sw_.Close()
+                End If
+            End Try
 
             ' The file is reloaded so that layout and registration only happen for a document that
             ' parses as a valid dashboard.

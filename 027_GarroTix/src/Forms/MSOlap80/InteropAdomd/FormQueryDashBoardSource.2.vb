@@ -642,8 +642,11 @@ Partial Public Class FormQueryDashBoardSource
             ' StaticPreferences.CubePlayerEncoding, and the two must agree for the file to read
             ' back correctly.
             Dim writer As StreamWriter = New StreamWriter(MyFilename, False, Garrotix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            MyXmlDoc.Save(writer)
-            If writer Is Nothing = False Then writer.Close()
+            Try
+                MyXmlDoc.Save(writer)
+            Finally
+                If writer Is Nothing = False Then writer.Close()
+            End Try
 
             ' The saved file is read back through QueryEditor. Only a valid document is registered
             ' with the solution. If registration fails, the function returns Nothing and the file
