@@ -70,7 +70,7 @@ Partial Public Class Client
                 Else
                     myMessage = "' " & MyNetworkName & "'" & vbCrLf & _
                                 "could not be found in the connected servers collection"
-                    MyErrorInfo = New ApplicationError(ErrorTypeEnum.Application, ErrorSeverityEnum.Error, 1000, "Could not find the server.", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
+                    MyErrorInfo = New ApplicationError(ErrorTypeEnum.Application, ErrorSeverityEnum.Error, 1000, myMessage, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
                     Return Nothing
                 End If
             End If

@@ -88,7 +88,7 @@ Partial Public Class Client
                     errorstring = "' " & MyNetworkName & _
                                   "'" & vbCrLf & _
                                   "could not be found in the connected servers collection"
-                    MyErrorInfo = New ApplicationError(ErrorTypeEnum.ApplicationError, ErrorSeverityEnum.High, 1000, "Could not find the server.", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
+                    MyErrorInfo = New ApplicationError(ErrorTypeEnum.ApplicationError, ErrorSeverityEnum.High, 1000, errorstring, "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Client", "GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection")
                     Return Nothing
                 End If
 
