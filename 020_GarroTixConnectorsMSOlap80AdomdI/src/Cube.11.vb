@@ -164,18 +164,16 @@ Partial Public Class Cube
                                     asyncError = True
                                     GoTo runasync
                                 End If
-                                ' Both reruns use fixed values: timeout 300, lifetime 300, no
-                                ' transaction and an empty connection string. The caller's
-                                ' CommandTimeout, ConnectionLifetime, UseTransaction and
-                                ' RunInNewThread are not carried over. HasErrors is left as
-                                ' the caller passed it, and only ErrorInfo is handed on.
+                                ' Both reruns pass the caller's HasErrors, ErrorInfo, timeout,
+                                ' transaction and lifetime, with an empty connection string.
+                                ' RunInNewThread is not carried over.
                                 Return ExecuteInternalCellSetWithParameters2(MDXCommandText, _
                                                         "", _
-                                                        False, _
+                                                        HasErrors, _
                                                         ErrorInfo, _
-                                                        300, _
-                                                        False, _
-                                                        300, _
+                                                        CommandTimeout, _
+                                                        UseTransaction, _
+                                                        ConnectionLifetime, _
                                                         MyParameters _
                                                     )
                             Catch
@@ -185,11 +183,11 @@ runasync:
                             If asyncError Then
                                 Return ExecuteInternalCellSetWithParameters3(MDXCommandText, _
                                                         "", _
-                                                        False, _
+                                                        HasErrors, _
                                                         ErrorInfo, _
-                                                        300, _
-                                                        False, _
-                                                        300, _
+                                                        CommandTimeout, _
+                                                        UseTransaction, _
+                                                        ConnectionLifetime, _
                                                         MyParameters _
                                                     )
                             End If
@@ -280,11 +278,11 @@ runasync:
                         End If
                         Return ExecuteInternalCellSetWithParameters2(MDXCommandText, _
                                                 "", _
-                                                False, _
+                                                HasErrors, _
                                                 ErrorInfo, _
-                                                300, _
-                                                False, _
-                                                300, _
+                                                CommandTimeout, _
+                                                UseTransaction, _
+                                                ConnectionLifetime, _
                                                 MyParameters _
                                             )
                     Catch
@@ -294,11 +292,11 @@ runasync2:
                     If asyncError Then
                         Return ExecuteInternalCellSetWithParameters3(MDXCommandText, _
                                                 "", _
-                                                False, _
+                                                HasErrors, _
                                                 ErrorInfo, _
-                                                300, _
-                                                False, _
-                                                300, _
+                                                CommandTimeout, _
+                                                UseTransaction, _
+                                                ConnectionLifetime, _
                                                 MyParameters _
                                             )
                     End If

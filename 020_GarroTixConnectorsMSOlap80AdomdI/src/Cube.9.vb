@@ -230,18 +230,13 @@ Partial Public Class Cube
                                         If MyCube.Dimensions.Count <= 0 Then
                                             bTryOlap = True
                                         Else
-                                            ' The retry uses fixed values: timeout 300, lifetime
-                                            ' 300, no transaction and an empty connection
-                                            ' string. The caller's CommandTimeout,
-                                            ' ConnectionLifetime and UseTransaction are not
-                                            ' forwarded. ErrorInfo reaches the caller through
-                                            ' the ByRef argument. HasErrors is passed as a
-                                            ' literal False, so the caller's HasErrors is not
-                                            ' written on this path.
+                                            ' The retry passes the caller's HasErrors, ErrorInfo,
+                                            ' timeout, transaction and lifetime through, with an
+                                            ' empty connection string.
                                             If ServerType = OlapServerType.ORACLE Then
-                                                Return ExecuteInternalCellSet2_Oracle(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                                                Return ExecuteInternalCellSet2_Oracle(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                                             Else
-                                                Return ExecuteInternalCellSet2(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                                                Return ExecuteInternalCellSet2(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                                             End If
                                         End If
                                     End If
@@ -253,10 +248,10 @@ Partial Public Class Cube
                         ' the same as a failed check.
                         bTryOlap = True
                     End Try
-                    ' This is reached only when the probe failed. It uses the same fixed retry
-                    ' settings as the rerun above.
+                    ' This is reached only when the probe failed. It passes the same caller
+                    ' arguments as the rerun above.
                     If bTryOlap Then
-                        Return ExecuteInternalCellSet3(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                        Return ExecuteInternalCellSet3(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                     End If
                 End If
             End If
@@ -325,7 +320,7 @@ Partial Public Class Cube
         mvarQueryExecutionTime = (mvarQueryEndTime - mvarQueryStartTime) / 10000000
         ' The session-error handling matches ExecuteInternalCellSet. The probe runs on
         ' GetOlapConnection, then the query either reruns once or goes to
-        ' ExecuteInternalCellSet3 with fixed settings of 300 and no transaction.
+        ' ExecuteInternalCellSet3 with the caller's settings.
         If Not MyLocalCommand Is Nothing Then
             If MyLocalCommand.HasErrors Then
                 If MyLocalCommand.IsSessionError Then
@@ -351,9 +346,9 @@ Partial Public Class Cube
                                             bTryOlap = True
                                         Else
                                             If ServerType = OlapServerType.ORACLE Then
-                                                Return ExecuteInternalCellSet2_Oracle(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                                                Return ExecuteInternalCellSet2_Oracle(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                                             Else
-                                                Return ExecuteInternalCellSet2(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                                                Return ExecuteInternalCellSet2(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                                             End If
                                         End If
                                     End If
@@ -364,7 +359,7 @@ Partial Public Class Cube
                         bTryOlap = True
                     End Try
                     If bTryOlap Then
-                        Return ExecuteInternalCellSet3(MDXCommandText, "", False, ErrorInfo, 300, False, 300)
+                        Return ExecuteInternalCellSet3(MDXCommandText, "", HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime)
                     End If
                 End If
             End If
