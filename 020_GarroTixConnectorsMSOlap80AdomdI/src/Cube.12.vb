@@ -29,7 +29,7 @@ Partial Public Class Cube
                        ' Positional restrictions follow the MDSCHEMA_ACTIONS order: catalog,
                        ' schema, cube, action name, action type, coordinate, coordinate type,
                        ' invocation. Nothing leaves that slot unrestricted. The enum values are
-                       ' sent through ToString, which gives the member name, not its number.
+                       ' sent as their numbers; the invocation as the server's code, Interactive 1.
                        Dim res As String() = _
                            New String() {Database.Name, _
                                            Nothing, _
@@ -37,8 +37,8 @@ Partial Public Class Cube
                                            Nothing, _
                                            Nothing, _
                                            coordinate, _
-                                           ActionCoordinateTypeEnum.Dimension.ToString, _
-                                           ActionInvocationTypeEnum.Interactive.ToString}
+                                           CInt(ActionCoordinateTypeEnum.Dimension).ToString, _
+                                           CInt(ActionInvocationType2000Enum.Interactive).ToString}
                        ' This is checked on every pass, so a lost connection returns the actions
                        ' collected so far.
                        If Database.ActiveConnection Is Nothing Then
