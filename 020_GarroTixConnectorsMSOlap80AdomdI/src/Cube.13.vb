@@ -292,10 +292,9 @@ Partial Public Class Cube
 
         Try
 
-            ' Quotes are collapsed first and then doubled, so input that is already escaped is not
-            ' escaped twice. Both "[Shop].[A'B]" and "[Shop].[A''B]" become "[Shop].[A''B]".
+            ' Doubled quotes are collapsed, as a quote needs no escape inside a bracketed name.
+            ' Both "[Shop].[A'B]" and "[Shop].[A''B]" become "[Shop].[A'B]".
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             ' Replace compares case-sensitively by default, so only an upper-case ".CHILDREN"
             ' suffix is stripped. The query must name the member itself, not its children.
             MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")

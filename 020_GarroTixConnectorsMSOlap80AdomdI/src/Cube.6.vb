@@ -419,8 +419,8 @@ Partial Public Class Cube
     Public Function MemberFromUniqueName(ByVal MemberUniqueName As String) As Member
 
 
-        ' The name is escaped for apostrophes and stripped of ".CHILDREN" before it is placed in
-        ' the query text, and it is trimmed only in this method.
+        ' Doubled apostrophes are collapsed and ".CHILDREN" is stripped before the name is placed
+        ' in the query text, and it is trimmed only in this method.
         Dim MyCellSet As AdomdDef.CellSet
         Dim MyError As VirtualErrorInfoBase
         Dim MyTempLevel As Level
@@ -428,15 +428,11 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'ENSURE NO CHILDREN PART COMES THROUGH
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
-        ' The two Replace calls above first collapse doubled apostrophes and then double every
-        ' apostrophe. This keeps the escaping from stacking: O'Brien and O''Brien both end as
-        ' O''Brien, never O''''Brien. Keep the two calls in that order.
+        ' Doubled apostrophes are collapsed: an apostrophe needs no escape inside a bracketed
+        ' identifier, so O'Brien and O''Brien both end as O'Brien.
         MySQL = ""
         MySQL = MySQL & "SELECT" & vbCrLf
         MySQL = MySQL & "{}" & vbCrLf
@@ -544,9 +540,6 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'MEMBERS DO NOT HAVE THIS OCCURRING BUT ON MEMBER FROM UNIQUE NAME CHILDREN WAS ADDED IF DIMENSION USE IS CHILDREN
         '1.0.2.4
         'XMLA WILL NOT UNDERSTAND THE .CHILDREN -SO SINCE THIS ISNT NEEDED WE TAKE IT OUT
@@ -645,9 +638,6 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'ENSURE NO CHILDREN PART COMES THROUGH
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
@@ -741,9 +731,6 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'ENSURE NO CHILDREN PART COMES THROUGH
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
@@ -751,7 +738,7 @@ Partial Public Class Cube
         MySQL = ""
         MySQL = MySQL & "SELECT" & vbCrLf
         MySQL = MySQL & "{" & vbCrLf
-        ' FirstSibling is appended to the escaped name. A member that is already the first sibling
+        ' FirstSibling is appended to the cleaned name. A member that is already the first sibling
         ' comes back as itself.
         MySQL = MySQL & MemberUniqueName & ".FirstSibling" & vbCrLf
         MySQL = MySQL & "}" & vbCrLf
@@ -830,16 +817,13 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'ENSURE NO CHILDREN PART COMES THROUGH
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
         MySQL = ""
         MySQL = MySQL & "SELECT" & vbCrLf
         MySQL = MySQL & "{" & vbCrLf
-        ' LastSibling is appended to the escaped name. A member that is already the last sibling
+        ' LastSibling is appended to the cleaned name. A member that is already the last sibling
         ' comes back as itself.
         MySQL = MySQL & MemberUniqueName & ".LastSibling" & vbCrLf
         MySQL = MySQL & "}" & vbCrLf
@@ -918,9 +902,6 @@ Partial Public Class Cube
 
         'JUST IN CASE
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        'ADOMD BUG WITH APOSTRAPHES IN MEMBER UNIQUE NAME PROPERTY
-        '1.0.2.3
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         'ENSURE NO CHILDREN PART COMES THROUGH
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
@@ -928,7 +909,7 @@ Partial Public Class Cube
         MySQL = ""
         MySQL = MySQL & "SELECT" & vbCrLf
         MySQL = MySQL & "{" & vbCrLf
-        ' PrevMember is appended to the escaped name. When the server returns no position or
+        ' PrevMember is appended to the cleaned name. When the server returns no position or
         ' member, the method returns Nothing.
         MySQL = MySQL & MemberUniqueName & ".PrevMember" & vbCrLf
         MySQL = MySQL & "}" & vbCrLf

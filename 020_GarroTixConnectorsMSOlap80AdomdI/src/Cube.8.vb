@@ -223,10 +223,9 @@ Partial Public Class Cube
 
         Try
 
-            ' Doubled quotes are collapsed first so the escaping is not applied twice. Both "a'b"
-            ' and "a''b" end up as "a''b".
+            ' Doubled quotes are collapsed, as a quote needs no escape inside a bracketed name. Both
+            ' "a'b" and "a''b" end up as "a'b".
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             ' Removing ".CHILDREN" (case-sensitive) makes the query select the member itself
             ' rather than its children.
             MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
@@ -369,7 +368,6 @@ Partial Public Class Cube
         Dim LevelsBackOracle As String = Distance.ToString()
 
         MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-        MemberUniqueName = Replace(MemberUniqueName, "'", "''")
         MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
         sMDXCode = ""

@@ -21,11 +21,9 @@ Partial Public Class Level
         Try
             Dim MemberIndexCounter As Integer = 0
 
-            ' Collapsing doubled quotes first and then doubling every quote leaves each single
-            ' quote doubled exactly once, whether or not the caller had already escaped it.
-            ' Example: both a'b and a''b become a''b.
+            ' Doubled quotes are collapsed, as a quote needs no escape inside a bracketed name.
+            ' Example: both a'b and a''b become a'b.
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             ' Replace removes every occurrence, not only a trailing one, and its default
             ' comparison is case-sensitive, so a lower-case or mixed-case .Children stays in
             ' the expression.
