@@ -398,7 +398,7 @@ Partial Public Class Cube
         Dim LocalConnectionString As String
 
         If ServerType = OlapServerType.ORACLE Then
-            Return ExecuteInternalCellSetWithParameters3(MDXCommandText, ConnectionString, HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime, MyParameters)
+            Return ExecuteInternalCellSetWithParameters3_Oracle(MDXCommandText, ConnectionString, HasErrors, ErrorInfo, CommandTimeout, UseTransaction, ConnectionLifetime, MyParameters)
         End If
 
         If Me.Database.ConnectionString = "" Then
