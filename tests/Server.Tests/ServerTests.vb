@@ -208,4 +208,28 @@ Public Class ServerTests
             If MySaved IsNot Nothing Then System.IO.File.WriteAllBytes(MyFile, MySaved) Else System.IO.File.Delete(MyFile)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GetMembers_OfAnAxisTheQueryLacks_ReturnsNothing()
+        Assert.Null(mvarServer.SalesCube.GetMembers("SELECT [Measures].MEMBERS ON 0 FROM [Sales]", 1))
+    End Sub
+
+    <Fact>
+    Public Sub KPIGroups_NestEachDisplayFolderOnceWithItsKPIs()
+        Dim oCube As New Cube(Nothing, "Sales")
+        For Each folder As String In {"Finance", "Finance\Sales", "Finance\Sales", "Finance\Sales\Europe"}
+            Dim oKpi As New KPI(oCube, Nothing)
+            oKpi.Name = "KPI" & oCube.KPIs_Later.Count
+            oKpi.DisplayFolder = folder
+            oKpi.GroupLevelDepth = folder.Split("\"c).Length
+            oCube.KPIs_Later.Add(oKpi)
+        Next
+        Dim oFinance As KPIGroup = oCube.KPIGroups.Cast(Of KPIGroup)().Single()
+        Dim oSales As KPIGroup = oFinance.KpiSubGroups.Cast(Of KPIGroup)().Single()
+        Assert.Equal("Sales", oSales.Name)
+        Assert.Equal(2, oSales.Kpis.Count)
+        Dim oEurope As KPIGroup = oSales.KpiSubGroups.Cast(Of KPIGroup)().Single()
+        Assert.Equal("Europe", oEurope.Name)
+        Assert.Equal(1, oEurope.Kpis.Count)
+    End Sub
 End Class
