@@ -168,7 +168,7 @@ Friend Class ParameterCommonRoutines
     End Function
     ''' <summary>
     ''' Asks the server for the first member of elementName, adding .MEMBERS when useMembersFunction
-    ''' is set, and returns that member's level name. levelName starts as the input before escaping.
+    ''' is set, and returns that member's level name. levelName starts as the input before clean-up.
     ''' So an empty axis, an exception, or a missing cell set while useMembersFunction is set all
     ''' return elementName exactly as given.
     ''' </summary>
@@ -182,7 +182,6 @@ Friend Class ParameterCommonRoutines
             End If
             Dim olapCube As String = NormalizeOlapItem(c.Name)
             elementName = Replace(elementName, "''", "'")
-            elementName = Replace(elementName, "'", "''")
             elementName = Replace(elementName, ".CHILDREN", "")
             elementName = Replace(elementName, ".Children", "")
             If (useMembersFunction) Then
