@@ -49,11 +49,9 @@ Partial Public Class Level
         Try
 
 
-            ' Collapsing doubled quotes before doubling every quote keeps an already escaped name
-            ' from being escaped twice: both O'Brien and O''Brien become O''Brien. Swapping these
-            ' two lines would turn O''Brien into O''''Brien.
+            ' Doubled quotes are collapsed, so an already escaped name still names the member:
+            ' both O'Brien and O''Brien become O'Brien.
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             ' Only the upper-case ".CHILDREN" is stripped, so the query asks for the member itself
             ' rather than its children. Other casings pass through unchanged.
             MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
@@ -291,10 +289,9 @@ Partial Public Class Level
         Try
 
 
-            ' As in MemberFromUniqueName, quotes are collapsed and then doubled, so O'Brien and
-            ' O''Brien both become O''Brien.
+            ' As in MemberFromUniqueName, doubled quotes are collapsed, so O'Brien and
+            ' O''Brien both become O'Brien.
             MemberUniqueName = Replace(MemberUniqueName, "''", "'")
-            MemberUniqueName = Replace(MemberUniqueName, "'", "''")
             MemberUniqueName = Replace(MemberUniqueName, ".CHILDREN", "")
 
             Dim MeCommand As String = ""
