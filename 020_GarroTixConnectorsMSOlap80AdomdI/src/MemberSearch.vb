@@ -160,6 +160,7 @@ Public Class MemberSearch
             ' reference.
             SearchMdx &= StartMember.UniqueName & ".CHILDREN"
             SearchMdx &= vbCrLf & ")" & vbCrLf
+            Dim bolConditionWritten As Boolean = False
 
             'Generate the MDX code for the filter list
             '          (a) condition list
@@ -168,14 +169,14 @@ Public Class MemberSearch
                 'Do not search for items like "Select All"
                 If SearchConditions(i).ConditionType <> SearchConditionTypeEnum.Unlimited Then
                     'Generate the MDX code for the condition list
-                    If i > 0 Then
-                        ' Conditions after index 0 are joined with AND. Their OperatorType is not
-                        ' read on this branch.
+                    If bolConditionWritten Then
+                        ' Conditions after the first written one are joined with AND. Their
+                        ' OperatorType is not read on this branch.
                         SearchMdx &= " AND" & vbCrLf
                     Else
-                        ' Condition 0 starts the second argument of Filter with this comma. The
-                        ' choice depends on the index i, not on whether an earlier condition was
-                        ' Unlimited.
+                        ' The first written condition starts the second argument of Filter with
+                        ' this comma, also when an earlier condition was Unlimited.
+                        bolConditionWritten = True
                         SearchMdx &= "," & vbCrLf
                         Select Case SearchConditions(i).OperatorType
                             Case SearchOperatorTypeEnum.OperatorNone : SearchMdx = SearchMdx
@@ -772,6 +773,7 @@ GET_OUT:
             SearchMdx &= "AddCalculatedMembers" & vbCrLf & "(" & vbCrLf
             SearchMdx &= StartMember.UniqueName & ".CHILDREN"
             SearchMdx &= vbCrLf & ")" & vbCrLf
+            Dim bolConditionWritten As Boolean = False
 
             'Generate the MDX code for the filter list
             '          (a) condition list
@@ -781,7 +783,14 @@ GET_OUT:
                 'Do not search for items like "Select All"
                 If SearchConditions(lEnumScan).ConditionType <> SearchConditionTypeEnum.Unlimited Then
                     'Generate the MDX code for the condition list
-                    SearchMdx &= "," & vbCrLf
+                    ' Only the first written condition follows a comma; a later one with
+                    ' OperatorNone is joined with AND.
+                    If Not bolConditionWritten Then
+                        SearchMdx &= "," & vbCrLf
+                    ElseIf SearchConditions(lEnumScan).OperatorType = SearchOperatorTypeEnum.OperatorNone Then
+                        SearchMdx &= "AND" & vbCrLf
+                    End If
+                    bolConditionWritten = True
                     Select Case SearchConditions(lEnumScan).OperatorType
                         ' None writes no connective word after the comma.
                         Case SearchOperatorTypeEnum.OperatorNone
@@ -1720,6 +1729,7 @@ GET_OUT:
             MdxCommand &= "AddCalculatedMembers" & vbCrLf & "(" & vbCrLf
             MdxCommand &= StartMember.UniqueName & ".CHILDREN"
             MdxCommand &= vbCrLf & ")" & vbCrLf
+            Dim bolConditionWritten As Boolean = False
 
             'Generate the MDX code for the filter list
             '          (a) condition list
@@ -1729,7 +1739,14 @@ GET_OUT:
                 'Do not search for items like "Select All"
                 If MySearchConditions(lEnumScan).ConditionType <> SearchConditionTypeEnum.Unlimited Then
                     'Generate the MDX code for the condition list
-                    MdxCommand &= "," & vbCrLf
+                    ' Only the first written condition follows a comma; a later one with
+                    ' OperatorNone is joined with AND.
+                    If Not bolConditionWritten Then
+                        MdxCommand &= "," & vbCrLf
+                    ElseIf MySearchConditions(lEnumScan).OperatorType = SearchOperatorTypeEnum.OperatorNone Then
+                        MdxCommand &= "AND" & vbCrLf
+                    End If
+                    bolConditionWritten = True
                     Select Case MySearchConditions(lEnumScan).OperatorType
                         ' None writes no connective word after the comma.
                         Case SearchOperatorTypeEnum.OperatorNone
