@@ -232,4 +232,24 @@ Public Class ServerTests
         Assert.Equal("Europe", oEurope.Name)
         Assert.Equal(1, oEurope.Kpis.Count)
     End Sub
+
+    <Fact>
+    Public Sub LevelSearch_JoinsSeveralConditionsAndTellsGreaterOrEqualFromGreater()
+        Dim oLevel As Level = mvarServer.SalesCube.LevelFromUniqueName("[Product].[Product].[Category]")
+        Dim Conditions As New LevelSearchConditions
+        Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Unlimited, ""))
+        Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Equals, "Bikes"))
+        Assert.Equal({"Bikes"}, LevelSearch.Search(Conditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
+
+        Conditions = New LevelSearchConditions
+        Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.GreaterOrEqual, "Clothing"))
+        Assert.Equal({"Clothing"}, LevelSearch.Search(Conditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
+        Conditions(0).ConditionType = SearchConditionTypeEnum.Greater
+        Assert.Empty(LevelSearch.Search(Conditions))
+
+        Conditions = New LevelSearchConditions
+        Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, "s"))
+        Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, "B"))
+        Assert.Equal({"Bikes"}, LevelSearch.DistinctSearch(Conditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
+    End Sub
 End Class
