@@ -252,4 +252,11 @@ Public Class ServerTests
         Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, "B"))
         Assert.Equal({"Bikes"}, LevelSearch.DistinctSearch(Conditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
     End Sub
+
+    <Fact>
+    Public Sub MeasureTemplate305_OnRowsWithOnlyTheRowPart_DefinesTheTotalSetItSumsOver()
+        Dim oShare As Measure = mvarServer.SalesCube.Measures(0).MeasureTemplate("305", "", "", "", "", "", "||||||||||[Product].[Product].CurrentMember", "Axis(1)")
+        Assert.Contains("[TotalSetOneMeasureOnAxes]", oShare.MemberExpression)
+        Assert.Contains("SET" & vbCrLf & "[TotalSetOneMeasureOnAxes]", oShare.TupleWithMemberExpressionMDX)
+    End Sub
 End Class
