@@ -234,7 +234,7 @@ Public Class ServerTests
     End Sub
 
     <Fact>
-    Public Sub LevelSearch_JoinsSeveralConditionsAndTellsGreaterOrEqualFromGreater()
+    Public Sub LevelAndMemberSearch_JoinSeveralConditionsAndTellGreaterOrEqualFromGreater()
         Dim oLevel As Level = mvarServer.SalesCube.LevelFromUniqueName("[Product].[Product].[Category]")
         Dim Conditions As New LevelSearchConditions
         Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Unlimited, ""))
@@ -251,6 +251,12 @@ Public Class ServerTests
         Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, "s"))
         Conditions.Add(New LevelSearchCondition(oLevel, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, "B"))
         Assert.Equal({"Bikes"}, LevelSearch.DistinctSearch(Conditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
+
+        Dim oBikes As Member = oLevel.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]")
+        Dim MemberConditions As New MemberSearchConditions
+        MemberConditions.Add(New MemberSearchCondition(oBikes, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.Contains, "o"))
+        MemberConditions.Add(New MemberSearchCondition(oBikes, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.BeginsWith, "R"))
+        Assert.Equal({"Road Bike"}, MemberSearch.DistinctSearch(MemberConditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
     End Sub
 
     <Fact>
