@@ -146,6 +146,7 @@ Partial Public Class Level
                 MembersDataTable.Clear()
 
             End If
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Sub
     Friend Sub ExtractMembers(ByRef MyConnection As Microsoft.AnalysisServices.AdomdClient.AdomdConnection)
