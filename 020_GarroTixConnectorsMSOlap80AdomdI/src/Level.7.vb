@@ -130,7 +130,7 @@ Partial Public Class Level
                         End If
 
                         ' A failure anywhere in the loop ends it silently through the outer
-                        ' Catch, and members added up to that row stay in mvarMembers.
+                        ' Catch, which drops the members added up to that row.
                         mvarMembers.Add(mvarMember)
 
                     Next
@@ -139,6 +139,7 @@ Partial Public Class Level
             End If
 
         Catch exSrv5 As Exception
+            mvarMembers.Clear()
         Finally
             ' The Finally clears the table's rows after the values have been copied into the
             ' Member objects, on both the success and the failure path.

@@ -29,8 +29,8 @@ Partial Public Class Level
 
     ''' <summary>
     ''' Members are loaded once per level. The cell set query is tried first when the level has
-    ''' properties, and GetMembers is the fallback. Any exception ends loading but keeps the members
-    ''' added before it.
+    ''' properties, and GetMembers is the fallback. Any exception ends loading and drops the members
+    ''' added before it, so the caller's next loader runs.
     ''' </summary>
     Private Sub ExtractAdomdMembers()
 
@@ -173,7 +173,7 @@ Partial Public Class Level
 
 
         Catch ex As Exception
-
+            mvarMembers.Clear()
         End Try
 
     End Sub
