@@ -144,12 +144,6 @@ Partial Public Class DialogTableSettingsExtended
                 ' inserted at the new index.
                 rRowTemp = dtColumnColors.NewRow
                 rRowTemp.ItemArray = iRow.ItemArray
-                rRowTemp("hierarchy") = iRow("hierarchy")
-                rRowTemp("member") = iRow("member")
-                rRowTemp("mcaption") = iRow("mcaption")
-                rRowTemp("fore") = iRow("fore")
-                rRowTemp("back") = iRow("back")
-                rRowTemp("font") = iRow("font")
                 dtColumnColors.Rows.RemoveAt(nRowOld)
                 dtColumnColors.Rows.InsertAt(rRowTemp, nRowNew)
                 ' nRowOld is already the grid index of the new table position nRowNew, since grid
@@ -181,12 +175,6 @@ Partial Public Class DialogTableSettingsExtended
                 iRow = dtColumnColors.Rows(nRowOld)
                 rRowTemp = dtColumnColors.NewRow
                 rRowTemp.ItemArray = iRow.ItemArray
-                rRowTemp("hierarchy") = iRow("hierarchy")
-                rRowTemp("member") = iRow("member")
-                rRowTemp("mcaption") = iRow("mcaption")
-                rRowTemp("fore") = iRow("fore")
-                rRowTemp("back") = iRow("back")
-                rRowTemp("font") = iRow("font")
                 dtColumnColors.Rows.RemoveAt(nRowOld)
                 dtColumnColors.Rows.InsertAt(rRowTemp, nRowNew)
                 GridColorsColumns.Row = nRowNew + 1

@@ -140,12 +140,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 Dim drr As DataRow = dtColumnColors.Rows(n)
                 Dim drrx As DataRow = dtColumnColors.NewRow
                 drrx.ItemArray = drr.ItemArray
-                drrx.Item("hierarchy") = drr.Item("hierarchy")
-                drrx.Item("member") = drr.Item("member")
-                drrx.Item("mcaption") = drr.Item("mcaption")
-                drrx.Item("fore") = drr.Item("fore")
-                drrx.Item("back") = drr.Item("back")
-                drrx.Item("font") = drr.Item("font")
                 dtColumnColors.Rows.RemoveAt(n)
                 dtColumnColors.Rows.InsertAt(drrx, m)
                 ' Keeps the selection on the moved item, which is now one grid row higher.
@@ -172,12 +166,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
                 Dim drr As DataRow = dtColumnColors.Rows(n)
                 Dim drrx As DataRow = dtColumnColors.NewRow
                 drrx.ItemArray = drr.ItemArray
-                drrx.Item("hierarchy") = drr.Item("hierarchy")
-                drrx.Item("member") = drr.Item("member")
-                drrx.Item("mcaption") = drr.Item("mcaption")
-                drrx.Item("fore") = drr.Item("fore")
-                drrx.Item("back") = drr.Item("back")
-                drrx.Item("font") = drr.Item("font")
                 dtColumnColors.Rows.RemoveAt(n)
                 dtColumnColors.Rows.InsertAt(drrx, m)
                 ' m + 1 is the grid row just below the old selection, where the moved item now
