@@ -110,17 +110,12 @@ Partial Public Class FormQueryResultsSource
         ' An empty result here ends the save without a message.
         Dim locQueryStaticReport As QueryStaticReport = GetStaticReport(locMyItemName, locMyComments)
 
-        If locQueryStaticReport Is Nothing Then
-            FormMain.MainForm.SetPanelStatus("")
-            FormMain.MainForm.Cursor = Cursors.Default
-            Return
-        End If
-
         Dim locQueryStaticReportXmlNode As String = ""
         Dim locIndex As Integer = -1
         Dim locMessage As String = ""
 
         Try
+            If locQueryStaticReport Is Nothing Then Return
             locQueryStaticReportXmlNode = locQueryStaticReport.GetOuterXML
             If locRegister Then
                 ' locMDICaptione holds the dialog's AllowReplacing as it was when the user closed
@@ -224,8 +219,6 @@ Partial Public Class FormQueryResultsSource
                 FormMain.MainForm.DCProjectExplorer.LFRepostioryExplorer.AddFile(locMyFile)
             End If
 
-            FormMain.MainForm.Cursor = Cursors.Default
-
         Catch ex As Exception
             MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
@@ -313,17 +306,12 @@ Partial Public Class FormQueryResultsSource
 
         Dim locQueryStaticReport As QueryStaticReport = GetEmptyStaticReport(locMyItemName, locMyComments)
 
-        If locQueryStaticReport Is Nothing Then
-            FormMain.MainForm.SetPanelStatus("")
-            FormMain.MainForm.Cursor = Cursors.Default
-            Return
-        End If
-
         Dim locQueryStaticReportXmlNode As String = ""
         Dim locIndex As Integer = -1
         Dim locMessage As String = ""
 
         Try
+            If locQueryStaticReport Is Nothing Then Return
             locQueryStaticReportXmlNode = locQueryStaticReport.GetOuterXML
             If locRegister Then
                 If locMDICaptione Then
