@@ -149,7 +149,6 @@ Public Class ProjectExplorer
         WizardCreateProject.Dispose()
         WizardCreateProject = Nothing
 
-        ' When no workspace is open to clone from, the registered workspace is added as it is.
         If MyNewProject Is Nothing Then
             Return False
         Else
@@ -157,25 +156,18 @@ Public Class ProjectExplorer
                 If FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.Project Is Nothing = False Then
                     ' Finalmente Cloneamos el proyecto con sus soluciones y conexiones ... pero todavia no las queries
                     MyNewProject.Clone(FormMain.MainForm.DCWorkspaceExplorer.WorkspaceExplorerControl.Project, FormMain.MainForm.DCWorkspaceExplorer.DashBoardGeneratorControl.GetDashboardNamesAndPaths(), True)
-
-                    Me.AddProject(MyNewProject)
-
-                    Return True
                 Else
                     ' Clone not possible
-                    Me.AddProject(MyNewProject)
-
-                    Return True
                 End If
             Else
                 ' Not needed to clone
-                Me.AddProject(MyNewProject)
-
-                Return True
             End If
         End If
 
-        Return False
+        ' Cloned or not (no workspace open to clone from), the registered workspace is added.
+        Me.AddProject(MyNewProject)
+
+        Return True
     End Function
 
     Friend Overrides Sub RemoveItem(ByVal MyProject As SP.Solutions.Project, ByVal MyNode As TreeNode)
