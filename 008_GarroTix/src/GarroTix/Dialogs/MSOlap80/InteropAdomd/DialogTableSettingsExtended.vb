@@ -454,12 +454,6 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
                     Dim rOriginal As DataRow = dtRowColors.Rows(r)
                     rNew = dtRowColors.NewRow
                     rNew.ItemArray = rOriginal.ItemArray
-                    rNew.Item("hierarchy") = rOriginal.Item("hierarchy")
-                    rNew.Item("member") = rOriginal.Item("member")
-                    rNew.Item("mcaption") = rOriginal.Item("mcaption")
-                    rNew.Item("fore") = rOriginal.Item("fore")
-                    rNew.Item("back") = rOriginal.Item("back")
-                    rNew.Item("font") = rOriginal.Item("font")
                     dtRowColors.Rows.RemoveAt(r)
                     dtRowColors.Rows.InsertAt(rNew, rDestination)
                     ' Keeps the selection on the moved rule. Grid row 3 (table row 2) moves to
@@ -488,12 +482,6 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
                     Dim rOriginal As DataRow = dtRowColors.Rows(r)
                     rNew = dtRowColors.NewRow
                     rNew.ItemArray = rOriginal.ItemArray
-                    rNew.Item("hierarchy") = rOriginal.Item("hierarchy")
-                    rNew.Item("member") = rOriginal.Item("member")
-                    rNew.Item("mcaption") = rOriginal.Item("mcaption")
-                    rNew.Item("fore") = rOriginal.Item("fore")
-                    rNew.Item("back") = rOriginal.Item("back")
-                    rNew.Item("font") = rOriginal.Item("font")
                     dtRowColors.Rows.RemoveAt(r)
                     dtRowColors.Rows.InsertAt(rNew, rDestination)
                     ' +1 converts the table index back to a grid row, so the moved rule stays

@@ -460,12 +460,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
                 'The actual move: Create a new row that will be moved to the new destination and copy the values from the row being moved
                 Dim newrow As Data.DataRow = dtRowColors.NewRow()
-                newrow("hierarchy") = dr("hierarchy")
-                newrow("member") = dr("member")
-                newrow("mcaption") = dr("mcaption")
-                newrow("fore") = dr("fore")
-                newrow("back") = dr("back")
-                newrow("font") = dr("font")
                 newrow.ItemArray = dr.ItemArray
 
                 dtRowColors.Rows.RemoveAt(selrow)
@@ -505,12 +499,6 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
                 'The actual move: Create a new row that will be moved to the new destination and copy the values from the row being moved
                 Dim newrow As Data.DataRow = dtRowColors.NewRow()
-                newrow("hierarchy") = dr("hierarchy")
-                newrow("member") = dr("member")
-                newrow("mcaption") = dr("mcaption")
-                newrow("fore") = dr("fore")
-                newrow("back") = dr("back")
-                newrow("font") = dr("font")
                 newrow.ItemArray = dr.ItemArray
 
                 dtRowColors.Rows.RemoveAt(selrow)
