@@ -29,7 +29,7 @@ Public Class Members
                 Me.Insert(Me.Count, DirectCast(MyCategory, IBaseOlapElement))
                 Return Me.Count - 1
             Else
-                Return Me.IndexOf(Me.Find(AddressOf FindByUniqueName))
+                Return Me.FindIndex(AddressOf FindByUniqueName)
             End If
         Else
             Me.Insert(Me.Count, DirectCast(MyCategory, IBaseOlapElement))
@@ -43,7 +43,7 @@ Public Class Members
             Me.Insert(Me.Count, m)
             Return Me.Count - 1
         Else
-            Return Me.IndexOf(Me.Find(AddressOf FindByUniqueName))
+            Return Me.FindIndex(AddressOf FindByUniqueName)
         End If
     End Function
 
