@@ -441,8 +441,6 @@ Namespace Session
                 ' instance.
                 Static objInstance As SynchronizingObject = New SynchronizingObject
 
-                If objInstance Is Nothing Then objInstance = New SynchronizingObject
-
                 Return objInstance
             End Function
 
