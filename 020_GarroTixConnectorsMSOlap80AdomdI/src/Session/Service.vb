@@ -405,11 +405,6 @@ Namespace Session
             '* Return the singleton object
             '******************************************************************************************
             Public Shared Function CreateInstance() As SynchronizingObject
-                '** Check if an instance of the class exists already. If not,
-                '** create one
-                If (s_instance Is Nothing = True) Then
-                    s_instance = New SynchronizingObject()
-                End If
                 '** Return the instance object
                 Return s_instance
             End Function
