@@ -82,10 +82,11 @@ Public MustInherit Class ParserMessage
                 If vKey = "i" Then
                     ' Rounds to no decimals with the current culture's grouping, e.g. 1234.6 gives
                     ' "1,235" under en-US.
-                    vMessage = Left(vMessage, vIndex - 1) & If(IsNumeric(vParameter), FormatNumber(vParameter, 0), "") & Mid(vMessage, vIndex + 2)
+                    vIsNumeric = IsNumeric(vParameter)
+                    vMessage = Left(vMessage, vIndex - 1) & If(vIsNumeric, FormatNumber(vParameter, 0), "") & Mid(vMessage, vIndex + 2)
                     ' Scanning resumes after the inserted text, so a % inside an argument is not
                     ' expanded.
-                    vIndex += If(IsNumeric(vParameter), FormatNumber(vParameter, 0), "").Length
+                    vIndex += If(vIsNumeric, FormatNumber(vParameter, 0), "").Length
                     vParamIndex += 1
                 ElseIf vKey = "n" Then
                     vMessage = Left(vMessage, vIndex - 1) & Format(vParameter, "n") & Mid(vMessage, vIndex + 2)
