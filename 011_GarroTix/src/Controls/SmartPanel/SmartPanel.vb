@@ -162,9 +162,8 @@ Friend Class SmartPanelDesigner : Inherits ControlDesigner
     ''' handle the mouse at that point.
     ''' </summary>
     Protected Overrides Function GetHitTest(ByVal point As Point) As Boolean
-        point = mvarOwner.PointToClient(point)
         For Each panel As SmartPanel In mvarOwner.SmartPanels
-            If panel.ClientRectangle.Contains(panel.PointToClient(mvarOwner.PointToScreen(point))) Then Return True
+            If panel.ClientRectangle.Contains(panel.PointToClient(point)) Then Return True
         Next
         Return False
     End Function
