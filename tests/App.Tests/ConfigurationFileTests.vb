@@ -30,6 +30,15 @@ Public Class ConfigurationFileTests
         mvarProgram.MainWindow.ResetConfiguration()
     End Sub
 
+    ''' <summary>Create Configuration File, as the dialog loads and saves it, written to the export file; the dialog is returned.</summary>
+    Private Function CreateConfigurationFile() As Forms.Configuration
+        Dim MyForm As New Forms.Configuration()
+        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
+        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
+        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
+        Return MyForm
+    End Function
+
     ''' <summary>
     ''' Tooltips off, written to a configuration file with every setting listed, and gathered into
     ''' a configuration that never stored the setting: the import turns tooltips off there too.
@@ -37,11 +46,7 @@ Public Class ConfigurationFileTests
     <Fact>
     Public Sub TooltipsOff_AreImportedFromAConfigurationFile()
         mvarProgram.MainWindow.CPConfiguration.ShowToolTip = False
-        Dim MyForm As New Forms.Configuration()
-        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
-        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
-        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
-        MyForm.Dispose()
+        CreateConfigurationFile().Dispose()
 
         Dim MyFresh As New XmlDocument()
         MyFresh.Load(mvarFile)
@@ -67,11 +72,7 @@ Public Class ConfigurationFileTests
         Dim MySave As MethodInfo = GetType(CPConfiguration).GetMethod("SAVE", BindingFlags.Instance Or BindingFlags.NonPublic)
         mvarProgram.MainWindow.CPConfiguration.Designer.UseHeirarchyShortName = True
         MySave.Invoke(mvarProgram.MainWindow.CPConfiguration, Nothing)
-        Dim MyForm As New Forms.Configuration()
-        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
-        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
-        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
-        MyForm.Dispose()
+        CreateConfigurationFile().Dispose()
         Dim MySource As New XmlDocument()
         MySource.Load(mvarExport)
         Assert.NotEqual("", MySource.DocumentElement("Designer").InnerText)
@@ -97,10 +98,7 @@ Public Class ConfigurationFileTests
         Main.GetNode(MyConfiguration, "MasterCatalogs").InnerXml = "<MasterCatalog><![CDATA[" & Main.CubePlayerClientFolder & "\A]]></MasterCatalog><MasterCatalog><![CDATA[" & Main.CubePlayerClientFolder & "\B]]></MasterCatalog>"
         Main.GetNode(MyConfiguration, "MasterCatalog").InnerXml = "<![CDATA[" & Main.CubePlayerClientFolder & "\A]]>"
         MyDoc.Save(mvarFile)
-        Dim MyForm As New Forms.Configuration()
-        MyForm.GetType().GetMethod("m_Load", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, {New Forms.ConfigurationLoad()})
-        MyForm.GetType().GetField("mvarFilename", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(MyForm, mvarExport)
-        MyForm.GetType().GetMethod("m_Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyForm, Nothing)
+        Dim MyForm As Forms.Configuration = CreateConfigurationFile()
         Dim MyListed As Integer = CType(MyForm.Controls.Find("DataCtl", True)(0), ListView).Items.Cast(Of ListViewItem)().Count(Function(i) i.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.MasterCatalog))
         MyForm.Dispose()
 
