@@ -10,6 +10,8 @@ Public Class ServerTests
     Implements IClassFixture(Of OlapServerFixture)
 
     Private ReadOnly mvarServer As OlapServerFixture
+    ''' <summary>The file the client keeps its users' registered connections in.</summary>
+    Private Shared ReadOnly RegisteredConnectionsFile As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "RegisteredConnections.spm-cfg")
 
     Public Sub New(ByVal server As OlapServerFixture)
         mvarServer = server
@@ -122,7 +124,7 @@ Public Class ServerTests
     Public Sub RegistrationThatCouldNotBeSaved_IsNotSavedLater()
         Dim MyClient As New Client()
         Dim MyError As VirtualErrorInfoBase = Nothing
-        Dim MyFile As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "RegisteredConnections.spm-cfg")
+        Dim MyFile As String = RegisteredConnectionsFile
         IO.File.Move(MyFile, MyFile & ".bak")
         IO.Directory.CreateDirectory(MyFile)
         Try
@@ -183,7 +185,7 @@ Public Class ServerTests
     ''' </summary>
     <Fact>
     Public Sub RegisteredConnections_AreListedPastAnotherUsersEntryWithANameOnly()
-        Dim MyFile As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "GarroTix.CubePlayer.Client", "RegisteredConnections.spm-cfg")
+        Dim MyFile As String = RegisteredConnectionsFile
         Dim MySaved As Byte() = If(System.IO.File.Exists(MyFile), System.IO.File.ReadAllBytes(MyFile), Nothing)
         Try
             ' A client started without the file writes it with this user's entry.
