@@ -32,7 +32,6 @@ Partial Public Class Client
             Next
         End If
 
-        If MyConnection.DisplayName Is Nothing Then Return False
         If MyConnection.ServerName Is Nothing Then Return False
         If MyConnection.DatabaseName Is Nothing Then Return False
         If MyConnection.CubeName Is Nothing Then Return False
