@@ -180,6 +180,9 @@ Partial Public Class CPMember
 
 
         TupleCaptionStrings.Insert(position, NUNIt)
+        TupleHierarchiesStrings.Insert(position, element.Heirarchy.UniqueName)
+        TupleDimensionsStrings.Insert(position, element.Heirarchy.Dimension.UniqueName)
+        TupleWithMemberExpressionStrings.Insert(position, element.WithMemberExpression)
     End Sub
 
     Public Function CloneSet_AddToSet(ByVal CPm As CPMember, ByVal position As Integer, ByVal element As IHierarchy) As Boolean
@@ -192,12 +195,9 @@ Partial Public Class CPMember
             ' the joined strings from the updated lists.
             TupleCopyStrings(CPm)
 
-            ' The member and caption lists receive the new element here, then the hierarchy,
-            ' dimension and expression lists.
+            ' The member, caption, hierarchy, dimension and expression lists receive the new
+            ' element here.
             SetInsertIntoStrings(CPm, position, element)
-            TupleHierarchiesStrings.Insert(position, element.Heirarchy.UniqueName)
-            TupleDimensionsStrings.Insert(position, element.Heirarchy.Dimension.UniqueName)
-            TupleWithMemberExpressionStrings.Insert(position, element.WithMemberExpression)
 
             SetCreateElements()
 
