@@ -265,13 +265,11 @@ Partial Public Class Client
                                     userName = ""
 
                                     canceldByUser = True
-                                    passwdForm.Close()
-                                    passwdForm.Dispose()
-                                    Return Nothing
                                 End If
                                 passwdForm.Close()
                                 passwdForm.Dispose()
                                 passwdForm = Nothing
+                                If canceldByUser Then Return Nothing
                             End If
                         End If
 
@@ -664,13 +662,11 @@ Partial Public Class Client
                                     userName = ""
 
                                     canceldByUser = True
-                                    passwdForm.Close()
-                                    passwdForm.Dispose()
-                                    Return Nothing
                                 End If
                                 passwdForm.Close()
                                 passwdForm.Dispose()
                                 passwdForm = Nothing
+                                If canceldByUser Then Return Nothing
                             End If
                         End If
 

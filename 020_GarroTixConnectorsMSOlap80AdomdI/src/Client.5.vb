@@ -236,14 +236,12 @@ Partial Public Class Client
                                 Else
                                     MyUser = ""
                                     canceldByUser = True
-                                    passwd.Close()
-                                    passwd.Dispose()
-                                    Return Nothing
                                 End If
 
                                 passwd.Close()
                                 passwd.Dispose()
                                 passwd = Nothing
+                                If canceldByUser Then Return Nothing
 
                             End If
                         End If
