@@ -95,12 +95,16 @@ Public Class DirectorySearch
         Dim searchResult As SearchResult
         If DomainName = String.Empty Then DomainName = GetCurrentDomainName()
         LdapDomain = FriendlyDomainToLdapDomain(DomainName)
-        Dim EntryObjects As New DirectorySearcher(New DirectoryEntry(LdapDomain))
-        EntryObjects.Filter = "(|(objectClass=group)(objectClass=organizationalUnit))"
-        For Each searchResult In EntryObjects.FindAll
-            newEntry = searchResult.GetDirectoryEntry
-            newCollection.Add(newEntry.NativeGuid, newEntry.Properties("name").Value.ToString)
-        Next
+        Using rootEntry As New DirectoryEntry(LdapDomain), EntryObjects As New DirectorySearcher(rootEntry)
+            EntryObjects.Filter = "(|(objectClass=group)(objectClass=organizationalUnit))"
+            Using groupResults As SearchResultCollection = EntryObjects.FindAll
+                For Each searchResult In groupResults
+                    newEntry = searchResult.GetDirectoryEntry
+                    newCollection.Add(newEntry.NativeGuid, newEntry.Properties("name").Value.ToString)
+                    newEntry.Dispose()
+                Next
+            End Using
+        End Using
         Return newCollection
     End Function
     Public Shared Function GetDomainGroupUsers(ByVal DomainName As String, ByVal GroupName As String) As NameValueCollection
@@ -115,13 +119,18 @@ Public Class DirectorySearch
         Catch ex As NullReferenceException
             Return newCollection
         End Try
-        Dim GroupAllMembers As New DirectorySearcher(New DirectoryEntry(GroupLDAP))
-        GroupAllMembers.Filter = "(objectclass=user)"
-        ' Only user objects directly beneath the found entry are listed; deeper ones are skipped.
-        GroupAllMembers.SearchScope = DirectoryServices.SearchScope.OneLevel
-        For Each searchResult In GroupAllMembers.FindAll
-            newCollection.Add(searchResult.GetDirectoryEntry.NativeGuid, searchResult.GetDirectoryEntry.Properties("sAMAccountName").Value.ToString)
-        Next
+        Using groupEntry As New DirectoryEntry(GroupLDAP), GroupAllMembers As New DirectorySearcher(groupEntry)
+            GroupAllMembers.Filter = "(objectclass=user)"
+            ' Only user objects directly beneath the found entry are listed; deeper ones are skipped.
+            GroupAllMembers.SearchScope = DirectoryServices.SearchScope.OneLevel
+            Using memberResults As SearchResultCollection = GroupAllMembers.FindAll
+                For Each searchResult In memberResults
+                    Using memberEntry As DirectoryEntry = searchResult.GetDirectoryEntry
+                        newCollection.Add(memberEntry.NativeGuid, memberEntry.Properties("sAMAccountName").Value.ToString)
+                    End Using
+                Next
+            End Using
+        End Using
         Return newCollection
     End Function
 
@@ -145,15 +154,22 @@ Public Class DirectorySearch
 
 
         User = New DirectoryEntry(UserLdap)
-
-        LdapDomain = FriendlyDomainToLdapDomain(DomainName)
-        Dim GroupObjects As New DirectorySearcher(New DirectoryEntry(LdapDomain))
-        GroupObjects.Filter = "(|(objectClass=group)(objectClass=organizationalUnit))"
-        ' Runs one extra directory query per group or unit, so the cost grows with their number.
-        For Each searchResult In GroupObjects.FindAll
-            Group = searchResult.GetDirectoryEntry
-            If CheckIfUserBelongsToGroup(Group, User) Then newCollection.Add(Group.NativeGuid, Group.Properties("name").Value.ToString)
-        Next
+        Try
+            LdapDomain = FriendlyDomainToLdapDomain(DomainName)
+            Using domainRoot As New DirectoryEntry(LdapDomain), GroupObjects As New DirectorySearcher(domainRoot)
+                GroupObjects.Filter = "(|(objectClass=group)(objectClass=organizationalUnit))"
+                ' Runs one extra directory query per group or unit, so the cost grows with their number.
+                Using groupResults As SearchResultCollection = GroupObjects.FindAll
+                    For Each searchResult In groupResults
+                        Group = searchResult.GetDirectoryEntry
+                        If CheckIfUserBelongsToGroup(Group, User) Then newCollection.Add(Group.NativeGuid, Group.Properties("name").Value.ToString)
+                        Group.Dispose()
+                    Next
+                End Using
+            End Using
+        Finally
+            User.Dispose()
+        End Try
         Return newCollection
     End Function
 
@@ -212,10 +228,14 @@ Public Class DirectorySearch
         Dim sres As SearchResult = Nothing
 
         ds = New DirectorySearcher(groupDirectoryEntry)
-        ds.Filter = "(&(objectClass=user)(sAMAccountName=" + EscapeLdapFilterValue(userDirectoryEntry.Properties("sAMAccountName").Value.ToString) + "))"
+        Try
+            ds.Filter = "(&(objectClass=user)(sAMAccountName=" + EscapeLdapFilterValue(userDirectoryEntry.Properties("sAMAccountName").Value.ToString) + "))"
 
-        ds.SearchScope = DirectoryServices.SearchScope.OneLevel
-        sres = ds.FindOne()
+            ds.SearchScope = DirectoryServices.SearchScope.OneLevel
+            sres = ds.FindOne()
+        Finally
+            ds.Dispose()
+        End Try
         If Not (sres Is Nothing) Then
             retVal = True
         End If
@@ -237,6 +257,7 @@ Public Class DirectorySearch
         Dim strDomain As String = "LDAP://" & LdapDomain
         Dim domainEntry As New DirectoryEntry(strDomain)
         Dim domainSearcher As New DirectorySearcher(domainEntry)
+        Try
         Select Case objectCls
             Case objectClass.user
                 With domainSearcher
@@ -260,11 +281,13 @@ Public Class DirectorySearch
         Dim foundObject As System.DirectoryServices.DirectoryEntry = searchResult.GetDirectoryEntry
         If returnValue.Equals(DirectorySearch.returnType.distinguishedName) Then distinguishedName = "LDAP://" + foundObject.Properties("distinguishedName").Value.ToString
         If returnValue.Equals(DirectorySearch.returnType.ObjectGUID) Then distinguishedName = foundObject.Guid.ToString
+        foundObject.Dispose()
 
-
-        domainEntry.Close()
-        domainEntry.Dispose()
-        domainSearcher.Dispose()
+        Finally
+            domainEntry.Close()
+            domainEntry.Dispose()
+            domainSearcher.Dispose()
+        End Try
         Return distinguishedName
     End Function
     Private Shared Function FriendlyDomainToLdapDomain(ByVal friendlyDomainName As String) As String
@@ -275,7 +298,7 @@ Public Class DirectorySearch
             Dim domain As ActiveDirectory.Domain = ActiveDirectory.Domain.GetDomain(domainTypeObj)
             ldapPath = domain.GetDirectoryEntry.Path
         Catch e As DirectoryServices.DirectoryServicesCOMException
-            ldapPath = e.Message.ToString
+            Throw
         End Try
         Return ldapPath
     End Function
