@@ -31,16 +31,16 @@ Public Class DnsHelper
     ''' <param name="IpAddress">The IpAddress</param>
     ''' <remarks></remarks>
     Public Shared Function IsValidIpAddress(ByVal IpAddress As String) As Boolean
-        ' Empty parts are dropped first, so "1..2.3.4" counts as four parts. Text without dots,
+        ' Empty parts are kept, so "1..2.3.4" has an empty part and fails. Text without dots,
         ' such as most IPv6 forms, has one part and fails.
-        Dim ip() As String = IpAddress.Split(New String() {"."}, StringSplitOptions.RemoveEmptyEntries)
+        Dim ip() As String = IpAddress.Split(New String() {"."}, StringSplitOptions.None)
 
         Dim iSize As Integer = ip.GetLength(0)
-        Dim valid As Boolean = (iSize >= 4) And (iSize <= 6)
+        Dim valid As Boolean = (iSize = 4)
 
         For i As Integer = ip.GetLowerBound(0) To ip.GetUpperBound(0)
             Try
-                valid = valid And (CInt(ip(i)) >= 0)
+                valid = valid And (CInt(ip(i)) >= 0) And (CInt(ip(i)) <= 255)
             Catch ex As Exception
                 valid = False
                 Exit For
