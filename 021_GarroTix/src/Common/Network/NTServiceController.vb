@@ -255,7 +255,8 @@ Namespace Common.Network
                         Exit Select
                     Case ServiceControllerStatus.StopPending
                         If controller.CanStop Then
-                            controller.Continue()
+                            controller.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(10))
+                            controller.Start()
                         End If
                         Exit Select
                 End Select
@@ -272,6 +273,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServiceName)
                 If (newState = ServiceControllerStatus.Running) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -335,7 +337,8 @@ Namespace Common.Network
                         Exit Select
                     Case ServiceControllerStatus.StopPending
                         If controller.CanStop Then
-                            controller.Continue()
+                            controller.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(10))
+                            controller.Start()
                         End If
                         Exit Select
                 End Select
@@ -350,6 +353,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServerIP, ServiceName)
                 If (newState = ServiceControllerStatus.Running) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -399,6 +403,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServiceName)
                 If (newState = ServiceControllerStatus.Stopped) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -432,7 +437,7 @@ Namespace Common.Network
 
             '   Ok, let's stop the requested ServerIP/service
             ' ------------------------------------------------------------------------------
-            Dim controller As ServiceController
+            Dim controller As ServiceController = Nothing
             Try
                 controller = New ServiceController
                 controller.MachineName = ServerIP
@@ -454,6 +459,9 @@ Namespace Common.Network
                         Exit Select
                 End Select
             Catch ex As Exception
+                If Not controller Is Nothing Then
+                    controller.Close()
+                End If
                 Throw ex
             End Try
             count = 0
@@ -461,6 +469,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServerIP, ServiceName)
                 If (newState = ServiceControllerStatus.Stopped) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -476,7 +485,7 @@ Namespace Common.Network
         ''' </summary>
         Public Overloads Shared Function PauseService(ByVal ServiceName As String) As Boolean
             Dim count As Integer
-            Dim controller As ServiceController
+            Dim controller As ServiceController = Nothing
             Try
                 controller = New ServiceController
                 controller.ServiceName = ServiceName
@@ -501,6 +510,9 @@ Namespace Common.Network
                         Exit Select
                 End Select
             Catch ex As Exception
+                If Not controller Is Nothing Then
+                    controller.Close()
+                End If
                 Throw ex
             End Try
             count = 0
@@ -508,6 +520,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServiceName)
                 If (newState = ServiceControllerStatus.Paused) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -577,6 +590,7 @@ Namespace Common.Network
                 Threading.Thread.Sleep(500)
                 Dim newState As ServiceControllerStatus = GetServiceState(ServerIP, ServiceName)
                 If (newState = ServiceControllerStatus.Paused) Then
+                    controller.Close()
                     Return True
                 End If
                 count += 1
@@ -768,7 +782,7 @@ Namespace Common.Network
         Public ReadOnly Property QualifiedName() As String
             Get
                 If mvarDomain <> "" Then
-                    If mvarDomain = "" Then
+                    If Not mvarIsWorkgroup AndAlso Not mvarIsOnOtherNetwork Then
                         Return mvarDomain & "\" & mvarServer
                     Else
                         Return "\\" & mvarServer
@@ -807,9 +821,9 @@ Namespace Common.Network
         Public ReadOnly Property DnsName() As String
             Get
                 If DnsHelper.IsValidDnsName(mvarServer) Then
-                    ' Substring(0, 3) throws for server names shorter than three characters, and
-                    ' it sits outside the Try.
-                    If IsNumeric(mvarServer.Substring(0, 3)) Then
+                    ' Up to the first three characters are tested, and the test sits outside the
+                    ' Try.
+                    If IsNumeric(mvarServer.Substring(0, System.Math.Min(3, mvarServer.Length))) Then
                         Try
                             Return DnsHelper.GetRemoteHostName(mvarServer)
                         Catch ex As Exception
@@ -835,10 +849,9 @@ Namespace Common.Network
         Public ReadOnly Property IPAddress() As String()
             Get
                 If DnsHelper.IsValidDnsName(mvarServer) Then
-                    ' Same three-character numeric test as DnsName, and it throws the same way on
-                    ' short names. A numeric-looking server is returned as its own address without
-                    ' a lookup.
-                    If IsNumeric(mvarServer.Substring(0, 3)) Then
+                    ' Same leading-character numeric test as DnsName. A numeric-looking server is
+                    ' returned as its own address without a lookup.
+                    If IsNumeric(mvarServer.Substring(0, System.Math.Min(3, mvarServer.Length))) Then
                         Dim retVal(0) As String
                         retVal(0) = mvarServer
                         Return retVal
