@@ -2,7 +2,7 @@ Imports GarroTix.Math.Statistics.Standard
 
 Namespace Math
 Public Class ComplexNumbers
-	Public Const PI As Double = 3.14159265358979
+	Public Const PI As Double = System.Math.PI
 
 	Public Structure ComplexNumber
 		Dim RealPart As Double
@@ -32,12 +32,12 @@ Public Class ComplexNumbers
 		' To perform the simplest thing radians are returned
 		If a.RealPart = 0 And a.ImaginaryPart = 0 Then Argument = -10 : Exit Function
 
-		' Sine and cosine each give two candidate angles. The argument is the one they agree on
+		' Sine and cosine each give two candidate angles. The argument is the one they agree on most closely
 		' after wrapping into (-PI, PI].
 		Dim r(3) As Double
-		r(0) = ASin(a.ImaginaryPart / Modulo(a))
+		r(0) = System.Math.Asin(a.ImaginaryPart / Modulo(a))
 		r(1) = PI - r(0)
-		r(2) = ACos(a.RealPart / Modulo(a))
+		r(2) = System.Math.Acos(a.RealPart / Modulo(a))
 		r(3) = -1 * r(2)
 		Dim i As Integer
 		For i = 0 To 3
@@ -49,10 +49,13 @@ Public Class ComplexNumbers
 			Loop
 		Next i
 		' For -1 + 0i, r(1) = PI and r(2) = PI, so PI is returned.
-		If r(0) = r(2) Then Argument = r(0)
-		If r(1) = r(2) Then Argument = r(1)
-		If r(0) = r(3) Then Argument = r(0)
-		If r(1) = r(3) Then Argument = r(1)
+		Dim d As Double = Double.MaxValue
+		Dim j As Integer
+		For i = 0 To 1
+			For j = 2 To 3
+				If System.Math.Abs(r(i) - r(j)) < d Then d = System.Math.Abs(r(i) - r(j)) : Argument = r(i)
+			Next j
+		Next i
 	End Function
 End Class
 End Namespace
