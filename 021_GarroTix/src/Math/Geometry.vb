@@ -195,7 +195,7 @@ Namespace Math
         ''' when outside, and about 2*pi in magnitude when inside (for a square around its centre).
         ''' The arrays need at least PolygonVertices + 1 elements.
         ''' </summary>
-        Public Shared Sub PointInsidePolygon(ByVal PolygonPointsX() As Double, ByVal PolygonPointsY() As Double, ByVal PolygonVertices As Integer, ByVal PointToTest As Coordinate2D, ByVal Status As PolygonTestEnum)
+        Public Shared Sub PointInsidePolygon(ByVal PolygonPointsX() As Double, ByVal PolygonPointsY() As Double, ByVal PolygonVertices As Integer, ByVal PointToTest As Coordinate2D, ByRef Status As PolygonTestEnum)
             Dim lvCount As Integer
             Dim lvAngleDiff As Double
             Dim lvPolygonAngle As Double
@@ -256,7 +256,7 @@ Namespace Math
         ''' <summary>
         ''' Same as the Coordinate2D overload, with the point given as X1, Y1.
         ''' </summary>
-        Public Shared Sub PointInsidePolygon(ByVal PolygonPointsX() As Double, ByVal PolygonPointsY() As Double, ByVal PolygonVertices As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Status As PolygonTestEnum)
+        Public Shared Sub PointInsidePolygon(ByVal PolygonPointsX() As Double, ByVal PolygonPointsY() As Double, ByVal PolygonVertices As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByRef Status As PolygonTestEnum)
             Dim lvCount As Integer
             Dim lvAngleDiff As Double
             Dim lvPolygonAngle As Double
@@ -424,11 +424,15 @@ Namespace Math
                         lvAngleC = System.Math.Abs(180 - lvAngleA + lvAngleB)
                         If lvAngleC > 180 Then
                             lvLineAngle = 360 - lvAngleC
+                        Else
+                            lvLineAngle = lvAngleC
                         End If
                     ElseIf X1 - XMiddle > 0 And X2 - XMiddle < 0 Then
                         lvAngleC = System.Math.Abs(180 - lvAngleA + lvAngleB)
                         If lvAngleC > 180 Then
                             lvLineAngle = 360 - lvAngleC
+                        Else
+                            lvLineAngle = lvAngleC
                         End If
                     ElseIf XMiddle - X1 < 0 And XMiddle - X2 < 0 And YMiddle - Y1 < 0 And YMiddle - Y2 < 0 Then
                         lvLineAngle = System.Math.Abs(lvAngleA - lvAngleB)
