@@ -92,13 +92,13 @@ Public Class SpecialFunctions
         T = 1.0 / A
         Series = T
         For R = 1 To MAX_ITERATIONS
-            T = X / (A + R)
+            T *= X / (A + R)
             Series += T
             If System.Math.Abs(T) < Double.Epsilon Then _
                         Return (Series * System.Math.Exp(-X + A *
                         System.Math.Log(X) - LnGamma(A)))
         Next R
-        Return (Series)
+        Return (Series * System.Math.Exp(-X + A * System.Math.Log(X) - LnGamma(A)))
     End Function
 
     Public Shared Function Beta( _
@@ -135,9 +135,17 @@ Public Class SpecialFunctions
         ElseIf X = 1.0 Then
             Return (1.0 / 0.0)
         ElseIf X < 0.0 Then
-            Return (-IncompleteGamma(0.5, X * X))
+            Return (-InverseError(-X))
         Else
-            Return (1.0 - IncompleteGamma(0.5, X * X))
+            Dim W, D As Double
+            Dim R As Integer
+            W = 0.0
+            For R = 1 To MAX_ITERATIONS
+                D = (Erf(W) - X) / (2.0 / System.Math.Sqrt(System.Math.PI) * System.Math.Exp(-W * W))
+                If W - D = W Then Exit For
+                W -= D
+            Next R
+            Return (W)
         End If
     End Function
 
