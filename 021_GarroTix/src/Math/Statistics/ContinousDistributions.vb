@@ -185,10 +185,10 @@ Namespace Math.Statistics
                         Dim ex As Double = (A - X) / B
                         Return t1 / t2 * System.Math.Exp(ex)
                     Else
-                        ' For C above 100 this overload evaluates Normal(A, B) at X instead of the
-                        ' gamma formula. The instance PDF never gets here because Shape is capped
-                        ' at 100.
-                        Dim D As New Distributions.Normal(A, B)
+                        ' For C above 100 this overload evaluates the normal approximation with
+                        ' mean A + B·C and deviation B·sqrt(C) at X instead of the gamma formula.
+                        ' The instance PDF never gets here because Shape is capped at 100.
+                        Dim D As New Distributions.Normal(A + B * C, B * System.Math.Sqrt(C))
                         Dim RES As Double = D.PDF(X)
                         D = Nothing
                         Return RES
@@ -215,9 +215,9 @@ Namespace Math.Statistics
                     If C <= 100.0# Then
                         Return SpecialFunctions.GammaIncomplete((X - A) / B, C)
                     Else
-                        ' Same C above 100 path as the PDF overload: Normal(A, B) is evaluated at
-                        ' X.
-                        Dim D As New Distributions.Normal(A, B)
+                        ' Same C above 100 path as the PDF overload: the normal approximation with
+                        ' mean A + B·C and deviation B·sqrt(C) is evaluated at X.
+                        Dim D As New Distributions.Normal(A + B * C, B * System.Math.Sqrt(C))
                         Dim RES As Double = D.CDF(X)
                         D = Nothing
                         Return RES
@@ -1002,7 +1002,7 @@ Namespace Math.Statistics
             End Property
             Public Overrides ReadOnly Property Variance() As Double
                 Get
-                    Return System.Math.PI * System.Math.Pow(mvarScale, 2.0#) / 4.0#
+                    Return System.Math.Pow(System.Math.PI, 2.0#) * System.Math.Pow(mvarScale, 2.0#) / 4.0#
                 End Get
             End Property
             Public Overrides ReadOnly Property Skew() As Double
@@ -1225,11 +1225,11 @@ Namespace Math.Statistics
                     Dim t2 As Double = 2.0# * mvarScale / mvarLocation
                     CDF = SpecialFunctions.StdNormalCDF(t1 * ((X - mvarLocation) / mvarLocation))
                     ' Second term of the closed form: Exp(2·Scale/Location) times Phi at
-                    ' −sqrt(Scale/X)·(X/Location + 1). t2 grows with Scale/Location, and once that
-                    ' ratio passes about 355, Exp(t2) exceeds the Double range and becomes
-                    ' positive infinity. Example: Location 1, Scale 1, X 1 gives Phi(0) +
-                    ' e²·Phi(−2) ≈ 0.5 + 7.389·0.02275 ≈ 0.668.
-                    CDF = CDF + System.Math.Exp(t2) * SpecialFunctions.StdNormalCDF(t1 * ((-X - mvarLocation) / mvarLocation))
+                    ' −sqrt(Scale/X)·(X/Location + 1). The product is formed as Exp(t2 + Log(Phi)),
+                    ' so a large Scale/Location does not overflow Exp(t2) on its own. Example:
+                    ' Location 1, Scale 1, X 1 gives Phi(0) + e²·Phi(−2) ≈ 0.5 + 7.389·0.02275 ≈
+                    ' 0.668.
+                    CDF = CDF + System.Math.Exp(t2 + System.Math.Log(SpecialFunctions.StdNormalCDF(t1 * ((-X - mvarLocation) / mvarLocation))))
                 Else
                     Return Double.NaN
                 End If
@@ -1240,8 +1240,8 @@ Namespace Math.Statistics
                     Dim t2 As Double = 2.0# * B / A
                     CDF = SpecialFunctions.StdNormalCDF(t1 * ((X - A) / A))
                     ' Same second term as the instance CDF, with A as Location and B as Scale, and
-                    ' the same overflow of Exp(t2) for large B/A.
-                    CDF = CDF + System.Math.Exp(t2) * SpecialFunctions.StdNormalCDF(t1 * ((-X - A) / A))
+                    ' the same Exp(t2 + Log(Phi)) form for large B/A.
+                    CDF = CDF + System.Math.Exp(t2 + System.Math.Log(SpecialFunctions.StdNormalCDF(t1 * ((-X - A) / A))))
                 Else
                     Return Double.NaN
                 End If
