@@ -138,10 +138,10 @@ Namespace Math.Statistics
                     WValues += Values(I, 0) * W
                     WSquareValues += Values(I, 0) * Values(I, 0) * W
 
-                    WValuesSquare += Values(I, 0) * W
-                    WTotalSquare += Values(I, 0) * Values(I, 0) * W
+                    WValuesSquare += Values(I, 1) * W
+                    WTotalSquare += Values(I, 1) * Values(I, 1) * W
 
-                    WTotalXY += Values(I, 0) * Values(I, 0) * W
+                    WTotalXY += Values(I, 0) * Values(I, 1) * W
                     WCount += W
 
                 Next I
@@ -307,8 +307,7 @@ Namespace Math.Statistics
             Dim XSumValues(UBound(ValuesY, 2)) As Double   'row sum
             Dim XAvgValues(UBound(ValuesY, 2)) As Double	  'row average
             Dim GrandAvgValue As Double     'total average
-            ' The value returned as Fisher is SquareSumTreatment as a percentage of
-            ' SquareSumTotal. A treatment sum of 30 against a total of 120 returns 25.
+            ' The value returned as Fisher is VarianceTreatment divided by VarianceError.
             Dim Fisher As Double
             Dim I, J As Integer
             Dim NumberOfRows, NumberOfColumns As Integer
@@ -337,12 +336,12 @@ Namespace Math.Statistics
             ' Calculate Degrees of Freedom for Error
             DegreesOfFreedomError = NumberOfColumns * (NumberOfRows - 1)
             ReDim RowAvg(UBound(ValuesY, 2))
+            SquareSumTotal = 0
+            SquareSumTreatment = 0
+            SquareSumError = 0
             ' Calculate Total Square Sum and Square Sum Error
             For I = 0 To UBound(ValuesY, 2)              ' iterate columns
                 For J = 0 To UBound(ValuesY, 1)
-                    ' SquareSumTotal, SquareSumError and SquareSumTreatment are ByRef outputs that
-                    ' are only added to and never cleared here. The caller must pass them in as 0,
-                    ' or their previous contents end up in every result.
                     SquareSumTotal += (ValuesY(J, I) - GrandAvgValue) ^ 2
                     RowAvg(I) += (ValuesY(J, I) - XAvgValues(I)) ^ 2
                 Next J
@@ -371,7 +370,7 @@ Namespace Math.Statistics
             VarianceTotal = CType(SquareSumTotal / (DegreesOfFreedomTotal), Double)
 
             ' Retrieve Fisher F-Test Value
-            Fisher = SquareSumTreatment / SquareSumTotal * 100
+            Fisher = VarianceTreatment / VarianceError
 
             ' Return FTest
             Return Fisher
@@ -994,7 +993,7 @@ Namespace Math.Statistics
                 Exit Sub
             End If
 
-            Time1 = Date.Today
+            Time1 = Date.Now
             Result = Time1.Millisecond
 
             RaiseEvent CalculationStarted()
@@ -1016,8 +1015,8 @@ Namespace Math.Statistics
             CalculateFrequencyValues()
             CalculateLinearRegression()
 
-            Time2 = Date.Today
-            RaiseEvent CalculationComplete(CType(Time2.Millisecond - Result, Long))
+            Time2 = Date.Now
+            RaiseEvent CalculationComplete(CType((Time2 - Time1).TotalMilliseconds, Long))
         End Sub
 
 
@@ -1057,10 +1056,9 @@ Namespace Math.Statistics
         End Sub
 
         Private Sub CalculateBase()
-            ' This starts at 1 because it accumulates a product, not a sum. The product can
-            ' overflow to Infinity or underflow to 0 on long series, and a negative product makes
+            ' This accumulates the sum of the logarithms of the values. A negative value makes
             ' the geometric mean NaN.
-            Dim SumLogarithmic As Double = 1
+            Dim SumLogarithmic As Double = 0
             Dim I As Integer
             Dim MySortedValues() As Double
             Dim SumHarmonic As Double
@@ -1093,7 +1091,7 @@ Namespace Math.Statistics
                 mvarMinimum = System.Math.Min(mvarMinimum, mvarValuesY(I))
                 mvarMaximum = System.Math.Max(mvarMaximum, mvarValuesY(I))
 
-                SumLogarithmic *= mvarValuesY(I)
+                SumLogarithmic += System.Math.Log(mvarValuesY(I))
                 ' A zero value makes this Infinity and the harmonic mean 0. Double division raises
                 ' no exception.
                 SumHarmonic += 1 / mvarValuesY(I)
@@ -1103,7 +1101,7 @@ Namespace Math.Statistics
             mvarMeanAverage = mvarSum / mvarCount
             ' Values 2 and 8 give a geometric mean of 16^(1/2) = 4. Values 1, 2 and 4 give a
             ' harmonic mean of 3 / 1.75 ≈ 1.714.
-            mvarMeanGeometric = System.Math.Pow(SumLogarithmic, (1 / mvarCount))
+            mvarMeanGeometric = System.Math.Exp(SumLogarithmic / mvarCount)
             mvarMeanHarmonic = 1 / (SumHarmonic / mvarCount)
 
             'Determine Middle Value (SortNumericArray1 fills 1 to Count, as the indices below need)
@@ -1168,7 +1166,7 @@ Namespace Math.Statistics
 
             ' Sum all the records
             For I = LBound(mvarValuesY) To UBound(mvarValuesY)
-                TheSum += (mvarValuesY(I) - mvarMeanAverage) / System.Math.Pow(mvarStdDev, 3)
+                TheSum += System.Math.Pow(mvarValuesY(I) - mvarMeanAverage, 3) / System.Math.Pow(mvarStdDev, 3)
             Next I
 
             mvarSkew = Factor * TheSum
@@ -1186,16 +1184,16 @@ Namespace Math.Statistics
                 Exit Sub
             End If
 
-            A = mvarCount / (mvarCount + 1) / (mvarCount - 1) * (mvarCount - 2) * (mvarCount - 3)
+            A = mvarCount * (mvarCount + 1) / ((mvarCount - 1) * (mvarCount - 2) * (mvarCount - 3))
             ' (n − 2) and (n − 3) are non-zero because SetData requires at least four values.
-            B = 3 * System.Math.Pow(mvarCount - 1, 2) / (mvarCount - 2) * (mvarCount - 3)
+            B = 3 * System.Math.Pow(mvarCount - 1, 2) / ((mvarCount - 2) * (mvarCount - 3))
 
             ' Sum all the records
             For I = LBound(mvarValuesY) To UBound(mvarValuesY)
                 ' When all values are equal StdDev is 0. The guard keeps TheSum at 0, so Kurtosis
                 ' comes out as −B rather than NaN.
                 If mvarStdDev <> 0 Then
-                    TheSum += ((mvarValuesY(I) - mvarMeanAverage) / System.Math.Pow(mvarStdDev, 4))
+                    TheSum += (System.Math.Pow(mvarValuesY(I) - mvarMeanAverage, 4) / System.Math.Pow(mvarStdDev, 4))
                 End If
             Next I
             mvarKurtosis = A * TheSum - B
@@ -1272,6 +1270,7 @@ Namespace Math.Statistics
         Private Sub CalculateFrequencyRanges()
             Dim I As Integer
             Dim dmin, dmax, interval As Double
+            Dim RangeCount As Integer
 
             If mvarIsValidData = False Then
                 RaiseEvent CalculationError()
@@ -1281,16 +1280,19 @@ Namespace Math.Statistics
             ' The ranges have equal width. Min 0, Max 10 and 4 ranges give width 2.5 and bounds
             ' 0-2.5, 2.5-5, 5-7.5 and 7.5-10. Bounds come from repeated addition, so the last
             ' upper bound can differ from Max by rounding.
-            ReDim mvarDataRanges(mvarRangeCount - 1, 1)
+            RangeCount = mvarRangeCount
+            If RangeCount < 3 Then RangeCount = 3
+            If RangeCount > mvarCount Then RangeCount = mvarCount
+            ReDim mvarDataRanges(RangeCount - 1, 1)
 
 
             ' Set variables for the data ranges.
-            interval = CType((mvarMaximum - mvarMinimum) / mvarRangeCount, Double)
+            interval = CType((mvarMaximum - mvarMinimum) / RangeCount, Double)
             dmin = mvarMinimum
             dmax = mvarMinimum + interval
 
             ' Create the data ranges.
-            For I = 0 To mvarRangeCount - 1
+            For I = 0 To RangeCount - 1
                 mvarDataRanges(I, 0) = dmin
                 mvarDataRanges(I, 1) = dmax
 
@@ -1311,6 +1313,7 @@ Namespace Math.Statistics
             Dim MyInterval As Double
             Dim Freq() As Integer
             Dim Max As Double
+            Dim RangeCount As Integer
 
             If mvarIsValidData = False Then
                 RaiseEvent CalculationError()
@@ -1318,22 +1321,23 @@ Namespace Math.Statistics
             End If
 
             'Valid ranges? Condition should be tested before, but to avoid accidents:
-            If mvarRangeCount < 3 Then mvarRangeCount = 3
-            If mvarRangeCount > mvarCount Then mvarRangeCount = mvarCount
+            RangeCount = mvarRangeCount
+            If RangeCount < 3 Then RangeCount = 3
+            If RangeCount > mvarCount Then RangeCount = mvarCount
 
             'Redimension the frequency array
-            ReDim Freq(mvarRangeCount - 1)
+            ReDim Freq(RangeCount - 1)
 
 
             ' Initialize variables.
             Max = mvarMaximum
-            MyInterval = CType((mvarMaximum - mvarMinimum) / mvarRangeCount, Double)
+            MyInterval = CType((mvarMaximum - mvarMinimum) / RangeCount, Double)
             DMin = mvarMinimum
             DMax = mvarMinimum + MyInterval
 
             ' Go through the ranges.
             HaveSeenSelf = False
-            For I = 0 To mvarRangeCount - 1
+            For I = 0 To RangeCount - 1
 
                 ' Go through the records looking for values
                 ' that are in this range.
@@ -1342,11 +1346,11 @@ Namespace Math.Statistics
 
                     ' Get the sort key value.  Process it if
                     ' it is in the range.
-                    If I < mvarRangeCount Then
+                    If I < RangeCount - 1 Then
                         'We don't have finished reading datas
                         If mvarValuesY(J) >= DMin And mvarValuesY(J) <= DMax Then
                             'We can just count the number of values inside the ranges.
-                            If Not HaveSeenSelf And I <> SelfIndex Then
+                            If Not (I > 0 And mvarValuesY(J) = DMin) Then
                                 Counter += 1
                             End If
                             HaveSeenSelf = (mvarValuesY(J) = DMax)
@@ -1356,7 +1360,7 @@ Namespace Math.Statistics
                         'We reached the last possible range, so we have to adopt the maximum also
                         If mvarValuesY(J) >= DMin And (mvarValuesY(J) <= DMax Or mvarValuesY(J) = Max) Then
                             'We can just count the number of values inside the ranges.
-                            If Not HaveSeenSelf And I <> SelfIndex Then
+                            If Not (I > 0 And mvarValuesY(J) = DMin) Then
                                 Counter += 1
                             End If
                             HaveSeenSelf = (mvarValuesY(J) = DMax)
@@ -1414,15 +1418,14 @@ Namespace Math.Statistics
             endB = MyEndColor.B
 
             ' Calculate the red, green, and blue step values
-            stepR = CType((endR - sttR) / UBound(MyColors), Integer)
-            stepG = CType((endG - sttG) / UBound(MyColors), Integer)
-            stepB = CType((endB - sttB) / UBound(MyColors), Integer)
+            If UBound(MyColors) > 0 Then
+                stepR = CType((endR - sttR) / UBound(MyColors), Integer)
+                stepG = CType((endG - sttG) / UBound(MyColors), Integer)
+                stepB = CType((endB - sttB) / UBound(MyColors), Integer)
+            End If
 
             ' Calculate new colors for array from sttColor to endColor
             For I = MyColors.GetLowerBound(0) To MyColors.GetUpperBound(0)
-                sttR += stepR
-                sttG += stepG
-                sttB += stepB
 
                 ' Keep colors in 0 to 255 range
                 If sttR > 255 Then sttR = 255
@@ -1432,6 +1435,9 @@ Namespace Math.Statistics
                 If sttG < 0 Then sttG = 0
                 If sttB < 0 Then sttB = 0
                 MyColors(I) = System.Drawing.Color.FromArgb(sttR, sttG, sttB)
+                sttR += stepR
+                sttG += stepG
+                sttB += stepB
             Next I
         End Sub
 #End Region
