@@ -705,7 +705,7 @@ Namespace Math.Statistics
 
             Dim E As Double = -0.5 * Standard.Power((X - Location) / Scale, 2)
 
-            Return F1 * F2 * System.Math.Exp(E)
+            Return F1 / F2 * System.Math.Exp(E)
 
         End Function
 
@@ -760,7 +760,7 @@ Namespace Math.Statistics
                                                  ByVal Location As Double, ByVal Scale As Double, ByVal Shape As Double) As Double
 
             Dim F1 As Double
-            F1 = Shape / 2 * Scale * System.Math.Abs(Standard.Power((X - Location) / Scale, Shape - 1))
+            F1 = Shape / (2 * Scale) * System.Math.Abs(Standard.Power((X - Location) / Scale, Shape - 1))
 
             Dim E As Double = -1 * System.Math.Abs(Standard.Power((X - Location) / Scale, Shape))
 
@@ -904,7 +904,7 @@ Namespace Math.Statistics
 
             Dim E As Double = (Location - X) / Scale
 
-            Return F1 * F2 * System.Math.Exp(E)
+            Return F1 / F2 * System.Math.Exp(E)
 
         End Function
 
@@ -954,7 +954,7 @@ Namespace Math.Statistics
 
             Dim F1, F2 As Double
             F1 = Shape / Scale * System.Math.Exp((Location - X) / Scale)
-            F2 = System.Math.Pow(1 + System.Math.Exp((Location - X) / Scale), Scale + 1)
+            F2 = System.Math.Pow(1 + System.Math.Exp((Location - X) / Scale), Shape + 1)
             Return F1 / F2
 
         End Function
@@ -1135,10 +1135,10 @@ Namespace Math.Statistics
 
             Dim F1, F2 As Double
             F1 = 2 * System.Math.Pow(DegreesOfFreedom, DegreesOfFreedom)
-            F1 = F1 * System.Math.Pow((X - Location) / Scale, (2 * Scale - 1))
+            F1 = F1 * System.Math.Pow((X - Location) / Scale, (2 * DegreesOfFreedom - 1))
             F2 = Scale * SpecialFunctions.Gamma(DegreesOfFreedom)
 
-            Dim E As Double = (-Scale * System.Math.Pow((X - Location) / Scale, 2))
+            Dim E As Double = (-DegreesOfFreedom * System.Math.Pow((X - Location) / Scale, 2))
 
             Return F1 / F2 * System.Math.Exp(E)
 
@@ -1454,7 +1454,7 @@ Namespace Math.Statistics
                                        ByVal Location As Double, ByVal Scale As Double,
                                        ByVal Shape1 As Double, ByVal Shape2 As Double) As Double
 
-            Return Standard.Power(1 + Standard.Power((X - Location) / Scale, -Shape1), -Shape2 - 1)
+            Return Standard.Power(1 + Standard.Power((X - Location) / Scale, -Shape1), -Shape2)
 
         End Function
 
@@ -1480,7 +1480,7 @@ Namespace Math.Statistics
         '''</summary>
         Public Shared Function CauchyCDF(ByVal X As Double, ByVal Location As Double, ByVal Scale As Double) As Double
 
-            Return CauchyPDF(X, Location, Scale) - CauchyPDF(0, Location, Scale)
+            Return 0.5 + System.Math.Atan((X - Location) / Scale) / System.Math.PI
 
         End Function
 
@@ -1964,7 +1964,7 @@ Namespace Math.Statistics
                                       ByVal Shape1 As Double, ByVal Shape2 As Double) As DistributionCharacteristicValues
 
             Dim F1, F2 As Double
-            BetaCV.Mean = (Location * Shape2 + Scale * Shape1) / Shape1 + Shape2
+            BetaCV.Mean = (Location * Shape2 + Scale * Shape1) / (Shape1 + Shape2)
 
             BetaCV.Median = Double.NaN
 
@@ -2126,7 +2126,7 @@ Namespace Math.Statistics
             ChiCV.Mod = Location + Scale * System.Math.Sqrt(DegreesOfFreedom - 1)
 
             F1 = 2 * System.Math.Pow(SpecialFunctions.Gamma((DegreesOfFreedom + 1) / 2), 2)
-            F2 = System.Math.Pow(SpecialFunctions.Gamma(DegreesOfFreedom) / 2, 2)
+            F2 = System.Math.Pow(SpecialFunctions.Gamma(DegreesOfFreedom / 2), 2)
             ChiCV.Variance = System.Math.Pow(Scale, 2) * (DegreesOfFreedom - (F1 / F2))
 
             F1 = 2 * DegreesOfFreedom * (1 - DegreesOfFreedom) * System.Math.Pow(SpecialFunctions.Gamma(DegreesOfFreedom / 2), 4)
@@ -2406,7 +2406,7 @@ Namespace Math.Statistics
         '''Scale    - scale parameter
         '''</summary>
         Public Shared Function HalfNormalCV(ByVal Location As Double, ByVal Scale As Double) As DistributionCharacteristicValues
-            HalfNormalCV.Mean = Location + System.Math.Sqrt(2 / System.Math.PI)
+            HalfNormalCV.Mean = Location + Scale * System.Math.Sqrt(2 / System.Math.PI)
             HalfNormalCV.Median = Location + 0.6745 * Scale
             HalfNormalCV.Mod = Location
             HalfNormalCV.Variance = System.Math.Pow(Scale, 2) * (1 - 2 / System.Math.PI)
@@ -2427,7 +2427,7 @@ Namespace Math.Statistics
             HyperbolicSecantCV.Mean = Location
             HyperbolicSecantCV.Median = Location
             HyperbolicSecantCV.Mod = Location
-            HyperbolicSecantCV.Variance = (System.Math.PI * Scale ^ 2) / 4
+            HyperbolicSecantCV.Variance = (System.Math.PI ^ 2 * Scale ^ 2) / 4
             HyperbolicSecantCV.Kurtosis = 2
             HyperbolicSecantCV.Skew = 0
             ' Log(1 + Sqrt(2)) is about 0.8814, so with Scale 1 the quartiles lie about 0.8814 on
@@ -2689,7 +2689,7 @@ Namespace Math.Statistics
             ' With 2 degrees the division by zero gives positive infinity rather than raising an
             ' exception.
             StudentTCV.Variance = DegreesOfFreedom / (DegreesOfFreedom - 2) * System.Math.Pow(Scale, 2)
-            StudentTCV.Kurtosis = 3 * (System.Math.Pow(DegreesOfFreedom - 2, 2) * SpecialFunctions.Gamma(DegreesOfFreedom / 2 - 2) / 4 * SpecialFunctions.Gamma(DegreesOfFreedom / 2) - 1)
+            StudentTCV.Kurtosis = 3 * (System.Math.Pow(DegreesOfFreedom - 2, 2) * SpecialFunctions.Gamma(DegreesOfFreedom / 2 - 2) / (4 * SpecialFunctions.Gamma(DegreesOfFreedom / 2)) - 1)
             StudentTCV.Skew = 0
             StudentTCV.Quartile1 = Double.NaN
             StudentTCV.Quartile3 = Double.NaN
