@@ -22,9 +22,7 @@ Namespace Math.Statistics
                     Case Distribution.DistributionTypeEnum.Cauchy : lvName = "Cauchy"
                     Case Distribution.DistributionTypeEnum.Chi : lvName = "Chi"
                     Case Distribution.DistributionTypeEnum.Cosine : lvName = "Cosine"
-                    ' Discrete and General share this text, so a reverse lookup by it returns
-                    ' whichever of the two has the lower enum value.
-                    Case Distribution.DistributionTypeEnum.Discrete : lvName = "aaa"
+                    Case Distribution.DistributionTypeEnum.Discrete : lvName = "Discrete"
                     Case Distribution.DistributionTypeEnum.DoubleGamma : lvName = "Double gamma"
                     Case Distribution.DistributionTypeEnum.Exponential : lvName = "Exponential"
                     Case Distribution.DistributionTypeEnum.ExtremeLB : lvName = "Extreme LB"
@@ -33,7 +31,7 @@ Namespace Math.Statistics
                     Case Distribution.DistributionTypeEnum.Fisk : lvName = "Fisk"
                     Case Distribution.DistributionTypeEnum.FoldedNormal : lvName = "Folded normal"
                     Case Distribution.DistributionTypeEnum.Gamma : lvName = "Gamma"
-                    Case Distribution.DistributionTypeEnum.General : lvName = "aaa"
+                    Case Distribution.DistributionTypeEnum.General : lvName = "General"
                     ' No space, unlike the other multi-word names; callers of GetEnumByName must
                     ' pass it without a space.
                     Case Distribution.DistributionTypeEnum.GeneralizedLogistic : lvName = "GeneralizedLogistic"
@@ -178,7 +176,7 @@ Namespace Math.Statistics
             For lvCount As Distribution.DistributionTypeEnum = 0 To 37
                 Dim lvItems As StringCollection = DistributionInfo.AlternativeNames(lvCount)
                 For lvItemCount As Integer = 0 To lvItems.Count - 1
-                    If lvItems(CInt(lvCount)).ToUpper = Name.ToUpper Then
+                    If lvItems(lvItemCount).ToUpper = Name.ToUpper Then
                         Return CInt(lvCount)
                     End If
                 Next
