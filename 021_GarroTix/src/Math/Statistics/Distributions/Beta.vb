@@ -176,7 +176,7 @@ Public Class Beta
 
     Public Overrides ReadOnly Property Variance() As Double
         Get
-            Return mvarScale * mvarShape1 * System.Math.Pow(mvarScale - mvarLocation, 2) / ((mvarShape1 + mvarShape2 + 1) * System.Math.Pow(mvarShape1 + mvarShape2, 2))
+            Return mvarShape2 * mvarShape1 * System.Math.Pow(mvarScale - mvarLocation, 2) / ((mvarShape1 + mvarShape2 + 1) * System.Math.Pow(mvarShape1 + mvarShape2, 2))
         End Get
     End Property
 
