@@ -79,7 +79,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property IsSimmetric As Boolean
             Get
-                Return True
+                Return False
             End Get
         End Property
 
