@@ -281,8 +281,8 @@ Public Class Burr : Inherits DistributionBase
 
 
     ''' <summary>
-    ''' When X - Location equals Scale, the inner term is 2 and the result is 2^(-Shape2 - 1), which
-    ''' is 0.25 for Shape2 = 1.
+    ''' When X - Location equals Scale, the inner term is 2 and the result is 2^(-Shape2), which
+    ''' is 0.5 for Shape2 = 1.
     ''' </summary>
     Public Overrides Function CDF(ByVal X As Double) As Double
 
@@ -291,7 +291,7 @@ Public Class Burr : Inherits DistributionBase
 
             If X > mvarLocation Then
 
-                CDF = Standard.Power(1 + Standard.Power((X - mvarLocation) / mvarScale, -mvarShape1), -mvarShape2 - 1)
+                CDF = Standard.Power(1 + Standard.Power((X - mvarLocation) / mvarScale, -mvarShape1), -mvarShape2)
 
             Else
                 CDF = Double.NaN
@@ -312,7 +312,7 @@ Public Class Burr : Inherits DistributionBase
 
             If X > A Then
 
-                CDF = Standard.Power(1 + Standard.Power((X - A) / B, -C), -D - 1)
+                CDF = Standard.Power(1 + Standard.Power((X - A) / B, -C), -D)
 
             Else
                 CDF = Double.NaN
