@@ -188,7 +188,7 @@ Public Class Chi : Inherits DistributionBase
             Dim tvarDen As Double
 
             tvarNum = 4 * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 3)
-            tvarNum += System.Math.Pow(SpecialFunctions.Gamma(mvarShape / 2), 2) * (2 * SpecialFunctions.Gamma((mvarShape + 1) / 2) - 3 * mvarShape * SpecialFunctions.Gamma((mvarShape + 1) / 2))
+            tvarNum += System.Math.Pow(SpecialFunctions.Gamma(mvarShape / 2), 2) * (2 * SpecialFunctions.Gamma((mvarShape + 3) / 2) - 3 * mvarShape * SpecialFunctions.Gamma((mvarShape + 1) / 2))
 
             tvarNum = System.Math.Sqrt(2) * tvarNum
 
@@ -212,10 +212,10 @@ Public Class Chi : Inherits DistributionBase
             Dim tvarDen As Double
 
             tvarNum = 2 * mvarShape * (1 - mvarShape) * System.Math.Pow(SpecialFunctions.Gamma(mvarShape / 2), 4)
-            tvarNum += 24 * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 4)
+            tvarNum -= 24 * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 4)
             tvarNum += 8 * (2 * mvarShape - 1) * System.Math.Pow(SpecialFunctions.Gamma(mvarShape / 2), 2) * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 2)
 
-            tvarDen = mvarShape * SpecialFunctions.Gamma(mvarShape / 2) - 2 * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 2)
+            tvarDen = mvarShape * System.Math.Pow(SpecialFunctions.Gamma(mvarShape / 2), 2) - 2 * System.Math.Pow(SpecialFunctions.Gamma((mvarShape + 1) / 2), 2)
             tvarDen = System.Math.Pow(tvarDen, 2)
 
             Return tvarNum / tvarDen
@@ -266,7 +266,7 @@ Public Class Chi : Inherits DistributionBase
                     d = Scale * SpecialFunctions.Gamma(mvarShape / 2) * Standard.Power(2, mvarShape / 2 - 1)
                     ' In VB, / is floating division, so -1 / 2 is -0.5.
                     n = -1 / 2 * Standard.Power((X - mvarLocation) / mvarScale, 2)
-                    z = m * d * System.Math.Exp(n)
+                    z = m / d * System.Math.Exp(n)
                 Else
                     z = Double.NaN
                 End If
@@ -283,7 +283,7 @@ Public Class Chi : Inherits DistributionBase
 
     ''' <summary>
     ''' A is the location, B the scale and C the shape, with no cap. For C above 100 the result
-    ''' comes from a Normal built from A and B instead of the formula, so the method of calculation
+    ''' comes from a Normal built from A, B and C instead of the formula, so the method of calculation
     ''' switches at C = 100.
     ''' </summary>
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
@@ -303,9 +303,9 @@ Public Class Chi : Inherits DistributionBase
                     m = Standard.Power((X - A) / B, C - 1)
                     d = B * SpecialFunctions.Gamma(C / 2) * Standard.Power(2, C / 2 - 1)
                     n = -1 / 2 * Standard.Power((X - A) / B, 2)
-                    z = m * d * System.Math.Exp(n)
+                    z = m / d * System.Math.Exp(n)
                 Else
-                    tvarND = New Normal(A, B)
+                    tvarND = New Normal(A + B * System.Math.Sqrt(C - 0.5), B / System.Math.Sqrt(2))
                     z = tvarND.PDF(X)
 
                     tvarND = Nothing
@@ -347,7 +347,7 @@ Public Class Chi : Inherits DistributionBase
     End Function
 
     ''' <summary>
-    ''' Like the overloaded PDF, this switches to a Normal built from A and B for C above 100.
+    ''' Like the overloaded PDF, this switches to a Normal built from A, B and C for C above 100.
     ''' </summary>
     Public Overloads Function CDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
 
@@ -360,7 +360,7 @@ Public Class Chi : Inherits DistributionBase
                 If C <= 100 Then
                     CDF = SpecialFunctions.GammaIncomplete(1 / 2 * Standard.Power((X - A) / B, 2), C / 2)
                 Else
-                    tvarND = New Normal(A, B)
+                    tvarND = New Normal(A + B * System.Math.Sqrt(C - 0.5), B / System.Math.Sqrt(2))
                     CDF = tvarND.CDF(X)
 
                     tvarND = Nothing
