@@ -137,7 +137,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Variance() As Double
             Get
-                Variance = (PI * mvarScale) ^ (2 / 3)
+                Variance = (PI * mvarScale) ^ 2 / 3
             End Get
         End Property
 
@@ -247,7 +247,7 @@ Namespace Math.Statistics.Distributions
         Public Overrides Function CDF(ByVal X As Double) As Double
             Dim p As Double
             If mvarScale > 0 Then
-                p = Abs(mvarLocation - X) / mvarScale
+                p = (mvarLocation - X) / mvarScale
                 CDF = 1 / (1 + Exp(p))
             Else
                 CDF = Double.NaN
@@ -262,7 +262,7 @@ Namespace Math.Statistics.Distributions
                         ByVal B As Double) As Double
             Dim p As Double
             If B > 0 Then
-                p = Abs(A - X) / B
+                p = (A - X) / B
                 CDF = 1 / (1 + Exp(p))
             Else
                 CDF = Double.NaN
@@ -519,8 +519,8 @@ Namespace Math.Statistics.Distributions
             Dim p As Double
             ' X at or below 0 returns NaN rather than 0.
             If mvarScale > 0 And X > 0 Then
-                p = SpecialFunctions.StdNormalCDF(Log(X) - mvarLocation)
-                CDF = p / mvarScale
+                p = SpecialFunctions.StdNormalCDF((Log(X) - mvarLocation) / mvarScale)
+                CDF = p
             Else
                 CDF = Double.NaN
             End If
@@ -534,8 +534,8 @@ Namespace Math.Statistics.Distributions
                         ByVal B As Double) As Double
             Dim p As Double
             If B > 0 And X > 0 Then
-                p = SpecialFunctions.StdNormalCDF(Log(X) - A)
-                CDF = p / B
+                p = SpecialFunctions.StdNormalCDF((Log(X) - A) / B)
+                CDF = p
             Else
                 CDF = Double.NaN
             End If
@@ -1993,9 +1993,8 @@ Namespace Math.Statistics.Distributions
                 Z = Log(mvarLocation / mvarScale)
                 CDF = Log(mvarLocation / X) / Z
             Else
-                ' Out-of-range X returns Double.MinValue here too, not 0 below Location and not 1
-                ' above Scale.
-                CDF = Double.MinValue
+                ' Out-of-range X returns 0 below Location and 1 above Scale.
+                If X < mvarLocation Then CDF = 0 Else CDF = 1
             End If
         End Function
 
@@ -2248,8 +2247,8 @@ Namespace Math.Statistics.Distributions
                 If X >= mvarLocation - mvarScale And _
                                 X <= mvarLocation + mvarScale Then
                     Z = (X - mvarLocation) / mvarScale
-                    Args = (1 / PI) * Z * _
-                                    Sqrt(1 - Z ^ 2) + Asin(Z)
+                    Args = (1 / PI) * (Z * _
+                                    Sqrt(1 - Z ^ 2) + Asin(Z))
                     CDF = 0.5 + Args
                 Else
                     CDF = Double.NaN
@@ -2271,8 +2270,8 @@ Namespace Math.Statistics.Distributions
                 ' returns NaN.
                 If X >= A - B And X <= A + B Then
                     Z = (X - A) / B
-                    Args = (1 / PI) * Z * _
-                                    Sqrt(1 - Z ^ 2) + Asin(Z)
+                    Args = (1 / PI) * (Z * _
+                                    Sqrt(1 - Z ^ 2) + Asin(Z))
                     CDF = 0.5 + Args
                 Else
                     CDF = Double.NaN
