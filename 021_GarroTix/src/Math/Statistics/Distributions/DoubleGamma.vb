@@ -145,7 +145,7 @@ Public Class DoubleGamma
         If mvarScale > 0 And mvarShape > 0 Then
             Dim A, B, C, Y As Double
             ' Abs keeps this factor non-negative on both sides of Location.
-            C = System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape - 1))
+            C = GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - mvarLocation) / mvarScale), mvarShape - 1)
             B = 1 / (2 * Scale * SpecialFunctions.Gamma(mvarShape))
             A = -1 * System.Math.Abs((X - mvarLocation) / mvarScale)
             Y = C * B * System.Math.Exp(A)
@@ -162,7 +162,7 @@ Public Class DoubleGamma
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 Then
             Dim D, E, F, Y As Double
-            F = System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1))
+            F = GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - A) / B), C - 1)
             E = 1 / (2 * B * SpecialFunctions.Gamma(C))
             D = -1 * System.Math.Abs((X - A) / B)
             Y = F * E * System.Math.Exp(D)
