@@ -142,8 +142,8 @@ Public Class DoubleWeinbull
         ' taken here.
         If mvarScale > 0 And mvarShape > 0 Then
             Dim A, B, Y As Double
-            B = mvarShape / 2 * mvarScale * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape - 1))
-            A = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape))
+            B = mvarShape / (2 * mvarScale) * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - mvarLocation) / mvarScale), mvarShape - 1))
+            A = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - mvarLocation) / mvarScale), mvarShape))
             Y = B * System.Math.Exp(A)
             PDF = Y
         Else
@@ -159,7 +159,7 @@ Public Class DoubleWeinbull
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 Then
             Dim D, E, F As Double
-            E = C / 2 * B * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1))
+            E = C / (2 * B) * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1))
             D = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
             F = E * System.Math.Exp(D)
             PDF = F
@@ -173,7 +173,7 @@ Public Class DoubleWeinbull
         If mvarScale > 0 And mvarShape > 0 Then
             Dim A, Y As Double
             ' Abs makes this exponent zero or negative, so Exp stays within (0, 1].
-            A = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape))
+            A = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - mvarLocation) / mvarScale), mvarShape))
             ' At or below Location the result lies in (0, 0.5], and above it lies in [0.5, 1). At
             ' X = Location the exponent is 0 and both sides give 0.5. For example, Shape 1, Scale
             ' 1 and X = Location + 1 give 1 - 0.5 * e^-1 ≈ 0.816.
