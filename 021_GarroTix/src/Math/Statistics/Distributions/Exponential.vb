@@ -171,7 +171,7 @@ Public Class Exponential
 
     Public Overrides Function CDF(ByVal X As Double) As Double
         If mvarScale > 0 Then
-            ' The CDF is also NaN at or below Location, so callers cannot read 0 there.
+            ' The CDF is 0 at or below Location.
             If X > mvarLocation Then
                 Dim A, Y As Double
                 A = (mvarLocation - X) / mvarScale
@@ -179,7 +179,7 @@ Public Class Exponential
                 Y = 1 - System.Math.Exp(A)
                 CDF = Y
             Else
-                CDF = [Double].NaN
+                CDF = 0
             End If
         Else
             CDF = [Double].NaN
