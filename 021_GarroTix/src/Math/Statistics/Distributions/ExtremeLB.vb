@@ -188,11 +188,11 @@ Public Class ExtremeLB
                 F = E * System.Math.Exp(-D)
                 PDF = F
             Else
-                ' When C is above 100 this overload returns the density of a Normal built from A
-                ' and B. The instance method never does this.
-                Dim Y As New Normal(A, B)
-                PDF = Y.PDF(X)
-                Y = Nothing
+                ' When C is above 100 this overload still returns the Extreme LB density.
+                Dim D, E As Double
+                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C - 1)
+                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
+                PDF = E * System.Math.Exp(-D)
             End If
         Else
             PDF = [Double].NaN
@@ -224,11 +224,10 @@ Public Class ExtremeLB
                 Y = System.Math.Exp(-D)
                 CDF = Y
             Else
-                ' When C is above 100 this overload returns the CDF of a Normal built from A and
-                ' B.
-                Dim Y As New Normal(A, B)
-                CDF = Y.CDF(X)
-                Y = Nothing
+                ' When C is above 100 this overload still returns the Extreme LB CDF.
+                Dim D As Double
+                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
+                CDF = System.Math.Exp(-D)
             End If
         Else
             CDF = [Double].NaN
