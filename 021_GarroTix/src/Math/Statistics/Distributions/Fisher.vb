@@ -152,6 +152,7 @@ Public Class Fisher
         ' The numerator is d1^(d1/2) * d2^(d2/2) * Gamma((d1+d2)/2) * X^(d1/2-1), and the
         ' denominator is Gamma(d1/2) * Gamma(d2/2) * (d1*X + d2)^((d1+d2)/2). For example, d1 = d2
         ' = 2 and X = 1 give 4 / 16 = 0.25.
+        If X < 0 Then Return 0
         Z = mvarShape1 ^ (mvarShape1 / 2) * mvarShape2 ^ (mvarShape2 / 2)
         Z *= SpecialFunctions.Gamma((mvarShape1 + mvarShape2) / 2)
         ' When X is 0 and Shape1 is below 2, the exponent is negative and this factor becomes
