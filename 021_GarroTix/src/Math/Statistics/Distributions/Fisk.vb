@@ -204,7 +204,7 @@ Public Class Fisk
         If mvarScale > 0 And mvarShape > 0 And X > mvarLocation Then
             If mvarShape <= 100 Then
                 Dim Y As Double
-                Y = 1 + GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape)
+                Y = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - mvarLocation) / mvarScale, mvarShape))
                 CDF = Y
             Else
                 CDF = [Double].NaN
@@ -219,7 +219,7 @@ Public Class Fisk
         If B > 0 And C > 0 And X > A Then
             If C <= 100 Then
                 Dim Y As Double
-                Y = 1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C)
+                Y = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
                 CDF = Y
             Else
                 ' When C is above 100 this overload returns the CDF of a Normal built from A and
