@@ -157,6 +157,7 @@ Public Class FoldedNormal
         Dim Y As Double
         ' This is the normal probability between -X and X. At X = 0 it is 0. With Location 0,
         ' Scale 1 and X = 1 it is 0.8413 - 0.1587 ≈ 0.683.
+        If X < 0 Then Return 0
         Y = SpecialFunctions.StdNormalCDF((X - mvarLocation) / mvarScale)
         Y -= SpecialFunctions.StdNormalCDF((-X - mvarLocation) / mvarScale)
         CDF = Y
