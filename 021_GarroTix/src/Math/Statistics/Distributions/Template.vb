@@ -187,7 +187,7 @@ Public Class Template : Inherits DistributionBase
 
             tvarLog = System.Math.Log(mvarShape + 1)
 
-            tvarNum = System.Math.Sqrt(2) * (12 * System.Math.Pow(mvarShape, 2) - 9 * tvarLog * mvarShape * (mvarShape + 2) + 2 * tvarLog * (mvarShape * (mvarShape + 3) + 3))
+            tvarNum = System.Math.Sqrt(2) * (12 * System.Math.Pow(mvarShape, 2) - 9 * tvarLog * mvarShape * (mvarShape + 2) + 2 * System.Math.Pow(tvarLog, 2) * (mvarShape * (mvarShape + 3) + 3))
             tvarDen = System.Math.Sqrt(mvarShape * _
                                 (mvarShape * (tvarLog - 2) + 2 * tvarLog)) * (3 * mvarShape * (tvarLog - 2) + 6 * tvarLog)
 
@@ -208,11 +208,11 @@ Public Class Template : Inherits DistributionBase
 
             tvarLog = System.Math.Log(mvarShape + 1)
 
-            tvarNum = System.Math.Pow(mvarShape, 3) * (tvarLog - 3) * (tvarLog * (3 * tvarLog - 16 + 24))
-            tvarNum += 12 * tvarLog * System.Math.Pow(mvarShape, 2) * (mvarShape - 4) * (mvarShape - 3)
+            tvarNum = System.Math.Pow(mvarShape, 3) * (tvarLog - 3) * (tvarLog * (3 * tvarLog - 16) + 24)
+            tvarNum += 12 * tvarLog * System.Math.Pow(mvarShape, 2) * (tvarLog - 4) * (tvarLog - 3)
             tvarNum = tvarNum + 6 * mvarShape * System.Math.Pow(tvarLog, 2) * (3 * tvarLog - 14) + 12 * System.Math.Pow(tvarLog, 3)
 
-            tvarDen = 3 * mvarShape * System.Math.Sqrt(mvarShape * (tvarLog - 2) + 2 * tvarLog)
+            tvarDen = 3 * mvarShape * System.Math.Pow(mvarShape * (tvarLog - 2) + 2 * tvarLog, 2)
 
             Return tvarNum / tvarDen
 
