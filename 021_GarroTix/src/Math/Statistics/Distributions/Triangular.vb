@@ -30,7 +30,7 @@ Namespace Math.Statistics.Distributions
         ''' </summary>
         Public Sub New(Location As Double, Scale As Double, Shape As Double)
             mvarLocation = Location
-            If Shape < Scale Then
+            If Shape <= Scale Then
                 mvarScale = Scale
                 mvarShape = Shape
             Else
@@ -121,14 +121,14 @@ Namespace Math.Statistics.Distributions
         Public Overrides ReadOnly Property Median As Double
             Get
                 Dim Ris, CheckValue As Double
-                CheckValue = (mvarLocation + mvarShape) / 2
+                CheckValue = (mvarLocation + mvarScale) / 2
                 If mvarShape >= CheckValue Then
                     Ris = 1 / Sqrt(2)
                     Ris = Ris * Sqrt((mvarScale - mvarLocation) * (mvarShape - mvarLocation))
                     Median = mvarLocation + Ris
                 Else
                     Ris = 1 / Sqrt(2)
-                    Ris = Ris * Sqrt((mvarScale - mvarLocation) * (mvarShape - mvarShape))
+                    Ris = Ris * Sqrt((mvarScale - mvarLocation) * (mvarScale - mvarShape))
                     Median = mvarScale - Ris
                 End If
             End Get
@@ -162,9 +162,9 @@ Namespace Math.Statistics.Distributions
                 Num = Num - mvarScale * mvarShape
                 Num = Num + (mvarShape ^ 2)
                 Num = Num - mvarLocation * (mvarScale + mvarShape)
-                Den = mvarLocation + mvarScale + 2 * mvarShape
+                Den = mvarLocation + mvarScale - 2 * mvarShape
                 Den = Den * (2 * mvarLocation - mvarScale - mvarShape)
-                Den = Den * (mvarLocation - 2 * mvarScale - mvarShape)
+                Den = Den * (mvarLocation - 2 * mvarScale + mvarShape)
                 Den = Den * Sqrt(2)
                 Root = 5 * Sqrt(Num ^ 3)
                 Ris = Den / Root
@@ -191,7 +191,7 @@ Namespace Math.Statistics.Distributions
                     Ris = 0.5 * Sqrt((mvarScale - mvarLocation) * (mvarShape - mvarLocation))
                     Quartile1 = mvarLocation + Ris
                 Else
-                    Ris = 0.5 * Sqrt(3 * (mvarScale - mvarLocation) * (mvarShape - mvarLocation))
+                    Ris = 0.5 * Sqrt(3 * (mvarScale - mvarLocation) * (mvarScale - mvarShape))
                     Quartile1 = mvarScale - Ris
                 End If
             End Get
@@ -207,7 +207,7 @@ Namespace Math.Statistics.Distributions
                     Ris = 0.5 * Sqrt(3 * (mvarScale - mvarLocation) * (mvarShape - mvarLocation))
                     Quartile3 = mvarLocation + Ris
                 Else
-                    Ris = 0.5 * Sqrt((mvarScale - mvarLocation) * (mvarShape - mvarLocation))
+                    Ris = 0.5 * Sqrt((mvarScale - mvarLocation) * (mvarScale - mvarShape))
                     Quartile3 = mvarScale - Ris
                 End If
             End Get
@@ -223,7 +223,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides Function PDF(X As Double) As Double
             Dim A, B, Ris As Double
-            If mvarShape < mvarScale And X < mvarLocation Then
+            If mvarShape < mvarScale And X >= mvarLocation And X <= mvarScale Then
                 If X < mvarShape Then
                     B = 2 * (X - mvarLocation)
                     A = (mvarScale - mvarLocation) * (mvarShape - mvarLocation)
@@ -239,7 +239,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overloads Function PDF(X As Double, A As Double, B As Double, C As Double) As Double
             Dim Num, Den, Ris As Double
-            If C < B And X < A Then
+            If C < B And X >= A And X <= B Then
                 If X < C Then
                     Num = 2 * (X - A)
                     Den = (B - A) * (C - A)
@@ -255,7 +255,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides Function CDF(X As Double) As Double
             Dim Num, Den, Ris As Double
-            If mvarShape < mvarScale And X < mvarLocation Then
+            If mvarShape < mvarScale And X >= mvarLocation And X <= mvarScale Then
                 If X < mvarShape Then
                     Num = (X - mvarLocation) ^ 2
                     Den = (mvarScale - mvarLocation) * (mvarShape - mvarLocation)
@@ -263,7 +263,7 @@ Namespace Math.Statistics.Distributions
                     Num = mvarLocation * (mvarScale - mvarShape)
                     Num = Num + mvarScale * (mvarShape - 2 * X)
                     Num = Num + X ^ 2
-                    Den = (mvarLocation - mvarScale) / (mvarScale - mvarShape)
+                    Den = (mvarLocation - mvarScale) * (mvarScale - mvarShape)
                 End If
                 CDF = Num / Den
             Else
@@ -273,7 +273,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overloads Function CDF(X As Double, A As Double, B As Double, C As Double) As Double
             Dim Num, Den, Ris As Double
-            If C < B And X < A Then
+            If C < B And X >= A And X <= B Then
                 If X < C Then
                     Num = (X - A) ^ 2
                     Den = (B - A) * (C - A)
@@ -281,7 +281,7 @@ Namespace Math.Statistics.Distributions
                     Num = A * (B - C)
                     Num = Num + B * (C - 2 * X)
                     Num = Num + X ^ 2
-                    Den = (A - B) / (B - C)
+                    Den = (A - B) * (B - C)
                 End If
                 CDF = Num / Den
             Else
