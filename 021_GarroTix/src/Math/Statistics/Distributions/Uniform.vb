@@ -110,7 +110,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Kurtosis As Double
             Get
-                Return 1.2
+                Return -1.2
             End Get
         End Property
 
