@@ -137,7 +137,7 @@ Public Class Frequency
     Default Public ReadOnly Property Data(ByVal Index As Integer) As Double
         Get
             If (Index < mvaFrequencyMemberCount) Then
-                Return (mvarDataRanges(Index, 2) - mvarDataRanges(Index, 2)) / 2
+                Return (mvarDataRanges(Index, 1) + mvarDataRanges(Index, 2)) / 2
             Else
                 Return -1
             End If
@@ -205,9 +205,9 @@ Public Class Frequency
                             , Optional ByVal Parameters() As Double = Nothing) As Double
         Get
             Dim aError As Double = System.Math.Abs(DataValue - Me.DataFromDistribution(DataValue, DistributionType, Parameters))
-            ' Sqrt(Pow(e, 2)) of a non-negative e gives e back, so this returns the absolute
-            ' difference, not its square. Example: DataValue 4 and a modelled value of 7 give 3.
-            Return System.Math.Sqrt(System.Math.Pow(aError, 2))
+            ' This returns the square of the difference. Example: DataValue 4 and a modelled
+            ' value of 7 give 9.
+            Return System.Math.Pow(aError, 2)
         End Get
     End Property
 
@@ -300,7 +300,7 @@ Public Class Frequency
     Public ReadOnly Property FrequencyCummulative(ByVal DataValue As Double) As Integer
         Get
             For X As Integer = 0 To mvaFrequencyMemberCount - 1
-                If (mvarDataRanges(X, 1) >= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
+                If (mvarDataRanges(X, 1) <= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
                     Return Me.FrequencyCummulative(X)
                 End If
             Next X
@@ -328,7 +328,7 @@ Public Class Frequency
         Get
             Dim aVal As Integer
             For X As Integer = 0 To mvaFrequencyMemberCount - 1
-                If (mvarDataRanges(X, 1) >= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
+                If (mvarDataRanges(X, 1) <= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
                     aVal = Me.Frequency(X)
                     Exit For
                 End If
@@ -344,7 +344,7 @@ Public Class Frequency
         Get
             Dim aVal As Integer
             For X As Integer = 0 To mvaFrequencyMemberCount - 1
-                If (mvarDataRanges(X, 1) >= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
+                If (mvarDataRanges(X, 1) <= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
                     aVal = X
                     Exit For
                 End If
@@ -375,7 +375,7 @@ Public Class Frequency
         Get
             Dim aValue As Double
             For X As Integer = 0 To mvaFrequencyMemberCount - 1
-                If (mvarDataRanges(X, 1) >= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
+                If (mvarDataRanges(X, 1) <= DataValue And mvarDataRanges(X, 2) >= DataValue) Then
                     aValue = Me.FrequencyRelative(X)
                     Exit For
                 End If
@@ -435,10 +435,9 @@ Public Class Frequency
             ' Index past the end gives 0 here, not the -1 that Frequency returns.
             If Index < mvaFrequencyMemberCount Then
                 Dim aFrequency As Double = Me.FrequencyPDF(Index, DistributionType, Parameters)
-                ' The expected frequency is the bin index times the density at that index.
-                ' Example: index 3 with a density of 0.2 gives 0.6. Index 0 always gives 0 unless
-                ' the density is NaN or infinite.
-                Return Index * aFrequency
+                ' The expected frequency is the total count times the density at that index.
+                ' Example: a total of 10 with a density of 0.2 gives 2.
+                Return mvarDataMemberCount * aFrequency
             Else
                 Return 0
             End If
@@ -450,14 +449,14 @@ Public Class Frequency
                                     , Optional ByVal Parameters() As Double = Nothing) As Double
 
         Get
-            ' When no row matches, FrequencyIndex gives 0, so the result is 0 as well.
+            ' When no row matches, FrequencyIndex gives 0, so the density is taken at bin 0.
             Dim aFrequencyIndex As Double = Me.FrequencyIndex(DataValue)
 
             Dim aFrequency As Double = Me.FrequencyPDF(aFrequencyIndex, DistributionType, Parameters)
 
-            ' The index, not DataValue, multiplies the density, so the result depends only on
-            ' which bin DataValue falls in.
-            Return aFrequencyIndex * aFrequency
+            ' The total count, not DataValue, multiplies the density, so the result depends only
+            ' on which bin DataValue falls in.
+            Return mvarDataMemberCount * aFrequency
         End Get
     End Property
 
@@ -482,8 +481,8 @@ Public Class Frequency
                             , Optional ByVal Parameters() As Double = Nothing) As Double
         Get
 
-            ' When no row matches, both Frequency and FrequencyIndex give 0. The value is then
-            ' compared against bin 0, whose expected frequency is 0, so the error is 0.
+            ' When no row matches, both Frequency and FrequencyIndex give 0. The error is then
+            ' 0 minus the expected frequency of bin 0.
             Dim aFrequency As Double = Me.Frequency(DataValue)
             ' FrequencyIndex returns Integer, so this call resolves to the Index overload of
             ' FrequencyFromDistribution, not the DataValue one.
@@ -529,10 +528,10 @@ Public Class Frequency
             If Index < mvaFrequencyMemberCount Then
                 Dim aFrequency As Double = Me.Frequency(Index)
                 Dim aError As Double = System.Math.Abs(aFrequency - Me.FrequencyFromDistribution(Index, DistributionType, Parameters))
-                ' As with the data version, this is the absolute difference between the observed
+                ' As with the data version, this is the squared difference between the observed
                 ' count and the expected frequency. Example: a count of 5 and an expected 6.5 give
-                ' 1.5.
-                Return System.Math.Sqrt(System.Math.Pow(aError, 2))
+                ' 2.25.
+                Return System.Math.Pow(aError, 2)
             Else
                 Return 0
             End If
@@ -545,8 +544,8 @@ Public Class Frequency
         Get
             Dim aFrequency As Double = Me.Frequency(DataValue)
             Dim aError As Double = System.Math.Abs(aFrequency - Me.FrequencyFromDistribution(Me.FrequencyIndex(DataValue), DistributionType, Parameters))
-            ' As in the Index overload, the result is the absolute difference, not its square.
-            Return System.Math.Sqrt(System.Math.Pow(aError, 2))
+            ' As in the Index overload, the result is the square of the difference.
+            Return System.Math.Pow(aError, 2)
         End Get
     End Property
 
@@ -556,7 +555,7 @@ Public Class Frequency
             Dim aFrequencyDistSquareError As Double
             For I As Integer = 0 To Me.FrequencyMemberCount - 1
                 Dim aFrequency As Double = Me.Frequency(I)
-                ' The terms are absolute differences, so unlike FrequencyDistributionError nothing
+                ' The terms are squared differences, so unlike FrequencyDistributionError nothing
                 ' cancels in this sum.
                 aFrequencyDistSquareError += Me.FrequencyDistributionSquareError(I, DistributionType, Parameters)
             Next I
@@ -583,10 +582,10 @@ Public Class Frequency
             Dim aChiSquareSum As Double
             For I As Integer = 0 To Me.FrequencyMemberCount - 1
                 Dim aFrequency As Double = Me.Frequency(I)
-                ' Each term divides the absolute difference from FrequencyDistributionSquareError
-                ' by the expected value from the Index overload of FrequencyFromDistribution. At I
-                ' = 0 that expected value is 0 * PDF = 0. The first term is then Infinity when the
-                ' count is positive and NaN when it is 0, and the whole sum takes that value.
+                ' Each term divides the squared difference from FrequencyDistributionSquareError
+                ' by the expected value from the Index overload of FrequencyFromDistribution. When
+                ' that expected value is 0, the term is Infinity for a positive count and NaN for
+                ' a count of 0, and the whole sum takes that value.
                 aChiSquareSum += Me.FrequencyDistributionSquareError(I, DistributionType, Parameters) / Me.FrequencyFromDistribution(I, DistributionType, Parameters)
             Next I
             Return aChiSquareSum
