@@ -214,8 +214,8 @@ Public Class Utilities
         End If
     End Function
     ''' <summary>
-    ''' Weights count from the left: positions 1, 3, 5 and so on get 3, and even positions get 1.
-    ''' This equals weighting from the right-most digit only for odd lengths. For "12345": (1+3+5)*3
+    ''' Weights count from the right-most digit, which gets 3, alternating 3 and 1 leftwards.
+    ''' For odd lengths, positions 1, 3, 5 and so on get 3. For "12345": (1+3+5)*3
     ''' + (2+4) = 33, the last digit is 3, and the check digit is 10-3 = 7. An empty string gives 0;
     ''' a non-digit character makes CInt throw.
     ''' </summary>
@@ -234,7 +234,7 @@ Public Class Utilities
 
         Barcode = Trim(Barcode)
 
-        For I = 1 To Len(Barcode) Step 2
+        For I = 2 - (Len(Barcode) Mod 2) To Len(Barcode) Step 2
             C = C + CInt(Mid$(Barcode, I, 1))
         Next
 
@@ -242,7 +242,7 @@ Public Class Utilities
 
         I = 0
 
-        For I = 2 To Len(Barcode) Step 2
+        For I = 1 + (Len(Barcode) Mod 2) To Len(Barcode) Step 2
             MyEven = MyEven + CInt(Mid$(Barcode, I, 1))
         Next
 
