@@ -346,11 +346,11 @@ Public Class Vectors
     Function Color(ByVal Value As Integer) As RgbQuad
         Dim quad As RgbQuad
         quad.Red = Value And &HFF 'Bit AND Operator
-        ' \ binds tighter than And, so each line shifts first and then masks. For &H336699:
+        ' >> binds tighter than And, so each line shifts first and then masks. For &H336699:
         ' Red=&H99, Green=&H66, Blue=&H33, Alpha=0.
-        quad.Green = Value \ &H100 And &HFF
-        quad.Blue = Value \ &H10000 And &HFF
-        quad.Alpha = Value \ &H1000000 And &HFF
+        quad.Green = Value >> 8 And &HFF
+        quad.Blue = Value >> 16 And &HFF
+        quad.Alpha = Value >> 24 And &HFF
         Return quad
     End Function
 
