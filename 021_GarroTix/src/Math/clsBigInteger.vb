@@ -1042,7 +1042,7 @@ Public Class BigInteger
             If Num.mvarOverflow Then Dummy = True
             NumB = Subtract(NumB, Base)
         Loop
-        If Dummy Or (Num.MaxBit - 1 > BitSize) Then Num.mvarOverflow = True
+        If Dummy Or (Num.MaxBit + 1 > BitSize) Then Num.mvarOverflow = True
         Num.SetSize(BitSize)
         Return Num
     End Function
@@ -1128,7 +1128,8 @@ Public Class BigInteger
         ' exceeds n / x. For n = 10: x goes 10, 5, 3, and then 10 - 3 * 3 = 1 sets CarryBit.
         Do While IsGreater(Num, Count)
             Count = Divide(NumA, Num)
-            Num = ShiftRight(Add(Num, Count))
+            Num = ShiftRight(Add(Num, Count, NumA.mvarBitSize + 1))
+            Num.SetSize(NumA.mvarBitSize)
         Loop
         Count = Subtract(NumA, Multiply(Num, Num))
         ' CarryBit is set when the input is not a perfect square.
@@ -1256,7 +1257,9 @@ Public Class BigInteger
         Next i
         RightPart.Mask()
         ' Dividing by 2 ^ MidByte moves the high half down to bit 0.
-        Num = Divide(Me, 2 ^ MidByte)
+        Dim Divisor As New BigInteger(mvarBitSize)
+        Divisor.PutAt(1, MidByte)
+        Num = Divide(Me, Divisor)
         For i = 0 To j
             LeftPart.mvarByteArray(i) = Num.mvarByteArray(i)
         Next i
@@ -1269,12 +1272,15 @@ Public Class BigInteger
         Dim i As Integer
         If Not LeftPart.mvarBitSize = RightPart.mvarBitSize Then Throw New Exception("Bits sizes do not match")
         SetSize(LeftPart.mvarBitSize * 2)
+        Clear()
         For i = 0 To RightPart.MaxByte()
             mvarByteArray(i) = RightPart.mvarByteArray(i)
         Next i
         ' Multiplying by 2 ^ bits moves LeftPart into the upper half, and it is ORed over
         ' RightPart.
-        Dim Num As BigInteger = Multiply(LeftPart, 2 ^ LeftPart.mvarBitSize, mvarBitSize)
+        Dim Shift As New BigInteger(mvarBitSize)
+        Shift.PutAt(1, LeftPart.mvarBitSize)
+        Dim Num As BigInteger = Multiply(LeftPart, Shift, mvarBitSize)
         For i = 0 To Num.MaxByte()
             mvarByteArray(i) = mvarByteArray(i) Or Num.mvarByteArray(i)
         Next i
