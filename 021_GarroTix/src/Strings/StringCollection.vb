@@ -11,7 +11,7 @@ Namespace Strings
         ''' </summary>
         Public Shared Function GetGUID(Optional ByVal KeepParenthesis As Boolean = False, Optional ByVal AddUnderscorePrefix As Boolean = False) As String
 
-            Dim newGUID As String = System.Guid.NewGuid.ToString.ToUpper
+            Dim newGUID As String = System.Guid.NewGuid.ToString("B").ToUpper
 
             If Not KeepParenthesis Then
                 ' Mid is 1-based. Start 2 drops the first character, and the next call with length
