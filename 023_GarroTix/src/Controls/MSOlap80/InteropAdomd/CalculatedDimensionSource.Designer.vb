@@ -11,7 +11,9 @@ Partial Class CalculatedDimensionSource
                 If Not PopupMenu Is Nothing Then
                     Try
                         If PopupMenu.Items.Count > 0 Then
-                            For Each mnu As ToolStripItem In PopupMenu.Items
+                            Dim items(PopupMenu.Items.Count - 1) As ToolStripItem
+                            PopupMenu.Items.CopyTo(items, 0)
+                            For Each mnu As ToolStripItem In items
                                 mnu.Dispose()
                             Next
                         End If
