@@ -132,7 +132,7 @@ Public Class CalculatedDimensionSource
             ' an earlier call created, or Nothing.
             If AllowExtendedMenu Then
                 menuCopy = New ToolStripMenuItem("Insert")
-                menuCopy.Image = ImageList16.Images(24)
+                If ImageList16 IsNot Nothing AndAlso ImageList16.Images.Count > 24 Then menuCopy.Image = ImageList16.Images(24)
                 PopupMenu.Items.Add(menuCopy)
                 PopupMenu.Items.Add(New ToolStripSeparator())
 
@@ -233,6 +233,10 @@ Public Class CalculatedDimensionSource
         menuRefresh.Enabled = False
         menuSearchMembers.Enabled = False
         menuProperties.Enabled = False
+        menuDelete.Enabled = False
+        menuEdit.Enabled = False
+        menuClearMember.Enabled = False
+        menuFind.Enabled = False
 
         If menuCopy IsNot Nothing Then menuCopy.Enabled = False
 
@@ -400,6 +404,8 @@ Public Class CalculatedDimensionSource
                             menuProperties.Enabled = True
 
                             If AllowExtendedMenu = True AndAlso menuCopy IsNot Nothing Then
+                                menuCopy.Tag = MyTagData
+                                menuCopy.DropDownItems.Clear()
                                 menuCopy.Enabled = True
                             End If
 
