@@ -162,11 +162,11 @@ Namespace Controls.MSOlap80.InteropAdomd
 								For Each MyDimension In DimensionCollection
 									Try
 										If MyDimension.IsStandardDimension Then
-											' An empty caption or name counts as a match. For
+											' The entry matches either the caption or the name. For
 											' example, the entry "product" matches a dimension
-											' named "PRODUCT" with no caption. Both sides of the
-											' And are always evaluated.
-											If (MyDimension.Caption = "" OrElse Dimension.ToUpper() = MyDimension.Caption.ToUpper()) And (MyDimension.Name = "" OrElse Dimension.ToUpper() = MyDimension.Name.ToUpper()) Then
+											' named "PRODUCT" with no caption. An empty caption or
+											' name is not compared.
+											If (MyDimension.Caption <> "" AndAlso Dimension.ToUpper() = MyDimension.Caption.ToUpper()) OrElse (MyDimension.Name <> "" AndAlso Dimension.ToUpper() = MyDimension.Name.ToUpper()) Then
 												strSource = MyDimension.UniqueName
 												If MyDimension.IsVirtual Then
 													MyNode = New TreeNode(MyDimension.Name, 8, 8)
