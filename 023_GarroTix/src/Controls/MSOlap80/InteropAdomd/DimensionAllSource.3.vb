@@ -135,12 +135,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
     ''' <summary>
     ''' Lists grouped hierarchies under their display folders, then ungrouped ones directly under
-    ''' the dimension. An exception anywhere ends the fill silently and keeps the partial tree.
+    ''' the dimension. An exception anywhere ends the fill with a message box and keeps the partial tree.
     ''' </summary>
     Protected Overrides Sub AddHierarchyGroups(DimensionNode As System.Windows.Forms.TreeNode)
 
       ' This cast runs before the Try, so a Tag that is not a Dimension throws to the caller. A
-      ' Tag of Nothing instead fails inside the Try and is swallowed.
+      ' Tag of Nothing instead fails inside the Try and is reported in a message box.
       Dim MyDimension As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension = DimensionNode.Tag
       Dim MyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy
       Dim MyHeirarchyGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup
@@ -411,7 +411,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           End If
         Next
 
-      Catch
+      Catch ex As Exception
+        MessageBox.Show("Add HierarchyGroups - CubeView" & vbCrLf & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
       Finally
         MyHeirarchyGroup = Nothing
         MyHeirarchy = Nothing
@@ -443,11 +444,12 @@ Namespace Controls.MSOlap80.InteropAdomd
           Dim NamedSetGroupNode As New TreeNode(NamedSetGroup.Name, 0, 0)
           NamedSetGroupNode.Tag = NamedSetGroup
           ' Each group is filled before it is attached to the parent. An exception ends the loop
-          ' silently, keeping the groups already added.
+          ' with a message box, keeping the groups already added.
           AddNamedSets(NamedSetGroupNode)
           ParentNode.Nodes.Add(NamedSetGroupNode)
         Next
-      Catch
+      Catch ex As Exception
+        MessageBox.Show("Add HierarchyNamedSetGroup - CubeView" & vbCrLf & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
       End Try
     End Sub
 
