@@ -87,9 +87,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                     If mvarCube.UserNamedSetGroups Is Nothing Then Exit Sub
                     If mvarCube.UserNamedSetGroups.Count <= 0 Then Exit Sub
 
-                    ' Errors in this loop are swallowed by the inner Try with no message. Any
+                    ' Errors in this loop are caught by the inner Try and shown in a message box. Any
                     ' groups added before the failure stay in the tree. Errors in the first loop
-                    ' show a message box instead.
+                    ' show a message box too.
                     For Each mvarNamedSetGroup In mvarCube.UserNamedSetGroups
                         mvarNamedSetGroupNode = New TreeNode(mvarNamedSetGroup.Name, 41, 41)
                         mvarNamedSetGroupNode.Tag = mvarNamedSetGroup
@@ -97,6 +97,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         ParentNode.Nodes.Add(mvarNamedSetGroupNode)
                     Next
                 Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show("Add User NamedSet Groups - CubeView" & vbNewLine & vbNewLine & _
+                                                       ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             Catch ex As Exception
@@ -412,7 +414,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 'Get from the same hierarchy all the local calculated members
                 For Each mvarLocalCalculatedMember In mvarLocalCalculatedMembers
-                    ' Any error while listing local calculated members is swallowed silently. The
+                    ' Any error while listing local calculated members is shown in a message box. The
                     ' node keeps whatever children were added before the failure.
                     mvarLocalCalculatedMemberNode = New TreeNode(mvarLocalCalculatedMember.Name, 34, 34)
                     mvarLocalCalculatedMemberNode.Tag = mvarLocalCalculatedMember
@@ -420,6 +422,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Next
 
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show("Add Local Calculated Members - CubeView" & vbNewLine & vbNewLine & _
+                                                    ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         End Sub
@@ -460,6 +464,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Next
 
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show("Add Local Calculated Sets - CubeView" & vbNewLine & vbNewLine & _
+                                                    ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
