@@ -212,6 +212,7 @@ Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
 
         MyNode.Nodes.Clear()
         AddMembers(MyNode)
+        If MyNode.GetNodeCount(False) = 0 Then MyNode.Nodes.Add(New TreeNode("_Dummy_node_"))
 
     End Sub
 
@@ -222,7 +223,7 @@ Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
         If MyNode Is Nothing Then Exit Sub
         ' A node that still holds only the placeholder after expanding is collapsed again, so it
         ' is not left open with no real children.
-        If (MyNode.GetNodeCount(False) = 1) And (MyNode.Nodes(0).Text = "_Dummy_node_") Then
+        If (MyNode.GetNodeCount(False) = 1) AndAlso (MyNode.Nodes(0).Text = "_Dummy_node_") Then
             MyNode.Collapse()
         End If
     End Sub
