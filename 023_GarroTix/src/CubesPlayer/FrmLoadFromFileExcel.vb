@@ -170,6 +170,7 @@ Public Class FrmLoadFromFileExcel
                                             "CubePlayer", _
                                             MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
+                            ReplaceExcelSheetName = ""
                             mvarExcelSheetNameToReplace = ""
                             chkSaveThisPathDefinition.Checked = False
 
@@ -265,7 +266,7 @@ Public Class FrmLoadFromFileExcel
     End Property
 
     ''' <summary>
-    ''' The form is disabled while loading. Load errors are swallowed so it is always re-enabled.
+    ''' The form is disabled while loading. Load errors are shown and it is always re-enabled.
     ''' </summary>
     Private Sub Import(ByVal fileName As String, ByVal sheetName As String)
         Me.Enabled = False
@@ -279,6 +280,10 @@ Public Class FrmLoadFromFileExcel
             ' Makes the first loaded row the fixed header row.
             Grid.Rows.Fixed = 1
         Catch ex As Exception
+            MessageBox.Show(My.Resources.CubePlayerLocalization.Z00021_ERROR_LOADING_EXCEL & ":" & vbCrLf & vbCrLf & ex.Message, _
+                            "CubePlayer", _
+                            MessageBoxButtons.OK, _
+                            MessageBoxIcon.Error)
         End Try
         Me.Enabled = True
     End Sub
