@@ -362,7 +362,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 				End If
 
 				' The cube name is validated before the file name, so its message appears first.
-				If String.IsNullOrEmpty(CubeName) Then
+				If String.IsNullOrWhiteSpace(CubeName) Then
 					System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00009_CUBENAME_EMPTY & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 					Return
 				End If
@@ -375,7 +375,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 					Return
 				End If
 
-				If String.IsNullOrEmpty(ItemName) Then
+				If String.IsNullOrWhiteSpace(ItemName) Then
 					System.Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z00009_FILENAME_EMPTY & ".", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 					Return
 				End If
@@ -455,7 +455,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
 		''' <summary>
 		''' Outside edit mode, all three fields must be non-empty. Whitespace-only text counts as
-		''' filled, and CheckItemName rejects it later.
+		''' filled, and the Accept check rejects it later.
 		''' </summary>
 		Private Sub SetButtonOKstatus()
 			If Edit Then
