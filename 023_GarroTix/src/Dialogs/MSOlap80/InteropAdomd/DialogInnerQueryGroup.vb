@@ -58,6 +58,7 @@ Public Class DialogInnerQueryGroup
                 Exit Sub
             End If
         Catch exc As Exception
+            Exit Sub
         Finally
         End Try
         mvarDialogOk = True
