@@ -61,6 +61,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                 If mvarNamedSetGroup Is Nothing = True Then Exit Sub
 
             Catch ex As Exception
+                Exit Sub
             Finally
 
             End Try
