@@ -178,9 +178,8 @@ Public Class DialogPopupCubeDimensions
                         For Each myHierarchy In myHierarchyGroup.Hierarchies
                             ' A hierarchy is listed under a group only when its DisplayFolder
                             ' equals the group name; others in the group get no node. A Nothing
-                            ' DisplayFolder throws here, and the Catch below drops the rest of
-                            ' this dimension.
-                            myOK = myHierarchy.DisplayFolder.Equals(myHierarchyGroup.Name)
+                            ' DisplayFolder matches no group.
+                            myOK = String.Equals(myHierarchy.DisplayFolder, myHierarchyGroup.Name)
                             If myOK Then
                                 Select Case myHierarchy.HierarchyOrigin
                                     Case HierarchyOriginEnum.Attribute
