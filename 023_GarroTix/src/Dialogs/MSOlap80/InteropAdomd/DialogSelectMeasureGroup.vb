@@ -221,10 +221,12 @@ Public Class DialogSelectMeasureGroup
             ' Select new measure group
             If ListViewControl.Items.Count > 0 Then
                 ' Picks the last row on the assumption that a new group is appended to
-                ' UserMeasureGroups. This also runs when the child dialog was cancelled. Only the
-                ' ListView selection changes here; mvarSelectedListItem and ButtonOk stay as
-                ' InitailiseControlState left them.
-                ListViewControl.Items(ListViewControl.Items.Count - 1).Selected = True
+                ' UserMeasureGroups. This also runs when the child dialog was cancelled. The stored
+                ' selection follows the ListView selection, and Ok is enabled when it holds a
+                ' measure group.
+                mvarSelectedListItem = ListViewControl.Items(ListViewControl.Items.Count - 1)
+                mvarSelectedListItem.Selected = True
+                ButtonOk.Enabled = Not MeasureGroup Is Nothing
             End If
 
         Catch ex As Exception
