@@ -673,7 +673,7 @@ Public Class QueryClient
         oFunction.Comment = ""
         ' Item counts from 0. In the three-tuple set shown, Item(0) is the 1994 tuple and Item(2)
         ' would be the 1996 one.
-        oFunction.Example = "Time.Year.Members.Item(0) returns [1996] <BR><BR> or <BR><BR>{([1994],Sales), ([1995],Sales), ([1996],Sales)}.Item(0) returns ([1994],Sales)."
+        oFunction.Example = "Time.Year.Members.Item(0) returns [1994] <BR><BR> or <BR><BR>{([1994],Sales), ([1995],Sales), ([1996],Sales)}.Item(0) returns ([1994],Sales)."
         oGroup.QueryFunctions.Add(oFunction)
 
         oFunction = New QueryFunction(oGroup, FuntionTypeEnum.Server)
