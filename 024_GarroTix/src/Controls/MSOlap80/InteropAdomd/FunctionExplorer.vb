@@ -172,14 +172,17 @@ Namespace Controls.MSOlap80.InteropAdomd
 		Protected Overrides Sub OnTreeViewMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
 			' Everything is reset before the hit test, so a click on empty space clears the
-			' headers and disables both buttons. This needs mvarCallerForm, which stays Nothing if
-			' InitialiseControlState exited early, for example when there are no groups.
+			' headers and disables both buttons. The buttons are only touched when a caller form is
+			' held, which is not the case if InitialiseControlState exited early, for example when
+			' there are no groups.
 			mvarSelectedNode = Nothing
 			Me.TreeViewControl.SelectedNode = Nothing
 			SHGroup.Text = "Group : (not selected)"
 			SHFunction.Text = "Function : (not selected)"
-			mvarCallerForm.ToolButtonNewFunction.Enabled = False
-			mvarCallerForm.ToolButtonProperties.Enabled = False
+			If Not (mvarCallerForm Is Nothing) Then
+				mvarCallerForm.ToolButtonNewFunction.Enabled = False
+				mvarCallerForm.ToolButtonProperties.Enabled = False
+			End If
 
 			Dim selectedNode As TreeNode
 			selectedNode = NodeHitTest(e.X, e.Y)
@@ -196,7 +199,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 				Case "GarroTix.Connectors.MSOlap80.AdomdInterop.QueryFunction.QueryFunctionGroup"
 					SHGroup.Text = "Group : " & CType(selectedNode.Tag, QueryFunctionGroup).DisplayName
 					SHFunction.Text = "Function : (not selected)"
-					mvarCallerForm.ToolButtonProperties.Enabled = True
+					If Not (mvarCallerForm Is Nothing) Then mvarCallerForm.ToolButtonProperties.Enabled = True
 
 				Case "GarroTix.Connectors.MSOlap80.AdomdInterop.QueryFunction.QueryFunction"
 					' A function node is still selected when it has no group parent, but the
@@ -206,7 +209,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 					If (selectedNode.Parent.Tag.GetType.FullName <> "GarroTix.Connectors.MSOlap80.AdomdInterop.QueryFunction.QueryFunctionGroup") Then Exit Sub
 					SHGroup.Text = "Group : " & CType(selectedNode.Parent.Tag, QueryFunctionGroup).DisplayName
 					SHFunction.Text = "Function : " & CType(selectedNode.Tag, QueryFunction).DisplayName
-					mvarCallerForm.ToolButtonProperties.Enabled = True
+					If Not (mvarCallerForm Is Nothing) Then mvarCallerForm.ToolButtonProperties.Enabled = True
 
 			End Select
 
