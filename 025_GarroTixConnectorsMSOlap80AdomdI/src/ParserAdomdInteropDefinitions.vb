@@ -608,6 +608,12 @@ Public Class ParserMemberProperty1
          )
         Me.New()
         Me.mvarObjectType = GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserObjectEnum.MemberProperty
+        Me.mvarObjectID = MyObjectID
+        Me.mvarDisplayName = MyDisplayName
+        Me.mvarDimensionUniqueName = MyDimensionUniqueName
+        Me.mvarHierarchyUniqueName = MyHierarchyUniqueName
+        Me.mvarLevelUniqueName = MyLevelUniqueName
+        Me.mvarPropertyUniqueName = MyPropertyUniqueName
     End Sub
 
 #Region "Properties"
