@@ -318,7 +318,7 @@ Partial Public Class ParserDesigner
             ' below then writes {[Dim 1]}, CrossJoin({H0.CurrentMember}, {[Dim 2], H1.[Sub
             ' Total]})), followed by CrossJoin(CrossJoin({H0.CurrentMember}, {H1.CurrentMember}),
             ' {[Dim 3], H2.[Sub Total]})).
-            vSelectClause = ",|NON EMPTY |"
+            If vSelectClause = String.Empty Then vSelectClause = ",|NON EMPTY |"
             For i = 0 To mvarParserHeirarchies.Count - 2
                 vSelectClause &= "Generate|"
                 vSelectClause &= "(|"
