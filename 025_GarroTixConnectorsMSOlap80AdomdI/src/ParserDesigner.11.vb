@@ -207,7 +207,7 @@ Partial Public Class ParserDesigner
                                 Me.mvarWithMemberClause &= NewMemberName
                                 ' MySubTotalMeasures gets the name of each new measure, in the
                                 ' order of MyMeasures, so the caller can place them.
-                                MySubTotalMeasures.Add(Me.measuresHUN & ".[% in G " & NewMemberShort & "]|")
+                                If Not MySubTotalMeasures Is Nothing Then MySubTotalMeasures.Add(Me.measuresHUN & ".[% in G " & NewMemberShort & "]|")
 
                                 cntMembers += 1
                             Next
@@ -288,7 +288,7 @@ Partial Public Class ParserDesigner
                                 NewMemberName &= "FORMAT_STRING = 'Percent'|"
 
                                 Me.mvarWithMemberClause &= NewMemberName
-                                MySubTotalMeasures.Add(Me.measuresHUN & ".[% in G " & NewMemberShort & "]|")
+                                If Not MySubTotalMeasures Is Nothing Then MySubTotalMeasures.Add(Me.measuresHUN & ".[% in G " & NewMemberShort & "]|")
 
                                 cntMembers += 1
                             Next
@@ -355,7 +355,7 @@ Partial Public Class ParserDesigner
                 MDX &= ")|"
                 MDX &= ")|"
             Case Is > 2
-                MDX = ",|NON EMPTY |"
+                If MDX = String.Empty Then MDX = ",|NON EMPTY |"
                 ' One Generate( is opened per hierarchy after the first. With 4 hierarchies
                 ' that makes 3.
                 For i As Integer = 0 To mvarParserHeirarchies.Count - 2
@@ -648,7 +648,7 @@ Partial Public Class ParserDesigner
                         MDX &= "{|"
                         MDX &= mvarParserHeirarchies.Item(i).SubTotalSetName & "|"
                         MDX &= ",|"
-                        MDX &= mvarParserHeirarchies.Item(i).UniqueName & "|"
+                        MDX &= mvarParserHeirarchies.Item(i).UniqueName & ".[Sub Total]|"
                         MDX &= "}|"
                     End If
                 Next
