@@ -208,11 +208,11 @@ Partial Public Class ParserDesigner
                 End If
                 Generate = Generate + ")|"
 
-                ' The branch is chosen by AvailableCount, but this test and both loops below go by
-                ' Count, so every entry of mvarParserHeirarchies is nested, not only the available
-                ' ones. With Count 4 the text becomes Generate(Generate( + Generate(h0,h1) + ,h2)
+                ' The branch is chosen by AvailableCount, and this test and both loops below go by
+                ' AvailableCount too, so only the available hierarchies are nested. With four
+                ' available the text becomes Generate(Generate( + Generate(h0,h1) + ,h2)
                 ' + ,h3).
-                Dim Count1 As Integer = mvarParserHeirarchies.Count - 3
+                Dim Count1 As Integer = mvarParserHeirarchies.AvailableCount - 3
 
                 If Count1 >= 0 Then
                     Dim Strings As New CPStrings
@@ -221,12 +221,12 @@ Partial Public Class ParserDesigner
                     ' One Generate( is opened for each hierarchy after the second, before the
                     ' inner pair is written. Each one is closed by the ) at the end of a pass of
                     ' the next loop, so both loops must run over the same range.
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         MyRowsMdx = MyRowsMdx + "Generate|"
                         MyRowsMdx = MyRowsMdx + "(|"
                     Next
                     MyRowsMdx = MyRowsMdx & Generate
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         ' The name is added before the call, so hierarchy k receives the unique
                         ' names of hierarchies 0 through k, its own included.
                         Strings.Add(mvarParserHeirarchies(Count).UniqueName)
@@ -331,23 +331,23 @@ Partial Public Class ParserDesigner
 
                 CrossJoin = CrossJoin + ")|"
 
-                ' As in the Generate branch, the test and loops go by Count while the branch was
-                ' picked by AvailableCount.
-                Dim Count1 As Integer = mvarParserHeirarchies.Count - 3
+                ' As in the Generate branch, the test and loops go by AvailableCount, as the branch
+                ' was picked by AvailableCount.
+                Dim Count1 As Integer = mvarParserHeirarchies.AvailableCount - 3
 
                 If Count1 >= 0 Then
 
                     ' One CrossJoin( is opened for each hierarchy after the second. Each is closed
                     ' at the end of a pass of the next loop. With three hierarchies the text is
                     ' CrossJoin(CrossJoin(h0,h1),h2).
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         MyRowsMdx = MyRowsMdx + "CrossJoin|"
                         MyRowsMdx = MyRowsMdx + "(|"
                     Next
                     MyRowsMdx = MyRowsMdx & CrossJoin
 
 
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         MyRowsMdx = MyRowsMdx + ",|"
                         If Not (CPHeirarchies Is Nothing) AndAlso (CPHeirarchies.Count > 0) Then
                             Dim MyParentCPHeirarchy As CPHeirarchy = Me.GetCPHierarchy(mvarParserHeirarchies(Count))
@@ -591,20 +591,20 @@ Partial Public Class ParserDesigner
                 End If
                 Generate = Generate + ")|"
 
-                ' This is the same nesting as in PrepareMdxCommand. With Count 4 the text is
+                ' This is the same nesting as in PrepareMdxCommand. With four available the text is
                 ' Generate(Generate( + Generate(h0,h1) + ,h2) + ,h3).
-                Dim Count1 As Integer = mvarParserHeirarchies.Count - 3
+                Dim Count1 As Integer = mvarParserHeirarchies.AvailableCount - 3
 
                 If Count1 >= 0 Then
                     Dim Strings As New CPStrings
                     Strings.Add(mvarParserHeirarchies(0).UniqueName)
                     Strings.Add(mvarParserHeirarchies(1).UniqueName)
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         MyRowsMdx = MyRowsMdx + "Generate|"
                         MyRowsMdx = MyRowsMdx + "(|"
                     Next
                     MyRowsMdx = MyRowsMdx & Generate
-                    For Count = 2 To mvarParserHeirarchies.Count - 1
+                    For Count = 2 To mvarParserHeirarchies.AvailableCount - 1
                         ' The name is added before the call, so hierarchy k receives names 0
                         ' through k, its own included.
                         Strings.Add(mvarParserHeirarchies(Count).UniqueName)
