@@ -72,19 +72,20 @@ Partial Public Class ParserDesigner
                     End If
                     LevelElements = Split(SE, "||MS€MS||")
                     ' get first item -  Level Name and hold first position Level Name
-                    If LevelElements.Length > 0 Then
+                    If LevelElements.Length > 1 Then
                         Values = New Dictionary(Of String, String)
-                        ' A level with no member-list separator throws here and ends the whole
-                        ' parse.
+                        ' A level with no member-list separator is skipped.
                         MemberElements = Split(LevelElements(1), "||M€M||")
                         For Each MemberItem In MemberElements
                             If String.IsNullOrEmpty(MemberItem) Then
                                 Continue For
                             End If
                             Membervaluepair = Split(MemberItem, "||status€||")
-                            ' A repeated member, or a member without a status separator, throws
-                            ' and stops parsing; keys keep their stored case.
-                            Values.Add(Membervaluepair(0), Membervaluepair(1))
+                            ' A repeated member, or a member without a status separator, is
+                            ' skipped; keys keep their stored case.
+                            If Membervaluepair.Length > 1 AndAlso Not Values.ContainsKey(Membervaluepair(0)) Then
+                                Values.Add(Membervaluepair(0), Membervaluepair(1))
+                            End If
                         Next
                         ParentMembers.Add(LevelElements(0), Values)
                     End If
