@@ -110,6 +110,7 @@ Partial Public Class ParserDesigner
                     ' Pivot dictionary keys are upper case. Hierarchies with no entry contribute
                     ' nothing, including to sDifference.
                     If PivotHcolumns.ContainsKey(chier.UniqueName.ToUpper) = False Then
+                        icount += 1
                         Continue For
                     End If
                     h = chier.Heirarchy
@@ -270,7 +271,7 @@ Partial Public Class ParserDesigner
                     End If
                     ' A lone measure hierarchy needs no All filtering or totals row, so its set is
                     ' used unchanged.
-                    If HeirarchiesColumns.Count = 1 AndAlso HeirarchiesColumns(0).Heirarchy.IsMeasureHierarchy = True Then
+                    If (HeirarchiesColumns.Count = 1 AndAlso HeirarchiesColumns(0).Heirarchy.IsMeasureHierarchy = True) OrElse (String.IsNullOrEmpty(svseperator) AndAlso String.IsNullOrEmpty(svseperator2) AndAlso String.IsNullOrEmpty(sfooter)) Then
                     Else
                         ' Filter drops tuples where the first hierarchy is at its All member.
                         ' Union then adds the single all-totals tuple from sDifference back once.
@@ -292,6 +293,7 @@ Partial Public Class ParserDesigner
             For Each chier In heirarchiesRows
 
                 If PivotHrows.ContainsKey(chier.UniqueName.ToUpper) = False Then
+                    iDimRows += 1
                     Continue For
                 End If
                 h = chier.Heirarchy
@@ -357,9 +359,9 @@ Partial Public Class ParserDesigner
                         If k.Value = "active" Then
                             selement &= k.Key & ", "
 
-                            ' iDimRows counts only the row hierarchies present in PivotHrows. The
-                            ' next hierarchy checked is therefore the next one in the list at that
-                            ' count.
+                            ' iDimRows counts every row hierarchy visited, so it is the index of
+                            ' the current one in heirarchiesRows and the next hierarchy checked is
+                            ' the one after it.
                             If Not h.IsMeasureHierarchy AndAlso iDimRows + 1 <= heirarchiesRows.Count - 1 Then
 
 
