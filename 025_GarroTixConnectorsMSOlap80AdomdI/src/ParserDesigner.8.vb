@@ -363,11 +363,7 @@ Partial Public Class ParserDesigner
                             Dim selectedCpHierarchy As CPHeirarchy = Me.GetCPHierarchy(mvarParserHeirarchies(1))
                             If Not selectedCpHierarchy Is Nothing Then
 
-                                If mvarParserHeirarchies(1).IsMeasure Then
-                                    SubTotalMdxCommand += Me.GetHeirarchyCommandMeasures_SubTotal(mvarParserHeirarchies(1))
-                                Else
-                                    SubTotalMdxCommand += Me.GetHeirarchyCommand(mvarParserHeirarchies(1))
-                                End If
+                                SubTotalMdxCommand += mvarParserHeirarchies(1).GetHeirarchyCommand(selectedCpHierarchy)
                             Else
                                 SubTotalMdxCommand += "{|"
                                 If (mvarParserHeirarchies(1).IsMeasure) Then
@@ -542,11 +538,10 @@ Partial Public Class ParserDesigner
                         Dim CrossJoinIndex As Integer
                         Dim MemberIndex As Integer
                         Dim SubTotalIndex As Integer
-                        ' This is an assignment, not an append. For three or more hierarchies it
-                        ' replaces the prefix built in the first Select Case, including the
-                        ' IsNullableAxis, Filter, Distinct and function openers, so this axis
-                        ' always starts with NON EMPTY.
-                        SubTotalMdxCommand = ",|NON EMPTY |"
+                        ' For three or more hierarchies NON EMPTY is inserted after the leading
+                        ' comma when IsNullableAxis did not add it, keeping the Filter, Distinct
+                        ' and function openers, so this axis always starts with NON EMPTY.
+                        If Not IsNullableAxis Then SubTotalMdxCommand = ",|NON EMPTY |" & SubTotalMdxCommand.Substring(2)
                         ' This opens Count − 1 Generate calls, and each later pass closes one. For
                         ' three hierarchies h0..h2 the shape is Generate(Generate({[Dim 1]},
                         ' CrossJoin({h0.CurrentMember}, {[Dim 2], h1.[Sub Total]})),
