@@ -111,7 +111,7 @@ Partial Public Class ParserDesigner
         ' The first object's axis decides where the supplied pivot goes. Axis 0 (columns) stores
         ' it as PivotHrows, and axis 1 (rows) stores it as PivotHcolumns. Any other value leaves
         ' ParserAxisIndex undefined, and the pivot is not kept.
-        If MyParserObjects.Count > 0 Then
+        If Not MyParserObjects Is Nothing AndAlso MyParserObjects.Count > 0 Then
             If MyParserObjects(0).AxisIndexEnum = 0 Then
                 ParserAxisIndex = ParserAxisIndex.AxisIndexColumns
             ElseIf MyParserObjects(0).AxisIndexEnum = 1 Then
