@@ -6,7 +6,7 @@ Public Class ParserFilterMembers
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
-            Return IndexOf(MyCategory)
+            Return IndexOf(Item(MyCategory.UniqueName))
         End If
     End Function
 
