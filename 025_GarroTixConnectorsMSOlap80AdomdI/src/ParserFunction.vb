@@ -210,7 +210,8 @@ Public Class ParserFunction
         MyFunction.FunctionName = Me.FunctionName
         MyFunction.FunctionStandardOrder = Me.FunctionStandardOrder
         MyFunction.FunctionExpression = Me.FunctionExpression
-        MyFunction.WithExpression = Me.WithExpression
+        MyFunction.FunctionHelperExpression = Me.FunctionHelperExpression
+        MyFunction.WithExpression = mvarWithExpression
         MyFunction.WithMemberExpression = Me.WithMemberExpression
 
         If Not (Me.FunctionParameters Is Nothing) AndAlso (Me.FunctionParameters.Count >= 0) Then
