@@ -35,6 +35,9 @@ Public Class ParserHeirarchies
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
+            For i As Integer = 0 To Count - 1
+                If Item(i).UniqueName.Equals(MyCategory.UniqueName) Then Return i
+            Next
             Return IndexOf(MyCategory)
         End If
     End Function
