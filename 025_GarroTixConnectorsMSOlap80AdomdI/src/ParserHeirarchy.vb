@@ -299,13 +299,21 @@ Public Class ParserHeirarchy
             strTemp = ""
             strTemp = strTemp + "CrossJoin|"
             strTemp = strTemp + "(|"
-            strTemp = strTemp + "{|"
-            strTemp = strTemp + MyCPHeirarchies.Item(0) + ".CurrentMember|"
-            strTemp = strTemp + "}|"
+            If MyCPHeirarchies.Item(0).Equals(Me.UniqueName) Then
+                strTemp = strTemp + Me.Expression + "|"
+            Else
+                strTemp = strTemp + "{|"
+                strTemp = strTemp + MyCPHeirarchies.Item(0) + ".CurrentMember|"
+                strTemp = strTemp + "}|"
+            End If
             strTemp = strTemp + ",|"
-            strTemp = strTemp + "{|"
-            strTemp = strTemp + MyCPHeirarchies.Item(1) + ".CurrentMember|"
-            strTemp = strTemp + "}|"
+            If MyCPHeirarchies.Item(1).Equals(Me.UniqueName) Then
+                strTemp = strTemp + Me.Expression + "|"
+            Else
+                strTemp = strTemp + "{|"
+                strTemp = strTemp + MyCPHeirarchies.Item(1) + ".CurrentMember|"
+                strTemp = strTemp + "}|"
+            End If
             strTemp = strTemp + ")|"
             If MyCPHeirarchies.Count - 3 >= 0 Then
                 ' Opens one nested CrossJoin per name from position 2 on, so the final text closes
@@ -318,9 +326,8 @@ Public Class ParserHeirarchy
                 Next
             End If
             GetGenerateCommandWithoutSet = GetGenerateCommandWithoutSet + strTemp
-            ' Only positions from 2 on are compared with UniqueName. The first two names always
-            ' become {name.CurrentMember} sets, even when one of them is this hierarchy, and then
-            ' this hierarchy's members never appear in the text.
+            ' Every position is compared with UniqueName, and the matching one becomes this
+            ' hierarchy's member set.
             For i = 2 To MyCPHeirarchies.Count - 1
                 GetGenerateCommandWithoutSet = GetGenerateCommandWithoutSet + ",|"
                 If MyCPHeirarchies.Item(i).Equals(Me.UniqueName) Then
@@ -518,7 +525,7 @@ Public Class ParserHeirarchy
             strTemp = ""
             GetNonEmptyCrossJoinGenerateCommandWithoutSet = GetNonEmptyCrossJoinGenerateCommandWithoutSet + "NonEmptyCrossjoin|"
             GetNonEmptyCrossJoinGenerateCommandWithoutSet = GetNonEmptyCrossJoinGenerateCommandWithoutSet + "(|"
-            ' Unlike the CrossJoin overloads, every position here is compared with UniqueName,
+            ' As in the CrossJoin overloads, every position here is compared with UniqueName,
             ' including 0 and 1. The sets are listed flat, in the order of MyCPHeirarchies.
             For i = 0 To MyCPHeirarchies.Count - 1
                 If strTemp <> "" Then
@@ -632,13 +639,21 @@ Public Class ParserHeirarchy
             strTemp = ""
             strTemp = strTemp + "CrossJoin|"
             strTemp = strTemp + "(|"
-            strTemp = strTemp + "{|"
-            strTemp = strTemp + MyCPHeirarchies.Item(0) + ".CurrentMember|"
-            strTemp = strTemp + "}|"
+            If MyCPHeirarchies.Item(0).Equals(Me.UniqueName) Then
+                strTemp = strTemp + "[" + SetName + "]|"
+            Else
+                strTemp = strTemp + "{|"
+                strTemp = strTemp + MyCPHeirarchies.Item(0) + ".CurrentMember|"
+                strTemp = strTemp + "}|"
+            End If
             strTemp = strTemp + ",|"
-            strTemp = strTemp + "{|"
-            strTemp = strTemp + MyCPHeirarchies.Item(1) + ".CurrentMember|"
-            strTemp = strTemp + "}|"
+            If MyCPHeirarchies.Item(1).Equals(Me.UniqueName) Then
+                strTemp = strTemp + "[" + SetName + "]|"
+            Else
+                strTemp = strTemp + "{|"
+                strTemp = strTemp + MyCPHeirarchies.Item(1) + ".CurrentMember|"
+                strTemp = strTemp + "}|"
+            End If
             strTemp = strTemp + ")|"
             If MyCPHeirarchies.Count - 3 >= 0 Then
                 For i = 2 To MyCPHeirarchies.Count - 1
@@ -647,8 +662,8 @@ Public Class ParserHeirarchy
                 Next
             End If
             GetGenerateCommand = GetGenerateCommand + strTemp
-            ' As in the set-free overload, only positions from 2 on are compared with UniqueName.
-            ' A match at position 0 or 1 leaves [SetName] out of the text entirely.
+            ' As in the set-free overload, every position is compared with UniqueName, and a
+            ' match becomes [SetName].
             For i = 2 To MyCPHeirarchies.Count - 1
                 GetGenerateCommand = GetGenerateCommand + ",|"
                 If MyCPHeirarchies.Item(i).Equals(Me.UniqueName) Then
