@@ -120,9 +120,8 @@ Public Class QueryClipBoardMembers
 
     ''' <summary>
     ''' With MyChack False the member is always appended, even if its UniqueName is already present.
-    ''' With True, a UniqueName already present is not added, and the index returned is looked up by
-    ''' the passed object itself; this class does not override Equals, so that index is -1 unless
-    ''' this same instance is already in the list.
+    ''' With True, a UniqueName already present is not added, and the index returned is that of the
+    ''' item already holding that UniqueName.
     ''' </summary>
     Public Overloads Function Add(ByVal MyCategory As QueryClipBoardMember, Optional ByVal MyChack As Boolean = True) As Integer
         If Not MyChack Then
@@ -135,7 +134,7 @@ Public Class QueryClipBoardMembers
                 Me.Insert(Me.List.Count, MyCategory)
                 Return Me.List.Count - 1
             Else
-                Return Me.IndexOf(MyCategory)
+                Return Me.IndexOf(Me.Item(MyCategory.UniqueName))
             End If
         End If
     End Function
