@@ -65,6 +65,7 @@ Partial Public Class CommonRoutines
                         ' between the opening and that quote is removed, so a quoted value
                         ' spanning several lines is joined into one.
                         posCarriage = InStr(pos + Len(regExpReplaceString), FormatQuotedItems, "'" + vbCrLf, vbTextCompare)
+                        If posCarriage = 0 Then Exit Do
                         lastSection = Mid(FormatQuotedItems, posCarriage + 1)
                         replaceString = Mid(FormatQuotedItems, pos, posCarriage - pos + 1)
                         replaceString = Replace(replaceString, vbCrLf, "", , , vbTextCompare)
@@ -84,6 +85,7 @@ Partial Public Class CommonRoutines
                     If pos > 0 Then
                         firstSection = Left(FormatQuotedItems, pos - 1)
                         posCarriage = InStr(pos + Len(regExpReplaceString), FormatQuotedItems, Chr(34) + vbCrLf, vbTextCompare)
+                        If posCarriage = 0 Then Exit Do
                         lastSection = Mid(FormatQuotedItems, posCarriage + 1)
                         replaceString = Mid(FormatQuotedItems, pos, posCarriage - pos + 1)
                         replaceString = Replace(replaceString, vbCrLf, "", , , vbTextCompare)
