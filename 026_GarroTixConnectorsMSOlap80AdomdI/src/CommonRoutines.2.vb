@@ -76,7 +76,7 @@ Partial Public Class CommonRoutines
             ' Numeric axes 0 to 127 written as "ON n" after a space or a line break become "ON
             ' AXIS(n)", and the line break form is joined with a space. With the named axes
             ' above, later steps only need to search for "ON AXIS(".
-            For MyAxisIdx = 0 To 127 Step 1
+            For MyAxisIdx = 127 To 0 Step -1
 
                 MyMdxCommand = Trim(Replace(MyMdxCommand, " ON " & CType(MyAxisIdx, String), " ON AXIS(" & CType(MyAxisIdx, String) & ")", 1, -1, CompareMethod.Text))
 
@@ -308,7 +308,7 @@ Partial Public Class CommonRoutines
 
                     MyColonPos = InStr(1, Trim(Mid$(MySelectCommand, MyClausePos + 1, MyAxisEndPos - MyClausePos)), ",", CompareMethod.Text)
 
-                    Axis(MyQueryPos) = Trim(Mid$(MySelectCommand, MyClausePos + MyColonPos + 1, MyAxisEndPos - MyClausePos))
+                    Axis(MyQueryPos) = Trim(Mid$(MySelectCommand, MyClausePos + MyColonPos + 1, MyAxisEndPos - MyClausePos - MyColonPos))
 
                     Axis(MyQueryPos) = StripLeadingTokens(Axis(MyQueryPos), vbCrLf)
 
@@ -372,12 +372,12 @@ Partial Public Class CommonRoutines
 
                 For MyNextClauseIdx = 0 To MyQueryPos - 1
 
-                    If (MyNextClauseIdx < 10) Then
+                    If (Len(Axis(MyNextClauseIdx)) - InStrRev(Axis(MyNextClauseIdx), "(") < 3) Then
 
                         ' Each slice ends with "ON AXIS(n)", so the axis number is read just
-                        ' before the closing parenthesis. Slices at positions 0 to 9 read one
-                        ' digit, 11 to 99 two, and all others three. A non-numeric read throws
-                        ' and the outer Catch ends parsing.
+                        ' before the closing parenthesis. The digit count, one, two or three,
+                        ' comes from the text after the last opening parenthesis. A non-numeric
+                        ' read throws and the outer Catch ends parsing.
                         If CType(Mid$(Axis(MyNextClauseIdx), Len(Axis(MyNextClauseIdx)) - 1, 1), Integer) = MyClauseIdx Then
 
                             AxisResult(MyClauseIdx) = Left$(Axis(MyNextClauseIdx), InStr(1, Axis(MyNextClauseIdx), "ON AXIS(", CompareMethod.Text) - 1)
@@ -386,7 +386,7 @@ Partial Public Class CommonRoutines
 
                         End If
 
-                    ElseIf (MyNextClauseIdx > 10) And (MyNextClauseIdx < 100) Then
+                    ElseIf (Len(Axis(MyNextClauseIdx)) - InStrRev(Axis(MyNextClauseIdx), "(") = 3) Then
 
                         If CType(Mid$(Axis(MyNextClauseIdx), Len(Axis(MyNextClauseIdx)) - 2, 2), Integer) = MyClauseIdx Then
 
