@@ -239,7 +239,7 @@ Partial Public Class CommonRoutines
                 ' the first comma so the separator between axes is dropped.
                 If AxisCount > 1 Then
                     AxisPosition = InStr(1, Trim(Mid(SelectClause, LastAxisPos + 1, TrailerCount - LastAxisPos)), ",", CompareMethod.Text)
-                    AxisClauses(AxisCount) = Trim(Mid(SelectClause, LastAxisPos + AxisPosition + 1, TrailerCount - LastAxisPos))
+                    AxisClauses(AxisCount) = Trim(Mid(SelectClause, LastAxisPos + AxisPosition + 1, TrailerCount - LastAxisPos - AxisPosition))
                     AxisClauses(AxisCount) = StripLeadingTokens(AxisClauses(AxisCount), Chr(13) & Chr(10))
                     AxisClauses(AxisCount) = StripTrailingTokens(AxisClauses(AxisCount), Chr(13) & Chr(10))
                 Else
