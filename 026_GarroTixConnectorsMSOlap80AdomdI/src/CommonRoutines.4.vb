@@ -279,10 +279,9 @@ Partial Public Class CommonRoutines
             End If
             Return MyQueryMeasures
         Catch ex As Exception
-
+            Throw
         End Try
-        ' Returns Nothing if constructing QueryMeasures failed. Otherwise it returns whatever
-        ' was collected before an exception.
+        ' An exception is passed on to the caller, so no partial measure set is returned.
         Return MyQueryMeasures
     End Function
 
