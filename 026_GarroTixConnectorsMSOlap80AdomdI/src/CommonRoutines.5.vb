@@ -241,6 +241,18 @@ Partial Public Class CommonRoutines
                 OptimizeMdxCommand = Replace(OptimizeMdxCommand, vbTab, Space(3))
                 OptimizeMdxCommand = OptimizeMdxCommand.Trim
 
+                ' Each pass strips only one space after a line break, so an indent of three
+                ' spaces needs three passes.
+                Do While (True)
+                    Find = InStr(1, OptimizeMdxCommand, vbNewLine & " ", CompareMethod.Text)
+                    If Find > 0 Then
+                        OptimizeMdxCommand = Replace(OptimizeMdxCommand, vbNewLine & " ", vbNewLine)
+                        OptimizeMdxCommand = OptimizeMdxCommand.Trim
+                    Else
+                        Exit Do
+                    End If
+                Loop
+
                 ' One Replace pass does not remove every repeat, so the pass repeats until
                 ' none is left. For example, three line breaks become two after the first pass
                 ' and one after the second.
@@ -248,18 +260,6 @@ Partial Public Class CommonRoutines
                     Find = InStr(1, OptimizeMdxCommand, vbNewLine & vbNewLine, CompareMethod.Text)
                     If Find > 0 Then
                         OptimizeMdxCommand = Replace(OptimizeMdxCommand, vbNewLine & vbNewLine, vbNewLine)
-                        OptimizeMdxCommand = OptimizeMdxCommand.Trim
-                    Else
-                        Exit Do
-                    End If
-                Loop
-
-                ' Each pass strips only one space after a line break, so an indent of three
-                ' spaces needs three passes.
-                Do While (True)
-                    Find = InStr(1, OptimizeMdxCommand, vbNewLine & " ", CompareMethod.Text)
-                    If Find > 0 Then
-                        OptimizeMdxCommand = Replace(OptimizeMdxCommand, vbNewLine & " ", vbNewLine)
                         OptimizeMdxCommand = OptimizeMdxCommand.Trim
                     Else
                         Exit Do
@@ -491,7 +491,7 @@ Partial Public Class CommonRoutines
                     If (c1 = " " AndAlso c2 = " ") Then
                     ElseIf (c1 = " " AndAlso c2 = "(") Then
                     ElseIf (c1 = " " AndAlso c2 = "{") Then
-                    ElseIf (c1 = " " AndAlso c2 = vbCrLf) Then
+                    ElseIf (c1 = " " AndAlso (c2 = vbCr OrElse c2 = vbLf)) Then
                     ElseIf (c1 = " " AndAlso c2 = vbTab) Then
                     ElseIf (c1 = " " AndAlso c3 = "(") Then
                     ElseIf (c1 = " " AndAlso c3 = "{") Then
@@ -507,7 +507,7 @@ Partial Public Class CommonRoutines
         Next
         ' The last character is appended without any blank test, so a trailing space after
         ' trimming cannot occur here.
-        myWork2 = myWork2 & myWork(myWork.Length - 1)
+        If myWork.Length > 1 Then myWork2 = myWork2 & myWork(myWork.Length - 1)
         ' Escaped "]]" brackets are restored only after scanning, so the bracket tracking
         ' above never sees them.
         myWork2 = DoubleSquareBrackets_BringBack(myWork2)
