@@ -368,13 +368,6 @@ Partial Public Class CommonRoutines
             If Not myCellSet Is Nothing Then
                 If myCellSet.Axes(0).Positions.Count > 0 Then
                     HierarchyName = myCellSet.Item(0).Value
-                    If InStr(HierarchyName, "].[") > 0 Then
-                        HierarchyName = Left(HierarchyName, InStr(HierarchyName, "].["))
-                    Else
-                        If InStr(HierarchyName, "].&[") > 0 Then
-                            HierarchyName = Left(HierarchyName, InStr(HierarchyName, "].&["))
-                        End If
-                    End If
                     Return HierarchyName
                 Else
                     Return ""
@@ -424,13 +417,6 @@ Partial Public Class CommonRoutines
             If Not myCellSet Is Nothing Then
                 If myCellSet.Axes(0).Positions.Count > 0 Then
                     TmpMemberName = myCellSet.Item(0).Value
-                    If InStr(TmpMemberName, "].[") > 0 Then
-                        TmpMemberName = Left(TmpMemberName, InStr(TmpMemberName, "].["))
-                    Else
-                        If InStr(TmpMemberName, "].&[") > 0 Then
-                            TmpMemberName = Left(TmpMemberName, InStr(TmpMemberName, "].&["))
-                        End If
-                    End If
                     Return TmpMemberName
                 Else
                     Return ""
