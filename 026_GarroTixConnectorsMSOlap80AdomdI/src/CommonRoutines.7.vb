@@ -712,6 +712,7 @@ Partial Public Class CommonRoutines
             End If ' If V IsNot Nothing Then
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
