@@ -39,7 +39,7 @@ Partial Public Class CommonRoutines
         TokenString = Trim(ReplaceIfToken(TokenString, "ON CHAPTERS", "ON AXIS(4)", True))
 
         ' Numeric axes from 0 to 127 are matched without regard to case.
-        For i = 0 To 127
+        For i = 127 To 0 Step -1
             TokenString = Trim(Replace(TokenString, " ON " & CStr(i), " ON AXIS(" & CStr(i) & ")", , , vbTextCompare))
             TokenString = Trim(Replace(TokenString, vbCrLf & "ON " & CStr(i), " ON AXIS(" & CStr(i) & ")", , , vbTextCompare))
         Next
