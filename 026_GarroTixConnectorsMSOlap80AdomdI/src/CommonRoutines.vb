@@ -58,7 +58,7 @@ Partial Public Class CommonRoutines
             MyMdxCommand = Trim(Replace(MyMdxCommand, "ON CHAPTERS", "ON AXIS(4)", , , vbTextCompare))
             ' Bare axis numbers 0 to 127 are rewritten to AXIS(n), whether they follow a space
             ' or start a new line.
-            For Counter = 0 To 127
+            For Counter = 127 To 0 Step -1
                 MyMdxCommand = Trim(Replace(MyMdxCommand, " ON " & CStr(Counter), " ON AXIS(" & CStr(Counter) & ")", , , vbTextCompare))
                 MyMdxCommand = Trim(Replace(MyMdxCommand, vbCrLf & "ON " & CStr(Counter), " ON AXIS(" & CStr(Counter) & ")", , , vbTextCompare))
             Next Counter
@@ -177,7 +177,7 @@ Partial Public Class CommonRoutines
                 ' two axes keep their comma until the loop below.
                 If AxisCounter > 1 Then
                     w = InStr(1, Trim(Mid(MyTempSelectClause, E + 1, q - E)), ",", vbTextCompare)
-                    MyAxisDefinitions(AxisCounter) = Trim(Mid(MyTempSelectClause, E + w + 1, q - E))
+                    MyAxisDefinitions(AxisCounter) = Trim(Mid(MyTempSelectClause, E + w + 1, q - E - w))
                     MyAxisDefinitions(AxisCounter) = StripLeadingTokens(MyAxisDefinitions(AxisCounter), vbCrLf)
                     MyAxisDefinitions(AxisCounter) = StripTrailingTokens(MyAxisDefinitions(AxisCounter), vbCrLf)
                 Else
@@ -211,17 +211,17 @@ Partial Public Class CommonRoutines
             ReDim Preserve MyResultAxisDefinitions(AxisCounter - 1)
             For Counter = 0 To AxisCounter - 1
                 ' Finds the definition whose number, read just before the closing ")", equals
-                ' Counter. The digit count depends on the position z: one digit below 10, two
-                ' for 11 to 99, otherwise three. For "b ON AXIS(1)", Len = 12 and Mid(s, 11,
+                ' Counter. The digit count follows where "(" sits before the closing ")": one,
+                ' two, otherwise three. For "b ON AXIS(1)", Len = 12 and Mid(s, 11,
                 ' 1) = "1".
                 For z = 0 To AxisCounter - 1
-                    If z < 10 Then
+                    If Mid(MyAxisDefinitions(z), Len(MyAxisDefinitions(z)) - 2, 1) = "(" Then
                         If CInt(Mid(MyAxisDefinitions(z), Len(MyAxisDefinitions(z)) - 1, 1)) = Counter Then
                             ' Only the set expression before "ON AXIS(" is kept.
                             MyResultAxisDefinitions(Counter) = Left(MyAxisDefinitions(z), InStr(1, MyAxisDefinitions(z), "ON AXIS(", vbTextCompare) - 1)
                             GoTo CheckNextAxisCounter
                         End If
-                    ElseIf z > 10 And z < 100 Then
+                    ElseIf Mid(MyAxisDefinitions(z), Len(MyAxisDefinitions(z)) - 3, 1) = "(" Then
                         If CInt(Mid(MyAxisDefinitions(z), Len(MyAxisDefinitions(z)) - 2, 2)) = Counter Then
                             MyResultAxisDefinitions(Counter) = Left(MyAxisDefinitions(z), InStr(1, MyAxisDefinitions(z), "ON AXIS(", vbTextCompare) - 1)
                             GoTo CheckNextAxisCounter
