@@ -2115,8 +2115,7 @@ Public Class QueryDrillDown
         Dim mvarMdxInsert As String = String.Empty
         Dim mvarCurrentMeasure As QueryMeasure = Nothing
 
-        ' Any exception inside this block is caught silently. The method then returns whatever
-        ' mvarMdxCommand held, which is empty unless GetInsertDimensionMdx had already returned.
+        ' Any exception inside this block is passed on to the caller.
         Try
             mvarCurrentMeasure = MyTableCell.QueryMeasure
 
@@ -2248,7 +2247,7 @@ Public Class QueryDrillDown
                 mvarMdxCommand = mvarMdxCommand & vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & Me.QueryResult.CellPropertiesClause
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         Return mvarMdxCommand
 
@@ -2466,8 +2465,7 @@ Public Class QueryDrillDown
         Dim mvarMdxInsert As String = String.Empty
         Dim mvarCurrentMeasure As QueryMeasure = Nothing
 
-        ' Exceptions are swallowed here as in the Best variant. The caller sees an empty string or
-        ' whatever was assigned before the failure.
+        ' Exceptions are passed on to the caller as in the Best variant.
         Try
             mvarCurrentMeasure = MyTableCell.QueryMeasure
 
@@ -2582,7 +2580,7 @@ Public Class QueryDrillDown
                 mvarMdxCommand = mvarMdxCommand & vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & Me.QueryResult.CellPropertiesClause
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         Return mvarMdxCommand
 
@@ -2683,8 +2681,8 @@ Public Class QueryDrillDown
             End If
 
         Else
-            ' With only a column axis, the column set itself is filtered. The tuple is still built
-            ' from the cell's column-axis members.
+            ' With only a column axis, the column set itself is filtered. The tuple takes only the
+            ' cell's row-axis members, so the measure is evaluated for each column in turn.
             If mvarAxis0Members <> "" Then
                 If Me.QueryResult.WithClause <> "" Then
                     mvarMdxCommand = mvarMdxCommand & "WITH|" & Me.QueryResult.WithClause & "|"
@@ -2702,7 +2700,7 @@ Public Class QueryDrillDown
                 If Not MyTableCell.CellMembers Is Nothing Then
                     If MyTableCell.CellMembers.Count > 0 Then
                         For Each mvarSubMember In MyTableCell.CellMembers
-                            If mvarSubMember.TableAxis = TableAxisIndexEnum.AxisIndexColumn Then
+                            If mvarSubMember.TableAxis = TableAxisIndexEnum.AxisIndexRow Then
                                 If mvarMemberFilter <> "" Then
                                     mvarMemberFilter = mvarMemberFilter & ","
                                 End If
@@ -2850,7 +2848,7 @@ Public Class QueryDrillDown
                 If Not MyTableCell.CellMembers Is Nothing Then
                     If MyTableCell.CellMembers.Count > 0 Then
                         For Each mvarSubMember In MyTableCell.CellMembers
-                            If mvarSubMember.TableAxis = TableAxisIndexEnum.AxisIndexColumn Then
+                            If mvarSubMember.TableAxis = TableAxisIndexEnum.AxisIndexRow Then
                                 If mvarMemberFilter <> "" Then
                                     mvarMemberFilter = mvarMemberFilter & ","
                                 End If
