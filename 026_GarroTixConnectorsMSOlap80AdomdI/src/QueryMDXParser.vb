@@ -224,7 +224,7 @@ Public Class QueryMDXParser
 
                             'remove this
                             'line break, blank
-                            If ([cChar] = " "c) And (cPrevChar = vbCrLf) Then
+                            If ([cChar] = " "c) And (cPrevChar = ControlChars.Lf) Then
                                 needAdd = False
                             End If
 
@@ -276,7 +276,9 @@ Public Class QueryMDXParser
 
         Next
         'add last char
-        strNewSelect = strNewSelect + strTmpSelect(strTmpSelect.Length - 1)
+        If (strTmpSelect.Length > 1) Then
+            strNewSelect = strNewSelect + strTmpSelect(strTmpSelect.Length - 1)
+        End If
 
 
         strNewSelect = DoubleSquareBrackets_BringBack(strNewSelect)
@@ -322,7 +324,7 @@ Public Class QueryMDXParser
                 End If
             Next
 
-            If ((startLength <> endLength) AndAlso (startLength < endLength)) Then
+            If ((startLength <> endLength) AndAlso (startLength < endLength) AndAlso Not strTmpFrom.Trim().StartsWith("(")) Then
                 'move to the brackets content
                 Try
                     strTmpFrom = strTmpFrom.Substring(startLength, (endLength - startLength + 1))
@@ -654,7 +656,7 @@ Public Class QueryMDXParser
 
             ' Each read of InnerQuery in this block may parse the FROM clause again. The
             ' subquery keeps its axes and WHERE, but its WITH clause is not carried over.
-            strMdx = strMdx + "[|"
+            strMdx = strMdx + "(|"
             strMdx = strMdx + "SELECT|"
 
             If Not (Me.InnerQuery.Axis0Clause = "") Then
@@ -674,7 +676,7 @@ Public Class QueryMDXParser
             If Not (Me.InnerQuery.WhereClause = "") Then
                 strMdx = strMdx + "WHERE|" + Me.InnerQuery.WhereClause
             End If
-            strMdx = strMdx + "]|"
+            strMdx = strMdx + ")|"
         Else
             strMdx = strMdx + "[" + MyCubeName + "]|"
         End If
