@@ -149,14 +149,14 @@ Partial Public Class QueryResult
                     tempString &= "{|"
                     If CType(allMembers(0), QueryTableParserMembers).Count > 0 Then
                         tempString &= CType(allMembers(0), QueryTableParserMembers).GetHeirarchyCommand(False)
-                        mdxCommand &= "|"
+                        tempString &= "|"
                     End If
                     tempString &= "}|"
                     tempString &= ",|"
                     tempString &= "{|"
                     If CType(allMembers(1), QueryTableParserMembers).Count > 0 Then
                         tempString &= CType(allMembers(1), QueryTableParserMembers).GetHeirarchyCommand(False)
-                        mdxCommand &= "|"
+                        tempString &= "|"
                     End If
                     tempString &= "}|"
                     tempString &= ")|"
@@ -288,14 +288,14 @@ Partial Public Class QueryResult
                     tempString &= "{|"
                     If CType(allMembers(0), QueryTableParserMembers).Count > 0 Then
                         tempString &= CType(allMembers(0), QueryTableParserMembers).GetHeirarchyCommand(False)
-                        mdxCommand &= "|"
+                        tempString &= "|"
                     End If
                     tempString &= "}|"
                     tempString &= ",|"
                     tempString &= "{|"
                     If CType(allMembers(1), QueryTableParserMembers).Count > 0 Then
                         tempString &= CType(allMembers(1), QueryTableParserMembers).GetHeirarchyCommand(False)
-                        mdxCommand &= "|"
+                        tempString &= "|"
                     End If
                     tempString &= "}|"
                     tempString &= ")|"
