@@ -48,7 +48,7 @@ Partial Public Class QueryResult
             End If
 
             'Check query result
-            If mvarCellSet.Axes(0) Is Nothing Then
+            If mvarCellSet.Axes.Count > 0 AndAlso mvarCellSet.Axes(0) Is Nothing Then
                 mvarLastError = New ErrorInfo.ApplicationError(ErrorTypeEnum.dmError, ErrorSeverityEnum.dmUnexpectedError, 1, "Cellset Axes(0) is not defined.", _
                                           DECLARED_MODULE_NAME, "Class: QueryResult" & vbCrLf & "Function: PrepareCompleteGridInfo()")
 
@@ -717,14 +717,14 @@ Partial Public Class QueryResult
                     MyMdxCommand_Temp1 &= "{|"
                     If CType(MyOrFilterCellMembers(0), QueryAdomdCellMembers).Count > 0 Then
                         MyMdxCommand_Temp1 &= CType(MyOrFilterCellMembers(0), QueryAdomdCellMembers).GetHeirarchyCommand
-                        MyMdxCommand &= "|"
+                        MyMdxCommand_Temp1 &= "|"
                     End If
                     MyMdxCommand_Temp1 &= "}|"
                     MyMdxCommand_Temp1 &= ",|"
                     MyMdxCommand_Temp1 &= "{|"
                     If CType(MyOrFilterCellMembers(1), QueryAdomdCellMembers).Count > 0 Then
                         MyMdxCommand_Temp1 &= CType(MyOrFilterCellMembers(1), QueryAdomdCellMembers).GetHeirarchyCommand
-                        MyMdxCommand &= "|"
+                        MyMdxCommand_Temp1 &= "|"
                     End If
                     MyMdxCommand_Temp1 &= "}|"
                     MyMdxCommand_Temp1 &= ")|"
