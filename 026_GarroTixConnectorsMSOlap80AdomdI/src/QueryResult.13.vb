@@ -239,10 +239,10 @@ Partial Public Class QueryResult
         PrepareFailed
         PrepareCompleted
         ''' <summary>
-        ''' Numbering restarts here. The Display values share 1 to 4 with the Prepare values, and
-        ''' the DataArray values run from 5 to 8.
+        ''' Numbering continues here. The Display values run from 5 to 8, and
+        ''' the DataArray values run from 9 to 12.
         ''' </summary>
-        DisplayStarted = 1
+        DisplayStarted
         DisplayStopped
         DisplayFailed
         DisplayCompleted
@@ -259,10 +259,10 @@ Partial Public Class QueryResult
         LastError = PrepareFailed
         dmError = PrepareFailed
         ' Changes the upper parts raise that had no value here; each gets its own.
-        Grid = 9
-        HitTestChanged = 10
-        DisplayOptionsChanged = 11
-        CopyObjectInfo = 12
+        Grid = 13
+        HitTestChanged = 14
+        DisplayOptionsChanged = 15
+        CopyObjectInfo = 16
         ' Names the upper parts use for the same values.
         State_Error = PrepareFailed
         Error_LastError = PrepareFailed
