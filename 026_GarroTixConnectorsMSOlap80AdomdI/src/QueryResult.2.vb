@@ -43,7 +43,7 @@ Partial Public Class QueryResult
                 If prevChar = " " Then
                 ElseIf myChar = " " AndAlso prevChar = "(" Then
                 ElseIf myChar = " " AndAlso prevChar = "{" Then
-                ElseIf myChar = " " AndAlso prevChar = vbCrLf Then
+                ElseIf myChar = " " AndAlso prevChar = vbLf Then
                 ElseIf myChar = " " AndAlso prevChar = vbTab Then
                 ElseIf myChar = " " AndAlso nextChar = "(" Then
                 ElseIf myChar = " " AndAlso nextChar = "{" Then
@@ -56,7 +56,7 @@ Partial Public Class QueryResult
                 result &= myChar
             End If
         Next
-        result &= workString(workString.Length - 1)
+        If workString.Length > 1 Then result &= workString(workString.Length - 1)
         ' Bracket tracking ran on the text with doubled brackets removed, so BringBack must
         ' stay after the scan.
         result = DoubleSquareBrackets_BringBack(result)
@@ -622,9 +622,9 @@ Partial Public Class QueryResult
                                                 memberName = clauses(i).Substring(1, InStr(clauses(i), "'", CompareMethod.Text))
                                                 If memberName <> "" Then
                                                     ' A member whose name text holds "[Measures]" is
-                                                    ' left out, and this test is case-sensitive, so only
+                                                    ' left out, whatever its letter case, so only
                                                     ' non-measure calculated members are collected.
-                                                    If Not memberName.Contains("[Measures]") Then mvarWithMemberClauses.Add(clauses(i))
+                                                    If memberName.IndexOf("[Measures]", StringComparison.OrdinalIgnoreCase) < 0 Then mvarWithMemberClauses.Add(clauses(i))
                                                 End If
                                             End If
                                         End If
