@@ -303,7 +303,7 @@ Partial Public Class QueryResult
 			Select Case mvarDisplayMode
 				Case DisplayModeEnum.dmPivot_AxisSet, DisplayModeEnum.dmPivot_AxisAttributeSet
 					' dimensions from cols.
-					If Me.CPColumnQueryHierarchies Is Nothing OrElse Me.CPColumnQueryHierarchies.Count <= 0 Then Exit Select
+					If Not Me.CPColumnQueryHierarchies Is Nothing AndAlso Me.CPColumnQueryHierarchies.Count > 0 Then
 					For Each CHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPColumnQueryHierarchies
 						If MyIncludeMeasureHirarchy Then
 							MyColumnHeirarchies.Add(CHier.UniqueName)
@@ -313,6 +313,7 @@ Partial Public Class QueryResult
 							End If
 						End If
 					Next
+					End If
 					If Me.CPRowQueryHierarchies Is Nothing OrElse Me.CPRowQueryHierarchies.Count <= 0 Then Exit Select
 					For Each rHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPRowQueryHierarchies
 						If MyIncludeMeasureHirarchy Then
@@ -325,7 +326,7 @@ Partial Public Class QueryResult
 					Next
 				Case DisplayModeEnum.dmPivot_manual
 					' dimensions from cols.
-					If Me.mvarTableColumnParser Is Nothing OrElse Me.mvarTableColumnParser.Hierarchies Is Nothing OrElse Me.mvarTableColumnParser.Hierarchies.Count <= 0 Then Exit Select
+					If Not Me.mvarTableColumnParser Is Nothing AndAlso Not Me.mvarTableColumnParser.Hierarchies Is Nothing AndAlso Me.mvarTableColumnParser.Hierarchies.Count > 0 Then
 					For Each PHier As QueryTableParserHeirarchy In Me.mvarTableColumnParser.Hierarchies
 						If MyIncludeMeasureHirarchy Then
 							MyColumnHeirarchies.Add(PHier.HiearchyUniqueName)
@@ -335,6 +336,7 @@ Partial Public Class QueryResult
 							End If
 						End If
 					Next
+					End If
 					If Me.mvarTableRowParser Is Nothing OrElse Me.mvarTableRowParser.Hierarchies Is Nothing OrElse Me.mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Select
 					For Each PHier As QueryTableParserHeirarchy In Me.mvarTableRowParser.Hierarchies
 						If MyIncludeMeasureHirarchy Then
@@ -347,7 +349,7 @@ Partial Public Class QueryResult
 					Next
 			End Select
 		Catch ex As Exception
-
+			Throw
 		End Try
 	End Sub
 
