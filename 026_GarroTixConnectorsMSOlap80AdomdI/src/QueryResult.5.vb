@@ -474,8 +474,7 @@ Partial Public Class QueryResult
 
         'check for rows first
         Try
-            ' Exceptions during the scan are swallowed. Members added before the failure stay in
-            ' the collection and still decide the reported axis.
+            ' Exceptions during the scan are passed on to the caller.
             If Not mvarRowAxis Is Nothing Then
                 For Each MyPosition In mvarRowAxis.Positions
                     For Each MyMember In MyPosition.Members
@@ -487,7 +486,7 @@ Partial Public Class QueryResult
                 Next
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
         ' Rows take precedence. The column axis is scanned only when the rows gave no members, so
@@ -519,7 +518,7 @@ Partial Public Class QueryResult
 
     ''' <summary>
     ''' Parser-based counterpart of the overload above, with the same ByRef creation, clearing,
-    ''' row-first order and swallowed exceptions.
+    ''' row-first order and exception handling.
     ''' </summary>
     Public Overridable Sub ExtractDimensionMembers(ByRef MyH As Server.Heirarchy, _
                                                     ByRef MyMembers As QueryTableParserMembers, _
@@ -562,7 +561,7 @@ Partial Public Class QueryResult
                 Next
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
         If MyMembers.Count > 0 Then
