@@ -73,8 +73,7 @@ Partial Public Class QueryResult
         Dim mdx_sb As String = ""
         Dim mdx_prop_string As String = ""
         Dim where_condition As String = ""
-        ' Any exception is caught and ignored. The caller then receives the text built so far,
-        ' which has not gone through OptimizeMdxCommand.
+        ' Any exception is passed on to the caller, so no partly built text is returned.
         Try
             ' When a WITH clause already exists, the new expression is appended to it and the
             ' combined text goes through GetWithMdx. Without an existing clause, the
@@ -429,6 +428,7 @@ Partial Public Class QueryResult
                     mdx_sb = CommonRoutines.OptimizeMdxCommand(mdx_sb)
             End Select
         Catch ex As Exception
+            Throw
         End Try
         Return mdx_sb
     End Function
@@ -557,6 +557,7 @@ Partial Public Class QueryResult
                     mdx_sb = CommonRoutines.OptimizeMdxCommand(mdx_sb)
             End Select
         Catch ex As Exception
+            Throw
         End Try
         Return mdx_sb
     End Function
