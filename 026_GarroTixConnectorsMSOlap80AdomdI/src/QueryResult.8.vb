@@ -521,7 +521,7 @@ Partial Public Class QueryResult
 
                         End Select
 
-                        AxisMeasureData += QueryAxisObjects(1)(True)
+                        AxisMeasureData = QueryAxisObjects(1)(True)
 
 
                         If (AxisMeasureData <> "") Then
@@ -692,9 +692,11 @@ Partial Public Class QueryResult
 
                 End Select
 
-                ' This needs at least one entry in QueryAxisObjects even when column sets are
-                ' given. Otherwise the exception ends the build early.
-                AxisMeasureData += QueryAxisObjects(0)(True)
+                ' The existing axis 0 property list is added only when an axis 0 already
+                ' exists in QueryAxisObjects.
+                If QueryAxisObjects.Count > 0 Then
+                    AxisMeasureData += QueryAxisObjects(0)(True)
+                End If
 
                 If AxisMeasureData <> "" Then
                     QueryString += "DIMENSION PROPERTIES|"
@@ -796,7 +798,7 @@ Partial Public Class QueryResult
 
                     End Select
 
-                    AxisMeasureData += QueryAxisObjects(1)(True)
+                    AxisMeasureData = QueryAxisObjects(1)(True)
 
 
                     If AxisMeasureData <> "" Then
