@@ -91,8 +91,8 @@ Partial Public Class QueryResult
                     End Select
 
                     ' The column case reads the first axis object without checking Count. When
-                    ' there are no axis objects the exception goes to the Catch, and the text
-                    ' built so far is returned.
+                    ' there are no axis objects the exception goes to the Catch, and an empty
+                    ' string is returned.
                     myDimensionProperties &= Me.QueryAxisObjects(0)(True)
                     If myDimensionProperties <> "" Then
                         myMdx &= "DIMENSION PROPERTIES|"
@@ -197,10 +197,10 @@ Partial Public Class QueryResult
             End Select
 
         Catch ex As Exception
+            myMdx = ""
         End Try
 
-        ' After an exception this returns the partial text as it was at the failure point, not
-        ' passed through OptimizeMdxCommand.
+        ' After an exception this returns an empty string, never partial text.
         Return myMdx
     End Function
 
