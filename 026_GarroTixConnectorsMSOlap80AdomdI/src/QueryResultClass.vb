@@ -199,9 +199,9 @@ Partial Public Class QueryResult
         ' unique name. A member equal to the default adds nothing, and Equals here compares
         ' case-sensitively.
         If Me.WhereClause <> "" Then
-            ' Any exception while walking the filter axis is swallowed, including one raised when
-            ' mvarSelectedCube is Nothing. Entries added before the failure stay, later ones are
-            ' lost, and the collections are still stored below.
+            ' Any exception while walking the filter axis, including one raised when
+            ' mvarSelectedCube is Nothing, is passed on to the caller, and the collections are
+            ' not stored below.
             Try
                 If Me.CellSet.FilterAxis IsNot Nothing Then
                     Dim Position As Position
@@ -233,6 +233,7 @@ Partial Public Class QueryResult
                 End If
 
             Catch ex As Exception
+                Throw
             End Try
         End If
 
