@@ -46,6 +46,7 @@ Public Class QueryTableFilter
         MyReturn.mvarMemberKey = mvarMemberKey
         MyReturn.mvarLevel = mvarLevel
         MyReturn.mvarIsUserDefined = mvarIsUserDefined
+        MyReturn.mvarIsRecognizedInMDX = mvarIsRecognizedInMDX
         Return MyReturn
     End Function
 
@@ -178,7 +179,7 @@ Public Class QueryTableFilters
                 Me.Insert(List.Count, MyCategory)
                 Return Me.List.Count - 1
             Else
-                Return Me.IndexOf(MyCategory)
+                Return Me.IndexOf(Me.Item(MyCategory.UniqueName))
             End If
         Else
             Me.Insert(List.Count, MyCategory)
@@ -197,6 +198,10 @@ Public Class QueryTableFilters
                 Me.Insert(List.Count, MyCategory)
                 Return Me.List.Count - 1
             Else
+                Dim index As Integer
+                For index = 0 To Me.Count - 1
+                    If Me.Item(index).Dimension.UniqueName.Equals(MyCategory.Dimension.UniqueName) AndAlso Me.Item(index).MemberKey.ToUpper.Equals(MyCategory.MemberKey.ToUpper) Then Return index
+                Next
                 Return Me.IndexOf(MyCategory)
             End If
         Else
