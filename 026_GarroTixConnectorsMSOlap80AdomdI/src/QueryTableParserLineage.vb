@@ -171,12 +171,10 @@ Public Class QueryTableParserHeirarchy
             Exit Sub
         End If
 
-        ' Every level gets every member of the hierarchy. These are the same member objects,
-        ' not copies, so a change made through one level shows in all of them.
+        ' Every level gets its own copies of the hierarchy's members, each captioned for
+        ' that level's depth.
         For Each tmpLevel As QueryTableParserLevel In TableLevels
-            For Each tmpQueryTableParserMember As QueryTableParserMember In ParserMembers
-                tmpLevel.ParserMembers.Add(tmpQueryTableParserMember)
-            Next
+            tmpLevel.ArrangeMembers(HiearchyUniqueName, mvarParserMembers, DoWeHaveLevel0)
         Next
     End Sub
 
