@@ -17,7 +17,7 @@ Public Class QueryTableParserMembers2
                 Me.Insert(List.Count, MyCategory)
                 Return List.Count - 1
             Else
-                Return Me.IndexOf(MyCategory)
+                Return Me.IndexOf(Me.Item(MyCategory.UniqueName))
             End If
         Else
             Me.Insert(List.Count, MyCategory)
@@ -204,7 +204,7 @@ Public Class QueryTableParserMembers
                 Me.Insert(Count, MyCategory)
                 Return Count - 1
             Else
-                Return Me.IndexOf(MyCategory)
+                Return Me.FindIndex(Function(x) x.UniqueName.Equals(MyCategory.UniqueName))
             End If
         Else
             Me.Insert(Count, MyCategory)
