@@ -85,7 +85,7 @@ Public Class QueryWithMembers
                 Return List.Count - 1
             Else
                 ' --- ritorno l'attuale posizione dell'elemento
-                Return IndexOf(MyCategory)
+                Return IndexOf(Me.Item(MyCategory.UniqueName))
             End If
         Else
             Insert(List.Count, MyCategory)
