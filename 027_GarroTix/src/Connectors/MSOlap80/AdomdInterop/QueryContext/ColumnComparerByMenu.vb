@@ -31,18 +31,16 @@ Public Class ColumnComparerByMenu
         Dim Row2 As Integer = CType(y, Row).Index
         Dim dblV1 As Double = 0.0#
         Dim dblV2 As Double = 0.0#
-        ' If either row has no user data, or holds something other than an ADOMD Cell, the pair
-        ' counts as equal.
-        If mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then Return 0
+        ' If a row has no user data, or holds something other than an ADOMD Cell, its value
+        ' counts as empty.
+        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
 
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell) Then Return 0
-        If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell) Then Return 0
-        ' Only the first row's value decides whether the date comparison is used.
-        If CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then Return CompareDateTime(x, y)
+        ' A date in either row's value decides that the date comparison is used.
+        If (blnCell1 AndAlso CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object))) OrElse (blnCell2 AndAlso CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object))) Then Return CompareDateTime(x, y)
         ' A value that is empty or not numeric stays 0, so it sorts among the zeros.
-        If CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsNumeric(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dblV1 = CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Double)
-        If CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsNumeric(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dblV2 = CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Double)
+        If blnCell1 AndAlso CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsNumeric(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dblV1 = CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Double)
+        If blnCell2 AndAlso CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsNumeric(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dblV2 = CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Double)
 
         Select Case mvarSortMode
             Case SortModeEnum.Ascending
@@ -70,13 +68,11 @@ Public Class ColumnComparerByMenu
         Dim dtV1 As Date = Nothing
         Dim dtV2 As Date = Nothing
 
-        If mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then Return 0
+        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
 
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell) Then Return 0
-        If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell) Then Return 0
-        If CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV1 = CDate(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
-        If CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV2 = CDate(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
+        If blnCell1 AndAlso CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV1 = CDate(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
+        If blnCell2 AndAlso CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV2 = CDate(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
         Select Case mvarSortMode
             Case SortModeEnum.Ascending
                 If Date.Compare(dtV1, dtV2) > 0 Then Return 1
