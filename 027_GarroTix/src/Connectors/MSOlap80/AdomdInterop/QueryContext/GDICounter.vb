@@ -31,8 +31,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         Public ReadOnly Property RegistryGDICount() As Integer
             Get
                 Try
-                    ' If the value is missing, this writes 1500 under LocalMachine before
-                    ' returning it. Any failure, including a failed conversion by CInt, falls back
+                    ' If the value is missing, this returns 1500 without writing anything under
+                    ' LocalMachine. Any failure, including a failed conversion by CInt, falls back
                     ' to 10000.
                     Dim lValue As Object = Me.ReadRegistryValue(RegistryHive.LocalMachine, "Software\Microsoft\Windows NT\CurrentVersion\Windows", "GDIProcessHandleQuota", 1500)
                     If Not lValue Is Nothing Then
@@ -78,8 +78,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 lValue = lKey.GetValue(ItemName)
             End If
             If lValue Is Nothing Then
-                ' Storing the default means later reads find the value without writing again.
-                lKey.SetValue(ItemName, DefaultValue)
+                ' A missing value yields the default, which is not stored.
+                lKey.Close()
+                Return DefaultValue
             End If
             Dim lReceived As Object = lKey.GetValue(ItemName, DefaultValue)
             lKey.Close()
