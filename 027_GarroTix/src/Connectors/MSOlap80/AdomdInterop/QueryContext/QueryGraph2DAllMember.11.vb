@@ -171,11 +171,11 @@ LBSkipp:
                         ' visible. Otherwise the loops below search for the series to attach to.
                         If TempTotal >= 0 AndAlso _
                            CDbl(Data.GetValue(Data.GetUpperBound(0) - Data.GetLowerBound(0) + 1, Index + 1)) > 0 AndAlso _
-                           Grid.Rows(Grid.Rows.Fixed - 1 + (Data.GetUpperBound(0) - Data.GetLowerBound(0))).Visible = True Then
+                           (Grid Is Nothing OrElse Grid.Rows(Grid.Rows.Fixed - 1 + Data.GetUpperBound(0)).Visible = True) Then
                             .AttachMethodData.SeriesIndex = recCount - 1
                         ElseIf TempTotal < 0 AndAlso _
-                            CDbl(Data.GetValue(Data.GetLowerBound(0) + 1, Index + 1)) < 0 AndAlso _
-                            Grid.Rows(Grid.Rows.Fixed - 1 + (Data.GetLowerBound(0) - 1)).Visible = True Then
+                            CDbl(Data.GetValue(Data.GetLowerBound(0), Index + 1)) < 0 AndAlso _
+                            (Grid Is Nothing OrElse Grid.Rows(Grid.Rows.Fixed - 1 + Data.GetLowerBound(0)).Visible = True) Then
                             .AttachMethodData.SeriesIndex = Data.GetLowerBound(0) - 1
                         ElseIf TempTotal >= 0 Then
                             Dim k1 As Integer = 0
@@ -450,7 +450,7 @@ LbStandartForWatterFalls:
                         .AttachMethodData.PointIndex = Indx
                         If TempTotal >= 0 AndAlso CDbl(Data.GetValue(Data.GetUpperBound(0) - Data.GetLowerBound(0) + 1, Indx + 1)) > 0 Then
                             .AttachMethodData.SeriesIndex = Data.GetUpperBound(0) - Data.GetLowerBound(0)
-                        ElseIf TempTotal < 0 AndAlso CDbl(Data.GetValue(Data.GetLowerBound(0) + 1, Indx + 1)) < 0 Then
+                        ElseIf TempTotal < 0 AndAlso CDbl(Data.GetValue(Data.GetLowerBound(0), Indx + 1)) < 0 Then
                             .AttachMethodData.SeriesIndex = Data.GetLowerBound(0) - 1
                         ElseIf TempTotal >= 0 Then
                             Dim k1 As Integer = 0
