@@ -33,11 +33,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim rrObjGr As QueryGraph2DAllMember
 
                 ' Compares "[MEASURES].[" + name + "]" with Measure1UniqueName, ignoring case. If
-                ' nothing matches, the loop variable keeps the last member, so rrObjGr is Nothing
-                ' only when the collection is empty.
+                ' nothing matches, the member at Measure1index is used, as for Obj1p below.
                 For Each rrObjGr In QueryGraphSviMemberiKojeImam
                     If "[MEASURES].[" + rrObjGr.GraphUniqueName.ToUpper + "]" = Measure1UniqueName.ToUpper Then Exit For
                 Next
+                If rrObjGr IsNot Nothing AndAlso "[MEASURES].[" + rrObjGr.GraphUniqueName.ToUpper + "]" <> Measure1UniqueName.ToUpper Then rrObjGr = CType(QueryGraphSviMemberiKojeImam(Measure1index), QueryGraph2DAllMember)
 
                 If rrObjGr Is Nothing Then
                     mvarDataSeries = 2
@@ -72,7 +72,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 If mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisX.ValueLabels.Count > 0 Then mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisX.ValueLabels.Clear()
                 If mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY.ValueLabels.Count > 0 Then mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY.ValueLabels.Clear()
 
-                If (True = False) Then
+                If (True = False) OrElse rrObjGr Is Nothing Then
                 Else
                     For prviMem = 1 To mvarDataSeries
                         ' Data row n maps to grid row Fixed - 1 + n. With one fixed header row,
@@ -187,7 +187,7 @@ Preskoci:
                         Grupa.X.CopyDataIn(dvaNiza)
                         Grupa.Y.CopyDataIn(dvaNizaData)
 
-                        If prviMem <= Me.LegendLabels.Count Then
+                        If prviMem < Me.LegendLabels.Count Then
                             Grupa.Label = Me.LegendLabels.Item(prviMem).Value
                             Grupa.TooltipTextLegend = Me.LegendLabels.Item(prviMem).Value
                         End If
