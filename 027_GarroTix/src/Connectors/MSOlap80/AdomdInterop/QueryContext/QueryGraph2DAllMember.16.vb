@@ -284,6 +284,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ArEndFallY(j) = TempMinMax
                             End If
                         ElseIf ArLineY(j) < 0 AndAlso ArLineY(j - 1) < 0 Then
+                            ArEndY(j) = 0
                             If ArLineY(j) >= ArLineY(j - 1) Then
                                 TempMinMax = -ArLineY(j) + ArLineY(j - 1)
                                 ArRiseY(j) = TempMinMax
@@ -294,6 +295,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ArBaseY(j) = ArLineY(j - 1)
                             End If
                         Else
+                            ArEndY(j) = 0
                             If ArLineY(j) >= ArLineY(j - 1) Then
                                 TempMinMax = ArLineY(j)
                                 ArCrossRiseY(j) = TempMinMax
