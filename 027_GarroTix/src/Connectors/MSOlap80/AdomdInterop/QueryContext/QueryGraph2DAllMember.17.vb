@@ -122,9 +122,11 @@ Partial Public Class QueryGraph2DAllMember
                             End If
                         Else
                             dummyMemberFound = True
-                            ' A column with no setter for the first measure is skipped without
-                            ' writing a value or advancing XIndex. Later columns therefore fill
-                            ' earlier X slots, and the last slots keep their initial 0.
+                            ' A column with no setter for the first measure keeps its initial 0
+                            ' in its X slot. Both indexes still advance, so later columns stay
+                            ' on their own data and X slots.
+                            XIndex += 1
+                            YIndex += 1
                             Continue For
                         End If
                         XIndex += 1
@@ -139,7 +141,7 @@ Partial Public Class QueryGraph2DAllMember
                     If dummyMemberFound Then
                         YvalueToPass = 0
                     Else
-                        ' XIndex counts only columns that had a setter, so it is the 1-based
+                        ' XIndex counts every column, so it is the 1-based
                         ' column read. Rows are read as i + 1 because the data rows start at 1.
                         YvalueToPass = CDbl(Me.QueryGraphSviMemberiKojeImam(Me.Measure1index).Data.GetValue(i + 1, XIndex))
                     End If
@@ -323,6 +325,8 @@ Partial Public Class QueryGraph2DAllMember
                             End If
                         Else
                             dummyMemberFound = True
+                            XIndex += 1
+                            YIndex += 1
                             Continue For
                         End If
 
@@ -465,7 +469,7 @@ Partial Public Class QueryGraph2DAllMember
 
             ' The range leaves 50% headroom past the extreme totals. Totals 40 and 100 give 0 to
             ' 150, totals -20 and -80 give -120 to 0, and totals -10 and 60 give -15 to 90.
-            If LabelMaxValueForStack > 0 AndAlso LabelMinValueForStack > 0 Then
+            If LabelMaxValueForStack >= 0 AndAlso LabelMinValueForStack > 0 Then
                 mvarMinY_Series1 = 0.0#
                 mvarMaxY_Series1 = (LabelMaxValueForStack * 1.5)
             ElseIf LabelMaxValueForStack <= 0 AndAlso LabelMinValueForStack <= 0 Then
@@ -545,7 +549,7 @@ Partial Public Class QueryGraph2DAllMember
             Next
 
             ' Same scaling as above, applied to the Measure1 totals.
-            If LabelMaxValueForStack > 0 AndAlso LabelMinValueForStack > 0 Then
+            If LabelMaxValueForStack >= 0 AndAlso LabelMinValueForStack > 0 Then
                 mvarMinY = 0.0#
                 mvarMaxY = (LabelMaxValueForStack * 1.5)
             ElseIf LabelMaxValueForStack <= 0 AndAlso LabelMinValueForStack <= 0 Then
