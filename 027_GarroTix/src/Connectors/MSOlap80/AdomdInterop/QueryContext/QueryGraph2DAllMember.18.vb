@@ -100,7 +100,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 Dim IndexGroupe As Int32
 
-                For IndexGroupe = 0 To MaksimalniBrojPodatakaMeasure - 1
+                For IndexGroupe = 0 To mojMember1.Data.GetUpperBound(0) - 1
 
                     KoristitiIndexMember1 = Measure1index
                     KoristitiIndexMember2 = Measure2index
@@ -199,7 +199,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                             If Not Me.Grid Is Nothing AndAlso Not Grid.Rows(Grid.Rows.Fixed + BrojGrupeULoopuMember1 - 1).Visible Then Continue For
 
-                            IndexInSeriesCollection += 1
+                            IndexInSeriesCollection = BrojGrupeULoopuMember1
 
                             Try
                                 Dim GS As GroupSetter = Nothing
@@ -268,7 +268,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Series2DoMeZaMeasure = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(mm - 1).ChartData.SeriesList.AddNewSeries()
 
                         Dim X2Measure(mvarDataPoints - 1), Y2Measure(mvarDataPoints - 1) As Double
-                        For k = 1 To BrojGrupaMaxMeasure
+                        For k = 1 To mvarDataPoints
                             X2Measure(k - 1) = k
                         Next
 
@@ -340,7 +340,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim LabelTextBuffer As String = ""
 
 
-                If EkstremnaVrijednostSeries_1_MAX > 0 AndAlso EkstremnaVrijednostSeries_1_MIN > 0 Then
+                If EkstremnaVrijednostSeries_1_MIN > 0 Then
                     mvarMinY_Series1 = 0
                     mvarMaxY_Series1 = EkstremnaVrijednostSeries_1_MAX * 1.5
                 ElseIf EkstremnaVrijednostSeries_1_MAX <= 0 AndAlso EkstremnaVrijednostSeries_1_MIN <= 0 Then
@@ -413,7 +413,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 Next
 
-                If EkstremnaVrijednostSeries_1_MAX > 0 AndAlso EkstremnaVrijednostSeries_1_MIN > 0 Then
+                If EkstremnaVrijednostSeries_1_MIN > 0 Then
                     mvarMinY = 0
                     mvarMaxY = EkstremnaVrijednostSeries_1_MAX * 1.5
                 ElseIf EkstremnaVrijednostSeries_1_MAX <= 0 AndAlso EkstremnaVrijednostSeries_1_MIN <= 0 Then
@@ -577,7 +577,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             If Not Me.Grid Is Nothing AndAlso Not Grid.Rows(Grid.Rows.Fixed + BrojGrupeULoopuMember1 - 1).Visible Then
                                 BrojGrupeULoopuMember2 = 0
                             Else
-                                VrijednostZaIspis = CDbl(Me.Data.GetValue(vBroj, IndexGroupe + 1))
+                                VrijednostZaIspis = CDbl(Me.Data.GetValue(BrojGrupeULoopuMember1, IndexGroupe + 1))
                                 vNewSD.SetValue(VrijednostZaIspis, vBroj, 1)
                                 UkupnaMeasureVrijednost2 += VrijednostZaIspis
                             End If
