@@ -95,12 +95,12 @@ Partial Public Class QueryGraph2DAllMember
             Dim TotalStacked() As Double
             ReDim TotalStacked(RowCount - 1)
 
-            ' Every measure is summed per category, negatives included and hidden grid rows not
+            ' Every positive measure value is summed per category, hidden grid rows not
             ' skipped. The margin is 10% rather than the 20% used elsewhere.
             For i = Data.GetLowerBound(1) To Data.GetUpperBound(1)
                 TotalStacked(i - 1) = 0
                 For j = Data.GetLowerBound(0) To Data.GetUpperBound(0)
-                    TotalStacked(i - 1) = TotalStacked(i - 1) + CDbl(Data.GetValue(j, i))
+                    If CDbl(Data.GetValue(j, i)) >= 0 Then TotalStacked(i - 1) = TotalStacked(i - 1) + CDbl(Data.GetValue(j, i))
                 Next
             Next
 
@@ -152,7 +152,7 @@ Partial Public Class QueryGraph2DAllMember
             Next
 
 
-            mvarMaxY = d1 * 1.1
+            If d1 > 0 Then mvarMaxY = d1 * 1.1 Else mvarMaxY = 0
             ' The minimum drops below zero only for negative data; otherwise the axis starts at 0.
             If d2 < 0 Then mvarMinY = d2 * 1.1 Else mvarMinY = 0
 
