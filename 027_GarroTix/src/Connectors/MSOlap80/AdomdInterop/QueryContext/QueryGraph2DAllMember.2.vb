@@ -128,11 +128,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
             Catch ex As Exception
-
+                Me.mvarIQueryGraph2DStyle.Chart2DControl.EndUpdate()
+                Throw
             End Try
 
-            ' EndUpdate sits outside the Try, so an exception swallowed after BeginUpdate still
-            ' ends the update batch. The early Exit Sub lines return before BeginUpdate, so
+            ' An exception after BeginUpdate ends the update batch in the Catch before it is
+            ' passed on. The early Exit Sub lines return before BeginUpdate, so
             ' nothing is left open on those paths.
             Me.mvarIQueryGraph2DStyle.Chart2DControl.EndUpdate()
         End Sub
@@ -152,7 +153,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         For Each s As KeyValuePair(Of Integer, String) In Me.QueryGraphSviMemberiKojeImam.QueryTResult.GraphExcludedSeriesList
 
                             If Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0 Is Nothing Then
-                                If Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key) Is Nothing Then
+                                If s.Key >= 0 AndAlso s.Key < Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Count AndAlso Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key) Is Nothing Then
                                     Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key).Display = SeriesDisplayEnum.Exclude
                                 End If
                             End If
@@ -171,7 +172,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         For Each s As KeyValuePair(Of Integer, String) In Me.QueryGraphSviMemberiKojeImam.QuerySResult.GraphExcludedSeriesList
 
                             If Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0 Is Nothing Then
-                                If Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key) Is Nothing Then
+                                If s.Key >= 0 AndAlso s.Key < Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Count AndAlso Not Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key) Is Nothing Then
                                     Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Item(s.Key).Display = SeriesDisplayEnum.Exclude
                                 End If
                             End If
@@ -270,7 +271,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
@@ -291,7 +292,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End If
 
             ' The schema dictionary must hold keys 1 to 50 plus 190 and 200. A missing key throws
-            ' KeyNotFoundException, which the caller's Try swallows, and every later chart step is
+            ' KeyNotFoundException, which the caller's Try passes on, and every later chart step is
             ' then skipped.
             qc.DataPoint1Color = dd.Item(1)
             qc.DataPoint2Color = dd.Item(2)
