@@ -295,8 +295,9 @@ Public Class DirectorySearch
         Try
             ' Resolves a DNS-style domain name to the LDAP path of that domain's root entry.
             Dim domainTypeObj As New DirectoryServices.ActiveDirectory.DirectoryContext(ActiveDirectory.DirectoryContextType.Domain, friendlyDomainName)
-            Dim domain As ActiveDirectory.Domain = ActiveDirectory.Domain.GetDomain(domainTypeObj)
-            ldapPath = domain.GetDirectoryEntry.Path
+            Using domain As ActiveDirectory.Domain = ActiveDirectory.Domain.GetDomain(domainTypeObj), domainEntry As DirectoryEntry = domain.GetDirectoryEntry
+                ldapPath = domainEntry.Path
+            End Using
         Catch e As DirectoryServices.DirectoryServicesCOMException
             Throw
         End Try
