@@ -691,16 +691,22 @@ Public Class XmlHandler
         ' deeper containers are not listed.
         mySearcher.SearchScope = SearchScope.OneLevel
 
-        Dim objEnumerator As IEnumerator = mySearcher.FindAll().GetEnumerator()
+        Dim allResults As SearchResultCollection = mySearcher.FindAll()
+        Dim objEnumerator As IEnumerator = allResults.GetEnumerator()
         Do While objEnumerator.MoveNext()
             objSearchResult = CType(objEnumerator.Current, DirectoryServices.SearchResult)
 
 
             ' Keyed by NativeGuid, with sAMAccountName as the value. Every returned user entry
             ' must carry sAMAccountName, or ToString on a missing value raises an exception.
-            namesList.Add(objSearchResult.GetDirectoryEntry().NativeGuid, objSearchResult.GetDirectoryEntry().Properties("sAMAccountName").Value.ToString())
+            Dim userEntry As DirectoryEntry = objSearchResult.GetDirectoryEntry()
+            namesList.Add(userEntry.NativeGuid, userEntry.Properties("sAMAccountName").Value.ToString())
+            userEntry.Dispose()
 
         Loop
+        allResults.Dispose()
+        mySearcher.SearchRoot.Dispose()
+        mySearcher.Dispose()
 
         Return namesList
 
@@ -749,6 +755,8 @@ Public Class XmlHandler
 
         If objADSearchResult Is Nothing Then
             'Object not found throw exception 
+            rootObjADEntry.Dispose()
+            objADSearcher.Dispose()
             Throw New NullReferenceException("unable to locate the distinguishedName for the object " & objectName & " in the " & LdapDomain & " domain")
         Else
 
@@ -763,6 +771,7 @@ Public Class XmlHandler
                 objADGUID = objADEntry.Guid
                 strTempDN = objADGUID.ToString()
             End If
+            objADEntry.Dispose()
 
         End If
 
