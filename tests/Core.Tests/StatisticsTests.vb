@@ -1,8 +1,9 @@
+Imports GarroTix.Common.Network
 Imports GarroTix.Math.Statistics
 Imports GarroTix.Strings
 Imports Xunit
 
-' 021: the statistics behind the range and distribution analyses, and the string helpers.
+' 021: the statistics behind the range and distribution analyses, and the string and network helpers.
 Public Class StatisticsTests
     <Fact>
     Public Sub DescriptiveStatisticsGivesMedianOfOddAndEvenSeries()
@@ -75,6 +76,20 @@ Public Class StatisticsTests
         Assert.StartsWith("_", a)
         Assert.Equal(a.ToUpperInvariant(), a)
         Assert.False(GuidHelper.GetGUID(False, False).StartsWith("_"))
+    End Sub
+
+    <Fact>
+    Public Sub GuidHelperGivesTheWholeGuidWithoutBraces()
+        Dim parsed As Guid
+        Assert.True(Guid.TryParseExact(GuidHelper.GetGUID(), "D", parsed))
+    End Sub
+
+    <Fact>
+    Public Sub DnsHelperTakesFourPartAddressesUpTo255()
+        Assert.True(DnsHelper.IsValidIpAddress("192.168.0.1"))
+        Assert.False(DnsHelper.IsValidIpAddress("192.168.0.1.5"))
+        Assert.False(DnsHelper.IsValidIpAddress("192.168.0.256"))
+        Assert.False(DnsHelper.IsValidIpAddress("192..168.0.1"))
     End Sub
 
     <Fact>
