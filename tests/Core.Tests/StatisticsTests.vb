@@ -23,6 +23,27 @@ Public Class StatisticsTests
     End Sub
 
     <Fact>
+    Public Sub DescriptiveStatisticsGivesSkewKurtosisAndFrequencies()
+        Dim ds As New DescriptiveStatistics(New Double() {2, 4, 4, 4, 5, 5, 7, 9})
+        Assert.Equal(0.818487553, ds.Skew, 8)
+        Assert.Equal(0.940625, ds.Kurtosis, 8)
+        Dim spread As New DescriptiveStatistics(New Double() {0, 2, 4, 6, 8, 10, 10, 0, 5, 5})
+        Assert.Equal(New Integer() {2, 1, 0, 1, 2, 1, 0, 1, 0, 2}, spread.FrequencyInfo.FrequencyValuesNatural)
+    End Sub
+
+    <Fact>
+    Public Sub AnovaAndCorrelationGiveKnownValues()
+        Dim groups(,) As Double = {{6, 8, 13}, {8, 12, 9}, {4, 9, 11}, {5, 11, 8}}
+        Dim vt, vtr, ve, sst, sstr, sse As Double
+        Dim dft, dftr, dfe As Integer
+        Assert.Equal(6.873134328, DescriptiveStatistics.ANOVA(groups, vt, vtr, ve, sst, sstr, sse, dft, dftr, dfe), 8)
+        Assert.Equal(6.873134328, DescriptiveStatistics.ANOVA(groups, vt, vtr, ve, sst, sstr, sse, dft, dftr, dfe), 8)
+        Assert.Equal(33.5, sse, 8)
+        Dim pairs(,) As Double = {{1, 2}, {2, 4}, {3, 5}, {4, 4}, {5, 5}}
+        Assert.Equal(0.774596669, DescriptiveStatistics.CorrelationCoefficient(pairs), 8)
+    End Sub
+
+    <Fact>
     Public Sub SplittedFrequencyRangesMeetAtTheSplitValue()
         Dim ds As New DescriptiveStatistics(New Double() {0, 5, 10, 15, 20, 25, 30, 30, 0, 10})
         Dim ranges As Double(,) = ds.GetSplittedFrequencyRanges(5, 5, 10)
@@ -58,6 +79,32 @@ Public Class StatisticsTests
         Assert.Equal(0.933193, Distribution.NormalCDF(13, 10, 2), 5)
         Assert.Equal(Distribution.NormalCDF(13, 10, 2), Distribution.CDF(13, Distribution.DistributionTypeEnum.Normal, 10, 2), 10)
         Assert.Equal(1 / (2 * System.Math.Sqrt(2 * System.Math.PI)), Distribution.NormalPDF(10, 10, 2), 10)
+    End Sub
+
+    <Fact>
+    Public Sub FrequencyLooksUpTheBinHoldingAValue()
+        Dim ranges(,) As Double = {{0, 0, 1}, {1, 1, 2}, {2, 2, 3}}
+        Dim f As New Frequency(ranges, New Integer() {2, 5, 3}, 1.5, 1.5, 1)
+        Assert.Equal(1.5, f.Data(1))
+        Assert.Equal(1, f.FrequencyIndex(1.5))
+        Assert.Equal(5, f.Frequency(1.5))
+        Assert.Equal(7, f.FrequencyCummulative(1.5))
+        Assert.Equal(0.5, f.FrequencyRelative(1.5), 10)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionFormulasGiveKnownValues()
+        Assert.Equal(0.75, Distribution.CauchyCDF(1, 0, 1), 10)
+        Assert.Equal(0.483941449, Distribution.ChiPDF(1, 0, 1, 3), 8)
+        Assert.Equal(0.135335283, Distribution.GammaPDF(4, 0, 2, 2), 8)
+        Assert.Equal(0.5, Distribution.BetaCV(0, 1, 2, 2).Mean, 10)
+        Assert.Equal(2 * System.Math.Sqrt(2 / System.Math.PI), Distribution.HalfNormalCV(0, 2).Mean, 10)
+        Assert.Equal(System.Math.PI ^ 2 / 4, New Distributions.HyperbolicSecant(0, 1).Variance, 10)
+        Assert.Equal(0.5, New Distributions.Gamma(0, 1, 1).CDF(400, 0, 1, 400), 6)
+        Assert.Equal(0.632120559, GarroTix.Math.NumericLibrary1.SpecialFunctions.IncompleteGamma(1, 1), 8)
+        Assert.Equal(0.842700793, GarroTix.Math.NumericLibrary1.SpecialFunctions.Erf(1), 8)
+        Assert.Equal(1.0, GarroTix.Math.NumericLibrary1.SpecialFunctions.InverseError(0.8427007929497149), 8)
+        Assert.Equal(-0.476936276, GarroTix.Math.NumericLibrary1.SpecialFunctions.InverseError(-0.5), 8)
     End Sub
 
     <Fact>
