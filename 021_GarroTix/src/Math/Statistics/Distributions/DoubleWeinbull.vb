@@ -159,8 +159,8 @@ Public Class DoubleWeinbull
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 Then
             Dim D, E, F As Double
-            E = C / (2 * B) * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1))
-            D = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
+            E = C / (2 * B) * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - A) / B), C - 1))
+            D = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - A) / B), C))
             F = E * System.Math.Exp(D)
             PDF = F
         Else
@@ -187,7 +187,7 @@ Public Class DoubleWeinbull
     Public Overloads Function CDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 Then
             Dim D, Y As Double
-            D = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
+            D = -1 * System.Math.Abs(GarroTix.Math.Statistics.Standard.Power(System.Math.Abs((X - A) / B), C))
             If X <= A Then Y = 0.5 * System.Math.Exp(D) Else Y = 1 - 0.5 * System.Math.Exp(D)
             CDF = Y
         Else
