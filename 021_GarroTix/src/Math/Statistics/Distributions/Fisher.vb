@@ -169,6 +169,7 @@ Public Class Fisher
     ''' </summary>
     Public Overloads Function PDF(ByVal X As Double, ByVal C As Double, ByVal D As Double) As Double
         Dim A, Y, Z As Double
+        If X < 0 Then Return 0
         Z = C ^ (C / 2) * D ^ (D / 2)
         Z *= SpecialFunctions.Gamma((C + D) / 2)
         Z *= X ^ (C / 2 - 1)
