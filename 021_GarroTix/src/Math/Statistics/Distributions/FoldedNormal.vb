@@ -165,6 +165,7 @@ Public Class FoldedNormal
 
     Public Overloads Function CDF(ByVal X As Double, ByVal A As Double, ByVal B As Double) As Double
         Dim Y As Double
+        If X < 0 Then Return 0
         Y = SpecialFunctions.StdNormalCDF((X - A) / B)
         Y -= SpecialFunctions.StdNormalCDF((-X - A) / B)
         CDF = Y
