@@ -196,7 +196,7 @@ Public Class Exponential
                 Y = 1 - System.Math.Exp(C)
                 CDF = Y
             Else
-                CDF = [Double].NaN
+                CDF = 0
             End If
         Else
             CDF = [Double].NaN
