@@ -2008,6 +2008,8 @@ Namespace Math.Statistics.Distributions
             If A > 0 And B > 0 And X >= A And X <= B Then
                 Z = Log(A / B)
                 CDF = Log(A / X) / Z
+            ElseIf A > 0 And B > 0 Then
+                If X < A Then CDF = 0 Else CDF = 1
             Else
                 CDF = Double.MinValue
             End If
