@@ -188,11 +188,11 @@ Public Class Fisk
                 F = E / D
                 PDF = F
             Else
-                ' When C is above 100 this overload returns the density of a Normal built from A
-                ' and B. The instance method never does this.
-                Dim Y As New Normal(A, B)
-                PDF = Y.PDF(X)
-                Y = Nothing
+                ' When C is above 100 this overload still returns the Fisk density.
+                Dim D, E As Double
+                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1)
+                D = (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C)) ^ 2
+                PDF = E / D
             End If
         Else
             PDF = [Double].NaN
@@ -222,11 +222,8 @@ Public Class Fisk
                 Y = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
                 CDF = Y
             Else
-                ' When C is above 100 this overload returns the CDF of a Normal built from A and
-                ' B.
-                Dim Y As New Normal(A, B)
-                CDF = Y.CDF(X)
-                Y = Nothing
+                ' When C is above 100 this overload still returns the Fisk CDF.
+                CDF = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
             End If
         Else
             CDF = [Double].NaN
