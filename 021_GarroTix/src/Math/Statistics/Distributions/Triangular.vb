@@ -52,7 +52,7 @@ Namespace Math.Statistics.Distributions
             Set(value As Double)
                 ' The check reads the current shape field, so the outcome depends on the order in
                 ' which Scale and Shape are assigned.
-                If mvarShape < value Then
+                If mvarShape <= value Then
                     mvarScale = value
                 Else
                     mvarScale = value
@@ -67,7 +67,7 @@ Namespace Math.Statistics.Distributions
         Public Property Shape() As Double
             Set(value As Double)
                 ' The check reads the current Scale, so when both change, set Scale before Shape.
-                If value < Scale Then
+                If value <= Scale Then
                     mvarShape = value
                 Else
                     mvarShape = value + 1
