@@ -149,4 +149,33 @@ Public Class StatisticsTests
         Assert.Throws(Of ArgumentException)(Sub() CType(names, IList).Add(42))
         Assert.Equal(2, names.Count)
     End Sub
+
+    <Fact>
+    Public Sub DistributionClassesGiveTextbookProbabilities()
+        Assert.Equal(0.731059, New Distributions.Logistic(0, 1).CDF(1), 5)
+        Assert.Equal(0.841345, New Distributions.LogNormal(0, 2).CDF(System.Math.Exp(2)), 5)
+        Assert.Equal(0.804499, New Distributions.Semicircular(0, 1).CDF(0.5), 5)
+        Assert.Equal(0.5, New Distributions.Burr(0, 1, 1, 1).CDF(1), 10)
+        Assert.Equal(0.5, New Distributions.Fisk(0, 1, 1).CDF(1), 10)
+        Assert.Equal(0.125, New Distributions.Triangular(0, 4, 2).CDF(1), 10)
+        Assert.Equal(0.25, New Distributions.Triangular(0, 4, 2).PDF(1), 10)
+        Assert.Equal(0.483941, New Distributions.Chi(0, 1, 3).PDF(1), 5)
+        Assert.Equal(System.Math.Exp(-1) / System.Math.Sqrt(System.Math.PI), New Distributions.DoubleGamma(0, 1, 1.5).PDF(-1), 10)
+        Assert.Equal(System.Math.PI ^ 2 / 3, New Distributions.Logistic(0, 1).Variance, 10)
+    End Sub
+
+    <Fact>
+    Public Sub Mod10CheckDigitWeighsFromTheRightMostDigit()
+        Assert.Equal(1, GarroTix.Math.Utilities.Mod10CheckDigit("400638133393"))
+        Assert.Equal(7, GarroTix.Math.Utilities.Mod10CheckDigit("12345"))
+    End Sub
+
+    <Fact>
+    Public Sub ComplexArgumentIsTheAngleOfThePoint()
+        Dim z As GarroTix.Math.ComplexNumbers.ComplexNumber
+        z.RealPart = 1 : z.ImaginaryPart = 2
+        Assert.Equal(System.Math.Atan2(2, 1), GarroTix.Math.ComplexNumbers.Argument(z), 10)
+        z.RealPart = -1 : z.ImaginaryPart = 0
+        Assert.Equal(System.Math.PI, GarroTix.Math.ComplexNumbers.Argument(z), 10)
+    End Sub
 End Class
