@@ -208,7 +208,7 @@ Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
         ' Only a node whose sole child is the "_Dummy_node_" placeholder is loaded here. The
         ' placeholder gives it an expand glyph before its contents are fetched. That text must
         ' match exactly everywhere the placeholder is created or tested.
-        If (MyNode.GetNodeCount(False) <> 1) Or (MyNode.Nodes(0).Text <> "_Dummy_node_") Then Exit Sub
+        If (MyNode.GetNodeCount(False) <> 1) OrElse (MyNode.Nodes(0).Text <> "_Dummy_node_") Then Exit Sub
 
         MyNode.Nodes.Clear()
         AddMembers(MyNode)
