@@ -291,7 +291,7 @@ Public Class DialogPopupHeirarchyMembers
         ' A node whose only child carries this caption has not been loaded yet. Collapsing it here
         ' means an expand that loaded nothing (cancelled warning, no children) never leaves the
         ' placeholder row on screen.
-        If ((mvarParentNode.GetNodeCount(False) = 1) And (mvarParentNode.Nodes.Item(0).Text = DUMMY_NODE_CAPTION)) Then
+        If ((mvarParentNode.GetNodeCount(False) = 1) AndAlso (mvarParentNode.Nodes.Item(0).Text = DUMMY_NODE_CAPTION)) Then
             mvarParentNode.Collapse()
         End If
     End Sub
