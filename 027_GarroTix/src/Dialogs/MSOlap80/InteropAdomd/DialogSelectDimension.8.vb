@@ -178,7 +178,7 @@ Partial Public Class DialogSelectDimension
 
         '... check the state of the node
         If localNode Is Nothing Then Exit Sub
-        If (localNode.GetNodeCount(False) = 1) And (localNode.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
+        If (localNode.GetNodeCount(False) = 1) AndAlso (localNode.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
             ' Still holding only the placeholder after the expand means nothing was loaded, so the
             ' node is folded back rather than left open showing the placeholder.
             localNode.Collapse()
@@ -194,7 +194,7 @@ Partial Public Class DialogSelectDimension
         If localNode Is Nothing Then Exit Sub
         ' Only a node whose sole child is the placeholder gets populated, so expanding it again
         ' later doesn't reload or duplicate its members.
-        If (localNode.GetNodeCount(False) <> 1) Or (localNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then Exit Sub
+        If (localNode.GetNodeCount(False) <> 1) OrElse (localNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then Exit Sub
         '... bail out so we only populate the nodes on demand
 
         '... we need to populate the node
