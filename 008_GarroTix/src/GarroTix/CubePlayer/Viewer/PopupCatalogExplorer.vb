@@ -161,7 +161,7 @@ Public Class PopupCatalogExplorer
         End If
 
         ' The first node is always a dummy node.  If the first node is the only entry, then it's a dummy.
-        If (parentNode.GetNodeCount(False) <> 1) Or (parentNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then
+        If (parentNode.GetNodeCount(False) <> 1) OrElse (parentNode.Nodes(0).Text <> DUMMY_NODE_CAPTION) Then
 
             ' we've already expanded this node before, so just use 
             ' the existing state, and don't query for our nodes
