@@ -475,7 +475,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
       ' Children are loaded only while the node's sole child is the placeholder; any other child
       ' list means this node was already loaded and is left as it is.
-      If Not (node.GetNodeCount(False) = 1) Or Not (node.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
+      If Not (node.GetNodeCount(False) = 1) OrElse Not (node.Nodes(0).Text = DUMMY_NODE_CAPTION) Then
         Exit Sub
       End If
 
