@@ -157,7 +157,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' The match is against the raw group name, not the normalized folder path, and is
                 ' case-sensitive. A hierarchy in the group whose DisplayFolder differs even in
                 ' slashes is not listed here.
-                If (MyHeirarchy.DisplayFolder.Equals(MyHeirarchyGroup.Name)) Then
+                If String.Equals(MyHeirarchy.DisplayFolder, MyHeirarchyGroup.Name) Then
                   ' Origins other than these three get no node at all.
                   Select Case MyHeirarchy.HierarchyOrigin
                     Case Server.HierarchyOriginEnum.Attribute
