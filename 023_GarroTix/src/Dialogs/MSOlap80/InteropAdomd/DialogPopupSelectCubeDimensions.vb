@@ -233,7 +233,7 @@ Public Class DialogPopupSelectCubeDimensions
                                 ' A hierarchy goes under a group only when its DisplayFolder
                                 ' matches the group name exactly, using a case-sensitive
                                 ' String.Equals.
-                                If MyHierarchy.DisplayFolder.Equals(MyH_Group.Name) Then
+                                If String.Equals(MyHierarchy.DisplayFolder, MyH_Group.Name) Then
                                     ' Origins other than these three are not shown.
                                     Select Case MyHierarchy.HierarchyOrigin
                                         Case HierarchyOriginEnum.User
