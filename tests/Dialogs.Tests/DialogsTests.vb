@@ -117,4 +117,85 @@ Public Class DialogsTests
             Assert.False(String.IsNullOrEmpty(CStr(grid(row, 1))))
         End Using
     End Sub
+
+    ''' <summary>Closes each message box a call shows (counting them) while the call runs.</summary>
+    Private Shared Function MessageBoxesShownBy(ByVal work As System.Action) As Integer
+        Dim shown As Integer = 0
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick,
+            Sub()
+                For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToArray()
+                    If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" Then
+                        shown += 1
+                        f.Close()
+                    End If
+                Next
+            End Sub
+        answer.Start()
+        Try
+            work()
+        Finally
+            answer.Stop()
+        End Try
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub CreateLocalCube_RefusesACubeNameOfSpaces()
+        Using dialog As New DialogCreateLocalCube()
+            dialog.ItemLocation = IO.Path.GetTempPath()
+            dialog.Controls.Find("txtItemName", True)(0).Text = "Bikes"
+            dialog.Controls.Find("TxtBoxCubeName", True)(0).Text = "   "
+            dialog.Show()
+            Dim ok = CType(dialog.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button)
+            Assert.Equal(1, MessageBoxesShownBy(Sub() ok.PerformClick()))
+            Assert.False(dialog.DialogOk)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectMeasureGroup_NewGroupIsTheSelection()
+        Dim level As Level = mvarServer.SalesCube.MeasureLevel
+        Dim stamp As String = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Assert.NotNull(level.CreateMeasureGroup("First " & stamp))
+        Using dialog As New DialogSelectMeasureGroup(level, "MG")
+            dialog.InitailiseControlState()
+            dialog.Show()
+            ' The new group's dialog is answered with its name.
+            Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick,
+                Sub()
+                    For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToArray()
+                        If f.Visible AndAlso TypeOf f Is DialogMeasureGroup Then
+                            f.Controls.OfType(Of Windows.Forms.TableLayoutPanel)().First().Controls.OfType(Of Windows.Forms.TextBox)().First().Text = "Second " & stamp
+                            CType(f.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button).PerformClick()
+                        End If
+                    Next
+                End Sub
+            answer.Start()
+            CType(dialog.Controls.Find("ButtonNewGroup", True)(0), Windows.Forms.Button).PerformClick()
+            answer.Stop()
+            Assert.Equal("Second " & stamp, dialog.MeasureGroup.Name)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CalculatedDimensionSource_OffersDeleteOnlyOnItemsItCanDelete()
+        Using host As New Windows.Forms.Form With {.Width = 400, .Height = 500}
+            Dim source As New GarroTix.Controls.MSOlap80.InteropAdomd.CalculatedDimensionSource() With {.Dock = Windows.Forms.DockStyle.Fill}
+            host.Controls.Add(source)
+            host.Show()
+            source.PreparePopupMenu()
+            Dim tree = CType(source.Controls.Find("TreeViewControl", True)(0), Windows.Forms.TreeView)
+            Dim query As New Windows.Forms.TreeNode("Query") With {.Tag = New CPInnerQuery(New CPInnerQueryGroup(mvarServer.SalesCube))}
+            Dim dimension As New Windows.Forms.TreeNode("Dimension") With {.Tag = mvarServer.SalesCube.Dimensions(0)}
+            tree.Nodes.AddRange({query, dimension})
+            Dim onMouseDown = GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim menuDelete = source.GetType().GetProperty("menuDelete", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            For Each node In {query, dimension}
+                onMouseDown.Invoke(tree, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, node.Bounds.X + 2, node.Bounds.Y + node.Bounds.Height \ 2, 0)})
+                Assert.Equal(node Is query, CType(menuDelete.GetValue(source), Windows.Forms.ToolStripMenuItem).Enabled)
+            Next
+        End Using
+    End Sub
 End Class
