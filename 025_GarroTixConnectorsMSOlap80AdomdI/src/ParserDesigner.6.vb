@@ -450,7 +450,7 @@ Partial Public Class ParserDesigner
                     srows = scolumns & srs2
                 End If
 
-                If heirarchiesRows.Count = 1 AndAlso heirarchiesRows(0).Heirarchy.IsMeasureHierarchy Then
+                If (heirarchiesRows.Count = 1 AndAlso heirarchiesRows(0).Heirarchy.IsMeasureHierarchy) OrElse (String.IsNullOrEmpty(svseperatorrows) AndAlso String.IsNullOrEmpty(svseperator2rows) AndAlso String.IsNullOrEmpty(sheader)) Then
                 Else
                     srows = "Union" & vbCrLf & "(" & vbCrLf & "Filter(" & vbCrLf & srows & "," & vbCrLf & "NOT " & svseperatorrows & vbCrLf & svseperator2rows & vbCrLf & sheader & "), (" & srs & "))"
                 End If
