@@ -445,14 +445,14 @@ Partial Public Class ParserDesigner
                         ' For n hierarchies this opens n − 2 CrossJoin calls, then closes one
                         ' after each hierarchy from index 2 on. Four hierarchies give
                         ' CrossJoin(CrossJoin(CrossJoin(h0, h1), h2), h3).
-                        Dim CrossJoinCount As Integer = mvarParserHeirarchies.Count - 3
+                        Dim CrossJoinCount As Integer = mvarParserHeirarchies.AvailableCount - 3
                         If CrossJoinCount >= 0 Then
-                            For ChangeIndex = 2 To mvarParserHeirarchies.Count - 1
+                            For ChangeIndex = 2 To mvarParserHeirarchies.AvailableCount - 1
                                 SubTotalMdxCommand += "CrossJoin|"
                                 SubTotalMdxCommand += "(|"
                             Next
                             SubTotalMdxCommand += SubTotalMdxCommandMiddle
-                            For ChangeIndex = 2 To mvarParserHeirarchies.Count - 1
+                            For ChangeIndex = 2 To mvarParserHeirarchies.AvailableCount - 1
                                 SubTotalMdxCommand += ",|"
                                 If Not CPHeirarchies Is Nothing AndAlso CPHeirarchies.Count > 0 Then
 

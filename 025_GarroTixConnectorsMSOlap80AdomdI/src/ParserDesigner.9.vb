@@ -361,14 +361,14 @@ Public Partial Class ParserDesigner
                     ' is opened for each hierarchy from index 2 on. Then s1 supplies CrossJoin(A,
                     ' B), and each later hierarchy adds ", X)". With four hierarchies the result
                     ' is CrossJoin(CrossJoin(CrossJoin(A, B), C), D).
-                    If (mvarParserHeirarchies.Count - 3) >= 0 Then
-                        For x = 2 To (mvarParserHeirarchies.Count - 1)
+                    If (mvarParserHeirarchies.AvailableCount - 3) >= 0 Then
+                        For x = 2 To (mvarParserHeirarchies.AvailableCount - 1)
                             ret += "CrossJoin" & "|"
                             ret += "(" & "|"
                         Next
 
                         ret += s1
-                        For x = 2 To (mvarParserHeirarchies.Count - 1)
+                        For x = 2 To (mvarParserHeirarchies.AvailableCount - 1)
                             ret += "," & "|"
 
                             If CPHeirarchies IsNot Nothing AndAlso CPHeirarchies.Count > 0 Then
@@ -547,13 +547,13 @@ Public Partial Class ParserDesigner
 
                     s1 += ")" & "|"
 
-                    If (mvarParserHeirarchies.Count - 3) >= 0 Then
-                        For x = 2 To (mvarParserHeirarchies.Count - 1)
+                    If (mvarParserHeirarchies.AvailableCount - 3) >= 0 Then
+                        For x = 2 To (mvarParserHeirarchies.AvailableCount - 1)
                             ret += "CrossJoin" & "|"
                             ret += "(" & "|"
                         Next
                         ret += s1
-                        For x = 2 To (mvarParserHeirarchies.Count - 1)
+                        For x = 2 To (mvarParserHeirarchies.AvailableCount - 1)
                             ret += "," & "|"
 
                             If CPHeirarchies IsNot Nothing AndAlso CPHeirarchies.Count > 0 Then
