@@ -206,7 +206,7 @@ Public Class CPQueryHierarchies
             Me.Insert(Me.List.Count, MyCategory)
             Return Me.List.Count - 1
         Else
-            Return Me.IndexOf(MyCategory)
+            Return Me.IndexOf(Me.Item(MyCategory.UniqueName))
         End If
     End Function
 
