@@ -59,7 +59,7 @@ Partial Public Class CommonRoutines
 
             ' Numeric axes such as "ON 0" become "ON AXIS(0)". Text already rewritten is never
             ' matched again, because " ON AXIS(" has no digit right after " ON ".
-            For I = 0 To 127
+            For I = 127 To 0 Step -1
                 MyMdxCommand = Trim(Replace(MyMdxCommand, " ON " & I, " ON AXIS(" & I & ")", , , CompareMethod.Text))
                 MyMdxCommand = Trim(Replace(MyMdxCommand, Chr(13) & Chr(10) & "ON " & I, " ON AXIS(" & I & ")", , , CompareMethod.Text))
             Next
@@ -275,7 +275,7 @@ Partial Public Class CommonRoutines
             ReDim Preserve UsedAxes(AxisCount - 1)
             For I = 0 To AxisCount - 1
                 For K = 0 To AxisCount - 1
-                    If K < 10 Then
+                    If Mid(AxisClauses(K), Len(AxisClauses(K)) - 2, 1) = "(" Then
                         Try
                             ' Reads the digit just before the closing ")". For example, "{[A]}
                             ' ON AXIS(1)" yields 1. A non-numeric read throws, and the empty
@@ -288,7 +288,7 @@ Partial Public Class CommonRoutines
                             End If
                         Catch ex As Exception
                         End Try
-                    ElseIf K > 10 And K < 100 Then
+                    ElseIf Mid(AxisClauses(K), Len(AxisClauses(K)) - 3, 1) = "(" Then
                         Try
                             If CInt(Mid(AxisClauses(K), Len(AxisClauses(K)) - 2, 2)) = I Then
                                 UsedAxes(I) = Left(AxisClauses(K), InStr(1, AxisClauses(K), "ON AXIS(", CompareMethod.Text) - 1)
