@@ -1485,7 +1485,7 @@ Friend Class ParameterCommonRoutines
             MyMdxCommand = Trim(Replace(MyMdxCommand, "ON CHAPTERS", "ON AXIS(4)", , , CompareMethod.Text))
 
             ' The following loop is to ensure that all [On x] variations are searched for and completely replaced
-            For Index = 0 To 127
+            For Index = 127 To 0 Step -1
                 MyMdxCommand = Trim(Replace(MyMdxCommand, " ON " & Index, "ON AXIS(" & Index & ")", , , CompareMethod.Text))
             Next
 
