@@ -79,6 +79,30 @@ Public Class QueryContextTests
     End Sub
 
     <Fact>
+    Public Sub DesignerSubTotals_KeepTheSelectOfThreeHierarchies()
+        Dim cube As Server.Cube = mvarServer.SalesCube
+        Dim columns As New ParserObjects
+        For Each level As String In {"[Product].[Product].[Category]", "[Date].[Date].[Year]", "[Region].[Region].[Region]"}
+            columns.Add(New ParserObject(cube.LevelFromUniqueName(level)))
+        Next
+        Dim designer As New ParserDesigner(columns, "", "", True, True, False)
+        designer.PrepareSubTotalMdxCommand1(ParserAxisIndex.AxisIndexColumns)
+        Assert.StartsWith("SELECT", designer.SelectClause)
+        Assert.EndsWith("ON AXIS(0)", designer.SelectClause)
+    End Sub
+
+    <Fact>
+    Public Sub FourAxisQuery_ParsesEveryAxis()
+        Dim mdx As String = "SELECT {[Measures].[Amount]} ON 0, {[Product].[Product].[Category].Members} ON 1, {[Date].[Date].[Year].Members} ON 2, {[Region].[Region].[Region].Members} ON 3 FROM [Sales]"
+        Dim parsed As New QueryMDXParser(mdx)
+        Assert.Equal(String.Join("," & vbCrLf, "{[Measures].[Amount]}", "{[Product].[Product].[Category].Members}", "{[Date].[Date].[Year].Members}", "{[Region].[Region].[Region].Members}"), parsed.SelectClause)
+        Dim result As New QueryResult(mvarServer.SalesCube, mdx)
+        CommonRoutines.ParseMdxCommand(mdx, result)
+        Assert.Equal(4, result.QueryAxisObjects.Count)
+        Assert.Contains("{[Date].[Date].[Year].Members}", result.SelectClause)
+    End Sub
+
+    <Fact>
     Public Sub CellSetAxes_BuildRowAndColumnHeaders()
         Dim cellSet As Adomd.CellSet = Execute("SELECT {[Region].[Region].[Region].Members} ON AXIS(0), {[Product].[Product].[Category].Members} ON AXIS(1) FROM [Sales] WHERE [Measures].[Amount]")
         Dim properties As New CPTableMemberProperties
