@@ -355,8 +355,8 @@ Public Class QueryTableParserLevels
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         End If
-        ' For a repeat, the index is looked up by object reference, not by name.
-        Return IndexOf(MyCategory)
+        ' For a repeat, the index of the level already stored under that name is returned.
+        Return IndexOf(Item(MyCategory.HierarchyUniqueName, MyCategory.UniqueName))
     End Function
 
     Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As QueryTableParserLevel)
