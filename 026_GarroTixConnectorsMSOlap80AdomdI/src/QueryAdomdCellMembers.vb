@@ -125,8 +125,8 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
     End Property
 
     ''' <summary>
-    ''' A member whose UniqueName is already present is not added, and IndexOf of the passed
-    ''' object is returned instead. MyCategory must not be Nothing because its UniqueName is
+    ''' A member whose UniqueName is already present is not added, and the index of the stored
+    ''' member is returned instead. MyCategory must not be Nothing because its UniqueName is
     ''' read first.
     ''' </summary>
     Public Function Add(ByVal MyCategory As Microsoft.AnalysisServices.AdomdClient.Member) As Integer
@@ -137,7 +137,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
             Insert(List.Count, MyCategory)
             Return List.Count - 1
         Else
-            Return IndexOf(MyCategory)
+            Return IndexOf(Item(MyCategory.UniqueName))
         End If
 
     End Function
