@@ -116,7 +116,7 @@ Public Class QueryTableCellMembers
             Return List.Count - 1
         Else
             ' --- ritorno l'attuale posizione dell'elemento
-            Return IndexOf(MyCategory)
+            Return IndexOf(Me.Item(MyCategory.UniqueName))
         End If
     End Function
 
