@@ -2,9 +2,8 @@ Public Class QueryStrings
     Inherits CollectionBase
     Private mvarTableAxisIndex As TableAxisIndexEnum = TableAxisIndexEnum.AxisIndexUndefined
     ''' <summary>
-    ''' With MyChack set, an item whose key is already present is not added, and the index of this
-    ''' same object is returned. That index is -1 when a different object holds the key. With
-    ''' MyChack off, duplicate keys are allowed.
+    ''' With MyChack set, an item whose key is already present is not added, and the index of the
+    ''' item stored under that key is returned. With MyChack off, duplicate keys are allowed.
     ''' </summary>
     Public Function Add(ByVal MyCategory As QueryString, Optional ByVal MyChack As Boolean = True) As Integer
         If MyChack Then
@@ -12,7 +11,7 @@ Public Class QueryStrings
                 List.Insert(List.Count, MyCategory)
                 Return (List.Count - 1)
             Else
-                Return IndexOf(MyCategory)
+                Return IndexOf(Item(MyCategory.Key))
             End If
         Else
             List.Insert(List.Count, MyCategory)
