@@ -497,13 +497,13 @@ Public Class QueryTableParserHeirarchies
 	Public Function Add( _
 	 ByVal MyCategory As QueryTableParserHeirarchy _
 	 ) As Integer
-		' A second item with an existing name is not stored. The return value is then IndexOf of
-		' the passed object, not of the stored one.
+		' A second item with an existing name is not stored. The return value is then the index of
+		' the stored one.
 		If Not CheckingExistingItem(MyCategory.HiearchyUniqueName) Then
 			Insert(List.Count, MyCategory)
 			Return List.Count - 1
 		Else
-			Return IndexOf(MyCategory)
+			Return IndexOf(Item(MyCategory.HiearchyUniqueName))
 		End If
 	End Function
 	Public Sub Insert( _
