@@ -144,4 +144,28 @@ Public Class QueryContextTests
         Assert.Equal(northAmounts.OrderBy(Function(v) v).ToArray(), northAmounts)
         Assert.NotEqual({"Bikes", "Clothing", "Accessories"}, Captions(sorted.Axes(1)))
     End Sub
+
+    <Fact>
+    Public Sub IsolateCellMax_OnColumnsOnly_KeepsTheColumnsAtOrAboveTheValue()
+        Dim cellSet As Adomd.CellSet = Nothing
+        Dim result As QueryResult = ParsedResult("SELECT {[Product].[Product].[Category].Members} ON AXIS(0) FROM [Sales] WHERE ([Measures].[Amount])", cellSet)
+        Dim amounts = Enumerable.Range(0, 3).Select(Function(c) Convert.ToDouble(cellSet.Cells(c).Value)).ToArray()
+        Dim threshold As Double = amounts.OrderByDescending(Function(v) v).ElementAt(1)
+        Dim bikes As Adomd.Member = cellSet.Axes(0).Positions(0).Members(0)
+        Dim category As Server.Level = mvarServer.SalesCube.LevelFromUniqueName("[Product].[Product].[Category]")
+        Dim cellMembers As New List(Of ITableMember) From {New TableMember(bikes, category, TableAxisIndexEnum.AxisIndexColumn)}
+
+        Dim isolated As String = result.QueryDrillDown.GetIsolateCellMax(cellMembers(0), New TableCell(result.QueryMeasures(0), cellMembers), threshold)
+        Dim expected = Captions(cellSet.Axes(0)).Where(Function(name, c) amounts(c) >= threshold).ToArray()
+        Assert.Equal(expected, Captions(Execute(isolated).Axes(0)))
+    End Sub
+
+    <Fact>
+    Public Sub SubqueryInFrom_IsKeptWhenTheCubeNameChanges()
+        Dim parsed As New QueryMDXParser("SELECT {[Measures].[Amount]} ON AXIS(0) FROM (SELECT {[Product].[Product].[Category].Members} ON AXIS(0) FROM [Sales])")
+        Assert.NotNull(parsed.InnerQuery)
+        Assert.Contains("[Product].[Product].[Category].Members", parsed.InnerQuery.Axis0Clause)
+        Dim rebuilt As String = parsed.ChangeCubeName("Sales")
+        Assert.Matches("FROM\s*\(\s*SELECT", rebuilt)
+    End Sub
 End Class
