@@ -155,7 +155,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           If Mem.Count > 0 Then
             For Each MyMem As QueryTableParserMember In Mem
-              If MyMem.TableAxisIndex = 0 Then
+              If MyMem.TableAxisIndex = 1 Then
                 If Not MyPars = "" Then MyPars = MyPars & ","
                 MyPars = MyPars & MyMem.UniqueName
               End If
@@ -324,7 +324,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
           If Mem.Count > 0 Then
             For Each MyMem As QueryTableParserMember In Mem
-              If MyMem.TableAxisIndex = 0 Then
+              If MyMem.TableAxisIndex = 1 Then
                 If Not MyPars = "" Then MyPars = MyPars & ","
                 MyPars = MyPars & MyMem.UniqueName
               End If

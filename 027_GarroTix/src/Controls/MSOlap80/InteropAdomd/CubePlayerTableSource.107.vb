@@ -153,7 +153,7 @@ Partial Public Class CubePlayerTableSource
                 mDesignerElements &= ColumnsNoPropertiesValues & "|"
                 mDesignerElements &= "," & "|"
                 Dim myDrillMembers As QueryAdomdCellMembers
-                myDrillMembers = QueryTableResult.GetFastDrillDownColumnElements(GridQueryControl, Me.mvarMouseCol)
+                myDrillMembers = QueryTableResult.GetFastDrillDownRowElements(GridQueryControl, Me.mvarMouseRow)
                 Dim sAllElementsss As String = ""
                 If Not myDrillMembers Is Nothing Then
                     If myDrillMembers.Count > 0 Then
