@@ -931,6 +931,24 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' In a query's results window with only a column axis, a cell's Isolate > Amount >= its value
+    ''' keeps each column whose own Amount reaches it: Bikes and Clothing, not Accessories.
+    ''' </summary>
+    <Fact>
+    Public Sub CellIsolateAtLeast_OnAColumnsOnlyQuery_KeepsTheColumnsReachingTheValue()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT CrossJoin([Product].[Category].Members, {[Measures].[Amount]}) ON COLUMNS FROM [Sales]", 3)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            RightClickCell(table, 2, 1)
+            CType(Member(table, "menuIsolate"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Amount >= 26,450.00").PerformClick()
+            WaitUntil(Function() Shown(table).LastOrDefault() = "863,600.00|26,450.00")
+            Assert.Equal("863,600.00|26,450.00", Shown(table).LastOrDefault())
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A designer's data cell, after Define Exceptions gave Amount a minimum of 5,000 and a maximum
     ''' of 150,000: Exceptions > Amount > High opens an editor of the cells above the maximum (the
     ''' Bikes row), the title header's popup shows Export to Excel and Filters, and Clothing / South's
