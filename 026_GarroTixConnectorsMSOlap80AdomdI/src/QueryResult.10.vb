@@ -489,7 +489,7 @@ Partial Public Class QueryResult
                 Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)
                 Exit Sub
             End If
-            If mvarCellSet.Axes(0) Is Nothing Then
+            If mvarCellSet.Axes.Count > 0 AndAlso mvarCellSet.Axes(0) Is Nothing Then
                 mvarLastError = New ApplicationError(ErrorInfo.ErrorTypeEnum.Runtime_Error, ErrorInfo.ErrorSeverityEnum.MajorIssue, 1, "Cellset Axes(0) is not defined.", DECLARED_MODULE_NAME, "Class: QueryResult" & vbNewLine _
                    & "Function: PrepareCompleteGridInfo()")
                 Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)

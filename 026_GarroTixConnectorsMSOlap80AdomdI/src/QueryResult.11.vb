@@ -202,7 +202,7 @@ Partial Public Class QueryResult
         Exit Sub
       End If
 
-      If (mvarCellSet.Axes(0) Is Nothing) Then
+      If (mvarCellSet.Axes.Count > 0) AndAlso (mvarCellSet.Axes(0) Is Nothing) Then
         mvarLastError = New ApplicationError(ErrorTypeEnum.Assert, ErrorSeverityEnum.Fatal, 1, "Cellset Axes(0) is not defined.", DECLARED_MODULE_NAME, "Class: QueryResult" & vbNewLine & _
                                              "Function: PrepareCompleteGridInfo()")
         Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)
@@ -287,7 +287,7 @@ Partial Public Class QueryResult
         Exit Sub
       End If
 
-      If (mvarCellSet.Axes(0) Is Nothing) Then
+      If (mvarCellSet.Axes.Count > 0) AndAlso (mvarCellSet.Axes(0) Is Nothing) Then
         mvarLastError = New ApplicationError(ErrorTypeEnum.Assert, ErrorSeverityEnum.Fatal, 1, "Cellset Axes(0) is not defined.", DECLARED_MODULE_NAME, "Class: QueryResult" & vbNewLine & _
                                              "Function: PrepareCompleteGridInfo()")
         Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)
@@ -415,7 +415,7 @@ Partial Public Class QueryResult
         Exit Sub
       End If
 
-      If (mvarCellSet.Axes(0) Is Nothing) Then
+      If (mvarCellSet.Axes.Count > 0) AndAlso (mvarCellSet.Axes(0) Is Nothing) Then
         mvarLastError = New ApplicationError(ErrorTypeEnum.Assert, ErrorSeverityEnum.Fatal, 1, "Cellset Axes(0) is not defined.", DECLARED_MODULE_NAME, "Class: QueryResult" & vbNewLine & _
                                              "Function: PrepareCompleteGridInfo()")
         Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)
@@ -544,7 +544,7 @@ Partial Public Class QueryResult
         Exit Sub
       End If
 
-      If (mvarCellSet.Axes(0) Is Nothing) Then
+      If (mvarCellSet.Axes.Count > 0) AndAlso (mvarCellSet.Axes(0) Is Nothing) Then
         mvarLastError = New ApplicationError(ErrorTypeEnum.Assert, ErrorSeverityEnum.Fatal, 1, "Cellset Axes(0) is not defined.", DECLARED_MODULE_NAME, "Class: QueryResult" & vbNewLine & _
                                              "Function: PrepareCompleteGridInfo()")
         Me.OnPropertyChanged(PropertyEnum.LastError, mvarLastError)

@@ -149,7 +149,7 @@ Partial Public Class QueryResult
             End If
 
             'Check query result
-            If mvarCellSet.Axes(0) Is Nothing Then
+            If mvarCellSet.Axes.Count > 0 AndAlso mvarCellSet.Axes(0) Is Nothing Then
                 mvarLastError = New ErrorInfo.ApplicationError(ErrorTypeEnum.dmError, ErrorSeverityEnum.dmUnexpectedError, 1, "Cellset Axes(0) is not defined.", _
                                                            DECLARED_MODULE_NAME, "Class: QueryResult" & vbCrLf & "Function: PrepareCompleteGridInfo()")
 
