@@ -107,9 +107,9 @@ Partial Public Class QueryResult
                                             ' inside the quoted expression does not count.
                                             MyAxisName = MySplit(i).Substring(1, InStr(MySplit(i), "'", CompareMethod.Text))
                                             If MyAxisName <> "" Then
-                                                ' Contains is case sensitive, so only the exact
-                                                ' spelling [Measures] marks a measure definition.
-                                                If MyAxisName.Contains("[Measures]") Then
+                                                ' [Measures] in any letter case marks a measure
+                                                ' definition.
+                                                If MyAxisName.IndexOf("[Measures]", StringComparison.OrdinalIgnoreCase) >= 0 Then
                                                     mvarWithMeasureClauses.Add(MySplit(i))
                                                 End If
                                             End If
