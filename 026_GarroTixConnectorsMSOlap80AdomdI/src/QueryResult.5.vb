@@ -506,7 +506,7 @@ Partial Public Class QueryResult
                     Next
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
             If MyMembers.Count > 0 Then
@@ -584,7 +584,7 @@ Partial Public Class QueryResult
                     Next
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
             If MyMembers.Count > 0 Then
