@@ -168,4 +168,17 @@ Public Class QueryContextTests
         Dim rebuilt As String = parsed.ChangeCubeName("Sales")
         Assert.Matches("FROM\s*\(\s*SELECT", rebuilt)
     End Sub
+
+    <Fact>
+    Public Sub ExtractDimensions_WithNothingOnColumns_StillListsTheRowHierarchy()
+        Dim cellSet As Adomd.CellSet = Nothing
+        Dim result As QueryResult = ParsedResult("SELECT {} ON AXIS(0), {[Product].[Product].[Category].Members} ON AXIS(1) FROM [Sales]", cellSet)
+        result.DisplayMode = DisplayModeEnum.dmPivot_AxisSet
+        Dim rows As GarroTix.Strings.CPStrings = Nothing
+        Dim columns As GarroTix.Strings.CPStrings = Nothing
+
+        result.ExtractDimensions(rows, columns)
+        Assert.Equal({"[Product].[Product]"}, rows.Cast(Of String)().ToArray())
+        Assert.Empty(columns)
+    End Sub
 End Class
