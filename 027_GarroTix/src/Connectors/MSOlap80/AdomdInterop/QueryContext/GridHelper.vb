@@ -341,15 +341,10 @@ Public Class ExtraColumnComparer
         cellx = 0
         celly = 0
 
-        If mvarGrid.GetUserData(rowx, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(rowy, mvarColumn) Is Nothing Then Return 0
-        ' The boxed value must be exactly a Double. An Integer or Decimal makes the pair compare
-        ' equal.
-        If Not mvarGrid.GetUserData(rowx, mvarColumn).GetType Is GetType(Double) Then Return 0
-        If Not mvarGrid.GetUserData(rowy, mvarColumn).GetType Is GetType(Double) Then Return 0
-
-        cellx = CType(mvarGrid.GetUserData(rowx, mvarColumn), Double)
-        celly = CType(mvarGrid.GetUserData(rowy, mvarColumn), Double)
+        ' The boxed value must be exactly a Double. A missing value, or an Integer or Decimal,
+        ' counts as 0.
+        If TypeOf mvarGrid.GetUserData(rowx, mvarColumn) Is Double Then cellx = CType(mvarGrid.GetUserData(rowx, mvarColumn), Double)
+        If TypeOf mvarGrid.GetUserData(rowy, mvarColumn) Is Double Then celly = CType(mvarGrid.GetUserData(rowy, mvarColumn), Double)
 
         Select Case mvarSortMode
             Case SortModeEnum.Ascending

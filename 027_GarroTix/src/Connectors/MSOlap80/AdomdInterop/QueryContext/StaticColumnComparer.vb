@@ -32,23 +32,12 @@ Public Class StaticColumnComparer
         Dim Row2 As Integer = CType(y, Row).Index
         Dim dblV1 As Double = 0.0#
         Dim dblV2 As Double = 0.0#
-        ' If either row has no user data, or the user data is not a static report cell, the pair
-        ' counts as equal.
-        If mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then Return 0
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell) Then
-            Return 0
-        Else
-            If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell) Then
-                Return 0
-            End If
-
-        End If
-        ' A null cell counts as 0.
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
+        ' A row with no user data, user data that is not a static report cell, or a null cell
+        ' counts as 0.
+        If TypeOf mvarGrid.GetUserData(Row1, mvarColumn) Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell AndAlso Not CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
             dblV1 = CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellValue
         End If
-        If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
+        If TypeOf mvarGrid.GetUserData(Row2, mvarColumn) Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell AndAlso Not CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
             dblV2 = CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellValue
         End If
 

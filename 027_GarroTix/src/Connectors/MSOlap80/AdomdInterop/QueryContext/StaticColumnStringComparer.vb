@@ -24,8 +24,7 @@ Public Class StaticColumnStringComparer
         mvarSortMode = MySortMode
     End Sub
     ''' <summary>
-    ''' x and y must be C1FlexGrid Row objects. Missing user data, or user data that is not a static
-    ''' report cell, counts as equal.
+    ''' x and y must be C1FlexGrid Row objects.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
 
@@ -33,21 +32,12 @@ Public Class StaticColumnStringComparer
         Dim Row2 As Integer = CType(y, Row).Index
         Dim strV1 As String = ""
         Dim strV2 As String = ""
-        If mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then Return 0
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell) Then
-            Return 0
-        Else
-            If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell) Then
-                Return 0
-            End If
-
-        End If
-        ' A null cell counts as an empty string, so it sorts first when ascending.
-        If Not CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
+        ' A row with no user data, user data that is not a static report cell, or a null cell
+        ' counts as an empty string, so it sorts first when ascending.
+        If TypeOf mvarGrid.GetUserData(Row1, mvarColumn) Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell AndAlso Not CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
             strV1 = CType(mvarGrid.GetUserData(Row1, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellFormattedValue
         End If
-        If Not CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
+        If TypeOf mvarGrid.GetUserData(Row2, mvarColumn) Is GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell AndAlso Not CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellIsNull Then
             strV2 = CType(mvarGrid.GetUserData(Row2, mvarColumn), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell).CellFormattedValue
         End If
 

@@ -22,8 +22,7 @@ Public Class StaticExtraColumnComparer
     End Sub
 
     ''' <summary>
-    ''' x and y must be C1FlexGrid Row objects. If either row has no user data, the pair counts as
-    ''' equal.
+    ''' x and y must be C1FlexGrid Row objects.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
 
@@ -31,10 +30,8 @@ Public Class StaticExtraColumnComparer
         Dim Row2 As Integer = CType(y, Row).Index
         Dim dblV1 As Double = 0.0#
         Dim dblV2 As Double = 0.0#
-        If mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then Return 0
-        If mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then Return 0
-
-        ' The user data must convert to Double. A non-numeric value throws InvalidCastException.
+        ' A row with no user data counts as 0. The user data must convert to Double. A
+        ' non-numeric value throws InvalidCastException.
         If Not mvarGrid.GetUserData(Row1, mvarColumn) Is Nothing Then dblV1 = CType(mvarGrid.GetUserData(Row1, mvarColumn), Double)
         If Not mvarGrid.GetUserData(Row2, mvarColumn) Is Nothing Then dblV2 = CType(mvarGrid.GetUserData(Row2, mvarColumn), Double)
 
