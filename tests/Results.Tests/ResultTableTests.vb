@@ -139,6 +139,21 @@ Partial Public Class ResultTableTests
     End Sub
 
     ''' <summary>
+    ''' The table menu's Sort Ascending on a measure column (SortGridByColumnMenu): a row whose
+    ''' cell holds no user data counts as empty, and the other rows still come in value order.
+    ''' </summary>
+    <Fact>
+    Public Sub SortByMenu_RowWithoutACell_SortsTheOthersByValue()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(ProductsByRegion), MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        grid.SetUserData(grid.Rows.Fixed + 2, 1, Nothing)
+        GetType(QueryTableResult).GetMethod("SortGridByColumnMenu", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(MyTable.QueryTableResult, {grid, 1, SortModeEnum.Ascending})
+        Dim MyValues As Double() = Enumerable.Range(grid.Rows.Fixed, MyCellSet.Axes(1).Positions.Count).Select(Function(r) If(grid.GetUserData(r, 1) Is Nothing, 0, CDbl(If(CType(grid.GetUserData(r, 1), Adomd.Cell).Value, 0)))).ToArray()
+        Assert.Equal(MyValues.OrderBy(Function(v) v), MyValues)
+    End Sub
+
+    ''' <summary>
     ''' The explorer's Delete of a query's history (UnRegisterHistories) removes every entry, from
     ''' the query and from its file: the first entry stayed.
     ''' </summary>
