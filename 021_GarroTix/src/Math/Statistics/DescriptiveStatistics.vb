@@ -984,7 +984,6 @@ Namespace Math.Statistics
         ''' frequency ranges need Min and Max.
         ''' </summary>
         Private Sub CalculateStatistics()
-            Dim Result As Long
             Dim Time1 As New Date
             Dim Time2 As New Date
 
@@ -994,7 +993,6 @@ Namespace Math.Statistics
             End If
 
             Time1 = Date.Now
-            Result = Time1.Millisecond
 
             RaiseEvent CalculationStarted()
 
@@ -1306,8 +1304,6 @@ Namespace Math.Statistics
             Dim I As Integer
             Dim J As Integer
             Dim Counter As Integer
-            Dim HaveSeenSelf As Boolean
-            Dim SelfIndex As Integer
             Dim DMin As Double
             Dim DMax As Double
             Dim MyInterval As Double
@@ -1336,7 +1332,6 @@ Namespace Math.Statistics
             DMax = mvarMinimum + MyInterval
 
             ' Go through the ranges.
-            HaveSeenSelf = False
             For I = 0 To RangeCount - 1
 
                 ' Go through the records looking for values
@@ -1353,8 +1348,6 @@ Namespace Math.Statistics
                             If Not (I > 0 And mvarValuesY(J) = DMin) Then
                                 Counter += 1
                             End If
-                            HaveSeenSelf = (mvarValuesY(J) = DMax)
-                            If HaveSeenSelf Then SelfIndex = I
                         End If
                     Else
                         'We reached the last possible range, so we have to adopt the maximum also
@@ -1363,8 +1356,6 @@ Namespace Math.Statistics
                             If Not (I > 0 And mvarValuesY(J) = DMin) Then
                                 Counter += 1
                             End If
-                            HaveSeenSelf = (mvarValuesY(J) = DMax)
-                            If HaveSeenSelf Then SelfIndex = I
                         End If
 
                     End If
