@@ -258,30 +258,30 @@ Public Class DirectorySearch
         Dim domainEntry As New DirectoryEntry(strDomain)
         Dim domainSearcher As New DirectorySearcher(domainEntry)
         Try
-        Select Case objectCls
-            Case objectClass.user
-                With domainSearcher
-                    .Filter = "(&(objectClass=user)(|(cn=" + EscapeLdapFilterValue(objectName) + ")(sAMAccountName=" + EscapeLdapFilterValue(objectName) + ")))"
-                End With
-            Case objectClass.group
-                With domainSearcher
-                    .Filter = "(&(|(objectClass=group)(objectClass=organizationalUnit))(|(cn=" + EscapeLdapFilterValue(objectName) + ")(|(dn=" + EscapeLdapFilterValue(objectName) + ")(ou=" + EscapeLdapFilterValue(objectName) + "))))"
-                End With
-            Case objectClass.computer
-                With domainSearcher
-                    .Filter = "(&(objectClass=computer)(|(cn=" + EscapeLdapFilterValue(objectName) + ")(dn=" + EscapeLdapFilterValue(objectName) + ")))"
-                End With
-        End Select
-        Dim searchResult As SearchResult = domainSearcher.FindOne
+            Select Case objectCls
+                Case objectClass.user
+                    With domainSearcher
+                        .Filter = "(&(objectClass=user)(|(cn=" + EscapeLdapFilterValue(objectName) + ")(sAMAccountName=" + EscapeLdapFilterValue(objectName) + ")))"
+                    End With
+                Case objectClass.group
+                    With domainSearcher
+                        .Filter = "(&(|(objectClass=group)(objectClass=organizationalUnit))(|(cn=" + EscapeLdapFilterValue(objectName) + ")(|(dn=" + EscapeLdapFilterValue(objectName) + ")(ou=" + EscapeLdapFilterValue(objectName) + "))))"
+                    End With
+                Case objectClass.computer
+                    With domainSearcher
+                        .Filter = "(&(objectClass=computer)(|(cn=" + EscapeLdapFilterValue(objectName) + ")(dn=" + EscapeLdapFilterValue(objectName) + ")))"
+                    End With
+            End Select
+            Dim searchResult As SearchResult = domainSearcher.FindOne
 
-        If searchResult Is Nothing Then
-            ' Callers catch this exception type to mean "object not found".
-            Throw New NullReferenceException("unable to locate the distinguishedName for the object " + objectName + " in the " + LdapDomain + " domain")
-        End If
-        Dim foundObject As System.DirectoryServices.DirectoryEntry = searchResult.GetDirectoryEntry
-        If returnValue.Equals(DirectorySearch.returnType.distinguishedName) Then distinguishedName = "LDAP://" + foundObject.Properties("distinguishedName").Value.ToString
-        If returnValue.Equals(DirectorySearch.returnType.ObjectGUID) Then distinguishedName = foundObject.Guid.ToString
-        foundObject.Dispose()
+            If searchResult Is Nothing Then
+                ' Callers catch this exception type to mean "object not found".
+                Throw New NullReferenceException("unable to locate the distinguishedName for the object " + objectName + " in the " + LdapDomain + " domain")
+            End If
+            Dim foundObject As System.DirectoryServices.DirectoryEntry = searchResult.GetDirectoryEntry
+            If returnValue.Equals(DirectorySearch.returnType.distinguishedName) Then distinguishedName = "LDAP://" + foundObject.Properties("distinguishedName").Value.ToString
+            If returnValue.Equals(DirectorySearch.returnType.ObjectGUID) Then distinguishedName = foundObject.Guid.ToString
+            foundObject.Dispose()
 
         Finally
             domainEntry.Close()
@@ -292,15 +292,11 @@ Public Class DirectorySearch
     End Function
     Private Shared Function FriendlyDomainToLdapDomain(ByVal friendlyDomainName As String) As String
         Dim ldapPath As String = Nothing
-        Try
-            ' Resolves a DNS-style domain name to the LDAP path of that domain's root entry.
-            Dim domainTypeObj As New DirectoryServices.ActiveDirectory.DirectoryContext(ActiveDirectory.DirectoryContextType.Domain, friendlyDomainName)
-            Using domain As ActiveDirectory.Domain = ActiveDirectory.Domain.GetDomain(domainTypeObj), domainEntry As DirectoryEntry = domain.GetDirectoryEntry
-                ldapPath = domainEntry.Path
-            End Using
-        Catch e As DirectoryServices.DirectoryServicesCOMException
-            Throw
-        End Try
+        ' Resolves a DNS-style domain name to the LDAP path of that domain's root entry.
+        Dim domainTypeObj As New DirectoryServices.ActiveDirectory.DirectoryContext(ActiveDirectory.DirectoryContextType.Domain, friendlyDomainName)
+        Using domain As ActiveDirectory.Domain = ActiveDirectory.Domain.GetDomain(domainTypeObj), domainEntry As DirectoryEntry = domain.GetDirectoryEntry
+            ldapPath = domainEntry.Path
+        End Using
         Return ldapPath
     End Function
 
