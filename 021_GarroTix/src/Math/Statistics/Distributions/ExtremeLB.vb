@@ -177,23 +177,15 @@ Public Class ExtremeLB
 
     ''' <summary>
     ''' Stateless overload where A is location, B is scale and C is shape. No clamping happens here,
-    ''' so C over 100 takes the other branch.
+    ''' so C over 100 goes into the formula as given.
     ''' </summary>
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 And X > A Then
-            If C <= 100 Then
-                Dim D, E, F As Double
-                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C - 1)
-                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
-                F = E * System.Math.Exp(-D)
-                PDF = F
-            Else
-                ' When C is above 100 this overload still returns the Extreme LB density.
-                Dim D, E As Double
-                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C - 1)
-                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
-                PDF = E * System.Math.Exp(-D)
-            End If
+            Dim D, E, F As Double
+            E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C - 1)
+            D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
+            F = E * System.Math.Exp(-D)
+            PDF = F
         Else
             PDF = [Double].NaN
         End If
@@ -218,17 +210,10 @@ Public Class ExtremeLB
 
     Public Overloads Function CDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 And X > A Then
-            If C <= 100 Then
-                Dim D, Y As Double
-                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
-                Y = System.Math.Exp(-D)
-                CDF = Y
-            Else
-                ' When C is above 100 this overload still returns the Extreme LB CDF.
-                Dim D As Double
-                D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
-                CDF = System.Math.Exp(-D)
-            End If
+            Dim D, Y As Double
+            D = GarroTix.Math.Statistics.Standard.Power((X - A) / B, -C)
+            Y = System.Math.Exp(-D)
+            CDF = Y
         Else
             CDF = [Double].NaN
         End If

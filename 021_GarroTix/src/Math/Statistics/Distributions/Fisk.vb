@@ -177,23 +177,15 @@ Public Class Fisk
 
     ''' <summary>
     ''' Stateless overload where A is location, B is scale and C is shape. No clamping happens, so C
-    ''' over 100 takes the other branch.
+    ''' over 100 goes into the formula as given.
     ''' </summary>
     Public Overloads Function PDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 And X > A Then
-            If C <= 100 Then
-                Dim D, E, F As Double
-                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1)
-                D = (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C)) ^ 2
-                F = E / D
-                PDF = F
-            Else
-                ' When C is above 100 this overload still returns the Fisk density.
-                Dim D, E As Double
-                E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1)
-                D = (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C)) ^ 2
-                PDF = E / D
-            End If
+            Dim D, E, F As Double
+            E = C / B * GarroTix.Math.Statistics.Standard.Power((X - A) / B, C - 1)
+            D = (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C)) ^ 2
+            F = E / D
+            PDF = F
         Else
             PDF = [Double].NaN
         End If
@@ -217,14 +209,9 @@ Public Class Fisk
 
     Public Overloads Function CDF(ByVal X As Double, ByVal A As Double, ByVal B As Double, ByVal C As Double) As Double
         If B > 0 And C > 0 And X > A Then
-            If C <= 100 Then
-                Dim Y As Double
-                Y = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
-                CDF = Y
-            Else
-                ' When C is above 100 this overload still returns the Fisk CDF.
-                CDF = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
-            End If
+            Dim Y As Double
+            Y = 1 - 1 / (1 + GarroTix.Math.Statistics.Standard.Power((X - A) / B, C))
+            CDF = Y
         Else
             CDF = [Double].NaN
         End If
