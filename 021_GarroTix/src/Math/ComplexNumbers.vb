@@ -1,5 +1,3 @@
-Imports GarroTix.Math.Statistics.Standard
-
 Namespace Math
 Public Class ComplexNumbers
 	Public Const PI As Double = System.Math.PI
