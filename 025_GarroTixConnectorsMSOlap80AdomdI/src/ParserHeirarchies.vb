@@ -38,7 +38,6 @@ Public Class ParserHeirarchies
             For i As Integer = 0 To Count - 1
                 If Item(i).UniqueName.Equals(MyCategory.UniqueName) Then Return i
             Next
-            Return IndexOf(MyCategory)
         End If
     End Function
 
