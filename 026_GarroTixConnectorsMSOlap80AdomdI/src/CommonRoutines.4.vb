@@ -281,8 +281,6 @@ Partial Public Class CommonRoutines
         Catch ex As Exception
             Throw
         End Try
-        ' An exception is passed on to the caller, so no partial measure set is returned.
-        Return MyQueryMeasures
     End Function
 
     Public Shared Function RemoveMDXComments(ByVal MDXCommand As String) As String
