@@ -304,15 +304,15 @@ Partial Public Class QueryResult
 				Case DisplayModeEnum.dmPivot_AxisSet, DisplayModeEnum.dmPivot_AxisAttributeSet
 					' dimensions from cols.
 					If Not Me.CPColumnQueryHierarchies Is Nothing AndAlso Me.CPColumnQueryHierarchies.Count > 0 Then
-					For Each CHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPColumnQueryHierarchies
-						If MyIncludeMeasureHirarchy Then
-							MyColumnHeirarchies.Add(CHier.UniqueName)
-						Else
-							If Not CHier.IsMeasureHierarchy Then
+						For Each CHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPColumnQueryHierarchies
+							If MyIncludeMeasureHirarchy Then
 								MyColumnHeirarchies.Add(CHier.UniqueName)
+							Else
+								If Not CHier.IsMeasureHierarchy Then
+									MyColumnHeirarchies.Add(CHier.UniqueName)
+								End If
 							End If
-						End If
-					Next
+						Next
 					End If
 					If Me.CPRowQueryHierarchies Is Nothing OrElse Me.CPRowQueryHierarchies.Count <= 0 Then Exit Select
 					For Each rHier As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In Me.CPRowQueryHierarchies
@@ -327,15 +327,15 @@ Partial Public Class QueryResult
 				Case DisplayModeEnum.dmPivot_manual
 					' dimensions from cols.
 					If Not Me.mvarTableColumnParser Is Nothing AndAlso Not Me.mvarTableColumnParser.Hierarchies Is Nothing AndAlso Me.mvarTableColumnParser.Hierarchies.Count > 0 Then
-					For Each PHier As QueryTableParserHeirarchy In Me.mvarTableColumnParser.Hierarchies
-						If MyIncludeMeasureHirarchy Then
-							MyColumnHeirarchies.Add(PHier.HiearchyUniqueName)
-						Else
-							If Not PHier.Heirarchy.IsMeasureHierarchy Then
+						For Each PHier As QueryTableParserHeirarchy In Me.mvarTableColumnParser.Hierarchies
+							If MyIncludeMeasureHirarchy Then
 								MyColumnHeirarchies.Add(PHier.HiearchyUniqueName)
+							Else
+								If Not PHier.Heirarchy.IsMeasureHierarchy Then
+									MyColumnHeirarchies.Add(PHier.HiearchyUniqueName)
+								End If
 							End If
-						End If
-					Next
+						Next
 					End If
 					If Me.mvarTableRowParser Is Nothing OrElse Me.mvarTableRowParser.Hierarchies Is Nothing OrElse Me.mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Select
 					For Each PHier As QueryTableParserHeirarchy In Me.mvarTableRowParser.Hierarchies
