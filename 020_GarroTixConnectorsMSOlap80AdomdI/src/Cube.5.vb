@@ -241,7 +241,7 @@ Partial Public Class Cube
 			Dim myKpi As KPI = Nothing
 			Dim myKpiGroup As KPIGroup
 			' These sentinels assume depths stay between -100 and 100. With no KPIs they are
-			' passed unchanged, and both loops in CreateKPISubGroups then do nothing.
+			' passed unchanged, and the loop in CreateKPISubGroups then does nothing.
 			Dim MinLevelDepth As Int32 = 100
 			Dim MaxLevelDepth As Int32 = -100
 
@@ -331,31 +331,17 @@ Partial Public Class Cube
 		Dim myKpi As KPI
 		Dim myLevelDepth As Int32
 
-		' The shallowest KPIs create the top-level groups and their full sub-chain. A minimum
-		' depth of 0 or less skips this pass.
-		If (MinLevelDepth > 0) Then
+		' KPIs are taken by increasing depth, so that shallower groups already exist when deeper
+		' ones are added. Each KPI builds its chain from the top: groups that exist are reused.
+		' A minimum depth of 0 or less is skipped.
+		For myLevelDepth = If(MinLevelDepth > 0, MinLevelDepth, MinLevelDepth + 1) To MaxLevelDepth
 			For KpiIndex = 0 To Me.KPIs.Count - 1
 				myKpi = Me.KPIs(KpiIndex)
-				If (myKpi.GroupLevelDepth = MinLevelDepth) Then
-					Dim myPathElement As String = myKpi.GetPathElement(1)
-					CreateKPISubGroup(mvarKPIGroups, myKpi, myPathElement, 1)
+				If (myKpi.GroupLevelDepth = myLevelDepth) Then
+					CreateKPISubGroup(mvarKPIGroups, myKpi, myKpi.GetPathElement(1), 1)
 				End If
 			Next
-		End If
-
-		' Deeper levels are processed in increasing order so that shallower groups already
-		' exist when deeper ones are added.
-		If (MaxLevelDepth > MinLevelDepth) Then
-			For myLevelDepth = MinLevelDepth + 1 To MaxLevelDepth
-				For KpiIndex = 0 To Me.KPIs.Count - 1
-					myKpi = Me.KPIs(KpiIndex)
-					If (myKpi.GroupLevelDepth = myLevelDepth) Then
-						' The chain is built from the top, as above: groups that exist are reused.
-						CreateKPISubGroup(mvarKPIGroups, myKpi, myKpi.GetPathElement(1), 1)
-					End If
-				Next
-			Next
-		End If
+		Next
 
 	End Sub
 	Private Sub CreateKPISubGroup(ByRef KPIGroups As KPIGroups, ByRef KPI As KPI, ByVal PathElement As String, ByVal LevelDepth As Int32)
