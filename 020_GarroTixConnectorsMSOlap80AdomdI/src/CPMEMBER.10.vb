@@ -436,13 +436,9 @@ Partial Public Class CPMember
         Dim tCP As CPMember
         ' Only a parent whose runtime type is exactly Member qualifies; a subclass instance does
         ' not match.
-        Do While mCP.Parent IsNot Nothing
-            If mCP.Parent.GetType() Is GetType(Member) Then
-                parentMember = mCP.Parent
-                Exit Do
-            End If
-            Exit Do
-        Loop
+        If mCP.Parent IsNot Nothing AndAlso mCP.Parent.GetType() Is GetType(Member) Then
+            parentMember = mCP.Parent
+        End If
         If parentMember Is Nothing Then
             MessageBox.Show("No parent member for selected CPmember. Clone operation aborted.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
@@ -533,13 +529,9 @@ Partial Public Class CPMember
         Dim chainCount As Integer = 0
         Dim tCP As CPMember
         ' Only a parent whose runtime type is exactly Member is accepted.
-        Do While mCP.Parent IsNot Nothing
-            If mCP.Parent.GetType() Is GetType(Member) Then
-                newParentMember = mCP.Parent
-                Exit Do
-            End If
-            Exit Do
-        Loop
+        If mCP.Parent IsNot Nothing AndAlso mCP.Parent.GetType() Is GetType(Member) Then
+            newParentMember = mCP.Parent
+        End If
 
         If newParentMember Is Nothing Then
             MessageBox.Show("No parent member for selected CPmember. Clone operation aborted.", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -617,13 +609,9 @@ Partial Public Class CPMember
         Dim cpl As CPMembers
         Dim chainCount As Integer = 0
         Dim tCP As CPMember
-        Do While mCP.Parent IsNot Nothing
-            If mCP.Parent.GetType() Is GetType(Member) Then
-                newParentMember = mCP.Parent
-                Exit Do
-            End If
-            Exit Do
-        Loop
+        If mCP.Parent IsNot Nothing AndAlso mCP.Parent.GetType() Is GetType(Member) Then
+            newParentMember = mCP.Parent
+        End If
 
         tCP = mCP.ParentCPMember
         cpl = New CPMembers
