@@ -526,7 +526,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     If (MarkY1 > 0 AndAlso MinY_0 > 0) Then
                         mvarMinY_Series1 = 0
                         mvarMaxY_Series1 = MarkY1 * 1.2
-                        mvarStackedMaxY_Series1 = MarkY * 1.2
+                        mvarStackedMaxY_Series1 = MarkY1 * 1.2
                     ElseIf (MarkY1 <= 0 AndAlso MinY_0 <= 0) Then
                         mvarMaxY_Series1 = 0
                         mvarMinY_Series1 = MinY_0 * 1.2
@@ -534,7 +534,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Else
                         mvarMinY_Series1 = MinY_0 * 1.2
                         mvarMaxY_Series1 = MarkY1 * 1.2
-                        mvarStackedMaxY_Series1 = MarkY * 1.2
+                        mvarStackedMaxY_Series1 = MarkY1 * 1.2
                         mvarStackedMinY_Series1 = MinY_0 * 1.2
                     End If
 
@@ -600,7 +600,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 If (MarkY1 > 0 AndAlso MinY_0 > 0) Then
                     mvarMinY_Series1 = 0
                     mvarMaxY_Series1 = MarkY1 * 1.2
-                    mvarStackedMaxY_Series1 = MarkY * 1.2
+                    mvarStackedMaxY_Series1 = MarkY1 * 1.2
                 ElseIf (MarkY1 <= 0 AndAlso MinY_0 <= 0) Then
                     mvarMaxY_Series1 = 0
                     mvarMinY_Series1 = MinY_0 * 1.2
@@ -608,7 +608,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Else
                     mvarMinY_Series1 = MinY_0 * 1.2
                     mvarMaxY_Series1 = MarkY1 * 1.2
-                    mvarStackedMaxY_Series1 = MarkY * 1.2
+                    mvarStackedMaxY_Series1 = MarkY1 * 1.2
                     mvarStackedMinY_Series1 = MinY_0 * 1.2
                 End If
 
@@ -722,7 +722,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 If (MarkY1 > 0 AndAlso MinY_0 > 0) Then
                     mvarMinY_Series1 = 0
                     mvarMaxY_Series1 = MarkY1 * 1.2
-                    mvarStackedMaxY_Series1 = MarkY * 1.2
+                    mvarStackedMaxY_Series1 = MarkY1 * 1.2
                 ElseIf (MarkY1 <= 0 AndAlso MinY_0 <= 0) Then
                     mvarMaxY_Series1 = 0
                     mvarMinY_Series1 = MinY_0 * 1.2
@@ -730,7 +730,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Else
                     mvarMinY_Series1 = MinY_0 * 1.2
                     mvarMaxY_Series1 = MarkY1 * 1.2
-                    mvarStackedMaxY_Series1 = MarkY * 1.2
+                    mvarStackedMaxY_Series1 = MarkY1 * 1.2
                     mvarStackedMinY_Series1 = MinY_0 * 1.2
                 End If
 
