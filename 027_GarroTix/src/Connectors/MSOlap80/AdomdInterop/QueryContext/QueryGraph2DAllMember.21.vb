@@ -44,7 +44,7 @@ Partial Public Class QueryGraph2DAllMember
             If ChartData1Y > 0 AndAlso ChartData1X > 0 Then
                 mvarMinY_Series1 = 0
                 mvarMaxY_Series1 = ChartData1Y * 1.2
-                mvarStackedMaxY_Series1 = ChartData0Y * 1.2
+                mvarStackedMaxY_Series1 = ChartData1Y * 1.2
             ElseIf ChartData1Y <= 0 AndAlso ChartData1X <= 0 Then
                 mvarMaxY_Series1 = 0
                 mvarMinY_Series1 = ChartData1X * 1.2
@@ -52,7 +52,7 @@ Partial Public Class QueryGraph2DAllMember
             Else
                 mvarMinY_Series1 = ChartData1X * 1.2
                 mvarMaxY_Series1 = ChartData1Y * 1.2
-                mvarStackedMaxY_Series1 = ChartData0Y * 1.2
+                mvarStackedMaxY_Series1 = ChartData1Y * 1.2
                 mvarStackedMinY_Series1 = ChartData1X * 1.2
             End If
 
