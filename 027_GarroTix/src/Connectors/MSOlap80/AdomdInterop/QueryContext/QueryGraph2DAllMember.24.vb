@@ -299,12 +299,12 @@ Partial Public Class QueryGraph2DAllMember
 									' With separate points, each group 0 series takes its label
 									' from the measure 1 member at the running index i. The tag
 									' always uses Measure1index.
-									If Me.MeasurePairSeparatePoints Then
+									If Me.MeasurePairSeparatePoints AndAlso qgmItem IsNot Nothing Then
 										cds.Label = qgmItem.LegendLabels(i).Value
 										cds.Tag = qgmItem.LegendLabels(Me.Measure1index)
 									Else
 
-										' Without separate points, every group 0 series shares the
+										' Without separate points or a measure 1 member, every group 0 series shares the
 										' single measure 1 legend label.
 										cds.Label = Me.LegendLabels(Me.Measure1index).Value
 										cds.Tag = Me.LegendLabels(Me.Measure1index)
