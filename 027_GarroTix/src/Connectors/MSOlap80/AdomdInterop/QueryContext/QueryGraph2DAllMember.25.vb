@@ -16,8 +16,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' </summary>
         Friend Sub PrepareStylesForGraph(ByVal MyIndex As Integer)
             Try
-                Dim FirstGraph As Integer = 0
-                Dim GoldenLady As Integer = 0
+                Dim FirstGraph As Integer = MyIndex
+                Dim GoldenLady As Integer = MyIndex Mod 50
                 ' The chart must already have at least one chart group. With an empty series list
                 ' there is nothing to style, so the method returns before touching MyIndex.
                 If Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count <= 0 Then Exit Sub
