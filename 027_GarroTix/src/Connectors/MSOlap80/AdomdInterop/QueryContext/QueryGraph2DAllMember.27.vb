@@ -80,7 +80,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 .AutoMin = True
                 .AutoMax = False
                 .Origin = 0
-                .Compass = CompassEnum.South
+                .Compass = CompassEnum.West
                 .OnTop = False
                 ' AxisY2 follows the same negative-origin rule as AxisY, but uses the second
                 ' series' own minimum.
@@ -513,9 +513,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Me.Insert(MyBase.List.Count, MyCategory)
                     Return MyBase.List.Count - 1
                 Else
-                    ' This looks up the passed object itself, not the name, so the result need not
-                    ' be the index of the member already stored under that name.
-                    Return Me.IndexOf(MyCategory)
+                    ' This looks up the member already stored under that name and returns its index.
+                    Return Me.IndexOf(Me.Item(MyCategory.GraphUniqueName))
                 End If
             Else
                 ' With MyCheck False, duplicate names are allowed, and later lookups by name find
