@@ -118,7 +118,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     ' A stacked XYPlot gets no highlighting. An unstacked XYPlot highlights the
                     ' whole surface, and every other chart type highlights single points.
                     If Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartType = Chart2DTypeEnum.XYPlot Then
-                        If Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).Stacked Then
+                        If Me.mvarIQueryGraph2DStyle.ShowStacked Then
                             Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.HighLight.Activation = HighlightActivationEnum.None
                         Else
                             Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.HighLight.Activation = HighlightActivationEnum.Manual
@@ -187,9 +187,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                     Dim iCount As Integer = Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Count
                     ' The point count is taken from the first series only. If there are no series,
-                    ' indexing SeriesList(0) throws, and the outer handler shows its message and
-                    ' skips the background-image step.
-                    Dim [iN] As Integer = Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length
+                    ' the point count is 0.
+                    Dim [iN] As Integer = If(iCount > 0, Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length, 0)
 
                     'OST_KOD
                     If iCount > 50 AndAlso [iN] > 10 AndAlso Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.Stacked = False Then
@@ -494,7 +493,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Catch ex As Exception
 
                 ' This is the only place where errors from the whole setup are reported.
-                MessageBox.Show("PUKO")
+                MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
 
             End Try
 
