@@ -324,6 +324,9 @@ Partial Public Class QueryGraph2DAllMember
             mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).Bar.ClusterWidth = 100
             mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(1).Display = C1.Win.C1Chart.SeriesDisplayEnum.Hidden
 
+            mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(1).LegendEntry = False
+            mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(5).LegendEntry = False
+            mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(6).LegendEntry = False
             ' Group 1 settings are optional. Any failure here, such as fewer than four series, is
             ' swallowed and group 0 stays configured.
             Try
@@ -341,9 +344,6 @@ Partial Public Class QueryGraph2DAllMember
                 mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(1).ChartData.SeriesList(3).Display = C1.Win.C1Chart.SeriesDisplayEnum.Exclude
                 mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(1).ChartData.SeriesList(0).LegendEntry = False
                 mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(1).ChartData.SeriesList(1).LegendEntry = False
-                mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(1).LegendEntry = False
-                mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(5).LegendEntry = False
-                mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList(6).LegendEntry = False
                 ' AxisY2 is hidden even when pair-measure mode showed it above, because this line
                 ' runs last.
                 mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY2.Visible = False
@@ -352,7 +352,7 @@ Partial Public Class QueryGraph2DAllMember
         Catch ex As Exception
             ' Any exception from the steps above ends up here, and the remaining configuration
             ' after the failing step is not applied.
-            MessageBox.Show("PUKO")
+            MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
         End Try
     End Sub
 
