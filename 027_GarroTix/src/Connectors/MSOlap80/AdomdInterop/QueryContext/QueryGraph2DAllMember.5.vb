@@ -22,7 +22,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 		''' <summary>
 		''' Applies the style settings to the chart, sets up the dual-axis layout when two measures
 		''' are paired, and rebuilds the average, max, min and forecast trend lines. Any exception
-		''' shows a fixed message and leaves the chart partly configured.
+		''' is passed on to the caller and may leave the chart partly configured.
 		''' </summary>
 		Private Sub SetGraphProperties_PairMeasure_Unstacked()
 			Try
@@ -330,7 +330,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
 			Catch excp As Exception
-				MessageBox.Show("PUKO")
+				Throw
 			End Try
 		End Sub
 
