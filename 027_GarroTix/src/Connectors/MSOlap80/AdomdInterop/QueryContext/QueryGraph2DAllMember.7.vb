@@ -38,9 +38,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
                 If mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.XYPlot Then
-                    ' Stacked is read here before ShowStacked is applied further down, so this
-                    ' test sees the value from the previous configuration, not the new style.
-                    If mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Item(0).Stacked Then
+                    ' ShowStacked is read from the style here because Stacked is only applied
+                    ' further down.
+                    If mvarIQueryGraph2DStyle.ShowStacked Then
                         mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Item(0).ChartData.HighLight.Activation = C1.Win.C1Chart.HighlightActivationEnum.None
                     Else
                         mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Item(0).ChartData.HighLight.Activation = C1.Win.C1Chart.HighlightActivationEnum.OnMouseMove
@@ -81,9 +81,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.PlotArea.View3D.Rotation = 0
 
                 Dim lSeriesCount As Integer = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Count
-                ' SeriesList(0) throws when the group has no series, and the outer handler then
-                ' shows its message with the chart only partly set up.
-                Dim lPointCount As Integer = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length '3000 did crash
+                ' The point count is taken from the first series, or 0 when the group has no series.
+                Dim lPointCount As Integer = If(lSeriesCount > 0, mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length, 0) '3000 did crash
 
                 Dim lSeriesIndex As Integer
                 For lSeriesIndex = 0 To lSeriesCount - 1
