@@ -16,9 +16,10 @@ Partial Public Class QueryGraph2DAllMember
         Try
 
             Dim numseries As Integer = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList.Count
-            ' With an empty series list this index fails. The Catch below reports it in a message
-            ' box instead of passing it to the caller.
-            Dim numPoints As Integer = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length
+            ' With an empty series list the point count stays 0. The Catch below reports other
+            ' failures in a message box instead of passing them to the caller.
+            Dim numPoints As Integer = 0
+            If numseries > 0 Then numPoints = mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups.Group0.ChartData.SeriesList(0).PointData.Length
 
             ' Only exactly 90, 180 or 270 map to a rotation. Any other angle, such as 45, leaves
             ' the labels at Rotate0.
