@@ -884,7 +884,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 'ako ima shema za konkretnog memebra uzmi nju
                 'ako nema shema za konkretnog member a takva bi postojala, uzmi onu iz Resulta - jer sada stize ve\u362E kao promjenjiva
 
-                If Not QueryGraphSviMemberiKojeImam.QueryTResult Is Nothing Then
+                If QueryGraphSviMemberiKojeImam Is Nothing Then
+                    ' bez kontejnera color shema ostaje kakva je bila
+                ElseIf Not QueryGraphSviMemberiKojeImam.QueryTResult Is Nothing Then
                     If Not QueryGraphSviMemberiKojeImam.QueryTResult.GraphColorSchema Is Nothing Then
                         Dim colScema As QueryGraphColorSchema
                         colScema = Me.GraphSchemaToCollection(QueryGraphSviMemberiKojeImam.QueryTResult.GraphColorSchema)
