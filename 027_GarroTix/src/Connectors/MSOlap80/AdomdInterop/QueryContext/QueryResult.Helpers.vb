@@ -35,7 +35,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 For MyColumnCounter = Me.GridColumnNumberCorrection To Me.FixedColumnCount - 1
                                     Dim myCellsList As New QueryAdomdCellMembers
                                     Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
-                                    If MyGridcontrol.GetUserData(Index, MyColumnCounter).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                    If TypeOf MyGridcontrol.GetUserData(Index, MyColumnCounter) Is Microsoft.AnalysisServices.AdomdClient.Member Then
                                         MyMember = CType(MyGridcontrol.GetUserData(Index, MyColumnCounter), Microsoft.AnalysisServices.AdomdClient.Member)
                                         myCellsList.Add(MyMember)
                                         If myCellsList.Count > 0 Then
@@ -52,7 +52,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 For MyRowCounter = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
                                     Dim myCellsList As New QueryAdomdCellMembers
                                     Dim MyMember As Microsoft.AnalysisServices.AdomdClient.Member
-                                    If MyGridcontrol.GetUserData(MyRowCounter, Index).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                                    If TypeOf MyGridcontrol.GetUserData(MyRowCounter, Index) Is Microsoft.AnalysisServices.AdomdClient.Member Then
                                         MyMember = CType(MyGridcontrol.GetUserData(MyRowCounter, Index), Microsoft.AnalysisServices.AdomdClient.Member)
                                         myCellsList.Add(MyMember)
                                         If myCellsList.Count > 0 Then
