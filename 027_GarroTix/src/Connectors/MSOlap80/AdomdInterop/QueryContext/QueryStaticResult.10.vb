@@ -79,10 +79,10 @@ Partial Public Class QueryStaticResult
                                 kpiCellStyle = dataStyle
                                 If MyIncludeData Then
                                     cell = CType(mvarDataArray.GetValue(dataRow, dataCol), QueryStaticReportCell)
-                                    ' A style named after the measure caption, if present,
-                                    ' replaces the default data style for this cell.
-                                    If .Styles(cell.CellMeasureCaption & "_MeasureStyle") IsNot Nothing Then kpiCellStyle = .Styles(cell.CellMeasureCaption & "_MeasureStyle")
                                     If cell IsNot Nothing Then
+                                        ' A style named after the measure caption, if present,
+                                        ' replaces the default data style for this cell.
+                                        If .Styles(cell.CellMeasureCaption & "_MeasureStyle") IsNot Nothing Then kpiCellStyle = .Styles(cell.CellMeasureCaption & "_MeasureStyle")
                                         ' Only KPI status or trend measures can get an icon. Every
                                         ' other cell shows its formatted text, then its raw value,
                                         ' then "".
@@ -361,8 +361,9 @@ Partial Public Class QueryStaticResult
                 ShowQueryTableResult_Finalize(MyGridControl)
                 MyGridControl.AutoSearch = AutoSearchEnum.FromCursor
             Catch ex As Exception
+                GarroTix.Orion.Utility.E(ex)
             End Try
-            ' This runs even after a swallowed exception, so a failure part way through filling
+            ' This runs even after a reported exception, so a failure part way through filling
             ' never leaves drawing switched off.
             MyGridControl.Redraw = True
         End If
