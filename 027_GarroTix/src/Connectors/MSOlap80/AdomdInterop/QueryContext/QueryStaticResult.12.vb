@@ -116,7 +116,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         If Me.DoIHaveColNumbers Then
           ' Runs only when column numbers are shown. Clearing Format and DataType makes these
           ' columns show cell values unformatted.
-          For myColumnCounter = Me.FixedColumnCount To Me.ColumnCount + Me.SumColumnCount
+          For myColumnCounter = Me.FixedColumnCount To Me.FixedColumnCount + Me.ColumnCount + Me.SumColumnCount - 1
             myGridControl.Cols(myColumnCounter).Format = ""
             myGridControl.Cols(myColumnCounter).DataType = Nothing
           Next
