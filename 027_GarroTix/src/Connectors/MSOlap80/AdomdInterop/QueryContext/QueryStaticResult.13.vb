@@ -103,14 +103,14 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         MyValue = 0
                                         Try
                                             If Not MyCell Is Nothing AndAlso Not MyCell.CellIsNull Then
-                                                ' Across lines a value CDbl cannot convert is
-                                                ' treated as 0, so it takes the colour of whichever
-                                                ' range contains 0.
+                                                ' Across lines a value CDbl cannot convert leaves
+                                                ' the cell uncoloured.
                                                 MyValue = CDbl(MyCell.CellValue)
                                             Else
                                                 MyValue = 0
                                             End If
                                         Catch Ex As Exception
+                                            Exit For
                                         End Try
 
                                         ' Across lines a value matches a range when Minimum <=
@@ -190,10 +190,15 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' Down columns the inclusive bound is the other one:
                                         ' Minimum < value <= Maximum. With 0 to 100, 100 is
                                         ' coloured and 0 is not. A value CDbl cannot convert
-                                        ' throws to the outer Catch and stops colouring the
-                                        ' remaining cells.
-                                        If CDbl(MyCell.CellValue) > RangeMinimum.Item(MyItemIndex) Then
-                                            If CDbl(MyCell.CellValue) <= RangeMaximum.Item(MyItemIndex) Then
+                                        ' leaves that cell uncoloured.
+                                        Dim MyDownValue As Double
+                                        Try
+                                            MyDownValue = CDbl(MyCell.CellValue)
+                                        Catch Ex As Exception
+                                            Exit For
+                                        End Try
+                                        If MyDownValue > RangeMinimum.Item(MyItemIndex) Then
+                                            If MyDownValue <= RangeMaximum.Item(MyItemIndex) Then
                                                 Dim MyFormat As CellStyle = .GetCellStyle(MyCellRowIndex, MyCellColumnIndex)
 
                                                 Dim MyStyle As CellStyle
