@@ -138,7 +138,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 Try
                                     ValueS = Replace(Data(Index), "R", "")
                                     StripesRowStart = ValueS.Trim
-                                    If StripesRowStart < 0 Then
+                                    If StripesRowStart <= 0 Then
                                         StripesRowStart = 2
                                     End If
                                 Catch exInt As Exception
@@ -402,11 +402,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
             Try
 
-                ' LastS is seeded from row StripesRowStart, but the loop below starts at the first
-                ' data row. With StripesRowStart 3, a different member in rows 1–2 already flips
-                ' the flag before row 3.
-                If CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed + (StripesRowStart - 1), StripesHierarchyStart - 1), Object).GetType Is GetType(QueryTableParserMember) Then
-                    MemberT = CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed + (StripesRowStart - 1), StripesHierarchyStart - 1), QueryTableParserMember)
+                ' LastS is seeded from the first data row, where the loop below starts, so that
+                ' row causes no flip, as in StripesDoWorkH.
+                If CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1), Object).GetType Is GetType(QueryTableParserMember) Then
+                    MemberT = CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1), QueryTableParserMember)
                     LastS = MemberT.UniqueName
                 End If
 
