@@ -55,7 +55,7 @@ Partial Public Class QueryStaticResult
 
                 ' A column whose user data is not a QueryStaticReportMember keeps the previous
                 ' member, so it joins the current band.
-                If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee).GetType Is GetType(QueryStaticReportMember) Then
+                If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee) IsNot Nothing AndAlso MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee).GetType Is GetType(QueryStaticReportMember) Then
                     Dim Amember As QueryStaticReportMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee), QueryStaticReportMember)
                     NRMS_member = Amember.MemberUniqueName
                 End If
