@@ -78,8 +78,8 @@ Partial Public Class QueryStaticResult
                             For measureIndex = 0 To Me.QueryMeasures.Count - 1
                                 startIndex = mvarFixedRowCount
                                 ' average changes only for a numeric measure with true cells.
-                                ' Otherwise it keeps the value from the previous measure, or 0 for
-                                ' the first.
+                                ' Otherwise it is 0.
+                                average = 0
                                 If Me.QueryMeasures(measureIndex).IsNumeric AndAlso Me.QueryMeasures(measureIndex).MeasureTrueCellCount <> 0 Then
                                     ' Axis 0 takes the measure's FilteredAverage. Axis 1 computes
                                     ' total / true cell count instead.
@@ -144,6 +144,7 @@ Partial Public Class QueryStaticResult
                             For measureIndex = 0 To Me.QueryMeasures.Count - 1
                                 startIndex = mvarFixedRowCount
                                 measure = Nothing
+                                average = 0
                                 If Me.QueryMeasures(measureIndex).IsNumeric AndAlso Me.QueryMeasures(measureIndex).MeasureTrueCellCount <> 0 Then
                                     average = Me.QueryMeasures(measureIndex).FilteredAverage
                                 End If
@@ -218,9 +219,10 @@ Partial Public Class QueryStaticResult
                             MeasuresInROWSsetFixedRows(MyGridControl, extraColumnStyle, Global.GarroTix.My.Resources.CubePlayerLocalization.Z0012_DISSIPATION)
                             MeasuresInROWSsetFIXEDCols(MyGridControl, extraRowStyle)
                             ' Errors raised while filling values and totals are caught here and
-                            ' not shown to the user. SetFiltersOnGridOff still runs afterwards.
+                            ' shown to the user. SetFiltersOnGridOff still runs afterwards.
                             Try
                                 For measureIndex = 0 To Me.QueryMeasures.Count - 1
+                                    average = 0
                                     If Me.QueryMeasures(measureIndex).IsNumeric AndAlso Me.QueryMeasures(measureIndex).MeasureTrueCellCount <> 0 Then
                                         ' For example, a total of 120 over 4 true cells gives an
                                         ' average of 30. A cell of 45 then shows 15, and a null
@@ -311,6 +313,7 @@ Partial Public Class QueryStaticResult
 
                                 MeasuresInROWS_NOTHING_Right_corner(MyGridControl, rightBottomStyle, "None", "SUM")
                             Catch innerEx As Exception
+                                ErrorMessage("Dissipation - Fast View", innerEx.Message, "Axis 1")
                             End Try
                             SetFiltersOnGridOff(MyGridControl)
                         End With
