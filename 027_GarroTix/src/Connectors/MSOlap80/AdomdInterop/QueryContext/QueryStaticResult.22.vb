@@ -155,6 +155,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         If Not cStyle Is Nothing Then
                                             .SetCellStyle(r, j, cStyle)
                                         End If
+                                        cStyle = Nothing
                                     Next r
                                 Next j
                                 ' The right, bottom and corner summary cells are filled only after
@@ -236,10 +237,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             If Not cStyle Is Nothing Then
                                                 .SetCellStyle(r, j, cStyle)
                                             End If
+                                            cStyle = Nothing
                                         Next j
                                     Next r
                                 Catch ex As Exception
-                                    MessageBox.Show("0")
+                                    Throw
                                 End Try
                                 MeasuresInROWS_PercentInSeries_dataRight(MyGridControl, myCellStyleRight, "None", "SUM")
                                 MeasuresInROWS_PercentInSeries_dataBottom(MyGridControl, myCellStyleBottom, "None", "SUM")
@@ -435,10 +437,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Myqm = GetFastQueryMeasure(ThisControl, h, K)
                         If Not Myqm Is Nothing Then
                             ' Contains ignores case but Replace matches case. Matching is by
-                            ' substring, so one measure name that contains another also counts as
-                            ' found.
-                            If Temp.ToUpper.Contains(Myqm.MeasureName.ToUpper) Then
-                                Temp = Replace(Temp, Myqm.MeasureName, "||")
+                            ' whole name between "||" delimiters, so a name contained in another
+                            ' name does not count as found.
+                            If ("||" & Temp & "||").ToUpper.Contains("||" & Myqm.MeasureName.ToUpper & "||") Then
+                                Temp = Replace("||" & Temp & "||", "||" & Myqm.MeasureName & "||", "||||")
                                 ThisControl.Cols(K).DataType = Myqm.MeasureSystemType
                                 ThisControl.Cols(K).Format = Myqm.FormatStringOriginal
                             Else
@@ -519,7 +521,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     End If
                     Thisgrid.SetCellStyle(Row, (mvarColumnCount + mvarFixedColumnCount), CellStyle)
                     If (CellStyle.Font.Height + RowHeightConstant) > Thisgrid.Rows(Row).Height Then
-                        Thisgrid.Rows(Row).Height = MYStyle.Font.Height + RowHeightConstant
+                        Thisgrid.Rows(Row).Height = CellStyle.Font.Height + RowHeightConstant
                     End If
 
                 End If
