@@ -164,6 +164,7 @@ Partial Class QueryStaticResult
                 Next
             Next
         Catch ex As System.Exception
+            ErrorMessage("Measures In ROWs data right Static", ex.Message, " ")
         Finally
 
         End Try
@@ -259,6 +260,7 @@ Partial Class QueryStaticResult
                 Next
             Next
         Catch ex As System.Exception
+            ErrorMessage("Measures In ROWs data bottom Static", ex.Message, " ")
         Finally
 
         End Try
