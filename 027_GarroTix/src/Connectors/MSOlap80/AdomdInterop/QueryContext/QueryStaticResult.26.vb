@@ -24,7 +24,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
-					If myCell.CellRowOriginal = MyCheckRow Then
+					If Not myCell Is Nothing AndAlso myCell.CellRowOriginal = MyCheckRow Then
 						If myOrderArray Is Nothing Then
 							ReDim myOrderArray(0)
 						Else
@@ -65,7 +65,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
-					If myCell.CellRowOriginal = MyCheckRow Then
+					If Not myCell Is Nothing AndAlso myCell.CellRowOriginal = MyCheckRow Then
 						For rankCount1 = myOrderArray.GetLowerBound(0) To myOrderArray.GetUpperBound(0)
 							' Ranks go back by original column. If two cells share a column, the
 							' first match in the sorted order wins.
@@ -186,7 +186,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
-					If myCell.CellColumnOriginal = MyColumn Then
+					If Not myCell Is Nothing AndAlso myCell.CellColumnOriginal = MyColumn Then
 						If myOrderArray Is Nothing Then
 							ReDim myOrderArray(0)
 						Else
@@ -224,7 +224,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 			For rowCount As Integer = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
 				For colCount = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
 					Dim myCell As QueryTableCell = CType(mvarDataArray.GetValue(rowCount, colCount), QueryTableCell)
-					If myCell.CellColumnOriginal = MyColumn Then
+					If Not myCell Is Nothing AndAlso myCell.CellColumnOriginal = MyColumn Then
 						For rankCount1 = myOrderArray.GetLowerBound(0) To myOrderArray.GetUpperBound(0)
 							' Ranks go back by original row. If two cells share a row, the first
 							' match in the sorted order wins.
