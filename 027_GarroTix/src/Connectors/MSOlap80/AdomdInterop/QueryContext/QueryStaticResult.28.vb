@@ -697,7 +697,7 @@ Partial Public Class QueryStaticResult
                                 mActualBottomValue.Add(mMeasureValue)
                                 MyGridControl.SetCellStyle(mIndexOfRow, mvarColumnCount + mvarFixedColumnCount, mystyle)
                                 ' Rows only grow here, to fit the font plus 2.
-                                If mystyle.Font.Height + 2 > MyGridControl.Rows(mIndexOfRow).Height Then MyGridControl.Rows(mIndexOfRow).Height = mCol2.Font.Height + 2
+                                If mystyle.Font.Height + 2 > MyGridControl.Rows(mIndexOfRow).Height Then MyGridControl.Rows(mIndexOfRow).Height = mystyle.Font.Height + 2
                             End If
 
                         Next mIndexOfRow
