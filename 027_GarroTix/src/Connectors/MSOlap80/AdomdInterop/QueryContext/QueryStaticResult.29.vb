@@ -30,11 +30,11 @@ Partial Public Class QueryStaticResult
             If Not ThisCellSty Is Nothing Then
                 StyleStringFromCell = ThisCellSty.Name
                 If Not ThisGrid.Styles("First_" & StyleStringFromCell & ThisQM.MeasureName) Is Nothing Then
-                    ThisCellSty = ThisGrid.Styles("First_" & StyleStringFromCell)
+                    ThisCellSty = ThisGrid.Styles("First_" & StyleStringFromCell & ThisQM.MeasureName)
                 Else
                     ' The new style is based on the cell's current style, so only the format
                     ' changes and the cell keeps its other settings.
-                    ThisCellSty = ThisGrid.Styles.Add("First_" & StyleStringFromCell, ThisCellSty)
+                    ThisCellSty = ThisGrid.Styles.Add("First_" & StyleStringFromCell & ThisQM.MeasureName, ThisCellSty)
                 End If
                 ' An empty measure format falls back to the general numeric format "n".
                 If Not ThisQM.FormatStringToUse = "" Then
