@@ -19,9 +19,10 @@ Partial Public Class QueryStaticResult
 
 
     ''' <summary>
-    ''' Returns the FMO value of the first measure entry whose text contains ImeMjere, ignoring
-    ''' case. Segment 0 before the first "||||" is never searched. Example: "x||||Sales||FMO=#,##0"
-    ''' with ImeMjere "sales" gives "#,##0". Returns "" when nothing matches.
+    ''' Returns the FMO value of the first measure entry with a "||" field equal to ImeMjere or to
+    ''' "UNAME=" and ImeMjere, ignoring case. Segment 0 before the first "||||" is never searched.
+    ''' Example: "x||||UNAME=Sales||FMO=#,##0" with ImeMjere "sales" gives "#,##0". Returns "" when
+    ''' nothing matches.
     ''' </summary>
     Private Function MjereZaStatickiFMO(ByVal MojeMjere As String, ByVal ImeMjere As String) As String
 
@@ -43,9 +44,9 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        ' This is a substring test, so a short name can match a longer measure
-                        ' listed earlier.
-                        If sMojeMjereLista(i).ToUpper.Contains(ImeMjere.ToUpper) Then
+                        ' A whole "||" field must equal the name, alone or after "UNAME=", so a
+                        ' short name does not match a longer measure listed earlier.
+                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
 
                             If sMojeMjereElementiA.Length > 0 Then
@@ -276,6 +277,7 @@ Partial Public Class QueryStaticResult
         ''izracun je potreban samo kod sortiranja, tj. reforme niza
         If sCalculateMeasures = True Then
 
+            Dim sLastSortedCol As Integer = mvarLastSortedCol
             Try
                 'napravi reset Lasta sksortirane kolonu jer se vjv dogadja sort kad se mice
                 mvarLastSortedCol = -1
@@ -286,6 +288,7 @@ Partial Public Class QueryStaticResult
                 mvarDataArray = mvarQueryStaticReportPanel.GetDataArray
                 AddMembersToDataArray()
             Catch ex As Exception
+                mvarLastSortedCol = sLastSortedCol
 
             End Try
 
@@ -345,11 +348,10 @@ Partial Public Class QueryStaticResult
                     For j As Integer = 0 To mvarRowCount - 1
                         sColumn = FixedColumnCount
                         For k As Integer = 0 To mvarColumnCount - 1
-                            ' Every data cell must hold a QueryStaticReportCell as user data. An
-                            ' empty cell throws, the catch ends the pass, and the flag stays
-                            ' False, so the next call starts the totals again.
-                            sReportCell = CType(MyGridControl.GetUserData(sRow, sColumn), QueryStaticReportCell)
-                            If sReportCell.CellMeasure.Equals(Me.QueryMeasures(i).MeasureName) Then
+                            ' Data cells without a QueryStaticReportCell as user data are
+                            ' skipped.
+                            sReportCell = TryCast(MyGridControl.GetUserData(sRow, sColumn), QueryStaticReportCell)
+                            If sReportCell IsNot Nothing AndAlso sReportCell.CellMeasure.Equals(Me.QueryMeasures(i).MeasureName) Then
                                 'vrati vrijednost iz sreportcell
                                 If sReportCell.CellIsNull = False AndAlso IsNumeric(sReportCell.CellValue) Then
                                     ' Non-null numeric cells go into both counts and mark the
