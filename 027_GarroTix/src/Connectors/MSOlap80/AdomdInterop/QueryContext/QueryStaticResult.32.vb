@@ -188,12 +188,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Dim MyIntRowCol As Integer = 0
 
 
-            ' A missing or empty column hierarchy set returns here, so the row hierarchies are not
-            ' applied either.
-            If mvarColumnHeirarchies Is Nothing Then Return
-            If mvarColumnHeirarchies.Count <= 0 Then Return
-            MyIntRowCol += mvarColumnHeirarchies.Count
-            If MyIntRowCol >= mvarFixedRowCount Then mvarFixedRowCount = MyIntRowCol
+            ' A missing or empty column hierarchy set leaves the fixed rows as they are, and the
+            ' row hierarchies are still applied.
+            If Not mvarColumnHeirarchies Is Nothing AndAlso mvarColumnHeirarchies.Count > 0 Then
+                MyIntRowCol += mvarColumnHeirarchies.Count
+                If MyIntRowCol >= mvarFixedRowCount Then mvarFixedRowCount = MyIntRowCol
+            End If
 
             Dim MyIntColCount As Integer = 0
 
