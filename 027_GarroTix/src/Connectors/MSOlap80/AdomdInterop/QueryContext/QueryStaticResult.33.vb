@@ -342,7 +342,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     ' The measure is looked up once per data column, so its format
                                     ' covers the whole column. If none is found, the previous
                                     ' column's format stays in effect.
-                                    myQM = GetFastQueryMeasure(MyGridControl, r, c)
+                                    myQM = GetFastQueryMeasure(MyGridControl, r, cc)
                                     If Not myQM Is Nothing Then
                                         strFormat = myQM.FormatStringToUse
                                     End If
