@@ -669,13 +669,14 @@ Partial Public Class QueryStaticResult
                                 End If
 
                                 ' A style named "<measure caption>_MeasureStyle" replaces
-                                ' DataStyle when one exists. Either way the style's Format is set
-                                ' to the format string read for this column.
+                                ' DataStyle when one exists. Otherwise a style based on DataStyle
+                                ' for this format string is used. Either way the style's Format is
+                                ' set to the format string read for this column.
                                 If Not MyGridControl.Styles(myCurrentCellToDisplay.CellMeasureCaption & "_MeasureStyle") Is Nothing Then
                                     stlDataCell = MyGridControl.Styles(myCurrentCellToDisplay.CellMeasureCaption & "_MeasureStyle")
                                     stlDataCell.Format = myMeasureName
                                 Else
-                                    stlDataCell.Format = myMeasureName
+                                    stlDataCell = GetDataFormatStyle(MyGridControl, stlHeaderCell, myMeasureName)
                                 End If
 
                                 MyGridControl.SetCellStyle(myRowIndex, myColIndex, stlDataCell)
@@ -729,7 +730,7 @@ Partial Public Class QueryStaticResult
                                     stlDataCell = MyGridControl.Styles(myCurrentCellToDisplay.CellMeasureCaption & "_MeasureStyle")
                                     stlDataCell.Format = myMeasureName
                                 Else
-                                    stlDataCell.Format = myMeasureName
+                                    stlDataCell = GetDataFormatStyle(MyGridControl, stlHeaderCell, myMeasureName)
                                 End If
 
                                 MyGridControl.SetCellStyle(myRowIndex, myColIndex, stlDataCell)
@@ -789,6 +790,16 @@ Partial Public Class QueryStaticResult
         End Try
 
     End Sub
+
+    Private Function GetDataFormatStyle(ByVal MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal stlBase As C1.Win.C1FlexGrid.CellStyle, ByVal sFormat As String) As C1.Win.C1FlexGrid.CellStyle
+        Dim sStyleName As String = "DataStyle_Format_" & sFormat
+        Dim stlFormat As C1.Win.C1FlexGrid.CellStyle = MyGridControl.Styles(sStyleName)
+        If stlFormat Is Nothing Then
+            stlFormat = MyGridControl.Styles.Add(sStyleName, stlBase)
+        End If
+        stlFormat.Format = sFormat
+        Return stlFormat
+    End Function
 
 End Class
 End Namespace
