@@ -172,8 +172,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         With MyGridControl
                             .Redraw = False
 
-                            ' This inner Catch swallows errors from the loops without a message.
-                            ' The "Axis 1" message below is reached only for errors outside them.
+                            ' This inner Catch passes errors from the loops on to the outer Catch,
+                            ' which reports them with the "Axis 1" message below.
                             Try
                                 For MeasureIndex = 0 To Me.QueryMeasures.Count - 1
                                     Row = mvarFixedRowCount
@@ -194,7 +194,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 FoundMeasure = GetFastQueryMeasure(MyGridControl, RowIndex, ColumnIndex)
                                             End If
 
-                                            If (FoundMeasure.MeasureName = ControlQueryMeasureUN) Then
+                                            If (Not FoundMeasure Is Nothing) AndAlso (FoundMeasure.MeasureName = ControlQueryMeasureUN) Then
                                                 If (Not FoundMeasure Is Nothing) AndAlso (FoundMeasure.MeasureName.Equals(Me.QueryMeasures(MeasureIndex).MeasureName)) Then
                                                     Found = True
 
@@ -227,6 +227,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Next
                                 Next
                             Catch ex As System.Exception
+                                Throw
                             End Try
                         End With
                     Catch ex As System.Exception
@@ -485,8 +486,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
         ''' <summary>
-        ''' Takes the grid counts from the panel, then raises the fixed counts, never lowers them,
-        ''' to what the hierarchies need. Fixed rows are one per column hierarchy plus one per
+        ''' Takes the grid counts from the panel, then sets the fixed row count to what the
+        ''' hierarchies need and raises the fixed column count, never lowering it, to what they
+        ''' need. Fixed rows are one per column hierarchy plus one per
         ''' level. For example, 2 hierarchies with 3 and 1 levels need 2 + 4 = 6. Fixed columns are
         ''' the sum of row-hierarchy levels plus 1, so 2 levels need 3.
         ''' </summary>
@@ -511,7 +513,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 TempFixedRowCount += myhierarchy.QueryStaticReportLevels.Count
             Next
 
-            If (TempFixedRowCount > mvarFixedRowCount) Then
+            If (TempFixedRowCount <> mvarFixedRowCount) Then
                 mvarFixedRowCount = TempFixedRowCount
             End If
 
