@@ -382,9 +382,10 @@ Implements ITableResult
             ' Clears only the local reference, and the control itself is untouched.
             MyGrid = Nothing
         Catch ex As Exception
-            ' Any exception ends the fill silently, leaving whatever cells are already written.
+            ' Any exception ends the fill and is reported, leaving whatever cells are already written.
             ' Turning Redraw back on here keeps the grid from staying frozen.
             MyGridControl.Redraw = True
+            ErrorMessage("DisplayFullCellset", ex.Message, "Cellset")
         End Try
 
 
