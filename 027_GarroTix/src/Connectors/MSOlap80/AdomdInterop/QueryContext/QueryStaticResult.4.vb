@@ -390,8 +390,10 @@ Partial Public Class QueryStaticResult
     ''' </summary>
     Public Sub SetTableResultsMode_TableExtended(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByVal MyResultsMode As GridResultsModeEnum, Optional ByRef MyImageList16Olap As ImageList = Nothing, Optional ByRef MyImageList32Olap As ImageList = Nothing)
 
-		' This selects on the stored mode, so the MyResultsMode argument does not choose the
+		' The requested mode is stored first, so the MyResultsMode argument chooses the
 		' branch.
+		mvarResultsMode = MyResultsMode
+		ModePrevious = mvarResultsMode
 		Select Case mvarResultsMode
 
 			Case GridResultsModeEnum._RegularSets
