@@ -135,8 +135,8 @@ Partial Public Class QueryStaticResult
                         ' mvarFixedColumnCount in these modes. The subtotal levels below count on
                         ' MyFixedColumnCount, while the data columns start at mvarFixedColumnCount
                         ' + 1.
-                        .Cols.Insert(0)
-                        .Cols.Fixed += 1
+                        MySourceGridControl.Cols.Insert(0)
+                        MySourceGridControl.Cols.Fixed += 1
                         MyFixedColumnCount += 1
 					Case DisplayModeEnum.Display_ColumnsTotal
 						AllowMerge(MySourceGridControl)
@@ -408,7 +408,7 @@ Partial Public Class QueryStaticResult
                                                     SetOnlyCellStyleSubTotalsOnly(MySourceGridControl, MyQueryMeasure, i, j, StyleSubTotalsGroup1, "This_My_Style_SubTotal_")
                                                 Else
                                                     SetOnlyCellStyleSubTotals(MySourceGridControl, MyQueryMeasure, i, j, StyleSubTotalsGroup1, "This_My_Style_SubTotal_")
-                                                    MyTargetGridControl.Item(i, j) = ""
+                                                    MySourceGridControl.Item(i, j) = ""
                                                 End If
                                             End If
 										Else
