@@ -26,7 +26,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
             Try
                 Dim strTemp As String = ""
-                Dim sTupleString As String = Me.GetColumnTuplesString(MyGridControl, RowColIndex)
+                Dim sTupleString As String = If(IsItColumn, Me.GetColumnTuplesString(MyGridControl, RowColIndex), "")
                 If IsItColumn = True Then
                     MyGridControl.Cols(RowColIndex).Visible = False
                     ' The flag is set even when the column is not written to the list.
@@ -99,7 +99,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         For u As Integer = row1 To row2
                             If MyGridControl.Cols(u).Visible = False Then
                                 MyGridControl.Cols(u).Visible = True
-                                Dim strTemp As String = Me.GetColumnTuplesString(MyGridControl, RowColIndex)
+                                Dim strTemp As String = Me.GetColumnTuplesString(MyGridControl, u)
                                 SetTableExtendedTableProperties_UnpaqAndRemoveFromList(MyGridControl, strTemp, strTemp)
 
                             End If
@@ -149,7 +149,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 For Each c1 As KeyValuePair(Of String, String) In Me.HidenColsList
                     Dim strDonorKey As String = ""
                     Try
-                        Dim strsb() As String = Split(MyValue, "||||")
+                        OrigInsMem = New CPStrings
+                        Dim strsb() As String = Split(c1.Value, "||||")
 
                         strDonorKey = c1.Key
                         If strsb.Length > 0 Then
@@ -261,9 +262,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             '//Hide the Columns
 
                             SetTableExtendedTableProperties_HideRowCol(MyGridControl, myIndex, True, DoWeHaveToAddColumnsToCollection)
-                            ' Advancing j here, on top of the loop's own step, skips the column
-                            ' that follows a match.
-                            j = j + 1
                         End If
                         ' A tuple with a member for every column hierarchy can match only one
                         ' column, so the scan stops. A shorter tuple keeps scanning for more
@@ -295,7 +293,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' and only outside Flattened2D mode.
             If Me.DisplayMode <> DisplayModeEnum.Flattened2D Then
                 For i As Integer = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
-                    If MyGridControl.GetUserData(i, RowColIndex).GetType() Is GetType(QueryStaticReportMember) Then
+                    If MyGridControl.GetUserData(i, RowColIndex) IsNot Nothing AndAlso MyGridControl.GetUserData(i, RowColIndex).GetType() Is GetType(QueryStaticReportMember) Then
 
                         Dim myTemp As QueryStaticReportMember = CType(MyGridControl.GetUserData(i, RowColIndex), QueryStaticReportMember)
 
@@ -315,7 +313,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' Each pair was written with a trailing "||||", so the last four characters are cut.
             ' For example, "[Geo]||[Geo].[FR]||||[Product]||[Product].[Bikes]||||" becomes
             ' "[Geo]||[Geo].[FR]||||[Product]||[Product].[Bikes]".
-            sTupleString = sTupleString.Substring(0, sTupleString.Length - 4)
+            If sTupleString.Length >= 4 Then sTupleString = sTupleString.Substring(0, sTupleString.Length - 4)
             GetColumnTuplesString = sTupleString
 
         End Function
