@@ -65,6 +65,7 @@ Partial Public Class QueryStaticResult
                             Dim ThereIsNumericValue As Boolean
                             Dim QueryMeasureResult As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell
                             Dim QueryMeasureTemp As QueryMeasure
+                            Dim RankQueryMeasure As QueryMeasure = Nothing
                             AllowMerge(MyGridControl)
                             MeasuresInCOLSsetFixedRows(MyGridControl, MyCellStyleFixedCol)
                             ' The loop runs over data columns only; the total columns at the right
@@ -93,6 +94,7 @@ Partial Public Class QueryStaticResult
                                         If Not QueryMeasureTemp Is Nothing AndAlso QueryMeasureTemp.IsNumeric Then
                                             ThereIsNumericValue = True
                                             rankSetter.IsNull = False
+                                            RankQueryMeasure = QueryMeasureTemp
                                             ' The value comes from the cell's CellValue, not its
                                             ' displayed text. A value CDbl cannot convert throws,
                                             ' and the catch below then ends this branch.
@@ -122,6 +124,7 @@ Partial Public Class QueryStaticResult
                                         End If
                                     Next
                                     Dim rankCellStyle As C1.Win.C1FlexGrid.CellStyle = Nothing
+                                    QueryMeasureTemp = RankQueryMeasure
                                     For Each rankSetter As QueryStaticResult.RankSetter In rankSetterCollection
                                         If Not rankSetter.IsNull Then
                                             ' This replaces the displayed value with its rank. The
@@ -136,7 +139,7 @@ Partial Public Class QueryStaticResult
                                             ' adding a second style under the same name.
                                             If rankCellStyle Is Nothing Then
                                                 If Not .Styles.Item("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName) Is Nothing Then
-                                                    rankCellStyle = .Styles.Item("This_diss_data_" & QueryMeasureTemp.MeasureName)
+                                                    rankCellStyle = .Styles.Item("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName)
                                                 Else
                                                     rankCellStyle = .Styles.Add("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName)
                                                 End If
@@ -153,7 +156,7 @@ Partial Public Class QueryStaticResult
                                             rankCellStyle = .GetCellStyle(rankSetter.Index, ColKey)
                                             If rankCellStyle Is Nothing Then
                                                 If Not .Styles.Item("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName) Is Nothing Then
-                                                    rankCellStyle = .Styles.Item("This_diss_data_" & QueryMeasureTemp.MeasureName)
+                                                    rankCellStyle = .Styles.Item("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName)
                                                 Else
                                                     rankCellStyle = .Styles.Add("This_diss_data_rank_s_" & QueryMeasureTemp.MeasureName)
                                                 End If
