@@ -252,6 +252,7 @@ Partial Public Class QueryTableResult
                 .EndUpdate()
             End With
         Catch ex As Exception
+            MyGridControl.EndUpdate()
         End Try
 
         If Me.mvarResultsMode <> GridResultsModeEnum.modeExtended Then
@@ -399,7 +400,7 @@ Partial Public Class QueryTableResult
 
             End With
         Catch ex As Exception
-
+            MyGridControl.EndUpdate()
         End Try
 
         If Me.mvarResultsMode <> GridResultsModeEnum.modeExtended Then
