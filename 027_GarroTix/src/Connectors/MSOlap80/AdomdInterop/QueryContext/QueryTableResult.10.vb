@@ -32,8 +32,8 @@ Partial Public Class QueryTableResult
         ' Both axis parsers add to this one collection, so it is cleared first to keep properties
         ' from an earlier query out.
         CPTableMemberProperties.Clear()
-        ' Each axis is parsed in its own Try. A column-axis failure still lets the row axis be
-        ' prepared, and it leaves mvarFixedRowCount at its previous value.
+        ' Each axis is parsed in its own Try. A failure in either is reported through ErrorInfo
+        ' and stops the layout.
         Try
             MyGridControl.Redraw = False
             If mvarColumnAxis IsNot Nothing Then
@@ -44,6 +44,12 @@ Partial Public Class QueryTableResult
                 End If
             End If
         Catch ex As Exception
+            mvarLastError = New ErrorInfo.ApplicationError(ErrorInfo.ErrorTypeEnum.ApplicationError, _
+                                                           ErrorInfo.ErrorSeverityEnum.ErrorSeverity3, _
+                                                           ex, _
+                                                           "QueryResult")
+            OnPropertyChanged(QueryResult.PropertyEnum.ErrorInfo, mvarLastError)
+            Exit Sub
         End Try
         Try
             If Me.QueryMeasures IsNot Nothing AndAlso Me.QueryMeasures.Count > 0 Then MeasuresPrepare()
@@ -57,6 +63,12 @@ Partial Public Class QueryTableResult
                 End If
             End If
         Catch ex As Exception
+            mvarLastError = New ErrorInfo.ApplicationError(ErrorInfo.ErrorTypeEnum.ApplicationError, _
+                                                           ErrorInfo.ErrorSeverityEnum.ErrorSeverity3, _
+                                                           ex, _
+                                                           "QueryResult")
+            OnPropertyChanged(QueryResult.PropertyEnum.ErrorInfo, mvarLastError)
+            Exit Sub
         End Try
         Try
             ExtractWithMembers()
@@ -167,6 +179,7 @@ Partial Public Class QueryTableResult
                             ' hierarchy starts on row 6.
                             currentRow += 1 + tcs.Heirarchy.MemberPropertiesCount
                         Catch ex As Exception
+                            Throw
                         End Try
                     Next
                 End If
