@@ -179,14 +179,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         End If
                                                     Else
                                                         CPCellProperty = ""
-                                                        ' The text searched starts at the second character
-                                                        ' of Expression and is as long as the 1-based
-                                                        ' position of its first quote. For "ab'cd" InStr
-                                                        ' gives 3, so the text is "b'c". With no quote the
-                                                        ' text is empty and nothing matches. An expression
-                                                        ' too short for that length throws, and the outer
-                                                        ' handler then ends the whole display.
-                                                        CPCellProperty = QWM.Expression.Substring(1, InStr(QWM.Expression, "'", CompareMethod.Text))
+                                                        ' The text searched is the head of Expression, the
+                                                        ' member's name ahead of its quoted formula: from
+                                                        ' the second character through one past the first
+                                                        ' quote, cut at the end of Expression. With no
+                                                        ' quote the text is empty and nothing matches.
+                                                        CPCellProperty = GetHeadText(QWM.Expression)
                                                         If CPCellProperty.Contains(QM.UniqueName) Then
                                                             'with member on a non-measure leve
                                                             IsNonMeasureCalculatedMemberDefinition = True
@@ -367,11 +365,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                             End If
                                                         Else
                                                             CPCellProperty = ""
-                                                            ' Same match as on the column axis: the text from
-                                                            ' the second character, as long as the 1-based
-                                                            ' position of the first quote, must contain the
-                                                            ' member's unique name.
-                                                            CPCellProperty = WithMeasure.Expression.Substring(1, InStr(WithMeasure.Expression, "'", CompareMethod.Text))
+                                                            ' Same match as on the column axis: the head of
+                                                            ' the expression, ahead of its quoted formula,
+                                                            ' must contain the member's unique name.
+                                                            CPCellProperty = GetHeadText(WithMeasure.Expression)
                                                             If CPCellProperty.Contains(QM.UniqueName) Then
                                                                 'with member on a non-measure leve
                                                                 IsNonMeasureCalculatedMemberDefinition = True
@@ -400,7 +397,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ColumnNumber += 1
                             Next 'next QL
 
-                            ColumnNumber = Col
+                            ColumnNumber = Col + HEH.TableLevels.Count
                             'generate mp headers
                             For I = 0 To HEH.Heirarchy.MemberPropertiesCount - 1
                                 .Item(RowNumber, ColumnNumber) = HEH.ParserMembers(0).Member.MemberProperties.Item(I).Name & " (MP)"
@@ -457,6 +454,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Me.OnPropertyChanged(PropertyEnum.ErrorShow, mvarLastError)
             End Try
         End Sub
+
+        Private Shared Function GetHeadText(ByVal Expression As String) As String
+            Dim Length As Integer = System.Math.Min(InStr(Expression, "'", CompareMethod.Text), Expression.Length - 1)
+            If Length <= 0 Then Return ""
+            Return Expression.Substring(1, Length)
+        End Function
     End Class
 
 End Namespace
