@@ -522,6 +522,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' every grid row gets the same cells of that axis.
                             CurrentCell = mvarCellSet(ColPosition)
                             MyGridControl.Item(RowIndex, ColIndex) = CellPropertyRoutines.GetCellValue(CurrentCell, CellPropertyToDisplay)
+                            CurrentMeasure = Nothing
                             If ((Not CurrentCell Is Nothing) AndAlso (Not CurrentCell.Value Is Nothing)) Then
                                 CurrentMeasure = Nothing
                                 CurrentMeasure = GetFastQueryMeasure(MyGridControl, RowIndex, ColIndex)
@@ -748,6 +749,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     For ColPosition = 0 To mvarColumnCount - 1
                                         RowIndex = mvarFixedRowCount
                                         Dim CurrentStyle As C1.Win.C1FlexGrid.CellStyle
+                                        CurrentStyle = DataStyle
                                         CurrentMeasure = Nothing
                                         CurrentMeasure = GetFastQueryMeasure(MyGridControl, RowIndex, ColIndex)
                                         If (Not CurrentMeasure Is Nothing) Then
@@ -755,9 +757,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 CurrentStyle = MyGridControl.Styles.Item(CurrentMeasure.MeasureCaption & "_MeasureStyle")
                                             End If
                                         End If
-                                        CurrentStyle = DataStyle
+                                        Dim ColumnStyle As C1.Win.C1FlexGrid.CellStyle = CurrentStyle
                                         If (Not CurrentMeasure Is Nothing) Then
                                             For RowPosition = 0 To mvarRowCount - 1
+                                                CurrentStyle = ColumnStyle
                                                 CurrentCell = CellSet.Cells(ColPosition, RowPosition)
                                                 MyGridControl.Item(RowIndex, ColIndex) = CellPropertyRoutines.GetCellValue(CurrentCell, CellPropertyToDisplay)
                                                 If (Not CurrentCell Is Nothing) Then
@@ -840,6 +843,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Catch ex As Exception
                 ' Any failure is recorded as a critical ApplicationError and raised as
                 ' Error_LastError rather than rethrown.
+                MyGridControl.Redraw = True
                 mvarLastError = New ApplicationError(ErrorTypeEnum.Application, ErrorSeverityEnum.Critical, ex, "QueryResult")
                 OnPropertyChanged(PropertyEnum.Error_LastError, mvarLastError)
             End Try
