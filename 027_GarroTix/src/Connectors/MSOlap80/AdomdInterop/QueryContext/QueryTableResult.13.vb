@@ -265,8 +265,8 @@ Partial Public Class QueryTableResult
 
                         mycolumnCounter = mvarFixedColumnCount
 
-                        ' This variant writes captions without truncation. Any exception silently
-                        ' ends the column-header fill, and whatever was written so far is kept.
+                        ' This variant writes captions without truncation. Any exception ends the
+                        ' column-header fill and is passed on to the error handling below.
                         Try
 
                             For Each mycurrentposition In mvarColumnAxis.Positions
@@ -351,6 +351,7 @@ Partial Public Class QueryTableResult
                                 mycolumnCounter = mycolumnCounter + 1
                             Next
                         Catch ex
+                            Throw
                         End Try
                     End If
 
@@ -721,6 +722,7 @@ Partial Public Class QueryTableResult
 
                                 .Item(myrowCounter, mycolumnCounter) = Server.CellPropertyRoutines.GetCellValue(myCurrentCell, myErrString)
 
+                                myCurrentMeasure = Nothing
                                 Try
                                     ' KPI styling runs only when a measure is found for this cell
                                     ' and that measure has a KPI. Any exception here is ignored,
@@ -739,7 +741,7 @@ Partial Public Class QueryTableResult
 
                                 If Not myCurrentMeasure Is Nothing Then myCurrentMeasure.IncreaseTrueCellCount()
 
-                                .SetCellStyle(myrowCounter, mycolumnCounter, myDataStandard)
+                                .SetCellStyle(myrowCounter, mycolumnCounter, myMeasureStyle)
                                 .SetUserData(myrowCounter, mycolumnCounter, myCurrentCell)
 
                                 mycolumnCounter = mycolumnCounter + 1
@@ -1070,6 +1072,7 @@ after116:
                                             Next
 
                                         Catch ex
+                                            Throw
                                         End Try
 
                                     End If
@@ -1078,6 +1081,7 @@ after116:
                     End If
 
                     'PART 2
+                    If Not Me.QueryMeasures Is Nothing Then
                     For Each myCurrentMeasure1 In Me.QueryMeasures
                         ' Averages are calculated only for numeric measures. This has to follow
                         ' decoding, because the counts were reset before it and raised once per
@@ -1086,6 +1090,7 @@ after116:
                             myCurrentMeasure1.MeasureAverageValueCalculate()
                         End If
                     Next
+                    End If
 
                 End If
 
