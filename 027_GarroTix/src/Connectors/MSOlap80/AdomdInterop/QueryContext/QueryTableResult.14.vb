@@ -240,6 +240,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     currentColumn += 1
                                 Next
                             Catch ex As System.Exception
+                                mvarLastError = New ApplicationError(ErrorTypeEnum.ApplicationError, ErrorSeverityEnum.Error, ex, "QueryResult")
+                                OnPropertyChanged(QueryResult.PropertyEnum.LastError, mvarLastError)
                             End Try
                         End If
                     End If
