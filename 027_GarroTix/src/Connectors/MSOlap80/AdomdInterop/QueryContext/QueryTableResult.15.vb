@@ -593,7 +593,7 @@ Partial Public Class QueryTableResult
                                 myCollapseRow = GridRowNumberCorrection
                                 myCollapsePosition = 0
                             Catch ex As Exception
-
+                                Throw
                             End Try
                         End If
                     End If
@@ -1832,7 +1832,7 @@ NextMemberRow:
                             End If
 
                         Catch ex As Exception
-
+                            Throw
                         End Try
                     End If
 
@@ -1973,6 +1973,7 @@ NextMemberRow:
 
                                 ' With a single axis the cell set has one line of cells, so every
                                 ' grid row reads the same cells, 0 to mvarColumnCount - 1.
+                                myQueryMeasure = Nothing
                                 myCell = mvarCellSet.Item(myIndex)
                                 .Item(r, c) = GetCellValue(myCell, myMemberProperryName)
 
@@ -2022,9 +2023,16 @@ NextMemberRow:
                                 Dim r As Integer = mvarFixedRowCount
                                 Dim c As Integer = mvarFixedColumnCount
                                 Dim myCell As Cell
+                                Dim myCellRow As Integer = 0
 
                                 For myRowCounter As Integer = 0 To mvarRowCount - 1
                                     c = mvarFixedColumnCount
+                                    ' Rows inserted for row headers carry no measure and use no cell set row.
+                                    If MeasuresAxisPosition = 1 AndAlso Not mvarRowAxis Is Nothing AndAlso mvarRowCount > mvarRowAxis.Positions.Count _
+                                       AndAlso GetFastQueryMeasure(MyGridControl, r, mvarFixedColumnCount) Is Nothing Then
+                                        r = r + 1
+                                        Continue For
+                                    End If
                                     For myIndex As Integer = 0 To mvarColumnCount - 1
 
                                         Dim myCellStyle As CellStyle = DataStyle
@@ -2034,7 +2042,7 @@ NextMemberRow:
                                         ' types listed in this case use this plain loop.
                                         ' SqlServerAnalysisService2005 has its own case, and any
                                         ' other server type leaves the data area unfilled.
-                                        myCell = CellSet.Cells(myIndex, myRowCounter)
+                                        myCell = CellSet.Cells(myIndex, myCellRow)
                                         .Item(r, c) = GetCellValue(myCell, myMemberProperryName)
 
                                         If Not myCell Is Nothing Then
@@ -2106,6 +2114,7 @@ EmptyCellStyle1:
                                         c = c + 1
                                     Next
                                     r = r + 1
+                                    myCellRow = myCellRow + 1
                                 Next
 
                             Case OlapServerType.SqlServerAnalysisService2005
