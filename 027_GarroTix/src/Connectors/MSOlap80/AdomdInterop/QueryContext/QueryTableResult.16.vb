@@ -449,6 +449,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 								myCMember = .GetUserData(MyRow, i)
 
 								Dim mylevel As Server.Level = mvarSelectedCube.GetLevelFromString(myCMember.LevelName)
+								If mylevel Is Nothing Then Continue For
 								If Not mylevel.Heirarchy.IsMeasureHierarchy Then
 
 									myCell.Add(myCMember)
