@@ -159,8 +159,8 @@ Partial Public Class QueryTableResult
         mvarSumColumnCount = 0
         mvarResultsMode = MyResultsMode
 
-        ' Adds the start time in ticks; the end of the method turns it into elapsed time.
-        mvarQueryDisplayTime += DateAndTime.Now.Ticks
+        ' Stores the start time in ticks; the end of the method turns it into elapsed time.
+        mvarQueryDisplayTime = DateAndTime.Now.Ticks
 
         Dim vHasBeenReset As Boolean = False 'flag to say if we did the reset
 
