@@ -375,12 +375,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             If .GetUserData(MyRow, iR) IsNot Nothing AndAlso .GetUserData(MyRow, iR).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
                                 MyMember = CType(.GetUserData(MyRow, iR), Microsoft.AnalysisServices.AdomdClient.Member)
                                 If MyMember.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
-                                    retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
+                                    retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
                                 ElseIf MyMeasureElements Is Nothing Then
                                     MyMeasureElements = New List(Of ITableMember)
-                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
+                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
                                 Else
-                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
+                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
                                 End If
                             End If
                         Next
