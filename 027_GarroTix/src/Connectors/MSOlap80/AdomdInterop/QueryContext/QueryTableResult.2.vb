@@ -178,6 +178,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' that cannot be converted to Double, or any exception
                                             ' swallowed below still leaves 0 in this slot.
                                             MyArrayOfDouble.SetValue(CType(0, Double), RowCount2, ColCount2)
+                                            MyCell = Nothing
 
                                             If Not .GetUserData(row, col) Is Nothing Then
                                                 If .GetUserData(row, col).GetType Is GetType(Cell) Then
