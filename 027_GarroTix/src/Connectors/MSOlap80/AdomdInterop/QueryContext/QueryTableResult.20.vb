@@ -369,14 +369,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 CellObject = mvarCellSet(MyColumnIndex)
                                 .Item(RowIndex, ColumnIndex) = GetCellValue(CellObject, MyCellProperty)
 
+                                ' The measure is taken from the grid's header user data at
+                                ' this cell position, so headers must already be filled.
+                                MyQueryMesaure = GetFastQueryMeasure(MyGridControl, RowIndex, ColumnIndex)
+
                                 ' In this one-axis path, the data type is prepared only for cells
                                 ' that have a value.
                                 If Not CellObject Is Nothing AndAlso Not CellObject.Value Is Nothing Then
-
-                                    MyQueryMesaure = Nothing
-                                    ' The measure is taken from the grid's header user data at
-                                    ' this cell position, so headers must already be filled.
-                                    MyQueryMesaure = GetFastQueryMeasure(MyGridControl, RowIndex, ColumnIndex)
 
                                     If Not MyQueryMesaure Is Nothing Then
                                         MyQueryMesaure.PrepareMeasureDataType(CellObject)
@@ -612,7 +611,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ColumnIndex = mvarFixedColumnCount
                                         For MyColumnIndex = 0 To mvarColumnCount - 1
 
-                                            Dim MyCellStyle As C1.Win.C1FlexGrid.CellStyle
+                                            Dim MyCellStyle As C1.Win.C1FlexGrid.CellStyle = oDataStyle
 
                                             RowIndex = mvarFixedRowCount
                                             MyQueryMesaure = Nothing
@@ -627,13 +626,15 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             End If
 
 
-                                            ' MyCellStyle is set to the shared data style before
-                                            ' the rows of this column are filled.
-                                            MyCellStyle = oDataStyle
+                                            ' The style found for this column is kept so that
+                                            ' each row of the column starts from it.
+                                            Dim MyColumnStyle As C1.Win.C1FlexGrid.CellStyle = MyCellStyle
 
                                             If Not MyQueryMesaure Is Nothing Then
 
                                                 For MyRowIndex = 0 To mvarRowCount - 1
+
+                                                    MyCellStyle = MyColumnStyle
 
                                                     CellObject = CellSet.Cells(MyColumnIndex, MyRowIndex)
                                                     .Item(RowIndex, ColumnIndex) = GetCellValue(CellObject, MyCellProperty)
@@ -690,11 +691,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                     ' Averages are computed only after every data cell has been counted and typed,
                     ' and only for measures found to be numeric.
-                    For Each MyQueryMeasure In QueryMeasures
-                        If MyQueryMeasure.IsNumeric Then
-                            MyQueryMeasure.MeasureAverageValueCalculate()
-                        End If
-                    Next
+                    If Not QueryMeasures Is Nothing Then
+                        For Each MyQueryMeasure In QueryMeasures
+                            If MyQueryMeasure.IsNumeric Then
+                                MyQueryMeasure.MeasureAverageValueCalculate()
+                            End If
+                        Next
+                    End If
 
                     ' The top-left corner block above the row headers and left of the column
                     ' headers gets the row header style. It is reassigned only when its style
@@ -719,12 +722,16 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         .Rows(RowColumnIndex).AllowMerging = True
                     Next
 
-                    ' Drawing resumes only after the grid fill and layout have completed.
+                    ' On success, drawing resumes only after the grid fill and layout have completed.
                     .Redraw = True
 
                 End With
 
             Catch ex As Exception
+
+                If Not MyGridControl Is Nothing Then
+                    MyGridControl.Redraw = True
+                End If
 
                 ' The exception is stored as a severe grid display error and announced through the
                 ' LastError property change.
