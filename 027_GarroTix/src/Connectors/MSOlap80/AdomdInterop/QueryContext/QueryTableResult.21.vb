@@ -347,9 +347,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 								End Try
 
+								MyQueryMeasure = Nothing
+								MyQueryMeasure = Me.GetFastQueryMeasure(MyGridControl, iRowIndex, iColIndex)
 								If Not oCell Is Nothing AndAlso Not oCell.Value Is Nothing Then
-									MyQueryMeasure = Nothing
-									MyQueryMeasure = Me.GetFastQueryMeasure(MyGridControl, iRowIndex, iColIndex)
 									If Not MyQueryMeasure Is Nothing Then
 										MyQueryMeasure.PrepareMeasureDataType(oCell)
 									End If
@@ -506,8 +506,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 																End If
 															Else
 																If MyQueryMeasure.IsNumeric Then
-																	If MyQueryMeasure.Applayable(CDbl(oCell.Value)) Then
-																		oMeasureStyle = Me.GetMeasureStyle(MyGridControl, MyQueryMeasure, CDbl(oCell.Value))
+																	If IsNumeric(oCell.Value) Then
+																		If MyQueryMeasure.Applayable(CDbl(oCell.Value)) Then
+																			oMeasureStyle = Me.GetMeasureStyle(MyGridControl, MyQueryMeasure, CDbl(oCell.Value))
+																		End If
+																	Else
+																		MyQueryMeasure.IsFailedMeasure = True
 																	End If
 																End If
 															End If
@@ -593,19 +597,22 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 										Dim iRowIndex As Integer = mvarFixedRowCount
 										Dim oCell As Cell
 										Dim oMeasureStyle As C1.Win.C1FlexGrid.CellStyle
+										Dim oColumnStyle As C1.Win.C1FlexGrid.CellStyle
 
 										MyQueryMeasure = Nothing
 										MyQueryMeasure = Me.GetFastQueryMeasure(MyGridControl, iRowIndex, iColIndex)
+										oMeasureStyle = DataStyle
 										If Not MyQueryMeasure Is Nothing Then
 											If Not .Styles(String.Concat(MyQueryMeasure.MeasureCaption, "_MeasureStyle")) Is Nothing Then
 												oMeasureStyle = .Styles(String.Concat(MyQueryMeasure.MeasureCaption, "_MeasureStyle"))
 											End If
 										End If
-										oMeasureStyle = DataStyle
+										oColumnStyle = oMeasureStyle
 										' When no measure is found for a column, its cells get the
 										' plain data style and no measure counters change.
 										If Not MyQueryMeasure Is Nothing Then
 											For iRowCount As Integer = 0 To Me.mvarRowCount - 1
+												oMeasureStyle = oColumnStyle
 												oCell = CellSet.Cells(iColCount, iRowCount)
 												.Item(iRowIndex, iColIndex) = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CellPropertyRoutines.GetCellValue(oCell, sIndicatorInfo)
 
