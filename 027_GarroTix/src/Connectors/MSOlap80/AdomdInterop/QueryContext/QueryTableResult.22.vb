@@ -57,6 +57,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' Sales above its maximum looks up "Sales_MAXIMUM".
             Dim styleName As String = String.Format("{0}_{1}", measure.MeasureCaption, exceptionType.ToString())
             Dim AddAdom As CellStyle = grid.Styles(styleName)
+            If AddAdom Is Nothing Then Return dataStyle
             ' This writes into the grid's named style itself. Every cell using it gets the font
             ' and border of DataStyle, so only the remaining attributes mark the exception.
             AddAdom.Font = dataStyle.Font
@@ -196,6 +197,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         CPRowQueryHierarchies.Count > 0 Then
                         With MyGridControl
                             If FixedColumnCount > 0 Then
+                                Dim irow As Integer = FixedRowCount
                                 For i As Integer = mvarFixedRowCount To .Rows.Count - mvarSumRowCount - 1
                                     ' Group node rows are left out, and their positions are not
                                     ' counted.
@@ -208,9 +210,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         If .GetUserData(i, j) IsNot Nothing AndAlso _
                                             .GetUserData(i, j).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
                                             AddAdom = CType(.GetUserData(i, j), Microsoft.AnalysisServices.AdomdClient.Member)
-                                            MyPanel.AddRowMember(AddAdom, mvarSelectedCube.GetParentLevel(AddAdom), i - iGridRowNumberCorrection, j - iGridColumnNumberCorrection, "")
+                                            MyPanel.AddRowMember(AddAdom, mvarSelectedCube.GetParentLevel(AddAdom), irow - iGridRowNumberCorrection, j - iGridColumnNumberCorrection, "")
                                         End If
                                     Next
+                                    irow += 1
                                 Next
                             End If
                         End With
@@ -242,7 +245,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         If MyParserHer.ParserMembers.Count > 0 Then
                             'add column header member here
                             For Each MyParserMem As QueryTableParserMember In MyParserHer.ParserMembers
-                                MyPanel.AddColumnMember(MyParserMem, MyDataPointCounter - iGridRowNumberCorrection, iRowCounter - iGridColumnNumberCorrection)
+                                MyPanel.AddColumnMember(MyParserMem, MyDataPointCounter - iGridRowNumberCorrection, iRowCounter)
                                 iRowCounter += 1
                             Next
                         End If
