@@ -29,12 +29,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' </summary>
         Friend Sub SetTableResultsMode(ByRef MyGridControl As C1FlexGrid, ByVal MyResultsMode As GridResultsModeEnum, Optional ByRef MyImageList16Olap As System.Windows.Forms.ImageList = Nothing,
                                        Optional ByRef MyImageList32Olap As System.Windows.Forms.ImageList = Nothing)
-            ' The previous mode is read before it is overwritten below. The modes listed here
-            ' leave plain data in the grid, so the summary and average modes can be drawn over it
+            ' The previous mode is read before it is overwritten below. Only the DATA mode
+            ' leaves plain data in the grid, so the calculated modes can be drawn over it
             ' without reloading.
             Dim bDataShowed As Boolean = False
             Select Case Me.mvarResultsMode
-                Case GridResultsModeEnum.DATA, GridResultsModeEnum.SummaryInRowsAndColumns, GridResultsModeEnum.SummaryInColumns, GridResultsModeEnum.SummaryInRows, GridResultsModeEnum.Average
+                Case GridResultsModeEnum.DATA
                     bDataShowed = True
             End Select
             ' Asking for the mode already shown redraws nothing; only the autosize at the end
@@ -615,6 +615,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ResultString = CommonRoutines.OptimizeMdxCommand(ResultString)
 
             Catch ex As Exception
+                ResultString = ""
             End Try
 
             Return ResultString
@@ -711,9 +712,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ' without a count check.
                 ResultString += Me.QueryAxisObjects(0).AxisClause + "|"
                 ResultString += "ON AXIS(0)"
-                ' The row axis is added only when CPRowQueryHierarchies holds more than one entry.
+                ' The row axis is added only when CPRowQueryHierarchies holds at least one entry.
                 ' Otherwise the query has axis 0 only.
-                If CPRowQueryHierarchies.Count > 1 Then
+                If CPRowQueryHierarchies.Count > 0 Then
                     ResultString += ",|"
                     If IsNonEmptyDefinedOnRow Then
                         ResultString += "NON EMPTY|"
@@ -753,7 +754,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
             Catch ex As Exception
-
+                ResultString = ""
 
             End Try
 
