@@ -384,7 +384,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 mystring &= QueryAxisObjects(0).NoDimensionPropertiesString & "|"
                 MyDimensionProperty &= QueryAxisObjects(0).DimensionPropertiesString(True)
-                mystring &= ",|"
                 If MyDimensionProperty <> "" Then mystring &= "DIMENSION PROPERTIES" & ControlChars.NewLine & MyDimensionProperty & ControlChars.NewLine
                 mystring &= "ON AXIS(0)|"
                 If True Then
@@ -395,7 +394,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     ' The row set is written with no NON EMPTY, whatever IsNonEmptyDefinedOnRow
                     ' holds.
                     mystring &= QueryAxisObjects(1).NoDimensionPropertiesString & "|"
-                    MyDimensionProperty &= QueryAxisObjects(1).DimensionPropertiesString(True)
+                    MyDimensionProperty = QueryAxisObjects(1).DimensionPropertiesString(True)
                     If MyDimensionProperty <> "" Then mystring &= "DIMENSION PROPERTIES" & ControlChars.NewLine & "|" & MyDimensionProperty & "|" & ControlChars.NewLine
 
                     mystring &= "ON AXIS(1)|"
