@@ -199,7 +199,7 @@ Partial Public Class QueryTableResult
 
                     mdx &= ",|"
                     If Not Me.QueryMeasures(MyUniqueName) Is Nothing Then
-                        mdx &= MyUniqueName & " >= " & GetStringFromDouble(Me.QueryMeasures(MyUniqueName).MaximumValue)
+                        mdx &= measureCondition
                     End If
                     mdx &= ")|"
 
@@ -218,6 +218,10 @@ Partial Public Class QueryTableResult
                         mdx &= Me.CubeName & "|"
                         If WhereClause <> "" Then
                             mdx &= "WHERE|" & Me.WhereClause
+                        End If
+
+                        If CellPropertiesClause <> "" Then
+                            mdx &= "|" & Me.CellPropertiesClause
                         End If
                         mdx = CommonRoutines.OptimizeMdxCommand(mdx)
                     End If
@@ -251,7 +255,7 @@ Partial Public Class QueryTableResult
 
                     mdx &= ",|"
                     If Not Me.QueryMeasures(MyUniqueName) Is Nothing Then
-                        mdx &= MyUniqueName & " >= " & GetStringFromDouble(Me.QueryMeasures(MyUniqueName).MaximumValue)
+                        mdx &= measureCondition
                     End If
                     mdx &= ")|"
 
