@@ -152,11 +152,12 @@ Partial Public Class QueryTableResult
                     MdxExceptionExpression1 &= _
                         gsCounterClause & _
                         QueryAxisObjects(0).NoDimensionPropertiesString & gsCounterClause & _
-                        gsCounterClause & "ON AXIS(0)" & gsCounterClause
+                        gsCounterClause
                     If Not QueryAxisObjects(0).DimensionPropertiesString(True) = "" Then
                         MdxExceptionExpression1 &= "DIMENSION PROPERTIES" & gsCounterClause
                         MdxExceptionExpression1 &= QueryAxisObjects(0).DimensionPropertiesString(True) & gsCounterClause
                     End If
+                    MdxExceptionExpression1 &= "ON AXIS(0)" & gsCounterClause
                 ElseIf measureColumns = 1 AndAlso measurePosition = "ROW" Then
                     If IsNonEmptyDefinedOnColumn Then MdxExceptionExpression1 &= "NON EMPTY" & gsCounterClause
                     '
@@ -178,11 +179,12 @@ Partial Public Class QueryTableResult
                     MdxExceptionExpression1 &= _
                         gsCounterClause & _
                         QueryAxisObjects(1).NoDimensionPropertiesString & gsCounterClause & _
-                        gsCounterClause & "ON AXIS(1)" & gsCounterClause
+                        gsCounterClause
                     If Not QueryAxisObjects(1).DimensionPropertiesString(True) = "" Then
                         MdxExceptionExpression1 &= "DIMENSION PROPERTIES" & gsCounterClause
                         MdxExceptionExpression1 &= QueryAxisObjects(1).DimensionPropertiesString(True) & gsCounterClause
                     End If
+                    MdxExceptionExpression1 &= "ON AXIS(1)" & gsCounterClause
                 End If
                 '
                 If Not MdxExceptionExpression1 = "" Then
@@ -289,7 +291,7 @@ Partial Public Class QueryTableResult
                     MdxExceptionExpression1 &= "ON AXIS(1)" & gsCounterClause
                     MdxExceptionExpression1 &= "," & gsCounterClause
 
-                    If IsNonEmptyDefinedOnRow Then MdxExceptionExpression1 &= "NON EMPTY" & gsCounterClause
+                    If IsNonEmptyDefinedOnColumn Then MdxExceptionExpression1 &= "NON EMPTY" & gsCounterClause
                     MdxExceptionExpression1 = String.Concat(MdxExceptionExpression1, _
                                                             "{" & gsCounterClause, _
                                                             sPropertiesToExtractAll, _
