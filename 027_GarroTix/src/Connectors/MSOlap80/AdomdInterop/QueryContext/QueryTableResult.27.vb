@@ -8,7 +8,7 @@ Partial Public Class QueryTableResult
     ''' <summary>
     ''' Builds the query that returns the members whose measure value is at or below its minimum
     ''' threshold, with the measure alone on AXIS(0). Returns "" when neither axis has dimensions,
-    ''' and also when an error occurs before SELECT is written.
+    ''' and also when an error occurs while the query is built.
     ''' </summary>
     Public Overloads Function GetExceptionMin(ByRef MyUniqueName As String, Optional ByVal measureColumns As Integer = 1, Optional ByVal useAllMeasures As Boolean = False) As String
         'returns a string with the command for extracting the data for the specified measure,
@@ -266,10 +266,10 @@ Partial Public Class QueryTableResult
 
 
         Catch ex As Exception
-
+            suffix = ""
         End Try
 
-        ' No SELECT was built, so no WITH clause is returned either.
+        ' No complete SELECT was built, so no WITH clause is returned either.
         If suffix = "" Then
             Return ""
         End If
@@ -596,7 +596,7 @@ BuildWithClause:
 
 
         Catch ex As Exception
-
+            suffix = ""
         End Try
         If suffix = "" Then
             Return ""
