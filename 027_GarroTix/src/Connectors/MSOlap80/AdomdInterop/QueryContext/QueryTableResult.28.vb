@@ -161,7 +161,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' minimum. Values strictly between the limits keep their
                                         ' current style. The limits are inclusive: a value equal
                                         ' to the minimum is coloured.
-                                        If qt.IsNumericCell Then
+                                        If qt.IsNumericCell AndAlso qt.ValueOriginal IsNot Nothing Then
                                             Select Case True
                                                 Case CDbl(qt.ValueOriginal) <= Me.QueryMeasures.Item(ij).MinimumValue
                                                     .SetCellStyle(currentrow, currentcol, minCellStyle)
@@ -174,7 +174,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             End Select
 
                                         Else
-                                            ' A non-numeric cell gets the minimum style unless the
+                                            ' A non-numeric or empty cell gets the minimum style unless the
                                             ' measure excludes empty cells.
                                             If Me.QueryMeasures.Item(ij).ExcludeEmptyCells = False Then
                                                 .SetCellStyle(currentrow, currentcol, minCellStyle)
@@ -288,8 +288,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         If Not tmpMeasure Is Nothing Then
 
-                            ' The measure's own style, or DataStyle if there is none, is the
-                            ' reference for the row-height checks below.
+                            ' The measure's own style, or DataStyle if there is none, is looked
+                            ' up for this cell.
                             If MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MeasureStyle") IsNot Nothing Then tmpMeasureCellStyle = MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MeasureStyle")
                             If tmpMeasure.IsExceptionDefined = True Then
                                 If Not MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MAXIMUM") Is Nothing Then
@@ -338,10 +338,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Select Case True
                                         Case CDbl(tmpcell.Value) <= tmpMeasure.MinimumValue
                                             .SetCellStyle(currentrow, currentcol, minCellStyle)
-                                            If minCellStyle.Font.Height + RowHeightConstant > tmpMeasureCellStyle.Font.Height Then .Rows(currentrow).Height = minCellStyle.Font.Height + RowHeightConstant
+                                            If minCellStyle.Font.Height + RowHeightConstant > .Rows(currentrow).Height Then .Rows(currentrow).Height = minCellStyle.Font.Height + RowHeightConstant
                                         Case CDbl(tmpcell.Value) >= tmpMeasure.MaximumValue
                                             .SetCellStyle(currentrow, currentcol, maxCellStyle)
-                                            If maxCellStyle.Font.Height + RowHeightConstant > tmpMeasureCellStyle.Font.Height Then .Rows(currentrow).Height = maxCellStyle.Font.Height + RowHeightConstant
+                                            If maxCellStyle.Font.Height + RowHeightConstant > .Rows(currentrow).Height Then .Rows(currentrow).Height = maxCellStyle.Font.Height + RowHeightConstant
                                     End Select
 
                                 Else
@@ -350,7 +350,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     If tmpMeasure.ExcludeEmptyCells = True Then
                                     Else
                                         .SetCellStyle(currentrow, currentcol, minCellStyle)
-                                        If minCellStyle.Font.Height + RowHeightConstant > tmpMeasureCellStyle.Font.Height Then .Rows(currentrow).Height = minCellStyle.Font.Height + RowHeightConstant
+                                        If minCellStyle.Font.Height + RowHeightConstant > .Rows(currentrow).Height Then .Rows(currentrow).Height = minCellStyle.Font.Height + RowHeightConstant
 
                                     End If
 
@@ -413,6 +413,7 @@ ne:
                     Next
                     currentrow += 1
                 Next
+                .Redraw = True
             End With
 
         End Sub
@@ -476,6 +477,7 @@ ne:
                     Next
                     currentrow += 1
                 Next
+                .Redraw = True
             End With
 
         End Sub
