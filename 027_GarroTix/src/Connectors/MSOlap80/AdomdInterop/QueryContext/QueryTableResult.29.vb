@@ -78,19 +78,18 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     ' maximum. With ranges 0–10 and 10–20, a value of 10
                                                     ' lands in range 1.
                                                     If CDbl(TmpCell.ValueOriginal) >= RangeMinimum.Item(i) AndAlso CDbl(TmpCell.ValueOriginal) < RangeMaximum.Item(i) Then
-                                                        mystyle = .GetCellStyle(MyArrayRowIdx, MyArrayColIdx)
+                                                        mystyle = If(.GetCellStyle(MyArrayRowIdx, MyArrayColIdx), .Styles.Normal)
                                                         If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                             newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         Else
-                                                            newstyle = mystyle
-                                                            newstyle.ForeColor = RangeForeColor.Item(i)
-                                                            newstyle.BackColor = RangeBackColor.Item(i)
                                                             ' The new style starts from the cell's current style
                                                             ' with the range colours added. It is then read back
                                                             ' by name, so later cells in the same range share
                                                             ' the instance the grid keeps.
-                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", newstyle)
+                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
                                                             newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
+                                                            newstyle.ForeColor = RangeForeColor.Item(i)
+                                                            newstyle.BackColor = RangeBackColor.Item(i)
                                                         End If
 
                                                         ' The shared range style takes the format of the
@@ -133,15 +132,14 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     ' lands in range 0 instead. The fast path uses the
                                                     ' same two rules.
                                                     If CDbl(TmpCell.ValueOriginal) > RangeMinimum.Item(i) AndAlso CDbl(TmpCell.ValueOriginal) <= RangeMaximum.Item(i) Then
-                                                        mystyle = .GetCellStyle(MyArrayRowIdx, MyArrayColIdx)
+                                                        mystyle = If(.GetCellStyle(MyArrayRowIdx, MyArrayColIdx), .Styles.Normal)
                                                         If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                             newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         Else
-                                                            newstyle = mystyle
+                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
+                                                            newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                             newstyle.ForeColor = RangeForeColor.Item(i)
                                                             newstyle.BackColor = RangeBackColor.Item(i)
-                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", newstyle)
-                                                            newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         End If
 
                                                         newstyle.Format = mystyle.Format
@@ -173,7 +171,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 End With
             Catch ex As Exception
-
+                MyGridControl.Redraw = True
             End Try
         End Sub
         ''' <summary>
@@ -251,18 +249,17 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                             If MyMeasure >= RangeMinimum.Item(i) AndAlso MyMeasure < RangeMaximum.Item(i) Then
                                                 Try
-                                                    mystyle = .GetCellStyle(MyArrayRowIdx, MyArrayColIdx)
+                                                    mystyle = If(.GetCellStyle(MyArrayRowIdx, MyArrayColIdx), .Styles.Normal)
                                                 Catch ex As Exception
                                                 End Try
                                                 If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                     newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                 Else
                                                     Try
-                                                        newstyle = mystyle
+                                                        MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
+                                                        newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         newstyle.ForeColor = RangeForeColor.Item(i)
                                                         newstyle.BackColor = RangeBackColor.Item(i)
-                                                        MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", newstyle)
-                                                        newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                     Catch ex As Exception
                                                     End Try
                                                 End If
@@ -305,15 +302,14 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' throws to the outer Catch, which ends the whole
                                             ' pass.
                                             If CDbl(tmpcellcontent.Value) > RangeMinimum.Item(i) AndAlso CDbl(tmpcellcontent.Value) <= RangeMaximum.Item(i) Then
-                                                mystyle = .GetCellStyle(MyArrayRowIdx, MyArrayColIdx)
+                                                mystyle = If(.GetCellStyle(MyArrayRowIdx, MyArrayColIdx), .Styles.Normal)
                                                 If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                     newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                 Else
-                                                    newstyle = mystyle
+                                                    MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
+                                                    newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                     newstyle.ForeColor = RangeForeColor.Item(i)
                                                     newstyle.BackColor = RangeBackColor.Item(i)
-                                                    MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", newstyle)
-                                                    newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                 End If
                                                 newstyle.Format = mystyle.Format
                                                 .SetCellStyle(MyArrayRowIdx, MyArrayColIdx, newstyle)
@@ -338,7 +334,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                 End With
             Catch ex As Exception
-
+                MyGridControl.Redraw = True
             End Try
 
         End Sub
