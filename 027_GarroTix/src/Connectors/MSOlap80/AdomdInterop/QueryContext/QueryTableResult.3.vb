@@ -277,8 +277,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
                         End With
-                    ' Same steps as the Columns branch, but the measures walked are
-                    ' Me.QueryMeasures, not NewQMS.
+                    ' Same steps as the Columns branch, walking the measures of
+                    ' NewQMS as well.
                     Case AdomdInterop.QueryContext.TableAxisIndexEnum.Rows
                         '+++++++++++++++++++++++++++++++++++++++++++++++++++
                         'proto fast-----------------------------------------------------------------------
@@ -299,7 +299,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
                             'COLUMNS
-                            For xMeasureCounter As Integer = 0 To Me.QueryMeasures.Count - 1
+                            For xMeasureCounter As Integer = 0 To NewQMS.Count - 1
 
                                 'COLUMN LOOP
                                 For xColumnCounter = Me.mvarFixedColumnCount To .Cols.Count - mvarSumColumnCount - 1
@@ -331,7 +331,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' Each cell is matched against the measure of this pass by
                                         ' name and by being numeric, so one column can add to
                                         ' several measures' sums across passes.
-                                        If Not MyFastQm Is Nothing AndAlso MyFastQm.MeasureName.Equals(Me.QueryMeasures(xMeasureCounter).MeasureName) AndAlso MyFastQm.IsNumeric Then
+                                        If Not MyFastQm Is Nothing AndAlso MyFastQm.MeasureName.Equals(NewQMS(xMeasureCounter).MeasureName) AndAlso MyFastQm.IsNumeric Then
                                             'we got the member with the numeric measure of desired measurename:
                                             RowsHaveData = True
                                             If MyFastQm.IsNumeric AndAlso Not MyFastQo.Value Is Nothing Then
@@ -346,9 +346,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     If RowsHaveData Then
                                         Dim myColQueryAdomdCellMembers As QueryAdomdCellMembers
                                         myColQueryAdomdCellMembers = Me.GetFastDrillDownColumnElements(MyGridControl, xColumnCounter)
-                                        MySumGroupSetter = New GroupSetter(myColQueryAdomdCellMembers, Me.QueryMeasures(xMeasureCounter).MeasureName, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableAxisIndexEnum.Columns)
+                                        MySumGroupSetter = New GroupSetter(myColQueryAdomdCellMembers, NewQMS(xMeasureCounter).MeasureName, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableAxisIndexEnum.Columns)
                                         MySumGroupSetter.Value = mySumValue
-                                        MySumGroupSetter.MeasureCaption = Me.QueryMeasures(xMeasureCounter).MeasureCaption
+                                        MySumGroupSetter.MeasureCaption = NewQMS(xMeasureCounter).MeasureCaption
 
                                     End If
 
@@ -387,7 +387,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             If MyGroups.Count <= 0 Then Exit Sub
 
                             CurrentRowCount = 0
-                            For Each MyQueryMeasure As QueryMeasure In Me.QueryMeasures
+                            For Each MyQueryMeasure As QueryMeasure In NewQMS
                                 If MyQueryMeasure.IsNumeric Then
                                     CurrentRowCount = CurrentRowCount + 1
                                 End If
@@ -395,7 +395,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             CurrentColCount = MyGroups.Count
 
                             ' The row count again counts only the numeric entries of
-                            ' Me.QueryMeasures, matching the counter in the fill loop.
+                            ' NewQMS, matching the counter in the fill loop.
                             MyQueryGraph2DAllMember.PrepareDataArray(CurrentRowCount, CurrentColCount)
                             Dim lmyArray As System.Array = MyQueryGraph2DAllMember.Data
 
@@ -406,8 +406,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
                             'ROW LOOP(MEASURE NAMES)
-                            For xMeasureCounter As Integer = 0 To Me.QueryMeasures.Count - 1
-                                If Me.QueryMeasures(xMeasureCounter).IsNumeric Then
+                            For xMeasureCounter As Integer = 0 To NewQMS.Count - 1
+                                If NewQMS(xMeasureCounter).IsNumeric Then
                                     ChartRowCounter = ChartRowCounter + 1
 
                                     ChartColCounter = 0
@@ -420,8 +420,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                         'searches the group setter for the existing group and measure:
                                         MySumGroupSetter = Nothing
-                                        If Not MyGroupSetters(MyGroups(xColumnCounter), Me.QueryMeasures(xMeasureCounter).MeasureName) Is Nothing Then
-                                            MySumGroupSetter = MyGroupSetters(MyGroups(xColumnCounter), Me.QueryMeasures(xMeasureCounter).MeasureName)
+                                        If Not MyGroupSetters(MyGroups(xColumnCounter), NewQMS(xMeasureCounter).MeasureName) Is Nothing Then
+                                            MySumGroupSetter = MyGroupSetters(MyGroups(xColumnCounter), NewQMS(xMeasureCounter).MeasureName)
                                         End If
 
                                         'ADDS THE VALUE
@@ -706,8 +706,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
                     End With
-                ' Same as the Rows branch of PrepareGraph2dSomeMeasuresFast, except that a failing
-                ' cell is skipped instead of ending the method.
+                ' Same as the Rows branch of PrepareGraph2dSomeMeasuresFast, over all query measures,
+                ' except that a failing cell is skipped instead of ending the method.
                 Case AdomdInterop.QueryContext.TableAxisIndexEnum.Rows
                     '+++++++++++++++++++++++++++++++++++++++++++++++++++
                     'proto fast-----------------------------------------------------------------------
