@@ -76,6 +76,8 @@ Partial Public Class QueryTableResult
 
                             If TimeString(Idx2 + 1) = "p" AndAlso TimeString(Idx2 + 2) = "}" Then
                                 MPS = "PP"
+                                MP1 = ""
+                                MP2 = ""
                                 TimeResult = Replace(TimeResult, "{pp}", mvarSelectedCube.FromUniqueTimeMemberLag(FilterMembersColection(0), 0, Nothing, MP1, MP2, MPS))
                                 Exit For
                             End If
@@ -177,6 +179,8 @@ Partial Public Class QueryTableResult
                             ' Bare "{np}" is the next-period form without an offset.
                             If TimeString(Idx2 + 1) = "p" AndAlso TimeString(Idx2 + 2) = "}" Then
                                 MPS = "NP"
+                                MP1 = ""
+                                MP2 = ""
                                 TimeResult = Replace(TimeResult, "{np}", mvarSelectedCube.FromUniqueTimeMemberLag(FilterMembersColection(0), 0, Nothing, MP1, MP2, MPS))
                                 Exit For
                             End If
@@ -262,6 +266,8 @@ Partial Public Class QueryTableResult
                             ' Bare "{ap}" uses mode "AP" without an offset.
                             If TimeString(Idx2 + 1) = "p" AndAlso TimeString(Idx2 + 2) = "}" Then
                                 MPS = "AP"
+                                MP1 = ""
+                                MP2 = ""
                                 TimeResult = Replace(TimeResult, "{ap}", mvarSelectedCube.FromUniqueTimeMemberLag(FilterMembersColection(0), 0, Nothing, MP1, MP2, MPS))
                                 Exit For
                             End If
