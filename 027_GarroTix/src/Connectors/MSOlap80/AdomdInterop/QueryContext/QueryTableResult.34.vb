@@ -736,9 +736,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         End If
                                                     Else
                                                         ' In this mode, with totals above the data, the
-                                                        ' forward offset is counted from the node row
-                                                        ' itself.
-                                                        MyRow3 = i
+                                                        ' forward offset is counted from the first
+                                                        ' child.
+                                                        MyRow3 = .Rows(i).Node.FirstChild.Row.Index
                                                         If .Rows(i).Node.Level <> 0 Then
                                                             MySubTotalsText = .GetData(MyRow3 + (MyGroupingColumn - 1 - .Rows(i).Node.Level), .Rows(i).Node.Level).ToString()
                                                         End If
