@@ -222,7 +222,7 @@ Partial Public Class QueryTableResult
 
             ' Each measure name is added inside its own Try, so a failed lookup is skipped and
             ' building the name list carries on.
-            For X = 0 To QueryMeasures.Count
+            For X = 0 To QueryMeasures.Count - 1
                 Try
                     If X > 0 Then
                         MeasureString = MeasureString + "||" + QueryMeasures(X).MeasureName
