@@ -88,11 +88,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Select Case DisplayMode
                     Case DisplayModeEnum.Flattened
 
-                        ' An exception anywhere in this Try ends all remaining rules in cross
-                        ' mode. An example is a colour section that CInt cannot convert.
+                        ' An exception in one rule ends only that rule in cross mode. An
+                        ' example is a colour section that CInt cannot convert.
                         Try
                             'find each entry and redirect to correct stripes handler
                             For myCurrentCol = 0 To myMembers.Length - 1
+                                Try
 
                                 isRowMember = False
 
@@ -169,9 +170,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Next
 
                                     ' neither a member nor the hierarchy was found
-                                    ' exit without doing any adjustments
+                                    ' skip this rule without doing any adjustments
                                     If Not memberFound AndAlso Not HierarchyPass Then
-                                        Exit Sub
+                                        Continue For
                                     End If
 
                                     'Define first member name and colors.
@@ -452,9 +453,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         StripesDoWorkH_Col(MyGridControl, firstFontColor, firstBackgroundColor, CurrentMemberUniqueName)
                                     End If
                                 End If
+                                Catch ex As Exception
+                                    MessageBox.Show("SetExtendedTableProperties_ColumnColor - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                End Try
                             Next
-                            ' Painting is switched back on only after every rule has run without
-                            ' an exception escaping the loop.
+                            ' Painting is switched back on after every rule has run. The outer
+                            ' Finally also restores it when the method leaves early.
                             MyGridControl.Redraw = True
                         Catch ex As Exception
                         End Try
@@ -469,9 +473,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         Dim myCurrentSelectedMembers As Microsoft.AnalysisServices.AdomdClient.Member = Nothing
 
                         ' In these modes no action branch has its own Try. Any failure, including
-                        ' a missing section 7, ends this and all later rules.
+                        ' a missing section 7, ends only that rule.
                         Try
                             For memberIndex As Integer = 0 To myMembers.Length - 1
+                                Try
 
                                 isRowMember = False
                                 Dim Members As String() = Split(myMembers(memberIndex), "||")
@@ -523,10 +528,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         End If
                                     Next
 
-                                    ' A rule whose hierarchy appears in no header cell returns
-                                    ' here and ends every later rule in the list.
+                                    ' A rule whose hierarchy appears in no header cell is
+                                    ' skipped here, and the next rule in the list runs.
                                     If Not isRowMember Then
-                                        Exit Sub
+                                        Continue For
                                     End If
 
                                     'Define first member name and colors.
@@ -619,6 +624,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         StripesDoWorkH_Col(MyGridControl, firstFontColor, firstBackgroundColor, CurrentMemberUniqueName)
                                     End If
                                 End If
+                                Catch ex As Exception
+                                    MessageBox.Show("SetExtendedTableProperties_ColumnColor - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                End Try
 
                             Next
                         Catch ex As Exception
@@ -629,6 +637,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ' This is reached only by exceptions outside the per-mode Try blocks, such as a
                 ' failure while parsing the rule strings or fetching the styles.
                 MessageBox.Show("SetExtendedTableProperties_ColumnColor - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                MyGridControl.Redraw = True
             End Try
 
         End Sub
