@@ -32,6 +32,9 @@ Partial Public Class QueryTableResult
             For idx = r1 To rN
 
                 n_style = mygridcontrol.GetCellStyle(idx, jj)
+                If n_style Is Nothing Then
+                    n_style = mygridcontrol.GetCellStyleDisplay(idx, jj)
+                End If
                 'merge the 2 styles  
 
                 'the new style - put default format
