@@ -227,6 +227,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         Friend Sub PrepareGraph2dAll(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid, ByRef MyQueryGraph2DAllMember As QueryGraph2DAllMember)
             Dim MyQueryTableCell As QueryTableCell
+            Dim MatchedTableCell As QueryTableCell
+            Dim boolSetCreated As Boolean
             Dim i, j As Integer
             Dim rowIter As Integer
             Dim boolValueFilled As Boolean
@@ -280,6 +282,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' A set passed in by the caller is filled in place rather than replaced.
             If MyQueryGraph2DAllMember Is Nothing Then
                 MyQueryGraph2DAllMember = New QueryGraph2DAllMember(legend1)
+                boolSetCreated = True
             End If
 
             ' For any position other than COLUMNS or ROWS, the set keeps only its legend caption.
@@ -295,6 +298,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         ValueToSum = 0.0
                         boolValueFilled = False
                         MyQueryTableCell = Nothing
+                        MatchedTableCell = Nothing
                         gs = Nothing
                         For jGridRow = Me.mvarFixedRowCount To MyGridControl_Local.Rows.Count - mvarSumRowCount - 1
                             ' mvarDataArray is indexed (row, column) in grid coordinates, so it
@@ -305,15 +309,16 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' a group setter with value 0.
                             If (Not (MyQueryTableCell Is Nothing)) AndAlso (MyQueryTableCell.CellMeasure.Equals(mea.MeasureName) AndAlso mea.IsNumeric) Then
                                 boolValueFilled = True
+                                MatchedTableCell = MyQueryTableCell
                                 If (MyQueryTableCell.IsNumericCell) Then
                                     ValueToSum = ValueToSum + CDbl(MyQueryTableCell.ValueOriginal)
                                 End If
                             End If
                         Next jGridRow
 
-                        ' MyQueryTableCell here is the cell read from the last scanned row,
-                        ' whether or not it matched the measure, so the group setter takes that
-                        ' cell's TableParserMembers.
+                        ' MyQueryTableCell here is the last scanned cell that matched the
+                        ' measure, so the group setter takes that cell's TableParserMembers.
+                        MyQueryTableCell = MatchedTableCell
                         If ((Not (MyQueryTableCell Is Nothing)) AndAlso boolValueFilled = True) Then
                             ' Only the Value display mode produces group setters. In other modes
                             ' gss stays empty and the exit below is taken.
@@ -338,11 +343,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         CPStrings.Add(gs.UniqueName)
                     Next
                 End If
-                ' Exit leaves MyQueryGraph2DAllMember already created at the legend step but
-                ' without groups or data. A caller that checks only for Nothing still receives
-                ' this empty set and adds it.
+                ' A set created at the legend step is cleared before exit, so a caller that
+                ' checks only for Nothing does not add a set without groups or data.
                 If CPStrings.Count <= 0 Then
                     ' can't prepare graph rows.
+                    If boolSetCreated Then MyQueryGraph2DAllMember = Nothing
                     Exit Sub
                 End If
                 xx = 0
@@ -403,17 +408,20 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         ValueToSum = 0.0
                         boolValueFilled = False
                         MyQueryTableCell = Nothing
+                        MatchedTableCell = Nothing
                         gs = Nothing
                         For jGridRow = Me.mvarFixedRowCount To MyGridControl_Local.Rows.Count - mvarSumRowCount - 1
                             MyQueryTableCell = mvarDataArray.GetValue(jGridRow, iGridColumn)
                             If (Not (MyQueryTableCell Is Nothing)) AndAlso (MyQueryTableCell.CellMeasure.Equals(mea.MeasureName) AndAlso mea.IsNumeric) Then
                                 boolValueFilled = True
+                                MatchedTableCell = MyQueryTableCell
                                 If (MyQueryTableCell.IsNumericCell) Then
                                     ValueToSum = ValueToSum + CDbl(MyQueryTableCell.ValueOriginal)
                                 End If
                             End If
                         Next jGridRow
 
+                        MyQueryTableCell = MatchedTableCell
                         If ((Not (MyQueryTableCell Is Nothing)) AndAlso boolValueFilled = True) Then
                             If Me.DisplayMode = DisplayModeEnum.Value Then
                                 MyQueryTableParserMembers = MyQueryTableCell.TableParserMembers
@@ -438,6 +446,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
                 If CPStrings2.Count <= 0 Then
                     ' can't prepare graph rows.
+                    If boolSetCreated Then MyQueryGraph2DAllMember = Nothing
                     Exit Sub
                 End If
                 xx = 0
