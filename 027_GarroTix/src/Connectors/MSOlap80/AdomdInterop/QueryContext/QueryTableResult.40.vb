@@ -21,8 +21,8 @@ Partial Public Class QueryTableResult
     Public Sub SetTableExtendedTableProperties_SetRowColors(ByRef MyGridControl As C1.Win.C1FlexGrid.C1FlexGrid)
         Try
 
-            ' Repainting stays off while many cell styles change. Only the flattened path sets
-            ' Redraw back to True, at the end of its loop; no other path in this method does.
+            ' Repainting stays off while many cell styles change. The Finally at the end of this
+            ' method sets Redraw back to True on every path.
             MyGridControl.Redraw = False
 
             Dim TextColorInHeader As System.Drawing.Color
@@ -104,6 +104,7 @@ Partial Public Class QueryTableResult
                 Case DisplayModeEnum.Flattened
                     Try
                         For i = 0 To Row.Length - 1
+                            Try
                             DimensionFound = False
                             tmp = Split(Row(i), "||")
                             ' Entries with fewer than six fields are skipped rather than failing.
@@ -168,11 +169,11 @@ Partial Public Class QueryTableResult
                                 BackColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(4), "FC:", "")))
 
                                 ' When the hierarchy has no header column, only stripe codes 6 to
-                                ' 8 and six-field rules go on. Any other code leaves the whole
-                                ' method here, so the rules after it are not applied either.
+                                ' 8 and six-field rules go on. Any other code skips this rule,
+                                ' and the loop moves on to the next rule.
                                 If tmp.Length < 7 OrElse tmp(6).StartsWith("6") OrElse tmp(6).StartsWith("7") OrElse tmp(6).StartsWith("8") Then
                                 Else
-                                    Exit Sub
+                                    Continue For
                                 End If
 
                             End If
@@ -192,9 +193,9 @@ Partial Public Class QueryTableResult
                             ' contains it, 5 level name equals it, 6 to 8 stripes. Every test
                             ' begins with tmp.Length < 7, so a six-field rule always lands in this
                             ' first branch. Codes 2 to 6 and 8 read field 7 and need eight fields;
-                            ' a shorter rule throws, and in this layout the silent Catch then ends
-                            ' all remaining rules. A code outside 1 to 8 matches no branch and the
-                            ' rule does nothing.
+                            ' a shorter rule throws, and the Catch for this rule reports it and the
+                            ' loop moves on to the next rule. A code outside 1 to 8 matches no
+                            ' branch and the rule does nothing.
                             If tmp.Length < 7 OrElse tmp(6).StartsWith("1") Then
 
                                 For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
@@ -385,8 +386,11 @@ Partial Public Class QueryTableResult
                                 StripesDoWork(MyGridControl, BackColorInMember, TextColorInMember, "")
                             End If
 
+                            Catch ex As Exception
+                                MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS -Colorize", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            End Try
                         Next i
-                        ' An exception, or an Exit Sub for a missing hierarchy, skips this line.
+                        ' The Finally at the end of the method also restores Redraw on any early exit.
                         MyGridControl.Redraw = True
 
                     Catch ex As Exception
@@ -444,11 +448,11 @@ Partial Public Class QueryTableResult
                             BackColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(4), "FC:", "")))
 
                             ' When the hierarchy has no header column, only stripe codes 6 to 8
-                            ' and six-field rules go on. Any other code leaves the whole method
-                            ' here, so the rules after it are not applied either.
+                            ' and six-field rules go on. Any other code skips this rule, and the
+                            ' loop moves on to the next rule.
                             If tmp.Length < 7 OrElse tmp(6).StartsWith("6") OrElse tmp(6).StartsWith("7") OrElse tmp(6).StartsWith("8") Then
                             Else
-                                Exit Sub
+                                Continue For
                             End If
                         End If
 
@@ -655,6 +659,8 @@ Partial Public Class QueryTableResult
 
         Catch ex As Exception
             MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not MyGridControl Is Nothing Then MyGridControl.Redraw = True
         End Try
 
     End Sub
