@@ -146,6 +146,7 @@ Partial Public Class QueryTableResult
                     MatchColIndex = FirstCounter
 
                     If DoesMatch Then
+                        Me.SetTableExtendedTableProperties_HideRowCol(MyGridControl, MatchColIndex, True, DoWeHaveToAddColumnsToCollection)
                         FirstCounter = FirstCounter + 1
                     End If
 
@@ -198,7 +199,8 @@ Partial Public Class QueryTableResult
                     Dim MyTempItem As KeyValuePair(Of String, String) = TempItem
                     TempKeyToCheck = MyTempItem.Key
 
-                    Dim TempArray2 As String() = Split(MyValue, "||||")
+                    Dim TempArray2 As String() = Split(MyTempItem.Value, "||||")
+                    TempSystemCPStrings = New GarroTix.Strings.CPStrings
 
                     If TempArray2.Length > 0 Then
                         For Each TempItem2 As String In TempArray2
@@ -372,7 +374,7 @@ Partial Public Class QueryTableResult
             ' Full mode adds one fixed column on top of the numbering columns. For example, with
             ' both numberings shown this gives 3.
             If DisplayMode = DisplayModeEnum.Full Then
-                MyGridControl.Cols.Fixed += 1
+                MyGridControl.Cols.Fixed = If(DoIHaveColNumbers, 1, 0) + If(DoIHaveRowNumbers, 1, 0) + 1
                 CType(MyGridControl, GarroTix.WinForms.MultiSelectFlexGrid).IsFullView = True
             Else
                 CType(MyGridControl, GarroTix.WinForms.MultiSelectFlexGrid).IsFullView = False
