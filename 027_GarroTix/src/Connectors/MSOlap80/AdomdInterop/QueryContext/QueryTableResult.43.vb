@@ -107,7 +107,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Next
 
 
-                    If MyIndex >= FixedRowCount Then
+                    If MyIndex >= Me.mvarFixedColumnCount Then
 
                         For A As Integer = Me.mvarFixedRowCount To Me.mvarFixedRowCount + Me.mvarRowCount - 1
                             MyGridControl.SetCellStyle(A, R, dataStyle)
@@ -120,7 +120,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 MyGridControl(A, R) = ""
                             Next
                         End If
-                    ElseIf MyIndex < FixedRowCount Then
+                    ElseIf MyIndex < Me.mvarFixedColumnCount Then
 
                         For A As Integer = Me.mvarFixedRowCount To Me.mvarFixedRowCount + Me.mvarRowCount - 1
                             MyGridControl.SetCellStyle(A, R, columnHeaderStyle)
@@ -230,11 +230,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     MyGridControl.Cols(R).Selected = True
                     Dim n As Integer = 1
 
-                    ' Header rows above GridRowNumberCorrection are not copied. If a header cell
-                    ' has no user data, GetType throws and the empty Catch skips all remaining
-                    ' styling.
+                    ' Header rows above GridRowNumberCorrection are not copied. A header cell
+                    ' with no user data is treated like any other non-Member value.
                     For A As Integer = Me.GridRowNumberCorrection To Me.mvarFixedRowCount - 1
-                        If MyGridControl.GetUserData(A, R + 1).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                        If TypeOf MyGridControl.GetUserData(A, R + 1) Is Microsoft.AnalysisServices.AdomdClient.Member Then
 
                             TPM = DirectCast(MyGridControl.GetUserData(A, R + 1), Microsoft.AnalysisServices.AdomdClient.Member)
 
@@ -256,7 +255,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Next
 
 
-                    If MyIndex >= FixedRowCount Then
+                    If MyIndex >= Me.mvarFixedColumnCount Then
 
                         For A As Integer = Me.mvarFixedRowCount To Me.mvarFixedRowCount + Me.mvarRowCount - 1
                             MyGridControl.SetCellStyle(A, R, dataStyle)
@@ -269,7 +268,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 MyGridControl(A, R) = ""
                             Next
                         End If
-                    ElseIf MyIndex < FixedRowCount Then
+                    ElseIf MyIndex < Me.mvarFixedColumnCount Then
 
                         For A As Integer = Me.mvarFixedRowCount To Me.mvarFixedRowCount + Me.mvarRowCount - 1
                             MyGridControl.SetCellStyle(A, R, columnHeaderStyle)
@@ -369,9 +368,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
             Try
                 Dim NewKeyValue As String = ""
-                ' Built before the row/column branch. If building the tuple string throws, the
-                ' empty Catch means a row is not hidden either.
-                Dim mystring As String = Me.GetColumnTuplesString(MyGridControl, RowColIndex)
+                ' Built only for columns; rows do not use the tuple string.
+                Dim mystring As String = If(IsItColumn, Me.GetColumnTuplesString(MyGridControl, RowColIndex), "")
 
                 If IsItColumn = True Then
 
