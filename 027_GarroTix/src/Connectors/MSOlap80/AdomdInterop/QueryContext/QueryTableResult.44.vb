@@ -44,7 +44,7 @@ Partial Public Class QueryTableResult
 						For aIter = aStart To aEnd
 							If .Cols(aIter).Visible = False Then
 								.Cols(aIter).Visible = True
-								Dim aStr As String = GetColumnTuplesString(MyGridControl, RowColIndex)
+								Dim aStr As String = GetColumnTuplesString(MyGridControl, aIter)
 								SetTableExtendedTableProperties_UnpaqAndRemoveFromList(MyGridControl, aStr, aStr, False)
 							End If
 						Next
@@ -460,7 +460,7 @@ Partial Public Class QueryTableResult
 				End If
 				If bSwitched = True Then
 					For iRowIter = StripesHierarchyStart_Col - 1 To StripesHierarchyStart_Col - 1
-						DidWeHaveStripesRow = True
+						DidWeHaveStripesCol = True
 						tStyle = MyGridControl.GetCellStyle(iRowIter, iColIter)
 						If tStyle Is Nothing Then tStyle = f_style_col
 						If tStyle Is Nothing Then
