@@ -109,7 +109,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim TrImaUniqueName As String = ""
                 Try
                     '>> strike loop do iscrtavanja strike-a redova
-                    If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                    If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount) Is Microsoft.AnalysisServices.AdomdClient.Member Then
                         With CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount), Microsoft.AnalysisServices.AdomdClient.Member)
                             TrImaUniqueName = .UniqueName
                         End With
@@ -117,7 +117,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     For Col As Integer = mvarFixedColumnCount To mvarFixedColumnCount + ColumnCount - 1
                         ' If a cell does not hold a Member, the previous name is kept, and the
                         ' column stays in the current band.
-                        If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Col).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                        If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Col) Is Microsoft.AnalysisServices.AdomdClient.Member Then
                             With CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Col), Microsoft.AnalysisServices.AdomdClient.Member)
                                 TrImaHiearchy = .UniqueName
                             End With
