@@ -33,12 +33,12 @@ Partial Public Class QueryTableResult
             If ImaLiCellBackColor AndAlso Not (myTableCell.CellProperties(BackColorIndex).Value Is Nothing) Then
                 myIndexValue = CInt(myTableCell.CellProperties(BackColorIndex).Value)
                 tmpStyle.BackColor = VratiServerskuBoju(myTableCell, tmpStyle, BackColorIndex)
-                sStyle &= myIndexValue.ToString
+                sStyle &= "B" & myIndexValue.ToString
             End If
             If ImaLiCellForeColor AndAlso Not (myTableCell.CellProperties(ForeColorIndex).Value Is Nothing) Then
                 myIndexValue = CInt(myTableCell.CellProperties(ForeColorIndex).Value)
                 tmpStyle.ForeColor = VratiServerskuBoju(myTableCell, tmpStyle, ForeColorIndex)
-                sStyle &= myIndexValue.ToString
+                sStyle &= "F" & myIndexValue.ToString
             End If
             ' *******  Define format string or type
             Try
