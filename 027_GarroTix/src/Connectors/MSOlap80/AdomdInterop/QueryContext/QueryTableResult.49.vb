@@ -422,7 +422,7 @@ Partial Public Class QueryTableResult
                                         .Item(J, mvarColumnCount + mvarFixedColumnCount) = FormatNumber(Total, 2, TriState.True, TriState.False, TriState.True)
                                         .SetUserData(J, mvarColumnCount + mvarFixedColumnCount, Total)
                                     End If
-                                Else
+                                ElseIf I = 0 Then
                                     .SetUserData(J, mvarColumnCount + mvarFixedColumnCount, 0.0)
                                 End If
 
