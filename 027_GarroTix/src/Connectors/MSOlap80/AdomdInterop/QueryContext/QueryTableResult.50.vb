@@ -327,7 +327,7 @@ Partial Public Class QueryTableResult
                             End If
 
                             If SumRightBottomStyle.Font.Height + 2 > .Rows(mvarRowCount + mvarFixedRowCount).Height Then _
-                                .Rows(mvarRowCount + mvarFixedRowCount).Height = SumBottonStyle.Font.Height + 2
+                                .Rows(mvarRowCount + mvarFixedRowCount).Height = SumRightBottomStyle.Font.Height + 2
                             .SetCellStyle(mvarRowCount + mvarFixedRowCount, j, SumRightBottomStyle)
 
                         Next
@@ -497,9 +497,9 @@ Partial Public Class QueryTableResult
                                         .Item(j, mvarColumnCount + mvarFixedColumnCount) = FormatNumber(MeasureSum, 2, TriState.True, TriState.False, TriState.True)
                                         .SetUserData(j, mvarColumnCount + mvarFixedColumnCount, MeasureSum)
                                     End If
-                                Else
-                                    ' Rows without cells of measure i get 0.0 as user data and
-                                    ' keep any text already written there.
+                                ElseIf i = 0 Then
+                                    ' Rows without cells of the first measure start with 0.0 as
+                                    ' user data; later measures keep the value already stored.
                                     .SetUserData(j, mvarColumnCount + mvarFixedColumnCount, 0.0)
                                 End If
                                 .SetCellStyle(j, mvarColumnCount + mvarFixedColumnCount, SumRightStyle)
@@ -558,6 +558,7 @@ Partial Public Class QueryTableResult
             End Select
 
         Catch ex As Exception
+            MyGridControl.Redraw = True
         End Try
 
     End Sub
