@@ -433,7 +433,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                                 ' MeasureTotalSum, not NovaSuma_FullView. Rows are
                                                                 ' not checked for visibility here, and filtering is
                                                                 ' turned off at the end.
-                                                                myMeasurePartValueCell = CDbl(mycell.ValueOriginal) / Me.QueryMeasures(c).MeasureTotalSum
+                                                                myMeasurePartValueCell = If(Me.QueryMeasures(c).MeasureTotalSum = 0, 0, CDbl(mycell.ValueOriginal) / Me.QueryMeasures(c).MeasureTotalSum)
 
                                                                 myMeasurePartSumCell = myMeasurePartSumCell + myMeasurePartValueCell
 
@@ -531,7 +531,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                             If mycell.IsNumericCell Then
 
-                                                                myMeasurePartValueCell = CDbl(mycell.ValueOriginal) / Me.QueryMeasures(c).MeasureTotalSum
+                                                                myMeasurePartValueCell = If(Me.QueryMeasures(c).MeasureTotalSum = 0, 0, CDbl(mycell.ValueOriginal) / Me.QueryMeasures(c).MeasureTotalSum)
 
                                                                 myMeasurePartSumCell = myMeasurePartSumCell + myMeasurePartValueCell
 
@@ -658,6 +658,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             Else
 
                                                 ' Only user data of type Cell is read.
+                                                mycell = Nothing
                                                 If Not .GetUserData(fqr, fqc) Is Nothing AndAlso .GetUserData(fqr, fqc).GetType Is GetType(Cell) Then
                                                     mycell = .GetUserData(fqr, fqc)
                                                 End If
