@@ -366,7 +366,7 @@ Partial Public Class QueryTableResult
                                             End Try
 
                                             If CellValueRead Then
-                                                If (PercentageCell.Value IsNot Nothing) AndAlso CDbl(PercentageCell.Value) <> 0 AndAlso QueryMeasures(MeasureFix).MeasureTotalSum <> 0 Then
+                                                If (PercentageCell.Value IsNot Nothing) AndAlso IsNumeric(PercentageCell.Value) AndAlso CDbl(PercentageCell.Value) <> 0 AndAlso QueryMeasures(MeasureFix).MeasureTotalSum <> 0 Then
                                                     PercentageCellValue = CDbl(PercentageCell.Value) / QueryMeasures(MeasureFix).MeasureTotalSum
                                                     PercentageMeasureValue = PercentageMeasureValue + PercentageCellValue
                                                     PercentageSum = PercentageSum + CDbl(PercentageCell.Value)
@@ -462,7 +462,7 @@ Partial Public Class QueryTableResult
                                         ' data, because the previous pass has already replaced the
                                         ' displayed item with its share. Reading the grid item
                                         ' here would sum shares of shares.
-                                        If PercentageQueryMeasure.IsNumeric AndAlso (PercentageCell.Value IsNot Nothing) AndAlso CDbl(PercentageCell.Value) <> 0 AndAlso QueryMeasures(MeasureFix).MeasureTotalSum <> 0 Then
+                                        If PercentageQueryMeasure.IsNumeric AndAlso (PercentageCell.Value IsNot Nothing) AndAlso IsNumeric(PercentageCell.Value) AndAlso CDbl(PercentageCell.Value) <> 0 AndAlso QueryMeasures(MeasureFix).MeasureTotalSum <> 0 Then
                                             PercentageCellValue = CDbl(PercentageCell.Value) / QueryMeasures(MeasureFix).MeasureTotalSum
                                             PercentageMeasureValue = PercentageMeasureValue + PercentageCellValue
                                         End If
