@@ -80,11 +80,11 @@ Partial Public Class QueryTableResult
                                 Dim QTC As QueryTableCell = MyGridControl.GetUserData(c, r)
                                 If QTC IsNot Nothing Then
                                     If QTC.QueryMeasure.IsNumeric Then
-                                        ' A zero count skips the division, so avg keeps the value
-                                        ' from the previous numeric cell, or 0 before any.
+                                        ' A zero count skips the division and sets avg to 0.
                                         ' Example: a total of 300 over 4 cells gives avg 75, and a
                                         ' value of 90 becomes 15.
                                         If QTC.QueryMeasure.MeasureTrueCellCount = 0 Then
+                                            avg = 0
                                         Else
                                             avg = QTC.QueryMeasure.MeasureTotalSum / QTC.QueryMeasure.MeasureTrueCellCount
                                         End If
@@ -221,6 +221,7 @@ Partial Public Class QueryTableResult
                                 If QTC IsNot Nothing Then
                                     If QTC.QueryMeasure.IsNumeric Then
                                         If QTC.QueryMeasure.MeasureTrueCellCount = 0 Then
+                                            avg = 0
                                         Else
                                             avg = QTC.QueryMeasure.MeasureTotalSum / QTC.QueryMeasure.MeasureTrueCellCount
                                         End If
@@ -274,7 +275,7 @@ Partial Public Class QueryTableResult
                                             .Item(r, mvarColumnCount + mvarFixedColumnCount) = SumHelper
                                             .SetUserData(r, mvarColumnCount + mvarFixedColumnCount, SumHelper)
                                         End If
-                                        Dim DS As CellStyle = ReturnCellStyle(MyGridControl, QueryMeasures(t), r, mvarColumnCount + mvarFixedColumnCount, DisBottomStyle, "This_diss_data_Bit_Right_")
+                                        Dim DS As CellStyle = ReturnCellStyle(MyGridControl, QueryMeasures(t), r, mvarColumnCount + mvarFixedColumnCount, DisRightSt, "This_diss_data_Bit_Right_")
                                         .SetCellStyle(r, mvarColumnCount + mvarFixedColumnCount, DS)
                                     End If
                                 Next r
@@ -397,9 +398,9 @@ Partial Public Class QueryTableResult
         End Try
     End Sub
     ''' <summary>
-    ''' Scans the sum-column headers the same way as RightCornerStyle. It returns a measure only
-    ''' when the unique-name lookup gave Nothing and the caption matched; otherwise the function
-    ''' ends returning Nothing.
+    ''' Scans the sum-column headers the same way as RightCornerStyle. It returns the first
+    ''' measure found by unique name or by caption; otherwise the function ends returning
+    ''' Nothing.
     ''' </summary>
     Private Function RightExtraColumnMeasure_Full1(ByRef MyGrid As C1FlexGrid, ByVal Row As Integer, ByVal Column As Integer, _
                                ByVal MyStyle As CellStyle, ByVal Myfound As Boolean, ByVal mysum As Double, _
@@ -420,6 +421,7 @@ Partial Public Class QueryTableResult
                         End If
                     Next item
                 End If
+                If mycube IsNot Nothing Then Return mycube
             Next
         Catch ex As Exception
             ErrorMessage("RightCorner Style", ex.Message, " ")
