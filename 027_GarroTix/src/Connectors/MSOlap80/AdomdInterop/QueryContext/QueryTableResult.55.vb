@@ -93,6 +93,7 @@ Partial Public Class QueryTableResult
                             ' The zero-count guard skips measures with no true cells. The column
                             ' case uses FilteredAverage, while the row case divides
                             ' MeasureTotalSum by MeasureTrueCellCount.
+                            measureAverage = 0
                             If Me.QueryMeasures(h).IsNumeric AndAlso Me.QueryMeasures(h).MeasureTrueCellCount <> 0 Then
                                 measureAverage = Me.QueryMeasures(h).FilteredAverage
                             End If
@@ -198,6 +199,7 @@ NotValidValue:
                             auxMesageOnce = mvarFixedRowCount
 
                             qm = Nothing
+                            measureAverage = 0
                             If Me.QueryMeasures(summeasure).IsNumeric AndAlso Me.QueryMeasures(summeasure).MeasureTrueCellCount <> 0 Then
                                 measureAverage = Me.QueryMeasures(summeasure).FilteredAverage
                             End If
@@ -312,13 +314,14 @@ NotValidHuge:
                         'And also set Fixed Rows
                         MeasuresInROWSsetFIXEDCols(MyGridControl, bOnoma)
 
-                        ' Errors inside this block are swallowed so that SetFiltersOnGridOff still
-                        ' runs. ErrorMessage is not called for them.
+                        ' Errors inside this block are reported here so that SetFiltersOnGridOff
+                        ' still runs.
                         Try
                             'No total 
                             'No members in Axis
                             For h As Integer = 0 To Me.QueryMeasures.Count - 1
 
+                                measureAverage = 0
                                 If Me.QueryMeasures(h).IsNumeric AndAlso Me.QueryMeasures(h).MeasureTrueCellCount <> 0 Then
                                     ' Example: a MeasureTotalSum of 120 over 4 true cells gives an
                                     ' average of 30.
@@ -405,6 +408,7 @@ NotValid:
                                 Dim flag As Boolean
                                 auxMesageOnce = mvarFixedRowCount
 
+                                measureAverage = 0
                                 If Me.QueryMeasures(sumdata).IsNumeric AndAlso Me.QueryMeasures(sumdata).MeasureTrueCellCount <> 0 Then
                                     measureAverage = (Me.QueryMeasures(sumdata).MeasureTotalSum) / Me.QueryMeasures(sumdata).MeasureTrueCellCount
                                 End If
@@ -453,6 +457,7 @@ NotValid:
                             MeasuresInROWS_NOTHING_Right_corner(MyGridControl, bMySumRB, "None", "SUM")
 
                         Catch ex As Exception
+                            ErrorMessage("Dissipation - Fast View", ex.Message, "Axis 1")
                         End Try
 
                         'Set Filters
