@@ -461,6 +461,7 @@ Partial Public Class QueryTableResult
                                             End If
 
                                             If Not StrStyleFORMAT Is Nothing Then .SetCellStyle(mvarRowIndex, mvarColumnIndex, StrStyleFORMAT)
+                                            StrStyleFORMAT = Nothing
 
                                         Next mvarColumnIndex
 
