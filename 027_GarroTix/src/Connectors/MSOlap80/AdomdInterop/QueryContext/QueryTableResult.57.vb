@@ -159,8 +159,8 @@ ApplyStyleAxis0:
                 Try
                     With MyGridControl
                         .Redraw = False
-                        ' Any exception in this fill is caught here without a message, so the
-                        ' outer ErrorMessage is not reached.
+                        ' Any exception in this fill is passed on from here, so the
+                        ' outer ErrorMessage reports it.
                         Try
                             For i = 0 To QueryMeasures.Count - 1
                                 FirstRow = mvarFixedRowCount
@@ -223,6 +223,7 @@ ApplyStyleAxis1:
                                 Next
                             Next
                         Catch ex As Exception
+                            Throw
                         End Try
                     End With
                 Catch ex As Exception
@@ -335,10 +336,10 @@ ApplyStyleAxis1:
                                     Continue For
                                 End Try
 
-                                ' One non-numeric value stops the sum for this column. The check
-                                ' below then stops all later columns as well, and they are not
-                                ' converted.
-                                If MyCell.Value IsNot Nothing AndAlso Not IsNumeric(MyCell.Value) Then
+                                ' One non-numeric value of a numeric measure stops the sum for this
+                                ' column. The check below then stops all later columns as well, and
+                                ' they are not converted.
+                                If MyQueryMeasure IsNot Nothing AndAlso MyQueryMeasure.IsNumeric AndAlso MyCell.Value IsNot Nothing AndAlso Not IsNumeric(MyCell.Value) Then
                                     flgNumeric = False
                                     Exit For
                                 End If
@@ -360,6 +361,7 @@ ApplyStyleAxis1:
                             For r = i To .Rows.Count - mvarSumRowCount - 1
                                 MyCell = Nothing
                                 MyQueryMeasure = Nothing
+                                MyStyle = Nothing
                                 If .GetUserData(r, c) IsNot Nothing AndAlso .GetUserData(r, c).GetType() Is GetType(Cell) Then
                                     MyCell = CType(.GetUserData(r, c), Cell)
                                 End If
