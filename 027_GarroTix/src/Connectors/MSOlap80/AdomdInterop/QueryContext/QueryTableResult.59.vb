@@ -451,8 +451,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         .Item(dfvar2.Row, dfvar2.Column) = Nothing
                                                     Else
                                                         .Item(dfvar2.Row, dfvar2.Column) = valB
-                                                        crntCellT = CType(mvarDataArray.GetValue(dfvar2.Row, dfvar2.Column), QueryTableCell)
-                                                        crntCellT.PercentInSet = valB
                                                     End If
                                                 End If
 
@@ -731,7 +729,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             .SetCellStyle(rwIn, mvarColumnCount + mvarFixedColumnCount, cstyle1)
 
                                             If (cstyle1.Font.Height) + RowHeightConstant > .Rows(rwIn).Height Then
-                                                .Rows(rwIn).Height = (cstyle3.Font.Height) + RowHeightConstant
+                                                .Rows(rwIn).Height = (cstyle1.Font.Height) + RowHeightConstant
                                             End If
 
 
