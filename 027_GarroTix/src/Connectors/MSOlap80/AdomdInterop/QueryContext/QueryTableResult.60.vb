@@ -1048,7 +1048,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         ' is not clipped. It never shrinks.
                                         If CellStyle.Font.Height + RowHeightConstant > .Rows(j).Height Then
 
-                                            .Rows(j).Height = DifRightStyle.Font.Height + RowHeightConstant
+                                            .Rows(j).Height = CellStyle.Font.Height + RowHeightConstant
 
                                         End If
 
