@@ -80,6 +80,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Dim MyCellStyle As C1.Win.C1FlexGrid.CellStyle
                                     MyRanksList = New RankSetters
                                     MyHasValues = False
+                                    Dim MyColumnMeasure As QueryMeasure = Nothing
                                     ' Only visible data rows enter the ranking, so filtered-out
                                     ' rows neither get a rank nor push other rows down.
                                     For MyRowPos = mvarFixedRowCount To .Rows.Count - mvarSumRowCount - 1
@@ -105,11 +106,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 MyHasValues = True
                                                 MyRankSetter.IsNull = False
                                                 MyRankSetter.Value = MyCell.Value
+                                                MyColumnMeasure = MyQueryMeasure
                                             End If
                                             MyRanksList.Add(MyRankSetter)
                                         End If
 VaiAvanti0:
                                     Next
+                                    If MyQueryMeasure Is Nothing Then MyQueryMeasure = MyColumnMeasure
                                     ' When no visible row in this column holds a numeric measure,
                                     ' the column is left exactly as it was, data values included.
                                     If MyHasValues AndAlso MyRanksList.Count > 0 Then
@@ -147,10 +150,11 @@ VaiAvanti0:
                                                 If MyCellStyle Is Nothing Then
                                                     ' MyQueryMeasure is whatever the row loop left in
                                                     ' it: the measure found on the last visible row
-                                                    ' visited in this column. The style name follows
-                                                    ' that measure.
+                                                    ' visited in this column, or the last numeric one
+                                                    ' found when that row had none. The style name
+                                                    ' follows that measure.
                                                     If Not (.Styles("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName) Is Nothing) Then
-                                                        MyCellStyle = .Styles("This_diss_data_" & MyQueryMeasure.MeasureName)
+                                                        MyCellStyle = .Styles("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName)
                                                     Else
                                                         MyCellStyle = .Styles.Add("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName)
                                                     End If
@@ -165,7 +169,7 @@ VaiAvanti0:
                                                 MyCellStyle = .GetCellStyle(MyRankSetter.Index, MyColPos)
                                                 If MyCellStyle Is Nothing Then
                                                     If Not (.Styles("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName) Is Nothing) Then
-                                                        MyCellStyle = .Styles("This_diss_data_" & MyQueryMeasure.MeasureName)
+                                                        MyCellStyle = .Styles("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName)
                                                     Else
                                                         MyCellStyle = .Styles.Add("This_diss_data_rank_s_" & MyQueryMeasure.MeasureName)
                                                     End If
