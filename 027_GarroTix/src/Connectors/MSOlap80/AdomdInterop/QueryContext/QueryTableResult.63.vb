@@ -125,7 +125,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             End If
 
                             ' Column Header
-                            If .Font.Height < ExtraColumnStyle.Font.Height AndAlso FixedColumnCount > 1 AndAlso RowCount > 0 Then
+                            If .Font.Height < ExtraColumnStyle.Font.Height AndAlso FixedColumnCount > 0 AndAlso RowCount > 0 Then
                                 For i As Integer = FixedRowCount To .Rows.Count - 1
                                     .Rows(i).Height = ExtraColumnStyle.Font.Height + Me.RowHeightConstant
                                 Next
