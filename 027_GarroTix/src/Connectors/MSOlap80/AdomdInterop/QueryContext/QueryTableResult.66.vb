@@ -605,7 +605,7 @@ Partial Public Class QueryTableResult
 
                         End Select
 
-                        sDimProperty = sDimProperty & QueryAxisObjects(1).DimensionPropertiesString(True)
+                        sDimProperty = QueryAxisObjects(1).DimensionPropertiesString(True)
 
                         If Not sDimProperty = "" Then
                             GetReplaceDimensionMdx = GetReplaceDimensionMdx & "DIMENSION PROPERTIES|"
