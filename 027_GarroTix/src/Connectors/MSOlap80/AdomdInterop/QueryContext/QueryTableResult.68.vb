@@ -295,6 +295,7 @@ ceoKod:
                             If thisQM.MeasureName.Equals(Me.QueryMeasures(i).MeasureName) Then
                                 c = True
                                 PrRow += 1
+                                If thisCell Is Nothing Then Continue For
                                 ' 23. May 2005   (izmene zbog odgovora na 275.)
                                 If Not thisCell.Value Is Nothing AndAlso Not Microsoft.VisualBasic.IsNumeric(thisCell.Value) Then
                                     c = True
