@@ -596,7 +596,7 @@ Partial Public Class QueryTableResult
 			End If
 
 			'Find Matching QueryMeasure if possible
-			Dim mycleanmeasurecaption As String = Thisgrid.Item(mvarRowCount + mvarFixedRowCount + Index, mvarFixedRowCount - 1).ToString.Substring(0, Thisgrid.Item(mvarRowCount + mvarFixedRowCount + Index, mvarFixedRowCount - 1).ToString.Length - 3)
+			Dim mycleanmeasurecaption As String = Thisgrid.Item(mvarRowCount + mvarFixedRowCount + Index, mvarFixedColumnCount - 1).ToString.Substring(0, Thisgrid.Item(mvarRowCount + mvarFixedRowCount + Index, mvarFixedColumnCount - 1).ToString.Length - 3)
 
 			' Tries the caption as a Measures unique name first, then falls back to comparing
 			' captions one by one; the first caption match wins.
