@@ -32,7 +32,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 ' The measure name is the row header text without its last three characters, so a
                 ' ten-character header gives a seven-character name. A header shorter than three
                 ' characters makes Substring throw.
-                TempMeas = Thisgrid(Row, mvarFixedRowCount - 1).ToString.Substring(0, Thisgrid(Row, mvarFixedRowCount - 1).ToString.Length - 3)
+                TempMeas = Thisgrid(Row, mvarFixedColumnCount - 1).ToString.Substring(0, Thisgrid(Row, mvarFixedColumnCount - 1).ToString.Length - 3)
                 ' The lookup tries the unique name "[Measures].[name]" first. If nothing is found,
                 ' the loop below falls back to matching the name against each measure's caption.
                 myThisQM = QueryMeasures.Item(String.Format("[Measures].[{0}]", TempMeas))
@@ -152,7 +152,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     ' This repeats the style so that non-numeric measures, which skip the Try
                     ' block, still get MYStyle.
                     Thisgrid.SetCellStyle(Row, mvarColumnCount + mvarFixedColumnCount, MyTempStyle)
-                    If MyTempStyle.Font.Height + RowHeightConstant > Thisgrid.Rows(Row).Height Then Thisgrid.Rows(Row).Height = MYStyle.Font.Height + RowHeightConstant
+                    If MyTempStyle.Font.Height + RowHeightConstant > Thisgrid.Rows(Row).Height Then Thisgrid.Rows(Row).Height = MyTempStyle.Font.Height + RowHeightConstant
 
                 End If
             End If
@@ -256,6 +256,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 MyGridControl.Redraw = True
 
             Catch ex As Exception
+                If MyGridControl IsNot Nothing Then MyGridControl.Redraw = True
             End Try
 
         End Sub   'ShowSummaryRightData
@@ -354,6 +355,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 MyGridControl.Redraw = True
 
             Catch ex As Exception
+                If MyGridControl IsNot Nothing Then MyGridControl.Redraw = True
             End Try
 
         End Sub   'ShowSummaryBottomData
