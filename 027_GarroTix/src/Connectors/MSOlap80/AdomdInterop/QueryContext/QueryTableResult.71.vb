@@ -231,7 +231,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         If TipOperacije = "PSER" Then
                             If Me.QueryMeasures(mi).IsNumeric Then
-                                ' A percent-of-set total is always 1, which shows as 100%.
+                                ' A percent-in-series total is always 1, which shows as 100%.
                                 ThisGrid.Item(mvarRowCount + mvarFixedRowCount, ci) = 1
                                 MyStyle.Format = "0.00%"
                             End If
@@ -477,6 +477,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
             Catch exc As Exception
+                MyGridControl.Redraw = True
             End Try
 
         End Sub
@@ -634,6 +635,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     .Redraw = True
                 End With
             Catch exc As Exception
+                MyGridControl.Redraw = True
             End Try
 
             ' Restores the expanded or collapsed view after the sort, the same way
