@@ -308,16 +308,16 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Next
                     .Redraw = True
 
-                    ' Returning here or below still restores redraw but skips reapplying the
+                    ' Leaving the Try here or below still restores redraw and reapplies the
                     ' results mode at the end.
                     If mvarTableRowParser Is Nothing Then
-                        Exit Sub
+                        Exit Try
                     End If
                     If mvarTableRowParser.Hierarchies Is Nothing Then
-                        Exit Sub
+                        Exit Try
                     End If
                     If mvarTableRowParser.Hierarchies.Count <= 0 Then
-                        Exit Sub
+                        Exit Try
                     End If
 
                     Dim oparserHiearchies As ArrayList = New ArrayList()
@@ -421,7 +421,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 For i As Integer = mvarFixedRowCount - 1 To 0 Step -1
                     ' The caption drops the last 3 characters of the header text, so a
                     ' 10-character header gives its first 7. A header shorter than 3 characters,
-                    ' or an empty cell, throws and ends in the Catch below.
+                    ' or an empty cell, is skipped.
+                    If MyGrid(i, Column) Is Nothing OrElse MyGrid(i, Column).ToString().Length < 3 Then
+                        Continue For
+                    End If
                     mymeasurecaption = MyGrid(i, Column).ToString().Substring(0, MyGrid(i, Column).ToString().Length - 3)
                     Dim myCellStyle As C1.Win.C1FlexGrid.CellStyle
 
