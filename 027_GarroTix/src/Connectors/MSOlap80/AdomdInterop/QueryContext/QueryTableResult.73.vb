@@ -96,11 +96,11 @@ Partial Public Class QueryTableResult
                         Next
                     Next
                     .EndUpdate()
-                    ' These exits leave the Sub directly, so when there is no row parser or
-                    ' hierarchy the display mode below is not reapplied.
-                    If mvarTableRowParser Is Nothing Then Exit Sub
-                    If mvarTableRowParser.Hierarchies Is Nothing Then Exit Sub
-                    If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Sub
+                    ' These exits leave the Try block, so when there is no row parser or
+                    ' hierarchy the rebuild is skipped and the display mode below is still reapplied.
+                    If mvarTableRowParser Is Nothing Then Exit Try
+                    If mvarTableRowParser.Hierarchies Is Nothing Then Exit Try
+                    If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Try
 
                     Dim cloneList As New ArrayList
                     ' The last fixed row holds a QueryTableParserLevel per header column, which
@@ -172,9 +172,11 @@ Partial Public Class QueryTableResult
                         End Select
 
                         For aRow As Integer = .Rows.Fixed To .Rows.Count - mvarSumRowCount - 1
-                            For aCol As Integer = 1 To .Cols.Count - mvarSumColumnCount - 1
+                            For aCol As Integer = 0 To .Cols.Count - mvarSumColumnCount - 1
                                 If .GetUserData(aRow, aCol) IsNot Nothing Then
                                     Select Case True
+                                        Case .GetUserData(aRow, aCol).GetType Is GetType(QueryTableCellMember)
+                                            CType(.GetUserData(aRow, aCol), QueryTableCellMember).Row = aRow
                                         Case .GetUserData(aRow, aCol).GetType Is GetType(QueryTableParserMember)
                                             CType(.GetUserData(aRow, aCol), QueryTableParserMember).Row = aRow
                                         Case .GetUserData(aRow, aCol).GetType Is GetType(QueryTableCell)
@@ -186,9 +188,9 @@ Partial Public Class QueryTableResult
                         Next
 
                         .EndUpdate()
-                        If mvarTableRowParser Is Nothing Then Exit Sub
-                        If mvarTableRowParser.Hierarchies Is Nothing Then Exit Sub
-                        If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Sub
+                        If mvarTableRowParser Is Nothing Then Exit Try
+                        If mvarTableRowParser.Hierarchies Is Nothing Then Exit Try
+                        If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Try
 
                         Dim cloneList As New ArrayList
                         ' Same level-header row as in the numeric branch.
@@ -232,6 +234,7 @@ Partial Public Class QueryTableResult
                         End If
                     End With
                 Catch ex As Exception
+                    Throw
                 End Try
             End If
         Catch ex As Exception
