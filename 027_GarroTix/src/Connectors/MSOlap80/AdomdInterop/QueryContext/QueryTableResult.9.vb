@@ -97,7 +97,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     MyGridControl.Rows.Frozen = 0
                 End If
             Catch ex As Exception
-
+                ' Each caller records and reports the error, and stops filling the grid.
+                Throw
             End Try
 
 
