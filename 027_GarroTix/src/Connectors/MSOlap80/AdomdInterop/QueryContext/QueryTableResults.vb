@@ -42,7 +42,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                     '   Test If it is top sorted row we are working now
                     ' One row may be sorted and the other one not at the same time.
-                    If MyRes.CellRowOriginal = MyCheckRow Then
+                    If Not MyRes Is Nothing AndAlso MyRes.CellRowOriginal = MyCheckRow Then
                         If MyRankCells Is Nothing Then
                             ReDim MyRankCells(0)
                         Else
@@ -89,7 +89,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             For i = mvarDataArray.GetLowerBound(0) To mvarDataArray.GetUpperBound(0)
                 For j = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
                     MyRes = mvarDataArray.GetValue(i, j)
-                    If MyRes.CellRowOriginal = MyCheckRow Then
+                    If Not MyRes Is Nothing AndAlso MyRes.CellRowOriginal = MyCheckRow Then
                         ' find rank 
                         For j2 = MyRankCells.GetLowerBound(0) To MyRankCells.GetUpperBound(0)
                             ' Matched by original column. If two cells in the row share one, both
@@ -259,7 +259,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 
                     '   Test If it is top sorted row we are working now
-                    If MyRes.CellColumnOriginal = MyColumn Then
+                    If Not MyRes Is Nothing AndAlso MyRes.CellColumnOriginal = MyColumn Then
                         If MyRankCells Is Nothing Then
                             ReDim MyRankCells(0)
                         Else
@@ -310,7 +310,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
                 For j = mvarDataArray.GetLowerBound(1) To mvarDataArray.GetUpperBound(1)
                     MyRes = mvarDataArray.GetValue(i, j)
-                    If MyRes.CellColumnOriginal = MyColumn Then
+                    If Not MyRes Is Nothing AndAlso MyRes.CellColumnOriginal = MyColumn Then
                         ' find rank 
                         For j2 = MyRankCells.GetLowerBound(0) To MyRankCells.GetUpperBound(0)
                             If MyRes.CellRowOriginal = MyRankCells(j2).CellRowOriginal Then
@@ -347,6 +347,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                     Dim c1Style As CellStyle = .GetCellStyle(r, c2)
                                     Dim c1Style_Sub As CellStyle = Nothing
+                                    sName = ""
                                     If Not c1Style Is Nothing Then
                                         sName = c1Style.Name
                                     End If
