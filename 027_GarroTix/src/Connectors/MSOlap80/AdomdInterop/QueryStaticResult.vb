@@ -284,9 +284,7 @@ Namespace Connectors.MSOlap80.AdomdInterop
 											mystylex = Nothing
 
 											If (MyMinValue = (MyCellValue.CellValue)) Then
-												If (MyMeasure.FormatStringToUse <> "") Then
-													mystylex = ReturnCellStyle(MyGridControl, MyMeasure, z, i, MinStyle, "This_This__min_value_")
-												End If
+												mystylex = ReturnCellStyle(MyGridControl, MyMeasure, z, i, MinStyle, "This_This__min_value_")
 												If Not (mystylex Is Nothing) Then
 
 													.SetCellStyle(z, i, mystylex)
