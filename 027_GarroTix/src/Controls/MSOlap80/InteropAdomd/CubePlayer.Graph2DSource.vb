@@ -67,6 +67,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
         Me.menuDrillUpMember.DropDownItems.Clear()
         Me.menuFilter.DropDownItems.Clear()
         Me.menuIsolate.DropDownItems.Clear()
+        Me.menuPushToFilter.DropDownItems.Clear()
 
         ' The localization culture is fixed only on the first menu built. Later clicks reuse it
         ' for every resource caption below.
