@@ -460,8 +460,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
                 ' A styled background image is looked for first in the T result and then in the S
-                ' result. If neither supplies one, the image is cleared.
-                If Not Me.QueryGraphSviMemberiKojeImam.QueryTResult Is Nothing AndAlso _
+                ' result. If neither supplies one, or the member list is Nothing, the image is cleared.
+                If Not Me.QueryGraphSviMemberiKojeImam Is Nothing AndAlso Not Me.QueryGraphSviMemberiKojeImam.QueryTResult Is Nothing AndAlso _
                        Me.QueryGraphSviMemberiKojeImam.QueryTResult.IsItStilSaSlikom_Graf Then
                     Me.mvarIQueryGraph2DStyle.Chart2DControl.BackgroundImage = Me.QueryGraphSviMemberiKojeImam.QueryTResult.StilSaSlikom_Slika_Graf
                     Me.mvarIQueryGraph2DStyle.Chart2DControl.BackgroundImageLayout = ImageLayout.Stretch
@@ -475,7 +475,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.Style.BackColor2 = Color.Transparent
                 Else
 
-                    If Not Me.QueryGraphSviMemberiKojeImam.QuerySResult Is Nothing AndAlso Me.QueryGraphSviMemberiKojeImam.QuerySResult.IsItStilSaSlikom_Graf Then
+                    If Not Me.QueryGraphSviMemberiKojeImam Is Nothing AndAlso Not Me.QueryGraphSviMemberiKojeImam.QuerySResult Is Nothing AndAlso Me.QueryGraphSviMemberiKojeImam.QuerySResult.IsItStilSaSlikom_Graf Then
                         Me.mvarIQueryGraph2DStyle.Chart2DControl.BackgroundImage = Me.QueryGraphSviMemberiKojeImam.QuerySResult.StilSaSlikom_Slika_Graf
                         Me.mvarIQueryGraph2DStyle.Chart2DControl.BackgroundImageLayout = ImageLayout.Stretch
                         Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY.UnitMajor = (Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY.Max - 0) / 4
