@@ -75,6 +75,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 Me.menuFilter.DropDownItems.Clear()
                 Me.menuIsolate.DropDownItems.Clear()
+                Me.menuPushToFilter.DropDownItems.Clear()
 
                 If mvarCulture Is Nothing Then
                     mvarCulture = CultureInfo.CurrentCulture
