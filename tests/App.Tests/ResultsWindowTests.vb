@@ -1494,4 +1494,25 @@ Public Class ResultsWindowTests
             results.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' In the full display a right click on a bar of a designer's graph, given twice, offers the
+    ''' bar's members once each under Push to filter.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph2D_FullDisplay_BarMenuTwice_OffersEachMemberOnceToPushToFilter()
+        Dim designer As FormQueryDesignerSource = ShowDesigner()
+        Try
+            designer.ColumnDataSource.DropItemOnListView(designer.QueryDesigner.Cube.LevelFromUniqueName("[Region].[Region].[Region]"))
+            WaitForResult(TableOf(designer), 5)
+            Click("MenuTableDisplayFull")
+            Click("MenuGraph2DDisplay")
+            WaitUntil(Function() designer.CubePlayerResultsGraph2DSource IsNot Nothing AndAlso Labels(designer.CubePlayerResultsGraph2DSource.Chart2DControl).Length = 4)
+            Click("ToolButtonGraphBar")
+            BarMenu(designer.CubePlayerResultsGraph2DSource, 1, 2, "menuPushToFilter")
+            Assert.Equal({"Clothing", "East"}, BarMenu(designer.CubePlayerResultsGraph2DSource, 1, 2, "menuPushToFilter").Select(Function(i) i.Text))
+        Finally
+            designer.Close()
+        End Try
+    End Sub
 End Class
