@@ -189,9 +189,9 @@ Partial Public Class QueryGraph2DAllMember
             mvarIQueryGraph2DStyle.Chart2DControl.ChartArea.AxisY.GridMajor.Visible = True
             '
         Catch ex As Exception
-            ' Any failure in this method shows this fixed message. The chart is left with whatever
+            ' Any failure in this method shows this message with its text. The chart is left with whatever
             ' settings were applied before the failure.
-            MessageBox.Show("PUKO")
+            MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
         End Try
     End Sub
     '

@@ -237,7 +237,7 @@ initfromfile:
             End If
 
         Catch ex As Exception
-            MessageBox.Show("PUKO")
+            MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
         End Try
     End Sub
 

@@ -267,9 +267,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
             Catch ex As Exception
-                ' The fixed message carries no exception detail, and every step after the failure
+                ' The message carries the exception's text, and every step after the failure
                 ' is skipped.
-                MessageBox.Show("PUKO")
+                MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
             End Try
         End Sub
 

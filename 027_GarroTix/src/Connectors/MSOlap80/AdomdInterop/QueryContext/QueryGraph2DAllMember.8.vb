@@ -201,7 +201,7 @@ Partial Public Class QueryGraph2DAllMember
 
             End With
         Catch ex As Exception
-            MessageBox.Show("PUKO")
+            MessageBox.Show("PUKO" & Environment.NewLine & ex.Message)
         End Try
     End Sub
 

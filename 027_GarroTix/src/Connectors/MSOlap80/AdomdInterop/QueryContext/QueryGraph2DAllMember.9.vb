@@ -317,9 +317,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 End If
 
             Catch Exc As Exception
-                ' Any exception shows this fixed message with no detail, and settings applied
+                ' Any exception shows this message with its text, and settings applied
                 ' before the failure stay on the chart.
-                MessageBox.Show("PUKO")
+                MessageBox.Show("PUKO" & Environment.NewLine & Exc.Message)
             End Try
 
         End Sub
