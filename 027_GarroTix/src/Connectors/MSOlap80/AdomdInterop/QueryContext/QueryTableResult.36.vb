@@ -238,11 +238,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         If thiscell IsNot Nothing Then
                                             If thiscell.DaLiImaServerBackColor Then
                                                 c_d_cell_style.BackColor = thiscell.ServerBackColor
-                                                ThisFormatCell = ThisFormatCell & thiscell.ServerBackColor.ToString
+                                                ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                             End If
                                             If thiscell.DaLiImaServerForeColor Then
                                                 c_d_cell_style.ForeColor = thiscell.ServerForeColor
-                                                ThisFormatCell = ThisFormatCell & thiscell.ServerForeColor.ToString
+                                                ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                             End If
                                             If thiscell.DaLiImaServerFormatSingleCell Then
                                                 c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
@@ -254,7 +254,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' joins the ToString text of each property that is
                                             ' set, in that order, then "_" and CellMeasure. For
                                             ' example, a cell with only a back colour and format
-                                            ' "0.00" gets "This_C_P_" & back colour text & "0.00"
+                                            ' "0.00" gets "This_C_P_B" & back colour text & "0.00"
                                             ' & "_" & CellMeasure. A cell with none of them gets
                                             ' "This_C_P__" & CellMeasure.
                                             If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
@@ -406,11 +406,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             If thiscell IsNot Nothing Then
                                                 If thiscell.DaLiImaServerBackColor Then
                                                     c_d_cell_style.BackColor = thiscell.ServerBackColor
-                                                    ThisFormatCell = ThisFormatCell & thiscell.ServerBackColor.ToString
+                                                    ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                 End If
                                                 If thiscell.DaLiImaServerForeColor Then
                                                     c_d_cell_style.ForeColor = thiscell.ServerForeColor
-                                                    ThisFormatCell = ThisFormatCell & thiscell.ServerForeColor.ToString
+                                                    ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                 End If
                                                 If thiscell.DaLiImaServerFormatSingleCell Then
                                                     c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
@@ -476,11 +476,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If thiscell IsNot Nothing Then
                                                     If thiscell.DaLiImaServerBackColor Then
                                                         c_d_cell_style.BackColor = thiscell.ServerBackColor
-                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerBackColor.ToString
+                                                        ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerForeColor Then
                                                         c_d_cell_style.ForeColor = thiscell.ServerForeColor
-                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerForeColor.ToString
+                                                        ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerFormatSingleCell Then
                                                         c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
@@ -540,11 +540,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If thiscell IsNot Nothing Then
                                                     If thiscell.DaLiImaServerBackColor Then
                                                         c_d_cell_style.BackColor = thiscell.ServerBackColor
-                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerBackColor.ToString
+                                                        ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerForeColor Then
                                                         c_d_cell_style.ForeColor = thiscell.ServerForeColor
-                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerForeColor.ToString
+                                                        ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerFormatSingleCell Then
                                                         c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
