@@ -557,7 +557,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     NoviMeasureStyle.BackColor = Color.FromArgb(MyBCRGB)
                                                     ' The number's text becomes part of the style key,
                                                     ' so cells with equal colours reuse one style.
-                                                    BcFcTeFormatString += MyBCRGB.ToString
+                                                    BcFcTeFormatString += "B" + MyBCRGB.ToString
 
                                                 End If
 
@@ -565,7 +565,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(ForeColorIndex).Value, Integer)
                                                     NoviMeasureStyle.ForeColor = Color.FromArgb(MyBCRGB)
-                                                    BcFcTeFormatString += MyBCRGB.ToString
+                                                    BcFcTeFormatString += "F" + MyBCRGB.ToString
                                                 End If
 
                                                 '****************New Guy for formating string-
@@ -580,7 +580,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 ' Cells with the same colours, format and measure
                                                 ' name share one named style. For example, back
                                                 ' 16777215, fore 0, format "0.00" and measure
-                                                ' "Sales" give "This_C_P_1677721500.00_Sales".
+                                                ' "Sales" give "This_C_P_B16777215F000.00_Sales".
                                                 If Not .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName) Is Nothing Then
                                                     CellPropertiesStyle = .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName)
                                                 Else
@@ -644,7 +644,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(BackColorIndex).Value, Integer)
                                                     NoviMeasureStyle.BackColor = Color.FromArgb(MyBCRGB)
-                                                    BcFcTeFormatString += MyBCRGB.ToString
+                                                    BcFcTeFormatString += "B" + MyBCRGB.ToString
 
                                                 End If
 
@@ -652,7 +652,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(ForeColorIndex).Value, Integer)
                                                     NoviMeasureStyle.ForeColor = Color.FromArgb(MyBCRGB)
-                                                    BcFcTeFormatString += MyBCRGB.ToString
+                                                    BcFcTeFormatString += "F" + MyBCRGB.ToString
 
                                                 End If
 
