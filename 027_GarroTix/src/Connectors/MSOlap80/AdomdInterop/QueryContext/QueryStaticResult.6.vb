@@ -30,6 +30,7 @@ Partial Public Class QueryStaticResult
 
 		Dim MyQueryMeasure As QueryMeasure
 		Dim sSeriesList As String = ""
+		Dim MySetCreated As Boolean
 		If Not QueryMeasures Is Nothing Then
 			If QueryMeasures.Count > 0 Then
 				For Each MyQueryMeasure In QueryMeasures
@@ -47,6 +48,7 @@ Partial Public Class QueryStaticResult
 		' existing member is reused and its series list is not rebuilt from the current measures.
 		If MyQueryGraph2DAllMember Is Nothing Then
 			MyQueryGraph2DAllMember = New QueryGraph2DAllMember(sSeriesList)
+			MySetCreated = True
 		End If
 
 		' Cases 0 and 1 run the same steps. Any other MeasureAxisPosition leaves the chart data
@@ -65,6 +67,7 @@ Partial Public Class QueryStaticResult
 				Dim Value2 As Double
 				Dim MyMeasureExists As Boolean
 				Dim MyQueryStaticReportCell As QueryStaticReportCell
+				Dim MyMatchedCell As QueryStaticReportCell
 				Dim k As Integer
 				Dim vAxisIndex As Integer
 
@@ -83,6 +86,7 @@ Partial Public Class QueryStaticResult
 
 						MyMeasureExists = False
 						MyQueryStaticReportCell = Nothing
+						MyMatchedCell = Nothing
 						MyGroupSetter = Nothing
                         ' The row position restarts for every column.
                         vAxisIndex = mvarQueryStaticReportPanel.FixedRowCount
@@ -102,6 +106,7 @@ Partial Public Class QueryStaticResult
                             ' same column are skipped, so each measure sums only its own cells.
                             If Not MyQueryStaticReportCell Is Nothing AndAlso MyQueryStaticReportCell.CellMeasure.ToUpper.Equals(MyQueryMeasure.MeasureName.ToUpper) Then
                                 MyMeasureExists = True
+                                MyMatchedCell = MyQueryStaticReportCell
                                 ' A null or non-numeric cell still marks the measure as present.
                                 ' So a column holding only such cells still yields a group, with
                                 ' the value 0.
@@ -112,11 +117,11 @@ Partial Public Class QueryStaticResult
 
                             vAxisIndex += 1
                         Next
+                        MyQueryStaticReportCell = MyMatchedCell
 
 
-						' MyQueryStaticReportCell now holds the cell from the last data row of the
-						' column. Its CellMembers name the group, and if that last cell is Nothing
-						' the column adds no group even when the measure matched higher up.
+						' MyQueryStaticReportCell now holds the last cell of the column that matched
+						' the measure. Its CellMembers name the group.
 						If Not MyQueryStaticReportCell Is Nothing Then
 							If MyMeasureExists Then
 								' Both cases build the same group setter. Any other display mode
@@ -156,9 +161,12 @@ Partial Public Class QueryStaticResult
 
                 End If
 
-                ' With no groups, nothing below runs. The chart member keeps whatever groups and
-                ' data it already had.
-                If sGroups.Count <= 0 Then Exit Select
+                ' With no groups, nothing below runs. A member created above is handed back as
+                ' Nothing; one passed in keeps whatever groups and data it already had.
+                If sGroups.Count <= 0 Then
+                    If MySetCreated Then MyQueryGraph2DAllMember = Nothing
+                    Exit Select
+                End If
 
                 Dim MySeriesCount As Integer = 0, iMyGroupSetterCount As Integer = 0
                 MySeriesCount = QueryMeasures.Count
@@ -219,6 +227,7 @@ Partial Public Class QueryStaticResult
                 Dim Value2 As Double
                 Dim MyMeasureExists As Boolean
                 Dim MyQueryStaticReportCell As QueryStaticReportCell
+                Dim MyMatchedCell As QueryStaticReportCell
                 Dim k As Integer
                 Dim vAxisIndex As Integer
 
@@ -232,6 +241,7 @@ Partial Public Class QueryStaticResult
 
                         MyMeasureExists = False
                         MyQueryStaticReportCell = Nothing
+                        MyMatchedCell = Nothing
                         MyGroupSetter = Nothing
                         vAxisIndex = mvarQueryStaticReportPanel.FixedRowCount
                         For k = MyFixedRowCount To MyGrid.Rows.Count - mvarSumRowCount - 1
@@ -240,6 +250,7 @@ Partial Public Class QueryStaticResult
 
                             If Not MyQueryStaticReportCell Is Nothing AndAlso MyQueryStaticReportCell.CellMeasure.ToUpper.Equals(MyQueryMeasure.MeasureName.ToUpper) Then
                                 MyMeasureExists = True
+                                MyMatchedCell = MyQueryStaticReportCell
                                 If CommonRoutines.IsNumericVariant(MyQueryStaticReportCell.CellValue) AndAlso Not MyQueryStaticReportCell.CellIsNull Then
                                     Value2 += MyQueryStaticReportCell.CellValue
                                 End If
@@ -247,6 +258,7 @@ Partial Public Class QueryStaticResult
 
                             vAxisIndex += 1
                         Next
+                        MyQueryStaticReportCell = MyMatchedCell
 
 
                         If Not MyQueryStaticReportCell Is Nothing Then
@@ -284,7 +296,10 @@ Partial Public Class QueryStaticResult
 
                 End If
 
-                If sGroups.Count <= 0 Then Exit Select
+                If sGroups.Count <= 0 Then
+                    If MySetCreated Then MyQueryGraph2DAllMember = Nothing
+                    Exit Select
+                End If
 
                 Dim MySeriesCount As Integer = 0, iMyGroupSetterCount As Integer = 0
                 MySeriesCount = QueryMeasures.Count
@@ -341,6 +356,7 @@ Partial Public Class QueryStaticResult
 
 		Dim MyQueryMeasure As QueryMeasure
 		Dim sSeriesList As String = ""
+		Dim MySetCreated As Boolean
 		If Not QueryMeasures Is Nothing Then
 			If QueryMeasures.Count > 0 Then
 				For Each MyQueryMeasure In QueryMeasures
@@ -354,6 +370,7 @@ Partial Public Class QueryStaticResult
 
 		If MyQueryGraph2DAllMember Is Nothing Then
 			MyQueryGraph2DAllMember = New QueryGraph2DAllMember(sSeriesList)
+			MySetCreated = True
 			' The reference line is only filled in when the member is created here, not when an
 			' existing one is passed in.
 			MyQueryGraph2DAllMember = FillQueryGraphMember_ReferenceLine(MyQueryGraph2DAllMember)
@@ -373,6 +390,7 @@ Partial Public Class QueryStaticResult
                 Dim Value2 As Double
                 Dim MyMeasureExists As Boolean
                 Dim MyQueryStaticReportCell As QueryStaticReportCell
+                Dim MyMatchedCell As QueryStaticReportCell
                 Dim k As Integer
                 Dim vAxisIndex As Integer
 
@@ -391,6 +409,7 @@ Partial Public Class QueryStaticResult
 
                         MyMeasureExists = False
                         MyQueryStaticReportCell = Nothing
+                        MyMatchedCell = Nothing
                         MyGroupSetter = Nothing
                         vAxisIndex = mvarQueryStaticReportPanel.FixedRowCount
                         For k = MyFixedRowCount To MyGrid.Rows.Count - mvarSumRowCount - 1
@@ -401,6 +420,7 @@ Partial Public Class QueryStaticResult
 
                             If Not MyQueryStaticReportCell Is Nothing AndAlso MyQueryStaticReportCell.CellMeasure.ToUpper.Equals(MyQueryMeasure.MeasureName.ToUpper) Then
                                 MyMeasureExists = True
+                                MyMatchedCell = MyQueryStaticReportCell
                                 If CommonRoutines.IsNumericVariant(MyQueryStaticReportCell.CellValue) AndAlso Not MyQueryStaticReportCell.CellIsNull Then
                                     Value2 += MyQueryStaticReportCell.CellValue
                                 End If
@@ -408,6 +428,7 @@ Partial Public Class QueryStaticResult
 
                             vAxisIndex += 1
                         Next
+                        MyQueryStaticReportCell = MyMatchedCell
 
 
                         If Not MyQueryStaticReportCell Is Nothing Then
@@ -452,7 +473,10 @@ Partial Public Class QueryStaticResult
 
                 End If
 
-                If sGroups.Count <= 0 Then Exit Select
+                If sGroups.Count <= 0 Then
+                    If MySetCreated Then MyQueryGraph2DAllMember = Nothing
+                    Exit Select
+                End If
 
                 Dim MySeriesCount As Integer = 0, iMyGroupSetterCount As Integer = 0
                 MySeriesCount = QueryMeasures.Count
@@ -502,6 +526,7 @@ Partial Public Class QueryStaticResult
                 Dim Value2 As Double
                 Dim MyMeasureExists As Boolean
                 Dim MyQueryStaticReportCell As QueryStaticReportCell
+                Dim MyMatchedCell As QueryStaticReportCell
                 Dim k As Integer
                 Dim vAxisIndex As Integer
 
@@ -519,6 +544,7 @@ Partial Public Class QueryStaticResult
 
                         MyMeasureExists = False
                         MyQueryStaticReportCell = Nothing
+                        MyMatchedCell = Nothing
                         MyGroupSetter = Nothing
                         vAxisIndex = mvarQueryStaticReportPanel.FixedRowCount
                         For k = MyFixedRowCount To MyGrid.Rows.Count - mvarSumRowCount - 1
@@ -527,6 +553,7 @@ Partial Public Class QueryStaticResult
 
                             If Not MyQueryStaticReportCell Is Nothing AndAlso MyQueryStaticReportCell.CellMeasure.ToUpper.Equals(MyQueryMeasure.MeasureName.ToUpper) Then
                                 MyMeasureExists = True
+                                MyMatchedCell = MyQueryStaticReportCell
                                 If CommonRoutines.IsNumericVariant(MyQueryStaticReportCell.CellValue) AndAlso Not MyQueryStaticReportCell.CellIsNull Then
                                     Value2 += MyQueryStaticReportCell.CellValue
                                 End If
@@ -534,6 +561,7 @@ Partial Public Class QueryStaticResult
 
                             vAxisIndex += 1
                         Next
+                        MyQueryStaticReportCell = MyMatchedCell
 
 
                         If Not MyQueryStaticReportCell Is Nothing Then
@@ -577,7 +605,10 @@ Partial Public Class QueryStaticResult
 
                 End If
 
-                If sGroups.Count <= 0 Then Exit Select
+                If sGroups.Count <= 0 Then
+                    If MySetCreated Then MyQueryGraph2DAllMember = Nothing
+                    Exit Select
+                End If
 
                 Dim MySeriesCount As Integer = 0, iMyGroupSetterCount As Integer = 0
                 MySeriesCount = QueryMeasures.Count
