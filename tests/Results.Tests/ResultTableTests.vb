@@ -282,4 +282,28 @@ Partial Public Class ResultTableTests
             Assert.Equal(MyCellSet.Cells(0, r).FormattedValue, Text(grid, 1 + r, 1))
         Next
     End Sub
+
+    ''' <summary>
+    ''' A colour range on Amount (DisplayRanges, as the table settings' ranges run it): the Amount
+    ''' cells whose value lies in the range take its colour; Amount's other cells and Quantity's keep theirs.
+    ''' </summary>
+    <Fact>
+    Public Sub Ranges_ColourOnlyTheCellsInTheirRange()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        With MyTable.QueryTableResult
+            .DoIHaveRanges = True : .RangeMeasure = "[Measures].[Amount]" : .RangeNumber = 1 : .RangeDirection = False
+            .RangeMinimum = New List(Of Double) From {0} : .RangeMaximum = New List(Of Double) From {100000}
+            .RangeBackColor = New List(Of Color) From {Color.Yellow} : .RangeForeColor = New List(Of Color) From {Color.Black}
+            .DisplayRanges(grid)
+        End With
+        Dim MyYellow As Func(Of Integer, Integer, Boolean) = Function(r, c) grid.GetCellStyleDisplay(r, c).BackColor.ToArgb() = Color.Yellow.ToArgb()
+        Dim MyRows As Integer = MyCellSet.Axes(1).Positions.Count
+        Assert.Contains(True, Enumerable.Range(0, MyRows).Select(Function(r) CDbl(MyCellSet.Cells(0, r).Value) >= 100000))
+        For r As Integer = 0 To MyRows - 1
+            Assert.Equal(CDbl(MyCellSet.Cells(0, r).Value) < 100000, MyYellow(1 + r, 1))
+            Assert.False(MyYellow(1 + r, 2), "Quantity")
+        Next
+    End Sub
 End Class
