@@ -435,7 +435,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If Not CellObject.Value Is Nothing Then
                                                     MyQueryMesaure.PrepareMeasureDataType(CellObject)
                                                     If MyQueryMesaure.IsNumeric Then
-                                                        If MyQueryMesaure.Applayable(CellObject.Value) Then
+                                                        If IsNumeric(CellObject.Value) AndAlso MyQueryMesaure.Applayable(CellObject.Value) Then
                                                             MyCellStyle = GetMeasureStyle(MyGridControl, MyQueryMesaure, CellObject.Value)
                                                         End If
                                                     End If
@@ -525,7 +525,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                                 ' A numeric measure without a KPI is styled by its
                                                                 ' rules, the same as in the path without KPI icons.
                                                                 If MyQueryMesaure.IsNumeric Then
-                                                                    If MyQueryMesaure.Applayable(CellObject.Value) Then
+                                                                    If IsNumeric(CellObject.Value) AndAlso MyQueryMesaure.Applayable(CellObject.Value) Then
                                                                         MyCellStyle = GetMeasureStyle(MyGridControl, MyQueryMesaure, CellObject.Value)
                                                                     End If
                                                                 End If
@@ -583,7 +583,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If Not CellObject.Value Is Nothing Then
                                                             MyQueryMesaure.PrepareMeasureDataType(CellObject)
                                                             If MyQueryMesaure.IsNumeric Then
-                                                                If MyQueryMesaure.Applayable(CellObject.Value) Then
+                                                                If IsNumeric(CellObject.Value) AndAlso MyQueryMesaure.Applayable(CellObject.Value) Then
                                                                     MyCellStyle = GetMeasureStyle(MyGridControl, MyQueryMesaure, CellObject.Value)
                                                                 End If
                                                             End If
@@ -646,7 +646,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If Not CellObject.Value Is Nothing Then
                                                             MyQueryMesaure.PrepareMeasureDataType(CellObject)
                                                             If MyQueryMesaure.IsNumeric Then
-                                                                If MyQueryMesaure.Applayable(CellObject.Value) Then
+                                                                If IsNumeric(CellObject.Value) AndAlso MyQueryMesaure.Applayable(CellObject.Value) Then
                                                                     MyCellStyle = GetMeasureStyle(MyGridControl, MyQueryMesaure, CellObject.Value)
                                                                 End If
                                                             End If
