@@ -667,11 +667,13 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
 					' Averages are computed only after every cell has been counted, and only for
 					' numeric measures.
-					For Each MyQueryMeasure In Me.QueryMeasures
-						If MyQueryMeasure.IsNumeric Then
-							MyQueryMeasure.MeasureAverageValueCalculate()
-						End If
-					Next MyQueryMeasure
+					If Not Me.QueryMeasures Is Nothing Then
+						For Each MyQueryMeasure In Me.QueryMeasures
+							If MyQueryMeasure.IsNumeric Then
+								MyQueryMeasure.MeasureAverageValueCalculate()
+							End If
+						Next MyQueryMeasure
+					End If
 
 					' The corner block above the row headers and left of the column headers takes
 					' the row-header style so that it matches the headers.
