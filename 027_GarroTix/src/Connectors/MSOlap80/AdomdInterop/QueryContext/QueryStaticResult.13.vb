@@ -132,12 +132,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                 Else
                                                     Try
-                                                        MyStyle = MyFormat
+                                                        MyGridControl.Styles.Add(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_", MyFormat)
+                                                        MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                         MyStyle.ForeColor = RangeForeColor.Item(MyItemIndex)
                                                         MyStyle.BackColor = RangeBackColor.Item(MyItemIndex)
-
-                                                        MyGridControl.Styles.Add(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_", MyStyle)
-                                                        MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                     Catch ex As Exception
                                                     End Try
                                                 End If
@@ -205,12 +203,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If Not MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_") Is Nothing Then
                                                     MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                 Else
-                                                    MyStyle = MyFormat
+                                                    MyGridControl.Styles.Add(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_", MyFormat)
+                                                    MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                     MyStyle.ForeColor = RangeForeColor.Item(MyItemIndex)
                                                     MyStyle.BackColor = RangeBackColor.Item(MyItemIndex)
-
-                                                    MyGridControl.Styles.Add(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_", MyStyle)
-                                                    MyStyle = MyGridControl.Styles(MyMasureQueryMeasureIs.MeasureName & "_RANGE_" & MyItemIndex.ToString & "_R_")
                                                 End If
 
                                                 'SET FORMATS
