@@ -232,6 +232,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             End With
 
         Catch ex As Exception
+            MyGridControl.Redraw = True
         End Try
     End Sub
 
