@@ -45,7 +45,7 @@ Partial Public Class QueryStaticResult
 
             ' Seeding the last member from the first data column means that column causes no
             ' toggle, so the first band stays unshaded.
-            If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount).GetType Is GetType(QueryStaticReportMember) Then
+            If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount) IsNot Nothing AndAlso MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount).GetType Is GetType(QueryStaticReportMember) Then
                 Dim Amember As QueryStaticReportMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount), QueryStaticReportMember)
                 NRMS_lastmember = Amember.MemberUniqueName
             End If
