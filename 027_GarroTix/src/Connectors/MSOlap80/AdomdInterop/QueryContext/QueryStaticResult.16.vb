@@ -70,7 +70,7 @@ Partial Public Class QueryStaticResult
                     ' This loop covers only the chosen header row. Header rows above or below it
                     ' keep their style.
                     For Rey As Integer = StripesHierarchyStart_Col - 1 To StripesHierarchyStart_Col - 1
-                        DidWeHaveStripesRow = True
+                        DidWeHaveStripesCol = True
                         MyCellStyleBU = MyGridControl.GetCellStyle(Rey, Cee)
 
 
