@@ -294,6 +294,7 @@ Partial Public Class QueryStaticResult
                         Dim ThereIsNumericValue As Boolean
                         Dim QueryMeasureResult As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportCell
                         Dim QueryMeasureTemp As QueryMeasure
+                        Dim RankQueryMeasure As QueryMeasure = Nothing
 
                         AllowMerge(MyGridControl)
 
@@ -337,6 +338,7 @@ Partial Public Class QueryStaticResult
                                     If Not QueryMeasureTemp Is Nothing AndAlso QueryMeasureTemp.IsNumeric Then
                                         ThereIsNumericValue = True
                                         rankSetter.IsNull = False
+                                        RankQueryMeasure = QueryMeasureTemp
                                         rankSetter.Value = CDbl(QueryMeasureResult.CellValue)
                                     End If
                                 End If
@@ -354,6 +356,7 @@ Partial Public Class QueryStaticResult
                                     End If
                                 Next
                                 Dim rankCellStyle As C1.Win.C1FlexGrid.CellStyle = Nothing
+                                QueryMeasureTemp = RankQueryMeasure
                                 For Each rankSetter As QueryStaticResult.RankSetter In rankSetterCollection
                                     If Not rankSetter.IsNull Then
                                         .Item(ColKey, rankSetter.Index) = rankSetter.Rank
