@@ -37,8 +37,8 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>The query's results saved as a static report and opened from the Reports explorer.</summary>
-    Private Function OpenReport() As FormQueryStaticReportSingleSource
-        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, QuantityAndAmountByRegion)
+    Private Function OpenReport(Optional ByVal mdx As String = QuantityAndAmountByRegion) As FormQueryStaticReportSingleSource
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, mdx)
         Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
         mvarProgram.MainWindow.Show()
         PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
@@ -255,5 +255,38 @@ Public Class StaticReportAnalysisTests
     Private Shared Function Chart(ByVal MyGraph As GarroTix.MiniGraph.IGraphRenderer) As C1.Win.C1Chart.Chart2DTypeEnum
         Return CType(MyGraph.GetGraphControl(New Rectangle(0, 0, 80, 20)), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartType
     End Function
+
+    ''' <summary>
+    ''' A report of Quantity by region on the columns: Hide on North's header menu, then on East's,
+    ''' then Unhide on South's with South and East selected: East is shown again and stays shown
+    ''' when Display > Simple draws the report anew, while North stays hidden.
+    ''' </summary>
+    <Fact>
+    Public Sub HideColumns_UnhideOfTheSecond_LeavesTheFirstHiddenAfterARedraw()
+        Dim table = CType(OpenReport("SELECT {[Region].[Region].Members} * {[Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]").CubePlayerResultsTableSource, GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportTableSource)
+        Dim grid As Func(Of C1.Win.C1FlexGrid.C1FlexGrid) = Function() table.GridQueryControl
+        ' All, North, South, East and West.
+        Dim north As Integer = grid().Cols.Fixed + 1
+        Dim south As Integer = north + 1
+        Dim east As Integer = north + 2
+        Dim shown As Func(Of Boolean()) = Function() {grid().Cols(north).Visible, grid().Cols(south).Visible, grid().Cols(east).Visible}
+        ' The column the header menu was opened on, as the grid's right click notes it, and the selection.
+        Dim onColumn = Sub(col As Integer, last As Integer)
+                           GetType(GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerStaticReportTableSource).GetField("mvarMouseCol", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(table, col)
+                           grid().Select(grid().Rows.Fixed, col, grid().Rows.Fixed, last)
+                       End Sub
+        onColumn(north, north)
+        table.OnHideColumn(Nothing, EventArgs.Empty)
+        onColumn(east, east)
+        table.OnHideColumn(Nothing, EventArgs.Empty)
+        Assert.Equal({False, True, False}, shown())
+        onColumn(south, east)
+        table.OnUnHideColumn(Nothing, EventArgs.Empty)
+        Assert.Equal({False, True, True}, shown())
+
+        CType(WorkspaceTests.Member(mvarProgram.MainWindow, "RTTable"), C1.Win.C1Ribbon.RibbonTab).Selected = True
+        RangeAnalysisTests.AllToolStripItems(mvarProgram.MainWindow).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = "MenuTableDisplaySimple").PerformClick()
+        Assert.Equal({False, True, True}, shown())
+    End Sub
 
 End Class
