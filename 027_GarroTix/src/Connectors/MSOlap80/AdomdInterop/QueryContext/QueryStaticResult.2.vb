@@ -1127,8 +1127,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ''' <summary>
         ''' Reads the FMU value of one measure from a packed string. Segments after the first "||||"
         ''' each describe a measure, with fields separated by "||". For
-        ''' "x||||UNAME=[Measures].[Sales]||FMU=#,##0" and ImeMjere "Sales" the result is "#,##0".
-        ''' Returns "" when nothing matches or on any exception.
+        ''' "x||||UNAME=[Measures].[Sales]||FMU=#,##0" and ImeMjere "[Measures].[Sales]" the result
+        ''' is "#,##0". Returns "" when nothing matches or on any exception.
         ''' </summary>
         Private Function MjereZaStatickiFMU(ByVal MojeMjere As String, ByVal ImeMjere As String) As String
             Dim TempMojeMjereArray() As String
@@ -1145,12 +1145,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     If TempMojeMjereArray(1).Length > 0 Then
                         For i As Integer = 1 To TempMojeMjereArray.Length - 1
                             MyFMU = TempMojeMjereArray(i)
-                            ' This is a plain case-insensitive substring test, so "Sales" also
-                            ' matches a segment for "Net Sales" and the first matching segment in
-                            ' order wins. A segment that matches but has no FMU field lets the
-                            ' search go on to the next one. A Nothing ImeMjere throws here and
-                            ' ends in the Catch with "".
-                            If TempMojeMjereArray(i).ToUpper().Contains(ImeMjere.ToUpper()) Then
+                            ' A whole "||" field must equal the name, alone or after "UNAME=",
+                            ' ignoring case, so "Sales" does not match a segment for "Net Sales".
+                            ' The first matching segment in order wins. A segment that matches but
+                            ' has no FMU field lets the search go on to the next one. A Nothing
+                            ' ImeMjere throws here and ends in the Catch with "".
+                            If Array.Exists(Split(TempMojeMjereArray(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
 
                                 temp2String = Split(TempMojeMjereArray(i), "||")
                                 If temp2String.Length > 0 Then

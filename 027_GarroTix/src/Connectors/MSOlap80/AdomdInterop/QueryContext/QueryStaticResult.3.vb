@@ -100,7 +100,7 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        If sMojeMjereLista(i).ToUpper.Contains(ImeMjere.ToUpper) Then
+                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
 
                             If sMojeMjereElementiA.Length > 0 Then
@@ -147,7 +147,7 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        If sMojeMjereLista(i).ToUpper.Contains(ImeMjere.ToUpper) Then
+                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
                             If sMojeMjereElementiA.Length > 0 Then
                                 For j = 0 To sMojeMjereElementiA.Length - 1
