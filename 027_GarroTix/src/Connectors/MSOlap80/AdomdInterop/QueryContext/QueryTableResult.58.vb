@@ -410,12 +410,7 @@ Partial Public Class QueryTableResult
                                 If Not qmc Is Nothing AndAlso qmc.IsNumeric Then
                                     cs = Nothing
                                     If Minimum = CDbl(mycell.Value) Then
-                                        ' The minimum style is applied only when the measure has a
-                                        ' format string. Otherwise the cell keeps the style set in
-                                        ' the first pass, and the maximum is always styled.
-                                        If qmc.FormatStringToUse <> "" Then
-                                            cs = ReturnCellStyle(MyGridControl, qmc, row_col, fixed_columns, MinStyle, "This_This__min_value_")
-                                        End If
+                                        cs = ReturnCellStyle(MyGridControl, qmc, row_col, fixed_columns, MinStyle, "This_This__min_value_")
                                         If Not cs Is Nothing Then
                                             .SetCellStyle(row_col, fixed_columns, cs)
                                             ' Grows the row to fit the bold font plus
