@@ -99,8 +99,8 @@ Partial Public Class QueryStaticResult
                             foreColor = Color.FromArgb(CInt(Replace(lookhereMy(4), "FC:", "")))
                             ' Without a matching hierarchy column, only a rule with no mode, or
                             ' with mode 6 or 8 (which do not use that column), goes on. Any other
-                            ' mode leaves the whole method, so the rules after it are not applied.
-                            If Not (lookhereMy.Length < 7 OrElse lookhereMy(6).StartsWith("6") OrElse lookhereMy(6).StartsWith("8")) Then Exit Sub
+                            ' mode skips this rule, and the loop moves on to the next rule.
+                            If Not (lookhereMy.Length < 7 OrElse lookhereMy(6).StartsWith("6") OrElse lookhereMy(6).StartsWith("8")) Then Continue For
                         End If
                         newstyleName = Replace(lookhereMy(1), "Muname:", "")
                         ' Colours are stored as signed 32-bit ARGB values. For example
@@ -308,7 +308,7 @@ Partial Public Class QueryStaticResult
         Catch ex As Exception
             MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            ' Every way out, other displays and the Exit Subs above included, draws the grid again.
+            ' Every way out, other displays and the Exit Sub above included, draws the grid again.
             MyGridControl.Redraw = True
         End Try
     End Sub
