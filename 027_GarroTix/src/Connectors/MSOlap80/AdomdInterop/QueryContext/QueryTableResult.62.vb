@@ -344,6 +344,7 @@ VaiAvantiMEas:
                                 Dim MyCellStyle As C1.Win.C1FlexGrid.CellStyle
                                 MyRanksList = New RankSetters
                                 MyHasValues = False
+                                Dim MyRowMeasure As QueryMeasure = Nothing
                                 For MyRowPos = mvarFixedColumnCount To .Cols.Count - 1 - mvarSumColumnCount
                                     MyRankSetter = New RankSetter
                                     MyRankSetter.Index = MyRowPos
@@ -369,11 +370,13 @@ VaiAvantiMEas:
                                         MyHasValues = True
                                         MyRankSetter.IsNull = False
                                         MyRankSetter.Value = MyCell.Value
+                                        MyRowMeasure = MyQueryMeasure
                                     End If
 
                                     MyRanksList.Add(MyRankSetter)
 NonInserire1:
                                 Next
+                                If MyQueryMeasure Is Nothing Then MyQueryMeasure = MyRowMeasure
                                 If MyHasValues AndAlso MyRanksList.Count > 0 Then
                                     'Sort
                                     MyRanksList.Sort(New RankComparer())
