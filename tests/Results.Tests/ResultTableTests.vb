@@ -306,4 +306,25 @@ Partial Public Class ResultTableTests
             Assert.False(MyYellow(1 + r, 2), "Quantity")
         Next
     End Sub
+
+    ''' <summary>
+    ''' Row colours (SetTableExtendedTableProperties_SetRowColors), two rules as the extended table
+    ''' settings save them: the first for a hierarchy the table does not show, the second for Bikes.
+    ''' The first is passed over and Bikes' row is still painted; the other rows stay plain.
+    ''' </summary>
+    <Fact>
+    Public Sub RowColors_RuleOfAHierarchyNotShown_LeavesTheNextRule()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyBikes As Adomd.Member = MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position)().Select(Function(p) p.Members(0)).First(Function(m) m.Caption = "Bikes")
+        Dim MyHierarchy As String = MyBikes.LevelName.Substring(0, MyBikes.LevelName.LastIndexOf(".["))
+        Dim MyRule As String = "{0}||{1}||{2}||" & Color.Black.ToArgb() & "||" & Color.Yellow.ToArgb() & "||" & grid.Font.Name & "||1 - none ...||||||"
+        MyTable.QueryTableResult.RowColorsMembersSet = String.Format(MyRule, "[Region].[Region]", "[Region].[Region].&[North]", "North") & String.Format(MyRule, MyHierarchy, MyBikes.UniqueName, "Bikes")
+        MyTable.QueryTableResult.SetTableExtendedTableProperties_SetRowColors(grid)
+        For r As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
+            Dim MyStyle As C1.Win.C1FlexGrid.CellStyle = grid.GetCellStyle(r, grid.Cols.Count - 1)
+            Assert.Equal(Text(grid, r, 0) = "Bikes", MyStyle IsNot Nothing AndAlso MyStyle.BackColor.ToArgb() = Color.Yellow.ToArgb())
+        Next
+    End Sub
 End Class
