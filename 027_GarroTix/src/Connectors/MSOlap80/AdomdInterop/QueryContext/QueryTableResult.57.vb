@@ -453,6 +453,7 @@ ZeroValueAxis0:
                                 For r = mvarFixedColumnCount To .Cols.Count - mvarSumColumnCount - 1
                                     MyCell = Nothing
                                     MyQueryMeasure = Nothing
+                                    MyStyle = Nothing
                                     If .GetUserData(i, r) IsNot Nothing AndAlso .GetUserData(i, r).GetType() Is GetType(Cell) Then
                                         MyCell = CType(.GetUserData(i, r), Cell)
                                     End If
