@@ -327,4 +327,23 @@ Partial Public Class ResultTableTests
             Assert.Equal(Text(grid, r, 0) = "Bikes", MyStyle IsNot Nothing AndAlso MyStyle.BackColor.ToArgb() = Color.Yellow.ToArgb())
         Next
     End Sub
+
+    ''' <summary>
+    ''' The full display of products with their Color property on the rows: each product's name stays
+    ''' in the level column, and its colour goes into the property column beside it.
+    ''' </summary>
+    <Fact>
+    Public Sub FullDisplay_RowMemberProperty_GoesBesideTheLevelColumn()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor("SELECT {[Measures].[Amount]} ON COLUMNS, {[Product].[Product].[Product].Members} DIMENSION PROPERTIES [Product].[Product].[Product].[Color] ON ROWS FROM [Sales]"), MyCellSet)
+        MyTable.OnMenuTableDisplayFull(Nothing, EventArgs.Empty)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyRows As Adomd.PositionCollection = MyCellSet.Axes(1).Positions
+        Dim MyFirst As Integer = grid.Rows.Count - MyRows.Count
+        Dim MyLevel As Integer = Enumerable.Range(0, grid.Cols.Count).First(Function(c) Text(grid, MyFirst, c) = MyRows(0).Members(0).Caption)
+        For r As Integer = 0 To MyRows.Count - 1
+            Assert.Equal(MyRows(r).Members(0).Caption, Text(grid, MyFirst + r, MyLevel))
+            Assert.Equal(Convert.ToString(MyRows(r).Members(0).MemberProperties(0).Value), Text(grid, MyFirst + r, MyLevel + 1))
+        Next
+    End Sub
 End Class
