@@ -346,4 +346,25 @@ Partial Public Class ResultTableTests
             Assert.Equal(Convert.ToString(MyRows(r).Members(0).MemberProperties(0).Value), Text(grid, MyFirst + r, MyLevel + 1))
         Next
     End Sub
+
+    ''' <summary>
+    ''' Subtotals of the full display moved above their rows (the table's above/below command), over
+    ''' categories by regions by years: each region's total row in a category is labelled with its region.
+    ''' </summary>
+    <Fact>
+    Public Sub FullDisplay_SubtotalsAbove_LabelEachRegionTotal()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor("SELECT {[Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} * {[Region].[Region].[Region].Members} * {[Date].[Date].[Year].Members} ON ROWS FROM [Sales]"), MyCellSet)
+        MyTable.OnMenuTableDisplayFull(Nothing, EventArgs.Empty)
+        MyTable.OnMenuTableResultsDisplayNormalSubTotal(Nothing, EventArgs.Empty)
+        GetType(CubePlayerTableSource).GetMethod("OnMenuSetSubtotalAboveBelow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(MyTable, {New ToolStripMenuItem With {.Tag = "TOP"}, EventArgs.Empty})
+        Assert.True(MyTable.QueryTableResult.bIsSubtotalAtTableTop)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyTotals As List(Of Integer) = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Where(Function(r) grid.Rows(r).IsNode AndAlso grid.Rows(r).Node.Level = 1).ToList()
+        Assert.Equal(12, MyTotals.Count)
+        For Each r As Integer In MyTotals
+            Dim MyData As Integer = Enumerable.Range(r, grid.Rows.Count - r).First(Function(d) Not grid.Rows(d).IsNode)
+            Assert.Equal("Total " & Text(grid, MyData, 1), Text(grid, r, 1))
+        Next
+    End Sub
 End Class
