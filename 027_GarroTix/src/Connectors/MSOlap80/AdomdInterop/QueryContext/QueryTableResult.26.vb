@@ -20,7 +20,7 @@ Partial Public Class QueryTableResult
     ''' <summary>
     ''' Builds one MDX SELECT that keeps only the cells of MyUniqueName falling in the exceptionType
     ''' band, with the WITH clause prefixed. Returns "" when ExtractDimensions fills neither list,
-    ''' or when building fails before any text is produced.
+    ''' or when building fails.
     ''' </summary>
     Private Function GetExceptionMdxOne(ByRef MyUniqueName As String, _
                                         ByVal exceptionType As String, _
@@ -310,6 +310,7 @@ Partial Public Class QueryTableResult
             End If
 
         Catch ex
+            MdxExceptionExpression1 = ""
         End Try
         '
         If MdxExceptionExpression1 = "" Then
@@ -378,7 +379,7 @@ Partial Public Class QueryTableResult
     ''' <summary>
     ''' Builds a query keeping only the cells of MyUniqueName at or above MaximumValue.
     ''' exceptionType has no effect on the filter. Returns "" when neither dimension list has
-    ''' entries.
+    ''' entries, or when building fails.
     ''' </summary>
     Public Function GetExceptionMax(ByRef MyUniqueName As String, _
                                      ByVal exceptionType As String, _
@@ -584,6 +585,7 @@ Partial Public Class QueryTableResult
                 End If
             End If
         Catch ex
+            sMdxExceptionExpression = ""
         End Try
         '
 
