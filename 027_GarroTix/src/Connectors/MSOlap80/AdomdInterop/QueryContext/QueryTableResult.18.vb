@@ -354,14 +354,14 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 ' Measure members are identified by level name, ignoring case, and
                                 ' go to MyMeasureElements instead of the result.
                                 If MyMember.LevelName.ToUpper <> "[Measures].[MeasuresLevel]".ToUpper Then
-                                    retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
+                                    retresult.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
                                 ElseIf MyMeasureElements Is Nothing Then
                                     ' The list is created on demand, and because it is ByRef the
                                     ' caller receives it.
                                     MyMeasureElements = New List(Of ITableMember)
-                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
+                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
                                 Else
-                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.ROWS))
+                                    MyMeasureElements.Add(New TableMember(MyMember, mvarSelectedCube.GetParentLevel(MyMember), TableAxisIndexEnum.COLUMNS))
                                 End If
                             End If
                         Next
