@@ -99,11 +99,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         tvr = Nothing
                         HUNAME_QRSM = Nothing
-                        ' Any exception while processing rules ends processing of all remaining
-                        ' rules without a message. The outer handler only sees failures that
-                        ' happen before this block.
-                        Try
-                            For ch = 0 To Colors.Length - 1
+                        ' An exception while processing a rule ends only that rule, without a
+                        ' message. The outer handler only sees failures that happen before this
+                        ' block.
+                        For ch = 0 To Colors.Length - 1
+                            Try
                                 IsHUNAME_Row_Hit = False
                                 Dim Vec As String() = Split(Colors(ch), "||")
                                 ' Rules with fewer than six fields are ignored. Field 0 is the
@@ -139,10 +139,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Next
 
 
-                                    ' If the hierarchy of any rule is not found among the header
-                                    ' rows, the whole method returns here and the remaining rules
-                                    ' are not applied.
-                                    If Not IsHUNAME_Row_Hit Then Exit Sub
+                                    ' A rule whose hierarchy is not found among the header rows
+                                    ' is skipped, and the next rule is applied.
+                                    If Not IsHUNAME_Row_Hit Then Continue For
                                     MemberUniqueName_Hierarchy = Replace(Vec(1), "Muname:", "")
                                     ' The value in the "BC:" field becomes ForeColor and the value
                                     ' in the "FC:" field becomes BackColor.
@@ -150,7 +149,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     ' so -16777216 (&HFF000000) is opaque black, while 255 has
                                     ' alpha zero and draws as fully transparent blue. A
                                     ' non-numeric value makes CInt throw, and the inner Catch then
-                                    ' drops this rule and every rule after it.
+                                    ' drops this rule.
                                     ForeColor = Color.FromArgb(CInt(Replace(Vec(3), "BC:", "")))
                                     BackColor = Color.FromArgb(CInt(Replace(Vec(4), "FC:", "")))
                                     ' Mode 1, or a rule with only six fields, colours the columns
@@ -201,7 +200,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 tvc = CType(MyGridControl.GetUserData(HurowUnique, colIndex), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportMember)
                                                 ' This check reads an eighth field. A rule with
                                                 ' exactly seven fields throws here, and the inner
-                                                ' Catch then stops all remaining rules. The same
+                                                ' Catch then drops this rule. The same
                                                 ' applies to modes 3, 4 and 5.
                                                 If Not tvc Is Nothing AndAlso tvc.MemberCaption.ToUpper.StartsWith(Vec(7).ToUpper) Then
                                                     For Row = MyGridControl.Rows.Fixed To MyGridControl.Rows.Fixed + RowCount - 1
@@ -311,10 +310,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         StripesDoWorkH_Col(MyGridControl, BackColor, ForeColor, MemberUniqueName_Hierarchy)
                                     End If
                                 End If
-                            Next
-                        Catch ex As Exception
-                            '   empty this is fail safe
-                        End Try
+                            Catch ex As Exception
+                                '   empty this is fail safe
+                            End Try
+                        Next
 
                 End Select
 
@@ -322,7 +321,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 MessageBox.Show("SetExtendedTableProperties_ColumnColore - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 ' Drawing is switched back on once after all rules have run, including when a rule
-                ' threw inside the inner Try or a rule's hierarchy was not found (Exit Sub above).
+                ' threw inside the inner Try.
                 MyGridControl.Redraw = True
             End Try
 
