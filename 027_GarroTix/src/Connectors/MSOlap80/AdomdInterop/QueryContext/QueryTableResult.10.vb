@@ -146,7 +146,7 @@ Partial Public Class QueryTableResult
                                                     End If
                                                 Else
                                                     Dim isCalculatedS As String = ""
-                                                    isCalculatedS = imember.Expression.Substring(1, InStr(imember.Expression, "'", CompareMethod.Text))
+                                                    isCalculatedS = GetHeadText(imember.Expression)
                                                     If isCalculatedS.Contains(tcm.UniqueName) Then
                                                         isCalculatedM = True
                                                         Exit For
@@ -253,7 +253,7 @@ Partial Public Class QueryTableResult
                                                         End If
                                                     Else
                                                         Dim isCalculatedS As String = ""
-                                                        isCalculatedS = imember.Expression.Substring(1, InStr(imember.Expression, "'", CompareMethod.Text))
+                                                        isCalculatedS = GetHeadText(imember.Expression)
                                                         If isCalculatedS.Contains(tcm.UniqueName) Then
                                                             isCalculatedM = True
                                                             Exit For
