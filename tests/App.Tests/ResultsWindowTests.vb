@@ -1515,4 +1515,24 @@ Public Class ResultsWindowTests
             designer.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Show As > Percent in Series in the full display, the measures on columns: a bottom total row
+    ''' of 100% under each measure.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowAs_PercentInSeries_InTheFullDisplay_TotalsEachMeasureTo100Percent()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Click("MenuTableDisplayFull")
+            Click("MenuTableResultsDisplayPercentSeries")
+            Dim MyShown As String() = Shown(table)
+            Assert.Equal(6, MyShown.Length)
+            ' The bottom row: 1 (100%) under Amount and Quantity, the corner under the right totals empty.
+            Assert.EndsWith("|1|1||", MyShown.Last())
+        Finally
+            results.Close()
+        End Try
+    End Sub
 End Class
