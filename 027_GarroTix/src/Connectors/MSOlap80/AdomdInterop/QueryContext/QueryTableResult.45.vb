@@ -62,9 +62,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 Try
                                     S = Replace(A(i), "R", "")
                                     StripesRowStart = CInt((S.Trim))
-                                    ' Zero is kept. Only negative or non-numeric values fall back
-                                    ' to 2.
-                                    If StripesRowStart < 0 Then
+                                    ' Zero, negative or non-numeric values fall back to 2.
+                                    If StripesRowStart <= 0 Then
                                         StripesRowStart = 2
                                     End If
                                 Catch ex As Exception
@@ -128,8 +127,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                         End If
                         If Isti Then
                             For RowIndex = StripesHierarchyStart_Col - 1 To StripesHierarchyStart_Col - 1
-                                ' Sets the row flag, not the column flag.
-                                DidWeHaveStripesRow = True
+                                DidWeHaveStripesCol = True
                                 cRowHeader = MyGridControl.GetCellStyle(RowIndex, Col)
                                 ' Header cells with no style of their own take the column header
                                 ' style, so they can still be recoloured.
