@@ -250,15 +250,14 @@ Partial Public Class QueryTableResult
 				' Seeding f with the first row's member means the first band is not painted.
 				' Painting starts at the first change. Example: members A, A, B, B, C paint only
 				' the two B rows.
-				If MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1).GetType Is GetType(Member) Then
+				If TypeOf MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1) Is Member Then
 					Dim oProp As Member = CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1), Member)
 					f = oProp.UniqueName
 				End If
 				For iRowIter = MyGridControl.Rows.Fixed To MyGridControl.Rows.Fixed + RowCount - 1
 					' If a row's user data is not a Member, s keeps the previous value and the row
-					' stays in the current band. If a cell has no user data at all, GetType
-					' throws, and the Catch ends the pass with the remaining rows unpainted.
-					If MyGridControl.GetUserData(iRowIter, StripesHierarchyStart - 1).GetType Is GetType(Member) Then
+					' stays in the current band.
+					If TypeOf MyGridControl.GetUserData(iRowIter, StripesHierarchyStart - 1) Is Member Then
 						Dim oProp As Member = CType(MyGridControl.GetUserData(iRowIter, StripesHierarchyStart - 1), Member)
 						s = oProp.UniqueName
 					End If
@@ -355,11 +354,10 @@ Partial Public Class QueryTableResult
 		Dim f As String = ""
 
 		Try
-			' The reference member comes from row StripesRowStart, but the scan below begins at
-			' the first data row. Earlier rows whose member differs from it therefore flip the
-			' band.
-			If MyGridControl.GetUserData(MyGridControl.Rows.Fixed + (StripesRowStart - 1), StripesHierarchyStart - 1).GetType Is GetType(QueryTableParserMember) Then
-				Dim oProp As QueryTableParserMember = CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed + (StripesRowStart - 1), StripesHierarchyStart - 1), QueryTableParserMember)
+			' The reference member comes from the first data row, where the scan below begins,
+			' so that row causes no flip, as in StripesDoWorkH.
+			If MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1).GetType Is GetType(QueryTableParserMember) Then
+				Dim oProp As QueryTableParserMember = CType(MyGridControl.GetUserData(MyGridControl.Rows.Fixed, StripesHierarchyStart - 1), QueryTableParserMember)
 				f = oProp.UniqueName
 			End If
 
@@ -441,14 +439,14 @@ Partial Public Class QueryTableResult
 
 			' Column grouping reads the member from header row StripesHierarchyStart_Col - 1,
 			' starting at the first data column.
-			If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount).GetType Is GetType(QueryTableParserMember) Then
+			If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount) Is QueryTableParserMember Then
 				Dim oProp As QueryTableParserMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount), QueryTableParserMember)
 				f = oProp.UniqueName
 			End If
 
 
 			For iColIter = mvarFixedColumnCount To mvarFixedColumnCount + ColumnCount - 1
-				If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, iColIter).GetType Is GetType(QueryTableParserMember) Then
+				If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, iColIter) Is QueryTableParserMember Then
 					Dim oProp As QueryTableParserMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, iColIter), QueryTableParserMember)
 					s = oProp.UniqueName
 				End If
