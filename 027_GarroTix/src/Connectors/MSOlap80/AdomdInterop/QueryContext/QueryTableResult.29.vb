@@ -232,9 +232,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     ' cell. A cell with no value is skipped.
                                     If tmpmeasure.IsNumeric AndAlso Not tmpcellcontent.Value Is Nothing Then
                                         For i As Integer = 0 To RangeMinimum.Count - 1
-                                            ' A value that cannot be converted leaves MyMeasure at
-                                            ' 0, so the cell is coloured by whichever range holds
-                                            ' 0.
+                                            ' A value that cannot be converted leaves the cell
+                                            ' uncoloured.
                                             Dim MyMeasure As Double = 0
                                             Try
                                                 If Not tmpcellcontent Is Nothing AndAlso Not tmpcellcontent.Value Is Nothing Then
@@ -245,6 +244,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 End If
                                             Catch ex As Exception
+                                                Exit For
                                             End Try
 
                                             If MyMeasure >= RangeMinimum.Item(i) AndAlso MyMeasure < RangeMaximum.Item(i) Then
@@ -298,10 +298,15 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                 If Not tmpmeasure Is Nothing AndAlso tmpmeasure.MeasureName = MyCurrentQueryMeasure.MeasureName Then
                                     If tmpmeasure.IsNumeric AndAlso Not tmpcellcontent.Value Is Nothing Then
                                         For i As Integer = 0 To RangeMinimum.Count - 1
-                                            ' In this direction a value that cannot be converted
-                                            ' throws to the outer Catch, which ends the whole
-                                            ' pass.
-                                            If CDbl(tmpcellcontent.Value) > RangeMinimum.Item(i) AndAlso CDbl(tmpcellcontent.Value) <= RangeMaximum.Item(i) Then
+                                            ' In this direction too a value that cannot be
+                                            ' converted leaves the cell uncoloured.
+                                            Dim MyDownValue As Double
+                                            Try
+                                                MyDownValue = CDbl(tmpcellcontent.Value)
+                                            Catch ex As Exception
+                                                Exit For
+                                            End Try
+                                            If MyDownValue > RangeMinimum.Item(i) AndAlso MyDownValue <= RangeMaximum.Item(i) Then
                                                 mystyle = If(.GetCellStyle(MyArrayRowIdx, MyArrayColIdx), .Styles.Normal)
                                                 If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                     newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
