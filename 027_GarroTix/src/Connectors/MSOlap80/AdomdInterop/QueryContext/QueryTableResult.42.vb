@@ -76,9 +76,6 @@ Partial Public Class QueryTableResult
 
                     If DoesMatch Then
                         Me.SetTableExtendedTableProperties_HideRowCol(MyGridControl, MatchColIndex, True, DoWeHaveToAddColumnsToCollection)
-                        ' Together with the loop's own step, this skips the column right after a
-                        ' matched one.
-                        FirstCounter = FirstCounter + 1
                     End If
 
 
@@ -147,7 +144,6 @@ Partial Public Class QueryTableResult
 
                     If DoesMatch Then
                         Me.SetTableExtendedTableProperties_HideRowCol(MyGridControl, MatchColIndex, True, DoWeHaveToAddColumnsToCollection)
-                        FirstCounter = FirstCounter + 1
                     End If
 
 
