@@ -334,9 +334,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             If Me.DisplayMode = DisplayModeEnum.UsingQueryTableParserMemberExcVListChange Then
                 For currCol As Integer = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
 
-                    ' GetType on a cell with no user data throws, so every header row in the range
-                    ' must hold a value.
-                    If MyGridControl.GetUserData(currCol, RowColIndex).GetType Is GetType(QueryTableParserMember) Then
+                    ' A header cell with no user data is skipped.
+                    If Not MyGridControl.GetUserData(currCol, RowColIndex) Is Nothing AndAlso MyGridControl.GetUserData(currCol, RowColIndex).GetType Is GetType(QueryTableParserMember) Then
                         ParserMember = DirectCast(MyGridControl.GetUserData(currCol, RowColIndex), QueryTableParserMember)
                         If Not ParserMember Is Nothing Then
                             CurrentColumn &= Me.mvarSelectedCube.GetLevelFromString(ParserMember.LevelName).HierarchyUniqueName & "||" & ParserMember.UniqueName & "||||"
@@ -346,7 +345,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             Else
                 For currCol As Integer = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
 
-                    If MyGridControl.GetUserData(currCol, RowColIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
+                    If Not MyGridControl.GetUserData(currCol, RowColIndex) Is Nothing AndAlso MyGridControl.GetUserData(currCol, RowColIndex).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Member) Then
 
                         mem = DirectCast(MyGridControl.GetUserData(currCol, RowColIndex), Microsoft.AnalysisServices.AdomdClient.Member)
                         If Not mem Is Nothing Then
@@ -355,9 +354,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     End If
                 Next
             End If
-            ' Drops the trailing "||||". If no member was found, the string is empty and Substring
-            ' throws.
-            CurrentColumn = CurrentColumn.Substring(0, CurrentColumn.Length - 4)
+            ' Drops the trailing "||||". If no member was found, the string stays empty.
+            If CurrentColumn.Length >= 4 Then CurrentColumn = CurrentColumn.Substring(0, CurrentColumn.Length - 4)
             Return CurrentColumn
         End Function
         ''' <summary>
