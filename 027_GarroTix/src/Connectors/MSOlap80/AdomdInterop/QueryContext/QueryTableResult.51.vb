@@ -253,7 +253,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If Not .Styles("This_diss_data_Bit_Right_" & QueryMeasures(c).MeasureName) Is Nothing Then
                                                             cs = .Styles("This_diss_data_Bit_Right_" & QueryMeasures(c).MeasureName)
                                                         Else
-                                                            cs = .Styles.Add("This_diss_data_Bit_Right_" & QueryMeasures(c).MeasureName, mystylebottom)
+                                                            cs = .Styles.Add("This_diss_data_Bit_Right_" & QueryMeasures(c).MeasureName, mystyleright)
                                                         End If
 
                                                         cs.Format = "0.00%"
