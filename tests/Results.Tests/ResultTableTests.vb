@@ -367,4 +367,20 @@ Partial Public Class ResultTableTests
             Assert.Equal("Total " & Text(grid, MyData, 1), Text(grid, r, 1))
         Next
     End Sub
+
+    ''' <summary>
+    ''' A saved column definition that names only the category (as the table's insert-columns dialog
+    ''' hands it on), over categories by measures on the columns: both of the category's columns
+    ''' are hidden, the next category's stay shown.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedColumnOfACategory_HidesEachOfItsColumns()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor("SELECT {[Product].[Product].[Category].Members} * {[Measures].[Amount], [Measures].[Quantity]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]"), MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyCategory As String = "[Product].[Product]||" & MyCellSet.Axes(0).Positions(0).Members(0).UniqueName
+        MyTable.QueryTableResult.SetTableExtendedTableProperties_InsertColumns_UnpaqAndInsert(grid, MyCategory, MyCategory, False)
+        Dim MyFirst As Integer = grid.Cols.Count - MyCellSet.Axes(0).Positions.Count
+        Assert.Equal(New Boolean() {False, False, True}, {grid.Cols(MyFirst).Visible, grid.Cols(MyFirst + 1).Visible, grid.Cols(MyFirst + 2).Visible})
+    End Sub
 End Class
