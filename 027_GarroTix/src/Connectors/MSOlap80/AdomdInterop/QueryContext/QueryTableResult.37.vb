@@ -112,12 +112,12 @@ Partial Public Class QueryTableResult
                     CurrentMeasure = GetMeasureForColumnFullView(ThisControl, ColumnPosition)
 
                     If Not CurrentMeasure Is Nothing Then
-                        ' Matching is by substring and ignores case.
-                        If MeasureString.ToUpper.Contains(CurrentMeasure.MeasureName.ToUpper) = True Then
+                        ' Matching is by whole name between "||" delimiters and ignores case.
+                        If ("||" & MeasureString & "||").ToUpper.Contains("||" & CurrentMeasure.MeasureName.ToUpper & "||") = True Then
                             ' Removes the matched name so the next column of the same measure no
-                            ' longer matches. "Sales||Cost" becomes "||||Cost", and a second Sales
+                            ' longer matches. "Sales||Cost" becomes "||||Cost||", and a second Sales
                             ' column then gets "0.00%".
-                            MeasureString = Replace(MeasureString, CurrentMeasure.MeasureName, "||")
+                            MeasureString = Replace("||" & MeasureString & "||", "||" & CurrentMeasure.MeasureName & "||", "||||")
                             ThisControl.Cols(ColumnPosition).DataType = CurrentMeasure.MeasureSystemType
                             ThisControl.Cols(ColumnPosition).Format = CurrentMeasure.FormatStringOriginal
                         Else
@@ -241,8 +241,8 @@ Partial Public Class QueryTableResult
                     CurrentMeasure = GetFastQueryMeasure(ThisControl, RowPosition, ColumnPosition)
 
                     If Not CurrentMeasure Is Nothing Then
-                        If MeasureString.ToUpper.Contains(CurrentMeasure.MeasureName.ToUpper) = True Then
-                            MeasureString = Replace(MeasureString, CurrentMeasure.MeasureName, "||")
+                        If ("||" & MeasureString & "||").ToUpper.Contains("||" & CurrentMeasure.MeasureName.ToUpper & "||") = True Then
+                            MeasureString = Replace("||" & MeasureString & "||", "||" & CurrentMeasure.MeasureName & "||", "||||")
                             ThisControl.Cols(ColumnPosition).DataType = CurrentMeasure.MeasureSystemType
                             ThisControl.Cols(ColumnPosition).Format = CurrentMeasure.FormatStringOriginal
                         Else
