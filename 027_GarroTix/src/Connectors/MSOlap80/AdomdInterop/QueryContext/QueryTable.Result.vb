@@ -127,13 +127,13 @@ Partial Public Class QueryTableResult
                     Next
                 Next
 
-                ' Repainting is turned back on before the hierarchy rebuild. An Exit Sub below
-                ' also skips the results-mode refresh at the end of this method.
+                ' Repainting is turned back on before the hierarchy rebuild. An Exit Try below
+                ' skips the rebuild, and the results mode is still reapplied at the end.
                 .EndUpdate()
 
-                If mvarTableRowParser Is Nothing Then Exit Sub
-                If mvarTableRowParser.Hierarchies Is Nothing Then Exit Sub
-                If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Sub
+                If mvarTableRowParser Is Nothing Then Exit Try
+                If mvarTableRowParser.Hierarchies Is Nothing Then Exit Try
+                If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Try
 
                 ' Each row-axis hierarchy is rebuilt from a clone and collected here. The parser's
                 ' list is replaced only after every hierarchy is done, so an exception on the way
@@ -343,9 +343,9 @@ Partial Public Class QueryTableResult
                 .EndUpdate()
 
 
-                If mvarTableRowParser Is Nothing Then Exit Sub
-                If mvarTableRowParser.Hierarchies Is Nothing Then Exit Sub
-                If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Sub
+                If mvarTableRowParser Is Nothing Then Exit Try
+                If mvarTableRowParser.Hierarchies Is Nothing Then Exit Try
+                If mvarTableRowParser.Hierarchies.Count <= 0 Then Exit Try
 
                 al = New ArrayList()
                 ' The header row with the level objects is the last fixed row.
