@@ -286,8 +286,10 @@ Partial Public Class QueryTableResult
 
             End If
         Catch ex As Exception
+            mdx = ""
         End Try
-        ' When neither axis has members there is no query to return, and no WITH clause is added.
+        ' When neither axis has members, or building failed, there is no query to return, and no
+        ' WITH clause is added.
         If mdx = "" Then
             Return ""
         End If
