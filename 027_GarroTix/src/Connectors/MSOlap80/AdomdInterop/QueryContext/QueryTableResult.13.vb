@@ -1082,14 +1082,14 @@ after116:
 
                     'PART 2
                     If Not Me.QueryMeasures Is Nothing Then
-                    For Each myCurrentMeasure1 In Me.QueryMeasures
-                        ' Averages are calculated only for numeric measures. This has to follow
-                        ' decoding, because the counts were reset before it and raised once per
-                        ' cell.
-                        If myCurrentMeasure1.IsNumeric Then
-                            myCurrentMeasure1.MeasureAverageValueCalculate()
-                        End If
-                    Next
+                        For Each myCurrentMeasure1 In Me.QueryMeasures
+                            ' Averages are calculated only for numeric measures. This has to follow
+                            ' decoding, because the counts were reset before it and raised once per
+                            ' cell.
+                            If myCurrentMeasure1.IsNumeric Then
+                                myCurrentMeasure1.MeasureAverageValueCalculate()
+                            End If
+                        Next
                     End If
 
                 End If
