@@ -304,7 +304,7 @@ Partial Public Class QueryGraph2DAllMember
 										cds.Tag = qgmItem.LegendLabels(Me.Measure1index)
 									Else
 
-										' Without separate points or a measure 1 member, every group 0 series shares the
+										' Without separate points or any graph member, every group 0 series shares the
 										' single measure 1 legend label.
 										cds.Label = Me.LegendLabels(Me.Measure1index).Value
 										cds.Tag = Me.LegendLabels(Me.Measure1index)
