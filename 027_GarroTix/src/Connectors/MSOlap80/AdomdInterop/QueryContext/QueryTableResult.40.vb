@@ -105,286 +105,286 @@ Partial Public Class QueryTableResult
                     Try
                         For i = 0 To Row.Length - 1
                             Try
-                            DimensionFound = False
-                            tmp = Split(Row(i), "||")
-                            ' Entries with fewer than six fields are skipped rather than failing.
-                            If tmp.Length < 6 Then Continue For
+                                DimensionFound = False
+                                tmp = Split(Row(i), "||")
+                                ' Entries with fewer than six fields are skipped rather than failing.
+                                If tmp.Length < 6 Then Continue For
 
-                            RowColorsHierarchy = tmp(0)
-                            ColorStart = 0
-                            ColorEnd = 0
-                            ColorFound = False
-                            ColorTillHierarchyEnd = False
+                                RowColorsHierarchy = tmp(0)
+                                ColorStart = 0
+                                ColorEnd = 0
+                                ColorFound = False
+                                ColorTillHierarchyEnd = False
 
-                            ' Header rows are searched bottom-up, starting one row above the last
-                            ' fixed row, which is never searched. With only one fixed row the loop
-                            ' does not run and the hierarchy counts as missing. ColorStart is the
-                            ' first fixed column of the matching hierarchy. ColorEnd is the column
-                            ' before the next hierarchy, or the last fixed column. Example: fixed
-                            ' columns 0 and 1 hold hierarchy A and columns 2 and 3 hold B. A rule
-                            ' for A gives 0 to 1, and a rule for B gives 2 to 3.
-                            For kRow = MyGridControl.Rows.Fixed - 2 To 0 Step -1
-                                For kCol = 0 To mvarFixedColumnCount - 1
-                                    Dim HeaderObject As Object = MyGridControl.GetUserData(kRow, kCol)
-                                    ' The full grid heads a hierarchy that bears its dimension's name
-                                    ' with the dimension.
-                                    If TypeOf HeaderObject Is Server.Dimension Then HeaderObject = CType(HeaderObject, Server.Dimension).Heirarchies(CType(HeaderObject, Server.Dimension).Name)
-                                    If TypeOf HeaderObject Is Heirarchy Then
-                                        Hierarchy = HeaderObject
+                                ' Header rows are searched bottom-up, starting one row above the last
+                                ' fixed row, which is never searched. With only one fixed row the loop
+                                ' does not run and the hierarchy counts as missing. ColorStart is the
+                                ' first fixed column of the matching hierarchy. ColorEnd is the column
+                                ' before the next hierarchy, or the last fixed column. Example: fixed
+                                ' columns 0 and 1 hold hierarchy A and columns 2 and 3 hold B. A rule
+                                ' for A gives 0 to 1, and a rule for B gives 2 to 3.
+                                For kRow = MyGridControl.Rows.Fixed - 2 To 0 Step -1
+                                    For kCol = 0 To mvarFixedColumnCount - 1
+                                        Dim HeaderObject As Object = MyGridControl.GetUserData(kRow, kCol)
+                                        ' The full grid heads a hierarchy that bears its dimension's name
+                                        ' with the dimension.
+                                        If TypeOf HeaderObject Is Server.Dimension Then HeaderObject = CType(HeaderObject, Server.Dimension).Heirarchies(CType(HeaderObject, Server.Dimension).Name)
+                                        If TypeOf HeaderObject Is Heirarchy Then
+                                            Hierarchy = HeaderObject
 
-                                        If ColorFound = False Then
-                                            If Not Hierarchy Is Nothing AndAlso Not RowColorsHierarchy Is Nothing AndAlso RowColorsHierarchy.ToUpper = Hierarchy.UniqueName.ToUpper Then
-                                                ColorFound = True
-                                                ColorStart = kCol
+                                            If ColorFound = False Then
+                                                If Not Hierarchy Is Nothing AndAlso Not RowColorsHierarchy Is Nothing AndAlso RowColorsHierarchy.ToUpper = Hierarchy.UniqueName.ToUpper Then
+                                                    ColorFound = True
+                                                    ColorStart = kCol
+                                                End If
                                             End If
-                                        End If
 
-                                        If ColorFound = True AndAlso ColorTillHierarchyEnd = False Then
-                                            If Not Hierarchy Is Nothing AndAlso Not RowColorsHierarchy Is Nothing AndAlso Not RowColorsHierarchy.ToUpper = Hierarchy.UniqueName.ToUpper Then
+                                            If ColorFound = True AndAlso ColorTillHierarchyEnd = False Then
+                                                If Not Hierarchy Is Nothing AndAlso Not RowColorsHierarchy Is Nothing AndAlso Not RowColorsHierarchy.ToUpper = Hierarchy.UniqueName.ToUpper Then
+                                                    ColorTillHierarchyEnd = True
+                                                    ColorEnd = kCol - 1
+                                                    Exit For
+                                                End If
+                                            End If
+
+                                            If ColorFound = True AndAlso kCol = mvarFixedColumnCount - 1 Then
                                                 ColorTillHierarchyEnd = True
-                                                ColorEnd = kCol - 1
-                                                Exit For
+                                                ColorEnd = kCol
                                             End If
-                                        End If
 
-                                        If ColorFound = True AndAlso kCol = mvarFixedColumnCount - 1 Then
-                                            ColorTillHierarchyEnd = True
-                                            ColorEnd = kCol
                                         End If
+                                    Next
 
+                                    If ColorFound = True AndAlso ColorTillHierarchyEnd = True Then
+                                        Exit For
                                     End If
-                                Next
 
-                                If ColorFound = True AndAlso ColorTillHierarchyEnd = True Then
-                                    Exit For
+                                Next kRow
+
+                                ' ColorTillHierarchyEnd is only set after a match, so this tests for a
+                                ' missing hierarchy alone; ColorStart and ColorEnd are both 0 then.
+                                If ColorFound = False AndAlso ColorTillHierarchyEnd = False Then
+                                    uname = Replace(tmp(1), "Muname:", "")
+                                    TextColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(3), "BC:", "")))
+                                    BackColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(4), "FC:", "")))
+
+                                    ' When the hierarchy has no header column, only stripe codes 6 to
+                                    ' 8 and six-field rules go on. Any other code skips this rule,
+                                    ' and the loop moves on to the next rule.
+                                    If tmp.Length < 7 OrElse tmp(6).StartsWith("6") OrElse tmp(6).StartsWith("7") OrElse tmp(6).StartsWith("8") Then
+                                    Else
+                                        Continue For
+                                    End If
+
                                 End If
 
-                            Next kRow
-
-                            ' ColorTillHierarchyEnd is only set after a match, so this tests for a
-                            ' missing hierarchy alone; ColorStart and ColorEnd are both 0 then.
-                            If ColorFound = False AndAlso ColorTillHierarchyEnd = False Then
                                 uname = Replace(tmp(1), "Muname:", "")
+                                ' Field 3 (BC:) becomes the text colour and field 4 (FC:) the back
+                                ' colour. CInt needs a whole number, which FromArgb reads as packed
+                                ' ARGB. For example, "BC:-16777216" gives opaque black text and
+                                ' "FC:-1" an opaque white back. A non-numeric value throws into the
+                                ' Catch.
                                 TextColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(3), "BC:", "")))
                                 BackColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(4), "FC:", "")))
 
-                                ' When the hierarchy has no header column, only stripe codes 6 to
-                                ' 8 and six-field rules go on. Any other code skips this rule,
-                                ' and the loop moves on to the next rule.
-                                If tmp.Length < 7 OrElse tmp(6).StartsWith("6") OrElse tmp(6).StartsWith("7") OrElse tmp(6).StartsWith("8") Then
-                                Else
-                                    Continue For
+
+                                ' The first character of field 6 picks the match: 1 unique name, 2
+                                ' caption starts with field 7, 3 caption ends with it, 4 caption
+                                ' contains it, 5 level name equals it, 6 to 8 stripes. Every test
+                                ' begins with tmp.Length < 7, so a six-field rule always lands in this
+                                ' first branch. Codes 2 to 6 and 8 read field 7 and need eight fields;
+                                ' a shorter rule throws, and the Catch for this rule reports it and the
+                                ' loop moves on to the next rule. A code outside 1 to 8 matches no
+                                ' branch and the rule does nothing.
+                                If tmp.Length < 7 OrElse tmp(6).StartsWith("1") Then
+
+                                    For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
+                                        ' Span columns are tried right to left, so the member cell
+                                        ' nearest the data is tested first. The first matching cell
+                                        ' colours the row, and Exit For keeps one rule from colouring
+                                        ' the same row twice.
+                                        For kCol = ColorEnd To ColorStart Step -1
+                                            If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
+                                                ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
+
+                                                If Not ColorParserMember Is Nothing AndAlso ColorParserMember.UniqueName.ToUpper = uname.ToUpper Then
+                                                    ' Every column after the fixed ones, up to the
+                                                    ' grid's last column, gets the colours.
+                                                    For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
+                                                        CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
+
+                                                        ' Flattened styles are named per cell position,
+                                                        ' column first: column 5, row 12 gives
+                                                        ' "NRMS_xdata5_R_12_C_". A repeated call therefore
+                                                        ' finds and reuses the style it made before.
+                                                        If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
+                                                            CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
+                                                            ' CellStyleClone gets the stored style and the
+                                                            ' cell's current style; its result is what gets
+                                                            ' recoloured.
+                                                            CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
+                                                        Else
+                                                            ' Styles.Add creates the named style based on the
+                                                            ' cell's current style, so format and font carry
+                                                            ' over and only the colours change.
+                                                            CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
+                                                        End If
+
+                                                        CellStyleOwner2.BackColor = BackColorInMember
+                                                        CellStyleOwner2.ForeColor = TextColorInMember
+
+                                                        MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
+                                                    Next colNumber
+                                                    Exit For
+                                                End If
+                                            End If
+                                        Next
+
+                                    Next kRow
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("2") Then
+
+                                    For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
+                                        For kCol = ColorEnd To ColorStart Step -1
+                                            If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
+                                                ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
+
+                                                ' An empty field 7 makes StartsWith, EndsWith and
+                                                ' Contains true for every caption, so every row with a
+                                                ' member cell in the span is coloured.
+                                                If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.StartsWith(tmp(7).ToUpper) Then
+                                                    For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
+                                                        CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
+
+                                                        If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
+                                                            CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
+                                                            CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
+                                                        Else
+                                                            CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
+                                                        End If
+
+                                                        CellStyleOwner2.BackColor = BackColorInMember
+                                                        CellStyleOwner2.ForeColor = TextColorInMember
+
+                                                        MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
+                                                    Next colNumber
+                                                    Exit For
+                                                End If
+                                            End If
+                                        Next
+
+                                    Next kRow
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("3") Then
+
+                                    For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
+                                        For kCol = ColorEnd To ColorStart Step -1
+                                            If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
+                                                ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
+
+                                                If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.EndsWith(tmp(7).ToUpper) Then
+                                                    For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
+                                                        CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
+
+                                                        If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
+                                                            CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
+                                                            CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
+                                                        Else
+                                                            CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
+                                                        End If
+
+                                                        CellStyleOwner2.BackColor = BackColorInMember
+                                                        CellStyleOwner2.ForeColor = TextColorInMember
+
+                                                        MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
+                                                    Next colNumber
+                                                    Exit For
+                                                End If
+                                            End If
+                                        Next
+
+                                    Next kRow
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("4") Then
+
+                                    For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
+                                        For kCol = ColorEnd To ColorStart Step -1
+                                            If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
+                                                ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
+
+                                                If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.Contains(tmp(7).ToUpper) Then
+                                                    For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
+                                                        CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
+
+                                                        If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
+                                                            CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
+                                                            CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
+                                                        Else
+                                                            CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
+                                                        End If
+
+                                                        CellStyleOwner2.BackColor = BackColorInMember
+                                                        CellStyleOwner2.ForeColor = TextColorInMember
+
+                                                        MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
+                                                    Next colNumber
+                                                    Exit For
+                                                End If
+                                            End If
+                                        Next
+
+                                    Next kRow
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("5") Then
+
+                                    For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
+                                        For kCol = ColorEnd To ColorStart Step -1
+                                            If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
+                                                ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
+                                                If ColorParserMember Is Nothing Then Continue For
+                                                If Not ColorParserMember Is Nothing AndAlso Not ColorParserMember.Member Is Nothing AndAlso ColorParserMember.Member.LevelName.ToUpper = tmp(7).ToUpper Then
+                                                    For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
+                                                        CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
+
+                                                        If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
+                                                            CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
+                                                            CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
+                                                        Else
+                                                            CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
+                                                        End If
+
+                                                        CellStyleOwner2.BackColor = BackColorInMember
+                                                        CellStyleOwner2.ForeColor = TextColorInMember
+
+                                                        MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
+                                                    Next colNumber
+                                                End If
+                                                ' Unlike codes 1 to 4, this Exit For runs whether or
+                                                ' not the level matched, so only the right-most member
+                                                ' cell in the span is tested.
+                                                Exit For
+                                            End If
+                                        Next
+
+                                    Next kRow
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("6") Then
+                                    ' In this layout codes 6 and 8 run the same three calls.
+                                    StripesPrepare(tmp(7))
+                                    StripesHierarchyColumnIndex(MyGridControl, "")
+                                    StripesDoWork(MyGridControl, BackColorInMember, TextColorInMember, "")
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("7") Then
+                                    ' Code 7 stripes within the named hierarchy and hands the member
+                                    ' unique name to StripesDoWorkH.
+                                    StripesHierarchyColumnIndex(MyGridControl, RowColorsHierarchy)
+                                    StripesDoWorkH(MyGridControl, BackColorInMember, TextColorInMember, uname)
+
+                                ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("8") Then
+                                    StripesPrepare(tmp(7))
+                                    StripesHierarchyColumnIndex(MyGridControl, "")
+                                    StripesDoWork(MyGridControl, BackColorInMember, TextColorInMember, "")
                                 End If
-
-                            End If
-
-                            uname = Replace(tmp(1), "Muname:", "")
-                            ' Field 3 (BC:) becomes the text colour and field 4 (FC:) the back
-                            ' colour. CInt needs a whole number, which FromArgb reads as packed
-                            ' ARGB. For example, "BC:-16777216" gives opaque black text and
-                            ' "FC:-1" an opaque white back. A non-numeric value throws into the
-                            ' Catch.
-                            TextColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(3), "BC:", "")))
-                            BackColorInMember = Drawing.Color.FromArgb(CInt(Replace(tmp(4), "FC:", "")))
-
-
-                            ' The first character of field 6 picks the match: 1 unique name, 2
-                            ' caption starts with field 7, 3 caption ends with it, 4 caption
-                            ' contains it, 5 level name equals it, 6 to 8 stripes. Every test
-                            ' begins with tmp.Length < 7, so a six-field rule always lands in this
-                            ' first branch. Codes 2 to 6 and 8 read field 7 and need eight fields;
-                            ' a shorter rule throws, and the Catch for this rule reports it and the
-                            ' loop moves on to the next rule. A code outside 1 to 8 matches no
-                            ' branch and the rule does nothing.
-                            If tmp.Length < 7 OrElse tmp(6).StartsWith("1") Then
-
-                                For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
-                                    ' Span columns are tried right to left, so the member cell
-                                    ' nearest the data is tested first. The first matching cell
-                                    ' colours the row, and Exit For keeps one rule from colouring
-                                    ' the same row twice.
-                                    For kCol = ColorEnd To ColorStart Step -1
-                                        If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
-                                            ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
-
-                                            If Not ColorParserMember Is Nothing AndAlso ColorParserMember.UniqueName.ToUpper = uname.ToUpper Then
-                                                ' Every column after the fixed ones, up to the
-                                                ' grid's last column, gets the colours.
-                                                For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
-                                                    CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
-
-                                                    ' Flattened styles are named per cell position,
-                                                    ' column first: column 5, row 12 gives
-                                                    ' "NRMS_xdata5_R_12_C_". A repeated call therefore
-                                                    ' finds and reuses the style it made before.
-                                                    If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
-                                                        CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
-                                                        ' CellStyleClone gets the stored style and the
-                                                        ' cell's current style; its result is what gets
-                                                        ' recoloured.
-                                                        CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
-                                                    Else
-                                                        ' Styles.Add creates the named style based on the
-                                                        ' cell's current style, so format and font carry
-                                                        ' over and only the colours change.
-                                                        CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
-                                                    End If
-
-                                                    CellStyleOwner2.BackColor = BackColorInMember
-                                                    CellStyleOwner2.ForeColor = TextColorInMember
-
-                                                    MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
-                                                Next colNumber
-                                                Exit For
-                                            End If
-                                        End If
-                                    Next
-
-                                Next kRow
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("2") Then
-
-                                For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
-                                    For kCol = ColorEnd To ColorStart Step -1
-                                        If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
-                                            ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
-
-                                            ' An empty field 7 makes StartsWith, EndsWith and
-                                            ' Contains true for every caption, so every row with a
-                                            ' member cell in the span is coloured.
-                                            If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.StartsWith(tmp(7).ToUpper) Then
-                                                For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
-                                                    CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
-
-                                                    If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
-                                                        CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
-                                                        CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
-                                                    Else
-                                                        CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
-                                                    End If
-
-                                                    CellStyleOwner2.BackColor = BackColorInMember
-                                                    CellStyleOwner2.ForeColor = TextColorInMember
-
-                                                    MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
-                                                Next colNumber
-                                                Exit For
-                                            End If
-                                        End If
-                                    Next
-
-                                Next kRow
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("3") Then
-
-                                For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
-                                    For kCol = ColorEnd To ColorStart Step -1
-                                        If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
-                                            ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
-
-                                            If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.EndsWith(tmp(7).ToUpper) Then
-                                                For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
-                                                    CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
-
-                                                    If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
-                                                        CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
-                                                        CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
-                                                    Else
-                                                        CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
-                                                    End If
-
-                                                    CellStyleOwner2.BackColor = BackColorInMember
-                                                    CellStyleOwner2.ForeColor = TextColorInMember
-
-                                                    MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
-                                                Next colNumber
-                                                Exit For
-                                            End If
-                                        End If
-                                    Next
-
-                                Next kRow
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("4") Then
-
-                                For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
-                                    For kCol = ColorEnd To ColorStart Step -1
-                                        If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
-                                            ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
-
-                                            If Not ColorParserMember Is Nothing AndAlso ColorParserMember.Caption.ToUpper.Contains(tmp(7).ToUpper) Then
-                                                For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
-                                                    CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
-
-                                                    If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
-                                                        CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
-                                                        CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
-                                                    Else
-                                                        CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
-                                                    End If
-
-                                                    CellStyleOwner2.BackColor = BackColorInMember
-                                                    CellStyleOwner2.ForeColor = TextColorInMember
-
-                                                    MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
-                                                Next colNumber
-                                                Exit For
-                                            End If
-                                        End If
-                                    Next
-
-                                Next kRow
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("5") Then
-
-                                For kRow = MyGridControl.Rows.Fixed To MyGridControl.Rows.Count - 1
-                                    For kCol = ColorEnd To ColorStart Step -1
-                                        If TypeOf MyGridControl.GetUserData(kRow, kCol) Is QueryTableParserMember Then
-                                            ColorParserMember = MyGridControl.GetUserData(kRow, kCol)
-                                            If ColorParserMember Is Nothing Then Continue For
-                                            If Not ColorParserMember Is Nothing AndAlso Not ColorParserMember.Member Is Nothing AndAlso ColorParserMember.Member.LevelName.ToUpper = tmp(7).ToUpper Then
-                                                For colNumber = mvarFixedColumnCount To MyGridControl.Cols.Count - 1
-                                                    CellStyleOwner1 = MyGridControl.GetCellStyle(kRow, colNumber)
-
-                                                    If Not MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_") Is Nothing Then
-                                                        CellStyleOwner2 = MyGridControl.Styles("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_")
-                                                        CellStyleOwner2 = CellStyleClone(CellStyleOwner2, CellStyleOwner1)
-                                                    Else
-                                                        CellStyleOwner2 = MyGridControl.Styles.Add("NRMS_xdata" & colNumber.ToString & "_R_" & kRow.ToString & "_C_", CellStyleOwner1)
-                                                    End If
-
-                                                    CellStyleOwner2.BackColor = BackColorInMember
-                                                    CellStyleOwner2.ForeColor = TextColorInMember
-
-                                                    MyGridControl.SetCellStyle(kRow, colNumber, CellStyleOwner2)
-                                                Next colNumber
-                                            End If
-                                            ' Unlike codes 1 to 4, this Exit For runs whether or
-                                            ' not the level matched, so only the right-most member
-                                            ' cell in the span is tested.
-                                            Exit For
-                                        End If
-                                    Next
-
-                                Next kRow
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("6") Then
-                                ' In this layout codes 6 and 8 run the same three calls.
-                                StripesPrepare(tmp(7))
-                                StripesHierarchyColumnIndex(MyGridControl, "")
-                                StripesDoWork(MyGridControl, BackColorInMember, TextColorInMember, "")
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("7") Then
-                                ' Code 7 stripes within the named hierarchy and hands the member
-                                ' unique name to StripesDoWorkH.
-                                StripesHierarchyColumnIndex(MyGridControl, RowColorsHierarchy)
-                                StripesDoWorkH(MyGridControl, BackColorInMember, TextColorInMember, uname)
-
-                            ElseIf tmp.Length < 7 OrElse tmp(6).StartsWith("8") Then
-                                StripesPrepare(tmp(7))
-                                StripesHierarchyColumnIndex(MyGridControl, "")
-                                StripesDoWork(MyGridControl, BackColorInMember, TextColorInMember, "")
-                            End If
 
                             Catch ex As Exception
                                 MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS -Colorize", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
