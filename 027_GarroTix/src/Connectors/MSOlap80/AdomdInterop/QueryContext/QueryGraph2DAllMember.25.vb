@@ -19,7 +19,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim FirstGraph As Integer = MyIndex
                 Dim GoldenLady As Integer = MyIndex Mod 50
                 ' The chart must already have at least one chart group. With an empty series list
-                ' there is nothing to style, so the method returns before touching MyIndex.
+                ' there is nothing to style, so the method returns before indexing the series list.
                 If Me.mvarIQueryGraph2DStyle.Chart2DControl.ChartGroups(0).ChartData.SeriesList.Count <= 0 Then Exit Sub
 
                 Dim ActiveDataSerie As C1.Win.C1Chart.ChartDataSeries = Nothing
