@@ -580,7 +580,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 ' Cells with the same colours, format and measure
                                                 ' name share one named style. For example, back
                                                 ' 16777215, fore 0, format "0.00" and measure
-                                                ' "Sales" give "This_C_P_B16777215F000.00_Sales".
+                                                ' "Sales" give "This_C_P_B16777215F00.00_Sales".
                                                 If Not .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName) Is Nothing Then
                                                     CellPropertiesStyle = .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName)
                                                 Else
