@@ -266,14 +266,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 Dim c As Integer
                 Dim tmpcell As Microsoft.AnalysisServices.AdomdClient.Cell
                 Dim tmpMeasure As QueryMeasure
-                Dim tmpMeasureCellStyle As CellStyle
                 currentrow = mvarFixedRowCount
                 For r = 0 To mvarRowCount - 1
                     currentcol = mvarFixedColumnCount
                     For c = 0 To mvarColumnCount - 1
                         tmpcell = Nothing
                         tmpMeasure = Nothing
-                        tmpMeasureCellStyle = currentCellStyle
                         ' Only UserData whose exact type is AdomdClient.Cell is used. Any other
                         ' object leaves the cell untouched.
                         If Not MyGridControl.GetUserData(currentrow, currentcol) Is Nothing Then
@@ -288,9 +286,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                         If Not tmpMeasure Is Nothing Then
 
-                            ' The measure's own style, or DataStyle if there is none, is looked
-                            ' up for this cell.
-                            If MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MeasureStyle") IsNot Nothing Then tmpMeasureCellStyle = MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MeasureStyle")
                             If tmpMeasure.IsExceptionDefined = True Then
                                 If Not MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MAXIMUM") Is Nothing Then
                                     maxCellStyle = MyGridControl.Styles(tmpMeasure.MeasureCaption & "_MAXIMUM")
