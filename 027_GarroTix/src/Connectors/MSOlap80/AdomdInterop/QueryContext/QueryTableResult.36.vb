@@ -252,7 +252,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             ' Cells with the same back colour, fore colour,
                                             ' per-cell format and measure share one style. The key
                                             ' joins the ToString text of each property that is
-                                            ' set, in that order, then "_" and CellMeasure. For
+                                            ' set, the colours marked "B" and "F", in that order,
+                                            ' then "_" and CellMeasure. For
                                             ' example, a cell with only a back colour and format
                                             ' "0.00" gets "This_C_P_B" & back colour text & "0.00"
                                             ' & "_" & CellMeasure. A cell with none of them gets
