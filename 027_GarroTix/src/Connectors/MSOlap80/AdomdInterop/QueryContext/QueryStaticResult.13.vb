@@ -100,7 +100,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     Dim MyStyle As CellStyle
 
                                     For MyItemIndex As Integer = 0 To RangeMinimum.Count - 1
-                                        MyValue = 0
                                         Try
                                             If Not MyCell Is Nothing AndAlso Not MyCell.CellIsNull Then
                                                 ' Across lines a value CDbl cannot convert leaves
