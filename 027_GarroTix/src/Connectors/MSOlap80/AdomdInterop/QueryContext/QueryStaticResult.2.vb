@@ -1150,7 +1150,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             ' The first matching segment in order wins. A segment that matches but
                             ' has no FMU field lets the search go on to the next one. A Nothing
                             ' ImeMjere throws here and ends in the Catch with "".
-                            If Array.Exists(Split(TempMojeMjereArray(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
+                            If MjeraImaIme(TempMojeMjereArray(i), ImeMjere) Then
 
                                 temp2String = Split(TempMojeMjereArray(i), "||")
                                 If temp2String.Length > 0 Then

@@ -19,6 +19,14 @@ Partial Public Class QueryStaticResult
 
 
     ''' <summary>
+    ''' True when a whole "||" field of the measure entry equals ImeMjere, alone or after "UNAME=",
+    ''' ignoring case, so a short name does not match a longer measure listed earlier.
+    ''' </summary>
+    Private Shared Function MjeraImaIme(ByVal MjeraUnos As String, ByVal ImeMjere As String) As Boolean
+        Return Array.Exists(Split(MjeraUnos, "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper)
+    End Function
+
+    ''' <summary>
     ''' Returns the FMO value of the first measure entry with a "||" field equal to ImeMjere or to
     ''' "UNAME=" and ImeMjere, ignoring case. Segment 0 before the first "||||" is never searched.
     ''' Example: "x||||UNAME=Sales||FMO=#,##0" with ImeMjere "sales" gives "#,##0". Returns "" when
@@ -44,9 +52,7 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        ' A whole "||" field must equal the name, alone or after "UNAME=", so a
-                        ' short name does not match a longer measure listed earlier.
-                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
+                        If MjeraImaIme(sMojeMjereLista(i), ImeMjere) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
 
                             If sMojeMjereElementiA.Length > 0 Then
@@ -100,7 +106,7 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
+                        If MjeraImaIme(sMojeMjereLista(i), ImeMjere) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
 
                             If sMojeMjereElementiA.Length > 0 Then
@@ -147,7 +153,7 @@ Partial Public Class QueryStaticResult
                     For i = 1 To sMojeMjereLista.Length - 1
 
                         sTempIme = sMojeMjereLista(i)
-                        If Array.Exists(Split(sMojeMjereLista(i), "||"), Function(s As String) s.ToUpper = ImeMjere.ToUpper OrElse s.ToUpper = "UNAME=" & ImeMjere.ToUpper) Then
+                        If MjeraImaIme(sMojeMjereLista(i), ImeMjere) Then
                             sMojeMjereElementiA = Split(sMojeMjereLista(i), "||")
                             If sMojeMjereElementiA.Length > 0 Then
                                 For j = 0 To sMojeMjereElementiA.Length - 1
