@@ -960,27 +960,35 @@ Partial Public Class CubePlayerBaseSource
     End Sub
 
     ''' <summary>
-    ''' Child submenus are handled before their parent, depth first. Leaf entries are never passed
-    ''' in.
+    ''' Child entries are handled before their parent, depth first, so the Click handlers below
+    ''' are removed from every entry of the submenu.
     ''' </summary>
     Private Sub RemoveHandlersForMenuItem(ByRef MyMenuItem As ToolStripMenuItem)
         Try
 
-            If MyMenuItem.DropDownItems.Count > 0 Then
-                Dim item As ToolStripItem
-                For Each item In MyMenuItem.DropDownItems
-                    If item.GetType Is GetType(ToolStripMenuItem) Then
-                        If CType(item, ToolStripMenuItem).DropDownItems.Count > 0 Then
+            Dim item As ToolStripItem
+            For Each item In MyMenuItem.DropDownItems
+                If item.GetType Is GetType(ToolStripMenuItem) Then
+                    RemoveHandlersForMenuItem(CType(item, ToolStripMenuItem))
+                End If
+            Next
 
-                            RemoveHandlersForMenuItem(CType(item, ToolStripMenuItem))
-                        End If
-                    End If
-                Next
+            RemoveHandler MyMenuItem.Click, AddressOf OnMenuMeasuresInRows
+            RemoveHandler MyMenuItem.Click, AddressOf OnMenuInternalDrillDownMember
+            RemoveHandler MyMenuItem.Click, AddressOf OnMenuInternalDrillDownLevel
+            RemoveHandler MyMenuItem.Click, AddressOf OnMenuInternalDrillDownSet
+            RemoveHandler MyMenuItem.Click, AddressOf DrillDownSetMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillDownLevelMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillDownLevelExtendedMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillDownMemberMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillDownMemberExtendedMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillUpSetMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf DrillUpMemberMenuClicked
+            RemoveHandler MyMenuItem.Click, AddressOf OnFilterMember
+            RemoveHandler MyMenuItem.Click, AddressOf OnIsolateMember
+            RemoveHandler MyMenuItem.Click, AddressOf OnCopySpecial
+            RemoveHandler MyMenuItem.Click, AddressOf OnMenuCreateMeasure
 
-
-                RemoveHandler MyMenuItem.Click, AddressOf OnMenuMeasuresInRows
-
-            End If
         Catch ex As Exception
 
         End Try
