@@ -206,11 +206,12 @@ Public Class CubePlayerDashboardDataSource
                                     myQueryMeasure1.ExcludeEmptyCells = myQueryException.ExcludeEmptyCells
                                     Try
                                         myStyleMax = Me.QueryTableSource.GridQueryResults.Styles.Add(myQueryMeasure1.MeasureCaption & "_MAXIMUM")
-                                        ' A style string that does not parse returns from the
-                                        ' whole method. The remaining exceptions are not processed
-                                        ' and the query is not executed.
+                                        ' A style string that does not parse skips the styling of
+                                        ' this exception. The remaining exceptions are still
+                                        ' processed and the query is still executed.
                                         If myStyleMax.ParseString(myQueryException.MaxStyle) = False Then
-                                            Exit Sub
+                                            Me.QueryTableSource.GridQueryResults.Styles.Remove(myStyleMax)
+                                            Exit For
                                         End If
                                     Catch ex As Exception
                                         If Not myStyleMax Is Nothing Then
@@ -221,7 +222,8 @@ Public Class CubePlayerDashboardDataSource
                                     Try
                                         myStyleMin = Me.QueryTableSource.GridQueryResults.Styles.Add(myQueryMeasure1.MeasureCaption & "_MINIMUM")
                                         If myStyleMin.ParseString(myQueryException.MinStyle) = False Then
-                                            Exit Sub
+                                            Me.QueryTableSource.GridQueryResults.Styles.Remove(myStyleMin)
+                                            Exit For
                                         End If
 
                                         ' This condition is always true, so the block always runs.
