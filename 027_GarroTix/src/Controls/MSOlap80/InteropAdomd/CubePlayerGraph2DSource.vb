@@ -508,7 +508,7 @@ Public Class CubePlayerGraph2DSource
     End Sub
 
 #Region " Graph Menu Methods "
-    Public Overridable Sub OnMenuGraphExcludeSerie(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuGraphStyleBackground.Click
+    Public Overridable Sub OnMenuGraphExcludeSerie(ByVal sender As Object, ByVal e As System.EventArgs)
 
     End Sub
 
@@ -762,7 +762,7 @@ Public Class CubePlayerGraph2DSource
                     PairQueryGraph2DAllMember.ForecastPeriod = QueryGraph2DAllMember.ForecastPeriod
                     PairQueryGraph2DAllMember.ForecastType = QueryGraph2DAllMember.ForecastType
                     '-----------------------------------------------------------------
-                    For i As Integer = 0 To QueryGraph2DAllMember.LegendLabels.Count - 1
+                    For i As Integer = PairQueryGraph2DAllMember.LegendLabels.Count To QueryGraph2DAllMember.LegendLabels.Count - 1
                         PairQueryGraph2DAllMember.LegendLabels.Add(QueryGraph2DAllMember.LegendLabels(i))
                     Next
                     '-----------------------------------------------------------------------------------------------
@@ -861,7 +861,7 @@ Public Class CubePlayerGraph2DSource
             Catch ex As Exception
             End Try
             '-----------------------------------------------------
-            mvarIQueryGraphStyle.LastMeasure = PairQueryGraph2DAllMember.GraphName
+            If (Not mvarIQueryGraphStyle Is Nothing) Then mvarIQueryGraphStyle.LastMeasure = PairQueryGraph2DAllMember.GraphName
             '-----------------------------------------------------
             QueryGraphSviMemberi = QueryGraph2DAllM
             ' The grid and the member list must be attached before InitialiseChart2d runs on the
