@@ -127,8 +127,8 @@ Public Class CubePlayerGraph3DSource
     End Sub
 
     Public Sub PrepareGraph3D(ByRef MyCubePlayerResultsTableSource As CubePlayerResultsTableSource, ByRef MyQueryMeasure As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure)
-        ' Any exception is swallowed here, so a failure part way through can leave the chart half
-        ' updated.
+        ' Any exception turns redrawing back on and is passed to the caller; a failure part way
+        ' through can leave the chart half updated.
         Try
             Dim MyQueryTableResult As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult
             MyQueryTableResult = MyCubePlayerResultsTableSource.QueryTableResult
@@ -254,7 +254,10 @@ Public Class CubePlayerGraph3DSource
             End With
 
         Catch ex As Exception
-
+            If ChartControl3D IsNot Nothing Then
+                ChartControl3D.Repaint = True
+            End If
+            Throw
         End Try
     End Sub
 #End Region
