@@ -135,6 +135,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' IsInitialised stays False and the sources may be partly built.
                 mvarIsInitialised = True
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show("InitialiseControlState" & vbCrLf & ex.Message, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             End Try
         End Sub
         Private Sub InitializeGraph2Dand3D()
