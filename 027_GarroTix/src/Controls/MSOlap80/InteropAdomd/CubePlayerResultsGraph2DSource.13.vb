@@ -529,8 +529,8 @@ Partial Public Class CubePlayerResultsGraph2DSource
     ' -----------------------------------------------------------------------------------------------
     Public Overrides Sub OnMenuGraphTypeGant(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        GraphControl.ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.HiLoOpenClose
-        mvarGraphType = C1.Win.C1Chart.Chart2DTypeEnum.HiLoOpenClose
+        GraphControl.ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Gantt
+        mvarGraphType = C1.Win.C1Chart.Chart2DTypeEnum.Gantt
 
         If mvarIQueryGraphStyle Is Nothing = False Then
             mvarIQueryGraphStyle.QueryGraph2DType = mvarGraphType
