@@ -112,7 +112,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
                         End If
                     Next
 
-                    If tempQM Is Nothing Then Exit Sub
+                    If tempQM Is Nothing OrElse tempQM.MeasureCaption.ToUpper <> QueryGraph2DAllMember.GraphUniqueName.ToUpper Then Exit Try
 
 
                     With GraphControl3D
