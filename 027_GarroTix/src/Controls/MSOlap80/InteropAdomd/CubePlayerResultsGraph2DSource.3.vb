@@ -234,6 +234,10 @@ Partial Public Class CubePlayerResultsGraph2DSource
 #If _DevelopmentalDebug Then
                     Call D(">>he+ CtxMenu-GraphNoPie-Sel-x- Selection of Col/Measure")
 #End If
+                    ' Keep the clicked series and point before the indices are turned into grid
+                    ' positions below.
+                    iSelectedSerie = iSelColIx
+                    iSelMeaIx = iSelectedGridMeasureIndex
                     ' Chart indices are offset past the fixed header rows and columns. The first
                     ' index maps to the grid row and the second to the grid column. For example,
                     ' with FixedRowCount 2, FixedColumnCount 1 and indices (3, 4), the grid cell
