@@ -146,13 +146,15 @@ Namespace Controls.MSOlap80.InteropAdomd
             End If
             ' Selection here depends only on IsPairMeasure, not on any earlier LastMeasureName.
             Dim oQueryGraph2DAllMember_Select As QueryGraph2DAllMember
-            For Each oQueryGraph2DAllMember_Select In QueryTableResult.QueryGraph2DAllMembers
-                If oQueryGraph2DAllMember_Select.IsPairMeasure Then
-                    menuSelectedMeasure.Tag = oQueryGraph2DAllMember_Select
-                    QueryTableResult.LastMeasureName = oQueryGraph2DAllMember_Select.GraphName
-                    Exit For
-                End If
-            Next
+            If Not QueryTableResult Is Nothing Then
+                For Each oQueryGraph2DAllMember_Select In QueryTableResult.QueryGraph2DAllMembers
+                    If oQueryGraph2DAllMember_Select.IsPairMeasure Then
+                        menuSelectedMeasure.Tag = oQueryGraph2DAllMember_Select
+                        QueryTableResult.LastMeasureName = oQueryGraph2DAllMember_Select.GraphName
+                        Exit For
+                    End If
+                Next
+            End If
 
         End Sub
 
