@@ -1073,7 +1073,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
                                         If oGroupSetter Is Nothing Then Exit Select
                                         Dim pointlinea As PointF = cGroup1.ChartData.SeriesList(iSeriesIndex).PointData(iStartPositionIndex)
                                         Dim dvalporcentaje As Double = pointlinea.Y
-                                        Dim pointbarra As PointF = graph.ChartGroups(0).ChartData.SeriesList(iSeriesIndex).PointData(iStartPositionIndex)
+                                        Dim pointbarra As PointF = graph.ChartGroups(1).ChartData.SeriesList(iSeriesIndex).PointData(iStartPositionIndex)
                                         Dim dvalbarratorta As Double = pointbarra.Y
                                         ToolTipText = ToolTipText & oGroupSetter.Caption
                                         ToolTipText = ToolTipText & vbCrLf
@@ -1101,7 +1101,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
                                     sTarget = ""
                                     sTarget = sTarget & "Measure : " & QueryGraph2DAllMember.GraphName & vbCrLf
                                     sTarget = sTarget & "Value  : "
-                                    sTarget = sTarget & Format(graph.ChartGroups.Group0.ChartData.SeriesList(0).Y(i_column), QueryGraph2DAllMember.MeasureFormat)
+                                    sTarget = sTarget & Format(graph.ChartGroups.Group0.ChartData.SeriesList(iSeriesIndex).Y(i_column), QueryGraph2DAllMember.MeasureFormat)
                                     ToolTipText = ToolTipText & sTarget
                                 End If
                             End If
