@@ -128,6 +128,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
 
             Me.PopupMenu.Items.Add(Me.menuGraphStyle)
 
+            Me.PopupMenu.Show(GraphControl.PointToScreen(New Point(e.X, e.Y)))
 
           Catch ex As Exception
 
