@@ -422,7 +422,7 @@ NoRowDimensionSetUp:
                                 NegativeColumnsString = NegativeColumnsString & "NON EMPTY|"
                             End If
 
-                            NegativeColumnsString = NegativeColumnsString & TableColumnDimension
+                            NegativeColumnsString = NegativeColumnsString & TableColumnDimension & "|"
 
                             If TableColumnDimensionOptions <> "" Then
                                 NegativeColumnsString = NegativeColumnsString & "DIMENSION PROPERTIES|"
@@ -644,7 +644,7 @@ NoRowMeasureSetUp:
                                 NegativeColumnsString = NegativeColumnsString & "NON EMPTY|"
                             End If
 
-                            NegativeColumnsString = NegativeColumnsString & TableColumnDimension
+                            NegativeColumnsString = NegativeColumnsString & TableColumnDimension & "|"
 
                             If TableColumnDimensionOptions <> "" Then
                                 NegativeColumnsString = NegativeColumnsString & "DIMENSION PROPERTIES|"
@@ -749,7 +749,7 @@ NoRowMeasureSetUp:
                 End If
 
             Catch ex As Exception
-
+                GarroTix.Orion.Utility.E(ex)
             End Try
 
 
