@@ -280,7 +280,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 							If oQueryTableResult.IsNonEmptyDefinedOnRow Then
 								strQueryYAxis &= "NON EMPTY|"
 							End If
-							strQueryYAxis &= strQueryRows
+							strQueryYAxis &= strQueryRows & "|"
 							If Not (strQueryRowsDimensionProperties = "") Then
 								strQueryYAxis &= "DIMENSION PROPERTIES|"
 								strQueryYAxis &= strQueryRowsDimensionProperties & "|"
@@ -460,7 +460,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 							If oQueryTableResult.IsNonEmptyDefinedOnColumn Then
 								strQueryXAxis &= "NON EMPTY|"
 							End If
-							strQueryXAxis &= strQueryColumns
+							strQueryXAxis &= strQueryColumns & "|"
 							If Not (strQueryColumnsDimensionProperties = "") Then
 								strQueryXAxis &= "DIMENSION PROPERTIES|"
 								strQueryXAxis &= strQueryColumnsDimensionProperties & "|"
@@ -708,7 +708,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 					ExecuteInternalQuery(strMdx, False)
 				End If
 			Catch ex As Exception
-
+				Orion.Utility.E(ex)
 			End Try
 
 		End Sub
