@@ -26,8 +26,8 @@ Namespace Controls.MSOlap80.InteropAdomd
     ''' <summary>
     ''' Adds three calculated measures beside the chosen measure (difference, percentage change and
     ''' ratio against the previous member of the hierarchy in the menu item's Tag), rebuilds the
-    ''' query and runs it as a new history step. Any exception ends the handler silently, with no
-    ''' query run.
+    ''' query and runs it as a new history step. Any exception ends the handler and shows its
+    ''' message to the user.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnMeasureDifference(ByVal sender As Object, ByVal e As System.EventArgs)
       Dim DifferenceMeasureMDX As String = ""
@@ -265,7 +265,7 @@ Namespace Controls.MSOlap80.InteropAdomd
               If currentQueryTableResult.IsNonEmptyDefinedOnRow Then
                 ColumnQueryMDX += "NON EMPTY|"
               End If
-              ColumnQueryMDX += ColumnDimensionColumns
+              ColumnQueryMDX += ColumnDimensionColumns + "|"
               If Not RowIdentityMdx = "" Then
                 ColumnQueryMDX = ColumnQueryMDX + "DIMENSION PROPERTIES|"
                 ColumnQueryMDX += RowIdentityMdx + "|"
@@ -422,7 +422,7 @@ Namespace Controls.MSOlap80.InteropAdomd
               If currentQueryTableResult.IsNonEmptyDefinedOnColumn Then
                 ColumnSlicerMdx += "NON EMPTY|"
               End If
-              ColumnSlicerMdx += ColumnDimensionRows
+              ColumnSlicerMdx += ColumnDimensionRows + "|"
               If Not ColumnIdentityMdx = "" Then
                 ColumnSlicerMdx = ColumnSlicerMdx + "DIMENSION PROPERTIES|"
                 ColumnSlicerMdx += ColumnIdentityMdx + "|"
@@ -615,7 +615,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ' Runs as an internal query that adds the new history step.
         If Not ResultMDX = "" Then ExecuteInternalQuery(ResultMDX, False)
       Catch ex As Exception
-
+        MessageBox.Show(ex.Message, MEASURE_DIFFERENCE_CALCULATIONS, MessageBoxButtons.OK, MessageBoxIcon.Error)
       End Try
     End Sub
 
