@@ -31,8 +31,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' Builds a query that puts a calculated member after each measure holding its change
             ' from the previous member of the first hierarchy on the measures axis, then runs it.
             ' Any missing piece ends the handler before a query runs: no measures, no axis 0, no
-            ' unique caption or set name, or no hierarchy. Any exception ends it silently the same
-            ' way.
+            ' unique caption or set name, or no hierarchy. Any exception ends it and shows its
+            ' message to the user.
             Try
                 Dim mdx As String
                 Dim noDimPropStringd As String = ""
@@ -202,7 +202,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If qtr.IsNonEmptyDefinedOnRow Then
                                 measuresAxisString &= "NON EMPTY" & "|"
                             End If
-                            measuresAxisString &= noDimPropStringd
+                            measuresAxisString &= noDimPropStringd & "|"
                             If dimPropStringd <> "" Then
                                 measuresAxisString &= "DIMENSION PROPERTIES" & "|"
                                 measuresAxisString &= dimPropStringd & "|"
@@ -350,7 +350,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If qtr.IsNonEmptyDefinedOnColumn Then
                                 axisString &= "NON EMPTY" & "|"
                             End If
-                            axisString &= noDimPropString
+                            axisString &= noDimPropString & "|"
                             If dimPropString <> "" Then
                                 axisString &= "DIMENSION PROPERTIES" & "|"
                                 axisString &= dimPropString & "|"
@@ -542,6 +542,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ExecuteInternalQuery(mdx, False)
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
