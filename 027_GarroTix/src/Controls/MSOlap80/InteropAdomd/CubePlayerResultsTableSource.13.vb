@@ -38,7 +38,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             Dim ResultTable As AdomdInterop.QueryContext.QueryTableResult
 
-            ' Any exception ends the sub silently through the outer Catch, with no message, and no
+            ' Any exception ends the sub through the outer Catch, which shows its message, and no
             ' further step runs.
             Try
 
@@ -252,7 +252,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If ResultTable.IsNonEmptyDefinedOnRow Then
                                 SlicerPageString = SlicerPageString & "NON EMPTY|"
                             End If
-                            SlicerPageString = SlicerPageString & MeasuresString
+                            SlicerPageString = SlicerPageString & MeasuresString & "|"
                             If Not CellsPropetiesString = "" Then
                                 SlicerPageString = SlicerPageString & "DIMENSION PROPERTIES|"
                                 SlicerPageString = SlicerPageString & CellsPropetiesString & "|"
@@ -460,7 +460,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If ResultTable.IsNonEmptyDefinedOnColumn Then
                                 HorizontalExtractString = HorizontalExtractString & "NON EMPTY|"
                             End If
-                            HorizontalExtractString = HorizontalExtractString & SupportPageDisplayString
+                            HorizontalExtractString = HorizontalExtractString & SupportPageDisplayString & "|"
                             If Not DimensionPropertiesString = "" Then
                                 HorizontalExtractString = HorizontalExtractString & "DIMENSION PROPERTIES|"
                                 HorizontalExtractString = HorizontalExtractString & DimensionPropertiesString & "|"
@@ -734,7 +734,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 
