@@ -330,7 +330,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                             If ResultTable.IsNonEmptyDefinedOnRow Then RowsDimensionExtractString = RowsDimensionExtractString & "NON EMPTY|"
 
-                            RowsDimensionExtractString = RowsDimensionExtractString & OpeningRowsSetName
+                            RowsDimensionExtractString = RowsDimensionExtractString & OpeningRowsSetName & "|"
 
                             If RowDimsPropertiesString <> "" Then
                                 RowsDimensionExtractString = RowsDimensionExtractString & "DIMENSION PROPERTIES|"
@@ -550,7 +550,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                             If ResultTable.IsNonEmptyDefinedOnColumn Then ColumnsDimensionExtractString = ColumnsDimensionExtractString & "NON EMPTY|"
 
-                            ColumnsDimensionExtractString = ColumnsDimensionExtractString & OpeningColumnsSetName
+                            ColumnsDimensionExtractString = ColumnsDimensionExtractString & OpeningColumnsSetName & "|"
 
                             If ColumnDimsPropertiesString <> "" Then
                                 ColumnsDimensionExtractString = ColumnsDimensionExtractString & "DIMENSION PROPERTIES|"
@@ -814,7 +814,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
 
         End Sub
