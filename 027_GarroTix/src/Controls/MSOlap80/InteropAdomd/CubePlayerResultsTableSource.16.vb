@@ -39,8 +39,8 @@ Partial Public Class CubePlayerResultsTableSource
             Exit Sub
         End If
 
-        ' Any exception from here on is swallowed, so a failure ends the click with no message and
-        ' no query run. State already changed by then stays changed, such as the testing flag or
+        ' Any exception from here on is logged, and a failure ends the click with no query run.
+        ' State already changed by then stays changed, such as the testing flag or
         ' an added table operation.
         Try
             Dim strSelected As String = ""
@@ -264,7 +264,7 @@ Partial Public Class CubePlayerResultsTableSource
 
                         End If
 
-                        strNewColumnsMDX = strNewColumnsMDX & strCategoryBaseDimension
+                        strNewColumnsMDX = strNewColumnsMDX & strCategoryBaseDimension & "|"
 
                         If strAdditionalColumnMemberDimensionPropertiesMdx <> "" Then
                             strNewColumnsMDX = strNewColumnsMDX & "DIMENSION PROPERTIES|"
@@ -480,7 +480,7 @@ Partial Public Class CubePlayerResultsTableSource
 
                         End If
 
-                        strNewColumnsMDX = strNewColumnsMDX & strCategoryBaseDimension
+                        strNewColumnsMDX = strNewColumnsMDX & strCategoryBaseDimension & "|"
 
                         If strAdditionalColumnMemberDimensionPropertiesMdx <> "" Then
                             strNewColumnsMDX = strNewColumnsMDX & "DIMENSION PROPERTIES|"
@@ -759,7 +759,7 @@ Partial Public Class CubePlayerResultsTableSource
 
             End If
         Catch ex As Exception
-
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
 
