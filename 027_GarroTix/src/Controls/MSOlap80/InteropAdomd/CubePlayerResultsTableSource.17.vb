@@ -195,7 +195,7 @@ Partial Class CubePlayerResultsTableSource
                         strRightText = strRightText & "||||" & TableAxisIndex.ToString
 
                         TableOperationsList_Add("SumBottom", strUpText, qtr)
-                        TableOperationsList_Add("SzmRight", strRightText, qtr)
+                        TableOperationsList_Add("SumRight", strRightText, qtr)
                         ' The operations list and its MDX are written to the style settings before
                         ' the query runs. That way the report keeps the totals when it is saved
                         ' and loaded again.
@@ -217,7 +217,7 @@ Partial Class CubePlayerResultsTableSource
 
 
             Catch ex As Exception
-
+                Global.GarroTix.Orion.Utility.E(ex)
             End Try
         End Sub
 
@@ -369,7 +369,7 @@ Partial Class CubePlayerResultsTableSource
                 End If
 
             Catch ex As Exception
-
+                Global.GarroTix.Orion.Utility.E(ex)
             End Try
         End Sub
         Protected NotOverridable Overrides Sub OnSumBottom(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -487,6 +487,7 @@ Partial Class CubePlayerResultsTableSource
                 End If
 
             Catch ex As Exception
+                Global.GarroTix.Orion.Utility.E(ex)
             End Try
 
         End Sub
@@ -614,12 +615,13 @@ Partial Class CubePlayerResultsTableSource
                             Me.IQueryTableStyle.SetValue("TableOperationsBaseMDX", ComplexMdx)
                             ComplexMdx = AdditionalRowsAndColumnsCalculation(sender, e, localQtr, ComplexMdx)
                         End If
-                        ' The query runs inside the outer Try, and any error from it is dropped
-                        ' without a message.
+                        ' The query runs inside the outer Try, and any error from it is reported
+                        ' there.
                         ExecuteInternalQuery(ComplexMdx, False)
                     End If
                 End If
             Catch ex As Exception
+                Global.GarroTix.Orion.Utility.E(ex)
             End Try
 
         End Sub
