@@ -160,11 +160,11 @@ Partial Public Class CubePlayerResultsTableSource
                         ' exact cell. The set takes every dimension except the measure's own
                         ' hierarchy, so the denominator sums the measure over the visible members
                         ' of the other dimensions. For example, with [Measures] and [Time] on
-                        ' columns, the tuple is ([Measures].CurrentMember,[Time].CurrentMember)
+                        ' columns, the tuple is ([Measures].[X],[Time].CurrentMember) for measure X
                         ' and the set is built from the [Time] part of the axis.
                         For ordinal As Integer = 0 To columnDimensions.Count - 1
                             If strTuple <> "" Then strTuple &= ","
-                            strTuple &= columnDimensions.Item(ordinal) & ".CurrentMember"
+                            strTuple &= If(dimension.UniqueName.Equals(columnDimensions(ordinal)), measureName, columnDimensions.Item(ordinal) & ".CurrentMember")
                             If Not dimension.UniqueName.Equals(columnDimensions(ordinal)) Then
                                 notEmptyColumnDimensions.Add(columnDimensions.Item(ordinal))
                             End If
@@ -255,7 +255,7 @@ Partial Public Class CubePlayerResultsTableSource
                         Dim notEmptyRowDimensions As New CPStrings
                         For ordinal As Integer = 0 To rowDimensions.Count - 1
                             If strTuple <> "" Then strTuple &= ","
-                            strTuple &= rowDimensions.Item(ordinal) & ".CurrentMember"
+                            strTuple &= If(dimension.UniqueName.Equals(rowDimensions(ordinal)), measureName, rowDimensions.Item(ordinal) & ".CurrentMember")
                             If Not dimension.UniqueName.Equals(rowDimensions(ordinal)) Then
                                 notEmptyRowDimensions.Add(rowDimensions.Item(ordinal))
                             End If
@@ -373,9 +373,9 @@ Partial Public Class CubePlayerResultsTableSource
                         strWithCurrentMember &= strRowPart
                         strWithCurrentMember &= "|"
                         strWithCurrentMember &= "'|"
-                        ' With nothing else on the axis, the tuple is just the measure hierarchy's
-                        ' current member, which makes the value of the current cell.
-                        strTuple = "(" & dimension.UniqueName & ".CurrentMember)"
+                        ' With nothing else on the axis, the tuple is just the source measure,
+                        ' which gives its value for the current cell.
+                        strTuple = "(" & measureName & ")"
                         expression = Replace(expression, "MEASURE_|", measureName)
                         expression = Replace(expression, "TOTAL_SET_|", strTotalSet)
                         expression = Replace(expression, "TUPLE_|", strTuple)
@@ -391,7 +391,7 @@ Partial Public Class CubePlayerResultsTableSource
                         strWithCurrentMember &= strColumnPart
                         strWithCurrentMember &= "|"
                         strWithCurrentMember &= "'|"
-                        strTuple = "(" & dimension.UniqueName & ".CurrentMember)"
+                        strTuple = "(" & measureName & ")"
                         expression = Replace(expression, "MEASURE_|", measureName)
                         expression = Replace(expression, "TOTAL_SET_|", strTotalSet)
                         expression = Replace(expression, "TUPLE_|", strTuple)
