@@ -53,8 +53,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             If menu Is Nothing Then Exit Sub
             If menu.Tag Is Nothing Then Exit Sub
 
-            ' Any exception raised while the query is built or run ends the command without a
-            ' message.
+            ' Any exception raised while the query is built or run ends the command and is
+            ' reported.
             Try
                 ' The Tag must be a parser member or an ADOMD member on a measure level. Any other
                 ' Tag leaves uName empty, and the command exits after the checks below.
@@ -1002,6 +1002,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Me.ExecuteInternalQuery(WithMdx, False)
                 End If
             Catch ex As Exception
+                GarroTix.Orion.Utility.E(ex)
             End Try
 
         End Sub
