@@ -695,7 +695,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 ' The previous internal query entry is replaced by one of type
                 ' MeasureLevelPercentInSeries before the query runs. An exception after this point
-                ' is swallowed by the outer Catch and leaves the new entry in place.
+                ' is reported by the outer Catch and leaves the new entry in place.
                 If mvarQueryInternalBase IsNot Nothing Then mvarQueryInternalBase = Nothing
                 mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.MeasureLevelPercentInSeries)
 
@@ -726,6 +726,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If mySelect <> "" Then ExecuteInternalQuery(mySelect, False)
 
             Catch ex As Exception
+                GarroTix.Orion.Utility.E(ex)
             End Try
 
         End Sub
