@@ -876,7 +876,7 @@ Partial Public Class CubePlayerResultsTableSource
 			End If
 
 		Catch ex As Exception
-
+			System.Windows.Forms.MessageBox.Show(ex.Message)
 		End Try
 
 	End Sub
