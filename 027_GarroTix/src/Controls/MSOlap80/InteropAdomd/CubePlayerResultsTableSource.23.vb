@@ -43,8 +43,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Exit Sub
             End If
 
-            ' An exception anywhere below ends the action with nothing shown; only the designer
-            ' forward logs its own.
+            ' An exception anywhere below ends the action and is logged; the designer forward
+            ' logs its own.
             Try
                 Dim TextToSearchFor As String = ""
                 Dim Caption As String = ""
@@ -108,8 +108,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     rt = New QueryTableResult(QueryTableResult.SelectedCube, TOBaseMdx, QueryTableResult.CPRowQueryHierarchies, QueryTableResult.CPColumnQueryHierarchies, False)
                     rt.DisplayMode = QueryTableResult.DisplayMode
                     rt.TableOperationsList = QueryTableResult.TableOperationsList
-                    ' A failure while copying measures is ignored; rt keeps the measures added up
-                    ' to that point.
+                    ' A failure while copying measures is logged and ends the action, so no rank
+                    ' query runs with a partial measure list.
                     Try
                         For Each sumavg As QueryMeasure In QueryTableResult.QueryMeasures
                             Select Case True
@@ -119,6 +119,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End Select
                         Next
                     Catch ex As Exception
+                        GarroTix.Orion.Utility.E(ex)
+                        Exit Sub
                     End Try
                 Else
                     ' Otherwise rt is the displayed result itself, the same object, and nothing is
@@ -414,7 +416,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If rt.IsNonEmptyDefinedOnRow Then
                                 CpRows += "NON EMPTY|"
                             End If
-                            CpRows += RowDims
+                            CpRows += RowDims + "|"
                             If RowDimsProperties <> "" Then
                                 CpRows += "DIMENSION PROPERTIES|"
                                 CpRows += RowDimsProperties + "|"
@@ -570,7 +572,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If (rt.IsNonEmptyDefinedOnColumn) Then
                                 CpColumn += "NON EMPTY|"
                             End If
-                            CpColumn += ColDims
+                            CpColumn += ColDims + "|"
                             If ColDimsProperties <> "" Then
                                 CpColumn += "DIMENSION PROPERTIES|"
                                 CpColumn += ColDimsProperties + "|"
@@ -788,6 +790,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ExecuteInternalQuery(cpl, False)
                 End If
             Catch ex As Exception
+                GarroTix.Orion.Utility.E(ex)
             End Try
         End Sub
     End Class
