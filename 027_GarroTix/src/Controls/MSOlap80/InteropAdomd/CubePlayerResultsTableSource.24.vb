@@ -12,9 +12,9 @@ Partial Public Class CubePlayerResultsTableSource
     ''' Handles a rank menu item. The item's Tag names the measure that was clicked. Each measure on
     ''' the working result then gets a "&lt;caption&gt; Rank" member, and the axis holding the
     ''' measures is rebuilt to list every measure next to its rank. The new query runs as an
-    ''' internal query with its own history entry. Every failure, exceptions included, ends the
-    ''' handler without a message; a failure after the history entry is created leaves that new
-    ''' entry in place.
+    ''' internal query with its own history entry. A missing piece ends the handler without a
+    ''' message; an exception shows its message and puts the previous history entry and stored
+    ''' base query back.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnRank(ByVal sender As Object, ByVal e As System.EventArgs)
         If (sender Is Nothing) Then Exit Sub
@@ -30,6 +30,10 @@ Partial Public Class CubePlayerResultsTableSource
         ' -1 means no measure was found. A Tag of any other type keeps these defaults, and the
         ' checks after the working result is built then end the handler.
         Dim selectedMemberTableAxisIndex As TableAxisIndexEnum = -1
+        Dim previousQueryInternalBase As Solutions.QueryHistory = mvarQueryInternalBase
+        Dim previousStyleBaseMdx As String = Nothing
+        Dim previousTableOperationsBaseMDX As String = Nothing
+        Dim baseMdxReplaced As Boolean = False
         Try
             If (menuParent.Tag.GetType Is GetType(QueryContext.QueryTableParserMember)) Then
                 Dim selectedMember As QueryContext.QueryTableParserMember = menuParent.Tag
@@ -328,7 +332,7 @@ Partial Public Class CubePlayerResultsTableSource
                     If Not (axisRowDimensions = "") Then
                         axisRowWithDefinition = ""
                         If (workingQueryTableResult.IsNonEmptyDefinedOnRow) Then axisRowWithDefinition &= "NON EMPTY|"
-                        axisRowWithDefinition &= axisRowDimensions
+                        axisRowWithDefinition &= axisRowDimensions & "|"
                         If Not (axisRowProperties = "") Then
                             axisRowWithDefinition &= "DIMENSION PROPERTIES|"
                             axisRowWithDefinition &= axisRowProperties & "|"
@@ -466,7 +470,7 @@ Partial Public Class CubePlayerResultsTableSource
                     If Not (axisColumnDimensions = "") Then
                         axisColumnWithDefinition = ""
                         If (workingQueryTableResult.IsNonEmptyDefinedOnColumn) Then axisColumnWithDefinition &= "NON EMPTY|"
-                        axisColumnWithDefinition &= axisColumnDimensions
+                        axisColumnWithDefinition &= axisColumnDimensions & "|"
                         If Not (axisColumnProperties = "") Then
                             axisColumnWithDefinition &= "DIMENSION PROPERTIES|"
                             axisColumnWithDefinition &= axisColumnProperties & "|"
@@ -655,6 +659,9 @@ Partial Public Class CubePlayerResultsTableSource
             ' without them.
             If TestingMod_SumAndAverage Then
                 If workingQueryTableResult.TableOperationsList.Count > 0 Then
+                    previousStyleBaseMdx = IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
+                    previousTableOperationsBaseMDX = TableOperationsBaseMDX
+                    baseMdxReplaced = True
                     IQueryTableStyle.SetValue("TableOperationsBaseMDX", withMDX)
                     TableOperationsBaseMDX = withMDX
                     withMDX = AdditionalRowsAndColumnsCalculation(sender, e, workingQueryTableResult, withMDX)
@@ -667,6 +674,12 @@ Partial Public Class CubePlayerResultsTableSource
 
 
         Catch ex As Exception
+            mvarQueryInternalBase = previousQueryInternalBase
+            If baseMdxReplaced Then
+                IQueryTableStyle.SetValue("TableOperationsBaseMDX", previousStyleBaseMdx)
+                TableOperationsBaseMDX = previousTableOperationsBaseMDX
+            End If
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub
