@@ -170,11 +170,12 @@ Namespace Controls.MSOlap80.InteropAdomd
             End If
 
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
     ''' <summary>
     ''' Same flow as OnMeasureAverageRight, but for average rows keyed "AvgBottom" and toggled by
-    ''' hasAvgBottom. Any error outside the designer branch is swallowed, and the table keeps its
+    ''' hasAvgBottom. Any error outside the designer branch is reported through Utility.E, and the table keeps its
     ''' last executed state.
     ''' </summary>
     Protected NotOverridable Overrides Sub OnMeasureAverageBottom(ByVal sender As Object, ByVal e As EventArgs)
@@ -290,6 +291,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             End If
 
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
     ''' <summary>
@@ -429,6 +431,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
             End If
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
 #End Region
