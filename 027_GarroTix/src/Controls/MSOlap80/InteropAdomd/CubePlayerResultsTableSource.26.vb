@@ -171,13 +171,14 @@ Partial Public Class CubePlayerResultsTableSource
                     ' above stays unchanged.
                     tableOperationsBaseMDX = AdditionalRowsAndColumnsCalculation(sender, e, subQTR, tableOperationsBaseMDX)
 
-                    ' Any exception in this method is swallowed. Settings written before the
+                    ' Any exception in this method is shown to the user. Settings written before the
                     ' failure stay written, and the grid keeps its old result.
                     ExecuteInternalQuery(tableOperationsBaseMDX, False)
                 End If
             End If
 
         Catch Ex As Exception
+            System.Windows.Forms.MessageBox.Show(Ex.Message)
 
         End Try
             
@@ -306,6 +307,7 @@ Partial Public Class CubePlayerResultsTableSource
                 End If
             End If
         Catch Ex As Exception
+            System.Windows.Forms.MessageBox.Show(Ex.Message)
 
         End Try
             
@@ -455,7 +457,7 @@ Partial Public Class CubePlayerResultsTableSource
             
 
         Catch Ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(Ex.Message)
         End Try
 
     End Sub
