@@ -93,8 +93,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     newQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
                     newQueryTableResult.TableOperationsList = QueryTableResult.TableOperationsList
 
-                    ' An exception here is swallowed. The rebuilt result keeps only the measures
-                    ' copied before the failure.
+                    ' An exception here is logged and the filter stops, so no query runs on an
+                    ' incomplete set of measures.
                     Try
                         For Each qm As QueryMeasure In QueryTableResult.QueryMeasures
                             If Not qm.MeasureCaption.Contains(SUMA_STRING) AndAlso Not qm.MeasureCaption.Contains(AVG_STRING) Then
@@ -102,6 +102,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
                         Next
                     Catch ex As Exception
+                        SOilz.E(ex)
+                        Exit Sub
                     End Try
                 Else
                     newQueryTableResult = QueryTableResult
@@ -287,6 +289,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End If
                             Next
                         Catch ex As Exception
+                            SOilz.E(ex)
+                            Exit Sub
                         End Try
                     Else
                         newQueryTableResult = QueryTableResult
