@@ -258,7 +258,7 @@ Partial Public Class CubePlayerResultsTableSource
       End If
 
       If Me.TestingMod_SumAndAverage = True Then
-        If LastQueryTableResult.TableOperationsList.Count > 0 Then
+        If LastQueryTableResult.TableOperationsList.Count > 0 AndAlso MDX <> "" Then
           ' Order matters here. The ranked MDX is stored as the base before
           ' AdditionalRowsAndColumnsCalculation wraps it with the summary rows and columns. A
           ' later table operation therefore starts from the unwrapped statement, and the summaries
@@ -270,10 +270,12 @@ Partial Public Class CubePlayerResultsTableSource
       End If
 
     Catch ex As Exception
-
+      MDX = ""
+      MessageBox.Show(ex.Message)
     End Try
 
-    ' The query runs only when a statement was produced. The empty string means nothing was built.
+    ' The query runs only when a statement was produced. The empty string means nothing was built
+    ' or an exception was raised while building it.
     If MDX <> "" Then
       ExecuteInternalQuery(MDX, False)
     End If
@@ -426,7 +428,8 @@ Partial Public Class CubePlayerResultsTableSource
       End If
 
     Catch ex As Exception
-
+      MDX = ""
+      MessageBox.Show(ex.Message)
     End Try
 
     If MDX <> "" Then
@@ -547,7 +550,7 @@ Partial Public Class CubePlayerResultsTableSource
       End If
 
       If Me.TestingMod_SumAndAverage = True Then
-        If LastQueryTableResult.TableOperationsList.Count > 0 Then
+        If LastQueryTableResult.TableOperationsList.Count > 0 AndAlso MDX <> "" Then
           IQueryTableStyle.SetValue("TableOperationsBaseMDX", MDX)
           Me.TableOperationsBaseMDX = MDX
           MDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, LastQueryTableResult, MDX)
@@ -555,7 +558,8 @@ Partial Public Class CubePlayerResultsTableSource
       End If
 
     Catch ex As Exception
-
+      MDX = ""
+      MessageBox.Show(ex.Message)
     End Try
 
     If MDX <> "" Then
