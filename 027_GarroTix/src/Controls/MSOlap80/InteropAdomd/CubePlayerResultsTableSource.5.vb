@@ -114,7 +114,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 					' reads TableOperationsBaseMDX rebuilds from a query without total rows.
 					' Appending totals first would store them in the base, and the next run would
 					' add them again.
-					If lTempTable.TableOperationsList.Count > 0 Then
+					If lTempTable.TableOperationsList.Count > 0 AndAlso strNewBaseMDX <> "" Then
 						IQueryTableStyle.SetValue("TableOperationsBaseMDX", strNewBaseMDX)
 						TableOperationsBaseMDX = strNewBaseMDX
 						strNewBaseMDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, lTempTable, strNewBaseMDX)
@@ -122,7 +122,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 				End If
 
 			Catch ex As Exception
-
+				strNewBaseMDX = ""
+				MessageBox.Show(ex.Message)
 			End Try
 
 			' An empty string means either no query was built or an exception was raised while
@@ -220,7 +221,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 				' New Code to reflect the latest base mdx definitions in order to insert the worst descendants
 				' for all totals in Query
 				If TestingMod_SumAndAverage Then
-					If lTempTable.TableOperationsList.Count > 0 Then
+					If lTempTable.TableOperationsList.Count > 0 AndAlso strNewBaseMDX <> "" Then
 						IQueryTableStyle.SetValue("TableOperationsBaseMDX", strNewBaseMDX)
 						TableOperationsBaseMDX = strNewBaseMDX
 						strNewBaseMDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, lTempTable, strNewBaseMDX)
@@ -228,7 +229,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 				End If
 
 			Catch ex As Exception
-
+				strNewBaseMDX = ""
+				MessageBox.Show(ex.Message)
 			End Try
 
 			If strNewBaseMDX <> "" Then
@@ -313,7 +315,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 				' New Code to reflect the latest base mdx definitions in order to insert the worst descendants
 				' for all totals in Query
 				If TestingMod_SumAndAverage Then
-					If lTempTable.TableOperationsList.Count > 0 Then
+					If lTempTable.TableOperationsList.Count > 0 AndAlso mstr_Select <> "" Then
 						' Here the drill-down query itself becomes the stored base, and totals are
 						' then added on top of it.
 						IQueryTableStyle.SetValue("TableOperationsBaseMDX", mstr_Select)
@@ -323,11 +325,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 				End If
 
 			Catch ex As Exception
-
+				mstr_Select = ""
+				MessageBox.Show(ex.Message)
 			End Try
 
-			' Runs only when a query was produced. An exception in the Try block leaves
-			' mstr_Select as it was when the exception was raised.
+			' Runs only when a query was produced. An exception in the Try block clears
+			' mstr_Select, so nothing runs.
 			If mstr_Select <> "" Then
 				ExecuteInternalQuery(mstr_Select, False)
 			End If
