@@ -137,10 +137,11 @@ Partial Public Class CubePlayerResultsTableSource
                 End If
 
                 ' Runs only when a non-empty query was produced. Any exception in the block above
-                ' ends the method without notice.
+                ' ends the method and shows its message.
                 ExecuteInternalQuery(ResultQueryString, False)
             End If
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub
@@ -275,12 +276,12 @@ Partial Public Class CubePlayerResultsTableSource
                     End If
                 End If
 
-                ' Runs only for a non-empty query. Failures anywhere in the method are swallowed
-                ' without notice.
+                ' Runs only for a non-empty query. Failures in the main block end the method and
+                ' show their message.
                 ExecuteInternalQuery(ResultQueryString, False)
             End If
         Catch ex As Exception
-
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub
