@@ -60,7 +60,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' carries the hierarchy along which differences are taken.
             If oItem.OwnerItem Is Nothing Then Exit Sub
             If oItem.OwnerItem.Tag Is Nothing Then Exit Sub
-            ' Any exception below ends the action without a message.
+            ' Any exception below ends the action and is passed to the error handler.
             Try
                 ' Two tag types are accepted. Any other type leaves the defaults set, and the
                 ' checks after the Select exit.
@@ -285,7 +285,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 sRowsMdx += "NON EMPTY|"
                             End If
 
-                            sRowsMdx += sRowsString
+                            sRowsMdx += sRowsString & "|"
 
                             If sRowsDimPropsString <> "" Then
                                 sRowsMdx += "DIMENSION PROPERTIES|"
@@ -471,7 +471,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 sColsMdx += "NON EMPTY|"
                             End If
 
-                            sColsMdx += sColsString
+                            sColsMdx += sColsString & "|"
 
                             If sColsDimPropsString <> "" Then
                                 sColsMdx += "DIMENSION PROPERTIES|"
@@ -729,6 +729,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
             Catch ex As System.Exception
+                GarroTix.Orion.Utility.E(ex)
             End Try
 
         End Sub
