@@ -288,7 +288,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 If (setOnRow <> "") Then
                                     alternateAxisCommand = ""
                                     If (tableResult.IsNonEmptyDefinedOnRow = True) Then alternateAxisCommand &= "NON EMPTY|"
-                                    alternateAxisCommand &= setOnRow
+                                    alternateAxisCommand &= setOnRow & "|"
 
                                     If (selectOnRow <> "") Then
                                         alternateAxisCommand &= "DIMENSION PROPERTIES|"
@@ -468,7 +468,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 If (setOnColumn <> "") Then
                                     areaExtract = ""
                                     If (tableResult.IsNonEmptyDefinedOnColumn = True) Then areaExtract &= "NON EMPTY|"
-                                    areaExtract &= setOnColumn
+                                    areaExtract &= setOnColumn & "|"
 
                                     If (selectOnColumn <> "") Then
                                         areaExtract &= "DIMENSION PROPERTIES|"
@@ -707,7 +707,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End If
 
                     Catch ex As Exception
-
+                        GarroTix.Orion.Utility.E(ex)
                     End Try
 
                 End If
