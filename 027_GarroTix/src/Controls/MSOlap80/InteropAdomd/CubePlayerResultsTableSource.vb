@@ -199,15 +199,15 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
         ''' <summary>
-        ''' The bound comes from QueryTableResult.FixedColumnCount instead of the grid, and the test
-        ''' is inclusive, so MyCol equal to FixedColumnCount is still accepted.
+        ''' The bound comes from QueryTableResult.FixedColumnCount instead of the grid, and MyCol
+        ''' must be below FixedColumnCount.
         ''' </summary>
         Protected Overloads Overrides Sub EnumRowMembersFromGrid1(ByRef MyMembers As CPStrings, ByVal myRow As Integer, ByVal MyCol As Integer)
             Dim Rix As Integer
             If MyMembers Is Nothing Then MyMembers = New CPStrings
             Try
                 If MyCol < 0 Then Exit Sub
-                If MyCol > QueryTableResult.FixedColumnCount Then Exit Sub
+                If MyCol > QueryTableResult.FixedColumnCount - 1 Then Exit Sub
 
                 With GridQueryResults
                     For Rix = .Rows.Fixed To .Rows.Count - QueryTableResult.SumRowCount - 1
@@ -230,9 +230,9 @@ Namespace Controls.MSOlap80.InteropAdomd
             If MyMembers Is Nothing Then MyMembers = New CPStrings
             Try
                 If MyCol < 0 Then Exit Sub
-                ' This is the complement of the row variant: MyCol must be strictly greater than
+                ' This is the complement of the row variant: MyCol must be at least
                 ' FixedColumnCount.
-                If MyCol <= QueryTableResult.FixedColumnCount Then Exit Sub
+                If MyCol < QueryTableResult.FixedColumnCount Then Exit Sub
                 If myRow < 0 Then Exit Sub
                 If myRow > GridQueryResults.Rows.Fixed - 1 Then Exit Sub
                 With GridQueryResults
