@@ -616,8 +616,8 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
             ' Only the QueryStaticReportPanel and QueryStaticReport branches set strCPEV. For
             ' QueryDesigner, QueryDashBoard or an unknown Tag it stays "", so this block runs for
-            ' them. QueryStaticResult is dereferenced here without a null check.
-            If (strCPEV <> "2.0") Then
+            ' them. The block is skipped while QueryStaticResult is Nothing.
+            If (strCPEV <> "2.0") AndAlso Me.QueryStaticResult IsNot Nothing Then
                 Me.QueryStaticResult.DoWeHaveTrends = Me.IQueryTableStyle.GetValue(Of Boolean)("DoWeHaveTrends")
                 If String.IsNullOrEmpty(Me.IQueryTableStyle.GetValue(Of String)("ForecastType")) Then
                     Me.QueryStaticResult.ForecastType = ""
@@ -691,7 +691,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
             ' A non-empty style string replaces the forced-line-break string set from the client
             ' above. It has to stay after the client block to take effect.
             sNewReplacementString = Me.IQueryTableStyle.GetValue(Of String)("sNewStringBlanks")
-            If Not (sNewReplacementString = "") Then
+            If Not (sNewReplacementString = "") AndAlso Me.QueryStaticResult IsNot Nothing Then
                 Me.QueryStaticResult.ReplacementStringColumnSet = sNewReplacementString
                 Me.QueryStaticResult.ReplacementStringRowSet = sNewReplacementString
             End If
@@ -880,9 +880,12 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     End If
                 Next
 
-                ' Exit Try leaves the method before the Redraw = True step at the end. The grid is
-                ' then left with Redraw False.
+                ' Exit Try leaves the method before the Redraw = True step at the end, so redraw
+                ' is restored here first when requested.
                 If (String.IsNullOrEmpty(HierarchyUN)) Then
+                    If DoIhaeToRedraw Then
+                        Me.GridQueryControl.Redraw = True
+                    End If
                     Exit Try
                 End If
 
@@ -1598,7 +1601,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
             ' Data-column widths are only applied while the mini graph is inactive. Header row
             ' heights are always applied.
-            If Not Me.MiniGraph.Active Then
+            If Me.MiniGraph Is Nothing OrElse Not Me.MiniGraph.Active Then
                 Me.QueryStaticResult.SetColumnsWidth(Me.GridQueryControl, True)
             End If
 
@@ -1635,12 +1638,12 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
                             oCS1 = Me.GridQueryControl.GetCellStyle(iRow, iColPom)
 
-                            If (Not Me.GridQueryControl.Styles("New_Row_Member_Style1" & iColPom.ToString() & iRow.ToString()) Is Nothing) Then
+                            If (Not Me.GridQueryControl.Styles("New_Row_Member_Style1" & iColPom.ToString() & "_" & iRow.ToString()) Is Nothing) Then
 
-                                oCS_prev1 = Me.GridQueryControl.Styles("New_Row_Member_Style1" & iColPom.ToString() & iRow.ToString())
+                                oCS_prev1 = Me.GridQueryControl.Styles("New_Row_Member_Style1" & iColPom.ToString() & "_" & iRow.ToString())
 
                             Else
-                                oCS_prev1 = Me.GridQueryControl.Styles.Add("New_Row_Member_Style1" & iColPom.ToString() & iRow.ToString(), oCS1)
+                                oCS_prev1 = Me.GridQueryControl.Styles.Add("New_Row_Member_Style1" & iColPom.ToString() & "_" & iRow.ToString(), oCS1)
 
                             End If
                             oCS_prev1.BackColor = System.Drawing.Color.Blue
