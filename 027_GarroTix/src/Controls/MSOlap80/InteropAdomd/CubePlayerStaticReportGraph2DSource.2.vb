@@ -498,11 +498,12 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
       ' find MyA
       For Each MyA In QueryStaticResult.QueryMeasures : If MyA.MeasureName.ToUpper = QueryGraph2DAllMember.GraphUniqueName.ToUpper Then Exit For
       Next
+      If Not MyA Is Nothing AndAlso MyA.MeasureName.ToUpper <> QueryGraph2DAllMember.GraphUniqueName.ToUpper Then MyA = Nothing
 
       ' exit if measure not found
       If MyA Is Nothing Then
         ' exit
-        Exit Sub
+        Exit Try
       End If
 
       With GraphControl3D
@@ -708,8 +709,8 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
     GraphControl3D.Visible = True     ' flickering
     Splitter1.Visible = True
 
-    ' do not resize for the moment
-    Me.ResizeRedraw = False
+    ' set resize to true
+    Me.ResizeRedraw = True
 
   End Sub
 
