@@ -68,6 +68,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     .ChartGroups.Group0.ChartData.CoordToDataIndex(e.X, e.Y, nClickedColIdx, nClickedRowIdx)
 
                     If (nClickedColIdx >= 0) AndAlso (nClickedRowIdx >= 0) Then
+                        nClickedDimIdx = nClickedColIdx
+                        nClickedMeasureIdx = nClickedRowIdx
 
                         Select Case Me.QueryStaticResult.DisplayMode
                             Case DisplayModeEnum.DataInRows, DisplayModeEnum.DataInColumns
