@@ -169,9 +169,10 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
             End Try
             QueryStaticResult.LastMeasureName = QueryGraph2DAllMember.GraphName
             mvarLastMeasure = QueryStaticResult.LastMeasureName
-            ' mvarIQueryGraphStyle is used here without a Nothing check. If it is Nothing, the
-            ' outer Catch absorbs the error and InitialiseChart2d below never runs.
-            mvarIQueryGraphStyle.LastMeasure = QueryStaticResult.LastMeasureName
+            ' mvarIQueryGraphStyle is updated only when a graph style is assigned.
+            If Not mvarIQueryGraphStyle Is Nothing Then
+                mvarIQueryGraphStyle.LastMeasure = QueryStaticResult.LastMeasureName
+            End If
 
             ' AddPeriods is True only while InitialiseChart2d runs. If that call throws, the outer
             ' Catch leaves AddPeriods set to True.
@@ -430,7 +431,9 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
                     )
                 QueryStaticResult.LastMeasureName = QueryGraph2DAllMember.GraphName
                 mvarLastMeasure = QueryStaticResult.LastMeasureName
-                mvarIQueryGraphStyle.LastMeasure = QueryStaticResult.LastMeasureName
+                If Not mvarIQueryGraphStyle Is Nothing Then
+                    mvarIQueryGraphStyle.LastMeasure = QueryStaticResult.LastMeasureName
+                End If
                 Dim KojeBira As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember = Nothing
                 KojeBira = CType(menuSelectedMeasure.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryGraph2DAllMember)
                 If Not KojeBira Is Nothing Then
@@ -461,12 +464,13 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
 #Region "Run When Events Are Raised in"
     Public Overridable Sub OnMenuGraphTypeArea(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuGraphTypeArea.Click
         ' The type is kept in three places: the chart, mvarGraphType and the graph style. The
-        ' style is written last, so if it is Nothing the chart has already changed before the
-        ' error.
+        ' style is written last, and only when a graph style is assigned.
         GraphControl.ChartGroups(0).ChartType = Chart2DTypeEnum.Area
         mvarGraphType = Chart2DTypeEnum.Area
         SetGraphProperties()
-        mvarIQueryGraphStyle.QueryGraph2DType = Chart2DTypeEnum.Area
+        If Not mvarIQueryGraphStyle Is Nothing Then
+            mvarIQueryGraphStyle.QueryGraph2DType = Chart2DTypeEnum.Area
+        End If
     End Sub
 #End Region
 End Class
