@@ -168,14 +168,16 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
         ' The first pair measure in the list becomes the selection without OnMenuStandardGraph
         ' being called. Its name also overwrites LastMeasureName. With no pair measure, Tag stays
         ' Nothing and LastMeasureName is unchanged.
-        For Each LastMeasurePairFound In QueryStaticResult.QueryGraph2DAllMembers
-            If LastMeasurePairFound.IsPairMeasure Then
-                menuSelectedMeasure.Tag = LastMeasurePairFound
+        If Not QueryStaticResult Is Nothing Then
+            For Each LastMeasurePairFound In QueryStaticResult.QueryGraph2DAllMembers
+                If LastMeasurePairFound.IsPairMeasure Then
+                    menuSelectedMeasure.Tag = LastMeasurePairFound
 
-                QueryStaticResult.LastMeasureName = LastMeasurePairFound.GraphName
-                Exit For
-            End If
-        Next
+                    QueryStaticResult.LastMeasureName = LastMeasurePairFound.GraphName
+                    Exit For
+                End If
+            Next
+        End If
     End Sub
     'Add Layout Report
     Private Sub PrepareGraphMeasureMenus_PairMeasures()
@@ -439,6 +441,7 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
                     GraphControl.ChartArea.PlotArea.View3D.Elevation = Show3DElevation
                 End If
                 GraphControl.ChartArea.PlotArea.View3D.Rotation = Show3DRotation
+                GraphControl.ChartArea.PlotArea.View3D.Shading = Show3DShading
             Else
                 ' Turning 3D off zeroes the chart's view but keeps the stored depth, elevation and
                 ' rotation. Turning it back on restores them from the fields.
@@ -518,9 +521,8 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
         Set(ByVal Value As C1.Win.C1Chart.ShadingEnum)
             mvarShow3DShading = Value
 
-            ' Shading reaches the chart only here and only while Show3D is on. The Show3D setter
-            ' does not push shading, so a value set while 3D is off stays stored until this setter
-            ' runs again.
+            ' Shading reaches the chart only while Show3D is on. A value set while 3D is off stays
+            ' stored until the Show3D setter turns 3D on and applies it.
             If Show3D Then
                 GraphControl.ChartArea.PlotArea.View3D.Shading = Value
             End If
@@ -646,7 +648,7 @@ Partial Public Class CubePlayerStaticReportGraph2DSource
             If mvarShowPointValues <> value Then
                 mvarShowPointValues = value
 
-                If Not mvarIQueryGraphStyle.CPGraph2DSetting Is Nothing Then
+                If Not mvarIQueryGraphStyle Is Nothing AndAlso Not mvarIQueryGraphStyle.CPGraph2DSetting Is Nothing Then
                     If Not mvarIQueryGraphStyle.CPGraph2DSetting.CPGraph2DChartLabel Is Nothing Then
                         If Not mvarIQueryGraphStyle.CPGraph2DSetting.CPGraph2DChartLabel.CPGraph2DLabelProperty Is Nothing Then
                             ' The saved style's ShowLabels follows the data-values flag. This
