@@ -305,24 +305,24 @@ Namespace Controls.MSOlap80.InteropAdomd
 								If QueryStaticResult.QueryMeasures Is Nothing = True Then Exit Select
 								If QueryStaticResult.QueryMeasures.Count <= 0 Then Exit Select
 								' With measures on columns, each group spans QueryMeasures.Count
-								' columns. For example, 3 measures and point 2 give column 6, the
-								' group's first measure column.
+								' columns. For example, 3 measures and point 2 give column 6 after
+								' the fixed columns, the group's first measure column.
 								Select Case QueryStaticResult.MeasureAxisPosition
 									Case CONSTQueryMeasure.MeasureAxisPositionState.OnColumnsAxis
 
 										If menuSelectedMeasure.Tag Is Nothing = True Then
-											j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count
+											j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count + QueryStaticResult.ActualFixedColumnCount
 										Else
 											If menuSelectedMeasure.Tag.GetType Is GetType(QueryGraph2DAllMember) = True Then
 												sMeasureCaption = DirectCast(menuSelectedMeasure.Tag, QueryGraph2DAllMember).GraphName
 											Else
-												j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count
+												j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count + QueryStaticResult.ActualFixedColumnCount
 												' Exit Select leaves only the MeasureAxisPosition
 												' Select, so the cell lookup below still runs.
 												Exit Select
 											End If
 											If sMeasureCaption = "" Then
-												j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count
+												j = iPointIndex1 * QueryStaticResult.QueryMeasures.Count + QueryStaticResult.ActualFixedColumnCount
 											Else
 
 												Dim sQueryMeasureCaption As String
