@@ -185,7 +185,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 								QueryGraph2DAllMember.IsReferentnaLinija_High = QueryStaticResult.DoWeHave_Reference_Line_Graph_High
 
 								QueryGraph2DAllMember.InitialiseChart2d(Grid)
-							ElseIf elementWhatIsClicked.StartsWith("Y_REFERENCE_LINE") Then
+							ElseIf elementWhatIsClicked.StartsWith("Y_REFERENCE_LINE") AndAlso elementWhatIsClicked <> "Y_REFERENCE_LINE" Then
 								Dim frozenCols As Double = 0
 								Dim frozenColsNewvalue As Double = 0
 
