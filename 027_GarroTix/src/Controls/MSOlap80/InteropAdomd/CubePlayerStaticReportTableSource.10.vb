@@ -119,6 +119,7 @@ Partial Public Class CubePlayerStaticReportTableSource
         ' ends the handler.
         Dim Acs As C1.Win.C1FlexGrid.CellStyle = Me.GridQueryControl.GetCellStyle(mvarMouseRow, mvarMouseCol)
         If (Acs Is Nothing) Then
+            frmClrPicker.Dispose()
             Exit Sub
         End If
         frmClrPicker.cStyle = Acs
@@ -127,6 +128,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
         ' Create or retrieve a font object.
         myFont = New Font(Acs.Font.FontFamily, Acs.Font.Size, FontStyle.Bold Or FontStyle.Italic Or FontStyle.Strikeout)
+        myFont.Dispose()
 
         ' Only the exact flag combinations below are recognized. Any other combination, such as
         ' Bold with Underline or anything including Strikeout, leaves the check boxes as the
