@@ -163,8 +163,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
         ''' <summary>
-        ''' Keys are column indexes only, so with more than one fixed row the second row repeats a
-        ''' key and Dictionary.Add throws. Empty cells map to an empty string.
+        ''' Keys are column indexes only, so with more than one fixed row the value from the last
+        ''' header row is kept. Empty cells map to an empty string.
         ''' </summary>
         Public Function GetColumnTuples() As Dictionary(Of Integer, String)
             Dim ret As New Dictionary(Of Integer, String)
@@ -177,7 +177,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Else
                         userData = grid(row, col).ToString
                     End If
-                    ret.Add(col, userData)
+                    ret(col) = userData
 
                 Next
             Next
@@ -305,11 +305,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         allSelected = True
                                         WriteSingleMGconfig(marketcfg, newcfg, oRenderer.Configuration.Coordinates(0).Row, oRenderer.Configuration.Coordinates(0).ColName)
                                     Else
-                                        ' Answering No returns at once. Entries already written in
-                                        ' this pass stay in RenderAdditionalCfg but are not pushed
-                                        ' to IQueryTableStyle.
+                                        ' Answering No stops configuring further cells. Entries
+                                        ' already written in this pass are still pushed to
+                                        ' IQueryTableStyle and redrawn below.
                                         If MessageBox.Show(mg_allowed_types, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
-                                            Exit Sub
+                                            GoTo SaveSingleMGConfig
                                         End If
                                     End If
                                 End If
@@ -327,6 +327,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         cr = GridQueryControl.GetMergedRange(startRow, startCol)
                         oRenderer = MiniGraph.GetRenderer(cr.TopRow, cr.LeftCol)
                     End If
+                    If oRenderer Is Nothing Then Exit Sub
                     If oRenderer.Configuration.MiniGraphType <> MiniGraphType.None AndAlso oRenderer.Configuration.MiniGraphType <> MiniGraphType.SPARK_LINE Or _
                         (oRenderer.Configuration.MiniGraphType = MiniGraphType.SPARK_LINE AndAlso newcfg.StartsWith("TYPE=DATA_BAR")) Then
 
@@ -341,7 +342,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     End If
                 End If
 
-
+SaveSingleMGConfig:
                 ' Stores the flag and both maps in the table style, then redraws the mini graphs
                 ' so the new setting shows.
                 If allSelected Then
@@ -506,9 +507,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 oRenderer = MiniGraph.GetRenderer(j, jj)
                                 If oRenderer IsNot Nothing Then
                                     Dim edited_cfg_key As String = ""
-                                    ' The key is the grid row and numeric column index, e.g. row 5
-                                    ' and column 3 give "5;3".
-                                    edited_cfg_key = j.ToString & ";" & jj.ToString
+                                    ' The key is the first coordinate's row and column name,
+                                    ' e.g. row 7, column "Sales" gives "7;Sales".
+                                    edited_cfg_key = oRenderer.Configuration.Coordinates(0).Row.ToString & ";" & oRenderer.Configuration.Coordinates(0).ColName.ToString
                                     allSelected = True
                                     If RenderAdditionalCfg.ContainsKey(edited_cfg_key) Then
                                         RenderAdditionalCfg.Remove(edited_cfg_key)
@@ -527,7 +528,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     oRenderer = MiniGraph.GetRenderer(startRow, startCol)
                     If oRenderer IsNot Nothing Then
                         Dim edited_cfg_key As String = ""
-                        edited_cfg_key = startRow.ToString & ";" & startCol.ToString
+                        edited_cfg_key = oRenderer.Configuration.Coordinates(0).Row.ToString & ";" & oRenderer.Configuration.Coordinates(0).ColName.ToString
                         allSelected = True
                         If RenderAdditionalCfg.ContainsKey(edited_cfg_key) Then
                             RenderAdditionalCfg.Remove(edited_cfg_key)
