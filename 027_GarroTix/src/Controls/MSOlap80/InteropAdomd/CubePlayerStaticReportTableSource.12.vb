@@ -488,14 +488,14 @@ Partial Public Class CubePlayerStaticReportTableSource
                         r.Configuration.SetValue("legend_labels", pStringArrayLegend)
 
                         ' measureMaxValue only rises, to the largest column total at least.
-                        ' pCalculatedValue is reset for each column, so renderer_min ends as the
-                        ' last column's total when that is negative, else 0.
+                        ' pCalculatedValue is reset once before the columns, so renderer_min ends
+                        ' as the smallest column total when that is negative, else 0.
                         If pIsStacked = True Then
                             'search for the absolute max value
 
+                            pCalculatedValue = 0
                             For pColCntr = 0 To pColCnt
                                 Dim pBarSumValue As Double = 0
-                                pCalculatedValue = 0
                                 For pRowCntr = 0 To pRowCnt
                                     pRenderCellValue = r.Configuration.ValuesY(pRowCntr, pColCntr)
                                     pBarSumValue = pBarSumValue + pRenderCellValue
@@ -735,6 +735,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                                         ' collected for that measure in the first loop, so their
                                         ' charts share one scale.
                                         measureMaxValue = pCurrentMeasureAbsoluteMax.Item(tRenderer.Configuration.GetValue(Of String)("measure"))
+                                        measureMinValue = tRendererAbsMinValue
 
                                         tRenderer.Configuration.SetValue("max_value", measureMaxValue * 1.1)
 
