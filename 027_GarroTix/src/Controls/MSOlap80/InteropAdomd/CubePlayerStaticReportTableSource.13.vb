@@ -163,7 +163,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If (Me.QueryStaticResult IsNot Nothing) Then
                     Return Me.QueryStaticResult.FixedColumnCount
                 Else
-                    Return Me.QueryStaticResult.FixedColumnCount
+                    Return 0
                 End If
 
             End Get
