@@ -352,6 +352,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                 Catch ex As Exception
 
                 End Try
+                If Not Istina Then foundMeasure = Nothing
             End If
         End If
 
@@ -390,6 +391,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                 Catch ex As Exception
 
                 End Try
+                If Not Istina Then foundMeasure = Nothing
             End If
         End If
         If foundMeasure Is Nothing AndAlso Me.mvarMouseCol >= Me.QueryStaticResult.FixedColumnCount Then
