@@ -110,6 +110,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' Check popup menu
                     If PopupMenu Is Nothing Then Exit Sub
                     If PopupMenu.Items.Count <= 0 Then Exit Sub
+                    If QueryStaticResult Is Nothing Then Exit Sub
 
                     ' Remove all menu command items
                     PopupMenu.Items.Clear()
@@ -147,13 +148,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If mvarMouseCol >= QueryStaticResult.FixedColumnCount AndAlso _
                                     mvarMouseRow >= QueryStaticResult.FixedRowCount Then
 
-                                ' Finds the measure of the clicked cell. Exit For leaves qm on the
+                                ' Finds the measure of the clicked cell. qm is set only on a
                                 ' match, and qm becomes the Tag of the measure format entry. When
-                                ' the cell holds something else, qm is not assigned here.
+                                ' no measure matches or the cell holds something else, qm is not
+                                ' assigned here.
                                 If gr.GetUserData(mvarMouseRow, mvarMouseCol).GetType Is GetType(QueryStaticReportCell) Then
                                     With CType(gr.GetUserData(mvarMouseRow, mvarMouseCol), QueryStaticReportCell)
-                                        For Each qm In QueryStaticResult.QueryMeasures
-                                            If qm.MeasureName = .CellMeasure Then
+                                        For Each measureItem As QueryMeasure In QueryStaticResult.QueryMeasures
+                                            If measureItem.MeasureName = .CellMeasure Then
+                                                qm = measureItem
                                                 Exit For
                                             End If
                                         Next
@@ -485,17 +488,17 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         ' DATA CELLS
                         If mvarMouseCol >= QueryStaticResult.FixedColumnCount AndAlso _
-                           mvarMouseCol < QueryStaticResult.ColumnCount + QueryStaticResult.SumColumnCount AndAlso _
+                           mvarMouseCol < QueryStaticResult.FixedColumnCount + QueryStaticResult.ColumnCount + QueryStaticResult.SumColumnCount AndAlso _
                            mvarMouseRow < QueryStaticResult.FixedRowCount Then
                             doWeHaveCOL_HEADER = True
                         ElseIf mvarMouseCol < QueryStaticResult.FixedColumnCount AndAlso _
                                mvarMouseRow >= QueryStaticResult.FixedRowCount AndAlso _
-                               mvarMouseRow < QueryStaticResult.RowCount + QueryStaticResult.SumRowCount Then
+                               mvarMouseRow < QueryStaticResult.FixedRowCount + QueryStaticResult.RowCount + QueryStaticResult.SumRowCount Then
                             doWeHaveROW_HEADER = True
                         ElseIf mvarMouseCol >= QueryStaticResult.FixedColumnCount AndAlso _
-                                  mvarMouseCol < QueryStaticResult.ColumnCount + QueryStaticResult.SumColumnCount AndAlso _
+                                  mvarMouseCol < QueryStaticResult.FixedColumnCount + QueryStaticResult.ColumnCount + QueryStaticResult.SumColumnCount AndAlso _
                                   mvarMouseRow >= QueryStaticResult.FixedRowCount AndAlso _
-                                  mvarMouseRow < QueryStaticResult.RowCount + QueryStaticResult.SumRowCount Then
+                                  mvarMouseRow < QueryStaticResult.FixedRowCount + QueryStaticResult.RowCount + QueryStaticResult.SumRowCount Then
                             doWeHaveCELL = True
                         End If
 
