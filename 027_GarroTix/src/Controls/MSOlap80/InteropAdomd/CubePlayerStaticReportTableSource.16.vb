@@ -350,6 +350,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                 Call CheckForNotes()
                 Call CheckForNotes()
             Catch Ex As Exception
+                MessageBox.Show("OnNotes - CPTS" & vbCrLf & Ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
     End Sub
