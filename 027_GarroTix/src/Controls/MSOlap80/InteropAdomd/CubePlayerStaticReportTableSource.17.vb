@@ -89,13 +89,15 @@ Namespace Controls.MSOlap80.InteropAdomd
    mydialog = Nothing
 
    ' These settings are saved even when the dialog was cancelled, and UserGroupsHierarchy is
-   ' pointed at this hierarchy in either case.
+   ' pointed at this hierarchy only when the dialog returns groups.
    IQueryTableStyle.SetValue("DoIHaveUserGroups", QueryStaticResult.DoIHaveUserGroups)
    IQueryTableStyle.SetValue("UserGroupsName", QueryStaticResult.UserGroupsName)
    IQueryTableStyle.SetValue("UserGroupsCollection", QueryStaticResult.UserGroupsCollection)
 
-   QueryStaticResult.UserGroupsHierarchy = ModelHierarchy.HierarchyUniqueName
-   IQueryTableStyle.SetValue("UserGroupsHierarchy", QueryStaticResult.UserGroupsHierarchy)
+   If DoIHave Then
+    QueryStaticResult.UserGroupsHierarchy = ModelHierarchy.HierarchyUniqueName
+    IQueryTableStyle.SetValue("UserGroupsHierarchy", QueryStaticResult.UserGroupsHierarchy)
+   End If
 
    Select Case True
     ' The empty branch leaves the collection untouched when groups are off or the group number is
@@ -463,13 +465,13 @@ Namespace Controls.MSOlap80.InteropAdomd
     Case ResultsMode = QueryContext.GridResultsModeEnum.ComparativeResults
      If Not QueryStaticResult Is Nothing Then
       QueryStaticResult.DoIHaveColNumbers = False
-      IQueryTableStyle.SetValue("DoIHaveRowNumbers", QueryStaticResult.DoIHaveColNumbers)
+      IQueryTableStyle.SetValue("DoIHaveColNumbers", QueryStaticResult.DoIHaveColNumbers)
      End If
    End Select
 
-   ' Row 0 and column 0 are removed, and the fixed counts in both the result and the grid each
-   ' drop by one.
-   GridQueryControl.Cols.Remove(idxcol)
+   ' Row 0 and column 0 (column 1 when pivoted) are removed, and the fixed counts in both the
+   ' result and the grid each drop by one.
+   GridQueryControl.Cols.Remove(If(mvarDisplayMode = QueryContext.DisplayModeEnum.TwoDimensionalGridPivoted, 1, idxcol))
    GridQueryControl.Rows.Remove(idxcol)
    QueryStaticResult.FixedRowCount -= 1
    QueryStaticResult.FixedColumnCount -= 1
