@@ -389,6 +389,7 @@ Partial Public Class CubePlayerStaticReportTableSource
         ' items are serialized, a count of 0 means nothing is written back.
         QueryStaticResult.DoIHaveSubtotalsColumnsType = False
         QueryStaticResult.SubtotalsColumnsTypeNumber = 0
+        QueryStaticResult.SubTotalsColTypes.Clear()
         IQueryTableStyle.SetValue("bDoIHaveSubtotalsColumnsType", QueryStaticResult.DoIHaveSubtotalsColumnsType)
         IQueryTableStyle.SetValue("iSubtotalsColumnsTypeNumber", QueryStaticResult.SubtotalsColumnsTypeNumber)
         Try
