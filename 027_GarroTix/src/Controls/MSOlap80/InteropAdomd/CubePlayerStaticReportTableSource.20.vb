@@ -128,7 +128,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                                         ' matched. This keeps the member objects in step with the
                                         ' hidden grid column.
                                         For rowFill As Integer = 0 To gridQuery.Rows.Fixed - 1
-                                            If (gridQuery.GetUserData(rowFill, col).GetType().Equals(GetType(Solutions.QueryStaticReportMember))) Then
+                                            If (gridQuery.GetUserData(rowFill, col) IsNot Nothing AndAlso gridQuery.GetUserData(rowFill, col).GetType().Equals(GetType(Solutions.QueryStaticReportMember))) Then
                                                 DirectCast(gridQuery.GetUserData(rowFill, col), Solutions.QueryStaticReportMember).Visible = False
                                             End If
                                         Next
@@ -189,7 +189,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                                             ' Every member in the fixed columns of the matched row
                                             ' is flagged invisible, in step with the hidden grid
                                             ' row.
-                                            If (gridQuery.GetUserData(row, colFill).GetType().Equals(GetType(Solutions.QueryStaticReportMember))) Then
+                                            If (gridQuery.GetUserData(row, colFill) IsNot Nothing AndAlso gridQuery.GetUserData(row, colFill).GetType().Equals(GetType(Solutions.QueryStaticReportMember))) Then
                                                 DirectCast(gridQuery.GetUserData(row, colFill), Solutions.QueryStaticReportMember).Visible = False
                                             End If
                                         Next
