@@ -140,6 +140,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
             With GridQueryResults
                 .BeginUpdate()
+                Try
                 Dim DataStyleAkoJeOveridanoAliTriGaNePromjeni_InAcase As String
                 ' The current DataStyle string is read here, before the loop below clears every
                 ' non-measure style. Moving this after the loop would capture an empty style.
@@ -245,7 +246,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                                 aCellStyle.ParseString(DataStyleString)
                                 If aCellStyle.Name.Contains("_MINIMUM") Then
                                     aCellStyle.BackColor = aMeasure.MinimumBackColor
-                                    aCellStyle.ForeColor = aMeasure.MaximumForeColor
+                                    aCellStyle.ForeColor = aMeasure.MinimumForeColor
                                 ElseIf aCellStyle.Name.Contains("_MAXIMUM") Then
                                     aCellStyle.BackColor = aMeasure.MaximumBackColor
                                     aCellStyle.ForeColor = aMeasure.MaximumForeColor
@@ -264,10 +265,13 @@ Partial Public Class CubePlayerStaticReportTableSource
                 ' together with the new styles. It is keyed on the preset's ItemName.
                 SetTableStyleTransparent(MyTableStyle.ItemName)
 
-                .EndUpdate()
+                Finally
+                    .EndUpdate()
+                End Try
             End With
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
