@@ -340,7 +340,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 									CS.ParseString(DataStringStyle)
 									If CS.Name.Contains("_MINIMUM") Then
 										CS.BackColor = QueryMeasure.MinimumBackColor
-										CS.ForeColor = QueryMeasure.MaximumForeColor
+										CS.ForeColor = QueryMeasure.MinimumForeColor
 									ElseIf CS.Name.Contains("_MAXIMUM") Then
 										CS.BackColor = QueryMeasure.MaximumBackColor
 										CS.ForeColor = QueryMeasure.MaximumForeColor
@@ -365,7 +365,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 				End With
 
 			Catch ex As Exception
-
+				System.Diagnostics.Trace.TraceError(ex.ToString())
+				GridQueryResults.Redraw = True
 			End Try
 			' Runs even when applying the styles failed, because it is outside the Try.
 			SetTableExtendedTableProperties_Apply_On_CPTS()
