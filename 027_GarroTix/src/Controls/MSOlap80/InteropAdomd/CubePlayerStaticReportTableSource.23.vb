@@ -176,15 +176,18 @@ Namespace Controls.MSOlap80.InteropAdomd
             Try
                 If malavyiz Then
                     Dim IQueryGraphStyle As IQueryGraphStyle = IQueryTableStyle
-                    If Not QueryStaticResult.QueryGraph2DAllMembers Is Nothing And QueryStaticResult.QueryGraph2DAllMembers.Count >= 1 Then
+                    If Not QueryStaticResult.QueryGraph2DAllMembers Is Nothing AndAlso QueryStaticResult.QueryGraph2DAllMembers.Count >= 1 Then
                         ' A LastMeasure given as a unique name, checked case-insensitively for the
                         ' "[MEASURES].[" prefix, is looked up by key. Any other value is matched
                         ' against GraphName.
                         If IQueryGraphStyle.LastMeasure.ToUpper.StartsWith("[MEASURES].[") Then
                             QueryGraph1 = QueryStaticResult.QueryGraph2DAllMembers(IQueryGraphStyle.LastMeasure)
                         Else
-                            For Each QueryGraph1 In QueryStaticResult.QueryGraph2DAllMembers
-                                If QueryGraph1.GraphName = IQueryGraphStyle.LastMeasure Then Exit For
+                            For Each graphItem As QueryContext.QueryGraph2DAllMember In QueryStaticResult.QueryGraph2DAllMembers
+                                If graphItem.GraphName = IQueryGraphStyle.LastMeasure Then
+                                    QueryGraph1 = graphItem
+                                    Exit For
+                                End If
                             Next
                         End If
                         If Not QueryGraph1 Is Nothing Then
@@ -553,11 +556,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                     e.DrawCell(C1.Win.C1FlexGrid.DrawCellFlags.All)
 
                     ' Use of ImageAttributes to keep fushia transparent
-                    Dim transImg As New ImageAttributes()
-                    transImg.SetColorKey(Color.Fuchsia, Color.Fuchsia)
+                    Using transImg As New ImageAttributes()
+                        transImg.SetColorKey(Color.Fuchsia, Color.Fuchsia)
 
-                    ' Do the drawing
-                    g.DrawImage(image1, New Rectangle(pt, image1.Size), 0, 0, image1.Width, image1.Height, GraphicsUnit.Pixel, transImg)
+                        ' Do the drawing
+                        g.DrawImage(image1, New Rectangle(pt, image1.Size), 0, 0, image1.Width, image1.Height, GraphicsUnit.Pixel, transImg)
+                    End Using
 
                     ' Tell the grid not to draw the cell
                     e.Handled = True
@@ -635,7 +639,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
                 For oszlopind = 0 To QueryStaticResult.FixedColumnCount - 1
-                    If Not GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount, oszlopind) Is Nothing Then
+                    If Not GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind) Is Nothing Then
                         If CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), Object).GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHierarchy) Then
 
                             szovegcsere = CType(GridQueryControl.GetUserData(QueryStaticResult.FixedRowCount - 1, oszlopind), QueryStaticReportHierarchy).HierarchyUniqueName
