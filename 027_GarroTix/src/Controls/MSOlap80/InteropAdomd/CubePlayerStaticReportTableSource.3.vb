@@ -429,6 +429,8 @@ Partial Public Class CubePlayerStaticReportTableSource
                 ' the next call, which checks the next style string.
                 GridQueryResults.Styles.Remove(MyStyle)
                 Return True
+            Else
+                GridQueryResults.Styles.Remove(MyStyle)
             End If
         Catch Ex As Exception
             ' MyStyle is still Nothing if Add itself threw, so there is no entry to remove in that
