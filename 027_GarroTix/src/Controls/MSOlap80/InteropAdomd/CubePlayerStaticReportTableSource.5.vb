@@ -59,11 +59,13 @@ Partial Public Class CubePlayerStaticReportTableSource
                             ' unique name with the exception item name.
                             If Measure.MeasureName.Equals(QueryExcp.ItemUniqueName) Then
                                 Try
+                                    ExcpStyleMax = Nothing
                                     ExcpStyleMax = GridQueryResults.Styles.Add(Measure.MeasureCaption & "_MAXIMUM")
-                                    ' A style string that does not parse ends the whole method, so
-                                    ' any exceptions after it are never applied.
+                                    ' A style string that does not parse skips this measure; the
+                                    ' exceptions after it are still applied.
                                     If ExcpStyleMax.ParseString(QueryExcp.MaxStyle) = False Then
-                                        Exit Sub
+                                        GridQueryResults.Styles.Remove(ExcpStyleMax)
+                                        Continue For
                                     End If
                                 Catch ex As Exception
                                     ' Only a style already added to the grid is removed, so no
@@ -74,9 +76,11 @@ Partial Public Class CubePlayerStaticReportTableSource
                                     Exit Sub
                                 End Try
                                 Try
+                                    ExcpStyleMin = Nothing
                                     ExcpStyleMin = GridQueryResults.Styles.Add(Measure.MeasureCaption & "_MINIMUM")
                                     If ExcpStyleMin.ParseString(QueryExcp.MinStyle) = False Then
-                                        Exit Sub
+                                        GridQueryResults.Styles.Remove(ExcpStyleMin)
+                                        Continue For
                                     End If
                                 Catch ex As Exception
                                     If Not ExcpStyleMin Is Nothing Then
@@ -101,6 +105,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                     End If
                 Next
             Catch ex As Exception
+                GarroTix.Utility.Ostalo.E(ex)
             End Try
         End If
     End Sub
@@ -198,7 +203,7 @@ Partial Public Class CubePlayerStaticReportTableSource
                     ' The fixed header rows are searched for the row whose last non-sum column
                     ' carries a measures member. Only the first such row is used.
                     If GridQueryControl.Rows.Fixed > 0 Then
-                        For Index = 0 To GridQueryControl.Rows.Fixed
+                        For Index = 0 To GridQueryControl.Rows.Fixed - 1
                             ValueTag = GridQueryControl.GetUserData(Index, GridQueryControl.Cols.Count - 1 - QueryStaticResult.SumColumnCount)
                             uniquename = Nothing
                             If TypeOf ValueTag Is Microsoft.AnalysisServices.AdomdClient.Member Then
