@@ -1407,6 +1407,7 @@ qqq:
 
                     OnPropertyChanged(CubePlayerStaticReportBaseSource.PropertyEnum.MiniGraphDependency, "!70;100;" & My.Resources.CubePlayerLocalization.Z0029_SIZING_COLUMNS)
                 End If
+                oGraphics.Dispose()
 
                 For Each qm As QueryMeasure In QueryStaticResult.QueryMeasures
 
@@ -1473,9 +1474,10 @@ qqq:
 
             Catch ex As Exception
 
-                ' Any failure above ends here and skips every remaining step, including setting
-                ' Redraw back to True.
+                ' Any failure above ends here and skips every remaining step. Redraw is still
+                ' set back to True so the grid repaints.
                 Ostalo.E(ex)
+                GridQueryControl.Redraw = True
 
             End Try
 
