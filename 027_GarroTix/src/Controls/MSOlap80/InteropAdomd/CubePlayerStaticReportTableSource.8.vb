@@ -98,10 +98,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                             Dim arrsPosToKeepMember As List(Of String) = MeasureMap(MeasureName)
 
                             For Each strPosToKeepMember As String In arrsPosToKeepMember
-                                ' Dictionary.Add throws if a column name appears twice. The outer
-                                ' Catch then hands the error to Ostalo.E and nothing after this
-                                ' point runs.
-                                MeasureNameReportRow.Add(strPosToKeepMember, MeasureName)
+                                ' A column name that appears again keeps the measure written
+                                ' last for it.
+                                MeasureNameReportRow(strPosToKeepMember) = MeasureName
 
                             Next strPosToKeepMember
                         Next
@@ -655,13 +654,18 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                         If MeasureNameEnum_MeasureDisplayType.ContainsKey(currentMeasureNem) Then
                                             If Not MeasureNameEnum_MeasureDisplayType(currentMeasureNem).MergeColumns Then
-                                                ' Continue For skips the bookkeeping at the end of
-                                                ' the block. StartColOffset, currentMemberName and
-                                                ' PreviousMeasureName therefore stay at the start of
-                                                ' the unmerged block.
+                                                ' The bookkeeping at the end of the block is done
+                                                ' here before Continue For, so the next block starts
+                                                ' at this column.
+                                                StartColOffset = col
+                                                currentMemberName = nextMeasureName
+                                                PreviousMeasureName = currentMeasureName
                                                 Continue For
                                             End If
                                         Else
+                                            StartColOffset = col
+                                            currentMemberName = nextMeasureName
+                                            PreviousMeasureName = currentMeasureName
                                             Continue For
                                         End If
 
@@ -1356,6 +1360,7 @@ Startlinija:
                         OnPropertyChanged(CubePlayerStaticReportBaseSource.PropertyEnum.WaitForm, "!90;100;" & My.Resources.CubePlayerLocalization.Z0029_SIZING_COLUMNS)
                     End If
 
+                    mincgraf.Dispose()
                     OnPropertyChanged(CubePlayerStaticReportBaseSource.PropertyEnum.WaitForm, "!100;100;" & My.Resources.CubePlayerLocalization.Z0029_TABLE)
 
 
@@ -1412,6 +1417,7 @@ Startlinija:
                     OnPropertyChanged(CubePlayerStaticReportBaseSource.PropertyEnum.WaitForm, Nothing)
                 End With
             Catch ex As Exception
+                GridQueryControl.Redraw = True
                 Ostalo.E(ex)
 
             End Try
