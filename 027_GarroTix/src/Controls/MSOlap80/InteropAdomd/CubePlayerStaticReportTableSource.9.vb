@@ -306,14 +306,15 @@ Partial Public Class CubePlayerStaticReportTableSource
 
                 ' The measure is looked up by name in the result, so the result's own object is
                 ' the one given the new format, not the object on the menu tag.
-                For Each QueryMeasure In QueryStaticResult.QueryMeasures
-                    If (MenuMeasure.MeasureName = QueryMeasure.MeasureName) Then
+                For Each ResultMeasure As Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In QueryStaticResult.QueryMeasures
+                    If (MenuMeasure.MeasureName = ResultMeasure.MeasureName) Then
+                        QueryMeasure = ResultMeasure
                         Exit For
                     End If
                 Next
         End Select
 
-        ' Still Nothing when the tag is not a QueryMeasure or QueryMeasures is empty.
+        ' Still Nothing when the tag is not a QueryMeasure or no result measure has its name.
         If (QueryMeasure Is Nothing) Then Exit Sub
 
         FormatString = ""
@@ -375,7 +376,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
             IfMiniGraphActive()
         Catch ex As Exception
-
+            GridQueryControl.Redraw = True
         End Try
 
         ' Returns the cursor to the column that was current when the menu opened.
@@ -488,7 +489,7 @@ Partial Public Class CubePlayerStaticReportTableSource
         ActiveHierarchy = ""
 
         IQueryTableStyle.SetValue("DoIHaveMergedRowsMode", False)
-        QueryStaticResult.DoIHierarchyChangedCaption = False
+        QueryStaticResult.DoIHaveMergedRowsMode = False
         ' Unmerging rebuilds the grid through DisplayCellSet.
         DisplayCellSet()
         GridQueryControl.Refresh()
