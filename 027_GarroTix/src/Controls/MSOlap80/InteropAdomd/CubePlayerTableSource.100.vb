@@ -58,7 +58,6 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim tempmenu As ToolStripMenuItem
             result = New ToolStripMenuItem("Merge hierarchies")
             result.Tag = menuHierarchy
-            result.DropDownItems.Add(result)
 
             tempmenu = New ToolStripMenuItem("Merge", Nothing, New EventHandler(AddressOf OnMergeRowsMode))
             tempmenu.Tag = menuHierarchy
