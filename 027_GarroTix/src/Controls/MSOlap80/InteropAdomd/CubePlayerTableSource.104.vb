@@ -75,7 +75,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         MyQuery = MyQuery & "SELECT|"
         If QueryTableResult.IsNonEmptyDefinedOnColumn Then MyQuery = MyQuery & "NON EMPTY|"
-        MyQuery = MyQuery & RowAckSet
+        MyQuery = MyQuery & RowAckSet & "|"
         If RowAckDimensionPropertySet <> "" Then
           MyQuery = MyQuery & "DIMENSION PROPERTIES|"
           MyQuery = MyQuery & RowAckDimensionPropertySet & "|"
@@ -255,7 +255,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         MyQuery = MyQuery & "SELECT|"
         If QueryTableResult.IsNonEmptyDefinedOnColumn Then MyQuery = MyQuery & "NON EMPTY|"
-        MyQuery = MyQuery & RowAckSet
+        MyQuery = MyQuery & RowAckSet & "|"
         If RowAckDimensionPropertySet <> "" Then
           MyQuery = MyQuery & "DIMENSION PROPERTIES|"
           MyQuery = MyQuery & RowAckDimensionPropertySet & "|"
