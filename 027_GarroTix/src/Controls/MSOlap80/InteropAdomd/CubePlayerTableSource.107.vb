@@ -38,10 +38,11 @@ Partial Public Class CubePlayerTableSource
         oCell = CType(ToolItem.Tag, Cell)
         Dim myFastMeasure As QueryMeasure = Nothing
         Try
-            ' A failing lookup is swallowed and leaves the measure as Nothing, so the click
-            ' silently does nothing.
+            ' A failing lookup is logged and leaves the measure as Nothing, so the click
+            ' does nothing.
             myFastMeasure = QueryTableResult.GetFastQueryMeasure(GridQueryControl, Me.mvarMouseRow, Me.mvarMouseCol)
         Catch ex As Exception
+            Global.GarroTix.Orion.Utility.E(ex)
         End Try
         If myFastMeasure Is Nothing Then
             Me.Cursor = Cursors.Default
@@ -77,7 +78,7 @@ Partial Public Class CubePlayerTableSource
             If QueryTableResult.IsNonEmptyDefinedOnColumn = True Then
                 mDesignerElements &= "NON EMPTY" & "|"
             End If
-            mDesignerElements &= ColumnsNoPropertiesValues
+            mDesignerElements &= ColumnsNoPropertiesValues & "|"
             If ColumnsPropertiesValues <> "" Then
                 mDesignerElements &= "DIMENSION PROPERTIES" & "|"
                 mDesignerElements &= ColumnsPropertiesValues & "|"
@@ -195,14 +196,15 @@ Partial Public Class CubePlayerTableSource
             End If
 
         End If
-        ' The designer path runs even when no query text was built, for example when there is no
-        ' column axis. In that case it receives empty elements and an empty value.
+        ' When no query text was built, for example when there is no column axis, the designer
+        ' path sends nothing.
         Me.CheckForDesigner()
         If Me.IsItDesigner = True Then
             Try
                 ' The flag is cleared before the call, so it is reset even if DesignerCommandClick
                 ' throws.
                 Me.IsItDesigner = False
+                If mDesignerElements = "" Then Exit Sub
                 If OperationType = " <= " Then
                     Me.DesignerCommandClick(sender, Nothing, "IsolateMin", False, mAlphaElements & "||€OPERATOR€" & OperationType & "||€VALUE€" & mStringValue, Nothing, "44", "", Nothing, Nothing)
                 Else
@@ -265,6 +267,7 @@ Partial Public Class CubePlayerTableSource
         Try
             myFastMeasure = QueryTableResult.GetFastQueryMeasure(GridQueryControl, Me.mvarMouseRow, Me.mvarMouseCol)
         Catch ex As Exception
+            Global.GarroTix.Orion.Utility.E(ex)
         End Try
         If myFastMeasure Is Nothing Then
             Exit Sub
@@ -326,7 +329,7 @@ Partial Public Class CubePlayerTableSource
             If QueryTableResult.IsNonEmptyDefinedOnColumn = True Then
                 mDesignerElements &= "NON EMPTY" & "|"
             End If
-            mDesignerElements &= ColumnsNoPropertiesValues
+            mDesignerElements &= ColumnsNoPropertiesValues & "|"
             If ColumnsPropertiesValues <> "" Then
                 mDesignerElements &= "DIMENSION PROPERTIES" & "|"
                 mDesignerElements &= ColumnsPropertiesValues & "|"
