@@ -78,7 +78,7 @@ Partial Public Class CubePlayerTableSource
             mdx = mdx & "SELECT|"
             If QueryTableResult.IsNonEmptyDefinedOnColumn Then mdx = mdx & "NON EMPTY|"
 
-            mdx = mdx & ColumnsAxisNoProps
+            mdx = mdx & ColumnsAxisNoProps & "|"
 
             If propA <> "" Then
                 mdx = mdx & "DIMENSION PROPERTIES|"
