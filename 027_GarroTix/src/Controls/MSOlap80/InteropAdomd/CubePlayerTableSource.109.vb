@@ -2073,13 +2073,12 @@ Partial Public Class CubePlayerTableSource
                     PopupMenu.Items.Add(menuFilter)
                     PopupMenu.Items.Add(menuIsolate)
                     'copy special menu is a special case because row withot column cannot have it!
-                    If Me.AllowCopySpecial AndAlso Not ((Me.QueryTableResult.CPColumnQueryHierarchies.Count > 0) AndAlso (Me.QueryTableResult.CPRowQueryHierarchies.Count > 0)) Then
+                    If Me.AllowCopySpecial AndAlso Not ((Me.QueryTableResult.CPColumnQueryHierarchies.Count > 0) AndAlso (Me.QueryTableResult.CPRowQueryHierarchies.Count = 0)) Then
                         ' 20170320 - formatting does not work correctly for a column only cell 
                         ' Anyway there is no good sense to make such a copy for column only case 
                         PopupMenu.Items.Add(New ToolStripSeparator)
-                        ' Copy and paste are offered only when at least one axis has no
-                        ' hierarchies. A cell with both row and column hierarchies never gets
-                        ' them.
+                        ' Copy and paste are not offered for a column-only cell, one with
+                        ' column hierarchies but no row hierarchies.
                         PopupMenu.Items.Add(menuCopyAndPaste)
                         menuCopyAndPaste.DropDownItems.Add(menuCopySpecial)
                         menuCopyAndPaste.DropDownItems.Add(MenuPasteMember)
@@ -2300,9 +2299,9 @@ Partial Public Class CubePlayerTableSource
                         Dim nMeasureNo As Integer
                         ' A calculated measure jumps straight to the grouping part, so it gets
                         ' neither drill-through nor run-action items. The match is on the member's
-                        ' Name, not its UniqueName.
+                        ' UniqueName, ignoring case.
                         For nMeasureNo = 0 To QueryTableResult.QueryMeasures.Count - 1
-                            If QueryTableResult.QueryMeasures.Item(nMeasureNo).MeasureName = MyCurrentParserMember.Name Then
+                            If QueryTableResult.QueryMeasures.Item(nMeasureNo).MeasureName.ToUpper.Equals(MyCurrentParserMember.UniqueName.ToUpper) Then
                                 If QueryTableResult.QueryMeasures.Item(nMeasureNo).IsCalculated Then
                                     GoTo SkipDrillThrough
                                 End If
