@@ -261,6 +261,7 @@ Partial Public Class CubePlayerTableSource
             MyQueryTableResult.ExtractRowDimensions(MyStrings, True)
             MyMdx = MyQueryTableResult.GetInsertDimensionMdx(MyHeirarchy, MyStrings, MyMeasureList, MySetMDX, TableAxisIndexEnum.RowsAxis, False, True)
             MyMdx = CommonRoutines.OptimizeMdxCommand(MyMdx)
+            If MyQueryTableResult.CellPropertiesClause <> "" Then MyMdx &= ControlChars.NewLine & ControlChars.NewLine & "CELL PROPERTIES" & ControlChars.NewLine & MyQueryTableResult.CellPropertiesClause
             If mvarQueryInternalBase IsNot Nothing Then mvarQueryInternalBase = Nothing
             mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.CustomFunction)
             mvarQueryInternalBase.ShortName = "Percent to Column Parent"
@@ -292,9 +293,9 @@ Partial Public Class CubePlayerTableSource
         Dim MyNewCaption As String = MyCaption
         If qtr Is Nothing Then qtr = QueryTableResult
         ' Check Exists
-        If QueryTableResult.QueryMeasures.Item("[Measures].[" & MyNewCaption & "]") Is Nothing Then Return MyNewCaption
+        If qtr.QueryMeasures.Item("[Measures].[" & MyNewCaption & "]") Is Nothing Then Return MyNewCaption
         For MySuffixID = 1 To 100000
-            If QueryTableResult.QueryMeasures.Item("[Measures].[" & MyNewCaption & " " & MySuffixID.ToString & "]") Is Nothing Then Return MyNewCaption & " " & MySuffixID.ToString
+            If qtr.QueryMeasures.Item("[Measures].[" & MyNewCaption & " " & MySuffixID.ToString & "]") Is Nothing Then Return MyNewCaption & " " & MySuffixID.ToString
         Next
         Return MyNewCaption
     End Function
@@ -491,6 +492,7 @@ Partial Public Class CubePlayerTableSource
             CPAsynQuery.ExecuteQuery(mvarAdomdConnector)
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
