@@ -92,6 +92,7 @@ Partial Public Class CubePlayerTableSource
                         ' dialog. The grid is then cleared so no earlier table stays visible
                         ' beside the scalar.
                         dlg.Close()
+                        dlg.Dispose()
                         dlg = Nothing
                         Me.Refresh()
                         GridHelperClass.ClearGrid(GridQueryResults)
@@ -147,11 +148,11 @@ Partial Public Class CubePlayerTableSource
                     ' Failures reading the execution time or storing the cell set are swallowed,
                     ' so threshold restoring still runs.
                     Try
-                        mvarQueryExecutionTime = CPAsynQuery.QueryExecutionTime
-
                         ' The field and the result holder refer to the same cell set object.
                         mvarCellSet = MyCellSet
                         mvarQueryTableResult.CellSet = MyCellSet
+
+                        mvarQueryExecutionTime = CPAsynQuery.QueryExecutionTime
 
                     Catch ex As Exception
 
@@ -253,12 +254,12 @@ Partial Public Class CubePlayerTableSource
                     If MyIsIternalQuery AndAlso Not (mvarQueryHistories Is Nothing) Then
 
                         Dim MyQuery As QueryHistory
+                        mvarQueryExecutionTime = CPAsynQuery.QueryExecutionTime
                         If Not (mvarQueryInternalBase Is Nothing) Then
 
                             MyQuery = New QueryHistory(mvarQueryHistories.Parent, mvarQueryInternalBase.InternalDrillType)
                             MyQuery.QueryDisplayTime = QueryTableResult.QueryDisplayTime
-                            ' Nothing on this empty path updates mvarQueryExecutionTime, so it
-                            ' holds whatever value was last stored.
+                            ' mvarQueryExecutionTime holds the time read from this query above.
                             MyQuery.QueryExecutionTime = mvarQueryExecutionTime
                             MyQuery.QueryParseTime = QueryTableResult.QueryParseTime
                             ' No data or grid was prepared for an empty result, so both times are
@@ -306,7 +307,7 @@ Partial Public Class CubePlayerTableSource
 
     ''' <summary>
     ''' Dispatches notifications from the async query. Anything that throws, including a value that
-    ''' is not a PropertyEnum, ends in the empty Catch.
+    ''' is not a PropertyEnum, ends in the Catch, which passes it to Utility.E.
     ''' </summary>
     Private Sub PropertyCallChanged(ByVal MyProperty As Object, ByRef MyData As Object)
 
@@ -365,6 +366,7 @@ Partial Public Class CubePlayerTableSource
                             dlg.txtResult.Text = TempResult
                             dlg.ShowDialog(Me)
                             dlg.Close()
+                            dlg.Dispose()
                             dlg = Nothing
                             Me.Refresh()
                             GridHelperClass.ClearGrid(GridQueryResults)
@@ -471,6 +473,7 @@ Partial Public Class CubePlayerTableSource
                         If CPAsynQuery.IsInternalQuery AndAlso Not (mvarQueryHistories Is Nothing) Then
 
                             Dim MyQuery As QueryHistory
+                            mvarQueryExecutionTime = CPAsynQuery.QueryExecutionTime
                             If Not (mvarQueryInternalBase Is Nothing) Then
 
                                 MyQuery = New QueryHistory(mvarQueryHistories.Parent, mvarQueryInternalBase.InternalDrillType)
@@ -513,6 +516,7 @@ Partial Public Class CubePlayerTableSource
 
             End Select
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
 
         Finally
 
