@@ -198,7 +198,7 @@ Partial Public Class CubePlayerTableSource
                                 xCS.ParseString(xStyleString)
                                 If xCS.Name.Contains("_MINIMUM") Then
                                     xCS.BackColor = xQM.MinimumBackColor
-                                    xCS.ForeColor = xQM.MaximumForeColor
+                                    xCS.ForeColor = xQM.MinimumForeColor
                                 ElseIf xCS.Name.Contains("_MAXIMUM") Then
                                     xCS.BackColor = xQM.MaximumBackColor
                                     xCS.ForeColor = xQM.MaximumForeColor
@@ -242,10 +242,13 @@ Partial Public Class CubePlayerTableSource
             End With
 
         Catch ex As Exception
+            Me.GridQueryResults.Redraw = True
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
         End Try
 
-        ' This runs after the Try block whether or not an exception was raised inside it, except
-        ' on the pivot or mixed return path.
+        ' This runs after the Try block when no exception was raised inside it, except on the
+        ' pivot or mixed return path.
         If Not MiniGraph.Active Then
             SetTableExtendedTableProperties_Apply_On_CPTS()
         End If
