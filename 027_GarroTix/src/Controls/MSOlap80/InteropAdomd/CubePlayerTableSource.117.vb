@@ -141,6 +141,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Me.QueryTableResult.IsItStilSaSlikom_Tablica = False
                 Me.QueryTableResult.StilSaSlikom_NazivSlike_Tablica = ""
                 Me.QueryTableResult.StilSaSlikom_Slika_Tablica = Nothing
+                Me.GridQueryControl.BackgroundImage = Nothing
             End If
 
         End Sub
