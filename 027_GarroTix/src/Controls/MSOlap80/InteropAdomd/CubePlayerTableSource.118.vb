@@ -210,7 +210,7 @@ Partial Public Class CubePlayerTableSource
                             cs.ParseString(DataStyleString)
                             If cs.Name.Contains("_MINIMUM") Then
                                 cs.BackColor = m.MinimumBackColor
-                                cs.ForeColor = m.MaximumForeColor
+                                cs.ForeColor = m.MinimumForeColor
                             ElseIf cs.Name.Contains("_MAXIMUM") Then
                                 cs.BackColor = m.MaximumBackColor
                                 cs.ForeColor = m.MaximumForeColor
