@@ -322,7 +322,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ' The CELL PROPERTIES clause comes after the whole SELECT, so it is appended once the
             ' replaced query is complete.
-            If nuevaQueryTableResult.CellPropertiesClause <> "" Then
+            If MDX <> "" AndAlso nuevaQueryTableResult.CellPropertiesClause <> "" Then
                 MDX &= vbCrLf & vbCrLf &
                         "CELL PROPERTIES" & vbCrLf &
                         nuevaQueryTableResult.CellPropertiesClause
