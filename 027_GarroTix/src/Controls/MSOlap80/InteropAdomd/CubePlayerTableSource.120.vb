@@ -307,7 +307,7 @@ Partial Public Class CubePlayerTableSource
 
 
         ' CELL PROPERTIES
-        If QueryTableResult_.CellPropertiesClause <> "" Then
+        If QueryTableResult_.CellPropertiesClause <> "" AndAlso TableOperationsMDX <> "" Then
             ' The cell properties clause of the source result is appended after a blank line, so
             ' rebuilding the query keeps it.
             TableOperationsMDX = TableOperationsMDX & vbNewLine & vbNewLine & "CELL PROPERTIES" & vbNewLine _
@@ -369,7 +369,7 @@ Partial Public Class CubePlayerTableSource
                                         Exit For
                                     End If
                                 Next
-                                QueryTableResult_.CPRowQueryHierarchies.Add(myLevel.Heirarchy)
+                                QueryTableResult__.CPRowQueryHierarchies.Add(myLevel.Heirarchy)
 
                             Case 0
                                 For Each ch As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In QueryTableResult__.CPColumnQueryHierarchies
@@ -378,7 +378,7 @@ Partial Public Class CubePlayerTableSource
                                         Exit For
                                     End If
                                 Next
-                                QueryTableResult_.CPColumnQueryHierarchies.Add(myLevel.Heirarchy)
+                                QueryTableResult__.CPColumnQueryHierarchies.Add(myLevel.Heirarchy)
                         End Select
 
 
