@@ -125,10 +125,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' The cell is drawn fully first, then the icon on top. Handled stops the grid
                     ' from painting over it.
                     e.DrawCell(DrawCellFlags.All)
-                    Dim imgAttr As New Imaging.ImageAttributes()
-                    ' Fuchsia pixels in the icon are drawn transparent.
-                    imgAttr.SetColorKey(Color.Fuchsia, Color.Fuchsia)
-                    g.DrawImage(FilterImage, New Rectangle(targetPoint, FilterImage.Size), 0, 0, FilterImage.Width, FilterImage.Height, GraphicsUnit.Pixel, imgAttr)
+                    Using imgAttr As New Imaging.ImageAttributes()
+                        ' Fuchsia pixels in the icon are drawn transparent.
+                        imgAttr.SetColorKey(Color.Fuchsia, Color.Fuchsia)
+                        g.DrawImage(FilterImage, New Rectangle(targetPoint, FilterImage.Size), 0, 0, FilterImage.Width, FilterImage.Height, GraphicsUnit.Pixel, imgAttr)
+                    End Using
                     e.Handled = True
 
                 End If
@@ -563,10 +564,6 @@ lt3:
                                             Catch ex As Exception
                                                 'Errors found in this part of code may be ignored because this part of event handler is responsible for statusbar text update only
                                             End Try
-                                        End If
-
-                                        If bFormatSet = False Then
-                                            bFormatSet = True
                                         End If
 
                                     Catch ex As Exception
