@@ -364,9 +364,9 @@ Implements Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
         Try
             myBooleanStyle = Me.GridQueryResults.Styles.Add("CheckStyle")
             Dim result As Boolean = myBooleanStyle.ParseString(MyParseString)
+            Me.GridQueryResults.Styles.Remove(myBooleanStyle)
             ' The function's return value defaults to False, so only this branch yields True.
             If result Then
-                Me.GridQueryResults.Styles.Remove(myBooleanStyle)
                 ParseTableStyleString = True
             End If
         Catch ex As Exception
