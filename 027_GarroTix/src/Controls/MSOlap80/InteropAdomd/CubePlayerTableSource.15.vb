@@ -187,7 +187,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     FrmSelectOption = New FrmSelectOption("CubePlayer", "R", My.Resources.Resources.AddToRowsLeft, My.Resources.Resources.AddRowsRight)
                                     If FrmSelectOption.ShowDialog = Windows.Forms.DialogResult.OK Then
                                         If FrmSelectOption.FirstSelected = True Then OptionPosition = 0
+                                        FrmSelectOption.Dispose()
                                     Else
+                                        FrmSelectOption.Dispose()
                                         ' Cancelling the position choice abandons the whole add,
                                         ' including the history entry.
                                         Exit Sub
@@ -202,7 +204,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     FrmSelectOption = New FrmSelectOption("CubePlayer", "C", My.Resources.Resources.AddToColumnsTop, My.Resources.Resources.AddToColumnsBottom)
                                     If FrmSelectOption.ShowDialog = Windows.Forms.DialogResult.OK Then
                                         If FrmSelectOption.FirstSelected = True Then OptionPosition = 0
+                                        FrmSelectOption.Dispose()
                                     Else
+                                        FrmSelectOption.Dispose()
                                         Exit Sub
                                     End If
                                 End If
