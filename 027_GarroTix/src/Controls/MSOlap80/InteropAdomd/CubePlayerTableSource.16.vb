@@ -229,7 +229,7 @@ Partial Public Class CubePlayerTableSource
                 MyAxisIndex = TableAxisIndexEnum.TARGET_ROWS_INDEX
                 ' Only a Cube tag, meaning an empty table, asks about non-empty on rows. A Yes
                 ' sets DoMeasures for GetAddDimensionMdx.
-                If MessageBox.Show(My.Resources.CubePlayerLocalization.Z00003_APPLY_NONEMPTY_IN_ROWS, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then DoMeasures = True
+                If (AddDimMDX <> "" OrElse (DoPasteFromClipboard AndAlso PasteExternalMDX <> "")) AndAlso MessageBox.Show(My.Resources.CubePlayerLocalization.Z00003_APPLY_NONEMPTY_IN_ROWS, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then DoMeasures = True
 
             Case menuAddDimension.Tag.GetType Is GetType(QueryMeasure)
                 MyAxisIndex = TableAxisIndexEnum.TARGET_COLUMNS_INDEX
@@ -286,11 +286,12 @@ Partial Public Class CubePlayerTableSource
                         If MySourceQueryResult.CPRowQueryHierarchies.Count > 1 Then
                             If MySourceQueryResult.CPRowQueryHierarchies(0).UniqueName.Equals(FoundDim.UniqueName) Then Element = 0
                         ElseIf MySourceQueryResult.CPRowQueryHierarchies.Count = 1 Then
-                            Dim frm As New FrmSelectOption("CubePlayer", "R", My.Resources.AddToRowsLeft, My.Resources.AddRowsRight)
-                            If frm.ShowDialog <> Windows.Forms.DialogResult.OK Then
-                                Exit Sub
-                            End If
-                            If frm.FirstSelected Then Element = 0
+                            Using frm As New FrmSelectOption("CubePlayer", "R", My.Resources.AddToRowsLeft, My.Resources.AddRowsRight)
+                                If frm.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                                    Exit Sub
+                                End If
+                                If frm.FirstSelected Then Element = 0
+                            End Using
                         End If
 
                     Case TableAxisIndexEnum.TARGET_COLUMNS_INDEX
@@ -298,11 +299,12 @@ Partial Public Class CubePlayerTableSource
                         If MySourceQueryResult.CPColumnQueryHierarchies.Count > 1 Then
                             If MySourceQueryResult.CPColumnQueryHierarchies(0).UniqueName.Equals(FoundDim.UniqueName) Then Element = 0
                         ElseIf MySourceQueryResult.CPColumnQueryHierarchies.Count = 1 Then
-                            Dim frm As New FrmSelectOption("CubePlayer", "C", My.Resources.AddToColumnsTop, My.Resources.AddToColumnsBottom)
-                            If frm.ShowDialog <> Windows.Forms.DialogResult.OK Then
-                                Exit Sub
-                            End If
-                            If frm.FirstSelected Then Element = 0
+                            Using frm As New FrmSelectOption("CubePlayer", "C", My.Resources.AddToColumnsTop, My.Resources.AddToColumnsBottom)
+                                If frm.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                                    Exit Sub
+                                End If
+                                If frm.FirstSelected Then Element = 0
+                            End Using
 
                         End If
                 End Select
@@ -319,10 +321,10 @@ Partial Public Class CubePlayerTableSource
 
         ' A new history entry replaces the one made earlier. Its names come from the level's
         ' dimension, plus the hierarchy when that differs from the dimension. In paste mode the
-        ' names are not set here.
-        mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.AddDimension)
+        ' earlier entry is kept.
 
         If Not MySelectedLevel Is Nothing Then
+            mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.AddDimension)
             If Not MySelectedLevel.DimensionUniqueName = MySelectedLevel.HierarchyUniqueName Then
 
                 mvarQueryInternalBase.ShortName = MySelectedLevel.Dimension.Name & "." & MySelectedLevel.Heirarchy.Name
@@ -337,7 +339,7 @@ Partial Public Class CubePlayerTableSource
 
         ' With TestingMod_SumAndAverage on and operations active, the new MDX becomes the stored
         ' base, and the sum and average rows and columns are rebuilt on top of it. In paste mode
-        ' MySelectedLevel is Nothing, so this branch exits without running any query.
+        ' the pasted hierarchy is used in place of the clicked level's hierarchy.
         If Me.TestingMod_SumAndAverage Then
             If QueryTableResult.TableOperationsList.Count > 0 Then
 
@@ -359,6 +361,8 @@ Partial Public Class CubePlayerTableSource
                 Dim ClickedHierarchy As Heirarchy
                 If Not MySelectedLevel Is Nothing Then
                     ClickedHierarchy = MySelectedLevel.Heirarchy
+                ElseIf Not AddHierarchy Is Nothing Then
+                    ClickedHierarchy = AddHierarchy
                 Else
                     Exit Sub
                 End If
