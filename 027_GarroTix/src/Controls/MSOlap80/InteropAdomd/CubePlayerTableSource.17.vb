@@ -108,14 +108,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End If
                             End If
                             If Me.QueryTableResult.CPRowQueryHierarchies.Count >= 1 Then
-                                Dim MyForm As New GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectOption("CubePlayer", "R", My.Resources.Resources.AddToRowsLeft, My.Resources.Resources.AddRowsRight)
-                                ' Cancelling leaves without building or running a query.
-                                If Not MyForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                                    Exit Sub
-                                End If
-                                If MyForm.FirstSelected Then
-                                    MyMode = 0
-                                End If
+                                Using MyForm As New GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectOption("CubePlayer", "R", My.Resources.Resources.AddToRowsLeft, My.Resources.Resources.AddRowsRight)
+                                    ' Cancelling leaves without building or running a query.
+                                    If Not MyForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                                        Exit Sub
+                                    End If
+                                    If MyForm.FirstSelected Then
+                                        MyMode = 0
+                                    End If
+                                End Using
                             Else
                                 MyMode = 0
                             End If
@@ -123,13 +124,14 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         Case TableAxisIndexEnum.Column
                             If Me.QueryTableResult.CPColumnQueryHierarchies.Count >= 1 Then
-                                Dim MyForm As New GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectOption("CubePlayer", "C", My.Resources.Resources.AddToColumnsTop, My.Resources.Resources.AddToColumnsBottom)
-                                If Not MyForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                                    Exit Sub
-                                End If
-                                If MyForm.FirstSelected Then
-                                    MyMode = 0
-                                End If
+                                Using MyForm As New GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmSelectOption("CubePlayer", "C", My.Resources.Resources.AddToColumnsTop, My.Resources.Resources.AddToColumnsBottom)
+                                    If Not MyForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                                        Exit Sub
+                                    End If
+                                    If MyForm.FirstSelected Then
+                                        MyMode = 0
+                                    End If
+                                End Using
                             Else
                                 MyMode = 0
                             End If
@@ -137,12 +139,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 End If
 
-                ' The MDX is built from QueryTableResult itself, with the chosen axis and mode.
-                MannullyMDX = QueryTableResult.GetAddDimensionMdx(MyPasteHierarchy, PasteExternalHierarchyMDX, PasteExternalWithMDX, MyAxisIndex, CheckClipBoardWithOldSyntax, MyMode)
+                ' The MDX is built from TempQueryTableResult, with the chosen axis and mode.
+                MannullyMDX = TempQueryTableResult.GetAddDimensionMdx(MyPasteHierarchy, PasteExternalHierarchyMDX, PasteExternalWithMDX, MyAxisIndex, CheckClipBoardWithOldSyntax, MyMode)
                 MannullyMDX = CommonRoutines.OptimizeMdxCommand(MannullyMDX)
             End If
-            mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.ildtPaste)
             If Not SourceLevelForFilter Is Nothing Then
+                mvarQueryInternalBase = New QueryHistory(mvarQueryHistories.Parent, InternalDrillTypeEnum.ildtPaste)
                 If Not SourceLevelForFilter.DimensionUniqueName = SourceLevelForFilter.HierarchyUniqueName Then
                     mvarQueryInternalBase.ShortName = SourceLevelForFilter.Dimension.Name & "." & SourceLevelForFilter.Heirarchy.Name
                     mvarQueryInternalBase.ItemUniqueName = SourceLevelForFilter.Dimension.UniqueName & "." & _
