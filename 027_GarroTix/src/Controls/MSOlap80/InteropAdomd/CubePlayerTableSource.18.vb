@@ -34,7 +34,7 @@ Partial Public Class CubePlayerTableSource
         Dim MyDimension As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Dimension = MyMenu.Tag
         ' The submenu is cleared before the checks below, so an early exit leaves it empty rather
         ' than stale.
-        MyMenu.DropDownItems.Clear()
+        DisposeDropDownItems(MyMenu)
 
         If Me.QueryTableResult Is Nothing Then
             Exit Sub
@@ -276,12 +276,32 @@ NextHier:
 
     End Sub
 
+    Private Sub DisposeDropDownItems(ByVal MyMenu As System.Windows.Forms.ToolStripDropDownItem)
+        If Not MyMenu.HasDropDownItems Then
+            Exit Sub
+        End If
+        Dim OldItems(MyMenu.DropDownItems.Count - 1) As System.Windows.Forms.ToolStripItem
+        MyMenu.DropDownItems.CopyTo(OldItems, 0)
+        MyMenu.DropDownItems.Clear()
+        For Each OldItem As System.Windows.Forms.ToolStripItem In OldItems
+            If TypeOf OldItem Is System.Windows.Forms.ToolStripDropDownItem Then
+                DisposeDropDownItems(DirectCast(OldItem, System.Windows.Forms.ToolStripDropDownItem))
+            End If
+            Dim OldImage As System.Drawing.Image = OldItem.Image
+            OldItem.Image = Nothing
+            OldItem.Dispose()
+            If OldImage IsNot Nothing Then
+                OldImage.Dispose()
+            End If
+        Next
+    End Sub
+
     ''' <summary>
     ''' Builds the top-level add menu with one item per dimension that still has something to add.
     ''' Each item carries its dimension in Tag and is wired to OnMenuAddDimensionAddHierarchy.
     ''' </summary>
     Private Sub PrepareLevelMenus(ByRef MyMenu As System.Windows.Forms.ToolStripMenuItem)
-        MyMenu.DropDownItems.Clear()
+        DisposeDropDownItems(MyMenu)
         If Me.QueryTableResult Is Nothing Then
             Exit Sub
         End If
