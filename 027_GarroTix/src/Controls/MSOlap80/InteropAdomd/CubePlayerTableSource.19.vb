@@ -406,6 +406,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     st.Caption = ms.MeasureCaption
                     st.UniqueName = ms.MeasureName
                     st.Display = cfg
+                    IQueryTableStyle.QueryMeasureStyles.Add(st)
                 Else
                     st.Display = cfg
                 End If
