@@ -307,7 +307,7 @@ NEXT_ITEM:
         c = GridQueryControl.Cols.Count - 1 - QueryTableResult.SumColumnCount
 
 
-        If GridQueryControl.Rows.Fixed > 1 Then
+        If GridQueryControl.Rows.Fixed > 1 AndAlso RowToMonitorMembers > -1 Then
             Dim OK As Boolean = False
             ' Runs only once. The row in RowToMonitorMembers is treated as the measures row.
             For j As Integer = RowToMonitorMembers To RowToMonitorMembers
