@@ -184,7 +184,7 @@ Partial Public Class CubePlayerTableSource
                             Dim strSelectedMember As String = ""
                             Dim member As QueryTableParserMember = Nothing
                             ' Any failure while resolving the member or building the menu ends in
-                            ' the empty Catch below, so the double-click simply does nothing.
+                            ' the Catch below, so the double-click simply does nothing.
                             Try
                                 isMeasures = False
                                 isColumn = False
@@ -219,7 +219,7 @@ Partial Public Class CubePlayerTableSource
                                             member = DirectCast(.GetUserData(mvarMouseRow, mvarMouseCol), QueryTableParserMember)
                                         End If
                                     End If
-                                    isMember = True
+                                    isColumn = True
                                 ElseIf mvarMouseRow >= .Rows.Fixed AndAlso mvarMouseCol < mvarQueryTableResult.FixedColumnCount AndAlso mvarMouseCol > 0 Then
                                     ' Row names
                                     member = mvarQueryTableResult.GetRowParserMember(mvarMouseRow - fr, mvarMouseCol - columnCorrection)
@@ -321,6 +321,7 @@ Partial Public Class CubePlayerTableSource
 
 
                             Catch ex As Exception
+                                Exit Sub
 
                             End Try
 
