@@ -269,7 +269,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Dim hasIndicator As Boolean = False
                 aMeasure = QueryTableResult.GetFastQueryMeasure(GridQueryControl, MyRow, MyCol)
                 If aMeasure IsNot Nothing AndAlso aMeasure.Display IsNot Nothing Then
-                    If aMeasure.Display.MiniGraphType <> MiniGraphType.None Or aMeasure.Display.MiniGraphType <> MiniGraphType.IndicatorLine Then
+                    If aMeasure.Display.MiniGraphType <> MiniGraphType.None AndAlso aMeasure.Display.MiniGraphType <> MiniGraphType.IndicatorLine Then
                         hasMinigraph = True
                     End If
                     If aMeasure.Display.MiniGraphType = MiniGraphType.IndicatorLine Or aMeasure.Display.MiniGraphType = MiniGraphType.IndicatorLine Then
