@@ -121,7 +121,7 @@ Partial Public Class CubePlayerTableSource
                             If MyMPervo.CustomMemberProperties_ParentChilde Is Nothing Then Exit Try
                             If MyMPervo.CustomMemberProperties_ParentChilde.Count <= 0 Then Exit Try
 
-                            For Each myprop As Server.MemberProperty In MyMPervo.CustomMemberProperties
+                            For Each myprop As Server.MemberProperty In MyMPervo.CustomMemberProperties_ParentChilde
                                 mtstr = mpomstr & vbCrLf & myprop.Caption & ":     " & myprop.Value.ToString
                                 mpomstr = mtstr
                             Next
