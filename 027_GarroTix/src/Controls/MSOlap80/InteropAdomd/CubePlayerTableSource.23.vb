@@ -133,6 +133,8 @@ Partial Public Class CubePlayerTableSource
                                             End If
                                         End If
                                     Catch ex As Exception
+                                        OnPropertyChanged(PropertyEnum.ADMS_EVENT_SORT_END, Nothing)
+                                        GarroTix.Orion.Utility.E(ex)
                                     End Try
                                 End If
                             End If
@@ -200,6 +202,8 @@ Partial Public Class CubePlayerTableSource
                                             End If
                                         End If
                                     Catch ex As Exception
+                                        OnPropertyChanged(PropertyEnum.ADMS_EVENT_SORT_END, Nothing)
+                                        GarroTix.Orion.Utility.E(ex)
                                     End Try
                                 End If
                             End If
@@ -208,7 +212,7 @@ Partial Public Class CubePlayerTableSource
             End Select
         Catch ex As Exception
             ' Errors from classification and from the right-click handlers are passed to
-            ' Utility.E. The inner Try blocks stop sort errors from reaching it.
+            ' Utility.E. Sort errors caught by the inner Try blocks are also passed to it.
             GarroTix.Orion.Utility.E(ex)
         End Try
     End Sub
@@ -263,6 +267,8 @@ Partial Public Class CubePlayerTableSource
                 ' This moves the grid's current column to the column that was just sorted.
                 Me.GridQueryResults.Col = mvarMouseCol
             Catch ex As Exception
+                OnPropertyChanged(PropertyEnum.ADMS_EVENT_SORT_END, Nothing)
+                GarroTix.Orion.Utility.E(ex)
             End Try
         Else
             If tSource.Tag.GetType Is GetType(QueryTableParserMember) Then
@@ -323,6 +329,8 @@ Partial Public Class CubePlayerTableSource
                 End If
                 Me.GridQueryResults.Col = mvarMouseCol
             Catch ex As Exception
+                OnPropertyChanged(PropertyEnum.ADMS_EVENT_SORT_END, Nothing)
+                GarroTix.Orion.Utility.E(ex)
             End Try
         Else
             If tSource.Tag.GetType Is GetType(QueryTableParserMember) Then
