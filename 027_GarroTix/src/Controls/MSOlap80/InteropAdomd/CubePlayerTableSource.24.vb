@@ -45,7 +45,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 GetConfigFromRenderer = GetConfigFromRenderer & "Xlabels=" & rend.Configuration.GetValue(Of Boolean)("Xlabels").ToString() & ";"
                 GetConfigFromRenderer = GetConfigFromRenderer & "avg_values=" & rend.Configuration.GetValue(Of Boolean)("avg_values").ToString() & ";"
 
-                GetConfigFromRenderer = GetConfigFromRenderer & "min_max_values=" & rend.Configuration.GetValue(Of Boolean)("avg_values").ToString() & ";"
+                GetConfigFromRenderer = GetConfigFromRenderer & "min_max_values=" & rend.Configuration.GetValue(Of Boolean)("min_max_values").ToString() & ";"
 
                 ' Decimal.ToString uses the current culture, so a size such as 8.5 may be written
                 ' with a comma as the separator.
@@ -327,12 +327,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             WriteSingleMGconfig(key_value, newConfigString, currentRenderer.Configuration.Coordinates(0).Row, currentRenderer.Configuration.Coordinates(0).ColName)
 
                                         Else
-                                            ' Answering No leaves the method at once. Entries
-                                            ' already written in earlier passes of this loop stay
-                                            ' in the dictionaries but skip the style update and
-                                            ' redraw below. Answering Yes skips only this cell.
+                                            ' Answering No stops configuring further cells. Entries
+                                            ' already written in earlier passes of this loop are
+                                            ' still saved to the style and redrawn below. Answering
+                                            ' Yes skips only this cell.
                                             If MessageBox.Show(minigraph_change_cols, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.No Then
-                                                Exit Sub
+                                                GoTo SaveSingleMGConfig
                                             End If
                                         End If
 
@@ -370,13 +370,15 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                             Else
                                 If MessageBox.Show(minigraph_change_cols, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.No Then
-                                    Exit Sub
+                                    GoTo SaveSingleMGConfig
                                 End If
 
                             End If
                         End If
 
                     End If
+
+SaveSingleMGConfig:
 
 
                     ' The style and graphs are updated only if at least one cell received a
@@ -552,9 +554,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 currentRenderer = MiniGraph.GetRenderer(i, j)
 
                                 If currentRenderer Is Nothing = False Then
-                                    ' Here the key is built from the grid row and column index of
-                                    ' each selected cell.
-                                    Dim key_value As String = i.ToString() & ";" & j.ToString()
+                                    ' Here the key is built from the renderer's "Row;ColName"
+                                    ' coordinates of each selected cell.
+                                    Dim key_value As String = GetRendererCoordinatesAsString(currentRenderer)
 
                                     WeHaveSingleMGConfigMeasures = True
                                     If RenderAdditionalCfg.ContainsKey(key_value) = True Then
@@ -571,7 +573,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If flagSingleMGCheck = False Then
                     currentRenderer = MiniGraph.GetRenderer(iRow, iCol)
                     If currentRenderer Is Nothing = False Then
-                        Dim key_value As String = iRow.ToString() & ";" & iCol.ToString()
+                        Dim key_value As String = GetRendererCoordinatesAsString(currentRenderer)
                         WeHaveSingleMGConfigMeasures = True
                         If RenderAdditionalCfg.ContainsKey(key_value) = True Then
                             RenderAdditionalCfg.Remove(key_value)
