@@ -63,24 +63,25 @@ Partial Public Class CubePlayerTableSource
             Case currentItem.Tag.GetType Is GetType(QueryTableParserMember)
                 Dim MeasureTmp As QueryTableParserMember = CType(currentItem.Tag, QueryTableParserMember)
                 If MeasureTmp Is Nothing Then Return
-                ' For Each reuses CurrentMeasure, so after a full pass without a match it still
-                ' holds the last measure in the list.
-                For Each CurrentMeasure In QueryTableResult.QueryMeasures
-                    If MeasureTmp.UniqueName = CurrentMeasure.MeasureName Then
+                ' CurrentMeasure is set only when a measure name matches.
+                For Each measureItem As QueryMeasure In QueryTableResult.QueryMeasures
+                    If MeasureTmp.UniqueName = measureItem.MeasureName Then
+                        CurrentMeasure = measureItem
                         Exit For
                     End If
                 Next
             Case currentItem.Tag.GetType Is GetType(Member)
                 Dim MeasureTmp As Member = CType(currentItem.Tag, Member)
                 If MeasureTmp Is Nothing Then Return
-                For Each CurrentMeasure In QueryTableResult.QueryMeasures
-                    If MeasureTmp.UniqueName = CurrentMeasure.MeasureName Then
+                For Each measureItem As QueryMeasure In QueryTableResult.QueryMeasures
+                    If MeasureTmp.UniqueName = measureItem.MeasureName Then
+                        CurrentMeasure = measureItem
                         Exit For
                     End If
                 Next
         End Select
-        ' CurrentMeasure stays Nothing only when the tag is neither type or QueryMeasures is
-        ' empty.
+        ' CurrentMeasure stays Nothing when the tag is neither type or no measure name
+        ' matches.
         If CurrentMeasure Is Nothing Then Return
 
         Dim errorBoxString As String = ""
