@@ -161,6 +161,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                             dic.Add(mvarGridRowMemberUniqueName.ToUpper(), "active")
                             zz.Add(mvarGridRowMemberLevelName.ToUpper(), dic)
                         End If
+                    Else
+                        zz = New Dictionary(Of String, Dictionary(Of String, String))
+                        dic = New Dictionary(Of String, String)
+                        dic.Add(mvarGridRowMemberUniqueName.ToUpper(), "active")
                     End If
                     If dic Is Nothing Then
                         Exit Sub
@@ -220,6 +224,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     End If
                 End If
             Catch ex As Exception
+                E(ex)
+                Return
             End Try
             ' Fresh instances keep the column pass from writing into the row dictionaries still
             ' referenced above.
@@ -287,6 +293,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                             dic.Add(mvarGridRowMemberUniqueName.ToUpper(), "active")
                             zz.Add(mvarGridRowMemberLevelName.ToUpper(), dic)
                         End If
+                    Else
+                        zz = New Dictionary(Of String, Dictionary(Of String, String))
+                        dic = New Dictionary(Of String, String)
+                        dic.Add(mvarGridRowMemberUniqueName.ToUpper(), "active")
                     End If
                     If dic Is Nothing Then
                         Exit Sub
@@ -334,9 +344,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                     End If
                 End If
             Catch ex As Exception
+                E(ex)
+                Return
             End Try
-            ' Reached outside designer mode, or when a designer handoff was skipped because of an
-            ' exception.
+            ' Reached outside designer mode.
             GeneatePivotTableMDX()
             clickToExpandColapse = False
 
