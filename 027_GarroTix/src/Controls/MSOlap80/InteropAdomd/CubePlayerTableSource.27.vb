@@ -174,9 +174,8 @@ Partial Public Class CubePlayerTableSource
                                             If ColumnsHierarchies.Item(c_ListColumns + 1).Heirarchy.IsMeasureHierarchy = False Then
                                                 ' This drops tuples that pair this active member
                                                 ' with a non-All member of the next hierarchy on the
-                                                ' axis. c_ListColumns counts only the hierarchies
-                                                ' added so far, so it is the current index only
-                                                ' while every earlier hierarchy had a pivot entry.
+                                                ' axis. c_ListColumns counts every hierarchy passed
+                                                ' so far, so it is the current index.
                                                 MDX_ColumnMembersWhere = MDX_ColumnMembersWhere & vbCrLf & "AND NOT(" & vbCrLf & h.UniqueName & ".CurrentMember IS " & IXColumn.Key & "AND NOT" & vbCrLf & ColumnsHierarchies.Item(c_ListColumns + 1).UniqueName & ".CurrentMember IS " & ColumnsHierarchies.Item(c_ListColumns + 1).Heirarchy.AllMember & ")"
                                             End If
                                         End If
@@ -209,21 +208,21 @@ Partial Public Class CubePlayerTableSource
 
                         End If
                     Next
-                    ' There is one set per hierarchy with a pivot entry, kept in axis order. This
-                    ' order becomes the CrossJoin order.
-                    StringListColumns.Add(StrDrillName)
-                    c_ListColumns += 1
+                    ' There is one set per hierarchy with a pivot entry and, for measures, at least
+                    ' one active measure, kept in axis order. This order becomes the CrossJoin order.
+                    If StrDrillName <> "{" Then StringListColumns.Add(StrDrillName)
 
                     '*****   se añade los subtoales
                     If CBool(h.IsMeasureHierarchy) Then
                         ' This builds the grand-total tuple. It takes the All member for each
                         ' ordinary hierarchy and the last measure set built for measures.
-                        RC = RC & newMthColumn & ", "
+                        If StrDrillName <> "{" Then RC = RC & newMthColumn & ", "
                     Else
                         RC = RC & h.AllMember & ", "
                     End If
 
                 End If  '' ColumnsHierarchy
+                c_ListColumns += 1
             Next
 
             If RC.Length > 3 Then
@@ -239,13 +238,15 @@ Partial Public Class CubePlayerTableSource
             For IxColumn As Integer = 1 To ColumnsHierarchies.Count - 1 Step +1
                 If IxColumn + 1 <= ColumnsHierarchies.Count - 1 Then
                     If CBool(ColumnsHierarchies(IxColumn).Heirarchy.IsMeasureHierarchy Or ColumnsHierarchies(IxColumn + 1).Heirarchy.IsMeasureHierarchy) = False Then
-                        MDX_ColumnWhere = "AND NOT (" & vbCrLf & ColumnsHierarchies(IxColumn).UniqueName & ".CurrentMember IS " & ColumnsHierarchies(IxColumn).Heirarchy.AllMember & "AND NOT " & vbCrLf & ColumnsHierarchies(IxColumn + 1).UniqueName & ".CurrentMember IS" & ColumnsHierarchies(IxColumn + 1).Heirarchy.AllMember & ")"
+                        MDX_ColumnWhere = MDX_ColumnWhere & "AND NOT (" & vbCrLf & ColumnsHierarchies(IxColumn).UniqueName & ".CurrentMember IS " & ColumnsHierarchies(IxColumn).Heirarchy.AllMember & "AND NOT " & vbCrLf & ColumnsHierarchies(IxColumn + 1).UniqueName & ".CurrentMember IS" & ColumnsHierarchies(IxColumn + 1).Heirarchy.AllMember & ")"
                     End If
                 End If
             Next
             ' When the first hierarchy is measures, the filter text starts with "NOT " alone.
             ' Dropping the 7 chars of "AND NOT" makes "NOT " + "AND NOT (…" read "NOT  (…".
             If String.IsNullOrEmpty(Expresion_Columns) AndAlso MDX_ColumnWhere.StartsWith("AND NOT") Then MDX_ColumnWhere = MDX_ColumnWhere.Substring(7, MDX_ColumnWhere.Length - 7)
+            ' With no pair test to follow it, the lone NOT gets an always-false operand.
+            If String.IsNullOrEmpty(Expresion_Columns) AndAlso String.IsNullOrEmpty(MDX_ColumnWhere) Then Expresion_Columns = "(1 = 0)"
 
             StrFinalColumns = ""
             If StringListColumns.Count > 0 Then
@@ -323,6 +324,7 @@ RowsAxis:
                     LvAllText = ""
                     LvAll = False
                     GetLvAllLevels = False
+                    LastLevelDepth = 0
                     For Each lvl In h.Levels
                         If CBool(HPcolumns_Pivot.ContainsKey(lvl.UniqueName.ToUpper) = True) Then
                             If LvAll = False Then
@@ -389,21 +391,21 @@ RowsAxis:
                         End If
                     Next
 
-                    ' c_ListRows counts only the row hierarchies added so far. It feeds the
-                    ' next-hierarchy lookup above.
-                    StringListRows.Add(StrDrillName)
-                    c_ListRows += 1
+                    If StrDrillName <> "{" Then StringListRows.Add(StrDrillName)
 
                     '*****   se añade los subtoales
                     If CBool(h.IsMeasureHierarchy) Then
                         ' This builds the grand-total tuple for rows in the same way as RC.
-                        CR = CR & newMthColumn & ", "
+                        If StrDrillName <> "{" Then CR = CR & newMthColumn & ", "
                     Else
                         CR = CR & h.AllMember & ", "
                     End If
 
 
                 End If  '' RowsHierarchy
+                ' c_ListRows counts every row hierarchy passed so far. It feeds the
+                ' next-hierarchy lookup above.
+                c_ListRows += 1
             Next  ' RowsHierarchies
 
 
@@ -420,13 +422,14 @@ RowsAxis:
             For IxRow As Integer = 1 To RowsHierarchies.Count - 1 Step +1
                 If IxRow + 1 <= RowsHierarchies.Count - 1 Then
                     If CBool(RowsHierarchies(IxRow).Heirarchy.IsMeasureHierarchy Or RowsHierarchies(IxRow + 1).Heirarchy.IsMeasureHierarchy) = False Then
-                        MDX_RowsWhere = "AND NOT (" & vbCrLf & RowsHierarchies(IxRow).UniqueName & ".CurrentMember IS " & RowsHierarchies(IxRow).Heirarchy.AllMember & "AND NOT " & vbCrLf & RowsHierarchies(IxRow + 1).UniqueName & ".CurrentMember IS" & RowsHierarchies(IxRow + 1).Heirarchy.AllMember & ")"
+                        MDX_RowsWhere = MDX_RowsWhere & "AND NOT (" & vbCrLf & RowsHierarchies(IxRow).UniqueName & ".CurrentMember IS " & RowsHierarchies(IxRow).Heirarchy.AllMember & "AND NOT " & vbCrLf & RowsHierarchies(IxRow + 1).UniqueName & ".CurrentMember IS" & RowsHierarchies(IxRow + 1).Heirarchy.AllMember & ")"
                     End If
                 End If
             Next
             ' As with the columns, a leading "AND NOT" is cut when there is no first-hierarchy
             ' test to join it to.
             If String.IsNullOrEmpty(Expresion_Rows) AndAlso MDX_RowsWhere.StartsWith("AND NOT") Then MDX_RowsWhere = MDX_RowsWhere.Substring(7, MDX_RowsWhere.Length - 7)
+            If String.IsNullOrEmpty(Expresion_Rows) AndAlso String.IsNullOrEmpty(MDX_RowsWhere) Then Expresion_Rows = "(1 = 0)"
 
             ''''''''''' Rows '''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
