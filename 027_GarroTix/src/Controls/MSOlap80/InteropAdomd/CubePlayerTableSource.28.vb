@@ -119,7 +119,7 @@ Partial Public Class CubePlayerTableSource
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show("GeneatePivotTableMDX - CPTS" & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
