@@ -142,7 +142,7 @@ Partial Public Class CubePlayerTableSource
         Dim HierarchyUniqueName As String = "", LevelName As String = "", TupleString As String = "", ElementString As String = ""
 
         IQueryTableStyle.SetValue("DoIHaveMergedRowsMode", False)
-        QueryTableResult.DoIHierarchyChangedCaption = False
+        QueryTableResult.DoIHaveMergedRowsMode = False
 
         ' This redisplays the cell set with False, unlike the reset actions, which pass True.
         Me.DisplayCellSet(False)
@@ -472,7 +472,10 @@ Partial Public Class CubePlayerTableSource
         ' The dialog starts from the style of the cell under the mouse, so its direction and font
         ' checkboxes show what that header currently looks like.
         myCellStyle = GridQueryControl.GetCellStyle(mvarMouseRow, mvarMouseCol)
-        If myCellStyle Is Nothing Then Return
+        If myCellStyle Is Nothing Then
+            HierarchyCellStylePropertyForm.Dispose()
+            Return
+        End If
 
         HierarchyCellStylePropertyForm.cStyle = myCellStyle
         If myCellStyle.TextDirection = C1.Win.C1FlexGrid.TextDirectionEnum.Up Then
