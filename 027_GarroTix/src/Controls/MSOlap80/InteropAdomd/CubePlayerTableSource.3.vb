@@ -97,7 +97,7 @@ Partial Public Class CubePlayerTableSource
                     ' The match ignores case.
                     If Me.GridQueryControl.Rows.Fixed > 0 Then
                         Dim obj As Object
-                        For i = 0 To Me.GridQueryControl.Rows.Fixed
+                        For i = 0 To Me.GridQueryControl.Rows.Fixed - 1
                             obj = Me.GridQueryControl.GetUserData(i, Me.GridQueryControl.Cols.Count - 1 - Me.QueryTableResult.SumColumnCount)
                             Dim sUniqueName As String = Nothing
                             If TypeOf obj Is Microsoft.AnalysisServices.AdomdClient.Member Then
