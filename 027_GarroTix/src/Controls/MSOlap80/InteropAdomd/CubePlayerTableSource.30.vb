@@ -300,10 +300,10 @@ Partial Public Class CubePlayerTableSource
     ''' Set result mode of table display
     '''</summary>
     Public Overridable Sub OnMenuTableResultsDisplayQueryResults(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayQueryResults
-        ' Or evaluates every operand, so mvarQueryTableResult must not be Nothing here even when
-        ' the mode differs. The grid is rebuilt when the mode changes or a sub-total view is or
-        ' was active; otherwise only the same view is refreshed.
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.QueryResults) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        ' The sub-total flags are read only when mvarQueryTableResult is not Nothing. The grid is
+        ' rebuilt when the mode changes or a sub-total view is or was active; otherwise only the
+        ' same view is refreshed.
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.QueryResults) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
 
             ' Leaving the normal sub-total mode means the grid's sub-totals are cleared and its
             ' columns restored before the mode is changed.
@@ -433,9 +433,9 @@ Partial Public Class CubePlayerTableSource
 
         ' Every mode handler below follows this pattern. It sets the mode and its mirror, then
         ' rebuilds; if the mode is unchanged and no sub-total view is or was active, the same view
-        ' is refreshed instead. The same Or rule applies, so mvarQueryTableResult must not be
-        ' Nothing.
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Right) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        ' is refreshed instead. The sub-total flags are read only when mvarQueryTableResult is
+        ' not Nothing.
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Right) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.Sums_Right
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Right
             IfIamDifferentView()
@@ -449,7 +449,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplaySumsBottom(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplaySumsBottom
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Bottom) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Bottom) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.Sums_Bottom
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Bottom
             IfIamDifferentView()
@@ -462,7 +462,7 @@ Partial Public Class CubePlayerTableSource
     ''' Set result mode of table display
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplaySumsBoth(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplaySumsBoth
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Both) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Both) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.Sums_Both
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Both
             IfIamDifferentView()
@@ -476,7 +476,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayPercentSet(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayPercentSet
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSet) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSet) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.PercentSet
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.PercentSet
             IfIamDifferentView()
@@ -490,7 +490,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayPercentSeries(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayPercentSeries
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSeries) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSeries) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.PercentSeries
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.PercentSeries
             IfIamDifferentView()
@@ -504,7 +504,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayMaxMin(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayMaxMin
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.MaxMin) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.MaxMin) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.MaxMin
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.MaxMin
             IfIamDifferentView()
@@ -518,7 +518,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayDissipationInSet(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayDissipationInSet
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.DispersionInSet) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.DispersionInSet) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.DispersionInSet
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.DispersionInSet
             IfIamDifferentView()
@@ -533,7 +533,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayDifference(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayDifference
 
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Difference) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Difference) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = GridResultsModeEnum.Difference
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Difference
             IfIamDifferentView()
