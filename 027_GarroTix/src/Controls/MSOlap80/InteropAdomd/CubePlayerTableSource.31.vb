@@ -123,17 +123,17 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayNormalSubTotal(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The handler re-enters even when the mode is already NormalPlusSubTotal, as long as the
         ' current or previous view is a subtotal view, so the grid is rebuilt.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.NormalPlusSubTotal Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView) Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.NormalPlusSubTotal OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView))) Then
             ' Any row or column numbering is removed before the layout changes. This method does
             ' not restore it.
-            If QueryTableResult.DoIHaveRowNumbers Then OnMenu_RowNumbersRemove(Me, Nothing)
-            If QueryTableResult.DoIHaveColNumbers Then OnMenu_ColNumbersRemove(Me, Nothing)
+            If QueryTableResult IsNot Nothing AndAlso QueryTableResult.DoIHaveRowNumbers Then OnMenu_RowNumbersRemove(Me, Nothing)
+            If QueryTableResult IsNot Nothing AndAlso QueryTableResult.DoIHaveColNumbers Then OnMenu_ColNumbersRemove(Me, Nothing)
             ' Coming from ShowALL, subtotals are drawn straight into the grid, using it as both
             ' source and target with zero offsets.
             If (mvarResultsMode = QueryContext.GridResultsModeEnum.ShowALL) Then
                 mvarResultsMode = QueryContext.GridResultsModeEnum.NormalPlusSubTotal
                 mvarIQueryTableStyle.QueryTableResultsMode = QueryContext.GridResultsModeEnum.NormalPlusSubTotal
-                QueryTableResult.SetTableViewQTR(QueryContext.GridResultsModeEnum.NormalPlusSubTotal.ToString)
+                If QueryTableResult IsNot Nothing Then QueryTableResult.SetTableViewQTR(QueryContext.GridResultsModeEnum.NormalPlusSubTotal.ToString)
                 If Not mvarQueryTableResult Is Nothing Then
                     ' The mode-change notification fires before the grid is rebuilt, and
                     ' NormalPlusSubTotalChange fires only after it.
@@ -168,7 +168,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayAverage(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Average is re-applied even when it is already the mode, as long as the view is a
         ' subtotal view. This way leaving subtotals always rebuilds the grid.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Average) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Average) OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = QueryContext.GridResultsModeEnum.Average
             mvarIQueryTableStyle.QueryTableResultsMode = QueryContext.GridResultsModeEnum.Average
             Call IfIamDifferentView()
@@ -180,7 +180,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayRank(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Rank is re-applied even when it is already the mode, as long as the view is a subtotal
         ' view. This way leaving subtotals always rebuilds the grid.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Rank) Or mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Rank) OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
             mvarResultsMode = QueryContext.GridResultsModeEnum.Rank
             mvarIQueryTableStyle.QueryTableResultsMode = QueryContext.GridResultsModeEnum.Rank
             Call IfIamDifferentView()
