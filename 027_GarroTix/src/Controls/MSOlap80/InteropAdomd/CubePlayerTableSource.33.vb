@@ -234,6 +234,8 @@ Partial Public Class CubePlayerTableSource
         End If
 
 
+        If mvarMDX = "" Then Return
+
         ' The plain drill MDX is stored as the new base before the sum and average rows are added
         ' to it. The next drill then starts from a query without them.
         If TestingMod_SumAndAverage = True Then
