@@ -226,6 +226,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mDrillMember.Dispose()
                     mDrillMember = Nothing
             End Select
+            If String.IsNullOrEmpty(mMDX) Then Exit Sub
             ' The drilled MDX is stored as the new base before the extra rows are added. The next
             ' drill then starts from the query without them, and the branch above can rebuild from
             ' it.
@@ -368,6 +369,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End If
                     Next
             End Select
+            If String.IsNullOrEmpty(mMDX) Then Exit Sub
 
             If TestingMod_SumAndAverage Then
                 If (mQueryTable.TableOperationsList.Count > 0) Then
