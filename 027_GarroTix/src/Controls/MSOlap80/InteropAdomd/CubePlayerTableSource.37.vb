@@ -46,17 +46,18 @@ Partial Public Class CubePlayerTableSource
                 curTableResult = New QueryTableResult(QueryTableResult.SelectedCube, basemdxTable, QueryTableResult.CPRowQueryHierarchies, QueryTableResult.CPColumnQueryHierarchies, False)
                 curTableResult.DisplayMode = QueryTableResult.DisplayMode
                 curTableResult.TableOperationsList = QueryTableResult.TableOperationsList
-                Try
-                    For Each qmItem As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In QueryTableResult.QueryMeasures
+                For Each qmItem As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasure In QueryTableResult.QueryMeasures
+                    Try
                         ' Contains is an ordinal, case-sensitive substring test, so any caption
-                        ' that merely includes a marker is dropped. Any exception ends the loop in
-                        ' the empty Catch, and measures already added stay in the list.
-                        If Not (qmItem.MeasureCaption.Contains(SUMA_STRING) OrElse qmItem.MeasureCaption.Contains(AVG_STRING)) Then
+                        ' that merely includes a marker is dropped. A missing caption counts as a
+                        ' plain measure, and an exception skips only the current measure.
+                        Dim qmCaption As String = If(qmItem.MeasureCaption, "")
+                        If Not (qmCaption.Contains(SUMA_STRING) OrElse qmCaption.Contains(AVG_STRING)) Then
                             curTableResult.QueryMeasures.Add(qmItem)
                         End If
-                    Next
-                Catch ex As Exception
-                End Try
+                    Catch ex As Exception
+                    End Try
+                Next
             Else
                 ' With no table operations or no saved base, the live QueryTableResult is used as
                 ' it is, together with its current measures.
@@ -376,7 +377,7 @@ Partial Public Class CubePlayerTableSource
                 End If
             End If
             If TestingMod_SumAndAverage Then
-                If curTableResult.TableOperationsList.Count > 0 Then
+                If curTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(MdxSentence) Then
                     IQueryTableStyle.SetValue("TableOperationsBaseMDX", MdxSentence)
                     TableOperationsBaseMDX = MdxSentence
                     MdxSentence = AdditionalRowsAndColumnsCalculation(sender, e, curTableResult, MdxSentence)
