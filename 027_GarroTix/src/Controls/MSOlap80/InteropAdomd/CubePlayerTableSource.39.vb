@@ -413,7 +413,7 @@ Partial Public Class CubePlayerTableSource
             ' AdditionalRowsAndColumnsCalculation. The next drill therefore starts from the query
             ' without them.
             If TestingMod_SumAndAverage Then
-                If MyQtr.TableOperationsList.Count > 0 Then
+                If MyQtr.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(MyNewCalculatedColumns) Then
                     IQueryTableStyle.SetValue("TableOperationsBaseMDX", MyNewCalculatedColumns)
                     TableOperationsBaseMDX = MyNewCalculatedColumns
                     MyNewCalculatedColumns = AdditionalRowsAndColumnsCalculation(sender, e, MyQtr, MyNewCalculatedColumns)
