@@ -71,7 +71,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     grd.MergedRanges.Clear()
                     grd.AllowMerging = AllowMergingEnum.None
 
-                    ' Every later return, apart from an exception, turns Redraw back on.
+                    ' Every later return turns Redraw back on.
                     grd.Redraw = False
                     'strt: reset columns visibility
 
@@ -1280,6 +1280,7 @@ izlezi:
                     Next
                     Me.OnPropertyChanged(CubePlayerBaseSource.PropertyEnum.ObavestiStatusniBar, "!70;100;" & My.Resources.CubePlayerLocalization.Z0029_SIZING_COLUMNS)
                 End If
+                g.Dispose()
 
                 ' Measures with no graph and no merging get the plain numeric display instead of a
                 ' renderer.
@@ -1337,6 +1338,7 @@ izlezi:
                 'end: set filter
                 Me.OnPropertyChanged(CubePlayerBaseSource.PropertyEnum.ObavestiStatusniBar, Nothing)
             Catch ex As Exception
+                GridQueryControl.Redraw = True
                 GarroTix.Utility.Ostalo.E(ex)
             End Try
             ' Outside the Try, so it runs after normal completion and after a caught exception,
