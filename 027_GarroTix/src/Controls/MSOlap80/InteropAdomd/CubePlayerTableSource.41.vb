@@ -228,7 +228,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If qtr.IsNonEmptyDefinedOnColumn Then
                                 strSetRowExpresion = strSetRowExpresion & "NON EMPTY|"
                             End If
-                            strSetRowExpresion = strSetRowExpresion + strColumnString
+                            strSetRowExpresion = strSetRowExpresion + strColumnString + "|"
                             If strColumn <> "" Then
                                 strSetRowExpresion = strSetRowExpresion + "DIMENSION PROPERTIES|"
                                 strSetRowExpresion = strSetRowExpresion + strColumn + "|"
@@ -410,7 +410,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If qtr.IsNonEmptyDefinedOnColumn Then
                                 strSetRowExpresion = strSetRowExpresion & "NON EMPTY|"
                             End If
-                            strSetRowExpresion = strSetRowExpresion + strColumnString
+                            strSetRowExpresion = strSetRowExpresion + strColumnString + "|"
                             If strColumn <> "" Then
                                 strSetRowExpresion = strSetRowExpresion + "DIMENSION PROPERTIES|"
                                 strSetRowExpresion = strSetRowExpresion + strColumn + "|"
@@ -450,12 +450,23 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
                 newMDX = newMDX & "SELECT|"
                 newMDX = newMDX + strSetRowExpresion + "|"
-                ' The row axis is emitted only when the total rows were built. Otherwise the query
-                ' has columns alone.
+                ' The row axis carries the total rows when they were built. Otherwise the original
+                ' rows are kept as they were.
                 newMDX = newMDX + "ON AXIS(0)|"
                 If strSetRow <> "" Then
                     newMDX = newMDX & ",|"
                     newMDX = newMDX + strSetRow + "|"
+                    newMDX = newMDX & "ON AXIS(1)|"
+                ElseIf strRowString <> "" Then
+                    newMDX = newMDX & ",|"
+                    If qtr.IsNonEmptyDefinedOnRow Then
+                        newMDX = newMDX & "NON EMPTY|"
+                    End If
+                    newMDX = newMDX + strRowString + "|"
+                    If strRow <> "" Then
+                        newMDX = newMDX + "DIMENSION PROPERTIES|"
+                        newMDX = newMDX + strRow + "|"
+                    End If
                     newMDX = newMDX & "ON AXIS(1)|"
                 End If
                 newMDX = newMDX & "FROM|"
