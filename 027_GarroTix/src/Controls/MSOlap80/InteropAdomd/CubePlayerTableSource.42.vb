@@ -87,6 +87,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Dim WithMembers As String = ""
                 Dim WithSets As String = ""
                 Dim definedColumnSet As Boolean = False
+                Dim newColumnSetName As String = ""
 
                 Select Case axisIndex
                     Case TableAxisIndexEnum.AxisIndexColumn
@@ -95,7 +96,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If onRowsClause <> "" Then
                             SelectAxisClause = ""
                             If qtr.IsNonEmptyDefinedOnRow Then SelectAxisClause &= "NON EMPTY|"
-                            SelectAxisClause &= onRowsClause
+                            SelectAxisClause &= onRowsClause & "|"
                             If RowDimensionProperties <> "" Then
                                 SelectAxisClause &= "DIMENSION PROPERTIES|"
                                 SelectAxisClause &= RowDimensionProperties & "|"
@@ -121,8 +122,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     ' the original mdx.
                                     addedSetName = GetSetUniqueName(addedSetName, qtr)
                                     If addedSetName = "" Then Return mdx
-                                    CPcolumnSetCreatedName = addedSetName
-                                    CPcolumnSetCreated = True
+                                    newColumnSetName = addedSetName
                                     ' Set text is "SET|name|AS|'|<column expression>|'|", with the
                                     ' expression quoted. It is the column axis without its
                                     ' DIMENSION PROPERTIES.
@@ -295,7 +295,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If onRowsClause <> "" Then
                             SelectAxisClause = ""
                             If qtr.IsNonEmptyDefinedOnRow Then SelectAxisClause &= "NON EMPTY|"
-                            SelectAxisClause &= onRowsClause
+                            SelectAxisClause &= onRowsClause & "|"
                             If RowDimensionProperties <> "" Then
                                 SelectAxisClause &= "DIMENSION PROPERTIES|"
                                 SelectAxisClause &= RowDimensionProperties & "|"
@@ -319,8 +319,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     addedSetName &= "CubePlayerΣColumnSet"
                                     addedSetName = GetSetUniqueName(addedSetName, qtr)
                                     If addedSetName = "" Then Return mdx
-                                    CPcolumnSetCreatedName = addedSetName
-                                    CPcolumnSetCreated = True
+                                    newColumnSetName = addedSetName
                                     addedSet &= "SET|"
                                     addedSet &= addedSetName & "|"
                                     addedSet &= "AS|"
@@ -519,6 +518,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mvarQueryInternalBase.ShortName = Replace(mvarQueryInternalBase.ShortName, "]", "")
                     mvarQueryInternalBase.ItemUniqueName = col
                     mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.MEASURE_SUM_CALCULATIONS_RIGHT & "(" & mvarQueryInternalBase.ShortName & ")"
+                End If
+
+                If newColumnSetName <> "" Then
+                    CPcolumnSetCreatedName = newColumnSetName
+                    CPcolumnSetCreated = True
                 End If
 
                 Return mdxNew
