@@ -24,6 +24,7 @@ Partial Public Class CubePlayerTableSource
         Dim myTab As String = ""
 
         Dim myAxisIndex As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableAxisIndexEnum = CType(-1, GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableAxisIndexEnum)
+        If qtr Is Nothing Then qtr = Me.QueryTableResult
         ' Without measures there is nothing to average.
         If qtr.QueryMeasures Is Nothing Then Return mdx
         ' Check if there any measure exists
@@ -87,6 +88,7 @@ Partial Public Class CubePlayerTableSource
                 Dim withColumn As String = "" ' In this string any definition of the average member will be set
                 Dim totalColTitles As String = "" ' In this string a column set titles will be stored
                 Dim colSetCreated As Boolean = False
+                Dim newColumnSetName As String = ""
 
                 Select Case myAxisIndex
                     Case GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.TableAxisIndexEnum.AxisIndexRow
@@ -95,7 +97,7 @@ Partial Public Class CubePlayerTableSource
                             If qtr.IsNonEmptyDefinedOnRow Then
                                 onRow &= "NON EMPTY|"
                             End If
-                            onRow &= rowDimensionsString
+                            onRow &= rowDimensionsString & "|"
                             If rowDimPropertiesString <> "" Then
                                 onRow &= "DIMENSION PROPERTIES|"
                                 onRow &= rowDimPropertiesString & "|"
@@ -133,11 +135,9 @@ Partial Public Class CubePlayerTableSource
                                         Return mdx
                                     End If
 
-                                    ' The set name and flag are stored here, before any average
-                                    ' member is named. A later empty name still returns mdx, but
-                                    ' the flag stays set.
-                                    CPcolumnSetCreatedName = dimNameMdx
-                                    CPcolumnSetCreated = True
+                                    ' The set name and flag are stored only once the query is
+                                    ' built, so a later empty name leaves the flag unset.
+                                    newColumnSetName = dimNameMdx
 
                                     ' The pipe characters separate the tokens. The assembled text
                                     ' later passes through GetWithMdx and OptimizeMdxCommand.
@@ -332,7 +332,7 @@ Partial Public Class CubePlayerTableSource
                             If qtr.IsNonEmptyDefinedOnRow Then
                                 onRow &= "NON EMPTY|"
                             End If
-                            onRow &= rowDimensionsString
+                            onRow &= rowDimensionsString & "|"
                             If rowDimPropertiesString <> "" Then
                                 onRow &= "DIMENSION PROPERTIES|"
                                 onRow &= rowDimPropertiesString & "|"
@@ -365,8 +365,7 @@ Partial Public Class CubePlayerTableSource
                                         Return mdx
                                     End If
 
-                                    CPcolumnSetCreatedName = dimNameMdx
-                                    CPcolumnSetCreated = True
+                                    newColumnSetName = dimNameMdx
 
                                     NewDimLine = ""
                                     NewDimLine &= "SET|"
@@ -600,6 +599,11 @@ Partial Public Class CubePlayerTableSource
                         .FriendlyName = My.Resources.CubePlayerLocalization.MEASURE_AVERAGE_CALCULATIONS & "(" & Me.mvarQueryInternalBase.ShortName & ")"
                     End With
 
+                End If
+
+                If newColumnSetName <> "" Then
+                    CPcolumnSetCreatedName = newColumnSetName
+                    CPcolumnSetCreated = True
                 End If
 
                 Return myNewMdx
