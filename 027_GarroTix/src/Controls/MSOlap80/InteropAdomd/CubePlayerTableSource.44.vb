@@ -526,7 +526,7 @@ Partial Public Class CubePlayerTableSource
                                     ' On the column side of a row average, dimName is used as the
                                     ' measure inside Generate. Its format string is looked up in
                                     ' QueryMeasures by that same dimName.
-                                    retMember = GetSumMemberUniqueName(strSet.Item(iTR), membName, AVG_STRING, qtr)
+                                    retMember = GetSumMemberUniqueName(strSet.Item(iTR), sOperations(2), AVG_STRING, qtr)
 
                                     If retMember = "" Then
                                         GoTo Err_Heandle
