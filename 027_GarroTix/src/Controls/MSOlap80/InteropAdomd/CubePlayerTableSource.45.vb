@@ -136,10 +136,10 @@ Partial Public Class CubePlayerTableSource
                         If Not rowdims Is Nothing AndAlso rowdims.Count > 0 Then
                             sumRowSetName += "CubePlayerΣRowSet"
                             sumRowSetName = GetSetUniqueName(sumRowSetName, qtr)
-                            ' Here an empty name returns the original mdx, while every other
-                            ' failed name lookup in this method returns Nothing.
+                            ' An empty name returns Nothing, like every other failed name lookup
+                            ' in this method.
                             If sumRowSetName = "" Then
-                                Return mdx
+                                GoTo exitVB
                             End If
 
                             ' Every fragment is separated by "|". Keep this convention when adding
