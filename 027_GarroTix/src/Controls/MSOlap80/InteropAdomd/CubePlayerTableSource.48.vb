@@ -79,11 +79,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                 sqlNoMeasures = QueryTableResult.CellPropertiesClause
                 bChecked = True
 
-                ' A clause with a single property has no comma and splits into one element, so it
-                ' falls to the Else branch. In that case it is treated as inactive and every flag
-                ' stays False.
+                ' A clause with a single property has no comma and splits into one element, which
+                ' is read the same way as a longer list.
                 Dim spt0 As String() = Split(sqlNoMeasures, ",")
-                If spt0.Length > 1 Then
+                If spt0.Length > 0 Then
                     For Each s1 As String In spt0
                         ' Names are trimmed and upper-cased before comparing, so " back_color"
                         ' matches BACK_COLOR. Names not listed here are ignored and are dropped
@@ -299,7 +298,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     If qtrX.IsNonEmptyDefinedOnColumn = True Then
                         sql41 &= "NON EMPTY" & "|"
                     End If
-                    sql41 &= axisZmdx
+                    sql41 &= axisZmdx & "|"
 
                     If axisZdimPropXmdx <> "" Then
                         sql41 &= "DIMENSION PROPERTIES" & "|"
@@ -311,7 +310,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If qtrX.IsNonEmptyDefinedOnRow = True Then
                             sql41 &= "NON EMPTY" & "|"
                         End If
-                        sql41 &= axisYmdx
+                        sql41 &= axisYmdx & "|"
                         If axisYdimPropXmdx <> "" Then
                             sql41 &= "DIMENSION PROPERTIES" & "|"
                             sql41 &= axisYdimPropXmdx & "|"
@@ -346,7 +345,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' check above therefore starts from the query without the added rows and columns.
                 ' The string that actually runs is the one that function returns.
                 If TestingMod_SumAndAverage = True Then
-                    If qtrX.TableOperationsList.Count > 0 Then
+                    If qtrX.TableOperationsList.Count > 0 AndAlso sql41 <> "" Then
                         IQueryTableStyle.SetValue("TableOperationsBaseMDX", sql41)
                         Me.TableOperationsBaseMDX = sql41
                         sql41 = AdditionalRowsAndColumnsCalculation(sender, e, qtrX, sql41)
@@ -541,7 +540,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 If Me.QueryTableResult.IsNonEmptyDefinedOnRow = True Then
                                     sql41 &= "NON EMPTY" & "|"
                                 End If
-                                sql41 &= axisYmdx
+                                sql41 &= axisYmdx & "|"
                                 If axisYdimPropXmdx <> "" Then
                                     sql41 &= "DIMENSION PROPERTIES" & "|"
                                     sql41 &= axisYdimPropXmdx & "|"
@@ -573,7 +572,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If Me.QueryTableResult.IsNonEmptyDefinedOnColumn = True Then
                                 sql41 &= "NON EMPTY" & "|"
                             End If
-                            sql41 &= axisZmdx
+                            sql41 &= axisZmdx & "|"
                             If axisZdimPropXmdx <> "" Then
                                 sql41 &= "DIMENSION PROPERTIES" & "|"
                                 sql41 &= axisZdimPropXmdx & "|"
