@@ -248,7 +248,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If mdxRowsNEDP <> "" Then
                                 mdxCommand = mdxCommand & ",|"
                                 If newSUMAQueryTableResult.IsNonEmptyDefinedOnRow Then mdxCommand = mdxCommand & "NON EMPTY|"
-                                mdxCommand = mdxCommand & mdxRowsNEDP
+                                mdxCommand = mdxCommand & mdxRowsNEDP & "|"
                                 If mdxRowsDP <> "" Then
                                     mdxCommand = mdxCommand & "DIMENSION PROPERTIES|"
                                     mdxCommand = mdxCommand & mdxRowsDP & "|"
@@ -271,7 +271,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             If newSUMAQueryTableResult.WithClause <> "" Then mdxCommand = mdxCommand & "WITH|" & newSUMAQueryTableResult.WithClause & "|"
                             mdxCommand = mdxCommand & "SELECT|"
                             If newSUMAQueryTableResult.IsNonEmptyDefinedOnColumn Then mdxCommand = mdxCommand & "NON EMPTY|"
-                            mdxCommand = mdxCommand & mdxColsNEDP
+                            mdxCommand = mdxCommand & mdxColsNEDP & "|"
                             If mdxColsDP <> "" Then
                                 mdxCommand = mdxCommand & "DIMENSION PROPERTIES|"
                                 mdxCommand = mdxCommand & mdxColsDP & "|"
@@ -320,7 +320,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             If TestingMod_SumAndAverage Then
 
-                If QueryTableResult.TableOperationsList.Count > 0 Then
+                If QueryTableResult.TableOperationsList.Count > 0 AndAlso mdxCommand <> "" Then
                     ' The filtered query is saved as the base before the sum and average rows are
                     ' added. The next isolate then starts from a query without them. This happens
                     ' only when TestingMod_SumAndAverage is set.
