@@ -682,9 +682,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 strFastQueryMeasure = QueryTableResult.GetFastQueryMeasure(flex, iRow2render_levelLast_firstRow, iCol2render_singleMeasure_firstCol).MeasureName
                                                 If miniGraphHashTable.ContainsKey(strFastQueryMeasure) Then
                                                     If miniGraphHashTable(strFastQueryMeasure).MergeColumns = False Then
+                                                        iCol2render_singleMeasure_firstCol = iCol
+                                                        strMeasureLevel = currentMemberUniqueName
+                                                        dblSecondColumnMemberInfo_sumLevel = dblSecondColumnMemberInfo_sumName
                                                         Continue For
                                                     End If
                                                 Else
+                                                    iCol2render_singleMeasure_firstCol = iCol
+                                                    strMeasureLevel = currentMemberUniqueName
+                                                    dblSecondColumnMemberInfo_sumLevel = dblSecondColumnMemberInfo_sumName
                                                     Continue For
 
                                                 End If
@@ -1476,6 +1482,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         "!90;100;" + My.Resources.CubePlayerLocalization.Z0029_SIZING_COLUMNS)
 
                 End If
+                gr.Dispose()
 
                 OnPropertyChanged(PropertyEnum.ProgressStatusMessage, _
                     "!100;100;" + My.Resources.CubePlayerLocalization.Z0029_TABLE)
@@ -1532,6 +1539,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 OnPropertyChanged(PropertyEnum.ProgressStatusMessage, Nothing)
             Catch ex As Exception
                 ' Any exception ends the body here and is passed to Ostalo.E.
+                GridQueryControl.Redraw = True
                 GarroTix.Utility.Ostalo.E(ex)
             End Try
 
