@@ -72,6 +72,7 @@ Partial Public Class CubePlayerTableSource
             Exit Sub
         End If
         Cursor = Cursors.WaitCursor
+        Try
 
         ' Reset first so a measure from an earlier click is not kept when the Tag matches no
         ' measure.
@@ -293,7 +294,9 @@ Partial Public Class CubePlayerTableSource
                     End Select
             End Select
         End If
-        Cursor = Cursors.Default
+        Finally
+            Cursor = Cursors.Default
+        End Try
 
         ' No expression at all, so nothing is reported.
         If sValueMinGlobal = "" _
