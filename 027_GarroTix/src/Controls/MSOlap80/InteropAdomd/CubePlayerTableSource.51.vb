@@ -24,6 +24,7 @@ Partial Public Class CubePlayerTableSource
         Dim myMDX As String = ""
 
         Dim AxisName As String
+        Dim myWithClause As String = Nothing
         If sender Is Nothing Then Exit Sub
         ' This is an exact type match, so a subclass of ToolStripMenuItem is ignored. The tag
         ' checks below match exactly in the same way.
@@ -32,6 +33,7 @@ Partial Public Class CubePlayerTableSource
         If mySender Is Nothing Then Exit Sub
         If mySender.Tag Is Nothing Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
+        Try
         ' Cleared on every run. It stays Nothing when the tag is of another type or its name is
         ' not in QueryMeasures.
         mvarExceptionMeasure = Nothing
@@ -74,8 +76,10 @@ Partial Public Class CubePlayerTableSource
                     mvarExceptionMeasure = mySender.Tag
                 End If
             End If
-            ' Every run swaps the axis references in the stored WITH clause again. The swap
-            ' happens before either query builder below reads the clause.
+            ' Each run swaps the axis references in the stored WITH clause, and the original is
+            ' put back when the run ends. The swap happens before either query builder below
+            ' reads the clause.
+            myWithClause = Me.QueryTableResult.WithClause
             Me.QueryTableResult.WithClause = WithClauseCotrrection()
             If mySender.Tag.GetType Is GetType(QueryContext.QueryTableParserMember) Then
                 Dim MyQTPM As QueryContext.QueryTableParserMember = mySender.Tag
@@ -120,7 +124,10 @@ Partial Public Class CubePlayerTableSource
                 myMDX = OptimizeMdxCommand(myMDX)
             End If
         End If
+        Finally
         Me.Cursor = Cursors.Default
+        If myWithClause IsNot Nothing Then Me.QueryTableResult.WithClause = myWithClause
+        End Try
         ' An empty string means no query was built.
         If myMDX <> "" Then
             OnPropertyChanged(PropertyEnum.ExceptionMdx, myMDX)
