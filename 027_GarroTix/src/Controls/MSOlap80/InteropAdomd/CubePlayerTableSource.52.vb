@@ -576,7 +576,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             mdx += " >= "
 
         End Select
-        mdx += lcDblHowMany2.ToString
+        mdx += QueryTableResult.GetStringFromDouble1(lcDblHowMany2)
         mdx += ")|"
       End If
 
