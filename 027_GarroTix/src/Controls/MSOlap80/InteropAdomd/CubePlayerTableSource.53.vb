@@ -201,6 +201,15 @@ Partial Public Class CubePlayerTableSource
 
         varHasDimensionAlreadyOrderExpression = False
 
+        Select Case DisplayMode
+            Case DisplayModeEnum.DisplayMode_Simple, DisplayModeEnum.DisplayMode_Partial
+                'select from AdomdCellMembers
+                QueryTableResult.ExtractDimensionMembers(pHeirarchy, wAdomdCellMembers, pAxisIndex, True)
+            Case DisplayModeEnum.Full
+                'select from ParserMembers
+                QueryTableResult.ExtractDimensionMembers(pHeirarchy, wParserMembers, pAxisIndex, True)
+        End Select
+
         If wParserMembers Is Nothing And wAdomdCellMembers Is Nothing Then Exit Sub
         If Not wParserMembers Is Nothing Then
             If wParserMembers.Count <= 0 Then Exit Sub
