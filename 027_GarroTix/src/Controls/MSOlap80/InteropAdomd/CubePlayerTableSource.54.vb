@@ -132,13 +132,15 @@ Namespace Controls.MSOlap80.InteropAdomd
             mvarIDSG = Nothing
 
             ' These settings are written even when the dialog is cancelled, and
-            ' UserGroupsHierarchy is always set to this hierarchy.
+            ' UserGroupsHierarchy is set to this hierarchy only when the dialog returns groups.
             IQueryTableStyle.SetValue("DoIHaveUserGroups", QueryTableResult.DoIHaveUserGroups)
             IQueryTableStyle.SetValue("UserGroupsName", QueryTableResult.UserGroupsName)
             IQueryTableStyle.SetValue("UserGroupsCollection", QueryTableResult.UserGroupsCollection)
 
-            QueryTableResult.UserGroupsHierarchy = mvarHeirarchy.UniqueName
-            IQueryTableStyle.SetValue("UserGroupsHierarchy", QueryTableResult.UserGroupsHierarchy)
+            If bln_DoWeHaveUserGroups = True Then
+                QueryTableResult.UserGroupsHierarchy = mvarHeirarchy.UniqueName
+                IQueryTableStyle.SetValue("UserGroupsHierarchy", QueryTableResult.UserGroupsHierarchy)
+            End If
 
             If bln_DoWeHaveUserGroups = True AndAlso lngGroupCount > -1 Then
 
@@ -435,8 +437,9 @@ Namespace Controls.MSOlap80.InteropAdomd
         End Sub
 
         ''' <summary>
-        ''' Removes the numbering column and row, which this code takes to be at index 0. A Nothing
-        ''' sender means a call from code, and then the flag is reset only in FlatDatatableMode.
+        ''' Removes the numbering row at index 0 and the numbering column at index 0, or 1 in
+        ''' Datatable mode. A Nothing sender means a call from code, and then the flag is reset
+        ''' only in FlatDatatableMode.
         ''' </summary>
         Public Sub OnMenu_ColNumbersRemove(ByVal sender As System.Object, ByVal e As System.EventArgs)
             Dim lngDefaultIndentLevel As Integer = 0
@@ -456,12 +459,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If ResultsMode = GridResultsModeEnum.FlatDatatableMode Then
                     If QueryTableResult IsNot Nothing Then
                         QueryTableResult.DoIHaveColNumbers = False
-                        IQueryTableStyle.SetValue("DoIHaveRowNumbers", QueryTableResult.DoIHaveColNumbers)
+                        IQueryTableStyle.SetValue("DoIHaveColNumbers", QueryTableResult.DoIHaveColNumbers)
                     End If
                 End If
             End If
 
-            GridQueryControl.Cols.Remove(0)
+            GridQueryControl.Cols.Remove(If(mvarDisplayMode = DisplayModeEnum.Datatable, 1, 0))
             GridQueryControl.Rows.Remove(0)
 
             QueryTableResult.FixedRowCount -= 1
