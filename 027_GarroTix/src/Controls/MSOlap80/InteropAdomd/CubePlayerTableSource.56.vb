@@ -287,7 +287,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 										' always false.
 										If WithItemUniqueName.Contains(mList.Item(intIndex1)) Then
 											assigned = True
-											Exit For
+											Continue For
 										End If
 										If (Not assigned) Then
 											If (QueryTableResult.QueryWithMembers.Item(mList.Item(intIndex1)) IsNot Nothing) Then
