@@ -125,7 +125,8 @@ Partial Public Class CubePlayerTableSource
                 mystr &= vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & QueryTableResult.CellPropertiesClause
             End If
         Catch ex As Exception
-
+            GarroTix.Orion.Utility.E(ex)
+            mystr = ""
         End Try
         ' The history entry is prepared even when an exception left the query text empty. The
         ' query runs only when text was built.
