@@ -336,7 +336,10 @@ Partial Public Class CubePlayerTableSource
         ' is shown.
         If Not QueryTableResult.WhereClause = "" AndAlso QueryTableResult.FilterAxis Is Nothing Then
             MessageBox.Show(My.Resources.CubePlayerLocalization.Z0032_FILTER_AXIS_NO_DEF & "," & vbCrLf & My.Resources.CubePlayerLocalization.Z0032_FILTER_AXIS_NO_DEF_1 & ":" & vbCrLf & vbCrLf & QueryTableResult.WhereClause, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-            If Not QueryTableResult.CheckWHEREwhenFilterAxisDoesNotExist(MyLevel.Heirarchy, QueryTableResult.WhereClause) Then Exit Sub
+            If Not QueryTableResult.CheckWHEREwhenFilterAxisDoesNotExist(MyLevel.Heirarchy, QueryTableResult.WhereClause) Then
+                MyDialog.Dispose()
+                Exit Sub
+            End If
         End If
 
         MyDialog.AddFilter(MyLevel)
@@ -467,6 +470,7 @@ Partial Public Class CubePlayerTableSource
 
             ' CELL PROPERTIES is appended after OptimizeMdxCommand has run, separated by line
             ' breaks.
+            If MDX = "" Then Exit Sub
             If Not QueryTableResult.CellPropertiesClause = "" Then MDX = MDX & vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & QueryTableResult.CellPropertiesClause
 
             ' The history entry is created only after the MDX is built. Its names are set only
