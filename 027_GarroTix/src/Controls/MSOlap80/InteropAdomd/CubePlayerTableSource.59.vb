@@ -89,6 +89,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' A WHERE clause without a filter axis is shown to the user. The method continues
                 ' only if CheckWHEREwhenFilterAxisDoesNotExist accepts it for this hierarchy.
                 If (Not trr.CheckWHEREwhenFilterAxisDoesNotExist(MyLevel.Heirarchy, trr.WhereClause)) Then
+                    MyDialogSelectDimension.Dispose()
                     Exit Sub
                 End If
             End If
@@ -218,7 +219,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             End If
 
             ' add CELL PROPERTIES ...
-            If (Not (trr.CellPropertiesClause = "")) Then
+            If ((Not (trr.CellPropertiesClause = "")) AndAlso (Not (MyAddDimensionMdx = ""))) Then
                 ' CELL PROPERTIES is added after OptimizeMdxCommand, with line breaks rather than
                 ' "|", so it is not passed to the optimizer.
                 MyAddDimensionMdx = MyAddDimensionMdx & vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & trr.CellPropertiesClause
