@@ -62,7 +62,7 @@ Partial Public Class CubePlayerTableSource
                 Else
                     q = gFlex(row, col).ToString()
                 End If
-                ht.Add(col, q)
+                ht(col) = q
             Next
         Next
         Return ht
