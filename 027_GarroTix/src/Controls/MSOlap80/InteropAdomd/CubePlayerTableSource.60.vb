@@ -314,7 +314,7 @@ Partial Public Class CubePlayerTableSource
             End If
             ' CELL PROPERTIES is appended after OptimizeMdxCommand, so that clause never passes
             ' through it.
-            If QueryTableResult.CellPropertiesClause <> "" Then
+            If QueryTableResult.CellPropertiesClause <> "" AndAlso strMdxCommand <> "" Then
                 strMdxCommand &= ControlChars.NewLine & ControlChars.NewLine & _
                              "CELL PROPERTIES" & ControlChars.NewLine & QueryTableResult.CellPropertiesClause
             End If
@@ -533,7 +533,7 @@ Partial Public Class CubePlayerTableSource
                 ' WITH is emitted only when at least one WITH member other than the removed one
                 ' remains.
                 If Not WithPart = "" Then
-                    NewMDX &= "WITH|" & MyQueryTableResult.WithClause & "|"
+                    NewMDX &= "WITH|" & WithPart
                 End If
 
             End If
@@ -592,10 +592,12 @@ Partial Public Class CubePlayerTableSource
                 End If
             End If
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
+            NewMDX = ""
         End Try
 
         ' Execution sits outside the Try, so errors while running the query reach the caller,
-        ' while errors while building it are swallowed.
+        ' while errors while building it are reported and no query is run.
         If Not NewMDX = "" Then
             ExecuteInternalQuery(NewMDX, False)
         End If
