@@ -61,6 +61,7 @@ Partial Public Class CubePlayerTableSource
         Dim ReadingSubStuffInsideMember As String = ""
         Dim WithMembersParticipants As String = ""
         Dim WaitforBracket As Boolean = False
+        Dim SubStuffClose As String = ""
 
         Dim NumHardCodedMembers As Integer
 
@@ -93,6 +94,10 @@ Partial Public Class CubePlayerTableSource
                             Else
                             End If
                         End If
+                        If bWeWaitForAs = True And sWithClause(i) = "[" Then
+                            ReadingSubStuffInsideMember = ReadingSubStuffInsideMember & sWithClause(i)
+                            WaitforBracket = True
+                        End If
 
                     Else
                         'We are getting MEMBER... or SET...
@@ -114,16 +119,20 @@ Partial Public Class CubePlayerTableSource
                         'It could be 1 space OR PIPE before and after AS.
                         Dim as4chars As String = sWithClause(i) & sWithClause(i + 1) & sWithClause(i + 2) & sWithClause(i + 3)
                         as4chars = as4chars.ToUpper
+                        If WaitforBracket = True Then as4chars = ""
                         If as4chars = " AS " Or as4chars = " AS'" Or as4chars = " AS""" _
                         Or as4chars = " AS[" Or as4chars = " AS|" _
                         Or as4chars = "|AS " Or as4chars = "|AS'" Or as4chars = "|AS""" _
                         Or as4chars = "|AS[" Or as4chars = "|AS|" Then
                             WithMembersParticipants = WithMembersParticipants & ReadingSubStuffInsideMember & "||€€||€€||"
                             bWeWaitForAs = False
-                            ' Plus the loop step, this skips all four characters. A quote or
-                            ' bracket right after AS is therefore dropped, while a closing one
-                            ' stays in the definition.
-                            i = i + 3
+                            ' Plus the loop step, this skips AS and the space or pipe after it.
+                            ' A quote or bracket right after AS stays in the definition.
+                            If sWithClause(i + 3) = " " Or sWithClause(i + 3) = "|" Then
+                                i = i + 3
+                            Else
+                                i = i + 2
+                            End If
 
                             'Reset reading member name and start reading the definition.
                             ReadingSubStuffInsideMember = ""
@@ -174,26 +183,37 @@ Partial Public Class CubePlayerTableSource
                             End If
                         End If
                     Else
-                        Debugger.Break()
+                        If Debugger.IsAttached Then Debugger.Break()
                     End If
 
 
                 ElseIf bWeAreInSubStuff = True Then
+                    If SubStuffClose <> "" Then
+                        If sWithClause(i) = SubStuffClose Then
+                            If SubStuffClose = "]" AndAlso (i + 1) < sWithClause.Length AndAlso sWithClause(i + 1) = "]" Then
+                                MemberSynopsis = MemberSynopsis & sWithClause(i)
+                                i = i + 1
+                            Else
+                                SubStuffClose = ""
+                            End If
+                        End If
+                        MemberSynopsis = MemberSynopsis & sWithClause(i)
+                        GoTo NextI
+                    End If
                     ' DETECT IF WE ARE AT THE NEXT MEMBER
                     'OR SET DEFINITION
                     If (i + 7) < sWithClause.Length Then
-                        ' The keyword test does not track quotes or brackets. " MEMBER " or " SET
-                        ' " anywhere in a definition therefore ends that definition and starts a
-                        ' new entry.
+                        ' Outside quotes and brackets, " MEMBER " or " SET " in a definition
+                        ' ends that definition and starts a new entry.
                         Dim as8chars As String = sWithClause(i) & sWithClause(i + 1) & sWithClause(i + 2) & sWithClause(i + 3) & sWithClause(i + 4) & sWithClause(i + 5) & sWithClause(i + 6) & sWithClause(i + 7)
                         as8chars = as8chars.ToUpper
                         If as8chars = " MEMBER " Or as8chars = " MEMBER[" Or as8chars = " MEMBER|" _
                         Or as8chars = "|MEMBER " Or as8chars = "|MEMBER[" Or as8chars = "|MEMBER|" Then
                             'Hit Defined Member name SO FAR at this point.
                             WithMembersParticipants = WithMembersParticipants & MemberSynopsis
-                            ' Plus the loop step, this skips the whole window, including the
-                            ' character after the keyword.
-                            i = i + 7
+                            ' Plus the loop step, this skips the keyword and the space or pipe
+                            ' after it. A bracket after it is left to start the name.
+                            If sWithClause(i + 7) = "[" Then i = i + 6 Else i = i + 7
                             WithMembersCollection.Add(WithMembersParticipants)
                             bWeAreInSubStuff = False
                             bWeWaitForAs = True
@@ -213,7 +233,7 @@ Partial Public Class CubePlayerTableSource
                         Or as5chars = "|SET " Or as5chars = "|SET[" Or as5chars = "|SET|" Then
                             'Hit Defined Member name SO FAR at this point.
                             WithMembersParticipants = WithMembersParticipants & MemberSynopsis
-                            i = i + 4
+                            If sWithClause(i + 4) = "[" Then i = i + 3 Else i = i + 4
                             WithMembersCollection.Add(WithMembersParticipants)
                             bWeAreInSubStuff = False
                             bWeWaitForAs = True
@@ -221,6 +241,12 @@ Partial Public Class CubePlayerTableSource
                             MemberSynopsis = ""
                             GoTo NextI
                         End If
+                    End If
+
+                    If sWithClause(i) = "[" Then
+                        SubStuffClose = "]"
+                    ElseIf sWithClause(i) = """" Or sWithClause(i) = "'" Then
+                        SubStuffClose = sWithClause(i)
                     End If
 
                     ' Definition text keeps pipes, so line breaks inside it stay visible as "|".
