@@ -246,7 +246,7 @@ Partial Public Class CubePlayerTableSource
                                 ElseIf itemsDimension.Count = 1 Then
                                     Dim removeMenuItem As System.Windows.Forms.ToolStripMenuItem = Nothing
                                     If itemsDimension(0).Level.IsMeasureLevel Then
-                                        removeMenuItem = New System.Windows.Forms.ToolStripMenuItem(itemsDimension(0).Caption, ImageList16Olap.Images(33), New EventHandler(AddressOf OnRemoveFilter2005Clicked))
+                                        removeMenuItem = New System.Windows.Forms.ToolStripMenuItem(itemsDimension(0).Caption, ImageList16Olap.Images(30), New EventHandler(AddressOf OnRemoveFilter2005Clicked))
                                         removeMenuItem.Tag = itemsDimension
                                     Else
                                         removeMenuItem = New System.Windows.Forms.ToolStripMenuItem(itemsDimension(0).Caption, ImageList16Olap.Images(33), New EventHandler(AddressOf OnRemoveFilter2005Clicked))
