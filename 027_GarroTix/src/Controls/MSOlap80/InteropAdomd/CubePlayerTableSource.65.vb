@@ -203,7 +203,7 @@ LinkLabel1:
                         Me.TableOperationsBaseMDX = UserDrildownCaption
 
                         ' The sum and average rows are appended to the stored base MDX.
-                        UserDrildownCaption = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, Query, UserDrildownCaption)
+                        UserDrildownCaption = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, TemTable2, UserDrildownCaption)
                     End If
                 End If
 
