@@ -264,7 +264,7 @@ jump_here:
                         ' The statement that runs becomes the base MDX plus the calculated total
                         ' rows and columns.
                         strValue = AdditionalRowsAndColumnsCalculation(Nothing, _
-                                            Nothing, newQueryTableResult, strValue)
+                                            Nothing, tempQueryTableResult, strValue)
                     End If
 
                 End If
