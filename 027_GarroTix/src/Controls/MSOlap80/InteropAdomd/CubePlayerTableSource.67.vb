@@ -279,7 +279,7 @@ ContinueAfterSelection:
                         ' table operation must start from it.
                         Me.TableOperationsBaseMDX = simpleCommand
 
-                        simpleCommand = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, queryTable, simpleCommand)
+                        simpleCommand = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, queryTableX, simpleCommand)
                         'We must use the simpleCommand without table operations for every other COMPLICATED FUCKING table operation
                     End If
                 End If
