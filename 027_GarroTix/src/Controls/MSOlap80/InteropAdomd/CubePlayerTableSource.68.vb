@@ -227,7 +227,7 @@ Partial Public Class CubePlayerTableSource
                         TableOperationsBaseMDX = strColumnMDX
                         ' The returned command, with the sum and average calculations added,
                         ' replaces the base MDX and is what gets executed.
-                        strColumnMDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, NewQueryTable, strColumnMDX)
+                        strColumnMDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, OperationsQueryTable, strColumnMDX)
                     End If
                 End If
                 LetsExecute(strColumnMDX)
