@@ -506,9 +506,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                         renderer_Temp.Configuration.SetValue("legend_labels", legendLabels)
                         If renderer_Temp.Configuration.Stacked Then
 
+                            MinStackByMeasure = 0
                             For col = 0 To maxColLimit
                                 MaxStackByMeasure = 0
-                                MinStackByMeasure = 0
                                 For row = 0 To maxRowLimit
                                     sum = renderer_Temp.Configuration.ValuesY(row, col)
                                     MaxStackByMeasure += sum
@@ -755,6 +755,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 ' pass, plus 10% headroom. For example, 400 gives
                                                 ' 440.
                                                 MaxNumericByMeasure = MiniGrafValues.Item(renderer_Temp.Configuration.GetValue(Of String)("measure"))
+                                                MinNumericByMeasure = TempMinGrafValue
                                                 renderer_Temp.Configuration.SetValue("max_value", MaxNumericByMeasure * 1.1)
 
                                                 ' When both bounds are negative, max_value is forced
