@@ -186,7 +186,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 QMeasure.MemberExpression = (DirectCast(mex, QuotedFunctionExpression).Expression)
                                 For Each mepex As Expression In DirectCast(ex, WithMemberExpression).MemberPropertiesExpression.Arguments
                                     If mepex.GetType Is GetType(VirtualFunctionExpression) Then
-                                        If DirectCast(mepex, VirtualFunctionExpression).FunctionArguments(0).Expression = "FORMAT_STRING" Then
+                                        If DirectCast(mepex, VirtualFunctionExpression).FunctionArguments(0).Expression.Trim.ToUpper = "FORMAT_STRING" Then
                                             QMeasure.FormatString = (DirectCast(mepex, VirtualFunctionExpression).Arguments(4).Expression)
                                             'Ja trgnuvame eventualnata apostrof od format string-ot
                                             QMeasure.FormatString = QMeasure.FormatString.Trim
@@ -201,7 +201,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             If QMeasure.FormatString.EndsWith("'") Then
                                                 QMeasure.FormatString = QMeasure.FormatString.Substring(0, QMeasure.FormatString.Length - 1)
                                             End If
-                                        ElseIf DirectCast(mepex, VirtualFunctionExpression).FunctionArguments(0).Expression = "SOLVE_ORDER" Then
+                                        ElseIf DirectCast(mepex, VirtualFunctionExpression).FunctionArguments(0).Expression.Trim.ToUpper = "SOLVE_ORDER" Then
                                             QMeasure.SolveOrder = (DirectCast(mepex, VirtualFunctionExpression).Arguments(4).Expression)
                                         End If
                                     End If
@@ -238,9 +238,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                 '=========================================================
                 'Cela funkcija IIF [DimensionName].CURRENTMEMBER IN ([MeasureName], [MeasureName]) IIF(..., 0 , [MeasureName]) 
                 '=========================================================
-                MemberExpression(DirectCast(DirectCast(mdx.WithExpression, ExpressionWithArguments).Arguments(0), Expression), wmNames)
-                ' The shared list wmNames is filled by walking from the first WITH argument. The
-                ' extended walk over this member's own definition fills localwmnames.
+                MemberExpression_skraceni(DirectCast(plex, Expression), wmNames)
+                ' The shared list wmNames is filled by walking this member's own definition up to
+                ' the next WITH definition. The extended walk over this member's own definition
+                ' fills localwmnames.
                 MemberExpression_prosireni(DirectCast(plex, Expression), localwmnames)
 
                 For Each ms As String In wmNames
@@ -248,18 +249,18 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Next
 
                 ' This runs only when the first walk found nothing. The shortened walk, starting
-                ' from the same first WITH argument, stops at the next WITH definition.
+                ' from this member's own definition, stops at the next WITH definition.
                 If wmNames.Count = 0 Then  ' ako ne e najdena koja zavisna merka...
-                    MemberExpression_skraceni(DirectCast(DirectCast(mdx.WithExpression, ExpressionWithArguments).Arguments(0), Expression), wmNames)
+                    MemberExpression_skraceni(DirectCast(plex, Expression), wmNames)
                     MemberExpression_prosireni(DirectCast(plex, Expression), localwmnames)
 
                     For Each ms As String In wmNames
                         QMeasure.TupleDependentMembers.Add(ms.Trim)
                     Next
-                    ' This is the last attempt. It repeats the plain walk only when both earlier
+                    ' This is the last attempt. It repeats the shortened walk only when both earlier
                     ' walks left wmNames empty.
                     If wmNames.Count = 0 Then
-                        MemberExpression(DirectCast(DirectCast(mdx.WithExpression, ExpressionWithArguments).Arguments(0), Expression), wmNames)
+                        MemberExpression_skraceni(DirectCast(plex, Expression), wmNames)
                         MemberExpression_prosireni(DirectCast(plex, Expression), localwmnames)
                         For Each ms As String In wmNames
                             QMeasure.TupleDependentMembers.Add(ms.Trim)
