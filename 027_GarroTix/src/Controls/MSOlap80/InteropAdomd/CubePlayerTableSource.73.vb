@@ -126,6 +126,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     End If
                                 Next
                             Next
+                            For Each unm_4 As String In CompareNames_3
+                                If Not CompareNames_2.Contains(unm_4) Then CompareNames_2.Add(unm_4)
+                            Next
                             ' Walking backwards keeps RemoveAt from shifting entries that are
                             ' still to be visited. This drops references back to the starting
                             ' member, so a cycle does not return its own definition.
@@ -137,7 +140,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 newindex1 -= 1
                             End While
 
-                            ' Names referenced at the second level are kept only if the WITH
+                            ' Names referenced at either level are kept only if the WITH
                             ' clause declares them as a member or a set. Each trimmed name is
                             ' added once.
                             For Each unm_3 As String In CompareNames_2
