@@ -133,7 +133,8 @@ Partial Public Class CubePlayerTableSource
             oDCMS = Nothing
 
         Catch exc As Exception
-
+            mvarMeasureUniqueName = ""
+            GarroTix.Orion.Utility.E(exc)
         End Try
 
         ' A cancelled dialog or an exception inside the Try leaves these values empty, and nothing
@@ -236,6 +237,7 @@ Partial Public Class CubePlayerTableSource
 
             'MEASURE FOLDER
 
+            If M1 Is Nothing Then Return
             If M1.GetType Is GetType(Server.Measure) Then
                 Dim csm As Server.Measure = M1
                 ' The new measure goes into the first operand's measure group.
