@@ -112,13 +112,14 @@ Partial Public Class CubePlayerTableSource
         Dim Operation As Integer = 0
 
         Dim MeasureName As String = ""
-        ' Any failure while building, showing or reading the dialog is swallowed. uniquename and
+        ' Any failure while building, showing or reading the dialog is logged. uniquename and
         ' withexpression then stay empty, and the method exits at the checks below.
+        Dim dlg As DialogMeasureCalculateSimple = Nothing
         Try
 
             Dim sm As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = QueryMeasureToServerMeasure(qmMeasure1)
 
-            Dim dlg As New DialogMeasureCalculateSimple(qtr, eOperator, lvDataItems, "rowdatasource")
+            dlg = New DialogMeasureCalculateSimple(qtr, eOperator, lvDataItems, "rowdatasource")
             dlg.ImageList16 = ImageList16
             dlg.ImageList16Olap = ImageList16Olap
 
@@ -161,6 +162,13 @@ Partial Public Class CubePlayerTableSource
             dlg.Dispose()
             dlg = Nothing
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
+        Finally
+            If Not dlg Is Nothing Then
+                dlg.Close()
+                dlg.Dispose()
+                dlg = Nothing
+            End If
         End Try
 
 
@@ -289,7 +297,7 @@ Partial Public Class CubePlayerTableSource
                 ' that clause.
                 s = CommonRoutines.OptimizeMdxCommand(s)
 
-                If qtr.CellPropertiesClause <> "" Then
+                If s <> "" AndAlso qtr.CellPropertiesClause <> "" Then
                     s &= vbCrLf & vbCrLf & "CELL PROPERTIES" & vbCrLf & qtr.CellPropertiesClause
                 End If
             End If
