@@ -299,6 +299,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overrides Sub AddDimension(sender As Object, e As System.EventArgs)
 
+        If QueryTableResult Is Nothing Then Exit Sub
         If QueryTableResult.bAddDimension_QTR = False Then
             Dim errMsg As String = My.Resources.CubePlayerLocalization.Z0023_REPORT_PROTECTED
             errMsg += vbNewLine & vbNewLine & My.Resources.CubePlayerLocalization.Z0023_REPORT_PROTECTED_1
@@ -456,7 +457,7 @@ Partial Public Class CubePlayerTableSource
             End If
         End If
 
-        If String.IsNullOrEmpty(mdxCommand2) Then
+        If Not String.IsNullOrEmpty(mdxCommand2) Then
             If QueryTableResult.CellPropertiesClause <> "" Then
                 mdxCommand2 = mdxCommand2 + vbNewLine + vbNewLine & "CELL PROPERTIES" + vbNewLine + QueryTableResult.CellPropertiesClause
             End If
