@@ -158,17 +158,18 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).SetValue("TableOperationsBaseMDX", bestworstString)
                         TableOperationsBaseMDX = bestworstString
-                        ' If this call throws, the exception is ignored and the plain MDX already
-                        ' in bestworstString still runs below.
+                        ' If this call throws, the exception is shown and nothing runs below.
                         bestworstString = Me.AdditionalRowsAndColumnsCalculation(Nothing, Nothing, oTrendQueryTableResult, bestworstString)
                     End If
 
                 Catch ex As Exception
+                    bestworstString = ""
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
             ' Nothing runs when the sender or its Tags fail the checks, when no measure is found,
-            ' or when an exception occurs before the MDX is assigned.
+            ' or when an exception occurs.
             If bestworstString <> "" Then
                 'execute the query only if bestworstString <> ""
                 ExecuteInternalQuery(bestworstString, False) 'we are NOT adding to list
@@ -331,14 +332,16 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                                                 DirectCast(Me, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.IQueryTableStyle).SetValue("TableOperationsBaseMDX", MDXResult)
                                                                 TableOperationsBaseMDX = MDXResult
-                                                                ' If this call throws, the plain MDX already in
-                                                                ' MDXResult still runs below.
+                                                                ' If this call throws, the exception is shown and
+                                                                ' nothing runs below.
                                                                 MDXResult = Me.AdditionalRowsAndColumnsCalculation(Nothing, Nothing, oQueryTableResult, MDXResult)
 
                                                             End If
                                                         End If
 
                                                     Catch ex As Exception
+                                                        MDXResult = ""
+                                                        MessageBox.Show(ex.Message)
                                                     End Try
 
                                                 End If
@@ -502,6 +505,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                             End If
 
                                                         Catch ex As Exception
+                                                            MDXResult = ""
+                                                            MessageBox.Show(ex.Message)
                                                         End Try
 
                                                     End If
