@@ -135,9 +135,10 @@ Partial Public Class CubePlayerResultsTableSource
                 End If
             End If
         Catch ex As Exception
+            MyFinalMDX = ""
+            MessageBox.Show(ex.Message)
         End Try
-        ' An exception after the drill-down MDX was assigned still leaves that MDX in place, so it
-        ' runs. An exception before that point leaves the string empty, and nothing runs.
+        ' An exception clears the string, and nothing runs.
         If Not MyFinalMDX = "" Then Me.ExecuteInternalQuery(MyFinalMDX)
     End Sub
 
@@ -222,6 +223,8 @@ Partial Public Class CubePlayerResultsTableSource
                 End If
             End If
         Catch ex As Exception
+            MyFinalMDX = ""
+            MessageBox.Show(ex.Message)
         End Try
         If Not MyFinalMDX = "" Then Me.ExecuteInternalQuery(MyFinalMDX)
     End Sub
@@ -325,6 +328,8 @@ Partial Public Class CubePlayerResultsTableSource
                 End If
             End If
         Catch ex As Exception
+            MyFinalMDX = ""
+            MessageBox.Show(ex.Message)
         End Try
         If Not MyFinalMDX = "" Then Me.ExecuteInternalQuery(MyFinalMDX)
     End Sub
