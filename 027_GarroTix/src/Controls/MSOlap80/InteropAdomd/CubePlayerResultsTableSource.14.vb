@@ -36,8 +36,8 @@ Partial Public Class CubePlayerResultsTableSource
 
         Dim TempQueryTableResult As QueryContext.QueryTableResult
 
-        ' Any exception is swallowed, and every missing piece leads to a silent Exit Sub. On
-        ' failure the table is left unchanged with no message.
+        ' Any exception shows its message, and every missing piece leads to a silent Exit Sub. On
+        ' failure the table is left unchanged.
         Try
 
             If QueryTableResult Is Nothing OrElse
@@ -549,6 +549,7 @@ Partial Public Class CubePlayerResultsTableSource
             If WithMDX <> "" Then ExecuteInternalQuery(WithMDX, False)
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 #End Region
