@@ -23,8 +23,8 @@ Partial Public Class CubePlayerResultsTableSource
         Dim mvarTableAxisIndex As TableAxisIndexEnum = TableAxisIndexEnum.None ' FILA/COLUMNA
         Dim mvarHeirarchy As Heirarchy = Nothing ' Dimension
 
-        ' Any exception ends the action without a message. Every Exit Sub below also leaves
-        ' without any feedback to the user.
+        ' Any exception ends the action and is reported. Every Exit Sub below leaves without
+        ' any feedback to the user.
         Try
 
             ' Se recupera la informacion del item clickeado en el menu
@@ -949,6 +949,7 @@ Partial Public Class CubePlayerResultsTableSource
             ' If the extension step returns an empty string, nothing is run.
             If mvarClauses <> "" Then ExecuteInternalQuery(mvarClauses, False)
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
         Exit Sub
     End Sub
