@@ -216,7 +216,7 @@ Partial Public Class CubePlayerResultsTableSource
             End If
 
             If TestingMod_SumAndAverage Then
-                If MyTable1.TableOperationsList.Count > 0 Then
+                If MyTable1.TableOperationsList.Count > 0 AndAlso MyFinalMDX <> "" Then
                     [IQueryTableStyle].SetValue("TableOperationsBaseMDX", MyFinalMDX)
                     TableOperationsBaseMDX = MyFinalMDX
                     MyFinalMDX = AdditionalRowsAndColumnsCalculation(Nothing, Nothing, MyTable1, MyFinalMDX)
