@@ -194,6 +194,26 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>
+    ''' With North's row coloured, the header menu of the last region's row, opened by a right click,
+    ''' offers Format > Colors > Clear > Clear row colors, as a row header's menu does.
+    ''' </summary>
+    <Fact>
+    Public Sub FormatColors_OnTheLastRowHeader_OfferToClearTheRowColors()
+        Dim table = ColorNorth(OpenReport()).CubePlayerResultsTableSource
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryResults
+        Dim MyLast As Integer = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Last(Function(r) TypeOf grid.GetUserData(r, 0) Is QueryStaticReportMember)
+        Dim MyCell As Rectangle = grid.GetCellRect(MyLast, 0)
+        Dim MyArgs As New MouseEventArgs(MouseButtons.Right, 1, MyCell.X + 5, MyCell.Y + MyCell.Height \ 2, 0)
+        GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {MyArgs})
+        Dim MyMenu = CType(WorkspaceTests.Member(table, "PopupMenu"), ContextMenuStrip)
+        MyMenu.Close()
+        Dim Format = MyMenu.Items.OfType(Of ToolStripMenuItem)().First(Function(t) t.Text = "Format")
+        Dim Clear = Format.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(t) t.Text = "Colors").DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(t) t.Text.StartsWith("Clear"))
+        Assert.Contains("... Clear row colors", Clear.DropDownItems.OfType(Of ToolStripMenuItem)().Select(Function(t) t.Text))
+    End Sub
+
+    ''' <summary>
     ''' Show As > Normal, clicked in the ribbon, draws the report's values formatted as when it was
     ''' opened (221,655.00, not the bare cellset's 221655), also chosen again, after Percent In
     ''' Series (which the report draws as Normal) and after Display > Simple; Normal alone is checked,
