@@ -27,6 +27,8 @@ Partial Public Class CubePlayerTableSource
 
         Me.Cursor = Cursors.WaitCursor
         Dim myMdxCommand As String = ""
+        Dim myWithClause As String = Nothing
+        Try
 
         ' Cleared on every click so a measure from an earlier command never carries over. It stays
         ' Nothing unless exceptions are defined and the measure is found.
@@ -90,7 +92,9 @@ Partial Public Class CubePlayerTableSource
             End If
 
 
-            ' Set after the measure lookup for this click and before any query text is generated.
+            ' Set after the measure lookup for this click and before any query text is generated,
+            ' and put back when the run ends.
+            myWithClause = Me.QueryTableResult.WithClause
             Me.QueryTableResult.WithClause = WithClauseCotrrection()
 
 
@@ -153,7 +157,10 @@ Partial Public Class CubePlayerTableSource
             End If
 
         End If
+        Finally
         Me.Cursor = Cursors.Default
+        If myWithClause IsNot Nothing Then Me.QueryTableResult.WithClause = myWithClause
+        End Try
         ' An empty command means nothing applied, so the host is only told when there is a query
         ' to run.
         If Not myMdxCommand = "" Then
@@ -175,6 +182,8 @@ Partial Public Class CubePlayerTableSource
 
         Me.Cursor = Cursors.WaitCursor
         Dim myMdxCommand As String = ""
+        Dim myWithClause As String = Nothing
+        Try
 
         ' Cleared on every click so a measure from an earlier command never carries over.
         mvarExceptionMeasure = Nothing
@@ -230,7 +239,9 @@ Partial Public Class CubePlayerTableSource
                 End If
             End If
 
-            ' Set after the measure lookup for this click and before any query text is generated.
+            ' Set after the measure lookup for this click and before any query text is generated,
+            ' and put back when the run ends.
+            myWithClause = Me.QueryTableResult.WithClause
             Me.QueryTableResult.WithClause = WithClauseCotrrection()
 
             ' pe linie
@@ -283,7 +294,10 @@ Partial Public Class CubePlayerTableSource
             End If
 
         End If
+        Finally
         Me.Cursor = Cursors.Default
+        If myWithClause IsNot Nothing Then Me.QueryTableResult.WithClause = myWithClause
+        End Try
         ' The host is told only when a query was produced.
         If Not myMdxCommand = "" Then
             Me.OnPropertyChanged(PropertyEnum.IsolateMiddleExceptionCommand, myMdxCommand)
