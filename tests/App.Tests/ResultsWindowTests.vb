@@ -1175,6 +1175,26 @@ Public Class ResultsWindowTests
         End Try
     End Sub
     ''' <summary>
+    ''' The table's Cell properties on a query's results that ask for one cell property: its dialog
+    ''' opens with the clause on and that property ticked.
+    ''' </summary>
+    <Fact>
+    Public Sub CellProperties_OfAQueryAskingForOne_OpenWithItTicked()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures & " CELL PROPERTIES VALUE", 4)
+        Dim MyShown As Boolean() = Nothing
+        Try
+            RightClickCell(TableOf(results), 1, 0)
+            StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogCellProperties)(
+                Sub(f)
+                    MyShown = {f.CellPropertiesActive, f.cell_VALUE}
+                    CType(Member(f, "ButtonCancel"), Button).PerformClick()
+                End Sub, Sub() CType(Member(TableOf(results), "MenuCellProperties"), ToolStripItem).PerformClick())
+            Assert.Equal({True, True}, MyShown)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+    ''' <summary>
     ''' A right click on a row header of the designer's result offers Cell properties; it runs the
     ''' ribbon's Designer > Cell Properties: its dialog, whose OK puts the chosen properties in the
     ''' designer's query at once, the values staying right. The Settings menu's Cell Properties toggle
