@@ -42,7 +42,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     For Each MyProperty As Expression In MyWithMember.MemberPropertiesExpression.Arguments
                         If Not MyProperty.GetType Is GetType(VirtualFunctionExpression) Then Continue For
                         Dim MyFunction As VirtualFunctionExpression = CType(MyProperty, VirtualFunctionExpression)
-                        Select Case MyFunction.FunctionArguments(0).Expression
+                        Select Case MyFunction.FunctionArguments(0).Expression.Trim.ToUpper
                             Case "FORMAT_STRING"
                                 extracted_FORMAT_STRING = MyFunction.Arguments(4).Expression.Trim.Trim("'"c)
                             Case "SOLVE_ORDER"
