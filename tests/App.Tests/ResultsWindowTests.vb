@@ -1089,6 +1089,28 @@ Public Class ResultsWindowTests
     End Sub
 
     ''' <summary>
+    ''' On a query with a CELL PROPERTIES clause, a data cell's Filters > Add Filter > Date cancelled
+    ''' runs nothing: the table keeps its rows (the clause alone was run, and the grid was emptied).
+    ''' </summary>
+    <Fact>
+    Public Sub CellAddFilter_CancelledOnAQueryWithCellProperties_KeepsTheTable()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] WHERE ([Measures].[Amount]) CELL PROPERTIES VALUE, FORMATTED_VALUE", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Dim MyRows As String() = Shown(table)
+            RightClickCell(table, 1, 1)
+            Dim MyDate As ToolStripMenuItem = CType(Member(table, "menuAddFilter"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Date")
+            Dim MyItem As ToolStripItem = Assert.Single(MyDate.DropDownItems.Cast(Of ToolStripItem)())
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension)(
+                Sub(f) CType(Member(f, "ButtonCancel"), Button).PerformClick(), Sub() MyItem.PerformClick()))
+            WaitUntil(Function() Not table.CPAsynQuery.IsBusy)
+            Assert.Equal(MyRows, Shown(table))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' On a slicer of several members (North and South), a data cell's Filters > Replace filter >
     ''' North with South and East ticked, then Remove Filter > South, write the slicer's measure once
     ''' (it was written once per slicer tuple, and the server refused the statement).
@@ -1125,6 +1147,41 @@ Public Class ResultsWindowTests
                                                               WaitUntil(Function() Shown(table).Contains("Bikes|444,600.00|419,000.00"))
                                                               Assert.Equal("Bikes|444,600.00|419,000.00", Shown(table).Skip(1).FirstOrDefault())
                                                           End Sub)
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A data cell's Filters > Replace filter > North with South, on a query whose calculated measure
+    ''' is written AS'...', shows what the query written with South shows (the measure's definition
+    ''' lost its opening quote, and the server refused the statement).
+    ''' </summary>
+    <Fact>
+    Public Sub CellReplaceFilter_OfAQueryWithACalculatedMeasure_FiltersTheTable()
+        Const MyQuery As String = "WITH MEMBER [Measures].[Twice] AS'[Measures].[Amount] * 2' SELECT [Date].[Date].[Year].Members ON COLUMNS, [Product].[Product].[Category].Members ON ROWS FROM [Sales] WHERE ([Measures].[Twice], [Region].[Region].&[{0}])"
+        Dim south As FormQueryResultsSource = RunEditor(String.Format(MyQuery, "South"), 4)
+        Dim MyRows As String() = Shown(TableOf(south))
+        south.Close()
+        Dim results As FormQueryResultsSource = RunEditor(String.Format(MyQuery, "North"), 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Assert.NotEqual(MyRows.Skip(1), Shown(table).Skip(1))
+            RightClickCell(table, 1, 1)
+            Dim MyNorth As ToolStripItem = CType(Member(table, "menuReplaceFilter"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "North")
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectDimension)(
+                Sub(f)
+                    Dim MyTree As TreeView = CType(Member(f, "TreeViewControl"), TreeView)
+                    MyTree.Nodes(0).Expand()
+                    MyTree.Nodes(0).Nodes(0).Expand()
+                    For Each MyNode As TreeNode In MyTree.Nodes(0).Nodes(0).Nodes
+                        MyNode.Checked = MyNode.Text = "South"
+                        GetType(TreeView).GetMethod("OnAfterCheck", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyTree, {New TreeViewEventArgs(MyNode, TreeViewAction.ByMouse)})
+                    Next
+                    CType(Member(f, "ButtonOk"), Button).PerformClick()
+                End Sub, Sub() MyNorth.PerformClick()))
+            WaitUntil(Function() Shown(table).Skip(1).SequenceEqual(MyRows.Skip(1)))
+            Assert.Equal(MyRows.Skip(1), Shown(table).Skip(1))
         Finally
             results.Close()
         End Try
