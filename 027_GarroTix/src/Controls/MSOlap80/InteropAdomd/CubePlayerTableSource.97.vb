@@ -2541,12 +2541,12 @@ AfterCellMembers:
                                 Call FormatMenues(theMember, "MEASURES")
                             End If
 
-                            ' theMember holds the last member from the loops above. When its name
-                            ' matches a calculated query measure, Show Details, drill-through and
-                            ' actions are skipped, and only the Excel mode grouping at Lbla
+                            ' theMember holds the last member from the loops above. When its unique
+                            ' name matches a calculated query measure, Show Details, drill-through
+                            ' and actions are skipped, and only the Excel mode grouping at Lbla
                             ' follows.
                             For mvarItem As Integer = 0 To QueryTableResult.QueryMeasures.Count - 1
-                                If QueryTableResult.QueryMeasures.Item(mvarItem).MeasureName = theMember.Name Then
+                                If QueryTableResult.QueryMeasures.Item(mvarItem).MeasureName.ToUpper.Equals(theMember.UniqueName.ToUpper) Then
                                     If QueryTableResult.QueryMeasures.Item(mvarItem).IsCalculated Then
                                         GoTo Lbla
                                     End If
