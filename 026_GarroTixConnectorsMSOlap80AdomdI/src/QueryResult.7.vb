@@ -245,7 +245,7 @@ Partial Public Class QueryResult
                         If MyCheckNonEmptyOnRow Then
                             mdx_sb &= Me.QueryAxisObjects.Item(1).AxisClause & "|"
                         Else
-                            mdx_sb &= Me.QueryAxisObjects.Item(1).NoDimensionPropertiesString
+                            mdx_sb &= Me.QueryAxisObjects.Item(1).NoDimensionPropertiesString & "|"
                             mdx_prop_string = ""
                             mdx_prop_string = Me.QueryAxisObjects.Item(1)(True)
                             If mdx_prop_string <> "" Then
@@ -279,7 +279,7 @@ Partial Public Class QueryResult
                         If MyCheckNonEmptyOnColumn Then
                             mdx_sb &= Me.QueryAxisObjects.Item(0).AxisClause & "|"
                         Else
-                            mdx_sb &= Me.QueryAxisObjects.Item(0).NoDimensionPropertiesString
+                            mdx_sb &= Me.QueryAxisObjects.Item(0).NoDimensionPropertiesString & "|"
                             mdx_prop_string = ""
                             mdx_prop_string = Me.QueryAxisObjects.Item(0)(True)
                             If mdx_prop_string <> "" Then
@@ -485,7 +485,7 @@ Partial Public Class QueryResult
                         If MyCheckNonEmptyOnRow Then
                             mdx_sb &= Me.QueryAxisObjects.Item(1).AxisClause & "|"
                         Else
-                            mdx_sb &= Me.QueryAxisObjects.Item(1).NoDimensionPropertiesString
+                            mdx_sb &= Me.QueryAxisObjects.Item(1).NoDimensionPropertiesString & "|"
                             mdx_prop_string = ""
                             mdx_prop_string = Me.QueryAxisObjects.Item(1)(True)
                             If mdx_prop_string <> "" Then
@@ -512,7 +512,7 @@ Partial Public Class QueryResult
                         If MyCheckNonEmptyOnColumn Then
                             mdx_sb &= Me.QueryAxisObjects.Item(0).AxisClause & "|"
                         Else
-                            mdx_sb &= Me.QueryAxisObjects.Item(0).NoDimensionPropertiesString
+                            mdx_sb &= Me.QueryAxisObjects.Item(0).NoDimensionPropertiesString & "|"
                             mdx_prop_string = ""
                             mdx_prop_string = Me.QueryAxisObjects.Item(0)(True)
                             If mdx_prop_string <> "" Then
