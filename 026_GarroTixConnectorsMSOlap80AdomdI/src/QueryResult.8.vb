@@ -276,7 +276,7 @@ Partial Public Class QueryResult
                             QueryString += QueryAxisObjects(1).AxisClause + "|"
 
                         Else
-                            QueryString += QueryAxisObjects(1).NoDimensionPropertiesString
+                            QueryString += QueryAxisObjects(1).NoDimensionPropertiesString + "|"
 
                             AxisMeasureData = ""
                             AxisMeasureData = QueryAxisObjects(1)(True)
@@ -332,7 +332,7 @@ Partial Public Class QueryResult
                             QueryString += QueryAxisObjects(0).AxisClause + "|"
 
                         Else
-                            QueryString += QueryAxisObjects(0).NoDimensionPropertiesString
+                            QueryString += QueryAxisObjects(0).NoDimensionPropertiesString + "|"
 
                             AxisMeasureData = ""
                             AxisMeasureData = QueryAxisObjects(0)(True)
