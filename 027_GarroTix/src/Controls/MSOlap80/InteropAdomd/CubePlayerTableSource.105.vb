@@ -92,7 +92,7 @@ Partial Public Class CubePlayerTableSource
         If Me.QueryTableResult.IsNonEmptyDefinedOnColumn Then
           NewQuery += "NON EMPTY|"
         End If
-        NewQuery += DimObjectColumns
+        NewQuery += DimObjectColumns & "|"
         If HeadersColumns <> "" Then
           NewQuery += "DIMENSION PROPERTIES|"
           NewQuery += HeadersColumns & "|"
@@ -223,7 +223,7 @@ Partial Public Class CubePlayerTableSource
         If Me.QueryTableResult.IsNonEmptyDefinedOnColumn Then
           NewQuery += "NON EMPTY|"
         End If
-        NewQuery += DimObjectColumns
+        NewQuery += DimObjectColumns & "|"
         If HeadersColumns <> "" Then
           NewQuery += "DIMENSION PROPERTIES|"
           NewQuery += HeadersColumns & "|"
@@ -348,7 +348,7 @@ Partial Public Class CubePlayerTableSource
         If Me.QueryTableResult.IsNonEmptyDefinedOnColumn Then
           NewQuery += "NON EMPTY|"
         End If
-        NewQuery += DimObjectColumns
+        NewQuery += DimObjectColumns & "|"
         If HeadersColumns <> "" Then
           NewQuery += "DIMENSION PROPERTIES|"
           NewQuery += HeadersColumns & "|"
