@@ -143,7 +143,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mdxCmd &= "NON EMPTY|"
                 End If
 
-                mdxCmd &= FrowMdxCmd
+                mdxCmd &= FrowMdxCmd & "|"
 
                 '2010.07.27 Layout►
 
@@ -374,7 +374,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mdxCmd &= "NON EMPTY|"
                 End If
 
-                mdxCmd &= FrowMdxCmd
+                mdxCmd &= FrowMdxCmd & "|"
 
                 '2010.07.27 Layout►
 
