@@ -78,9 +78,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            ' No separator is added after the axis set, so it runs straight into the next keyword
-            ' unless the axis string ends with one.
-            sMDX = sMDX & sMDX_Columns
+            sMDX = sMDX & sMDX_Columns & "|"
             If sMDX_Columns_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
@@ -95,7 +93,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            sMDX = sMDX & sMDX_Rows
+            sMDX = sMDX & sMDX_Rows & "|"
             If sMDX_Rows_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Rows_DimensionProperties & "|"
@@ -118,7 +116,7 @@ Partial Public Class CubePlayerTableSource
                     sMDX = sMDX & "NON EMPTY|"
                 End If
 
-                sMDX = sMDX & sMDX_Columns
+                sMDX = sMDX & sMDX_Columns & "|"
                 If sMDX_Columns_DimensionProperties <> "" Then
                     sMDX = sMDX & "DIMENSION PROPERTIES|"
                     sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
@@ -231,7 +229,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            sMDX = sMDX & sMDX_Columns
+            sMDX = sMDX & sMDX_Columns & "|"
             If sMDX_Columns_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
@@ -244,7 +242,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            sMDX = sMDX & sMDX_Rows
+            sMDX = sMDX & sMDX_Rows & "|"
             If sMDX_Rows_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Rows_DimensionProperties & "|"
@@ -265,7 +263,7 @@ Partial Public Class CubePlayerTableSource
                     sMDX = sMDX & "NON EMPTY|"
                 End If
 
-                sMDX = sMDX & sMDX_Columns
+                sMDX = sMDX & sMDX_Columns & "|"
                 If sMDX_Columns_DimensionProperties <> "" Then
                     sMDX = sMDX & "DIMENSION PROPERTIES|"
                     sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
@@ -367,7 +365,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            sMDX = sMDX & sMDX_Columns
+            sMDX = sMDX & sMDX_Columns & "|"
             If sMDX_Columns_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
@@ -380,7 +378,7 @@ Partial Public Class CubePlayerTableSource
                 sMDX = sMDX & "NON EMPTY|"
             End If
 
-            sMDX = sMDX & sMDX_Rows
+            sMDX = sMDX & sMDX_Rows & "|"
             If sMDX_Rows_DimensionProperties <> "" Then
                 sMDX = sMDX & "DIMENSION PROPERTIES|"
                 sMDX = sMDX & sMDX_Rows_DimensionProperties & "|"
@@ -401,7 +399,7 @@ Partial Public Class CubePlayerTableSource
                     sMDX = sMDX & "NON EMPTY|"
                 End If
 
-                sMDX = sMDX & sMDX_Columns
+                sMDX = sMDX & sMDX_Columns & "|"
                 If sMDX_Columns_DimensionProperties <> "" Then
                     sMDX = sMDX & "DIMENSION PROPERTIES|"
                     sMDX = sMDX & sMDX_Columns_DimensionProperties & "|"
