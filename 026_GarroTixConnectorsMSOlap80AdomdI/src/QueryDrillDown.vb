@@ -2620,13 +2620,11 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
             End If
-            ' In the value-threshold methods, "ON AXIS(0)" is appended without a leading
-            ' separator, unlike the drill methods.
             mvarMdxCommand = mvarMdxCommand & "ON AXIS(0)|"
             mvarMdxCommand = mvarMdxCommand & ",|"
             If Me.QueryResult.IsNonEmptyDefinedOnRow Then
@@ -2774,7 +2772,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
@@ -2921,7 +2919,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
@@ -3018,7 +3016,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
@@ -3113,7 +3111,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
@@ -3209,7 +3207,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
@@ -3305,7 +3303,7 @@ Public Class QueryDrillDown
             If Me.QueryResult.IsNonEmptyDefinedOnColumn Then
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
-            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members
+            mvarMdxCommand = mvarMdxCommand & mvarAxis0Members & "|"
             If mvarAxis0Properties <> "" Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
                 mvarMdxCommand = mvarMdxCommand & mvarAxis0Properties & "|"
