@@ -371,7 +371,7 @@ Partial Public Class CubePlayerResultsTableSource
         If mvarQueryTableResult.IsNonEmptyDefinedOnColumn Then mvarNewMDX &= "NON EMPTY|"
         mvarNewMDX &= mvarColumnAxisString
         If mvarColumnDimensionPropertiesString <> "" Then
-            mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarColumnDimensionPropertiesString & "|"
+            mvarNewMDX &= "|DIMENSION PROPERTIES|" & mvarColumnDimensionPropertiesString & "|"
         Else
             mvarNewMDX &= "|"
         End If
@@ -385,7 +385,7 @@ Partial Public Class CubePlayerResultsTableSource
         If mvarQueryTableResult.IsNonEmptyDefinedOnRow Then mvarNewMDX &= "NON EMPTY|"
         mvarNewMDX &= mvarRowAxisString
         If mvarRowDimensionPropertiesString <> "" Then
-            mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarRowDimensionPropertiesString & "|"
+            mvarNewMDX &= "|DIMENSION PROPERTIES|" & mvarRowDimensionPropertiesString & "|"
         Else
             mvarNewMDX &= "|"
         End If
@@ -527,7 +527,7 @@ Partial Public Class CubePlayerResultsTableSource
             mvarNewMDX &= ",|"
 
             If mvarQueryTableResult.IsNonEmptyDefinedOnRow Then mvarNewMDX &= "NON EMPTY|"
-            mvarNewMDX &= mvarRowAxisString
+            mvarNewMDX &= mvarRowAxisString & "|"
 
             If mvarRowDimensionPropertiesString <> "" Then
                 mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarRowDimensionPropertiesString & "|"
