@@ -246,7 +246,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 									newMDX += "NON EMPTY|"
 								End If
 
-								newMDX += perCmndPropertiesPerNewMember_Dim
+								newMDX += perCmndPropertiesPerNewMember_Dim + "|"
 
 								If (perCmndPropertiesNewMember <> "") Then
 
@@ -289,7 +289,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 								newMDX += "NON EMPTY|"
 							End If
 
-							newMDX += queryCmndPropertiesNewMember_Dim
+							newMDX += queryCmndPropertiesNewMember_Dim + "|"
 
 							If (queryCmndPropertiesNewMember <> "") Then
 
