@@ -1007,7 +1007,7 @@ Public Class DialogAnalysisIsolateMembers
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
 
-            mvarMdxCommand = mvarMdxCommand & DefaultRowHeirarchySet
+            mvarMdxCommand = mvarMdxCommand & DefaultRowHeirarchySet & "|"
 
             If (DefaultDrillDimensionPropertiesHeirarchySet <> "") Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
@@ -1021,7 +1021,7 @@ Public Class DialogAnalysisIsolateMembers
                 mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
             End If
 
-            mvarMdxCommand = mvarMdxCommand & DrillRowHeirarchySet
+            mvarMdxCommand = mvarMdxCommand & DrillRowHeirarchySet & "|"
 
             If (DrillDimensionPropertiesHeirarchySet <> "") Then
                 mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
