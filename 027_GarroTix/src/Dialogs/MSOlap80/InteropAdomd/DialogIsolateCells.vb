@@ -511,7 +511,7 @@ Public Class DialogIsolateCells
             mvarMdxCommand += "SELECT|"
             ' NON EMPTY is kept per axis exactly as the source query defined it.
             If QueryTableResult.IsNonEmptyDefinedOnColumn = True Then mvarMdxCommand += "NON EMPTY|"
-            mvarMdxCommand += myAlternateMemberExpression
+            mvarMdxCommand += myAlternateMemberExpression & "|"
             If Not myMember = "" Then
                 mvarMdxCommand += "DIMENSION PROPERTIES|"
                 mvarMdxCommand += myMember & "|"
@@ -519,7 +519,7 @@ Public Class DialogIsolateCells
             mvarMdxCommand += "ON AXIS(0)|"
             mvarMdxCommand += ",|"
             If QueryTableResult.IsNonEmptyDefinedOnRow = True Then mvarMdxCommand += "NON EMPTY|"
-            mvarMdxCommand += myMemberExpression
+            mvarMdxCommand += myMemberExpression & "|"
             If Not myAlternateMember = "" Then
                 mvarMdxCommand += "DIMENSION PROPERTIES|"
                 mvarMdxCommand += myAlternateMember & "|"
