@@ -383,4 +383,26 @@ Partial Public Class ResultTableTests
         Dim MyFirst As Integer = grid.Cols.Count - MyCellSet.Axes(0).Positions.Count
         Assert.Equal(New Boolean() {False, False, True}, {grid.Cols(MyFirst).Visible, grid.Cols(MyFirst + 1).Visible, grid.Cols(MyFirst + 2).Visible})
     End Sub
+
+    ''' <summary>
+    ''' A pivot table's column set (GeneatePivotTableMDX_Pivot) over measures by regions, with the
+    ''' regions' All member active: the set runs and gives the All member and each region.
+    ''' </summary>
+    <Fact>
+    Public Sub PivotColumns_MeasuresFirst_GiveTheAllMemberAndEachRegion()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyEditor As QueryEditor = NewEditor("SELECT {[Measures].[Quantity]} * {[Region].[Region].[Region].Members} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]")
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, MyCellSet)
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim MyPivot As New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
+        For Each h As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy In MyTable.QueryTableResult.CPColumnQueryHierarchies
+            If Not h.IsMeasureHierarchy Then MyPivot.Add(h.UniqueName.ToUpper(), New Dictionary(Of String, Dictionary(Of String, String)) From {{h.Levels(0).UniqueName.ToUpper(), New Dictionary(Of String, String) From {{h.AllMember.ToUpper(), "active"}}}})
+        Next
+        MyTable.IQueryTableStyle.SetValue("PivotHcolumns", MyPivot)
+        Dim MyAxis As String = CStr(GetType(CubePlayerTableSource).GetMethod("GeneatePivotTableMDX_Pivot", Flags).Invoke(MyTable, {Nothing, 0}))
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyPivotSet As Adomd.CellSet = MyEditor.Cube.ExecuteCellSet("SELECT " & MyAxis & " ON COLUMNS FROM [Sales]", MyError)
+        Assert.True(MyError Is Nothing, MyAxis)
+        Assert.Equal(1 + MyCellSet.Axes(0).Positions.Count, MyPivotSet.Axes(0).Positions.Count)
+    End Sub
 End Class
