@@ -243,12 +243,12 @@ Partial Public Class CubePlayerTableSource
                                 MyCellStyle = GridQueryControl.GetCellStyle(mycr, mycc)
                                 ' Reusing a named style on later calls keeps the Styles collection
                                 ' from growing with each run.
-                                If Not GridQueryControl.Styles.Item("New_Row_Member_Style1" & mycc.ToString & mycr.ToString) Is Nothing Then
-                                    MyStyle = GridQueryControl.Styles.Item("New_Row_Member_Style1" & mycc.ToString & mycr.ToString)
+                                If Not GridQueryControl.Styles.Item("New_Row_Member_Style1" & mycc.ToString & "_" & mycr.ToString) Is Nothing Then
+                                    MyStyle = GridQueryControl.Styles.Item("New_Row_Member_Style1" & mycc.ToString & "_" & mycr.ToString)
                                 Else
                                     ' The new style is based on the cell's current style, so only
                                     ' BackColor differs from it.
-                                    MyStyle = GridQueryControl.Styles.Add("New_Row_Member_Style1" & mycc.ToString & mycr.ToString, MyCellStyle)
+                                    MyStyle = GridQueryControl.Styles.Add("New_Row_Member_Style1" & mycc.ToString & "_" & mycr.ToString, MyCellStyle)
                                 End If
                                 'Apply the custom cell style
                                 MyStyle.BackColor = Color.Blue
