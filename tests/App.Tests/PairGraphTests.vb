@@ -85,6 +85,13 @@ Public Class PairGraphTests
             choosePair()
             Assert.Empty(MyBoxes)
             Assert.Equal({New Double() {905495.0}, New Double() {2318.0}}, Plotted(designer))
+            ' The mouse over the Amount bar: the tooltip gives Quantity's sum as the second value.
+            Dim MyBars As C1.Win.C1Chart.C1Chart = designer.CubePlayerResultsGraph2DSource.Chart2DControl
+            MyBars.Refresh()
+            Dim MySeries, MyPoint, MyDistance As Integer
+            Dim MyPlace As Point = Enumerable.Range(0, MyBars.Width * MyBars.Height \ 16).Select(Function(i) New Point((i Mod (MyBars.Width \ 4)) * 4, (i \ (MyBars.Width \ 4)) * 4)).First(Function(p) MyBars.ChartGroups(0).CoordToDataIndex(p.X, p.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, MySeries, MyPoint, MyDistance) AndAlso MyDistance = 0)
+            GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(MyBars, {New MouseEventArgs(MouseButtons.None, 0, MyPlace.X, MyPlace.Y, 0)})
+            Assert.Contains("2,318", CType(MainWindowTests.Member(designer.CubePlayerResultsGraph2DSource, "mvarTooltip"), GarroTix.Common.Tooltips).ToolTipText)
             ' Its measure titles, turned, each read as one line: the second (Quantity) down the chart's right
             ' side beside its axis, the first (Amount) at the bottom.
             Dim chart As C1.Win.C1Chart.C1Chart = designer.CubePlayerResultsGraph2DSource.Chart2DControl
