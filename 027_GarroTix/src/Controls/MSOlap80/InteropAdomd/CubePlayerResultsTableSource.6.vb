@@ -369,11 +369,9 @@ Partial Public Class CubePlayerResultsTableSource
 
         mvarNewMDX &= "SELECT|"
         If mvarQueryTableResult.IsNonEmptyDefinedOnColumn Then mvarNewMDX &= "NON EMPTY|"
-        mvarNewMDX &= mvarColumnAxisString
+        mvarNewMDX &= mvarColumnAxisString & "|"
         If mvarColumnDimensionPropertiesString <> "" Then
-            mvarNewMDX &= "|DIMENSION PROPERTIES|" & mvarColumnDimensionPropertiesString & "|"
-        Else
-            mvarNewMDX &= "|"
+            mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarColumnDimensionPropertiesString & "|"
         End If
 
         ' AXIS(1) is always written here, even when the current query has no row axis, since it
@@ -383,11 +381,9 @@ Partial Public Class CubePlayerResultsTableSource
         mvarNewMDX &= ",|"
 
         If mvarQueryTableResult.IsNonEmptyDefinedOnRow Then mvarNewMDX &= "NON EMPTY|"
-        mvarNewMDX &= mvarRowAxisString
+        mvarNewMDX &= mvarRowAxisString & "|"
         If mvarRowDimensionPropertiesString <> "" Then
-            mvarNewMDX &= "|DIMENSION PROPERTIES|" & mvarRowDimensionPropertiesString & "|"
-        Else
-            mvarNewMDX &= "|"
+            mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarRowDimensionPropertiesString & "|"
         End If
         mvarNewMDX &= "ON AXIS(1)|"
 

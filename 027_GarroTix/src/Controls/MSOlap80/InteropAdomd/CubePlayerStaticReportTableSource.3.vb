@@ -424,14 +424,11 @@ Partial Public Class CubePlayerStaticReportTableSource
         Dim MyStyle As CellStyle = Nothing
         Try
             MyStyle = GridQueryResults.Styles.Add("CheckStyle")
-            If MyStyle.ParseString(MyParseString) Then
-                ' The temporary entry is removed before returning True. The name is then free for
-                ' the next call, which checks the next style string.
-                GridQueryResults.Styles.Remove(MyStyle)
-                Return True
-            Else
-                GridQueryResults.Styles.Remove(MyStyle)
-            End If
+            Dim Parsed As Boolean = MyStyle.ParseString(MyParseString)
+            ' The temporary entry is always removed. The name is then free for the next call,
+            ' which checks the next style string.
+            GridQueryResults.Styles.Remove(MyStyle)
+            If Parsed Then Return True
         Catch Ex As Exception
             ' MyStyle is still Nothing if Add itself threw, so there is no entry to remove in that
             ' case.

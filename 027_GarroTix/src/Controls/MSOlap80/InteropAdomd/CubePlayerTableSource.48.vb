@@ -82,40 +82,35 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' A clause with a single property has no comma and splits into one element, which
                 ' is read the same way as a longer list.
                 Dim spt0 As String() = Split(sqlNoMeasures, ",")
-                If spt0.Length > 0 Then
-                    For Each s1 As String In spt0
-                        ' Names are trimmed and upper-cased before comparing, so " back_color"
-                        ' matches BACK_COLOR. Names not listed here are ignored and are dropped
-                        ' when the clause is rebuilt.
-                        If s1.Trim.ToUpper = "BACK_COLOR" Then
-                            bCellBackColor = True
-                        ElseIf s1.Trim.ToUpper = "FORE_COLOR" Then
-                            bCellForeColor = True
-                        ElseIf s1.Trim.ToUpper = "VALUE" Then
-                            bCellValue = True
-                        ElseIf s1.Trim.ToUpper = "FORMAT_STRING" Then
-                            bCellFormatString = True
-                        ElseIf s1.Trim.ToUpper = "FONT_FLAGS" Then
-                            bCellFontFlags = True
-                        ElseIf s1.Trim.ToUpper = "FONT_SIZE" Then
-                            bCellFontSize = True
-                        ElseIf s1.Trim.ToUpper = "FORMATTED_VALUE" Then
-                            bCellFormattedValue = True
-                        ElseIf s1.Trim.ToUpper = "NON_EMPTY_BEHAVIOR" Then
-                            bCellNonEmptyBehavior = True
-                        ElseIf s1.Trim.ToUpper = "CELL_ORDINAL" Then
-                            bCellCellOrdinal = True
-                        ElseIf s1.Trim.ToUpper = "SOLVE_ORDER" Then
-                            bCellSolveOrder = True
-                        ElseIf s1.Trim.ToUpper = "CELL_EVALUATION_LIST" Then
-                            bCellEvaluationList = True
-                        End If
+                For Each s1 As String In spt0
+                    ' Names are trimmed and upper-cased before comparing, so " back_color"
+                    ' matches BACK_COLOR. Names not listed here are ignored and are dropped
+                    ' when the clause is rebuilt.
+                    If s1.Trim.ToUpper = "BACK_COLOR" Then
+                        bCellBackColor = True
+                    ElseIf s1.Trim.ToUpper = "FORE_COLOR" Then
+                        bCellForeColor = True
+                    ElseIf s1.Trim.ToUpper = "VALUE" Then
+                        bCellValue = True
+                    ElseIf s1.Trim.ToUpper = "FORMAT_STRING" Then
+                        bCellFormatString = True
+                    ElseIf s1.Trim.ToUpper = "FONT_FLAGS" Then
+                        bCellFontFlags = True
+                    ElseIf s1.Trim.ToUpper = "FONT_SIZE" Then
+                        bCellFontSize = True
+                    ElseIf s1.Trim.ToUpper = "FORMATTED_VALUE" Then
+                        bCellFormattedValue = True
+                    ElseIf s1.Trim.ToUpper = "NON_EMPTY_BEHAVIOR" Then
+                        bCellNonEmptyBehavior = True
+                    ElseIf s1.Trim.ToUpper = "CELL_ORDINAL" Then
+                        bCellCellOrdinal = True
+                    ElseIf s1.Trim.ToUpper = "SOLVE_ORDER" Then
+                        bCellSolveOrder = True
+                    ElseIf s1.Trim.ToUpper = "CELL_EVALUATION_LIST" Then
+                        bCellEvaluationList = True
+                    End If
 
-                    Next
-                Else
-                    bChecked = False
-                    sqlNoMeasures = ""
-                End If
+                Next
             End If
 
             Try

@@ -680,19 +680,11 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                             If bFirstColumn Then
                                                 strFastQueryMeasure = QueryTableResult.GetFastQueryMeasure(flex, iRow2render_levelLast_firstRow, iCol2render_singleMeasure_firstCol).MeasureName
-                                                If miniGraphHashTable.ContainsKey(strFastQueryMeasure) Then
-                                                    If miniGraphHashTable(strFastQueryMeasure).MergeColumns = False Then
-                                                        iCol2render_singleMeasure_firstCol = iCol
-                                                        strMeasureLevel = currentMemberUniqueName
-                                                        dblSecondColumnMemberInfo_sumLevel = dblSecondColumnMemberInfo_sumName
-                                                        Continue For
-                                                    End If
-                                                Else
+                                                If Not miniGraphHashTable.ContainsKey(strFastQueryMeasure) OrElse miniGraphHashTable(strFastQueryMeasure).MergeColumns = False Then
                                                     iCol2render_singleMeasure_firstCol = iCol
                                                     strMeasureLevel = currentMemberUniqueName
                                                     dblSecondColumnMemberInfo_sumLevel = dblSecondColumnMemberInfo_sumName
                                                     Continue For
-
                                                 End If
 
                                                 strMeasureLevel = CType(flex.GetUserData(iRow2render_levelLast_firstRow, iCol), Microsoft.AnalysisServices.AdomdClient.Member).LevelName

@@ -248,25 +248,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                     QMeasure.TupleDependentMembers.Add(ms.Trim)
                 Next
 
-                ' This runs only when the first walk found nothing. The shortened walk, starting
-                ' from this member's own definition, stops at the next WITH definition.
-                If wmNames.Count = 0 Then  ' ako ne e najdena koja zavisna merka...
-                    MemberExpression_skraceni(DirectCast(plex, Expression), wmNames)
-                    MemberExpression_prosireni(DirectCast(plex, Expression), localwmnames)
-
-                    For Each ms As String In wmNames
-                        QMeasure.TupleDependentMembers.Add(ms.Trim)
-                    Next
-                    ' This is the last attempt. It repeats the shortened walk only when both earlier
-                    ' walks left wmNames empty.
-                    If wmNames.Count = 0 Then
-                        MemberExpression_skraceni(DirectCast(plex, Expression), wmNames)
-                        MemberExpression_prosireni(DirectCast(plex, Expression), localwmnames)
-                        For Each ms As String In wmNames
-                            QMeasure.TupleDependentMembers.Add(ms.Trim)
-                        Next
-                    End If
-                End If
                 'Za merki vo IIF funkcija... 
                 QMeasure.IsItTuple = True
                 Return QMeasure

@@ -158,9 +158,6 @@ Partial Public Class CubePlayerTableSource
 
             End If
 
-            dlg.Close()
-            dlg.Dispose()
-            dlg = Nothing
         Catch ex As Exception
             GarroTix.Orion.Utility.E(ex)
         Finally

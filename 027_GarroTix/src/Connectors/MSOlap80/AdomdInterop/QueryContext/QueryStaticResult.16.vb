@@ -45,7 +45,7 @@ Partial Public Class QueryStaticResult
 
             ' Seeding the last member from the first data column means that column causes no
             ' toggle, so the first band stays unshaded.
-            If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount) IsNot Nothing AndAlso MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount).GetType Is GetType(QueryStaticReportMember) Then
+            If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount) Is QueryStaticReportMember Then
                 Dim Amember As QueryStaticReportMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, mvarFixedColumnCount), QueryStaticReportMember)
                 NRMS_lastmember = Amember.MemberUniqueName
             End If
@@ -55,7 +55,7 @@ Partial Public Class QueryStaticResult
 
                 ' A column whose user data is not a QueryStaticReportMember keeps the previous
                 ' member, so it joins the current band.
-                If MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee) IsNot Nothing AndAlso MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee).GetType Is GetType(QueryStaticReportMember) Then
+                If TypeOf MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee) Is QueryStaticReportMember Then
                     Dim Amember As QueryStaticReportMember = CType(MyGridControl.GetUserData(StripesHierarchyStart_Col - 1, Cee), QueryStaticReportMember)
                     NRMS_member = Amember.MemberUniqueName
                 End If

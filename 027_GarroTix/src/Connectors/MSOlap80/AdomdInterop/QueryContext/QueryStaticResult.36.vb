@@ -513,9 +513,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 TempFixedRowCount += myhierarchy.QueryStaticReportLevels.Count
             Next
 
-            If (TempFixedRowCount <> mvarFixedRowCount) Then
-                mvarFixedRowCount = TempFixedRowCount
-            End If
+            mvarFixedRowCount = TempFixedRowCount
 
             Dim TempFixedColumnCount As Integer = 0
             If (mvarRowHeirarchies Is Nothing) Then Exit Sub

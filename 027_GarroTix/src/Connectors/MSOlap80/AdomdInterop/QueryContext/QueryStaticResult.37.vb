@@ -150,13 +150,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Next intRowIndex
 
                     'set non-fixed columns to the datastyle
-                    If .Cols.Count - Me.mvarFixedColumnCount > 0 Then
-                        ' Reached when at least one column follows the header columns. For
-                        ' example, 2 header and 1 data column give 3 columns.
-                        For intColumnIndex = Me.mvarFixedColumnCount To .Cols.Count - 1
-                            .Cols(intColumnIndex).Style = styleData
-                        Next intColumnIndex
-                    End If
+                    For intColumnIndex = Me.mvarFixedColumnCount To .Cols.Count - 1
+                        .Cols(intColumnIndex).Style = styleData
+                    Next intColumnIndex
 
                 End With
 

@@ -26,8 +26,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
             Try
                 Dim strTemp As String = ""
-                Dim sTupleString As String = If(IsItColumn, Me.GetColumnTuplesString(MyGridControl, RowColIndex), "")
                 If IsItColumn = True Then
+                    Dim sTupleString As String = Me.GetColumnTuplesString(MyGridControl, RowColIndex)
                     MyGridControl.Cols(RowColIndex).Visible = False
                     ' The flag is set even when the column is not written to the list.
                     Me.DoWeHaveHidenColsList = True
@@ -293,7 +293,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
             ' and only outside Flattened2D mode.
             If Me.DisplayMode <> DisplayModeEnum.Flattened2D Then
                 For i As Integer = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
-                    If MyGridControl.GetUserData(i, RowColIndex) IsNot Nothing AndAlso MyGridControl.GetUserData(i, RowColIndex).GetType() Is GetType(QueryStaticReportMember) Then
+                    If TypeOf MyGridControl.GetUserData(i, RowColIndex) Is QueryStaticReportMember Then
 
                         Dim myTemp As QueryStaticReportMember = CType(MyGridControl.GetUserData(i, RowColIndex), QueryStaticReportMember)
 

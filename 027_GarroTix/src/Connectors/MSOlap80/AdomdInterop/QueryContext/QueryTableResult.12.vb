@@ -524,7 +524,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                             MyGridControl.Item(RowIndex, ColIndex) = CellPropertyRoutines.GetCellValue(CurrentCell, CellPropertyToDisplay)
                             CurrentMeasure = Nothing
                             If ((Not CurrentCell Is Nothing) AndAlso (Not CurrentCell.Value Is Nothing)) Then
-                                CurrentMeasure = Nothing
                                 CurrentMeasure = GetFastQueryMeasure(MyGridControl, RowIndex, ColIndex)
                                 If (Not CurrentMeasure Is Nothing) Then
                                     CurrentMeasure.PrepareMeasureDataType(CurrentCell)

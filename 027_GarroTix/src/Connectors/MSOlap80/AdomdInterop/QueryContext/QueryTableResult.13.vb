@@ -728,7 +728,6 @@ Partial Public Class QueryTableResult
                                     ' and that measure has a KPI. Any exception here is ignored,
                                     ' and the cell keeps its value.
                                     If Not myCurrentCell Is Nothing AndAlso Not myCurrentCell.Value Is Nothing Then
-                                        myCurrentMeasure = Nothing
                                         myCurrentMeasure = GetFastQueryMeasure(MyGridControl, myrowCounter, mycolumnCounter)
                                         If Not myCurrentMeasure Is Nothing Then myCurrentMeasure.PrepareMeasureDataType(myCurrentCell)
                                         If Not myCurrentMeasure Is Nothing AndAlso Not myCurrentMeasure.KPI Is Nothing Then

@@ -1979,7 +1979,6 @@ NextMemberRow:
 
                                 Try
                                     If Not myCell Is Nothing AndAlso Not myCell.Value Is Nothing Then
-                                        myQueryMeasure = Nothing
                                         myQueryMeasure = GetFastQueryMeasure(MyGridControl, r, c)
                                         If Not myQueryMeasure Is Nothing Then
 

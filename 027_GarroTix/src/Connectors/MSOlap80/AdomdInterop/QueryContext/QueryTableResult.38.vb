@@ -457,9 +457,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     MessageBox.Show("SetExtendedTableProperties_ColumnColor - CPTS", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 End Try
                             Next
-                            ' Painting is switched back on after every rule has run. The outer
-                            ' Finally also restores it when the method leaves early.
-                            MyGridControl.Redraw = True
                         Catch ex As Exception
                         End Try
                         ' Leaving here keeps the cross-mode result from falling through to the end

@@ -390,8 +390,6 @@ Partial Public Class QueryTableResult
                                 MessageBox.Show("SetExtendedTableProperties_RowColore - CPTS -Colorize", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
                         Next i
-                        ' The Finally at the end of the method also restores Redraw on any early exit.
-                        MyGridControl.Redraw = True
 
                     Catch ex As Exception
                     End Try

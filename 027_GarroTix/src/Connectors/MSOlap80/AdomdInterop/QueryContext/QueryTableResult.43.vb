@@ -335,7 +335,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                 For currCol As Integer = Me.GridRowNumberCorrection To Me.FixedRowCount - 1
 
                     ' A header cell with no user data is skipped.
-                    If Not MyGridControl.GetUserData(currCol, RowColIndex) Is Nothing AndAlso MyGridControl.GetUserData(currCol, RowColIndex).GetType Is GetType(QueryTableParserMember) Then
+                    If TypeOf MyGridControl.GetUserData(currCol, RowColIndex) Is QueryTableParserMember Then
                         ParserMember = DirectCast(MyGridControl.GetUserData(currCol, RowColIndex), QueryTableParserMember)
                         If Not ParserMember Is Nothing Then
                             CurrentColumn &= Me.mvarSelectedCube.GetLevelFromString(ParserMember.LevelName).HierarchyUniqueName & "||" & ParserMember.UniqueName & "||||"

@@ -472,7 +472,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     MyGridControl.AutoSizeCol(ci)
                 Next
 
-                ' Redraw is turned back on only here, after every fill and sizing step.
+                ' Redraw is turned back on here, after every fill and sizing step; the Catch below
+                ' also turns it back on.
                 MyGridControl.Redraw = True
 
 
@@ -613,7 +614,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                     Select Case mvarSortMode
                         Case SortModeEnum.Ascending
                             ' MyQueryMeasure must not be Nothing. The error would be swallowed
-                            ' below before Redraw is turned back on.
+                            ' below, where only Redraw is turned back on.
                             If Not MyQueryMeasure.IsNumeric Then
                                 .Sort(.Rows.Fixed, Me.RowCount, New ColumnStringComparerFast(MyGridControl, Me, MyColumn, SortModeEnum.Ascending, MyQueryMeasure))
                             Else
