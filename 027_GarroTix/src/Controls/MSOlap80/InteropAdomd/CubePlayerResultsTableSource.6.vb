@@ -513,7 +513,7 @@ Partial Public Class CubePlayerResultsTableSource
 
         mvarNewMDX &= "SELECT|"
         If mvarQueryTableResult.IsNonEmptyDefinedOnColumn Then mvarNewMDX &= "NON EMPTY|"
-        mvarNewMDX &= mvarColumnAxisString
+        mvarNewMDX &= mvarColumnAxisString & "|"
         If mvarColumnDimensionPropertiesString <> "" Then mvarNewMDX &= "DIMENSION PROPERTIES|" & mvarColumnDimensionPropertiesString & "|"
         mvarNewMDX &= "ON AXIS(0)|"
 
