@@ -880,28 +880,22 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     End If
                 Next
 
-                ' Exit Try leaves the method before the Redraw = True step at the end, so redraw
-                ' is restored here first when requested.
-                If (String.IsNullOrEmpty(HierarchyUN)) Then
-                    If DoIhaeToRedraw Then
-                        Me.GridQueryControl.Redraw = True
-                    End If
-                    Exit Try
-                End If
+                ' Without a hierarchy name nothing is saved or resized; the Redraw step at the end
+                ' still runs.
+                If Not String.IsNullOrEmpty(HierarchyUN) Then
+                    Me.IQueryTableStyle.SetValue("colum_width_" & HierarchyUN, ColumnWidth)
 
-
-                Me.IQueryTableStyle.SetValue("colum_width_" & HierarchyUN, ColumnWidth)
-
-                ' The saved width has three meanings. -1 hides the column (grid width 0). 0
-                ' restores the grid's default width (-1 in the grid). A positive value is used as
-                ' given. Any other negative value is saved but does not change the grid.
-                If ColumnWidth = -1 Then
-                    Me.GridQueryControl.Cols(ColumnIndex).Width = 0
-                ElseIf ColumnWidth = 0 Then
-                    Me.GridQueryControl.Cols(ColumnIndex).Width = -1
-                Else
-                    If ColumnWidth > 0 Then
-                        Me.GridQueryControl.Cols(ColumnIndex).Width = ColumnWidth
+                    ' The saved width has three meanings. -1 hides the column (grid width 0). 0
+                    ' restores the grid's default width (-1 in the grid). A positive value is used as
+                    ' given. Any other negative value is saved but does not change the grid.
+                    If ColumnWidth = -1 Then
+                        Me.GridQueryControl.Cols(ColumnIndex).Width = 0
+                    ElseIf ColumnWidth = 0 Then
+                        Me.GridQueryControl.Cols(ColumnIndex).Width = -1
+                    Else
+                        If ColumnWidth > 0 Then
+                            Me.GridQueryControl.Cols(ColumnIndex).Width = ColumnWidth
+                        End If
                     End If
                 End If
 

@@ -54,7 +54,6 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim Heirarchy As Heirarchy
             Dim Heir As Heirarchy
             Dim OptionPosition As Integer
-            Dim FrmSelectOption As FrmSelectOption
             Dim MemberDone As Boolean
             Dim ADOMDMember As ADOMD.Member
             ' Without a result, a cube and a cell set there is no query to extend.
@@ -184,16 +183,14 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         OptionPosition = 0
                                     End If
                                 ElseIf QueryTableResult.CPRowQueryHierarchies.Count = 1 Then
-                                    FrmSelectOption = New FrmSelectOption("CubePlayer", "R", My.Resources.Resources.AddToRowsLeft, My.Resources.Resources.AddRowsRight)
-                                    If FrmSelectOption.ShowDialog = Windows.Forms.DialogResult.OK Then
+                                    Using FrmSelectOption As New FrmSelectOption("CubePlayer", "R", My.Resources.Resources.AddToRowsLeft, My.Resources.Resources.AddRowsRight)
+                                        If FrmSelectOption.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                                            ' Cancelling the position choice abandons the whole add,
+                                            ' including the history entry.
+                                            Exit Sub
+                                        End If
                                         If FrmSelectOption.FirstSelected = True Then OptionPosition = 0
-                                        FrmSelectOption.Dispose()
-                                    Else
-                                        FrmSelectOption.Dispose()
-                                        ' Cancelling the position choice abandons the whole add,
-                                        ' including the history entry.
-                                        Exit Sub
-                                    End If
+                                    End Using
                                 End If
                             Case TableAxisIndexEnum.ColumnAxis
                                 If QueryTableResult.CPColumnQueryHierarchies.Count > 1 Then
@@ -201,14 +198,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                                         OptionPosition = 0
                                     End If
                                 ElseIf QueryTableResult.CPColumnQueryHierarchies.Count = 1 Then
-                                    FrmSelectOption = New FrmSelectOption("CubePlayer", "C", My.Resources.Resources.AddToColumnsTop, My.Resources.Resources.AddToColumnsBottom)
-                                    If FrmSelectOption.ShowDialog = Windows.Forms.DialogResult.OK Then
+                                    Using FrmSelectOption As New FrmSelectOption("CubePlayer", "C", My.Resources.Resources.AddToColumnsTop, My.Resources.Resources.AddToColumnsBottom)
+                                        If FrmSelectOption.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
                                         If FrmSelectOption.FirstSelected = True Then OptionPosition = 0
-                                        FrmSelectOption.Dispose()
-                                    Else
-                                        FrmSelectOption.Dispose()
-                                        Exit Sub
-                                    End If
+                                    End Using
                                 End If
                         End Select
                     End If

@@ -303,7 +303,7 @@ Partial Public Class CubePlayerTableSource
         ' The sub-total flags are read only when mvarQueryTableResult is not Nothing. The grid is
         ' rebuilt when the mode changes or a sub-total view is or was active; otherwise only the
         ' same view is refreshed.
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.QueryResults) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.QueryResults) OrElse IsOrWasSubTotalView() Then
 
             ' Leaving the normal sub-total mode means the grid's sub-totals are cleared and its
             ' columns restored before the mode is changed.
@@ -383,6 +383,13 @@ Partial Public Class CubePlayerTableSource
     End Sub
 
     ''' <summary>
+    ''' True when a sub-total view is or was active. False while there is no result.
+    ''' </summary>
+    Private Function IsOrWasSubTotalView() As Boolean
+        Return mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)
+    End Function
+
+    ''' <summary>
     ''' Row numbers are removed first. Both branches then redisplay the whole cell set, rather than
     ''' calling SetTableResultsMode, which the different-view path uses.
     ''' </summary>
@@ -435,7 +442,7 @@ Partial Public Class CubePlayerTableSource
         ' rebuilds; if the mode is unchanged and no sub-total view is or was active, the same view
         ' is refreshed instead. The sub-total flags are read only when mvarQueryTableResult is
         ' not Nothing.
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Right) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Right) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.Sums_Right
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Right
             IfIamDifferentView()
@@ -449,7 +456,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplaySumsBottom(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplaySumsBottom
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Bottom) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Bottom) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.Sums_Bottom
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Bottom
             IfIamDifferentView()
@@ -462,7 +469,7 @@ Partial Public Class CubePlayerTableSource
     ''' Set result mode of table display
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplaySumsBoth(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplaySumsBoth
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Both) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Sums_Both) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.Sums_Both
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Sums_Both
             IfIamDifferentView()
@@ -476,7 +483,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayPercentSet(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayPercentSet
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSet) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSet) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.PercentSet
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.PercentSet
             IfIamDifferentView()
@@ -490,7 +497,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayPercentSeries(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayPercentSeries
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSeries) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.PercentSeries) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.PercentSeries
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.PercentSeries
             IfIamDifferentView()
@@ -504,7 +511,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayMaxMin(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayMaxMin
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.MaxMin) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.MaxMin) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.MaxMin
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.MaxMin
             IfIamDifferentView()
@@ -518,7 +525,7 @@ Partial Public Class CubePlayerTableSource
     ''' </summary>
     Public Overridable Sub OnMenuTableResultsDisplayDissipationInSet(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayDissipationInSet
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.DispersionInSet) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.DispersionInSet) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.DispersionInSet
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.DispersionInSet
             IfIamDifferentView()
@@ -533,7 +540,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayDifference(ByVal sender As Object, ByVal e As System.EventArgs) Implements IQueryGridSyle.OnMenuTableResultsDisplayDifference
 
 
-        If Not (Me.mvarResultsMode = GridResultsModeEnum.Difference) OrElse (Not (mvarQueryTableResult Is Nothing) AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If Not (Me.mvarResultsMode = GridResultsModeEnum.Difference) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = GridResultsModeEnum.Difference
             mvarIQueryTableStyle.QueryTableResultsMode = GridResultsModeEnum.Difference
             IfIamDifferentView()

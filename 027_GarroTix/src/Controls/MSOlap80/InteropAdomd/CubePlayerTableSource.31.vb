@@ -123,7 +123,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayNormalSubTotal(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The handler re-enters even when the mode is already NormalPlusSubTotal, as long as the
         ' current or previous view is a subtotal view, so the grid is rebuilt.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.NormalPlusSubTotal OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView))) Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.NormalPlusSubTotal OrElse IsOrWasSubTotalView()) Then
             ' Any row or column numbering is removed before the layout changes. This method does
             ' not restore it.
             If QueryTableResult IsNot Nothing AndAlso QueryTableResult.DoIHaveRowNumbers Then OnMenu_RowNumbersRemove(Me, Nothing)
@@ -168,7 +168,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayAverage(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Average is re-applied even when it is already the mode, as long as the view is a
         ' subtotal view. This way leaving subtotals always rebuilds the grid.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Average) OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Average) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = QueryContext.GridResultsModeEnum.Average
             mvarIQueryTableStyle.QueryTableResultsMode = QueryContext.GridResultsModeEnum.Average
             Call IfIamDifferentView()
@@ -180,7 +180,7 @@ Partial Public Class CubePlayerTableSource
     Public Overridable Sub OnMenuTableResultsDisplayRank(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Rank is re-applied even when it is already the mode, as long as the view is a subtotal
         ' view. This way leaving subtotals always rebuilds the grid.
-        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Rank) OrElse (mvarQueryTableResult IsNot Nothing AndAlso (mvarQueryTableResult.IsNormalPlusSubTotalView Or mvarQueryTableResult.IsNormalPlusSubTotalView_PreviousView)) Then
+        If (mvarResultsMode <> QueryContext.GridResultsModeEnum.Rank) OrElse IsOrWasSubTotalView() Then
             mvarResultsMode = QueryContext.GridResultsModeEnum.Rank
             mvarIQueryTableStyle.QueryTableResultsMode = QueryContext.GridResultsModeEnum.Rank
             Call IfIamDifferentView()

@@ -32,8 +32,8 @@ Partial Public Class QueryTableResult
         ' Both axis parsers add to this one collection, so it is cleared first to keep properties
         ' from an earlier query out.
         CPTableMemberProperties.Clear()
-        ' Each axis is parsed in its own Try. A failure in either is reported through ErrorInfo
-        ' and stops the layout.
+        ' A failure in either axis parser, as in the layout after them, is reported through
+        ' ErrorInfo and stops the layout.
         Try
             MyGridControl.Redraw = False
             If mvarColumnAxis IsNot Nothing Then
@@ -43,15 +43,6 @@ Partial Public Class QueryTableResult
                     mvarFixedRowCount = mvarTableColumnParser.GetFixedRowCount
                 End If
             End If
-        Catch ex As Exception
-            mvarLastError = New ErrorInfo.ApplicationError(ErrorInfo.ErrorTypeEnum.ApplicationError, _
-                                                           ErrorInfo.ErrorSeverityEnum.ErrorSeverity3, _
-                                                           ex, _
-                                                           "QueryResult")
-            OnPropertyChanged(QueryResult.PropertyEnum.ErrorInfo, mvarLastError)
-            Exit Sub
-        End Try
-        Try
             If Me.QueryMeasures IsNot Nothing AndAlso Me.QueryMeasures.Count > 0 Then MeasuresPrepare()
             If mvarRowAxis IsNot Nothing Then
                 mvarTableRowParser = New QueryTableParser(CPAsynQuery, mvarSelectedCube, mvarRowAxis)
@@ -62,15 +53,6 @@ Partial Public Class QueryTableResult
                     mvarFixedColumnCount = mvarTableRowParser.GetFixedColumnCount + 1
                 End If
             End If
-        Catch ex As Exception
-            mvarLastError = New ErrorInfo.ApplicationError(ErrorInfo.ErrorTypeEnum.ApplicationError, _
-                                                           ErrorInfo.ErrorSeverityEnum.ErrorSeverity3, _
-                                                           ex, _
-                                                           "QueryResult")
-            OnPropertyChanged(QueryResult.PropertyEnum.ErrorInfo, mvarLastError)
-            Exit Sub
-        End Try
-        Try
             ExtractWithMembers()
             Dim CalculatedSet As Boolean = False
             If Me.QueryWithMembers IsNot Nothing AndAlso Me.QueryWithMembers.Count > 0 Then
