@@ -83,11 +83,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                             newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         Else
                                                             ' The new style starts from the cell's current style
-                                                            ' with the range colours added. It is then read back
-                                                            ' by name, so later cells in the same range share
-                                                            ' the instance the grid keeps.
-                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
-                                                            newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
+                                                            ' with the range colours added. Add returns the
+                                                            ' instance the grid keeps, which later cells in the
+                                                            ' same range share.
+                                                            newstyle = MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
                                                             newstyle.ForeColor = RangeForeColor.Item(i)
                                                             newstyle.BackColor = RangeBackColor.Item(i)
                                                         End If
@@ -136,8 +135,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                             newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                         Else
-                                                            MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
-                                                            newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
+                                                            newstyle = MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
                                                             newstyle.ForeColor = RangeForeColor.Item(i)
                                                             newstyle.BackColor = RangeBackColor.Item(i)
                                                         End If
@@ -256,8 +254,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                 Else
                                                     Try
-                                                        MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
-                                                        newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
+                                                        newstyle = MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
                                                         newstyle.ForeColor = RangeForeColor.Item(i)
                                                         newstyle.BackColor = RangeBackColor.Item(i)
                                                     Catch ex As Exception
@@ -311,8 +308,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If Not MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_") Is Nothing Then
                                                     newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
                                                 Else
-                                                    MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
-                                                    newstyle = MyGridControl.Styles.Item(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_")
+                                                    newstyle = MyGridControl.Styles.Add(MyCurrentQueryMeasure.MeasureName + "_RANGE_" + i.ToString + "_R_", mystyle)
                                                     newstyle.ForeColor = RangeForeColor.Item(i)
                                                     newstyle.BackColor = RangeBackColor.Item(i)
                                                 End If
