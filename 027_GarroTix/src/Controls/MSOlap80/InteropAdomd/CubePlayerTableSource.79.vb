@@ -58,7 +58,11 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             Try
                 Try
-                    If QueryTableResult Is Nothing Then Exit Sub
+                    If QueryTableResult Is Nothing Then
+                        InfoPanel_Hide()
+                        GridQueryControl.Visible = True
+                        Exit Sub
+                    End If
 
                     Dim DBFpath As String
                     Dim DBFserver_networkname As String
@@ -109,6 +113,13 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 DBFserver_networkname_SAFE = Replace(DBFserver_networkname_SAFE, ":", "", , , CompareMethod.Text)
                                 DBFserver_networkname_SAFE = Replace(DBFserver_networkname_SAFE, " ", "", , , CompareMethod.Text)
                                 DBFserver_networkname_SAFE = Replace(DBFserver_networkname_SAFE, "=", "", , , CompareMethod.Text)
+                            End If
+
+                            If File.Exists(DBFpath & "\" & DBFserver_networkname_SAFE & "." & DBFserver_cubedbname & "." & DBFcubename & ".xml") Then
+                                MGd = MGDefinition.Load(DBFpath & "\" & DBFserver_networkname_SAFE & "." & DBFserver_cubedbname & "." & DBFcubename & ".xml")
+                            Else
+                                MGd = New MGDefinition(DBFserver_networkname_SAFE, DBFserver_cubedbname, DBFcubename)
+                                MGd.Save(DBFpath)
                             End If
 
                         Catch ex As Exception
@@ -222,7 +233,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             aGMB = (Now.Ticks - aGMB) / (10 ^ 7)
             MyBase.DisplayCellSet(IsInternalQuery)
-            aGMB += Now.Ticks
+            aGMB = Now.Ticks - aGMB * (10 ^ 7)
 
             If Not (Me.CPEdition1 = "DE" OrElse Me.CPVersion1 = "2.0") Then
                 MG_Check_If_Defaults_Set_On(aGMB_Settings)
