@@ -180,7 +180,7 @@ Partial Public Class CubePlayerTableSource
             Try
                 ' Measures are replaced only on a re-execute, and only when the current list
                 ' already holds measures. An empty list stays empty.
-                If IsRexecute Then
+                If IsRexecute AndAlso Not ReExeMeasures Is Nothing Then
                     If Not QueryTableResult.QueryMeasures Is Nothing Then
                         If QueryTableResult.QueryMeasures.Count > 0 Then
                             Dim intPom As Integer = 0
@@ -343,7 +343,11 @@ Partial Public Class CubePlayerTableSource
             End If
 
             If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-            mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(HistriSad.Parent, IDT)
+            If HistriSad Is Nothing Then
+                mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, IDT)
+            Else
+                mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(HistriSad.Parent, IDT)
+            End If
 
             mvarQueryInternalBase.ItemName = ""
             ' Example: an old name of Sales gives the localized go-to text followed by "(Sales)"
