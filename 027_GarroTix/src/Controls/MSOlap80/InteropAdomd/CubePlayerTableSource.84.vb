@@ -104,8 +104,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                                         ' A leading Format entry shifts the colour entry one
                                                         ' place, so the fallback below reads index 2 instead
-                                                        ' of 1. The minimum string is also read with this
-                                                        ' flag, which comes from the maximum string.
+                                                        ' of 1. The minimum string is checked the same way
+                                                        ' on its own first entry.
                                                         If MaxStyleSplits(0).Contains("Format") Then SearchMaxForeColor = True
                                                         ' Two parts or fewer leave the whole string in
                                                         ' place. "BackColor:Red;" splits into
@@ -150,7 +150,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                                     strUzmi = Replace(strUzmi, "BackColor:", "")
                                                                 End If
                                                             Else
-                                                                If SearchMaxForeColor Then
+                                                                If MinStyleSplits(0).Contains("Format") Then
                                                                     strUzmi = MinStyleSplits(2)
                                                                 Else
                                                                     strUzmi = MinStyleSplits(1)
@@ -165,14 +165,14 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     Exit Sub
                                                 End Try
                                                 If (Not MaximumStyle Is Nothing) AndAlso (Not MinimumStyle Is Nothing) Then
-                                                    If Not strHugo.StartsWith("BackColor") Then
+                                                    If Not strHugo.StartsWith("BackColor") AndAlso Color.FromName(strHugo).IsKnownColor Then
                                                         ' For a name it does not know, Color.FromName gives
-                                                        ' a colour whose ARGB components are all 0. That
-                                                        ' value replaces the back colour ParseString set.
+                                                        ' a colour whose ARGB components are all 0, so only
+                                                        ' a known colour replaces the back colour ParseString set.
                                                         Dim apply_color As Color = Color.FromName(strHugo)
                                                         MaximumStyle.BackColor = apply_color
                                                     End If
-                                                    If Not strUzmi.StartsWith("BackColor") Then
+                                                    If Not strUzmi.StartsWith("BackColor") AndAlso Color.FromName(strUzmi).IsKnownColor Then
                                                         Dim apply_color_1 As Color = Color.FromName(strUzmi)
                                                         strStyle = apply_color_1.R.ToString & apply_color_1.G.ToString & apply_color_1.B.ToString
                                                         MinimumStyle.BackColor = apply_color_1
