@@ -189,7 +189,7 @@ Partial Public Class CubePlayerTableSource
                     Dim exceptionMaxStyle As C1.Win.C1FlexGrid.CellStyle = Me.GridQueryResults.Styles.Add("TMP_EXCEPTION_MAX", Me.mvarQueryTableDataStyle)
                     exceptionMaxStyle.BackColor = Me.mvarQueryTableResult.QueryMeasures(i).MaximumBackColor
 
-                    exceptionMaxStyle.ForeColor = Me.mvarQueryTableResult.QueryMeasures(i).MinimumForeColor
+                    exceptionMaxStyle.ForeColor = Me.mvarQueryTableResult.QueryMeasures(i).MaximumForeColor
 
                     Dim exceptionStyle As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryException = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryException
                     exceptionStyle.ItemName = Me.mvarQueryTableResult.QueryMeasures(i).MeasureCaption
@@ -239,6 +239,7 @@ Partial Public Class CubePlayerTableSource
         Catch ex As Exception
             ' Any failure in the steps above stops the remaining steps and is reported in a
             ' message box rather than rethrown.
+            Me.Cursor = Cursors.Default
             MessageBox.Show("Execute Exceptions" & vbCrLf & vbCrLf & ex.Message & vbCrLf & vbCrLf & If(ex.InnerException Is Nothing, "", ex.InnerException.ToString), "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
 
