@@ -171,7 +171,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
 
                         Catch ex As Exception
-
+                            System.Diagnostics.Trace.TraceWarning(ex.ToString())
                         End Try
                     End If
                 End If
@@ -310,7 +310,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End If
 
                     Catch ex As Exception
-
+                        System.Diagnostics.Trace.TraceWarning(ex.ToString())
                     End Try
                 End If
             End If
