@@ -153,7 +153,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                                 mvarQueryTableResult = New QueryTableResult(mvarCurrentCube, Lit_SelectMeasure, False)
                             Else
                                 'Add Measure to original MdxCommand
-                                Lit_SelectMeasure = "WITH|" & MeasureWithStringDesigner & "|"
+                                If Not MeasureWithStringDesigner = "" Then Lit_SelectMeasure = "WITH|" & MeasureWithStringDesigner & "|"
                                 Lit_SelectMeasure &= MyMdxcommand
                                 Lit_SelectMeasure = OptimizeMdxCommand(Lit_SelectMeasure)
 
@@ -251,6 +251,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                         ' ShowDialog is modal, so Close runs only after the user dismisses the
                         ' dialog.
                         dlg.Close()
+                        dlg.Dispose()
                         dlg = Nothing
                         Me.Refresh()
                         GridHelperClass.ClearGrid(GridQueryResults)
@@ -335,6 +336,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                         dlg.txtResult.Text = CellSetAsHtml
                         dlg.ShowDialog(Me)
                         dlg.Close()
+                        dlg.Dispose()
                         dlg = Nothing
                         Me.Refresh()
                         GridHelperClass.ClearGrid(GridQueryResults)
@@ -454,6 +456,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                         dlg.txtResult.Text = CellSetAsHtml
                         dlg.ShowDialog(Me)
                         dlg.Close()
+                        dlg.Dispose()
                         dlg = Nothing
                         Me.Refresh()
                         GridHelperClass.ClearGrid(GridQueryResults)
