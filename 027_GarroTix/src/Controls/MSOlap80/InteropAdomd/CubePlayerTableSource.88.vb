@@ -21,8 +21,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' </summary>
         Private Function GetParameterizedCellset(ByVal MySourceMdx As String, ByRef MyErrorInfo As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase) As CellSet
             Dim oCellSet As CellSet = Nothing
-            Dim oCommand As AdomdCommand
-            Dim oConnection As AdomdConnection
+            Dim oCommand As AdomdCommand = Nothing
+            Dim oConnection As AdomdConnection = Nothing
             Dim oParameter As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Parameter
 
             Try
@@ -64,6 +64,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                 MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError(ErrorTypeEnum.[Error], ErrorSeverityEnum.Critical, ex, "GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextTableSource")
             Catch ex As Exception
                 MyErrorInfo = New GarroTix.Connectors.MSOlap80.ErrorInfo.ApplicationError(ErrorTypeEnum.[Error], ErrorSeverityEnum.Critical, ex, "GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextTableSource")
+            Finally
+                If oCommand IsNot Nothing Then oCommand.Dispose()
+                If oConnection IsNot Nothing Then oConnection.Dispose()
             End Try
 
             Return oCellSet
@@ -232,6 +235,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             errorDialog.txtResult.Text = oEmptyCellset
                             errorDialog.ShowDialog(Me)
                             errorDialog.Close()
+                            errorDialog.Dispose()
                             errorDialog = Nothing
                             Me.Refresh()
                             OnPropertyChanged(PropertyEnum.EndUpdate_Intermediate, Nothing)
