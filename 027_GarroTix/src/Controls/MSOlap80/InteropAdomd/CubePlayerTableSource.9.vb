@@ -112,7 +112,7 @@ Partial Public Class CubePlayerTableSource
                                             ' [A=255, R=200, G=30, B=10]". Stripping the wrapper
                                             ' and the channel labels leaves "255, 200, 30, 10",
                                             ' and parts 1 to 3 give " 200,  30,  10", so alpha is
-                                            ' dropped. A string that begins with "A" but does not
+                                            ' dropped. A string that begins with "A=" but does not
                                             ' split into four parts falls back to white. The same
                                             ' steps repeat for the three colours below.
                                             SColor1 = QM.MaximumForeColor.ToString
@@ -121,7 +121,7 @@ Partial Public Class CubePlayerTableSource
                                             SColor1 = Replace(SColor1, "]", "")
                                             SColor1 = Replace(SColor1, "[", "")
 
-                                            If SColor1.StartsWith("A") Then
+                                            If SColor1.StartsWith("A=") Then
 
                                                 SColor1 = Replace(SColor1, "A=", "")
                                                 SColor1 = Replace(SColor1, "R=", "")
@@ -143,7 +143,7 @@ Partial Public Class CubePlayerTableSource
                                             SColor2 = Replace(SColor2, "]", "")
                                             SColor2 = Replace(SColor2, "[", "")
 
-                                            If SColor2.StartsWith("A") Then
+                                            If SColor2.StartsWith("A=") Then
                                                 SColor2 = Replace(SColor2, "A=", "")
                                                 SColor2 = Replace(SColor2, "R=", "")
                                                 SColor2 = Replace(SColor2, "G=", "")
@@ -164,7 +164,7 @@ Partial Public Class CubePlayerTableSource
                                             LColor1 = Replace(LColor1, "]", "")
                                             LColor1 = Replace(LColor1, "[", "")
 
-                                            If LColor1.StartsWith("A") Then
+                                            If LColor1.StartsWith("A=") Then
 
                                                 LColor1 = Replace(LColor1, "A=", "")
                                                 LColor1 = Replace(LColor1, "R=", "")
@@ -187,7 +187,7 @@ Partial Public Class CubePlayerTableSource
                                             LColor2 = Replace(LColor2, "]", "")
                                             LColor2 = Replace(LColor2, "[", "")
 
-                                            If LColor2.StartsWith("A") Then
+                                            If LColor2.StartsWith("A=") Then
                                                 LColor2 = Replace(LColor2, "A=", "")
                                                 LColor2 = Replace(LColor2, "R=", "")
                                                 LColor2 = Replace(LColor2, "G=", "")
