@@ -296,8 +296,8 @@ Partial Public Class CubePlayerTableSource
                 End If
             End If
             If bOperationTypeExtended Then
-                ' The extended flag is passed on as a "€€" suffix on the operation name. A
-                ' suffixed pivot operation therefore no longer matches the pivot swap below.
+                ' The extended flag is passed on as a "€€" suffix on the operation name. The
+                ' pivot swap below matches both the plain and the suffixed names.
                 OperationTYpe &= "€€"
             End If
 
@@ -314,7 +314,8 @@ Partial Public Class CubePlayerTableSource
                 ThisObjectForCellProperties = sender
             End If
 
-            If OperationTYpe = "PivotExpandRows" OrElse OperationTYpe = "PivotExpandCols" Then
+            If OperationTYpe = "PivotExpandRows" OrElse OperationTYpe = "PivotExpandCols" _
+            OrElse OperationTYpe = "PivotExpandRows€€" OrElse OperationTYpe = "PivotExpandCols€€" Then
                 ' For pivot expansion the two values trade places. The members string is sent as
                 ' the axis and MyAxisSource as the members.
                 MyAxis = MyMembersString0
