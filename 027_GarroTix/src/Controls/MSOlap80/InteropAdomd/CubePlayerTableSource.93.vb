@@ -417,14 +417,14 @@ Namespace Controls.MSOlap80.InteropAdomd
         End Sub
 
         ''' <summary>
-        ''' ToolTipHierarchies must not be Nothing when this is called, because the loop below has
-        ''' no guard and there is no Try here, so an exception reaches the caller.
+        ''' MPselected must not be Nothing when this is called, because the loop below has no
+        ''' guard and there is no Try here, so an exception reaches the caller.
         ''' </summary>
         Private Function ToolTipMP_Add(ByVal NewHierarchy As String, ByVal NewMPs As String) As Boolean
             Dim HierarchyExists As Boolean = False
             Dim Hierarchy As String
             'Searching if hierarchy is already in array
-            For Each Hierarchy In ToolTipHierarchies
+            For Each Hierarchy In MPselected
                 If Hierarchy = NewHierarchy Then
                     HierarchyExists = True
                     Exit For
@@ -433,8 +433,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             If Not HierarchyExists Then
                 MPselectedString &= "||||" & NewHierarchy
-                ToolTipHierarchies = Nothing
-                ToolTipHierarchies = Split(ToolTipHierarchiesString, "||||")
+                MPselected = Nothing
+                MPselected = Split(MPselectedString, "||||")
                 Return True
             End If
             Return False
