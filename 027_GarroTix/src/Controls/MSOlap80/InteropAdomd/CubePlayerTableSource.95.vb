@@ -85,7 +85,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
 			'columns (0)
         ElseIf MyAxis = "0" Then
             
-			If QueryTableResult.QueryAxisObjects.Count > 1 Then
+			If QueryTableResult.QueryAxisObjects.Count > 0 Then
                 Dim rmMPcount As Integer = QueryTableResult.CPColumnQueryHierarchies.Count
                 Dim mp As String = ""
                 Dim mp2est As String
@@ -244,6 +244,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
             IQueryTableStyle.SetValue("HidenColsList", QueryTableResult.HidenColsList)
             IQueryTableStyle.SetValue("DoWeHaveHidenColsList", QueryTableResult.DoWeHaveHidenColsList)
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Public Sub OnUnHideColumn(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -273,6 +274,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
                 QueryTableResult.DoWeHaveHidenColsList = False
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Public Sub OnUnHideAllColumns(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -296,6 +298,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
             IQueryTableStyle.SetValue("HidenColsList", QueryTableResult.HidenColsList)
             IQueryTableStyle.SetValue("DoWeHaveHidenColsList", False)
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Public Sub OnInsertColumn(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -346,6 +349,7 @@ Implements GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.IQueryGridSyle
             QueryTableResult.SetTableExtendedTableProperties_InsertColumns_UnpaqAndInsert(GridQueryControl, mdx, mdx, True)
             IQueryTableStyle.SetValue("InsertedColsList", QueryTableResult.InsertedColsList)
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Function IsMeasureFromServer(ByVal mname As String) As Boolean
