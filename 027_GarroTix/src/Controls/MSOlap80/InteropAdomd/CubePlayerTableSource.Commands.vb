@@ -264,6 +264,7 @@ Partial Public Class CubePlayerTableSource
                 Else
                     myMdxCommand = Me.QueryTableResult.GetExceptionMdx(testObj.UniqueName, "MIDDLE", 1, True, measAxisPosition, cellElements, parserElements)
                 End If
+                myMdxCommand = OptimizeMdxCommand(myMdxCommand)
             ElseIf mnuSender.Tag.GetType Is GetType(Member) Then
                 Dim testObj As Member = mnuSender.Tag
                 If MeasureMap(testObj.UniqueName) Is Nothing Then ' Ok
