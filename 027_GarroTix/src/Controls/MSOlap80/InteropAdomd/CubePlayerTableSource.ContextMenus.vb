@@ -52,16 +52,42 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             'prvo utvrdi kolona je li u pitanju. To trebam saznati da bih mogao nesto uraditi.
             'Trebam reci u druge brojeve da li je kolona u queryHierarhiji, ili je red u queryHierarhiji
+            Dim vQueryTableResult As QueryTableResult
+            ' When table operations exist and a base query was stored, the grid is rebuilt
+            ' from that base query. Measures whose caption contains SUMA_STRING or AVG_STRING
+            ' are left out, so computed columns are not carried into the new query. They are
+            ' added again further down.
+            If QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")) Then
+                Dim lMDX As String = IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
+                vQueryTableResult = New QueryTableResult(QueryTableResult.SelectedCube, lMDX, QueryTableResult.CPRowQueryHierarchies, QueryTableResult.CPColumnQueryHierarchies, False)
+                vQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
+                vQueryTableResult.TableOperationsList = QueryTableResult.TableOperationsList
+                Try
+
+                    ' If SUMA_STRING or AVG_STRING is Nothing, Contains throws. The empty
+                    ' Catch then keeps whatever measures were copied up to that point.
+                    For Each measuree As QueryMeasure In QueryTableResult.QueryMeasures
+                        If Not measuree.MeasureCaption.Contains(SUMA_STRING) AndAlso Not measuree.MeasureCaption.Contains(AVG_STRING) Then
+                            vQueryTableResult.QueryMeasures.Add(measuree)
+                        End If
+                    Next
+
+                Catch ex As Exception
+                End Try
+            Else
+                vQueryTableResult = QueryTableResult
+            End If
+
             Select Case GetTableAxisIndex(tagMember)
                 Case TableAxisIndexEnum.ROW_INDEX
                     For Each t As Heirarchy In QueryTableResult.CPRowQueryHierarchies
                         If Not t.UniqueName.Equals(HierarchyUniqueName) Then TabImeKolone.Add(t.UniqueName)
                     Next
                     If TabImeKolone.Count > 0 Then
-                        LastMDX = QueryTableResult.GetMoveToColumnsMdx(TabImeKolone, HierarchyUniqueName)
+                        LastMDX = vQueryTableResult.GetMoveToColumnsMdx(TabImeKolone, HierarchyUniqueName)
                         LastMDX = CommonRoutines.OptimizeMdxCommand(LastMDX)
                     ElseIf TabImeKolone.Count = 0 Then
-                        LastMDX = QueryTableResult.GetMoveToColumnsMdx(TabImeKolone, HierarchyUniqueName)
+                        LastMDX = vQueryTableResult.GetMoveToColumnsMdx(TabImeKolone, HierarchyUniqueName)
                         LastMDX = CommonRoutines.OptimizeMdxCommand(LastMDX)
                     End If
 
@@ -74,7 +100,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         If Not t.UniqueName.Equals(HierarchyUniqueName) Then TabImeKolone.Add(t.UniqueName)
                     Next
                     If TabImeKolone.Count > 0 Then
-                        LastMDX = QueryTableResult.GetMoveToRowsMDX(TabImeKolone, HierarchyUniqueName)
+                        LastMDX = vQueryTableResult.GetMoveToRowsMDX(TabImeKolone, HierarchyUniqueName)
                         LastMDX = CommonRoutines.OptimizeMdxCommand(LastMDX)
                     End If
                     CurrentCommand = "Col"
@@ -102,32 +128,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                     GarroTix.Orion.Utility.E(ex)
                 End Try
             Else
-
-                Dim vQueryTableResult As QueryTableResult
-                ' When table operations exist and a base query was stored, the grid is rebuilt
-                ' from that base query. Measures whose caption contains SUMA_STRING or AVG_STRING
-                ' are left out, so computed columns are not carried into the new query. They are
-                ' added again further down.
-                If QueryTableResult.TableOperationsList.Count > 0 AndAlso Not String.IsNullOrEmpty(IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")) Then
-                    Dim lMDX As String = IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
-                    vQueryTableResult = New QueryTableResult(QueryTableResult.SelectedCube, lMDX, QueryTableResult.CPRowQueryHierarchies, QueryTableResult.CPColumnQueryHierarchies, False)
-                    vQueryTableResult.DisplayMode = QueryTableResult.DisplayMode
-                    vQueryTableResult.TableOperationsList = QueryTableResult.TableOperationsList
-                    Try
-
-                        ' If SUMA_STRING or AVG_STRING is Nothing, Contains throws. The empty
-                        ' Catch then keeps whatever measures were copied up to that point.
-                        For Each measuree As QueryMeasure In QueryTableResult.QueryMeasures
-                            If Not measuree.MeasureCaption.Contains(SUMA_STRING) AndAlso Not measuree.MeasureCaption.Contains(AVG_STRING) Then
-                                vQueryTableResult.QueryMeasures.Add(measuree)
-                            End If
-                        Next
-
-                    Catch ex As Exception
-                    End Try
-                Else
-                    vQueryTableResult = QueryTableResult
-                End If
 
                 If vQueryTableResult.WithClause <> "" Then
                     vQueryTableResult.ExtractWithMembers()
@@ -318,9 +318,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                     End Try
                 Else
 
-                    ' Cell properties are appended before the emptiness check below.
-                    If vQueryTableResult2.CellPropertiesClause <> "" Then LastMDX &= vbNewLine & vbNewLine & "CELL PROPERTIES" & vbNewLine & vQueryTableResult2.CellPropertiesClause
+                    ' Cell properties are appended only when a query was built.
                     If LastMDX <> "" Then
+                        If vQueryTableResult2.CellPropertiesClause <> "" Then LastMDX &= vbNewLine & vbNewLine & "CELL PROPERTIES" & vbNewLine & vQueryTableResult2.CellPropertiesClause
                         If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
 
                         ' Push-to-filter is recorded with the MoveToAxis drill type, and the entry
@@ -340,6 +340,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 IQueryTableStyle.SetValue("TableOperationsBaseMDX", LastMDX)
                                 Dim lMDX As String = IQueryTableStyle.GetValue(Of String)("TableOperationsBaseMDX")
                                 Dim _QueryTableResult As New QueryTableResult(vQueryTableResult2.SelectedCube, lMDX, vQueryTableResult2.CPRowQueryHierarchies, vQueryTableResult2.CPColumnQueryHierarchies, False)
+                                _QueryTableResult.DisplayMode = vQueryTableResult2.DisplayMode
                                 _QueryTableResult.TableOperationsList = vQueryTableResult2.TableOperationsList
                                 Try
                                     For Each measuree As QueryMeasure In vQueryTableResult2.QueryMeasures
@@ -373,7 +374,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 End Select
 
                                 TableOperationsBaseMDX = LastMDX
-                                LastMDX = AdditionalRowsAndColumnsCalculation(MySender, e, vQueryTableResult2, LastMDX)
+                                LastMDX = AdditionalRowsAndColumnsCalculation(MySender, e, _QueryTableResult, LastMDX)
                             End If
                         End If
                         LetsExecute(LastMDX)
