@@ -23,7 +23,7 @@ Partial Public Class CubePlayerTableSource
         Dim myQueryMeasures As GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.QueryMeasures = Nothing
         ' Once the live collection is emptied below, this clone is the only copy of the measures,
         ' and the loop re-adds every measure from it.
-        myQueryMeasures = QueryTableResult.QueryMeasures.Clone()
+        myQueryMeasures = If(QueryTableResult.QueryMeasures IsNot Nothing, QueryTableResult.QueryMeasures.Clone(), Nothing)
         Try
             If QueryTableResult.QueryMeasures IsNot Nothing Then
                 If QueryTableResult.QueryMeasures.Count > 0 Then
@@ -208,6 +208,14 @@ Partial Public Class CubePlayerTableSource
 
             ' Any error ends the method without rethrowing.
             Dim myCaption As String = ""
+            If myQueryMeasures IsNot Nothing AndAlso QueryTableResult.QueryMeasures IsNot Nothing AndAlso QueryTableResult.QueryMeasures.Count < myQueryMeasures.Count Then
+                For n As Integer = QueryTableResult.QueryMeasures.Count - 1 To 0 Step -1
+                    QueryTableResult.QueryMeasures.RemoveAt(n)
+                Next
+                For Each qm As QueryMeasure In myQueryMeasures
+                    QueryTableResult.QueryMeasures.Add(qm)
+                Next
+            End If
 
             Exit Sub
 
