@@ -361,7 +361,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 			If Me.TestingMod_SumAndAverage = True Then
 
 				' added for #clear
-				If Me.QueryTableResult.TableOperationsList.Count > 0 Then
+				If Me.QueryTableResult.TableOperationsList.Count > 0 AndAlso newMDX <> "" Then
 
 					' The plain filtered query is saved as the base before totals are appended.
 					' The next removal then starts from a query without sum and average rows.
