@@ -103,7 +103,7 @@ Partial Public Class CubePlayerTableSource
                 Select Case parserMember.TableAxisIndex
                     Case TableAxisIndexEnum.Rows ' Drill Up member on Rows
                         Dim rowDimensions As CPStrings = New CPStrings()
-                        QueryTableResult.ExtractRowDimensions(rowDimensions, True)
+                        executingTable.ExtractRowDimensions(rowDimensions, True)
                         ' Axis object 1 is used for rows and axis object 0 for columns, and the
                         ' dimension count sets how far the drill-up string reaches.
                         strDrillUpMember = executingTable.QueryAxisObjects(1).GetDrillUpMemberString(parserMember.HierarchyUniqueName, parserMember.UniqueName, rowDimensions.Count)
@@ -377,6 +377,9 @@ Partial Public Class CubePlayerTableSource
         ' MDX is stored.
         If TestingMod_SumAndAverage = True Then
             If (executingTable.TableOperationsList.Count > 0) Then
+                If String.IsNullOrEmpty(strExecuteQuery) Then
+                    Exit Sub
+                End If
                 IQueryTableStyle.SetValue("TableOperationsBaseMDX", strExecuteQuery)
                 TableOperationsBaseMDX = strExecuteQuery
 
