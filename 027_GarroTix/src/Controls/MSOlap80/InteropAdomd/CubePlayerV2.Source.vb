@@ -78,9 +78,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     Case 0
 
-                        ' The flag stays True here even when the dialog is shown. After this case,
-                        ' control therefore always continues into the empty-result branch below,
-                        ' and a scalar value never reaches the grid.
+                        ' The flag stays True here even when the dialog is shown. Once the dialog
+                        ' has been shown the method returns; otherwise control continues into the
+                        ' empty-result branch below, and a scalar value never reaches the grid.
                         xIsCellSetEmpty = True
                         xMessage = ""
                         If xCellSet(0) IsNot Nothing Then
@@ -102,11 +102,13 @@ Namespace Controls.MSOlap80.InteropAdomd
                             ' is raised only after the user closes it.
                             dlg.ShowDialog(Me)
                             dlg.Close()
+                            dlg.Dispose()
                             dlg = Nothing
 
                             Me.Refresh()
                             GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.GridHelperClass.ClearGrid(GridQueryResults)
                             OnPropertyChanged(CubePlayerBaseSource.PropertyEnum.QueryStatisticsNoResults)
+                            Exit Sub
 
                         End If
 
