@@ -85,11 +85,15 @@ Namespace Controls.MSOlap80.InteropAdomd
         Private Sub AdaptPageLayoutToExtendedPageSettings()
 
             'set the page header and footer
+            headerHeight = 0
+            imageHeight = 0
+            imageWidth = 0
             If Not String.IsNullOrEmpty(mvarPageSettingsExtended.HeaderText) Or _
                     Not String.IsNullOrEmpty(mvarPageSettingsExtended.CompanyLogo) Then
 
                 Me.SetPageHeader()
             Else
+                hBottomLine = 0
                 PageLayouts.Default.PageHeader = Nothing
             End If
 
@@ -104,6 +108,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             If mvarPageSettingsExtended.ShowTitlePage Then
 
                 Me.SetFirstPageHeaderAndFooter()
+            Else
+                PageLayouts.FirstPage = Nothing
 
             End If
 
@@ -557,7 +563,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim IDX As Integer = 0
 
             Dim hFont As Style = MyBase.Style
-            Dim hFontSubTitle As Style = MyBase.Style
+            Dim hFontSubTitle As Style = (New RenderText()).Style
+            hFontSubTitle.AssignNonInheritedFrom(hFont)
             hFontSubTitle.Font = New Font(hFont.Font.FontFamily, 10, FontStyle.Bold)
 
             Dim t As New RenderTable(Me)
@@ -816,6 +823,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 Dim bm As Bitmap = New Bitmap(hW, hH)
                                 Dim newg As Graphics = Graphics.FromImage(bm)
                                 MGRend.Render(newg, MyRect)
+                                newg.Dispose()
+                                bm.Dispose()
                             End If
                             MyGridControl.SetCellImage(hCurRow, hCurCol, MGRend.BufferedImage)
                         End If
@@ -1058,7 +1067,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     'exit out of loop in case there are less columns than they are expected
                     Exit While
                 End If
-                If hcurCol = startingColumnIndex Then
+                If i = 0 Then
                     previousRowCellValue = CStr(printableGrid(rowIndex, hcurCol))
                     mergedRange = printableGrid.GetCellRange(rowIndex, hcurCol, rowIndex, hcurCol)
                 Else
@@ -1165,14 +1174,18 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' <remarks></remarks>
         Private Sub MergeColumnRangesOnOnePage(ByRef startingRowIndex As Integer, ByVal numberOfRowsOnPage As Integer, ByVal columnIndex As Integer,
                                                ByRef printableGrid As C1FlexGridPrintable)
-            ' Rows(hcurRow) is read without a bound check, so the per-page row counts must not
-            ' reach past the grid's last row.
+            ' The walk stops at the grid's last row, even when the per-page row counts reach past
+            ' it.
             Dim hcurRow As Integer = startingRowIndex
             Dim previousRowCellValue As String = String.Empty
             Dim currentRowCellValue As String = String.Empty
             Dim mergedRange As CellRange = printableGrid.GetCellRange(0, 0)
             Dim i As Integer = 0
             While i < numberOfRowsOnPage
+                If hcurRow > printableGrid.Rows.Count - 1 Then
+                    'exit out of loop in case there are less rows than they are expected
+                    Exit While
+                End If
                 If Not printableGrid.Rows(hcurRow).Visible Then
                     hcurRow = hcurRow + 1
                     Continue While
@@ -1418,6 +1431,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ' For the 800 x 600 chart above, 909 / 600 = 1.515 and 718 / 800 = 0.8975. The width
             ' factor wins, and 0.8975 * 0.98 gives about 0.88.
+            gr.Dispose()
             Return htmlScaleFactor * 0.98
         End Function
 
