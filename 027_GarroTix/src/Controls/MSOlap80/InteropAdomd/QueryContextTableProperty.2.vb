@@ -66,6 +66,7 @@ Partial Public Class QueryContextTableProperty
                 ' Repainting stays suspended until EndUpdate, so the many style changes and the
                 ' column sizing produce a single redraw.
                 .BeginUpdate()
+                Try
                 ' Each grid style is looked up by name and skipped when the grid has no style of
                 ' that name. The stored value was still updated above, so it takes effect only
                 ' once that named style exists.
@@ -162,7 +163,9 @@ Partial Public Class QueryContextTableProperty
                 Next
                 ' EndUpdate comes last, after sizing, so the grid is drawn once with its final
                 ' styles and widths.
+                Finally
                 .EndUpdate()
+                End Try
             End With
             ' Runs only when no exception occurred above.
             InitialiseSelectedItem()
