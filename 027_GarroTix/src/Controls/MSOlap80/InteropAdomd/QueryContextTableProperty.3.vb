@@ -63,10 +63,10 @@ Partial Public Class QueryContextTableProperty
         mvarIQueryGridSyle.IQueryTableStyle.QueryTableResultsMode = oQueryTableSetting.QueryTableResultsMode
         mvarIQueryGridSyle.IQueryTableStyle.QueryTableRowHeaderStyle = oQueryTableSetting.QueryTableRowHeaderStyle
         mvarIQueryGridSyle.IQueryTableStyle.QuerySubtotalStyle = oQueryTableSetting.QuerySubtotalStyle
-        ' If any step in this block throws, the exception is swallowed and the later steps do not
-        ' run, including EndUpdate and enabling LabelApplyHeader.
+        ' If any step in this block throws, the grid update is ended, the error is shown, and the
+        ' later steps do not run, including enabling LabelApplyHeader.
+        Dim moGrid As C1FlexGrid = Nothing
         Try
-            Dim moGrid As C1FlexGrid
             moGrid = mvarIQueryGridSyle.GridQueryControl
             ' BeginUpdate suspends grid repainting, so the many style changes and column resizes
             ' are drawn once at EndUpdate.
@@ -118,6 +118,8 @@ Partial Public Class QueryContextTableProperty
             ' an exception.
             LabelApplyHeader.Enabled = True
         Catch ex As Exception
+            If Not moGrid Is Nothing Then moGrid.EndUpdate()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
     ''' <summary>
