@@ -286,7 +286,7 @@ Partial Class QueryContextTableProperty
                 ' come back from ContentAlignmentToTextAlignEnum as LeftBottom and LeftTop.
                 Return ContentAlignment.BottomLeft
             Case C1.Win.C1FlexGrid.TextAlignEnum.GeneralCenter
-                Return ContentAlignment.TopCenter
+                Return ContentAlignment.MiddleLeft
             Case C1.Win.C1FlexGrid.TextAlignEnum.GeneralTop
                 Return ContentAlignment.TopLeft
             Case C1.Win.C1FlexGrid.TextAlignEnum.LeftBottom
