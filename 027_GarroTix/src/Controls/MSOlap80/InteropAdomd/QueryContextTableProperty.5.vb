@@ -121,7 +121,9 @@ Partial Public Class QueryContextTableProperty
 			Return
 		ElseIf style.Name.Contains("_MeasureStyle") Then
 			Dim measure = gridSyle.TableResult.QueryMeasures.GetByCaption(style.Name.Replace("_MeasureStyle", ""))
-			measure.Style = style.BuildString
+			If Not measure Is Nothing Then
+				measure.Style = style.BuildString
+			End If
 			mvarIQueryGridSyle.IQueryTableStyle.AddMeasureStyles(gridSyle.TableResult.QueryMeasures)
 		End If
 
