@@ -273,12 +273,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Case QueryContext.TableAxisIndexEnum.ROW_INDEX
                       Dim cps As New Strings.CPStrings
                       myQueryContext.ExtractRowDimensions(cps, True)
-                      insertClause = myQueryContext.QueryAxisObjects(QueryContext.TableAxisIndexEnum.ROW_INDEX).GetDescendantLevelString(tpm.HierarchyUniqueName, el.UniqueName, tpm.UniqueName, cps.Count, selectDescendants, False)
+                      insertClause = myQueryContext.QueryAxisObjects(QueryContext.TableAxisIndexEnum.ROW_INDEX).GetDescendantLevelString(tpm.HierarchyUniqueName, el.UniqueName, tpm.UniqueName, cps.Count, selectDescendants, selectHierarchy)
                       myMdx = myQueryContext.GetInsertDimensionMdx(tpm.Level.Heirarchy, cps, insertClause, "", QueryContext.TableAxisIndexEnum.ROW_INDEX, True, True)
                     Case QueryContext.TableAxisIndexEnum.COL_INDEX
                       Dim cps As New Strings.CPStrings
                       myQueryContext.ExtractColumnDimensions(cps, True)
-                      insertClause = myQueryContext.QueryAxisObjects(QueryContext.TableAxisIndexEnum.COL_INDEX).GetDescendantLevelString(tpm.HierarchyUniqueName, el.UniqueName, tpm.UniqueName, cps.Count, selectDescendants, False)
+                      insertClause = myQueryContext.QueryAxisObjects(QueryContext.TableAxisIndexEnum.COL_INDEX).GetDescendantLevelString(tpm.HierarchyUniqueName, el.UniqueName, tpm.UniqueName, cps.Count, selectDescendants, selectHierarchy)
                       myMdx = myQueryContext.GetInsertDimensionMdx(tpm.Level.Heirarchy, cps, insertClause, "", QueryContext.TableAxisIndexEnum.COL_INDEX, True, True)
                   End Select
 
@@ -323,7 +323,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           End If
         End If
       Catch ex As Exception
-
+        Orion.Utility.E(ex)
+        Exit Sub
       End Try
 
 
@@ -338,7 +339,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
       End If
 
-      ' Runs even when a guard or an exception left myMdx empty or only partly built.
+      ' Runs even when a guard left myMdx empty.
       LetsExecute(myMdx)
 
     End Sub
