@@ -140,11 +140,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     RowSet = RowSet & "CubePlayerΣRowSet"
                                     RowSet = GetSetUniqueName(RowSet, qtr)
                                     If RowSet = "" Then Return mdx
-                                    ' The flag and name are stored before any member is built. If
-                                    ' a later step returns the original query or throws, the flag
-                                    ' stays True and the next call will skip the SET definition.
+                                    ' The name is stored before any member is built. The flag is
+                                    ' set only once a command defining the set has been built.
                                     CProwSetCreatedName = RowSet
-                                    CProwSetCreated = True
 
                                     ' The SET definition is stored as "|"-separated tokens around
                                     ' Row_String. It is emitted only on the call that creates the
@@ -333,7 +331,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     RowSet = GetSetUniqueName(RowSet, qtr)
                                     If RowSet = "" Then Return mdx
                                     CProwSetCreatedName = RowSet
-                                    CProwSetCreated = True
 
                                     Uniq = Uniq & "SET" & "|"
                                     Uniq = Uniq & RowSet & "|"
@@ -612,6 +609,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mvarQueryInternalBase.ShortName = Replace(mvarQueryInternalBase.ShortName, "]", "")
                     mvarQueryInternalBase.ItemUniqueName = myUniq
                     mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.MEASURE_AVERAGE_CALCULATIONS & "(" & mvarQueryInternalBase.ShortName & ")"
+                End If
+
+                If Not mdxWithSetPart = "" Then
+                    CProwSetCreated = True
                 End If
 
                 Return mdxAverageResult
