@@ -154,13 +154,17 @@ Public Class DialogAnalysisHowManyMembers
         End Get
     End Property
     ''' <summary>
-    ''' Returns 0 when the text is Nothing or not numeric. CInt rounds to the nearest integer, so
-    ''' "3.7" gives 4.
+    ''' Returns 0 when the text is Nothing, not numeric or outside the Integer range. CInt rounds
+    ''' to the nearest integer, so "3.7" gives 4.
     ''' </summary>
     Public ReadOnly Property HowMany() As Integer
         Get
             If C1Value.Text IsNot Nothing AndAlso IsNumericVariant(C1Value.Text) = True Then
-                Return CInt(C1Value.Text)
+                Try
+                    Return CInt(C1Value.Text)
+                Catch ex As OverflowException
+                    Return 0
+                End Try
             End If
             Return 0
         End Get
@@ -412,6 +416,7 @@ Public Class DialogAnalysisHowManyMembers
         AddFromImage(objIcon, ImageList32)
 
         objIcon.Dispose()
+        stream.Dispose()
 
         PanelTop.Image = ImageList32.Images(0)
 
