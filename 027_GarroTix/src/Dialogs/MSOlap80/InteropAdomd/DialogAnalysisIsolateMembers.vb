@@ -199,6 +199,7 @@ Public Class DialogAnalysisIsolateMembers
         Dim Icon32 As New Icon(Strm)
         AddFromImage(Icon32, ImageList32)
         Icon32.Dispose()
+        Strm.Dispose()
         ' The list was cleared above, so index 0 is the first image AddFromImage put there.
         Me.PanelTop.Image = Me.ImageList32.Images(0)
 
@@ -1040,12 +1041,13 @@ Public Class DialogAnalysisIsolateMembers
 
         Catch ex As Exception
             MyException = ex
+            mvarMdxCommand = ""
         End Try
 
 
-        ' Every path ends with DialogOk True, including the early exits above and caught
-        ' exceptions; an early exit leaves MdxCommand empty.
-        mvarDialogOk = True
+        ' DialogOk is True only when a command was built; an early exit or a caught exception
+        ' leaves MdxCommand empty.
+        mvarDialogOk = (mvarMdxCommand <> "")
 
         Me.Hide()
     End Sub
@@ -1399,12 +1401,14 @@ Public Class DialogAnalysisIsolateMembers
 
     ''' <summary>
     ''' KeyPreview is on, so these keys are seen before the focused control. Enter runs
-    ''' OnButtonOkClick directly, on either page and whatever the state of ButtonOk.
+    ''' OnButtonOkClick only on the second page while ButtonOk is enabled.
     ''' </summary>
     Private Sub OnMeKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case True
             Case e.KeyCode = Keys.Enter
-                Call OnButtonOkClick(Nothing, EventArgs.Empty)
+                If (Me.TabControlMain.SelectedPageIndex = 1) AndAlso (Me.ButtonOk.Enabled = True) Then
+                    Call OnButtonOkClick(Nothing, EventArgs.Empty)
+                End If
             Case e.KeyCode = Keys.Escape
                 Call OnButtonCancelClick(Nothing, EventArgs.Empty)
             Case e.KeyCode = Keys.F1
@@ -1718,11 +1722,11 @@ Public Class DialogAnalysisIsolateMembers
             Exit Sub
         End If
 
-        Call PaintSelectedNode(Me.TreeViewControl)
-
         Me.TreeViewControl.SelectedNode = CurrentTreeNode
 
         mvarSelectedNode = CurrentTreeNode
+
+        Call PaintSelectedNode(Me.TreeViewControl)
 
         Call SetCondition()
     End Sub
