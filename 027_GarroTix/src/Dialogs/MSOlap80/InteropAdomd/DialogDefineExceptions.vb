@@ -122,6 +122,7 @@ Public Class DialogDefineExceptions
         trayIcon = New Drawing.Icon(_resourceStream)
         Common.AlphaImagelist.AddFromImage(trayIcon, ImageList32)
         trayIcon.Dispose()
+        _resourceStream.Dispose()
 
         Me.PanelTop.Image = ImageList32.Images(0)
     End Sub
@@ -658,16 +659,7 @@ Public Class DialogDefineExceptions
         Dim ErrorText As String
         Dim cQM As QueryMeasure
 
-        If mvarQueryMeasures.Count > 0 Then
-            ' Clear all Unchecked
-            For Each CurrentSelMeasure As QueryMeasure In mvarQueryMeasures
-                CurrentSelMeasure.IsExceptionDefined = False
-                CurrentSelMeasure.ExcludeEmptyCells = True
-            Next
-
-        End If
-
-        If mvarTempMeasures.Length > 0 Then
+        If mvarTempMeasures IsNot Nothing AndAlso mvarTempMeasures.Length > 0 Then
 
             ' Validate the fields
             LowRow = mvarTempMeasures.GetLowerBound(0)
@@ -692,7 +684,16 @@ Public Class DialogDefineExceptions
         End If
 
 
-        If mvarTempMeasures.Length > 0 Then
+        If mvarQueryMeasures.Count > 0 Then
+            ' Clear all Unchecked
+            For Each CurrentSelMeasure As QueryMeasure In mvarQueryMeasures
+                CurrentSelMeasure.IsExceptionDefined = False
+                CurrentSelMeasure.ExcludeEmptyCells = True
+            Next
+
+        End If
+
+        If mvarTempMeasures IsNot Nothing AndAlso mvarTempMeasures.Length > 0 Then
             If mvarQueryMeasures.Count > 0 Then
 
                 LowRow = mvarTempMeasures.GetLowerBound(0)
