@@ -147,6 +147,7 @@ Partial Public Class DialogDefineExceptionsDT
         Dim ico As New Icon(myStream)
         Call GarroTix.Common.AlphaImagelist.AddFromImage(ico, ImageList32)
         ico.Dispose()
+        myStream.Dispose()
 
         PanelTop.Image = ImageList32.Images(0)
     End Sub
@@ -311,8 +312,8 @@ Partial Public Class DialogDefineExceptionsDT
 skip_measure_2:
                 Next
                 ' With no numeric drill-through measures the method returns here. mvarTempMeasures
-                ' stays Nothing, and the row selection and redraw below are not reached.
-                If Counter = 0 Then Exit Sub
+                ' stays Nothing, redraw is turned back on here, and the row selection below is not reached.
+                If Counter = 0 Then .Redraw = True : Exit Sub
                 ReDim mvarTempMeasures(Counter - 1)
                 ' Assign to temp 
                 For Each QueryMeasure As QueryMeasure In mvarQueryMeasures
