@@ -235,7 +235,7 @@ Public Class DialogMeasureCalculateSimple
 					TextBoxName.Text = "(M1*M2)"
 					CboOperator.SelectedIndex = 5
 			End Select
-			If DataSourceType.ToLower = "measuredata" Then
+			If DataSourceType.ToLower = "measuredata" OrElse IsLogicalTemplate(myMeasuretemplate) Then
 				Me.AddLogicalOperations()
 			End If
 		End If
@@ -248,10 +248,9 @@ Public Class DialogMeasureCalculateSimple
 				If m1.MemberCaption = "" Then
 					' The caption is cut out of the unique name. For "[Measures].[Sales]" with
 					' dimension "[Measures]", removing the prefix leaves ".[Sales]", and
-					' Substring(2, Len - 3) gives "Sales". If Cube is Nothing, this throws. The
-					' Catch then skips the rest of the block, including M2 and the name taken from
-					' the selected list item.
-					If m1.UniqueName.StartsWith(Cube.MeasureLevel.Dimension.UniqueName) Then
+					' Substring(2, Len - 3) gives "Sales". If Cube is Nothing, the bracketed
+					' name branch below is used instead.
+					If Cube IsNot Nothing AndAlso m1.UniqueName.StartsWith(Cube.MeasureLevel.Dimension.UniqueName) Then
 						mn1 = Replace(m1.UniqueName, Cube.MeasureLevel.Dimension.UniqueName, "")
 						mn1 = mn1.Substring(2, mn1.Length - 3)
 						TextBoxM1.Text = mn1
@@ -273,7 +272,7 @@ Public Class DialogMeasureCalculateSimple
 			mvarM1 = m1
 			If m2 IsNot Nothing Then
 				If m2.MemberCaption = "" Then
-					If m2.UniqueName.StartsWith(Cube.MeasureLevel.Dimension.UniqueName) Then
+					If Cube IsNot Nothing AndAlso m2.UniqueName.StartsWith(Cube.MeasureLevel.Dimension.UniqueName) Then
 						mn1 = Replace(m2.UniqueName, Cube.MeasureLevel.Dimension.UniqueName, "")
 						mn1 = mn1.Substring(2, mn1.Length - 3)
 						TextBoxM2.Text = mn1
@@ -474,6 +473,22 @@ Public Class DialogMeasureCalculateSimple
 		CboOperator.Items.Add("> M <")
 		CboOperator.Items.Add("< M ... M >")
 	End Sub
+	Private Function IsLogicalTemplate(ByVal template As String) As Boolean
+		Dim code As Integer
+		If Not Integer.TryParse(template, code) Then Return False
+		If code >= 200 AndAlso code < 299 Then
+			code -= 200
+		ElseIf code >= 300 Then
+			code -= 300
+		End If
+		Return code >= 6 AndAlso code <= 12
+	End Function
+	Private Function DesignerUniqueName(ByVal m As Object) As String
+		If TypeOf m Is ListViewItem Then m = DirectCast(m, ListViewItem).Tag
+		If TypeOf m Is Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure Then Return DirectCast(m, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName
+		If TypeOf m Is QueryMeasure Then Return DirectCast(m, QueryMeasure).MeasureName
+		Return ""
+	End Function
 	''' <summary>
 	''' Relative mode replaces the arithmetic items, so indexes 0 to 11 mean different operations
 	''' here. Readers of Operation must know which mode the dialog was opened in.
@@ -662,6 +677,7 @@ Public Class DialogMeasureCalculateSimple
 	''' </summary>
 	Public ReadOnly Property WithMemberExpression() As String
 		Get
+			mvarWithMemberExpression = ""
 			mvarInternalMeasures = New InternalMeasures
 			Dim MyInternalMeasure As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
 			Try
@@ -1314,8 +1330,8 @@ Public Class DialogMeasureCalculateSimple
 		Try
 			Dim MdxFormuleCombined As String = ""
 			Dim MdxWith As String = ""
-			Dim formula1 As String = ""
-			Dim formula2 As String = ""
+			Dim formula1 As String = DesignerUniqueName(mvarM1)
+			Dim formula2 As String = DesignerUniqueName(mvarM2)
 
 
 			' In edit mode the name starts as the selected item's own text. The duplicate check
@@ -1395,7 +1411,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 7
@@ -1404,7 +1420,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " >= " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 8
@@ -1413,7 +1429,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " < " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 9
@@ -1422,7 +1438,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " <= " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 10
@@ -1431,7 +1447,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " = " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 11
@@ -1440,7 +1456,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " > " + v1.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", IIf(" + formula1 + " < " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null), null)|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 12
@@ -1449,7 +1465,7 @@ Public Class DialogMeasureCalculateSimple
 					mvarMdxCommand += "[Measures].[" + TextBoxName.Text.Trim + "]|"
 					mvarMdxCommand += "AS|"
 					mvarMdxCommand += "'|"
-					mvarMdxCommand += "IIf(" + formula1 + " > " + v2.ToString() + ", null, " + formula1 + ")|"
+					mvarMdxCommand += "IIf(" + formula1 + " < " + v1.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", IIf(" + formula1 + " > " + v2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + formula1 + ", null))|"
 					mvarMdxCommand += "'|"
 					mvarMdxCommand += "|"
 				Case 13
