@@ -224,7 +224,7 @@ Partial Public Class DialogMemberProperties
     End Sub
 
     Protected Overrides Sub OnButtonCancelClick(ByVal MySender As Object, ByVal e As System.EventArgs)
-        mvarDialogOk = True
+        mvarDialogOk = False
         Me.Hide()
     End Sub
 
