@@ -118,11 +118,13 @@ Public Class DialogMultipleDrillSelect
 
     Private Sub ListViewControl_chks(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListViewControl.ItemChecked
         Dim dummy As String = ""
+        CheckList()
 
     End Sub
 
     ''' <summary>
-    ''' The OK button's state is recounted only after a mouse release in the list.
+    ''' The OK button's state is recounted after a mouse release in the list, as after every
+    ''' check change.
     ''' </summary>
     Private Sub ListViewControl_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListViewControl.MouseUp
         ButtonOk.Enabled = False
@@ -188,10 +190,11 @@ Public Class DialogMultipleDrillSelect
         thisAssembly = System.Reflection.Assembly.GetExecutingAssembly()
         ' The name must match the manifest resource exactly. No exception handler covers this, so
         ' a failure here stops the constructor.
-        Dim icoStream As System.IO.Stream = thisAssembly.GetManifestResourceStream("MultiDrillSelect.ico")
-        Dim mIcon As Icon = New Icon(icoStream)
-        GarroTix.Common.AlphaImagelist.AddFromImage(mIcon, Me.ImageListHeader)
-        mIcon.Dispose()
+        Using icoStream As System.IO.Stream = thisAssembly.GetManifestResourceStream("MultiDrillSelect.ico")
+            Using mIcon As Icon = New Icon(icoStream)
+                GarroTix.Common.AlphaImagelist.AddFromImage(mIcon, Me.ImageListHeader)
+            End Using
+        End Using
         ' The list was cleared above, so index 0 is always this icon.
         PanelTop.Image = Me.ImageListHeader.Images(0)
     End Sub
