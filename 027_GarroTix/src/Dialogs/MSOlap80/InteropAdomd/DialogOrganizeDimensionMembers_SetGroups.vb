@@ -45,6 +45,7 @@ Public Class DialogOrganizeDimensionMembers_SetGroups
         mvarFirstPass = True
         mvarWithMemberExpression = ""
         mvarPrepare = True
+        Me.BrojGrupe = BG
         ' One Try covers all texts. The first missing resource leaves it and the remaining
         ' controls on their designer texts.
         Try
