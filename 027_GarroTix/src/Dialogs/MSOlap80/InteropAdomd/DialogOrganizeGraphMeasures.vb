@@ -112,6 +112,7 @@ Public Class DialogOrganizeGraphMeasures
         mvarMdxCommand = ""
         mvarFirstPass = True
         mvarWithMemberExpression = ""
+        mvarHeirarchy = MyHeirarchy
         mvarQmeasuresDialogDT = QMeasures
         mvarPrepare = True
         ' Sorting stays None so the measures keep the order of QMeasures. That order feeds
