@@ -569,7 +569,7 @@ done:
 
                 ButtonOk.Enabled = (SelectionCount > 0)
                 ' Sets are not offered for measure hierarchies.
-                TSCreateSet.Enabled = (SelectionCount > 0) AndAlso (Not Heirarchy.IsMeasureHierarchy)
+                TSCreateSet.Enabled = (SelectionCount > 0) AndAlso (Not Heirarchy Is Nothing) AndAlso (Not Heirarchy.IsMeasureHierarchy)
 
                 If Not mvarSelectedListItem Is Nothing Then
                     If ListViewControl.Items.Count > 1 Then
@@ -600,7 +600,7 @@ done:
             Dim tmp As Object
             Dim itemIndex As Integer
             Dim lvItem As ListViewItem
-            If ListViewControl.SelectedItems.Count = 1 Then
+            If ListViewControl.SelectedItems.Count = 1 AndAlso Not (MoveUp AndAlso ListViewControl.SelectedItems(0).Index = 0) Then
                 'Determine the item to be moved.
                 tmp = ListViewControl.SelectedItems(0).Clone()
                 itemIndex = ListViewControl.SelectedItems(0).Index
@@ -609,7 +609,7 @@ done:
                 ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
                 'Move to desired position.
                 If MoveUp Then
-                    ' Precondition: the item index is above 0, which TSMoveUp's enabled state
+                    ' Precondition: the item index is above 0, which the check above
                     ' enforces. Example: in A,B,C, moving B up removes it to give A,C, then
                     ' inserts at 0 to give B,A,C.
                     ListViewControl.Items.Insert(itemIndex - 1, CType(tmp, ListViewItem))
@@ -821,7 +821,7 @@ done:
                 ButtonOk.Enabled = (SelectionCount > 0)
                 ' Enables Accept on any row click, checked or not. OnButtonOk still refuses to
                 ' continue when mvarSelectedItemsArrayList is empty.
-                TSCreateSet.Enabled = (SelectionCount > 0) AndAlso (Not Heirarchy.IsMeasureHierarchy)
+                TSCreateSet.Enabled = (SelectionCount > 0) AndAlso (Not Heirarchy Is Nothing) AndAlso (Not Heirarchy.IsMeasureHierarchy)
 
                 If Not mvarSelectedListItem Is Nothing Then
                     If ListViewControl.Items.Count > 1 Then
@@ -1086,8 +1086,10 @@ done:
                 ' expression, and the caller reads the result from there.
                 If UseMDX Then
                     ArraySelectedMembers = OcistiMDX()
-                    ArraySelectedMembers = DoradiMDX(ArraySelectedMembers)
-                    MDXSearchCommand = ArraySelectedMembers
+                    If ArraySelectedMembers <> "" Then
+                        ArraySelectedMembers = DoradiMDX(ArraySelectedMembers)
+                        MDXSearchCommand = ArraySelectedMembers
+                    End If
                 End If
             End If
             ClearSourceMembers()
@@ -1212,9 +1214,10 @@ done:
         Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
             If e.KeyCode = Keys.Enter Then
                 ' KeyPreview routes these keys here before the focused control. Enter calls
-                ' OnButtonOk whatever ButtonOk.Enabled is, and OnButtonOk_Back_Up does not run on
-                ' this path.
+                ' OnButtonOk whatever ButtonOk.Enabled is, and then OnButtonOk_Back_Up, as a click
+                ' would.
                 Call OnButtonOk(Nothing, EventArgs.Empty)
+                Call OnButtonOk_Back_Up(Nothing, EventArgs.Empty)
             ElseIf e.KeyCode = Keys.Escape Then
                 Call OnButtonCancel(Nothing, EventArgs.Empty)
             ElseIf e.KeyCode = Keys.F1 Then
