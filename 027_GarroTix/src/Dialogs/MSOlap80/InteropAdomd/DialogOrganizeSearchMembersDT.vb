@@ -159,7 +159,8 @@ Public Class DialogOrganizeSearchMembersDT
                 Dim renition As String = ""
                 If psults.Length > 0 Then
                     ' Entries from MojFilter are listed first and checked. Because mvarFirstPass
-                    ' is still True, they are not added to the Members list.
+                    ' is still True, ItemChecked ignores them, so they are added to the Members
+                    ' list here.
                     For Each psult As String In postMOJ
                         If String.IsNullOrEmpty(psult) Then
 
@@ -176,6 +177,9 @@ Public Class DialogOrganizeSearchMembersDT
                             MyItem.ImageIndex = 31
                             MyItem.Tag = psult
                             MyItem.Checked = True
+                            If Me.Members.Contains(psult) = False Then
+                                Me.Members.Add(psult)
+                            End If
                         End If
                     Next ' psult
                     Dim btFound As Boolean = False
@@ -641,13 +645,18 @@ Public Class DialogOrganizeSearchMembersDT
             If Me.ListViewControl.Items Is Nothing Then Exit Try
             If Me.ListViewControl.Items.Count <= 0 Then Exit Try
 
-            ' Each selected tag is cast to QueryMeasure, joined with ",|" and wrapped in "{|" and
+            ' Each selected tag gives its measure name, or its own text when it is a string, joined
+            ' with ",|" and wrapped in "{|" and
             ' "|}". Measures A and B give "{|A,|B|}" before OptimizeMdxCommand.
             For i = 0 To mvarSelectedItemsArrayList.Count - 1
                 If MdxCommand <> "" Then
                     MdxCommand &= ",|"
                 End If
-                MdxCommand &= CType(mvarSelectedItemsArrayList(i), QueryMeasure).MeasureName
+                If TypeOf mvarSelectedItemsArrayList(i) Is QueryMeasure Then
+                    MdxCommand &= CType(mvarSelectedItemsArrayList(i), QueryMeasure).MeasureName
+                Else
+                    MdxCommand &= CStr(mvarSelectedItemsArrayList(i))
+                End If
 
             Next
 
