@@ -507,7 +507,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
         ''' <summary>
         ''' Checking a node in code raises AfterCheck again. mvarFirstPass stops that from
-        ''' re-entering the sync. Only mouse clicks start a sync, so the pre-checking done in
+        ''' re-entering the sync. Only mouse clicks and key presses start a sync, so the pre-checking done in
         ''' InitialiseControlState never triggers one.
         ''' </summary>
         Private Sub OnTreeviewAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) _
@@ -517,7 +517,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
             mvarUniqueName = ""
 
-            If e.Action = TreeViewAction.ByMouse Then
+            If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
 
                 If e.Node Is Nothing Then Exit Sub
                 If e.Node.Tag Is Nothing Then Exit Sub
@@ -634,6 +634,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
             mvarMdxCommand = ""
             mvarWithMemberExpression = ""
+            If Not mvarInternalMeasures Is Nothing Then mvarInternalMeasures.Clear()
 
             Try
 
@@ -661,9 +662,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                             ' A measure already in the query is reported through its QueryMeasure
                             ' node. Only measures the query lookup returns Nothing for are
                             ' collected as internal measures.
-                            If QueryTableResult.QueryMeasures(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName) Is Nothing Then
-                                ' The list is created on first use and kept across later OK
-                                ' clicks.
+                            If QueryTableResult.QueryMeasures Is Nothing OrElse QueryTableResult.QueryMeasures(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName) Is Nothing Then
+                                ' The list is created on first use and emptied at the start of
+                                ' each OK click.
                                 If mvarInternalMeasures Is Nothing Then mvarInternalMeasures = New InternalMeasures
                                 mvarInternalMeasures.Add(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
                             End If
@@ -756,7 +757,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
             For Each myNode As System.Windows.Forms.TreeNode In MyNodes
                 If Not myNode.Tag Is Nothing AndAlso myNode.Checked AndAlso _
                     myNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
-                    If QueryTableResult.QueryMeasures(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName) Is Nothing Then
+                    If QueryTableResult.QueryMeasures Is Nothing OrElse QueryTableResult.QueryMeasures(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName) Is Nothing Then
                         If mvarInternalMeasures Is Nothing Then mvarInternalMeasures = New InternalMeasures
                         mvarInternalMeasures.Add(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
                     End If
