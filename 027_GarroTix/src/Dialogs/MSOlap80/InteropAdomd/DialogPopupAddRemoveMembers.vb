@@ -514,6 +514,7 @@ Public Class DialogPopupAddRemoveMembers
             ' partial text behind.
             mvarMdxCommand = ""
             mvarWithMemberExpression = ""
+            mvarInternalMeasures = Nothing
             If Me.TreeViewControl.GetNodeCount(False) > 0 Then
                 Dim MyNode As Windows.Forms.TreeNode
                 Dim MyMember As Server.Member
