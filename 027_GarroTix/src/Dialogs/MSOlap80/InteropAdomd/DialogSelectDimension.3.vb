@@ -60,11 +60,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                                                 Case Else
                                                     If nodHeirarchy.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup) = True Then
                                                         If nodHeirarchy.GetNodeCount(False) > 0 Then
-                                                            ' This loop walks nodDimension.Nodes, the same
-                                                            ' collection as the enclosing loop, so the Heirarchy
-                                                            ' nodes it finds are added again once for every
-                                                            ' non-empty group node.
-                                                            For Each nodHeirarchyGroup In nodDimension.Nodes
+                                                            ' This loop walks the group node's own children,
+                                                            ' so each Heirarchy under the group is listed once.
+                                                            For Each nodHeirarchyGroup In nodHeirarchy.Nodes
                                                                 If nodHeirarchyGroup.Tag Is Nothing = False Then
                                                                     If nodHeirarchyGroup.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) = True Then
                                                                         objHeirarchy = CType(nodHeirarchyGroup.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy)
@@ -160,7 +158,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                                                 Case Else
                                                     If nodHeirarchy.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup) = True Then
                                                         If nodHeirarchy.GetNodeCount(False) > 0 Then
-                                                            For Each nodNode In nodDimension.Nodes
+                                                            For Each nodNode In nodHeirarchy.Nodes
                                                                 strDefault = "" ' set the default member to nothing
                                                                 If nodNode.Tag Is Nothing = False Then
                                                                     If nodNode.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) = True Then
@@ -278,11 +276,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                                                 Case Else
                                                     If nodHeirarchy.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup) = True Then
                                                         If nodHeirarchy.GetNodeCount(False) > 0 Then
-                                                            ' This walks nodDimension.Nodes, not the group's own
-                                                            ' children, so every Heirarchy directly under the
-                                                            ' dimension is listed once more for each non-empty
-                                                            ' group.
-                                                            For Each nodHeirarchyGroup In nodDimension.Nodes
+                                                            ' This walks the group's own children, so every
+                                                            ' Heirarchy under the group is listed once.
+                                                            For Each nodHeirarchyGroup In nodHeirarchy.Nodes
                                                                 If nodHeirarchyGroup.Tag Is Nothing = False Then
                                                                     If nodHeirarchyGroup.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) = True Then
                                                                         objHeirarchy = CType(nodHeirarchyGroup.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy)
@@ -373,7 +369,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                                                 Case Else
                                                     If nodHeirarchy.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.HierarchyGroup) = True Then
                                                         If nodHeirarchy.GetNodeCount(False) > 0 Then
-                                                            For Each nodNode In nodDimension.Nodes
+                                                            For Each nodNode In nodHeirarchy.Nodes
                                                                 strDefault = "" ' set the default member to nothing
                                                                 If nodNode.Tag Is Nothing = False Then
                                                                     If nodNode.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy) = True Then
