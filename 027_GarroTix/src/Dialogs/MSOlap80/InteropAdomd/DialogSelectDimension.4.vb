@@ -366,7 +366,7 @@ Partial Public Class DialogSelectDimension
                                     ' lists, so entry i of one is paired with entry i of the
                                     ' other. Past the end of mvarDimensions, the dimension is
                                     ' taken from the hierarchy's unique name instead.
-                                    If mvarIndex <= mvarDimensions.Count - 1 Then
+                                    If Not mvarDimensions Is Nothing AndAlso mvarIndex <= mvarDimensions.Count - 1 Then
                                         If UnknownHeirarchy.Dimension.UniqueName.Equals(mvarDimensions(mvarIndex).Value) Then
                                             UpshotsQueryString += 1
                                         End If
