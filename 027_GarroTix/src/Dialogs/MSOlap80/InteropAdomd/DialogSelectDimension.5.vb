@@ -462,6 +462,7 @@ Partial Public Class DialogSelectDimension
         MyIcon = New System.Drawing.Icon(MyIconStream)
         GarroTix.Common.AlphaImagelist.AddFromImage(MyIcon, ImageListHeader)
         MyIcon.Dispose()
+        MyIconStream.Dispose()
 
         CType(PanelTop, GarroTix.Controls.ControlBase.SuperPanel).Image = ImageListHeader.Images.Item(0)
     End Sub
