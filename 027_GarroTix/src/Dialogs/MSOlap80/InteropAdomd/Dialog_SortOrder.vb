@@ -287,8 +287,7 @@ Public Class Dialog_SortOrder
             If (Not (mvarSelectedListItem Is Nothing)) Then
                 If ListViewControl.Items.Count > 1 Then
                     ' Up is off for the first row and Down is off for the last row. MoveUpDown
-                    ' relies on this, because it inserts at index - 1 or index + 1 without a
-                    ' bounds check.
+                    ' also leaves a first or last row in place when asked to move it past the end.
                     TSMoveUp.Enabled = (mvarSelectedListItem.Index > 0)
                     TSMoveDown.Enabled = (mvarSelectedListItem.Index < (ListViewControl.Items.Count - 1))
                 End If
@@ -317,17 +316,20 @@ Public Class Dialog_SortOrder
             ' Clone existing item
             selItem = ListViewControl.SelectedItems.Item(0).Clone
             ii = ListViewControl.SelectedItems(0).Index
+            NewActiveItemIndex = ii
 
-            ' Remove existing item
-            ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
+            If (MoveUp AndAlso ii > 0) OrElse ((Not MoveUp) AndAlso ii < ListViewControl.Items.Count - 1) Then
+                ' Remove existing item
+                ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
 
-            ' Insert new item
-            If MoveUp Then
-                ListViewControl.Items.Insert(ii - 1, CType(selItem, ListViewItem))
-                NewActiveItemIndex = ii - 1
-            Else
-                ListViewControl.Items.Insert(ii + 1, CType(selItem, ListViewItem))
-                NewActiveItemIndex = ii + 1
+                ' Insert new item
+                If MoveUp Then
+                    ListViewControl.Items.Insert(ii - 1, CType(selItem, ListViewItem))
+                    NewActiveItemIndex = ii - 1
+                Else
+                    ListViewControl.Items.Insert(ii + 1, CType(selItem, ListViewItem))
+                    NewActiveItemIndex = ii + 1
+                End If
             End If
 
             ' Refresh list view
