@@ -363,7 +363,7 @@ Public Class FrmHIerarchyTextStyle
         If bold = True And italic = True And underline = True Then
             newFont = New Font(newStyle.Font.Name, newStyle.Font.Size, System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic Or System.Drawing.FontStyle.Underline, newStyle.Font.Unit)
         ElseIf bold = True And italic = True Then
-            newFont = New Font(newStyle.Font.Name, newStyle.Font.Size, System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic, newStyle.Font.Unit, newStyle.Font.Unit)
+            newFont = New Font(newStyle.Font.Name, newStyle.Font.Size, System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic, newStyle.Font.Unit)
         ElseIf bold = True And underline = True Then
             newFont = New Font(newStyle.Font.Name, newStyle.Font.Size, System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Underline, newStyle.Font.Unit)
         Else
