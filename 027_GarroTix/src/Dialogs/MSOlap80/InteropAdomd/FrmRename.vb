@@ -58,10 +58,10 @@ Public Class FrmRename
 
     Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
 
-        Me.DialogResult = DialogResult.OK
         If TextBoxNewName.Text = "" Then
-
+            Me.DialogResult = DialogResult.None
         Else
+            Me.DialogResult = DialogResult.OK
             Me.Close()
         End If
 
