@@ -132,8 +132,8 @@ Public Class FrmSelectColor
         Dim conditionString As String = ""
         ' Only the leading digit of the combo text is matched, so the fixed English tokens below
         ' are written whatever language the item captions are in. If no item is selected, the
-        ' condition field stays empty.
-        If TextBoxCondition.Text.StartsWith("1") Then
+        ' "1 - none" token is written.
+        If varCondition.StartsWith("1") Then
             conditionString = "1 - none"
         ElseIf TextBoxCondition.Text.StartsWith("2") Then
             conditionString = "2 - starts with"
