@@ -198,7 +198,7 @@ Public Class FrmSelectFormat
 
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxFormatString.TextChanged
         Me.MeasureFormat = TextBoxFormatString.Text
         Me.ValueResetedToDefault = False
     End Sub
