@@ -590,7 +590,7 @@ Public Class FrmSingleMGConfiguration
 
         ' The base colour is written only when the swatch differs from Color.White. ToArgb gives
         ' the signed integer that InitConfigCheckBoxes reads back with FromArgb.
-        If Me.TextBoxSelectedColor.BackColor <> Color.White Then
+        If Me.TextBoxSelectedColor.BackColor.ToArgb <> Color.White.ToArgb Then
             TmpString = Me.TextBoxSelectedColor.BackColor.ToArgb.ToString
 
             Me.mvarConfigString += "single_serie_color=TRUE;" & "singleseriecolor=" & TmpString & ";"
@@ -962,24 +962,32 @@ Public Class FrmSingleMGConfiguration
     ''' Minimum already lowered to -1, or it throws.
     ''' </summary>
     Private Sub NumFontSizeX_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumFontSizeX.ValueChanged
-        If NumFontSizeX.Value < 5 Then
+        If FirstChangeX AndAlso NumFontSizeX.Value > -1 AndAlso NumFontSizeX.Value < 5 Then
+            FirstChangeX = False
+            NumFontSizeX.Value = 5
+        ElseIf NumFontSizeX.Value < 5 Then
             NumFontSizeX.ForeColor = Color.LightGreen
             NumFontSizeX.BackColor = Color.LightGreen
             FirstChangeX = True
             NumFontSizeX.Value = -1
         Else
+            FirstChangeX = False
             NumFontSizeX.ForeColor = Color.Black
             NumFontSizeX.BackColor = Color.White
         End If
     End Sub
 
     Private Sub NumFontSize_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumFontSize.ValueChanged
-        If NumFontSize.Value < 5 Then
+        If FirstChange AndAlso NumFontSize.Value > -1 AndAlso NumFontSize.Value < 5 Then
+            FirstChange = False
+            NumFontSize.Value = 5
+        ElseIf NumFontSize.Value < 5 Then
             NumFontSize.ForeColor = Color.LightGreen
             NumFontSize.BackColor = Color.LightGreen
             FirstChange = True
             NumFontSize.Value = -1
         Else
+            FirstChange = False
             NumFontSize.ForeColor = Color.Black
             NumFontSize.BackColor = Color.White
         End If
