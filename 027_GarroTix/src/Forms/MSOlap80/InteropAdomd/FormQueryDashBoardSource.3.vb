@@ -126,13 +126,14 @@ Namespace Forms.MSOlap80.InteropAdomd
                 oRoot.AppendChild(oXmlNode)
 
                 ' False overwrites any existing file with this name.
-                Dim STXT As System.IO.StreamWriter = New System.IO.StreamWriter(MyFilename, False, Garrotix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
+                Using STXT As System.IO.StreamWriter = New System.IO.StreamWriter(MyFilename, False, Garrotix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
 
                 oXmlDoc.Save(STXT)
 
                 ' The writer must be closed before QueryEditor is built from the file, or the
                 ' content may not be on disk yet.
                 If Not STXT Is Nothing Then STXT.Close()
+                End Using
 
                 Dim MyQueryEditor As New QueryEditor(MySolution, MyFilename)
 
