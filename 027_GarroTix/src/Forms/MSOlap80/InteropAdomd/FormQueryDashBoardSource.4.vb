@@ -120,8 +120,9 @@ Partial Public Class FormQueryDashBoardSource
                 objPanel = Nothing
             End If
 
-            ' After a removal, the first remaining panel of the same group becomes active. If the
-            ' group is now empty, the form's first panel does instead.
+            ' After a removal, unless MyFireMesssage is False, the first remaining panel of the same
+            ' group becomes active. If the group is now empty, the form's first panel does instead.
+            If Not MyFireMesssage Then Exit Sub
             If objViewer.SmartPanels.Count > 0 Then
                 If objViewer.SmartPanels(0) Is Nothing Then Exit Sub
                 If objViewer.SmartPanels(0).Controls(0).GetType Is GetType(GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource) Then
