@@ -83,10 +83,9 @@ Partial Public Class FormQueryDashBoardSource
                             If mvarQueryDashBoard.LinkedParameters.Count > 0 Then
                                 HasParameters = True
                                 ' When the dashboard has any linked parameters, they alone drive
-                                ' the refresh and the per-panel pass below never runs. An
-                                ' exception inside ExecuteLinkedParameters is swallowed, and
-                                ' because HasParameters is already True there is no fallback to
-                                ' HotFix_ExecuteQuery.
+                                ' the refresh and the per-panel pass below runs only when
+                                ' ExecuteLinkedParameters throws; the exception is reported and
+                                ' HotFix_ExecuteQuery is used instead.
                                 ExecuteLinkedParameters(Rules)
                                 '' DO NOTHING ELSE
                                 Exit Sub
@@ -95,7 +94,8 @@ Partial Public Class FormQueryDashBoardSource
                     End If
 
                 Catch ex As Exception
-
+                    E(ex)
+                    HasParameters = False
                 End Try
 
                 If HasParameters = False Then
@@ -139,9 +139,8 @@ Partial Public Class FormQueryDashBoardSource
                         If mvarQueryDashBoard.LinkedParameters IsNot Nothing Then
                             If mvarQueryDashBoard.LinkedParameters.Count > 0 Then
                                 HasParameters = True
-                                ' Same rule as ExecuteQuery: linked parameters take over
-                                ' completely, and a failure here does not fall back to the
-                                ' use-as-filter pass.
+                                ' Linked parameters take over completely, and a failure here
+                                ' does not fall back to the use-as-filter pass.
                                 ExecuteLinkedParameters(Rules)
                                 '' DO NOTHING ELSE
                                 Exit Sub
@@ -269,7 +268,8 @@ Partial Public Class FormQueryDashBoardSource
                                                                 End If
                                                             End If
                                                         Catch ex As Exception
-
+                                                            E(ex)
+                                                            Continue While
                                                         End Try
 
                                                         If HasParameters = True Then
@@ -435,7 +435,8 @@ Partial Public Class FormQueryDashBoardSource
                                                                     End If
                                                                 End If
                                                             Catch ex As Exception
-
+                                                                Orion.Utility.E(ex)
+                                                                Continue While
                                                             End Try
 
                                                             If HasParameters = True Then
@@ -533,14 +534,17 @@ Partial Public Class FormQueryDashBoardSource
                 MessageBox.Show("Panel added successfully", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End With
         Catch ex As ApplicationException
-            ' Every failure ends the same way: a repaint, with no message and no rethrow. A failed
-            ' add therefore never shows the success box and leaves no other trace.
+            ' Every failure ends the same way: the error is reported, then a repaint, with no
+            ' rethrow. A failed add therefore never shows the success box.
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Catch ex As ArgumentNullException
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Catch ex As Exception
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Finally
@@ -595,7 +599,7 @@ Partial Public Class FormQueryDashBoardSource
                 MySmartPanel = MyCollection.Current
                 '' check ths panel
                 '' what kind of control do we have
-                If Not CType(MySmartPanel, Control).Controls(0) Is Nothing Then
+                If CType(MySmartPanel, Control).Controls.Count > 0 Then
                     '' we nly ccurry 0
                     If CType(MySmartPanel, Control).Controls(0).GetType Is GetType(CubePlayerDashboardDataSource) Then
                         '' ok to cast
@@ -635,9 +639,11 @@ Partial Public Class FormQueryDashBoardSource
                     ' The drag handlers added in AddQueryLayoutPanel1 are removed before the child
                     ' controls are cleared and the panel leaves its viewer.
                     CType(MySmartPanel, Control).Controls.Clear()
+                    DashBoardPanelSource.Dispose()
                 End If
             End If
             MySmartPanelViewer.SmartPanels.Remove(MySmartPanel)
+            MySmartPanel.Dispose()
             MessageBox.Show("Panel removed successfully", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
             '' start repopulating if we can
             If FirstSmartPanel Is Nothing Then
@@ -653,12 +659,15 @@ Partial Public Class FormQueryDashBoardSource
                                           Nothing)
             End If
         Catch ex As ApplicationException
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Catch ex As ArgumentNullException
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Catch ex As Exception
+            E(ex)
             Me.Refresh()
             Application.DoEvents()
         Finally
