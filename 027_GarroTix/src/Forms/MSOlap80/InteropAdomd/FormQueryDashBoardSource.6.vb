@@ -186,6 +186,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                             If Not MySmartPanel.Controls(0) Is Nothing Then
                                 MySmartPanel.Controls.Clear()
                             End If
+                            MySource.Dispose()
 
                         End If
                     End If
@@ -196,6 +197,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 Next
 
                 MainPanelGroup.SmartPanelGroups.Remove(MySmartPanelViewer)
+                MySmartPanelViewer.Dispose()
 
                 MessageBox.Show("Group deleted successfully", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -434,7 +436,6 @@ Namespace Forms.MSOlap80.InteropAdomd
                     Next
 
                     .EndDoc()
-                    .Dispose()
 
                 End With
 
