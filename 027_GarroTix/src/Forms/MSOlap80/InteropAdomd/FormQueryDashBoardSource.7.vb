@@ -294,20 +294,17 @@ Partial Public Class FormQueryDashBoardSource
             Next
 
 
-            ' When the clipboard member's only WITH member is itself, this returns before the
-            ' target's WITH members are merged in, so the caller's WITH clause then holds only the
-            ' clipboard's members.
-            If myMembers.Count = 0 Then Return strReturn
+            ' When the clipboard member's only WITH member is itself and there is no target result,
+            ' there is nothing to prune or merge.
+            If myMembers.Count = 0 AndAlso MyQueryTableResult Is Nothing Then Return strReturn
 
             ' Drops clipboard WITH members whose unique name does not appear in the pasted
-            ' member's own expression. The scan stops at the first name found, so that member and
-            ' all later ones stay. Contains is case-sensitive, unlike the ToUpper match above.
+            ' member's own expression. Contains is case-sensitive, unlike the ToUpper match above.
             For i = 0 To myMembers.Count - 1
                 bFound = False
 
                 If myExpression.Contains(myMembers(i)) Then
                     bFound = True
-                    Exit For
                 End If
 
                 If Not bFound Then
