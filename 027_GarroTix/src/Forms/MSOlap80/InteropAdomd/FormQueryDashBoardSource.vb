@@ -244,10 +244,13 @@ Partial Public Class FormQueryDashBoardSource
             ' Saving through a TextWriter writes the writer's encoding into the declaration, so
             ' the UTF-16 given above is replaced by the default CubePlayer encoding.
             Dim vwWriter As New System.IO.StreamWriter(MyFilename, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            userXmlDocument.Save(vwWriter)
-            If Not vwWriter Is Nothing Then
-                vwWriter.Close()
-            End If
+            Try
+                userXmlDocument.Save(vwWriter)
+            Finally
+                If Not vwWriter Is Nothing Then
+                    vwWriter.Close()
+                End If
+            End Try
             Dim itemQueryEditor As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor = New Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor(MySolution, MyFilename)
             ' Nothing is returned when the written file does not load as a valid document or the
             ' solution refuses to register it. Any exception also ends in Nothing.
@@ -316,8 +319,8 @@ Partial Public Class FormQueryDashBoardSource
         Dim LagAmout As Integer = 0
         Dim LagDifrence As Integer = 0
         Dim TempLag As Integer = 0
-        Dim GroupCount As Integer = mvarQueryDashBoard.QueryDashBoardGroups.Count
         If mvarQueryDashBoard.QueryDashBoardGroups Is Nothing Then Return
+        Dim GroupCount As Integer = mvarQueryDashBoard.QueryDashBoardGroups.Count
         If GroupCount <= 0 Then Return
         ' This sums the stored group lags, which are percentages, so that the rounding gap below
         ' can be measured.
@@ -413,7 +416,7 @@ Partial Public Class FormQueryDashBoardSource
             Next
 
         Catch exp As Exception
-
+            MessageBox.Show(exp.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 #End Region
