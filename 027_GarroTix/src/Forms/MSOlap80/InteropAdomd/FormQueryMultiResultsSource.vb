@@ -352,7 +352,9 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                     ' The bitmap has the same size as the panel group, so DrawToBitmap captures
                     ' the whole group at once.
-                    Dim tempBitMap As New System.Drawing.Bitmap(Me.MainPanelGroup.Width, Me.MainPanelGroup.Height, Me.MainPanelGroup.CreateGraphics)
+                    Dim tempGraphics As System.Drawing.Graphics = Me.MainPanelGroup.CreateGraphics
+                    Dim tempBitMap As New System.Drawing.Bitmap(Me.MainPanelGroup.Width, Me.MainPanelGroup.Height, tempGraphics)
+                    tempGraphics.Dispose()
                     Me.MainPanelGroup.DrawToBitmap(tempBitMap, New System.Drawing.Rectangle(0, 0, Me.MainPanelGroup.Width, Me.MainPanelGroup.Height))
 
                     Dim myImageAlign As New C1.C1Preview.ImageAlign
@@ -449,7 +451,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 .Font = New System.Drawing.Font(.Font.FontFamily, 16, FontStyle.Bold)
             End With
 
-            Dim myDockingStyle As DockStyle
+            Dim myDockingStyle As DockStyle = Me.MainPanelGroup.Dock
 
             Try
 
