@@ -237,7 +237,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 If CubePlayerResultsTableSource.QueryStaticResult.DataArray.Length <= 0 Then Return False
                 If CubePlayerResultsTableSource.QueryStaticResult.QueryStaticReportPanel Is Nothing Then Return False
                 If CubePlayerResultsTableSource.QueryStaticResult.QueryStaticReportPanel.IsFullViewAvailable = False Then Return False
-                Return False
+                Return True
             End Get
         End Property
 
@@ -611,7 +611,7 @@ Namespace Forms.MSOlap80.InteropAdomd
         ''' </summary>
         Private Sub GeneratePrintDocumentContents(ByVal MyPrintDocument As QueryContextPrintDocument)
 
-            Dim myStyle As C1.C1Preview.Style = MyPrintDocument.Style
+            Dim myStyle As New C1.C1Preview.Style()
             If MainPanelGroup Is Nothing Then Exit Sub
             If MainPanelGroup.SmartPanelGroups Is Nothing Then Exit Sub
             If MainPanelGroup.SmartPanelGroups.Count <= 0 Then Exit Sub
@@ -994,7 +994,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                 If Not Me.Tag Is Nothing AndAlso Me.Tag.GetType.IsSubclassOf(GetType(BaseObject)) Then
                     myReportName = CType(Me.Tag, BaseObject).ItemName
                 End If
-                If myReportName.Length > 35 Then
+                If myReportName.Length > 15 Then
                     qcPrint.Text = myReportName.Substring(0, System.Math.Min(15, myReportName.Length)) & "..."
                 Else
                     qcPrint.Text = myReportName
@@ -1058,7 +1058,10 @@ Namespace Forms.MSOlap80.InteropAdomd
                     ' The whole group is captured as one picture at its current size. The picture
                     ' is then scaled to the page with its aspect ratio kept and centred
                     ' horizontally.
-                    Dim bitmap As New System.Drawing.Bitmap(Me.MainPanelGroup.Width, Me.MainPanelGroup.Height, Me.MainPanelGroup.CreateGraphics)
+                    Dim bitmap As System.Drawing.Bitmap
+                    Using myGraphics As System.Drawing.Graphics = Me.MainPanelGroup.CreateGraphics
+                        bitmap = New System.Drawing.Bitmap(Me.MainPanelGroup.Width, Me.MainPanelGroup.Height, myGraphics)
+                    End Using
                     Me.MainPanelGroup.DrawToBitmap(bitmap, New System.Drawing.Rectangle(0, 0, Me.MainPanelGroup.Width, Me.MainPanelGroup.Height))
                     Dim alignImage As New C1.C1Preview.ImageAlign
                     With alignImage
