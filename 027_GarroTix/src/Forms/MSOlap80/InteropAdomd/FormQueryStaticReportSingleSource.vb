@@ -543,7 +543,7 @@ Public Class FormQueryStaticReportSingleSource
     ''' </summary>
     Private Sub GeneratePrintDocumentContents(ByVal MyPrintDocument As GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextPrintDocument)
         Dim OldDockStyle As DockStyle
-        Dim myOldStyle As C1.C1Preview.Style = MyPrintDocument.Style
+        Dim myOldStyle As New C1.C1Preview.Style
         Try
             OldDockStyle = MainPanelViewer.Dock
             ' The viewer is undocked so it can be resized to the pane or page while the chart is
@@ -1054,7 +1054,7 @@ Public Class FormQueryStaticReportSingleSource
 
             If Not CubePlayerResultsTableSource.QueryStaticResult.QueryStaticReportPanel.IsFullViewAvailable Then Return False
 
-            Return False
+            Return True
         End Get
     End Property
 
@@ -1117,7 +1117,7 @@ Public Class FormQueryStaticReportSingleSource
             If CubePlayerResultsTableSource.QueryStaticResult.DataArray.Length <= 0 Then Return False
 
 
-            Return False
+            Return True
         End Get
     End Property
 
@@ -1234,7 +1234,7 @@ Public Class FormQueryStaticReportSingleSource
     ''' </summary>
     Private Sub GeneratePrintDocumentContentsAsImage(ByVal MyPrintDocument As GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextPrintDocument)
 
-        Dim OldDockStyle As DockStyle
+        Dim OldDockStyle As DockStyle = MainPanelViewer.Dock
 
         Try
             With MyPrintDocument
@@ -1265,7 +1265,10 @@ Public Class FormQueryStaticReportSingleSource
                 End If
                 ' The bitmap has the viewer's current size, so the sizing above decides the
                 ' picture resolution.
-                Dim bit As New System.Drawing.Bitmap(MainPanelViewer.Width, MainPanelViewer.Height, MainPanelViewer.CreateGraphics())
+                Dim bit As System.Drawing.Bitmap
+                Using myGraphics As System.Drawing.Graphics = MainPanelViewer.CreateGraphics()
+                    bit = New System.Drawing.Bitmap(MainPanelViewer.Width, MainPanelViewer.Height, myGraphics)
+                End Using
                 MainPanelViewer.DrawToBitmap(bit, New Rectangle(0, 0, MainPanelViewer.Width, MainPanelViewer.Height))
 
                 ' Best fit with a kept aspect ratio scales the snapshot into the 100% by 100%
