@@ -108,8 +108,10 @@ namespace C1.C1Preview
     {
         internal static readonly Font DefaultFont = new Font(FontFamily.GenericSansSerif, 10);
         internal Font OwnFont;
+        internal Style Parent;
 
-        public Font Font { get { return OwnFont ?? DefaultFont; } set { OwnFont = value; } }
+        public Font Font { get { return OwnFont ?? (Parent != null ? Parent.Font : DefaultFont); } set { OwnFont = value; } }
+        public StyleCollection Children { get { return new StyleCollection(this); } }
         public Spacing Spacing { get; private set; } = new Spacing();
         public LineDef ShapeLine { get; set; }
         public Borders Borders { get; private set; } = new Borders();
@@ -123,6 +125,14 @@ namespace C1.C1Preview
         }
 
         internal Style Copy() { var s = new Style(); s.AssignNonInheritedFrom(this); return s; }
+    }
+
+    /// <summary>A style's child styles: Add gives a style that takes what it does not set from its parent.</summary>
+    public class StyleCollection
+    {
+        private readonly Style _owner;
+        internal StyleCollection(Style owner) { _owner = owner; }
+        public Style Add() { return new Style { Parent = _owner }; }
     }
 
     public class ImageAlign

@@ -8,6 +8,7 @@ Partial Public Class FormQueryTableSubtotals
 
     Protected mvarSelectedLanguage As Connectors.MSOlap80.Constants.LanguageEnum
     Protected mvarCulture As Globalization.CultureInfo
+    Private mvarPrintDocumentFailed As Boolean
 
 #Region " My Public definitions "
 
@@ -159,9 +160,9 @@ Partial Public Class FormQueryTableSubtotals
     Private Sub GeneratePrintDocumentContents(ByVal MyPrintDocument As GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextPrintDocument)
 
         Dim LastDock As System.Windows.Forms.DockStyle
-        ' The title style is taken from the print document, and its font is changed to 16 pt bold
+        ' The title style is a child of the print document's style, and its font is changed to 16 pt bold
         ' before the item name is rendered.
-        Dim MyStyleTitle As C1.C1Preview.Style = MyPrintDocument.Style
+        Dim MyStyleTitle As C1.C1Preview.Style = MyPrintDocument.Style.Children.Add()
 
         Try
 
@@ -223,6 +224,7 @@ Partial Public Class FormQueryTableSubtotals
             End With
 
         Catch ex As Exception
+            mvarPrintDocumentFailed = True
             If Not ex.InnerException Is Nothing Then
                 MessageBox.Show(ex.Message + "--" + ex.InnerException.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
@@ -243,11 +245,13 @@ Partial Public Class FormQueryTableSubtotals
             LastCursor = Me.GetBaseForm.Cursor
             Me.GetBaseForm.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
+            mvarPrintDocumentFailed = False
             Call GeneratePrintDocumentContents(MyPrintDocument)
 
             ' The cursor is restored before the print dialog opens. Generation errors are handled
             ' inside the call above, so this line is still reached.
             Me.GetBaseForm.Cursor = LastCursor
+            If mvarPrintDocumentFailed Then Exit Sub
 
             'show printing dialog 
             MyPrintDocument.Print(MyPrintDocument.PageLayout.PageSettings.ToPageSettings.PrinterSettings, True)
