@@ -124,10 +124,9 @@ Public Class MGDefinition
         Dim filepath As String = directory & "\" & fileName
 
         Dim writer As XmlSerializer = New XmlSerializer(GetType(MGDefinition))
-        Dim file As TextWriter = New StreamWriter(filepath)
-
-        writer.Serialize(file, Me)
-        file.Close()
+        Using file As TextWriter = New StreamWriter(filepath)
+            writer.Serialize(file, Me)
+        End Using
 
     End Sub
 
@@ -148,10 +147,9 @@ Public Class MGDefinition
     Public Shared Function Load(ByVal filepath As String) As MGDefinition
         Dim mmg As MGDefinition
         Dim reader As XmlSerializer = New XmlSerializer(GetType(MGDefinition))
-        Dim file As TextReader = New StreamReader(filepath)
-
-        mmg = CType(reader.Deserialize(file), MGDefinition)
-        file.Close()
+        Using file As TextReader = New StreamReader(filepath)
+            mmg = CType(reader.Deserialize(file), MGDefinition)
+        End Using
 
         Return mmg
 
@@ -192,10 +190,9 @@ Public Class MGDefinition
         Try
 
             Dim reader As XmlSerializer = New XmlSerializer(GetType(MGDefinition))
-            Dim file As TextReader = New StreamReader(filepath)
-
-            mmg = CType(reader.Deserialize(file), MGDefinition)
-            file.Close()
+            Using file As TextReader = New StreamReader(filepath)
+                mmg = CType(reader.Deserialize(file), MGDefinition)
+            End Using
 
             Return mmg
 
