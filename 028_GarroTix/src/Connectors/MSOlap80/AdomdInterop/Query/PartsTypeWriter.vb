@@ -24,7 +24,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.Query
 
         Public Sub New(ByVal componentName As String, ByVal parent As BaseUQuery)
             MyBase.New(componentName)
-            Me.ColumnsParent = New ColumnsParent(componentName, parent)
+            Me.WithParent = parent
         End Sub
 
     End Class
@@ -36,7 +36,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.Query
 
         Public Sub New(ByVal componentName As String, ByVal parent As BaseUQuery)
             MyBase.New(componentName)
-            Me.RowsParent = New RowsParent(componentName, parent)
+            Me.WithParent = parent
         End Sub
 
 
@@ -47,7 +47,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.Query
 
         Public Sub New(ByVal componentName As String, ByVal parent As BaseUQuery)
             MyBase.New(componentName)
-            Me.PagesParent = New PagesParent(componentName, parent)
+            Me.WithParent = parent
 
         End Sub
 
