@@ -46,9 +46,9 @@ Partial Public Class FormOlapFunctionSelector
              MyMembers(i).ToString.ToUpper.EndsWith(".Members".ToUpper) Then
             CurrentLevel = Nothing
             itemname = ""
-            itemname = Replace(MyMembers(i), ".AllMembers", "")
+            itemname = Replace(MyMembers(i), ".AllMembers", "", 1, -1, CompareMethod.Text)
             itemname = Replace(itemname, ".ALLMEMBERS", "")
-            itemname = Replace(itemname, ".Members", "")
+            itemname = Replace(itemname, ".Members", "", 1, -1, CompareMethod.Text)
             itemname = Replace(itemname, ".MEMBERS", "")
             ' If no level is found, reading Name throws. The outer Try then stops the loop, and
             ' the items after this one are not added.
