@@ -211,8 +211,8 @@ Partial Class FormOlapFunctionSelector
 
         If Me.ComboBoxFunction.Items.Count > 0 Then
             ' This second match sets the value and options. Every name not listed here, including
-            ' the drill entries, Hierarchize, OrderByABC and Remove, falls to Case Else and resets
-            ' the function to index 0.
+            ' the drill entries, Hierarchize, OrderByABC and Remove, falls to Case Else and keeps
+            ' the function chosen above, using index 0 only when none is selected.
             Select Case Me.mvarParserFunction.FunctionName
                 Case "TopCount", "TopPercent", "TopSum", "BottomCount", "BottomPercent", "BottomSum", "Head", "Tail", "Generate", "SubTotals", "Contribution", "NonEmpty"
                     If Not FuncParam Is Nothing Then
@@ -284,7 +284,9 @@ Partial Class FormOlapFunctionSelector
                         End If
                     End If
                 Case Else
-                    Me.ComboBoxFunction.SelectedIndex = 0
+                    If Me.ComboBoxFunction.SelectedIndex < 0 Then
+                        Me.ComboBoxFunction.SelectedIndex = 0
+                    End If
             End Select
 
         End If
