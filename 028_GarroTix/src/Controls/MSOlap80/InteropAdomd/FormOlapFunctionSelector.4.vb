@@ -125,6 +125,11 @@ Partial Public Class FormOlapFunctionSelector
             ' row and col headers labels and styles
             With GridMembers
 
+                ' razresavanje
+                .Clear()
+                'VERY IMPORTANT TO CLEAR STYLES RESOURCES
+                .Styles.Clear()
+
                 Dim mstyleRowHeader As C1.Win.C1FlexGrid.CellStyle = .Styles.Add("FixedRow")
                 mstyleRowHeader.Font = New Font(.Font, FontStyle.Regular)
 
@@ -156,11 +161,6 @@ Partial Public Class FormOlapFunctionSelector
 
                 .Cols.Count = 0
                 .Cols.Fixed = 0
-
-                ' razresavanje
-                .Clear()
-                'VERY IMPORTANT TO CLEAR STYLES RESOURCES
-                .Styles.Clear()
 
                 ' RGB: 193, 219, 255
                 .Styles.EmptyArea.BackColor = Color.FromArgb(255, 193, 219, 255)
