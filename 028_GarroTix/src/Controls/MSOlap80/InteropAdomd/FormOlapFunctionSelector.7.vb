@@ -371,8 +371,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         par.ParameterOperator = cmbCondition.SelectedIndex + 1
                         If par.ParameterOperator = 7 Then ' "NOT IN"
                             ' Add is the last step in this Try. Any exception while resolving
-                            ' members or building the text therefore leaves this function with no
-                            ' parameters after the earlier Clear.
+                            ' members or building the text is shown in a message and leaves this
+                            ' function with no parameters after the earlier Clear.
                             Try
                                 Dim strTemp_Array As String = ""
                                 Dim strTemp As String = ""
@@ -422,7 +422,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 mvarParserFunction.FunctionParameters.Add(par)
                             Catch ex As Exception
-                                Dim strTemp As String = ""
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End Try
                         Else
                             ' Other operators pass the expression and member text through
@@ -480,7 +480,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         par.ParameterOperator = cmbCondition.SelectedIndex + 1
                         If par.ParameterOperator = 7 Then ' "NOT IN"
                             ' Add comes last, so any exception while building the NOT IN text
-                            ' leaves the parameter list empty.
+                            ' is shown in a message and leaves the parameter list empty.
                             Try
                                 Dim strTemp_Array As String = ""
                                 Dim strTemp As String = ""
@@ -516,7 +516,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 mvarParserFunction.FunctionParameters.Add(par)
                             Catch ex As Exception
-                                Dim strTemp As String = ""
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             End Try
                         Else
                             ' As in case 12, only NOT IN rewrites the text; every other operator
