@@ -184,9 +184,9 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss)) 'Get member object from uniquename
                                 mvarHier = mvarMember.HierarchyUniqueName 'Hierarchy of the member
 
-                                ' Whether OR is added depends on the position in the split array,
-                                ' not on how many non-empty members remain.
-                                If ss = arrMembers.Length - 1 Then 'If member is the last one
+                                ' No OR is added after the last non-empty member, so a trailing
+                                ' "|" leaves no OR before the closing bracket.
+                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then 'If member is the last one
 
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
@@ -837,6 +837,7 @@ Partial Public Class FormOlapFunctionSelector
                 mvarTextToPass = ""
 
                 If Me.FunctionType = "10" Then
+                    mvarDrilldownMembersTopSortedByValue.ParameterValueNumeric = 100
                     mvarTextToPass = "Hierarchize" & vbCrLf & "(" & vbCrLf & "{" & vbCrLf & "Filter" & vbCrLf & "(" & vbCrLf
                 Else
                     If IsItExtendedDefinition Then
