@@ -464,7 +464,7 @@ Partial Public Class FormOlapFunctionSelector
 
             With GridMembers
                 .BeginUpdate()
-                ' Only rows holding exactly a Member, Level or LocalCalculatedMember are removed
+                ' Only rows holding exactly a Member, Level, LocalCalculatedMember or LocalCalculatedSet are removed
                 ' here; the header row 0 is never removed. If any rows remain, selection returns
                 ' to row 1.
                 If .Row > 0 AndAlso .Rows(.Row).UserData IsNot Nothing Then
@@ -482,6 +482,11 @@ Partial Public Class FormOlapFunctionSelector
                             End If
                         Case .Rows(.Row).UserData.GetType Is GetType(LocalCalculatedMember)
 
+                            .RemoveItem(.Row)
+                            If .Row > 0 Then
+                                .Row = 1
+                            End If
+                        Case .Rows(.Row).UserData.GetType Is GetType(LocalCalculatedSet)
                             .RemoveItem(.Row)
                             If .Row > 0 Then
                                 .Row = 1
