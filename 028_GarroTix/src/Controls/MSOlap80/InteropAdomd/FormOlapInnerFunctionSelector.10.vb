@@ -34,6 +34,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         If parameters <> "" Then parameters += "|"
                                         parameters += sMember.UniqueName
                                         foundMember = True
+                                        If FunctionHelperString <> "" Then FunctionHelperString = FunctionHelperString + "€$€$€$€$€"
                                         FunctionHelperString = FunctionHelperString +
                                             "UNIQUENAME|=|;" + sMember.UniqueName +
                                             "€€||€€||€€ISSERVERDEFINED|=|;YES€€||€€||€€DIMENSION|=|;" + sMember.Heirarchy.Dimension.UniqueName +
@@ -50,6 +51,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         ' added just above so no empty item is left.
                                         If parameters.EndsWith("|") Then parameters = parameters.Substring(0, parameters.Length - 1)
 
+                                        If FunctionHelperString <> "" Then FunctionHelperString = FunctionHelperString + "€$€$€$€$€"
                                         FunctionHelperString = FunctionHelperString +
                                             "UNIQUENAME|=|;" + sMember.AggregateUniqueName +
                                             "€€||€€||€€ISSERVERDEFINED|=|;NO€€||€€||€€EXPRESSION|=|;" + sMember.WithMemberExpressionOnly +
@@ -66,6 +68,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         ' calculated ones.
                                         parameters += sMember.UniqueName + ".AllMembers"
                                         foundMember = True
+                                        If FunctionHelperString <> "" Then FunctionHelperString = FunctionHelperString + "€$€$€$€$€"
                                         FunctionHelperString = FunctionHelperString +
                                             "UNIQUENAME|=|;" + sMember.UniqueName +
                                             "€€||€€||€€ISSERVERDEFINED|=|;YES€€||€€||€€DIMENSION|=|;" + sMember.Heirarchy.Dimension.UniqueName +
