@@ -457,6 +457,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         End If
 
 
+                    Case "Hierarchize", "OrderByABC", "Remove", "VisualTotals", "DDMember", "DDSet", "DUMember", "DUSet"
+
                     ' Any function name not handled above resets the selection to the first
                     ' function.
                     Case Else
