@@ -177,6 +177,7 @@ Partial Public Class FormOlapInnerFunctionSelector
             With GridMembers
 
                 'create grid styles - Fixed rows & cols
+                .Styles.Clear()
                 Dim myFixedRowStyle As C1.Win.C1FlexGrid.CellStyle = .Styles.Add("FixedRow")
                 myFixedRowStyle.Font = New System.Drawing.Font(.Font, System.Drawing.FontStyle.Regular)
                 myFixedRowStyle.BackColor = System.Drawing.Color.DarkBlue
@@ -208,7 +209,6 @@ Partial Public Class FormOlapInnerFunctionSelector
                 .Cols.Fixed = 0
 
                 .Clear()
-                .Styles.Clear()
                 .Styles.EmptyArea.BackColor = System.Drawing.Color.FromArgb(255, 193, 219, 255)
 
                 'set-up grid size
