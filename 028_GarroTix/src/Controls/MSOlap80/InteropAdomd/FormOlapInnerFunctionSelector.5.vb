@@ -181,7 +181,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                 Me.ButtonSelectMeasure.Visible = True
                 Me.cmbCondition.Visible = False
                 Me.txtValue.Visible = True
-                Me.txtValue.Value = 10000.0
+                Me.txtValue.Value = 100.0
                 LabelCondition.Text = " "
 
             Case 4  ' Bottom %
