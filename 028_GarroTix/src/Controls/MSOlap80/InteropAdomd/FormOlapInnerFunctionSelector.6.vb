@@ -152,7 +152,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                         strMembers = ParameterMembersExpression
                         ' Members arrive as one "|"-separated string of unique names, and empty
                         ' pieces are skipped.
-                        arrayMembers = strMembers.Split("|")
+                        arrayMembers = strMembers.TrimEnd("|"c).Split("|")
                         strSingleMember &= vbNewLine & "NOT " & vbNewLine & "( " & vbNewLine
                         Dim objMem2 As Server.Member
                         ' Builds one IS test per member, joined by OR inside NOT ( ). For
@@ -496,7 +496,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                     ParamC.ParameterMembersExpression &= "||" & strDescen
                 Catch objError As Exception
                 End Try
-                ParamC.ParameterValueNumeric = GetFunctionValue
+                If Not (rb_preserve_parent.Checked Or rb_preserve_all.Checked) Then ParamC.ParameterValueNumeric = GetFunctionValue
                 mvarParserFunction.FunctionParameters.Add(ParamC)
                 Dim distributing As String = ""
 
@@ -734,8 +734,8 @@ Partial Public Class FormOlapInnerFunctionSelector
                     strHierarchy = objLevel.HierarchyUniqueName
                     If (strHierarchy Is Nothing) = False Then
                         If FunctionType = "10" Then
-                            ' Same as case 20 but without NOT, so the Filter keeps the matching
-                            ' members instead of excluding them.
+                            ' Unlike case 20, the Filter keeps only the chosen member's parent, so
+                            ' the whole set goes up to that parent, as the table's DU Set does.
                             strDescen &= vbNewLine & strHierarchy & ".CurrentMember IS " & FunctionMembersString & ".Parent" & vbNewLine & "),"
                             strDescen &= vbNewLine & FunctionMembersString & ".Parent}"
                         Else
