@@ -377,7 +377,7 @@ Partial Public Class FormOlapInnerFunctionSelector
             End If
 
             If (Not LCSTmp Is Nothing) Then
-                If Not CheckHierarchyInGrid(LTmp) Then
+                If Not CheckHierarchyInGrid(LCSTmp) Then
                     With Me.GridMembers
                         .BeginUpdate()
                         .Rows.Count = .Rows.Count + 1
@@ -429,7 +429,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                             Case Else
                                 Select Case .Rows(i).UserData.GetType Is GetType(RangeMember)
                                     Case True
-                                        .RemoveItem(.Row)
+                                        .RemoveItem(i)
                                     Case Else
                                         Select Case .Rows(i).UserData.GetType Is GetType(LocalCalculatedSet)
                                             Case True
