@@ -61,6 +61,10 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         retStr = retStr + currMember.UniqueName
                                         oTmpCollOk = True
 
+                                        If Not Me.FunctionHelperString = "" Then
+                                            Me.FunctionHelperString = Me.FunctionHelperString + "€$€$€$€$€"
+                                        End If
+
 
                                         'Funciones internas adomd
                                         FunctionHelperString = FunctionHelperString + _
@@ -94,6 +98,10 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         Dim aux As String = currMember.AggregateUniqueName
                                         If aux.EndsWith("|") Then aux = aux.Substring(0, aux.Length - 1)
 
+                                        If Not Me.FunctionHelperString = "" Then
+                                            Me.FunctionHelperString = Me.FunctionHelperString + "€$€$€$€$€"
+                                        End If
+
                                         'Funciones internas adomd
                                         FunctionHelperString = FunctionHelperString + _
                                             "UNIQUENAME|=|;" + aux + "€€||€€||€€" + _
@@ -120,6 +128,10 @@ Partial Public Class FormOlapInnerFunctionSelector
                                         retStr = retStr + currMember.UniqueName + ".AllMembers"
                                         oTmpCollOk = True
 
+                                        If Not Me.FunctionHelperString = "" Then
+                                            Me.FunctionHelperString = Me.FunctionHelperString + "€$€$€$€$€"
+                                        End If
+
 
                                         'Funciones internas adomd
                                         FunctionHelperString = FunctionHelperString + _
@@ -144,8 +156,8 @@ Partial Public Class FormOlapInnerFunctionSelector
 
 
                                         ' The entry separator goes only between entries, never at
-                                        ' the start. The Member, RangeMember and Level branches
-                                        ' above append without it.
+                                        ' the start, as in the Member, RangeMember and Level
+                                        ' branches above.
                                         If Not Me.FunctionHelperString = "" Then
                                             Me.FunctionHelperString = Me.FunctionHelperString + "€$€$€$€$€"
                                         End If
