@@ -129,10 +129,10 @@ Public Class FormParallelPeriod
             If Not MyMember.CPPeriodsToDates Is Nothing AndAlso MyMember.CPPeriodsToDates.Count > 0 Then
                 Dim CPPTD As Server.CPPeriodsToDate = MyMember.CPPeriodsToDates(0)
                 Dim CPLevel As Server.Level = CPPTD.Level
-                ' From here on mvarLevel is the period-to-date level. New rows default to it, and
+                ' When it is set, mvarLevel becomes the period-to-date level. New rows default to it, and
                 ' level lookup on OK searches its hierarchy.
-                mvarLevel = CPLevel
-                If Not mvarLevel.Heirarchy Is Nothing AndAlso Not mvarLevel.Heirarchy.Levels Is Nothing AndAlso mvarLevel.Heirarchy.Levels.Count > 0 Then
+                If Not CPLevel Is Nothing Then mvarLevel = CPLevel
+                If Not CPLevel Is Nothing AndAlso Not mvarLevel.Heirarchy Is Nothing AndAlso Not mvarLevel.Heirarchy.Levels Is Nothing AndAlso mvarLevel.Heirarchy.Levels.Count > 0 Then
                     ' The list stops after the level whose caption matches the period-to-date
                     ' level. Levels after it in the collection are not offered.
                     For n As Integer = 0 To mvarLevel.Heirarchy.Levels.Count - 1
@@ -490,9 +490,9 @@ Public Class FormParallelPeriod
                 End If
                 Call CheckValues()
             Else
-                ' This tests the grid's current column, not e.Col, and only a level edit
+                ' This tests the grid's current column, not e.Col, and only a level or lag edit
                 ' regenerates the name of an Aggregate row.
-                If Me.C1FlexMemberFilter.Col = COLUMN_LEVEL AndAlso CType(Me.C1FlexMemberFilter.Item(Me.C1FlexMemberFilter.Row, COLUMN_OPTION), String) = "Aggregate" Then
+                If (Me.C1FlexMemberFilter.Col = COLUMN_LEVEL OrElse Me.C1FlexMemberFilter.Col = COLUMN_LAG) AndAlso CType(Me.C1FlexMemberFilter.Item(Me.C1FlexMemberFilter.Row, COLUMN_OPTION), String) = "Aggregate" Then
                     If Not mvarMember Is Nothing Then
                         If IsPTDDefined Then
                             If Not mvarPTDLevel Is Nothing Then
