@@ -383,9 +383,10 @@ Public Class FrmFind
                 lstResult.HeaderStyle = Windows.Forms.ColumnHeaderStyle.None
 
             End If
-            Me.lstResult.EndUpdate()
         Catch ex As Exception
             GarroTix.Orion.Utility.E(ex)
+        Finally
+            Me.lstResult.EndUpdate()
         End Try
 
         ' CheckUniqueName narrows only one search. HUniquenameToFind and UniqueNameToFind stay set
