@@ -134,7 +134,7 @@ Partial Public Class QueryDesignerDataSource
                         If Hei Is Nothing Then
                             MessageBox.Show(My.Resources.CubePlayerLocalization.Z0037_FAILED_TO_DETECT_HIERARCHY & _
                                             ":" & vbCrLf & vbCrLf & _
-                                            "          " & PMember.Heirarchy.UniqueName & vbCrLf & vbCrLf & _
+                                            "          " & zstrMju & vbCrLf & vbCrLf & _
                                             My.Resources.CubePlayerLocalization.Z0037_FAILED_TO_DETECT_HIERARCHY_1 & "." & vbCrLf & _
                                             My.Resources.CubePlayerLocalization.Z0037_IMPORT_ABORTED, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             GoTo EndOfDrop
@@ -413,7 +413,8 @@ MemberChecked:
 ClosetLabelTest:
                             Dim ImportCountSet As Integer = 0
                         Catch ex As Exception
-
+                            MessageBox.Show(ex.Message)
+                            GoTo EndOfDrop
                         End Try
                         MyDataObject = CreateNamedSet
                         MyDataType = CreateNamedSet.GetType
@@ -690,6 +691,9 @@ LocalSetChecked:
                                 GoTo EndOfDrop
                             End Try
                         End If
+                    End If
+                    If FindMeasure Is Nothing Then
+                        GoTo EndOfDrop
                     End If
                     MyDataObject = FindMeasure
                     MyDataType = FindMeasure.GetType
