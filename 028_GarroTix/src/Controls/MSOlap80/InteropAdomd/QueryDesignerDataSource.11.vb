@@ -69,7 +69,7 @@ Partial Public Class QueryDesignerDataSource
         mymeasure.MemberChildrenCardinality = MemberChildrenCardinality
         mymeasure.MemberDefault = MemberDefault
         mymeasure.MemberExpression = myExpression
-        mymeasure.MemberKey = ""
+        mymeasure.MemberKey = MemberKey
         mymeasure.MemberIsPlaceholder = MemberIsPlaceholder
         mymeasure.MemberIsData = MemberIsData
         mymeasure.MDXwithALL = MyMDXwithALLExpression
@@ -122,8 +122,8 @@ Partial Public Class QueryDesignerDataSource
             Me.msgPOPUP_MENU_FUNCTIONS = My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION + vbCrLf + "_____________________________________" + vbCrLf + My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_1 + "." + vbCrLf + My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_2 + vbCrLf + My.Resources.CubePlayerLocalization.Z0083_DIMENSION_FUNCTION_3 + "."
             Me.msgChangeMeasurePosition = My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS + vbCrLf + "_____________________________________" + vbCrLf + My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS_1 + "." + vbCrLf + My.Resources.CubePlayerLocalization.Z0081_MEASURE_AXIS_2 + "."
 
-            ' The assignments from here to the dimension menus are not checked for Nothing. If one
-            ' of these controls is missing, everything below is skipped. Controls that may be
+            ' Most assignments from here to the dimension menus are not checked for Nothing. If one
+            ' of the unchecked controls is missing, everything below is skipped. Controls that may be
             ' absent are handled in the guarded blocks further down.
             Me.MenuDesignerParameter.Text = My.Resources.CubePlayerLocalization.Z0055_PARAMETER
             Me.MenuDelete.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_DELETE
@@ -137,13 +137,13 @@ Partial Public Class QueryDesignerDataSource
             Me.MenuMoveToColumns.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_TO_COLUMNS
             Me.MenuMoveToFilter.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_TO_FILTER
             Me.MenuSwapAxes.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_SWAP_AXES
-            Me.MenuCopyToClipboard.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_COPY
-            Me.MenuReorderTuple.Text = My.Resources.CubePlayerLocalization.Z0067_REORDER_TUPLE_HIERARCHIES
-            Me.MenuPasteFromClipboard.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_PASTE
-            Me.MenuItemDimFunctions.Text = My.Resources.CubePlayerLocalization.Z0077_HIERARCHY_FUNCTIONS
+            If Me.MenuCopyToClipboard IsNot Nothing Then Me.MenuCopyToClipboard.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_COPY
+            If Me.MenuReorderTuple IsNot Nothing Then Me.MenuReorderTuple.Text = My.Resources.CubePlayerLocalization.Z0067_REORDER_TUPLE_HIERARCHIES
+            If Me.MenuPasteFromClipboard IsNot Nothing Then Me.MenuPasteFromClipboard.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_PASTE
+            If Me.MenuItemDimFunctions IsNot Nothing Then Me.MenuItemDimFunctions.Text = My.Resources.CubePlayerLocalization.Z0077_HIERARCHY_FUNCTIONS
             Me.MenuMoveUp.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_UP
             Me.MenuMoveDown.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_DOWN
-            Me.MenuMemberFunctions.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_EXTENDED_PROPERTIES
+            If Me.MenuMemberFunctions IsNot Nothing Then Me.MenuMemberFunctions.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_EXTENDED_PROPERTIES
             Me.MenuProperties.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_PROPERTIES
             Me.MenuMoveDimensionToRows.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_DIMENSION_TO_ROWS
             Me.MenuMoveDimensionToColumns.Text = My.Resources.CubePlayerLocalization.POPUP_MENU_MOVE_DIMENSION_TO_COLUMNS
