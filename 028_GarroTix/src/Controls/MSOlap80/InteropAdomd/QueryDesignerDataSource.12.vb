@@ -20,10 +20,10 @@ Namespace Controls.MSOlap80.InteropAdomd
             MenuMoveElements = New ToolStripMenuItem(MOVE_ELEMENTS)
             MenuDesignerParameter = New ToolStripMenuItem(POPUP_MENU_DESIGNER_PARAMETER)
             MenuSelectAll = New ToolStripMenuItem(POPUP_MENU_SELECT_ALL)
-            MenuCopyToClipboard = New ToolStripMenuItem(POPUP_MENU_SELECT_ALL)
+            MenuCopyToClipboard = New ToolStripMenuItem("Copy")
             MenuReorderTuple = New ToolStripMenuItem("REORDER_TUPLE")
 
-            MenuPasteFromClipboard = New ToolStripMenuItem(POPUP_MENU_SELECT_ALL)
+            MenuPasteFromClipboard = New ToolStripMenuItem("Paste")
 
             MenuMoveToRows = New ToolStripMenuItem(POPUP_MENU_MOVE_TO_ROWS)
             MenuMoveToColumns = New ToolStripMenuItem(POPUP_MENU_MOVE_TO_COLUMNS)
