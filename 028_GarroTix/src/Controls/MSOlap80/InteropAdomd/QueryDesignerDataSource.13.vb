@@ -70,7 +70,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     Case 0
                                         mystr &= "BDESC"
                                     Case 1
-                                        If MyParserFunction.FunctionParameters(1).ParameterExpression = "BDSC" Then
+                                        If MyParserFunction.FunctionParameters(1).ParameterValueExpression = "BDESC" Then
                                             mystr &= "BDESC"
                                         Else
                                             mystr &= "BASC"
