@@ -166,9 +166,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 haCheckedYimeMemberChecked = False
 
                                 For Each lstItem As ListViewItem In ListView.Items
-                                    ' Every list item needs a non-null Tag here, since Tag.GetType
-                                    ' is called without a check.
-                                    If lstItem.Tag.GetType Is GetType(Measure) Then
+                                    ' List items without a Tag object are skipped here.
+                                    If lstItem.Tag IsNot Nothing AndAlso lstItem.Tag.GetType Is GetType(Measure) Then
                                         Dim LvMeasure =
                                             DirectCast(lstItem.Tag, Measure)
                                         ' The measure being unchecked is skipped, so its own
