@@ -27,7 +27,7 @@ Partial Public Class QueryDesignerDataSource
 
             ' The dispatcher is found by name through reflection. If the host has no public method
             ' with that name, Method is Nothing, the Invoke below throws inside the Try, and the
-            ' handler ends without any visible result.
+            ' handler ends by showing the exception's message.
             Dim Method As MethodInfo = cpWin.GetType().GetMethod("DesignerIntelliSenseFormDispatcher")
 
             Dim elementIdentifier As String = ""
@@ -260,6 +260,8 @@ Partial Public Class QueryDesignerDataSource
                                 memb = mbmr.Parent
                                 Exit While
                             End If
+                            If mbmr.ParentCPMember Is Nothing Then Exit While
+                            mbmr = mbmr.ParentCPMember
                         End While
                         If mbmr.Parent Is Nothing Then
 
@@ -365,6 +367,7 @@ EndSelectCase:
                                                    iftype})
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation)
 
 
             End Try
