@@ -30,10 +30,11 @@ Partial Public Class QueryDesignerDataSource
 			If Not MenuCreateSet1_Sep Is Nothing Then MenuCreateSet1_Sep.Visible = False
 			If Not MenuCreateSet1 Is Nothing Then MenuCreateSet1.Visible = False
 			If Not MenuMemberFunction_Sep Is Nothing Then MenuMemberFunction_Sep.Visible = False
-			' Only Visible is reset here, and without a null check, so MenuUseAsWith must already
-			' exist. Its Enabled state is never reset and carries over from the previous press. It
-			' is set again only by the CPMember, TimeMember and RangeMember branches.
+			' Visible and Enabled are reset here without a null check, so MenuUseAsWith must already
+			' exist. Enabled is changed again only by the CPMember, TimeMember and RangeMember
+			' branches.
 			MenuUseAsWith.Visible = False
+			MenuUseAsWith.Enabled = True
             ' nothing to do if undefined
             '---------------------------------------------------------------------------------
             If (Me.DataType = DataTypeEnum.Undefined) Then Return
@@ -519,7 +520,7 @@ Partial Public Class QueryDesignerDataSource
                             End If
                             ' build menus designed for time functions
                             '----------------------------------------------------------------------------------------------------------------------------------------------------
-                            If Not mbr.TimeMember Is Nothing AndAlso Not mbr.TimeMember_Member Is Nothing AndAlso mbr.Parent.Dimension.IsTimeDimension Then
+                            If Not mbr.TimeMember Is Nothing AndAlso Not mbr.TimeMember_Member Is Nothing AndAlso Not mbr.Parent Is Nothing AndAlso mbr.Parent.Dimension.IsTimeDimension Then
                                 '-------------------------------------------------------------------------------
                                 PrepareTimeMenus()
 
