@@ -29,8 +29,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                 Dim itemInToolBar As ListViewItem
                 Dim subItemSelected As ListViewItem.ListViewSubItem
-                ' setOfMembers and measureTuple live for the whole method, so their values carry
-                ' across iterations of the clipboard loop below.
+                ' setOfMembers lives for the whole method, so its value carries across iterations
+                ' of the clipboard loop below. measureTuple is cleared at the start of each.
                 Dim setOfMembers As List(Of IBaseOlapElement) = Nothing
                 Dim measureTuple As Measure = Nothing
 
@@ -662,6 +662,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 ' ListSelectinClipboarda has to be set by this
                                                 ' point. One result is added per clipboard item;
                                                 ' three items give up to three new list items.
+                                                resultMember = Nothing
+                                                measureTuple = Nothing
                                                 If determinBasedOnFirstitemInClipboard Then
                                                     itemInToolBar = ListSelectinClipboarda.Items.Item(i)
                                                     itenIHierarchy = CType(itemInToolBar.Tag, IHierarchy)
@@ -678,16 +680,16 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 ElseIf TypeOf itenIHierarchy Is Measure Then
 
                                                     ' The relative-template test below reads
-                                                    ' itemTagValue, the item under the pointer, not the
-                                                    ' clipboard item of this pass. A relative template
-                                                    ' measure there stops the whole drop.
+                                                    ' itenIHierarchy, the measure of this pass. A
+                                                    ' relative template measure there stops the whole
+                                                    ' drop.
                                                     Dim NotSupportedMeasureTupleCP As CPMember = Nothing
                                                     NotSupportedMeasureTupleCP = Nothing
                                                     resultMember = Nothing
 
                                                     ' < START Non tuple measure >
 
-                                                    If CType(itemTagValue, Measure).IsTemplate AndAlso CType(itemTagValue, Measure).IsRelativeMeasureType Then
+                                                    If CType(itenIHierarchy, Measure).IsTemplate AndAlso CType(itenIHierarchy, Measure).IsRelativeMeasureType Then
                                                         System.Windows.Forms.MessageBox.Show( _
                                                             My.Resources.CubePlayerLocalization.Z0076_RELATIVE_MEASURE & "." _
                                                             , "CubePlayer", MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning)
@@ -931,10 +933,10 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                                 End If
 
-                                                ' resultMember and measureTuple keep their values
-                                                ' from one iteration to the next, and only the
-                                                ' measure branch clears resultMember. A CPMember
-                                                ' option without a Case leaves both as they were.
+                                                ' resultMember and measureTuple are cleared at the
+                                                ' start of each iteration. A CPMember option
+                                                ' without a Case leaves both as Nothing, so that
+                                                ' item adds nothing.
                                                 If Not resultMember Is Nothing Then
                                                     BlockListViewItemSelection = True
 
@@ -1175,7 +1177,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             Dim tmpFirstDraggedCPMember As CPMember = CType(itenIHierarchy, CPMember)
                                             Dim tmpSecondDraggedCPMember As CPMember = CType(insItemIHierarchy, CPMember)
 
-                                            If CPmemberIsNotMember(tmpSecondDraggedCPMember) Or CPmemberIsNotMember(tmpSecondDraggedCPMember) Then
+                                            If CPmemberIsNotMember(tmpFirstDraggedCPMember) Or CPmemberIsNotMember(tmpSecondDraggedCPMember) Then
                                                 Exit Sub
                                             End If
 
