@@ -25,6 +25,7 @@ Partial Public Class QueryDesignerDataSource
 
 
     Private Sub OnMenuFindOnTreeView_External(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MenuFind.MouseUp
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         Dim _FindForm As System.Windows.Forms.Form = Me.FindForm()
         ' The owning form is reached by exactly seven Parent hops, so this control must stay at
         ' that nesting depth inside a Form.
@@ -158,6 +159,7 @@ Partial Public Class QueryDesignerDataSource
                 {sender, EventArgs.Empty, _ListItem, HelperHierarchy, HelperLevel, HelperDimension, HelperMeasure, TabId})
 
         Catch ex As Exception
+            MessageBox.Show("Find on " & "QueryDesignerDataSource" & " OnMenuFindOnTreeView_External", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
     End Sub
 
@@ -356,6 +358,7 @@ Partial Public Class QueryDesignerDataSource
             _DropMeasureTemplate.MeasureTemplateType = "10"
             DropItemOnListView(_DropMeasureTemplate, True)
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_10_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
         End Try
     End Sub
