@@ -349,7 +349,7 @@ Partial Public Class QueryDesignerDataSource
                 'POPUP MENU SELECT FIRST TIME HIERARCHY
 
                 For Each hi As String In SelectedTimeHierarchies
-                    hierarchy = Cube.GetHeirarchyFromString(hi)
+                    Dim hiHierarchy As Heirarchy = Cube.GetHeirarchyFromString(hi)
 
                     ' listview item
 
@@ -357,8 +357,8 @@ Partial Public Class QueryDesignerDataSource
                     ' The row text is the hierarchy caption followed by the dimension caption in
                     ' brackets, e.g. "Calendar(Date)". The Tag carries the Heirarchy object back
                     ' from the dialog.
-                    lvi.Text = hierarchy.Caption & "(" & hierarchy.Dimension.Caption & ")"
-                    lvi.Tag = hierarchy
+                    lvi.Text = hiHierarchy.Caption & "(" & hiHierarchy.Dimension.Caption & ")"
+                    lvi.Tag = hiHierarchy
                     lvAux.Items.Add(lvi)
 
                 Next
