@@ -25,8 +25,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             ' The branches compare exact types with Is, so a subclass of any of these types
             ' matches no branch and nothing happens.
             If mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember) Then
-                ' This wrapped member may be Nothing. Only the fallback path further down checks
-                ' it before use.
+                ' This wrapped member may be Nothing. Both paths below then end without doing
+                ' anything.
                 Dim uMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member = CType(mvarSelectedItem, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).TimeMember_Member
                 Dim oCPMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember = CType(mvarSelectedItem, CPMember)
                 Dim nMojFormat As String = ""
@@ -64,6 +64,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     If bExistVirtualCPMember Then
                         Dim bDialogOk As Boolean = False
                         Dim oAxisCPParallelPeriods As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPParallelPeriods = Nothing
+                        If uMember Is Nothing Then Exit Sub
                         If Not (oCPMember Is Nothing) Then
                             ' The origin is assigned before the form is constructed.
                             uMember.CPMemberOrigin = oCPMember
