@@ -203,14 +203,7 @@ Partial Public Class QueryDesignerDataSource
                                                     If selectedTimeMember.CPParallelPeriods.Count > 0 Then
                                                         lvlItem.ImageIndex = 49
                                                     End If
-                                                    If selectedTimeMember.MCPBaseElement Is Nothing = False Then
-                                                        Try
-                                                            lvlItem.Tag = selectedTimeMember.MCPBaseElement
-                                                        Catch ex As Exception
-                                                        End Try
-                                                    Else
-                                                        lvlItem.Tag = selectedTimeMember.Member
-                                                    End If
+                                                    lvlItem.Tag = selectedTimeMember
                                                     lvlItem.Text = selectedTimeMember.Caption
                                                 Else
                                                     ' With no calculations left, the list item returns
