@@ -58,14 +58,14 @@ Namespace Controls.MSOlap80.InteropAdomd
                             Case GetType(LocalCalculatedSet)
                                 ns.Add(DirectCast(lv.Tag, LocalCalculatedSet).Heirarchy.UniqueName)
                             Case GetType(NamedSet)
-                                If DirectCast(lv.Tag, NamedSet).Heirarchies.Count > 0 Then
-                                    ' A named set with hierarchies warns the user and rejects the
-                                    ' selection before any hierarchy is compared.
+                                If DirectCast(lv.Tag, NamedSet).Heirarchies.Count > 1 Then
+                                    ' A named set with more than one hierarchy warns the user and
+                                    ' rejects the selection before any hierarchy is compared.
                                     MessageBox.Show(My.Resources.CubePlayerLocalization.Z0047_ELEMENT_OPERATIONS & "." & vbCrLf & vbCrLf & My.Resources.CubePlayerLocalization.Z0047_ELEMENT_OPERATIONS_1 & ": " & DirectCast(lv.Tag, NamedSet).Name, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                     Return (False)
                                 Else
                                     Try
-                                        ns.Add(DirectCast(lv.Tag, NamedSet).Heirarchies(0))
+                                        ns.Add(DirectCast(DirectCast(lv.Tag, NamedSet).Heirarchies(0), Heirarchy).UniqueName)
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -142,9 +142,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If measureA Is Nothing Then
                     measureA = New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup(Cube.MeasureLevel, 0), 2)
                     measureA.UniqueName = currentMeasure.SimpleCalculationMeasure1
-                    measureA.FormatString = currentMeasure.SimpleCalculationMeasure2format
-                    measureA.SolveOrder = currentMeasure.SimpleCalculationMeasure2solveorder
-                    measureA.TupleWithMemberExpressionMDX = currentMeasure.SimpleCalculationMeasure2withexpression
+                    measureA.FormatString = currentMeasure.SimpleCalculationMeasure1format
+                    measureA.SolveOrder = currentMeasure.SimpleCalculationMeasure1solveorder
+                    measureA.TupleWithMemberExpressionMDX = currentMeasure.SimpleCalculationMeasure1withexpression
                 End If
                 ' An empty second name means the calculation has only one operand, and measureB
                 ' stays Nothing.
