@@ -333,7 +333,7 @@ Partial Public Class QueryDesignerDataSource
 
             ' Format string, solve order and the low/high values given to the dialog come from the
             ' first stored measure, not from the edited list item.
-            If SelectedItems(0).Tag.GetType Is GetType(Measure) Then
+            If SelectedItems(0).Tag.GetType Is GetType(Measure) AndAlso oldmeasure2 IsNot Nothing Then
                 selectedMeasure = oldmeasure2
             End If
 
@@ -413,7 +413,9 @@ Partial Public Class QueryDesignerDataSource
         NewEditRelativeMeasure.SimpleCalculationMeasure1 = absoluteMeasure1.UniqueName
         NewEditRelativeMeasure.SimpleCalculationMeasure1withexpression = absoluteMeasure1.WithMemberExpression
         NewEditRelativeMeasure.SimpleCalculationMeasure1withexpressionAll = absoluteMeasure1.ExtractRelatedWithExpression
-        NewEditRelativeMeasure.SimpleCalculationMeasure2 = absoluteMeasure1.Caption
+        If absoluteReferenceMeasure IsNot Nothing Then
+            NewEditRelativeMeasure.SimpleCalculationMeasure2 = absoluteReferenceMeasure.UniqueName
+        End If
         NewEditRelativeMeasure.FormatString = formatstring
         NewEditRelativeMeasure.SolveOrder = solverorderbyuser
 
