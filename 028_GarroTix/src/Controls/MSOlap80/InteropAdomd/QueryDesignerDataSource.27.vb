@@ -438,11 +438,11 @@ Partial Public Class QueryDesignerDataSource
                 MyDropMeasure = CMeasure.MeasureTemplate(FunctionType, "", "", "", "", "", "", "")
             End If
 
-            ' Any exception in this method is swallowed, and nothing is added to the list.
+            ' Any exception in this method is shown in a message, and nothing is added to the list.
             MyDropMeasure.IsSimpleCalculation = "YES"
             DropItemOnListView(MyDropMeasure, True)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
