@@ -375,6 +375,7 @@ Partial Public Class QueryDesignerDataSource
             _DropMeasureTemplate.MeasureTemplateType = "50"
             DropItemOnListView(_DropMeasureTemplate, True)
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_50_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
         End Try
     End Sub
