@@ -457,6 +457,7 @@ Partial Public Class QueryDesignerDataSource
                     DropItemOnListView(nm, True)
 
                 Catch ex As Exception
+                    MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_100_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
                 Finally
 
                 End Try
@@ -471,7 +472,7 @@ Partial Public Class QueryDesignerDataSource
     ''' <summary>
     ''' Derives an accumulated-annual measure from the selected measure. Handlers 2 to 8 follow the
     ''' same steps with their own template. Nothing happens unless the data type is MeasureData and
-    ''' the selection is exactly a Measure. Exceptions are swallowed without a message.
+    ''' the selection is exactly a Measure. An exception is shown in a message.
     ''' </summary>
     Private Sub menuMeasureTemplate_1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuMeasureTemplate_1.Click
         Dim ok As Boolean = False
@@ -507,6 +508,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_1_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -539,6 +541,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_2_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -570,6 +573,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_3_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -601,6 +605,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_4_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -632,6 +637,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_5_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -663,6 +669,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_6_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -694,6 +701,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_7_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
@@ -725,6 +733,7 @@ Partial Public Class QueryDesignerDataSource
             DropItemOnListView(nm, True)
 
         Catch ex As Exception
+            MessageBox.Show("Measure template on " & "QueryDesignerDataSource" & " menuMeasureTemplate_8_Click", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Finally
 
         End Try
