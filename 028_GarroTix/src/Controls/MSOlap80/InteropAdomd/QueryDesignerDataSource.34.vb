@@ -29,7 +29,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 			' The host is found late-bound by method name. If it has no
 			' DesignerClipboardDispatcher, GetMethod returns Nothing, and the Invoke below fails
-			' inside the empty Catch, so the menu silently does nothing.
+			' inside the Try, and the Catch shows the exception's message.
 			Dim methodinfoClpBrdDsptchr As Reflection.MethodInfo = frmPrnt.GetType.GetMethod("DesignerClipboardDispatcher")
 			Dim ReturnedWith As String = ""
 			Dim ReturnedWiths As String = ""
@@ -58,7 +58,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 				' the host method's signature.
 				methodinfoClpBrdDsptchr.Invoke(frmPrnt, {sender, EventArgs.Empty, lvClpBrdData, DesignerClpBrdParam})
 			Catch exp As Exception
-
+				MessageBox.Show(exp.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			End Try
 		End Sub
 
@@ -91,7 +91,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 				End If
 				methodinfoClpBrdDsptchr.Invoke(frmPrnt, {sender, EventArgs.Empty, lvClpBrdData, DesignerClpBrdParam})
 			Catch exp As Exception
-
+				MessageBox.Show(exp.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			End Try
 		End Sub
 
