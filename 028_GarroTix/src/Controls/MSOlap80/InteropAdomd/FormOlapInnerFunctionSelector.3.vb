@@ -133,6 +133,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Dim fixedcolstyle As CellStyle
                     Dim middlestyle As CellStyle
 
+                    .Styles.Clear()
                     fixedstyle = .Styles.Add("FixedRow")
                     fixedstyle.Font = New Font(.Font, FontStyle.Regular)
                     fixedstyle.BackColor = Color.DarkBlue
@@ -158,7 +159,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                     .Cols.Fixed = 0
 
                     .Clear()
-                    .Styles.Clear()
 
                     .Styles.EmptyArea.BackColor = Color.FromArgb(255, 193, 219, 255)
                     .Rows.Count = 1
