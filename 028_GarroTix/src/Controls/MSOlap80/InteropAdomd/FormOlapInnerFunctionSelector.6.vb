@@ -393,7 +393,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                             Dim arrayMembers() As String
                             Dim strCaptions As String = ""
                             strMembers = ParameterMembersExpression
-                            arrayMembers = strMembers.Split("|")
+                            arrayMembers = strMembers.TrimEnd("|"c).Split("|")
                             ' Same member-list block as case 9, written with CurrentMember.
                             strSingleMember &= vbNewLine & "NOT " & vbNewLine & "( " & vbNewLine
                             Dim objMem2 As Server.Member
@@ -619,7 +619,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                             Dim arrayMembers() As String
                             Dim strCaptions As String = ""
                             strMembers = ParameterMembersExpression
-                            arrayMembers = strMembers.Split("|")
+                            arrayMembers = strMembers.TrimEnd("|"c).Split("|")
                             strSingleMember &= vbNewLine & "( " & vbNewLine
                             Dim objMem2 As Server.Member
                             For intSingleMember = 0 To arrayMembers.Length - 1
