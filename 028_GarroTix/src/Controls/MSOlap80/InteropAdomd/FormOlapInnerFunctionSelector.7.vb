@@ -191,7 +191,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 ' An empty ParameterMembersExpression splits into one empty entry,
                                 ' which the check below skips, so the brackets then enclose no
                                 ' terms.
-                                arraySelectedItems = tempArraySelectedItems.Split(CChar("|"))
+                                arraySelectedItems = tempArraySelectedItems.TrimEnd("|"c).Split(CChar("|"))
                                 tempParameterMembers &= vbCrLf & "NOT " & vbCrLf & "( " & vbCrLf
                                 For tempI = 0 To arraySelectedItems.Length - 1
                                     If Not (arraySelectedItems(tempI) Is Nothing Or arraySelectedItems(tempI) = "") Then
