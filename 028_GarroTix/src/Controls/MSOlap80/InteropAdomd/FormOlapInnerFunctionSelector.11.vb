@@ -37,12 +37,13 @@ Partial Public Class FormOlapInnerFunctionSelector
                         TempString = ""
                         ' Strips the suffix, for example "[Time].[Year].Members" becomes
                         ' "[Time].[Year]", which is then looked up as a level unique name.
-                        TempString = Replace(MyMembers.Item(i), ".AllMembers", "")
+                        TempString = Replace(MyMembers.Item(i), ".AllMembers", "", 1, -1, CompareMethod.Text)
                         TempString = Replace(TempString, ".ALLMEMBERS", "")
-                        TempString = Replace(TempString, ".Members", "")
+                        TempString = Replace(TempString, ".Members", "", 1, -1, CompareMethod.Text)
                         TempString = Replace(TempString, ".MEMBERS", "")
 
                         TempList = Cube.LevelFromUniqueName(TempString)
+                        If TempList Is Nothing Then Continue For
                         ' Add row's member
                         .Rows.Count += 1
                         .Item(.Rows.Count - 1, 0) = .Rows.Count - 1
