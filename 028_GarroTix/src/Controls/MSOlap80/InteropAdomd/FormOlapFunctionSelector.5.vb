@@ -42,8 +42,8 @@ Partial Public Class FormOlapFunctionSelector
                 checkDescending.Visible = False
                 checkHierarchy.Visible = False
                 txtValue.Visible = True
-                ' Defaults depend on the function: 100 members for TopCount, 10 for TopPercent, 5
-                ' for BottomPercent, 10000 for BottomCount and BottomSum, and 0 for Filter.
+                ' Defaults depend on the function: 100 members for TopCount and BottomCount, 10 for
+                ' TopPercent, 5 for BottomPercent, 10000 for BottomSum, and 0 for Filter.
                 txtValue.Value = 100.0
 
                 ' Labels are blanked with a single space rather than hidden. Their layout slot
@@ -106,7 +106,7 @@ Partial Public Class FormOlapFunctionSelector
                 checkDescending.Visible = False
                 checkHierarchy.Visible = False
                 txtValue.Visible = True
-                txtValue.Value = 10000.0
+                txtValue.Value = 100.0
 
                 LabelCondition.Text = " "
             Case 4 'BottomPercent
