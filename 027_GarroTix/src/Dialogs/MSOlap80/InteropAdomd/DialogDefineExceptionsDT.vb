@@ -773,15 +773,6 @@ skip_last:
 
         '' RULE FOR NOW: NO EXCEPTION DEFINEED MEANS EXCEPTIONS ARE RESETED
 
-        If mvarQueryMeasures.Count > 0 Then
-            ' The reset covers every live measure, including those that are not numeric
-            ' drill-through and never appear in the grid.
-            For Each m As QueryMeasure In mvarQueryMeasures
-                m.IsExceptionDefined = False
-                m.ExcludeEmptyCells = True
-            Next
-        End If
-
         If mvarTempMeasures IsNot Nothing AndAlso mvarTempMeasures.Length > 0 Then
 
 
@@ -803,6 +794,14 @@ skip_last:
                 End If
             Next
 
+        End If
+        If mvarQueryMeasures.Count > 0 Then
+            ' The reset covers every live measure, including those that are not numeric
+            ' drill-through and never appear in the grid.
+            For Each m As QueryMeasure In mvarQueryMeasures
+                m.IsExceptionDefined = False
+                m.ExcludeEmptyCells = True
+            Next
         End If
         ' Update The QueryMeasures REAL, Connected to the cube instance...
 
