@@ -44,6 +44,7 @@ Public Class DialogOrganizeDimensionMembers_SetGroupsStatic
     mvarFirstPass = True
     mvarWithMemberExpression = ""
     mvarPrepare = True
+    Me.BrojGrupe = BG
 
     '
     ' Localize
