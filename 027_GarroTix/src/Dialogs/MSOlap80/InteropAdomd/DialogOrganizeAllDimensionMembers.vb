@@ -94,7 +94,7 @@ Public Class DialogOrganizeAllDimensionMembers
 #Region " CheckAllChildNodes "
     ''' <summary>
     ''' Recursively sets every descendant to the given state. These changes do not cascade again,
-    ''' because OnTreeviewAfterCheck acts only on mouse actions.
+    ''' because OnTreeviewAfterCheck acts only on mouse and keyboard actions.
     ''' </summary>
     Private Sub CheckAllChildNodes(ByVal MyTreeNode As TreeNode, ByVal nodeChecked As Boolean)
         For Each MyNode As TreeNode In MyTreeNode.Nodes
