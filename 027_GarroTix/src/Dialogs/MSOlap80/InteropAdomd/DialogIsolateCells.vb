@@ -459,7 +459,7 @@ Public Class DialogIsolateCells
                 ' It stays empty when no group produces text.
                 Call PrepareRowMdx(TreeViewControl.Nodes(0), myWithExpression)
             End If
-            If myWithExpression <> "" Then
+            If myWithExpression <> "" AndAlso myMemberExpression <> "" Then
                 myMemberExpression = "FILTER (|" & myMemberExpression & "|," & myWithExpression & "|)|"
             End If
             ' Only a Server.Measure with cube scope and a non-empty WithMemberExpression adds
@@ -494,14 +494,13 @@ Public Class DialogIsolateCells
             End If
             'Get WITH clause for all Calculated Members
             If QueryTableResult.WithClause <> "" Then
-                ' When the source query has its own WITH clause, the text built so far is replaced
-                ' by the result of QueryTableResult.GetWithMdx. That call receives the row
-                ' condition held in myWithExpression, and SELECT and the rest are appended to its
-                ' result.
+                ' When the source query has its own WITH clause, the text built so far, with the
+                ' measure definitions after it, is replaced by the result of
+                ' QueryTableResult.GetWithMdx, and SELECT and the rest are appended to its result.
                 mvarMdxCommand += "WITH|" & QueryTableResult.WithClause & "|"
                 If mvarWithMemberExpression <> "" Then
                     mvarMdxCommand += mvarWithMemberExpression & "|"
-                    mvarMdxCommand = QueryTableResult.GetWithMdx(myWithExpression)
+                    mvarMdxCommand = QueryTableResult.GetWithMdx(mvarMdxCommand)
                 End If
             Else
                 If mvarWithMemberExpression <> "" Then
@@ -517,14 +516,16 @@ Public Class DialogIsolateCells
                 mvarMdxCommand += myMember & "|"
             End If
             mvarMdxCommand += "ON AXIS(0)|"
-            mvarMdxCommand += ",|"
-            If QueryTableResult.IsNonEmptyDefinedOnRow = True Then mvarMdxCommand += "NON EMPTY|"
-            mvarMdxCommand += myMemberExpression & "|"
-            If Not myAlternateMember = "" Then
-                mvarMdxCommand += "DIMENSION PROPERTIES|"
-                mvarMdxCommand += myAlternateMember & "|"
+            If myMemberExpression <> "" Then
+                mvarMdxCommand += ",|"
+                If QueryTableResult.IsNonEmptyDefinedOnRow = True Then mvarMdxCommand += "NON EMPTY|"
+                mvarMdxCommand += myMemberExpression & "|"
+                If Not myAlternateMember = "" Then
+                    mvarMdxCommand += "DIMENSION PROPERTIES|"
+                    mvarMdxCommand += myAlternateMember & "|"
+                End If
+                mvarMdxCommand += "ON AXIS(1)|"
             End If
-            mvarMdxCommand += "ON AXIS(1)|"
             mvarMdxCommand += "FROM|"
             mvarMdxCommand += (QueryTableResult.CubeName) + "|"
             'The axis doesnt contain the aggregate member but the WHERE section will contains them !!!
@@ -533,11 +534,11 @@ Public Class DialogIsolateCells
             End If
             mvarMdxCommand = GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext.CommonRoutines.OptimizeMdxCommand(mvarMdxCommand)
         Catch MyException As Exception
-
+            mvarMdxCommand = ""
         End Try
-        ' DialogOk is set even when the Try above exited early or threw. A caller can therefore
-        ' see DialogOk True with an empty MdxCommand.
-        mvarDialogOk = True
+        ' DialogOk is True only when a command was built; an early exit or a caught exception
+        ' leaves MdxCommand empty.
+        mvarDialogOk = (mvarMdxCommand <> "")
         Me.Hide()
     End Sub
 #End Region
@@ -797,12 +798,12 @@ Public Class DialogIsolateCells
     End Sub
     ''' <summary>
     ''' KeyPreview is set in the constructor, so these keys reach the form before the focused
-    ''' control. Enter runs the OK handler on either page, whether or not ButtonOk is enabled.
+    ''' control. Enter runs the OK handler only while ButtonOk is enabled.
     ''' </summary>
     Private Sub OnMeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case True
             Case e.KeyCode = Keys.Enter
-                Call OnButtonOkClick(Nothing, EventArgs.Empty)
+                If ButtonOk.Enabled = True Then Call OnButtonOkClick(Nothing, EventArgs.Empty)
             Case e.KeyCode = Keys.Escape
                 Call OnButtonCancelClick(Nothing, EventArgs.Empty)
             Case e.KeyCode = Keys.F1
