@@ -940,7 +940,7 @@ Public Class DialogAnalysisIsolateMembers
                 PrepareRowMdx(Me.TreeViewControl.Nodes(0), CurrentMdxFilter)
             End If
 
-            If (CurrentMdxFilter <> "") Then
+            If (CurrentMdxFilter <> "") AndAlso (DrillRowHeirarchySet <> "") Then
                 DrillRowHeirarchySet = "FILTER (|" & DrillRowHeirarchySet & "|," & CurrentMdxFilter & "|)|"
             End If
 
@@ -1016,20 +1016,23 @@ Public Class DialogAnalysisIsolateMembers
             End If
 
             mvarMdxCommand = mvarMdxCommand & "ON AXIS(0)|"
-            mvarMdxCommand = mvarMdxCommand & ",|"
 
-            If (Me.QueryTableResult.IsNonEmptyDefinedOnRow = True) Then
-                mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
+            If (DrillRowHeirarchySet <> "") Then
+                mvarMdxCommand = mvarMdxCommand & ",|"
+
+                If (Me.QueryTableResult.IsNonEmptyDefinedOnRow = True) Then
+                    mvarMdxCommand = mvarMdxCommand & "NON EMPTY|"
+                End If
+
+                mvarMdxCommand = mvarMdxCommand & DrillRowHeirarchySet & "|"
+
+                If (DrillDimensionPropertiesHeirarchySet <> "") Then
+                    mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
+                    mvarMdxCommand = mvarMdxCommand & DrillDimensionPropertiesHeirarchySet & "|"
+                End If
+
+                mvarMdxCommand = mvarMdxCommand & "ON AXIS(1)|"
             End If
-
-            mvarMdxCommand = mvarMdxCommand & DrillRowHeirarchySet & "|"
-
-            If (DrillDimensionPropertiesHeirarchySet <> "") Then
-                mvarMdxCommand = mvarMdxCommand & "DIMENSION PROPERTIES|"
-                mvarMdxCommand = mvarMdxCommand & DrillDimensionPropertiesHeirarchySet & "|"
-            End If
-
-            mvarMdxCommand = mvarMdxCommand & "ON AXIS(1)|"
             mvarMdxCommand = mvarMdxCommand & "FROM|"
             mvarMdxCommand = mvarMdxCommand & Me.QueryTableResult.CubeName & "|"
 
