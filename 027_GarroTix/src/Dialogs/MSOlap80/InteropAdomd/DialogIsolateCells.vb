@@ -108,6 +108,7 @@ Public Class DialogIsolateCells
         myIcon = New System.Drawing.Icon(myIconStream)
         GarroTix.Common.AlphaImagelist.AddFromImage(myIcon, ImageList32)
         myIcon.Dispose()
+        myIconStream.Dispose()
         PanelTop.Image = ImageList32.Images(0)
     End Sub
     ''' <summary>
