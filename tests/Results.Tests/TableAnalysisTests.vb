@@ -167,4 +167,46 @@ Partial Public Class ResultTableTests
         Assert.Equal(100000.0, CDbl(MyMaximum.Value))
     End Sub
 
+    ''' <summary>
+    ''' An Amount rule stays when the exceptions dialog is opened again, its OK refused (a message
+    ''' box) for a maximum below the minimum and the dialog then cancelled (the refused OK had
+    ''' already switched every rule off).
+    ''' </summary>
+    <Fact>
+    Public Sub ExceptionRule_RefusedOkThenCancelKeepsTheRule()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(ProductsByRegion), MyCellSet)
+        Dim MyAmount As QueryMeasure = MyTable.QueryTableResult.QueryMeasures.Cast(Of QueryMeasure)().First()
+        MyAmount.IsExceptionDefined = True
+        MyAmount.MinimumValue = 1000
+        MyAmount.MaximumValue = 100000
+        Dim MyBoxes As Integer = 0
+        Dim MyAnswered As Boolean = False
+        Dim MyBoxAnswer As New Timer With {.Interval = 100}
+        Dim CloseBoxes As Action = Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToArray()
+                                           MyBoxes += 1
+                                           f.Close()
+                                       Next
+                                   End Sub
+        AddHandler MyBoxAnswer.Tick, Sub() CloseBoxes()
+        MyBoxAnswer.Start()
+        Try
+            Answering(Sub(f)
+                          If Not TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogDefineExceptions Then CloseBoxes() : Return
+                          If MyAnswered Then Return
+                          MyAnswered = True
+                          CType(f.Controls.Find("C1FlexSubstitutionList", True)(0), C1.Win.C1FlexGrid.C1FlexGrid).Row = 1
+                          f.GetType().GetMethod("CheckValues", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
+                          f.Controls.Find("C1MaximumValue", True)(0).Text = "10"
+                          CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                          CType(f.Controls.Find("ButtonCancel", True)(0), Button).PerformClick()
+                      End Sub, Sub() MyTable.ExecuteExceptions())
+        Finally
+            MyBoxAnswer.Stop()
+        End Try
+        Assert.Equal(1, MyBoxes)
+        Assert.True(MyAmount.IsExceptionDefined)
+    End Sub
+
 End Class
