@@ -133,6 +133,9 @@ Partial Class FormOlapFunctionSelector
 
             With Me.GridMembers
 
+                .Clear()
+                .Styles.Clear()
+
                 stlFixedRow = .Styles.Add("FixedRow")
                 stlFixedRow.Font = New Font(.Font, FontStyle.Regular)
                 stlFixedRow.BackColor = Color.DarkBlue
@@ -160,9 +163,6 @@ Partial Class FormOlapFunctionSelector
                 .Cols.Count = 0
                 .Cols.Fixed = 0
 
-
-                .Clear()
-                .Styles.Clear()
 
                 .Styles.EmptyArea.BackColor = Color.LightSteelBlue
 
