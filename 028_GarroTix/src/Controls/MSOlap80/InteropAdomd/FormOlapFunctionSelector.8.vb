@@ -179,8 +179,8 @@ Partial Public Class FormOlapFunctionSelector
                                 'Skip
                             Else
                                 ' Every member is looked up in the cube. If any lookup throws, the
-                                ' Catch discards the whole parameter, so none is added for this
-                                ' function.
+                                ' Catch shows the error and discards the whole parameter, so none
+                                ' is added for this function.
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss)) 'Get member object from uniquename
                                 mvarHier = mvarMember.HierarchyUniqueName 'Hierarchy of the member
 
@@ -212,6 +212,7 @@ Partial Public Class FormOlapFunctionSelector
                         mvarParserFunction.FunctionParameters.Add(mvarFilter) 'Add filter to ParameterFunction
 
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                     End Try
 
@@ -406,7 +407,7 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss))
                                 mvarHier = mvarMember.HierarchyUniqueName
 
-                                If ss = arrMembers.Length - 1 Then
+                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
                                 Else
@@ -427,6 +428,7 @@ Partial Public Class FormOlapFunctionSelector
                         mvarParserFunction.FunctionParameters.Add(mvarTopSet)
 
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                         Dim mvarTemp As String
                         mvarTemp = ""
@@ -505,7 +507,7 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss))
                                 mvarHier = mvarMember.HierarchyUniqueName
 
-                                If ss = arrMembers.Length - 1 Then
+                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
                                 Else
@@ -525,6 +527,7 @@ Partial Public Class FormOlapFunctionSelector
                         mvarParserFunction.FunctionParameters.Add(mvarExist)
 
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                         Dim mvarTemp As String
                         mvarTemp = ""
