@@ -397,11 +397,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                         strTemp = member.HierarchyUniqueName
 
-                                        ' The last-entry test uses the array position, not the
-                                        ' last non-empty entry. So " OR " and "|" are dropped only
-                                        ' when the final split entry is non-empty, and the member
-                                        ' text must not end with "|".
-                                        If i = ParameterMembers_Array.Length - 1 Then
+                                        ' " OR " and "|" are dropped after the last non-empty
+                                        ' entry, so a trailing "|" adds no OR before ")".
+                                        If i = ParameterMembers_Array.Length - 1 OrElse String.Join("", ParameterMembers_Array, i + 1, ParameterMembers_Array.Length - i - 1) = "" Then
                                             strTemp_Array = strTemp_Array & strTemp & ".Currentmember IS " & ParameterMembers_Array(i) & vbNewLine
                                             ParameterMembers_string = ParameterMembers_string & member.Caption
                                         Else
@@ -498,7 +496,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                         strTemp = member.HierarchyUniqueName
 
-                                        If i = ParameterMembers_Array.Length - 1 Then
+                                        If i = ParameterMembers_Array.Length - 1 OrElse String.Join("", ParameterMembers_Array, i + 1, ParameterMembers_Array.Length - i - 1) = "" Then
                                             strTemp_Array = strTemp_Array & strTemp & ".Currentmember IS " & ParameterMembers_Array(i) & vbNewLine
                                             ParameterMembers_string = ParameterMembers_string & member.Caption
                                         Else
