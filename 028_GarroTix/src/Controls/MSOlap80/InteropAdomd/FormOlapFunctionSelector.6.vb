@@ -139,8 +139,8 @@ Partial Public Class FormOlapFunctionSelector
 
 
                 If theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNot Then
-                    ' If any lookup or string step throws, no parameter is added, so the function
-                    ' ends up with an empty parameter list.
+                    ' If any lookup or string step throws, the error is shown and no parameter is
+                    ' added, so the function ends up with an empty parameter list.
                     Try
                         Dim membersStr As String = ""
                         Dim hierarchyUniquename As String = ""
@@ -161,7 +161,7 @@ Partial Public Class FormOlapFunctionSelector
                             Else
                                 theMember = mvarCube.MemberFromUniqueName(memebers(k))
                                 hierarchyUniquename = theMember.HierarchyUniqueName
-                                If k = memebers.Length - 1 Then
+                                If k = memebers.Length - 1 OrElse String.Join("", memebers, k + 1, memebers.Length - k - 1) = "" Then
                                     membersStr = membersStr & hierarchyUniquename & ".Currentmember IS " & memebers(k) & vbNewLine
                                     valuesStr = valuesStr & theMember.Caption
                                 Else
@@ -179,6 +179,7 @@ Partial Public Class FormOlapFunctionSelector
                         theParam.ParameterValueNumeric = GetFunctionValue()
                         mvarParserFunction.FunctionParameters.Add(theParam)
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                     End Try
                 ElseIf theParam.ParameterOperator = Parser.ParserParameterOperator.OperatorNotIsEmpty Then
@@ -330,7 +331,7 @@ Partial Public Class FormOlapFunctionSelector
                             Else
                                 theMember = mvarCube.MemberFromUniqueName(memebers(k))
                                 hierarchyUniquename = theMember.HierarchyUniqueName
-                                If k = memebers.Length - 1 Then
+                                If k = memebers.Length - 1 OrElse String.Join("", memebers, k + 1, memebers.Length - k - 1) = "" Then
                                     membersStr = membersStr & hierarchyUniquename & ".Currentmember IS " & memebers(k) & vbNewLine
                                     valuesStr = valuesStr & theMember.Caption
                                 Else
@@ -346,6 +347,7 @@ Partial Public Class FormOlapFunctionSelector
                         theParam.ParameterValueNumeric = GetFunctionValue()
                         mvarParserFunction.FunctionParameters.Add(theParam)
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Dim membersStr As String = ""
                     End Try
                 Else
