@@ -399,9 +399,10 @@ Partial Public Class FrmFindRepository
                 Me.lstResult.Clear()
                 Me.lstResult.HeaderStyle = ColumnHeaderStyle.None
             End If
-            Me.lstResult.EndUpdate()
         Catch ex As Exception
             Orion.Utility.E(ex)
+        Finally
+            Me.lstResult.EndUpdate()
         End Try
         ' This runs even after an error, so a unique-name filter applies to one search only.
         CheckUniqueName = False
