@@ -282,9 +282,10 @@ Public Class FrmFindEditor
                 Me.lstResult.Clear()
                 Me.lstResult.HeaderStyle = Windows.Forms.ColumnHeaderStyle.None
             End If
-            Me.lstResult.EndUpdate()
         Catch ex As Exception
 
+        Finally
+            Me.lstResult.EndUpdate()
         End Try
 
     End Sub
