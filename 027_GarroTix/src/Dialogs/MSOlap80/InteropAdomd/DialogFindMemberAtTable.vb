@@ -411,10 +411,10 @@ Partial Public Class DialogFindMemberAtTable
                 lstResult.Items(0).Selected = True
             End If
 
-            Me.lstResult.EndUpdate()
-
         Catch ex As Exception
             GarroTix.Orion.Utility.E(ex)
+        Finally
+            Me.lstResult.EndUpdate()
         End Try
 
         ' Runs even when the search fails, so CheckUniqueName is false after every Find.
