@@ -271,4 +271,19 @@ Public Class QueryDesignerTests
         Dim MyReopened As New QueryDesigner(MyDesigner.Solution, MyDesigner.ItemFile)
         Assert.Equal(35, MyReopened.Show3DElevation)
     End Sub
+
+    ''' <summary>
+    ''' The function dialog opened on a saved set function (here Hierarchize), as the designer's
+    ''' Edit opens it, shows that function: the value and options step put TopCount over it.
+    ''' </summary>
+    <Fact>
+    Public Sub FunctionDialog_OpenedOnASavedHierarchizeShowsIt()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyFunction As New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserFunction
+        MyFunction.FunctionItemName = "Hierarchize - Sales"
+        Using MyDialog As New GarroTix.Controls.MSOlap80.InteropAdomd.FormOlapFunctionSelector(MyDesigner.Cube, MyFunction, Nothing)
+            Dim MyCombo As ComboBox = CType(MyDialog.Controls.Find("ComboBoxFunction", True)(0), ComboBox)
+            Assert.StartsWith("Hierarchize", CStr(MyCombo.SelectedItem))
+        End Using
+    End Sub
 End Class
