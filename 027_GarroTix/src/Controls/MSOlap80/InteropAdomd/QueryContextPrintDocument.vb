@@ -861,6 +861,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 Dim bm As Bitmap = New Bitmap(hW, hH)
                                 Dim newg As Graphics = Graphics.FromImage(bm)
                                 MGRend.Render(newg, MyRect)
+                                newg.Dispose()
+                                bm.Dispose()
                             End If
                             MyGridControl.SetCellImage(hCurRow, hCurCol, MGRend.BufferedImage)
                         End If
