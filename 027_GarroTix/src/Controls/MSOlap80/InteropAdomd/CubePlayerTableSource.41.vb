@@ -104,7 +104,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     newCRowSetUn = GetSetUniqueName(newCRowSetUn, qtr)
                                     If newCRowSetUn = "" Then Return mdx
                                     CProwSetCreatedName = newCRowSetUn
-                                    CProwSetCreated = True
                                     ' Pieces are joined with "|" as separators. The single quotes
                                     ' wrap the row set expression, giving SET name AS ' rows '.
                                     newCRowSetExpr = newCRowSetExpr + "SET|"
@@ -261,7 +260,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     newCRowSetUn = GetSetUniqueName(newCRowSetUn, qtr)
                                     If newCRowSetUn = "" Then Return mdx
                                     CProwSetCreatedName = newCRowSetUn
-                                    CProwSetCreated = True
                                     newCRowSetExpr = newCRowSetExpr + "SET|"
                                     newCRowSetExpr = newCRowSetExpr + newCRowSetUn + "|"
                                     newCRowSetExpr = newCRowSetExpr + "AS|"
@@ -499,6 +497,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     mvarQueryInternalBase.ItemUniqueName = OperationItemString
                     mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.MEASURE_SUM_CALCULATIONS_BOTTOM & "(" & mvarQueryInternalBase.ShortName & ")"
                 End If
+                If newSetRow <> "" Then CProwSetCreated = True
                 If newMDX <> "" Then
                     Return newMDX
                 End If
