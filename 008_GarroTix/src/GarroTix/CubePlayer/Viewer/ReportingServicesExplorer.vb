@@ -1132,6 +1132,7 @@ Cleanup:
                                 MyEmptyResultForm.CellValue = MyResultValue
                                 MyEmptyResultForm.ShowDialog(Me)
                                 MyEmptyResultForm.Close()
+                                MyEmptyResultForm.Dispose()
                                 MyEmptyResultForm = Nothing
                                 Me.Refresh()
                                 FormMain.MainForm.SetPanelStatus("")
@@ -1421,6 +1422,7 @@ Cleanup:
                                 MyEmptyResultForm.CellValue = MyResultValue
                                 MyEmptyResultForm.ShowDialog(Me)
                                 MyEmptyResultForm.Close()
+                                MyEmptyResultForm.Dispose()
                                 MyEmptyResultForm = Nothing
                                 Me.Refresh()
                                 FormMain.MainForm.SetPanelStatus("")
@@ -1695,6 +1697,7 @@ Cleanup:
                                 MyEmptyResultForm.CellValue = MyResultValue
                                 MyEmptyResultForm.ShowDialog(Me)
                                 MyEmptyResultForm.Close()
+                                MyEmptyResultForm.Dispose()
                                 MyEmptyResultForm = Nothing
                                 Me.Refresh()
                                 FormMain.MainForm.SetPanelStatus("")
