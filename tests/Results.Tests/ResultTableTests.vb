@@ -405,4 +405,19 @@ Partial Public Class ResultTableTests
         Assert.True(MyError Is Nothing, MyAxis)
         Assert.Equal(1 + MyCellSet.Axes(0).Positions.Count, MyPivotSet.Axes(0).Positions.Count)
     End Sub
+
+    ''' <summary>
+    ''' The printed table's information block (as the subtotals window prints it): its captions
+    ''' are bold, and the document's own style, which its values and the rest of the document
+    ''' take, stays as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintedTableInfo_LeavesTheDocumentStyleAsItWas()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        Using MyDocument As New QueryContextPrintDocument()
+            MyDocument.InsertQueryTableResultInfo(MyTable.QueryTableResult)
+            Assert.False(MyDocument.Style.Font.Bold)
+        End Using
+    End Sub
 End Class
