@@ -59,8 +59,8 @@ Partial Public Class QueryContextTableProperty
         mvarIQueryGridSyle.IQueryTableStyle.QueryTableResultsMode = result.QueryTableResultsMode
         mvarIQueryGridSyle.IQueryTableStyle.QueryTableRowHeaderStyle = result.QueryTableRowHeaderStyle
         mvarIQueryGridSyle.IQueryTableStyle.QuerySubtotalStyle = result.QuerySubtotalStyle
-        ' Any exception below is caught and discarded. The style values copied above stay in
-        ' place, but the remaining steps are skipped, including re-enabling the apply button.
+        ' Any exception below is caught and its message shown. The style values copied above stay
+        ' in place, but the remaining steps are skipped, including re-enabling the apply button.
         Try
             With mvarIQueryGridSyle.GridQueryControl
                 ' Repainting stays suspended until EndUpdate, so the many style changes and the
@@ -172,6 +172,7 @@ Partial Public Class QueryContextTableProperty
             ' The apply button is turned back on only after a successful import and repaint.
             LabelApplyHeader.Enabled = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
