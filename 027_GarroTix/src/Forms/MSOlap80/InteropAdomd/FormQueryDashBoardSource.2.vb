@@ -88,9 +88,7 @@ Partial Public Class FormQueryDashBoardSource
                                     If MyDesigner.ItemName.Equals(MyDashBoardSource.QueryDashBoardPanel.ItemName) = False Then
 
                                         Dim MyError As VirtualErrorInfoBase = Nothing
-                                        MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyDesigner.ItemName, MyError, False)
-
-                                        mvarIsPanelNameChanged = True
+                                        If MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyDesigner.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                                     End If
                                 End If
 
@@ -211,9 +209,7 @@ Partial Public Class FormQueryDashBoardSource
                                     If MyQueryHistory.ItemName.Equals(MyDashBoardSource.QueryDashBoardPanel.ItemName) = False Then
 
                                         Dim MyError As VirtualErrorInfoBase = Nothing
-                                        MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyQueryHistory.ItemName, MyError, False)
-
-                                        mvarIsPanelNameChanged = True
+                                        If MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyQueryHistory.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                                     End If
                                 End If
 
@@ -265,9 +261,7 @@ Partial Public Class FormQueryDashBoardSource
                             If MyStaticReport.ItemName.Equals(MyDashBoardSource.QueryDashBoardPanel.ItemName) = False Then
 
                                 Dim MyError As VirtualErrorInfoBase = Nothing
-                                MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyStaticReport.ItemName, MyError, False)
-
-                                mvarIsPanelNameChanged = True
+                                If MyDashBoardSource.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyDashBoardSource.QueryDashBoardPanel, MyStaticReport.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                             End If
                         End If
 
@@ -339,9 +333,11 @@ Partial Public Class FormQueryDashBoardSource
     ''' <returns>Ritorna il primo pannello disponibile in Custom Report.</returns>
     Protected Overridable Function GetQueryStaticReportPanel(ByVal MyItem As QueryStaticReport) As QueryStaticReportPanel
         ' This returns one panel of the report: the only one when there is a single panel,
-        ' otherwise the first panel of the first group.
+        ' otherwise the first panel of the first group, or the first panel found when that group
+        ' is empty.
         Dim MyCount As Integer
         Dim MyPanel As QueryStaticReportPanel = Nothing
+        Dim MyFirstPanel As QueryStaticReportPanel = Nothing
 
         If MyItem Is Nothing = True Then Return MyPanel
 
@@ -351,6 +347,7 @@ Partial Public Class FormQueryDashBoardSource
                 If MyGroup.QueryStaticReportPanels Is Nothing = False Then
                     If MyGroup.QueryStaticReportPanels.Count > 0 Then
                         For Each MyPanel In MyGroup.QueryStaticReportPanels
+                            If MyFirstPanel Is Nothing Then MyFirstPanel = MyPanel
                             MyCount += 1
                         Next
                     End If
@@ -371,13 +368,15 @@ Partial Public Class FormQueryDashBoardSource
                 If MyItem Is Nothing = True Then
                     Return Nothing
                 End If
-                If MyItem.QueryStaticReportGroups(0) Is Nothing = False Then
+                If MyItem.QueryStaticReportGroups(0) Is Nothing = False AndAlso MyItem.QueryStaticReportGroups(0).QueryStaticReportPanels Is Nothing = False AndAlso MyItem.QueryStaticReportGroups(0).QueryStaticReportPanels.Count > 0 Then
 
                     If MyItem.QueryStaticReportGroups(0).QueryStaticReportPanels(0) Is Nothing = False Then
 
                         Return MyItem.QueryStaticReportGroups(0).QueryStaticReportPanels(0)
 
                     End If
+                Else
+                    Return MyFirstPanel
                 End If
 
         End Select
