@@ -139,8 +139,8 @@ Partial Public Class FormQueryDashBoardSource
                         If mvarQueryDashBoard.LinkedParameters IsNot Nothing Then
                             If mvarQueryDashBoard.LinkedParameters.Count > 0 Then
                                 HasParameters = True
-                                ' Linked parameters take over completely, and a failure here
-                                ' does not fall back to the use-as-filter pass.
+                                ' Linked parameters take over completely; as in ExecuteQuery,
+                                ' a failure here is reported and the use-as-filter pass runs.
                                 ExecuteLinkedParameters(Rules)
                                 '' DO NOTHING ELSE
                                 Exit Sub
@@ -149,7 +149,8 @@ Partial Public Class FormQueryDashBoardSource
                     End If
 
                 Catch ex As Exception
-
+                    Orion.Utility.E(ex)
+                    HasParameters = False
                 End Try
 
                 If HasParameters = False Then
