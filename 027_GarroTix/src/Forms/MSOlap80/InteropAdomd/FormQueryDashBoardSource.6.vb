@@ -272,7 +272,7 @@ Namespace Forms.MSOlap80.InteropAdomd
             Dim mySource As CubePlayerDashboardDataSource
             Dim strCustomerID As String = ""
 
-            Dim objPrintDocumentLineStyle As C1.C1Preview.Style = MyPrintDocument.Style
+            Dim objPrintDocumentLineStyle As C1.C1Preview.Style = MyPrintDocument.Style.Children.Add()
 
             Dim blnHasEffected As Boolean
             Dim MyList As New Microsoft.VisualBasic.Collection
@@ -284,18 +284,18 @@ Namespace Forms.MSOlap80.InteropAdomd
             If MainPanelGroup.SmartPanelGroups Is Nothing Then Exit Sub
             If MainPanelGroup.SmartPanelGroups.Count <= 0 Then Exit Sub
 
-            ' The document style is set to 16 pt bold before any content is rendered.
+            ' The heading style, a child of the document style, is set to 16 pt bold.
             objPrintDocumentLineStyle.Font = New Font(objPrintDocumentLineStyle.Font.FontFamily, 16.0, FontStyle.Bold)
 
             Try
 
                 With MyPrintDocument
 
-                    ' ---- SetDocumentInfo . 
-                    SetDocumentInfo(.DocumentInfo)
-
                     ' ---- Backup Main Layout handle to restore later . 
                     dockCache = MainPanelGroup.Dock
+
+                    ' ---- SetDocumentInfo . 
+                    SetDocumentInfo(.DocumentInfo)
 
                     ' Dock must be None for the explicit Left/Top/Width/Height below to take
                     ' effect; the Finally block restores the cached value.
@@ -388,7 +388,7 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                                 ' Heading is "group.panel. title", e.g. the third panel of the
                                 ' second group prints as "2.3. " followed by its title text.
-                                .RenderBlockText(nPanelCounter.ToString & "." & nSourceCounter.ToString & ". " & mySource.SHTitle.Text)
+                                .RenderBlockText(nPanelCounter.ToString & "." & nSourceCounter.ToString & ". " & mySource.SHTitle.Text, objPrintDocumentLineStyle)
                                 .RenderBlockText(" ")
 
                                 If Not mySource.QueryTableResult Is Nothing Then
