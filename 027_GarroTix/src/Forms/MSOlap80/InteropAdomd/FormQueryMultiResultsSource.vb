@@ -445,7 +445,8 @@ Namespace Forms.MSOlap80.InteropAdomd
             If MainPanelGroup.SmartPanelGroups Is Nothing Then Exit Sub
             If MainPanelGroup.SmartPanelGroups.Count <= 0 Then Exit Sub
 
-            With MyPrintDocument.Style
+            Dim myHeadingStyle As C1.C1Preview.Style = MyPrintDocument.Style.Children.Add()
+            With myHeadingStyle
                 ' Panel headings use this 16-point bold font, which is passed explicitly to
                 ' RenderBlockText.
                 .Font = New System.Drawing.Font(.Font.FontFamily, 16, FontStyle.Bold)
@@ -518,7 +519,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                                             ' no controls or of another type, so the numbers can
                                             ' have gaps. For example, "2.3. Sales" is the third
                                             ' panel slot of the second group.
-                                            .RenderBlockText(ctr.ToString + "." + ctr3.ToString + ". " + CType(myDashBoardSource.SHTitle, SuperComponent).Text, MyPrintDocument.Style)
+                                            .RenderBlockText(ctr.ToString + "." + ctr3.ToString + ". " + CType(myDashBoardSource.SHTitle, SuperComponent).Text, myHeadingStyle)
                                             .RenderBlockText(" ")
                                             If Not myDashBoardSource.QueryTableResult Is Nothing Then
                                                 ' The query details of each panel are followed by a
