@@ -616,7 +616,7 @@ Namespace Forms.MSOlap80.InteropAdomd
             If MainPanelGroup.SmartPanelGroups Is Nothing Then Exit Sub
             If MainPanelGroup.SmartPanelGroups.Count <= 0 Then Exit Sub
 
-            Dim myDockStyle As DockStyle = DockStyle.None
+            Dim myDockStyle As DockStyle = Me.MainPanelGroup.Dock
             Dim myFirstPanel As Boolean
             Dim mySmartPanel As SmartPanel
             Dim mySmartPanelViewer As SmartPanelViewer
