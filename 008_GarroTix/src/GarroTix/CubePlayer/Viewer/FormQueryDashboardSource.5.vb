@@ -214,14 +214,13 @@ Namespace GarroTix.CubePlayer.Viewer
                                 ' own item name.
                                 If MyUseParentName Then
                                     If MyItem.QueryStaticReport IsNot Nothing Then
-                                        MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.QueryStaticReport.ItemName, MyError, False)
+                                        If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.QueryStaticReport.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                                     Else
-                                        MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False)
+                                        If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                                     End If
                                 Else
-                                    MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False)
+                                    If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                                 End If
-                                mvarIsPanelNameChanged = True
                             End If
                         End If
 
@@ -326,8 +325,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard IsNot Nothing Then
                             If MyPanel.ItemName.Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
                                 Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-                                MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyPanel.ItemName, MyError, False)
-                                mvarIsPanelNameChanged = True
+                                If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyPanel.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
                             End If
                         End If
                         OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
@@ -367,8 +365,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
             If MyItem.ItemName.Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
                 Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-                MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False)
-                mvarIsPanelNameChanged = True
+                If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
             End If
             OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
             ' The measure styles of the current result are blanked before the new query is pasted.

@@ -31,8 +31,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     If Not oCCPV.QueryDashBoardPanel Is Nothing Then
                         If Not (oCCPV.QueryDashBoardPanel.QueryDashBoard Is Nothing) Then
                             If Not MyItem.ItemName.Equals(oCCPV.QueryDashBoardPanel.ItemName) Then
-                                oCCPV.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(oCCPV.QueryDashBoardPanel, MyItem.ItemName, Nothing, False)
-                                Me.mvarIsPanelNameChanged = True
+                                If oCCPV.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(oCCPV.QueryDashBoardPanel, MyItem.ItemName, Nothing, False) Then Me.mvarIsPanelNameChanged = True
                             End If
                         End If
                         ' If the query is already open in a window and has no parameters, its
