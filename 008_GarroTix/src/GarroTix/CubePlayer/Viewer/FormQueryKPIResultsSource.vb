@@ -111,7 +111,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                     'set a default text 
                     If .PageSettingsExtended.IncludeObjectProperties Then
-                        Dim s As C1.C1Preview.Style = MyPrintDocument.Style
+                        Dim s As C1.C1Preview.Style = MyPrintDocument.Style.Children.Add()
                         s.Font = New System.Drawing.Font(s.Font.FontFamily, 16, FontStyle.Bold)
                         ' Tag must hold an SP2_CON.KPIs here, otherwise the cast throws and the
                         ' error is shown in a message box.
