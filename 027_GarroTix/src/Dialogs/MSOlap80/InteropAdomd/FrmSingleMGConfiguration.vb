@@ -685,7 +685,7 @@ Public Class FrmSingleMGConfiguration
             ' The min and max colours are written only with min/max dots on, the colour option
             ' ticked, and at least one colour other than white. When written, both are always
             ' written together.
-            If Me.CheckBoxMinMax.Checked AndAlso (Me.TextBoxMin.BackColor <> Color.White Or Me.TextBoxMax.BackColor <> Color.White) Then
+            If Me.CheckBoxMinMax.Checked AndAlso (Me.TextBoxMin.BackColor.ToArgb <> Color.White.ToArgb Or Me.TextBoxMax.BackColor.ToArgb <> Color.White.ToArgb) Then
 
                 Me.mvarConfigString += "MinMaxDefinition=TRUE;"
 
