@@ -795,19 +795,19 @@ Public Class DialogPopupAddRemoveMembers
     End Sub
 
     ''' <summary>
-    ''' On a measure level, a mouse check on a measure is copied to every node of the same measure,
+    ''' On a measure level, a mouse or key check on a measure is copied to every node of the same measure,
     ''' for example one listed in both a default and a user group.
     ''' </summary>
     Private Sub OnTreeviewAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) _
     Handles TreeViewControl.AfterCheck
         ' mvarFirstPass is raised around each copied assignment so those changes don't re-enter
-        ' this handler. The ByMouse test below also filters them, because checks set in code
+        ' this handler. The ByMouse and ByKeyboard test below also filters them, because checks set in code
         ' arrive with a different action.
         If mvarFirstPass Then Return
         If mvarLevel Is Nothing Then Return
         If mvarLevel.IsMeasureLevel = False Then Return
         mvarSelectedMeasure = Nothing
-        If e.Action = TreeViewAction.ByMouse Then
+        If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
             If e.Node Is Nothing Then Return
             If e.Node.Tag Is Nothing Then Return
             If Not e.Node.Tag.GetType Is GetType(Server.Measure) Then Return
