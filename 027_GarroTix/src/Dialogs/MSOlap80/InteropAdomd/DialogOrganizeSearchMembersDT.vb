@@ -289,14 +289,15 @@ Public Class DialogOrganizeSearchMembersDT
             Index = ListViewControl.SelectedItems(0).Index
             ListViewControl.BeginUpdate()
             ' After the removal, inserting at Index - 1 or Index + 1 gives the swap. With A, B, C
-            ' and B moved down, removing B leaves A, C, and inserting at 2 gives A, C, B.
+            ' and B moved down, removing B leaves A, C, and inserting at 2 gives A, C, B. The
+            ' first and last rows stay in place when moved past the end.
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If MoveUp Then
-                ListViewControl.Items.Insert(Index - 1, CType(IndexItem, ListViewItem))
-                ItemIndex = Index - 1
+                ListViewControl.Items.Insert(System.Math.Max(Index - 1, 0), CType(IndexItem, ListViewItem))
+                ItemIndex = System.Math.Max(Index - 1, 0)
             Else
-                ListViewControl.Items.Insert(Index + 1, CType(IndexItem, ListViewItem))
-                ItemIndex = Index + 1
+                ListViewControl.Items.Insert(System.Math.Min(Index + 1, ListViewControl.Items.Count), CType(IndexItem, ListViewItem))
+                ItemIndex = System.Math.Min(Index + 1, ListViewControl.Items.Count - 1)
             End If
 
             ListViewControl.Items(ItemIndex).Selected = True
