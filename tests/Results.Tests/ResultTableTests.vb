@@ -420,4 +420,28 @@ Partial Public Class ResultTableTests
             Assert.False(MyDocument.Style.Font.Bold)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Organize Members of three regions: a lower row ticked and Check All leave Move Up on, the
+    ''' top row is then selected from the keyboard and Move Up pressed: every row stays in the list.
+    ''' </summary>
+    <Fact>
+    Public Sub OrganizeMembers_MoveUpOnTheTopRow_KeepsEveryRow()
+        Dim MyCube As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube = NewEditor(CategoriesByMeasures).Cube
+        Dim MyMembers As IList = {"North", "South", "East"}.Select(Function(n) MyCube.MemberFromUniqueName("[Region].[Region].&[" & n & "]")).ToList()
+        Dim MyDialog As New GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogOrganizeSearchMembers(CType(MyMembers(0), GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).Heirarchy, MyMembers)
+        MyDialog.Show()
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(MyDialog, {EventArgs.Empty})
+        Dim MyList As ListView = CType(MyDialog.Controls.Find("ListViewControl", True)(0), ListView)
+        Dim MyTools As ToolStrip = CType(MyDialog.Controls.Find("ToolStripGeneral", True)(0), ToolStrip)
+        Dim MyRows As String() = MyList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+        MyList.Items(1).Checked = True
+        MyTools.Items("TSCheckAll").PerformClick()
+        Assert.True(MyTools.Items("TSMoveUp").Enabled)
+        MyList.SelectedItems.Clear()
+        MyList.Items(0).Selected = True
+        MyTools.Items("TSMoveUp").PerformClick()
+        Assert.Equal(MyRows, MyList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+        MyDialog.Close()
+    End Sub
 End Class
