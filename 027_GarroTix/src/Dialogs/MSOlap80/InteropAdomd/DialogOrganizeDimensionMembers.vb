@@ -237,9 +237,8 @@ Public Class DialogOrganizeDimensionMembers
 
     ''' <summary>
     ''' Removes the selected item and inserts its clone one place higher or lower. With A,B,C and B
-    ''' selected (index 1), moving up gives B,A,C and selects index 0. This relies on the move
-    ''' buttons being enabled only when index &gt; 0 (up) or index &lt; Count - 1 (down); otherwise
-    ''' Insert gets an index out of range.
+    ''' selected (index 1), moving up gives B,A,C and selects index 0. The first row moved up and
+    ''' the last row moved down stay where they are.
     ''' </summary>
     Private Sub MoveUpDown(ByVal MoveUp As Boolean)
         Dim ItemToMove As Object
@@ -256,11 +255,11 @@ Public Class DialogOrganizeDimensionMembers
             MyIndex = ListViewControl.SelectedItems(0).Index
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If (MoveUp = True) Then
-                ListViewControl.Items.Insert(MyIndex - 1, CType(ItemToMove, ListViewItem))
-                FinalIndex = MyIndex - 1
+                ListViewControl.Items.Insert(System.Math.Max(MyIndex - 1, 0), CType(ItemToMove, ListViewItem))
+                FinalIndex = System.Math.Max(MyIndex - 1, 0)
             Else
-                ListViewControl.Items.Insert(MyIndex + 1, CType(ItemToMove, ListViewItem))
-                FinalIndex = MyIndex + 1
+                ListViewControl.Items.Insert(System.Math.Min(MyIndex + 1, ListViewControl.Items.Count), CType(ItemToMove, ListViewItem))
+                FinalIndex = System.Math.Min(MyIndex + 1, ListViewControl.Items.Count - 1)
             End If
             Me.ListViewControl.EndUpdate()
         End If
