@@ -435,7 +435,7 @@ Public Class DialogPopupAddMeasures : Inherits GarroTix.Forms.FormBase.DialogPop
     End Sub
 
     ''' <summary>
-    ''' A measure can appear in more than one node, so a mouse click sets every node with the same
+    ''' A measure can appear in more than one node, so a mouse or key check sets every node with the same
     ''' UniqueName to the clicked state.
     ''' </summary>
     Private Sub OnTreeviewAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewControl.AfterCheck
@@ -447,8 +447,8 @@ Public Class DialogPopupAddMeasures : Inherits GarroTix.Forms.FormBase.DialogPop
             Exit Sub
         End If
         mvarUniqueName = ""
-        ' Only mouse clicks are mirrored; keyboard toggles change just the focused node.
-        If e.Action = TreeViewAction.ByMouse Then
+        ' Only mouse and keyboard toggles are mirrored; checks set in code change just that node.
+        If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
             If e.Node Is Nothing Then
                 Exit Sub
             End If
