@@ -423,9 +423,9 @@ Public Class DialogPopupSelectMeasures
             Exit Sub
         End If
         Me.mvarUniqueName = ""
-        ' Only mouse clicks are mirrored. A keyboard toggle or a programmatic change affects just
-        ' that node.
-        If e.Action = TreeViewAction.ByMouse Then
+        ' Only mouse and keyboard toggles are mirrored. A programmatic change affects just that
+        ' node.
+        If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
             If e.Node Is Nothing Then
                 Exit Sub
             End If
