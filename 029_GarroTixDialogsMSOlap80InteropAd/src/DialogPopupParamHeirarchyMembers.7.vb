@@ -306,7 +306,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         mvarIsNodeChecked = False
         If mvarHierarchy Is Nothing Then Exit Sub
         If mvarHierarchy.IsMeasureHierarchy Then
-            If e.Action = TreeViewAction.ByMouse Then
+            If e.Action = TreeViewAction.ByMouse OrElse e.Action = TreeViewAction.ByKeyboard Then
                 ' Ignores the AfterCheck events raised when this handler sets Checked itself
                 ' below.
                 If mvarFirstPass Then Exit Sub
