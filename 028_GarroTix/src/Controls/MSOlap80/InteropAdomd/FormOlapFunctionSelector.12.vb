@@ -50,9 +50,9 @@ Partial Public Class FormOlapFunctionSelector
             itemname = Replace(itemname, ".ALLMEMBERS", "")
             itemname = Replace(itemname, ".Members", "", 1, -1, CompareMethod.Text)
             itemname = Replace(itemname, ".MEMBERS", "")
-            ' If no level is found, reading Name throws. The outer Try then stops the loop, and
-            ' the items after this one are not added.
+            ' A level the cube lacks adds no row, and the items after it are still added.
             CurrentLevel = Me.Cube.LevelFromUniqueName(itemname)
+            If CurrentLevel Is Nothing Then Continue For
             .Rows.Count += 1
             ' Column 0 shows the row index and column 1 the caption. UserData keeps the object
             ' itself, which is what the hierarchy check reads.
