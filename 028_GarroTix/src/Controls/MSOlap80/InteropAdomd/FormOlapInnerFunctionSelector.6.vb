@@ -755,6 +755,7 @@ Partial Public Class FormOlapInnerFunctionSelector
                 End Try
                 Dim distributing As String = ""
                 If FunctionType = "10" Then
+                    ParamC.ParameterValueNumeric = 100
                     distributing = "Hierarchize" & vbNewLine & "(" & vbNewLine & "{" & vbNewLine & "Filter" & vbNewLine & "(" & vbNewLine
                 Else
                     If IsItExtendedDefinition = True Then
