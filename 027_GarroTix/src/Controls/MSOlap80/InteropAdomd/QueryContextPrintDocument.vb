@@ -100,6 +100,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             If Not String.IsNullOrEmpty(mvarPageSettingsExtended.FooterText) Then
                 Me.SetPageFooter()
             Else
+                fBottomLine = 0
+                footerHeight = 0
                 PageLayouts.Default.PageFooter = Nothing
             End If
 
@@ -687,7 +689,8 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim hCoors As New Collection
             Dim ficiCol As String
             Dim Item As Integer = 3
-            Dim hFont As Style = MyBase.Style
+            Dim hFont As Style = (New RenderText()).Style
+            hFont.AssignNonInheritedFrom(hFontArea)
             hFont.Font = New Font(MyBase.Style.Font.FontFamily, 10, FontStyle.Bold)
 
             Dim t As New RenderTable(Me)
@@ -1192,7 +1195,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     hcurRow = hcurRow + 1
                     Continue While
                 End If
-                If hcurRow = startingRowIndex Then
+                If i = 0 Then
                     previousRowCellValue = CStr(printableGrid(hcurRow, columnIndex))
                     mergedRange = printableGrid.GetCellRange(hcurRow, columnIndex, hcurRow, columnIndex)
                 Else
