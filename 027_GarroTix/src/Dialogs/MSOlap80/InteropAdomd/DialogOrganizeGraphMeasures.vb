@@ -268,19 +268,18 @@ Public Class DialogOrganizeGraphMeasures
         mvarSelectedListItem = Nothing
 
         If ListViewControl.SelectedItems.Count = 1 Then
-            ' The item is cloned, removed, and the clone is reinserted. CurrentIndex - 1 is never
-            ' negative only because TSMoveUp is enabled just when Index > 0. Likewise, TSMoveDown
-            ' is enabled only when Index < Count - 1.
+            ' The item is cloned, removed, and the clone is reinserted. The first row moved up and
+            ' the last row moved down stay where they are.
             CurrentItem = ListViewControl.SelectedItems(0).Clone
             CurrentIndex = ListViewControl.SelectedItems(0).Index
             ListViewControl.BeginUpdate()
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If MoveUp Then
-                ListViewControl.Items.Insert(CurrentIndex - 1, CType(CurrentItem, ListViewItem))
-                NewIndex = CurrentIndex - 1
+                ListViewControl.Items.Insert(System.Math.Max(CurrentIndex - 1, 0), CType(CurrentItem, ListViewItem))
+                NewIndex = System.Math.Max(CurrentIndex - 1, 0)
             Else
-                ListViewControl.Items.Insert(CurrentIndex + 1, CType(CurrentItem, ListViewItem))
-                NewIndex = CurrentIndex + 1
+                ListViewControl.Items.Insert(System.Math.Min(CurrentIndex + 1, ListViewControl.Items.Count), CType(CurrentItem, ListViewItem))
+                NewIndex = System.Math.Min(CurrentIndex + 1, ListViewControl.Items.Count - 1)
             End If
             ListViewControl.Items(NewIndex).Selected = True
             ListViewControl.EndUpdate()
