@@ -162,9 +162,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 End If
                             Else
-                                ' This branch prepends the collected expressions to the original
-                                ' command without checking whether any were collected.
-                                myNewQueryWithMembers = "WITH" & "|" & WithMdxtmp & "|"
+                                ' This branch prepends the collected expressions, if any, to the
+                                ' original command.
+                                If WithMdxtmp <> "" Then myNewQueryWithMembers = "WITH" & "|" & WithMdxtmp & "|"
                                 myNewQueryWithMembers &= MyMdxcommand
                                 myNewQueryWithMembers = CommonRoutines.OptimizeMdxCommand(myNewQueryWithMembers)
                                 mvarQueryTableResult = New Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(mvarCurrentCube, myNewQueryWithMembers, False)
@@ -303,7 +303,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                             End If
                         Else
-                            myNewQueryWithMembers = "WITH" & "|" & WithMdxtmp & "|"
+                            If WithMdxtmp <> "" Then myNewQueryWithMembers = "WITH" & "|" & WithMdxtmp & "|"
                             myNewQueryWithMembers &= MyMdxcommand
                             myNewQueryWithMembers = CommonRoutines.OptimizeMdxCommand(myNewQueryWithMembers)
                             mvarQueryTableResult = New Connectors.MSOlap80.AdomdInterop.QueryContext.QueryTableResult(mvarCurrentCube, myNewQueryWithMembers, False)
