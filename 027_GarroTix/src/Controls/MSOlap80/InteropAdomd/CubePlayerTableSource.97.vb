@@ -1347,12 +1347,12 @@ stopYourself:
                                 MenuPasteMember.DropDownItems.Clear()
                                 MenuPasteMember.Tag = Nothing
                                 OnPropertyChanged(CubePlayerBaseSource.PropertyEnum.menuPasteMember, MenuPasteMember)
-                                MenuPasteMember.Enabled = MenuPasteMember.DropDownItems.Count > 0
                                 If Not ExternalClipboardEmpty Then
                                     tmpMenuItem = New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0067_PASTE_FROM_EXTERNAL_CLIPBOARD, ImageList16Olap.Images(33), New System.EventHandler(AddressOf OnPasteFromClipboard))
                                     tmpMenuItem.Tag = theMember
                                     MenuPasteMember.DropDownItems.Add(tmpMenuItem)
                                 End If
+                                MenuPasteMember.Enabled = MenuPasteMember.DropDownItems.Count > 0
                             End If
 
                             menuAddRemoveMembers.Tag = theMember
