@@ -250,7 +250,7 @@ Namespace Controls.MSOlap80.InteropAdomd
   End Sub
 
   ''' <summary>
-  ''' Exceptions are discarded. If hiding throws, the hidden-column settings are not saved.
+  ''' An exception is shown in a message. If hiding throws, the hidden-column settings are not saved.
   ''' </summary>
   Public Sub OnHideColumn(ByVal sender As Object, ByVal e As System.EventArgs)
    Dim sMeasureHierarchyName As String = ""
@@ -268,6 +268,7 @@ Namespace Controls.MSOlap80.InteropAdomd
     IQueryTableStyle.SetValue("DoWeHaveHidenColsList", QueryStaticResult.DoWeHaveHidenColsList)
 
    Catch ex As Exception
+    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
    End Try
   End Sub
   Public Sub OnUnHideColumn(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -294,6 +295,7 @@ Namespace Controls.MSOlap80.InteropAdomd
      QueryStaticResult.DoWeHaveHidenColsList = False
     End If
    Catch ex As Exception
+    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
    End Try
   End Sub
   Public Sub OnUnHideAllColumns(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -312,6 +314,7 @@ Namespace Controls.MSOlap80.InteropAdomd
     IQueryTableStyle.SetValue("HidenColsList", QueryStaticResult.HidenColsList)
     IQueryTableStyle.SetValue("DoWeHaveHidenColsList", False)
    Catch ex As Exception
+    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
    End Try
   End Sub
 
