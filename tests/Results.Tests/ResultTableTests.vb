@@ -169,6 +169,25 @@ Partial Public Class ResultTableTests
         Assert.Equal(0, New QueryEditor(MyEditor.Solution, MyEditor.ItemFile).QueryHistories.Count)
     End Sub
 
+    ''' <summary>
+    ''' The results window's Undo to a step it has not revisited yet hands the step's query to the
+    ''' table without a history entry (OnReExecuteMeasures1): the table runs it.
+    ''' </summary>
+    <Fact>
+    Public Sub ReExecuteWithoutAHistoryEntry_RunsTheStepsQuery()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(CategoriesByMeasures), MyCellSet)
+        MyTable.OnReExecuteMeasures1(CategoriesByMeasures.Replace(", [Measures].[Quantity]", ""))
+        Dim MyWait As Stopwatch = Stopwatch.StartNew()
+        Do While (MyTable.CPAsynQuery Is Nothing OrElse MyTable.CPAsynQuery.IsBusy OrElse MyTable.GridQueryResults.Cols.Count <> 2) AndAlso MyWait.Elapsed.TotalSeconds < 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Assert.Equal(New Integer() {4, 2}, New Integer() {grid.Rows.Count, grid.Cols.Count})
+        Assert.Equal("Amount", Text(grid, 0, 1))
+    End Sub
+
     ''' <summary>The table's Change Axes command runs the query again with rows and columns exchanged.</summary>
     <Fact>
     Public Sub ChangeAxes_ExchangesRowsAndColumns()
