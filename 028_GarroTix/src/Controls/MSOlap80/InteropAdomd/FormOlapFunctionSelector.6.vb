@@ -151,7 +151,7 @@ Partial Public Class FormOlapFunctionSelector
                         uniqueNameStr = Me.ParameterMembersExpression
                         ' ParameterMembersExpression holds member unique names separated by "|".
                         ' Empty entries are skipped without adding text or captions.
-                        Dim memebers() As String = uniqueNameStr.Split("|"c)
+                        Dim memebers() As String = uniqueNameStr.TrimEnd("|"c).Split("|"c)
                         ' For two members [x] and [y] this builds "NOT ( <h>.Currentmember IS [x]
                         ' OR <h>.Currentmember IS [y] )" across several lines, where <h> is each
                         ' member's own hierarchy unique name.
@@ -161,7 +161,7 @@ Partial Public Class FormOlapFunctionSelector
                             Else
                                 theMember = mvarCube.MemberFromUniqueName(memebers(k))
                                 hierarchyUniquename = theMember.HierarchyUniqueName
-                                If k = memebers.Length - 1 OrElse String.Join("", memebers, k + 1, memebers.Length - k - 1) = "" Then
+                                If k = memebers.Length - 1 Then
                                     membersStr = membersStr & hierarchyUniquename & ".Currentmember IS " & memebers(k) & vbNewLine
                                     valuesStr = valuesStr & theMember.Caption
                                 Else
@@ -324,14 +324,14 @@ Partial Public Class FormOlapFunctionSelector
                         Dim valuesStr As String = ""
                         Dim theMember As Server.Member
                         uniqueNameStr = Me.ParameterMembersExpression
-                        Dim memebers() As String = uniqueNameStr.Split("|"c)
+                        Dim memebers() As String = uniqueNameStr.TrimEnd("|"c).Split("|"c)
                         membersStr = membersStr & vbNewLine & "NOT " & vbNewLine & "( " & vbNewLine
                         For k = 0 To memebers.Length - 1
                             If memebers(k) Is Nothing Or memebers(k) = "" Then
                             Else
                                 theMember = mvarCube.MemberFromUniqueName(memebers(k))
                                 hierarchyUniquename = theMember.HierarchyUniqueName
-                                If k = memebers.Length - 1 OrElse String.Join("", memebers, k + 1, memebers.Length - k - 1) = "" Then
+                                If k = memebers.Length - 1 Then
                                     membersStr = membersStr & hierarchyUniquename & ".Currentmember IS " & memebers(k) & vbNewLine
                                     valuesStr = valuesStr & theMember.Caption
                                 Else

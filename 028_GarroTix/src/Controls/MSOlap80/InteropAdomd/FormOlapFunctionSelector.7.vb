@@ -380,7 +380,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 Dim ParameterMembers_array_string As String = ""
                                 Dim ParameterMembers_string As String = ""
                                 ParameterMembers_array_string = Me.ParameterMembersExpression
-                                Dim ParameterMembers_Array() As String = ParameterMembers_array_string.Split("|")
+                                Dim ParameterMembers_Array() As String = ParameterMembers_array_string.TrimEnd("|"c).Split("|")
 
                                 ' NOT IN is written as a negated OR chain, one test per member
                                 ' against its own hierarchy's CurrentMember. For example, members
@@ -397,9 +397,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                         strTemp = member.HierarchyUniqueName
 
-                                        ' " OR " and "|" are dropped after the last non-empty
-                                        ' entry, so a trailing "|" adds no OR before ")".
-                                        If i = ParameterMembers_Array.Length - 1 OrElse String.Join("", ParameterMembers_Array, i + 1, ParameterMembers_Array.Length - i - 1) = "" Then
+                                        ' A trailing "|" is trimmed before the split, so the
+                                        ' last entry is the last member and no OR comes before ")".
+                                        If i = ParameterMembers_Array.Length - 1 Then
                                             strTemp_Array = strTemp_Array & strTemp & ".Currentmember IS " & ParameterMembers_Array(i) & vbNewLine
                                             ParameterMembers_string = ParameterMembers_string & member.Caption
                                         Else
@@ -486,7 +486,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 Dim ParameterMembers_array_string As String = ""
                                 Dim ParameterMembers_string As String = ""
                                 ParameterMembers_array_string = Me.ParameterMembersExpression
-                                Dim ParameterMembers_Array() As String = ParameterMembers_array_string.Split("|")
+                                Dim ParameterMembers_Array() As String = ParameterMembers_array_string.TrimEnd("|"c).Split("|")
 
                                 strTemp_Array = strTemp_Array & vbNewLine & "NOT " & vbNewLine & "( " & vbNewLine
 
@@ -496,7 +496,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                         strTemp = member.HierarchyUniqueName
 
-                                        If i = ParameterMembers_Array.Length - 1 OrElse String.Join("", ParameterMembers_Array, i + 1, ParameterMembers_Array.Length - i - 1) = "" Then
+                                        If i = ParameterMembers_Array.Length - 1 Then
                                             strTemp_Array = strTemp_Array & strTemp & ".Currentmember IS " & ParameterMembers_Array(i) & vbNewLine
                                             ParameterMembers_string = ParameterMembers_string & member.Caption
                                         Else

@@ -167,7 +167,7 @@ Partial Public Class FormOlapFunctionSelector
 
                         ' Members arrive joined by "|". Empty segments from a doubled or trailing
                         ' pipe are skipped.
-                        arrMembers = arr.Split("|"c) 'Split ParameterMembersExpression to its members 
+                        arrMembers = arr.TrimEnd("|"c).Split("|"c) 'Split ParameterMembersExpression to its members 
 
                         ' Each member becomes "Hierarchy.Currentmember IS Member", joined by OR
                         ' inside "NOT ( ... )". Example: "[A].[x]|[A].[y]" gives "NOT ( [A].[x
@@ -184,9 +184,9 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss)) 'Get member object from uniquename
                                 mvarHier = mvarMember.HierarchyUniqueName 'Hierarchy of the member
 
-                                ' No OR is added after the last non-empty member, so a trailing
-                                ' "|" leaves no OR before the closing bracket.
-                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then 'If member is the last one
+                                ' A trailing "|" is trimmed before the split, so no OR is added
+                                ' before the closing bracket.
+                                If ss = arrMembers.Length - 1 Then 'If member is the last one
 
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
@@ -397,7 +397,7 @@ Partial Public Class FormOlapFunctionSelector
                         arr = ""
                         supp = ""
                         arr = ParameterMembersExpression
-                        arrMembers = arr.Split("|"c)
+                        arrMembers = arr.TrimEnd("|"c).Split("|"c)
                         ss1 = ss1 & vbCrLf & "NOT " & vbCrLf & "( " & vbCrLf
 
                         For ss = 0 To arrMembers.Length - 1
@@ -407,7 +407,7 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss))
                                 mvarHier = mvarMember.HierarchyUniqueName
 
-                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then
+                                If ss = arrMembers.Length - 1 Then
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
                                 Else
@@ -497,7 +497,7 @@ Partial Public Class FormOlapFunctionSelector
                         arr = ""
                         supp = ""
                         arr = ParameterMembersExpression
-                        arrMembers = arr.Split("|"c)
+                        arrMembers = arr.TrimEnd("|"c).Split("|"c)
                         ss1 = ss1 & vbCrLf & "NOT " & vbCrLf & "( " & vbCrLf
 
                         For ss = 0 To arrMembers.Length - 1
@@ -507,7 +507,7 @@ Partial Public Class FormOlapFunctionSelector
                                 mvarMember = mvarCube.MemberFromUniqueName(arrMembers(ss))
                                 mvarHier = mvarMember.HierarchyUniqueName
 
-                                If ss = arrMembers.Length - 1 OrElse String.Join("", arrMembers, ss + 1, arrMembers.Length - ss - 1) = "" Then
+                                If ss = arrMembers.Length - 1 Then
                                     ss1 = ss1 & mvarHier & ".Currentmember IS " & arrMembers(ss) & vbCrLf
                                     supp = supp & mvarMember.Caption
                                 Else
