@@ -255,11 +255,11 @@ Public Class DialogOrganizeDimensionMembers
             MyIndex = ListViewControl.SelectedItems(0).Index
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If (MoveUp = True) Then
-                ListViewControl.Items.Insert(System.Math.Max(MyIndex - 1, 0), CType(ItemToMove, ListViewItem))
                 FinalIndex = System.Math.Max(MyIndex - 1, 0)
+                ListViewControl.Items.Insert(FinalIndex, CType(ItemToMove, ListViewItem))
             Else
-                ListViewControl.Items.Insert(System.Math.Min(MyIndex + 1, ListViewControl.Items.Count), CType(ItemToMove, ListViewItem))
-                FinalIndex = System.Math.Min(MyIndex + 1, ListViewControl.Items.Count - 1)
+                FinalIndex = System.Math.Min(MyIndex + 1, ListViewControl.Items.Count)
+                ListViewControl.Items.Insert(FinalIndex, CType(ItemToMove, ListViewItem))
             End If
             Me.ListViewControl.EndUpdate()
         End If

@@ -363,11 +363,11 @@ Public Class DialogOrganizeDimensionMembers_SetGroups
             MyItemIndex = Me.ListViewControl.SelectedItems(0).Index
             Me.ListViewControl.Items.Remove(Me.ListViewControl.SelectedItems(0))
             If (MoveUp) Then
-                Me.ListViewControl.Items.Insert(System.Math.Max(MyItemIndex - 1, 0), CType(MyNewItem, ListViewItem))
                 MyNewItemIndex = System.Math.Max(MyItemIndex - 1, 0)
+                Me.ListViewControl.Items.Insert(MyNewItemIndex, CType(MyNewItem, ListViewItem))
             Else
-                Me.ListViewControl.Items.Insert(System.Math.Min(MyItemIndex + 1, Me.ListViewControl.Items.Count), CType(MyNewItem, ListViewItem))
-                MyNewItemIndex = System.Math.Min(MyItemIndex + 1, Me.ListViewControl.Items.Count - 1)
+                MyNewItemIndex = System.Math.Min(MyItemIndex + 1, Me.ListViewControl.Items.Count)
+                Me.ListViewControl.Items.Insert(MyNewItemIndex, CType(MyNewItem, ListViewItem))
             End If
             Me.ListViewControl.EndUpdate()
         End If

@@ -329,11 +329,11 @@ InvokeCall:
       ItemIndex = Me.ListViewControl.SelectedItems(0).Index
       Me.ListViewControl.Items.Remove(Me.ListViewControl.SelectedItems(0))
       If MoveUp Then
-        Me.ListViewControl.Items.Insert(System.Math.Max(ItemIndex - 1, 0), CType(IPItem, System.Windows.Forms.ListViewItem))
         NewIndex = System.Math.Max(ItemIndex - 1, 0)
+        Me.ListViewControl.Items.Insert(NewIndex, CType(IPItem, System.Windows.Forms.ListViewItem))
       Else
-        Me.ListViewControl.Items.Insert(System.Math.Min(ItemIndex + 1, Me.ListViewControl.Items.Count), CType(IPItem, System.Windows.Forms.ListViewItem))
-        NewIndex = System.Math.Min(ItemIndex + 1, Me.ListViewControl.Items.Count - 1)
+        NewIndex = System.Math.Min(ItemIndex + 1, Me.ListViewControl.Items.Count)
+        Me.ListViewControl.Items.Insert(NewIndex, CType(IPItem, System.Windows.Forms.ListViewItem))
       End If
       Me.ListViewControl.EndUpdate()
     End If

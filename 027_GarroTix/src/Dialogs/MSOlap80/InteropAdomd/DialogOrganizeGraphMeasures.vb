@@ -275,11 +275,11 @@ Public Class DialogOrganizeGraphMeasures
             ListViewControl.BeginUpdate()
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If MoveUp Then
-                ListViewControl.Items.Insert(System.Math.Max(CurrentIndex - 1, 0), CType(CurrentItem, ListViewItem))
                 NewIndex = System.Math.Max(CurrentIndex - 1, 0)
+                ListViewControl.Items.Insert(NewIndex, CType(CurrentItem, ListViewItem))
             Else
-                ListViewControl.Items.Insert(System.Math.Min(CurrentIndex + 1, ListViewControl.Items.Count), CType(CurrentItem, ListViewItem))
-                NewIndex = System.Math.Min(CurrentIndex + 1, ListViewControl.Items.Count - 1)
+                NewIndex = System.Math.Min(CurrentIndex + 1, ListViewControl.Items.Count)
+                ListViewControl.Items.Insert(NewIndex, CType(CurrentItem, ListViewItem))
             End If
             ListViewControl.Items(NewIndex).Selected = True
             ListViewControl.EndUpdate()

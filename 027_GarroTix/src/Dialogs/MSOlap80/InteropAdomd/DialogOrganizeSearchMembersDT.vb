@@ -293,11 +293,11 @@ Public Class DialogOrganizeSearchMembersDT
             ' first and last rows stay in place when moved past the end.
             ListViewControl.Items.Remove(ListViewControl.SelectedItems(0))
             If MoveUp Then
-                ListViewControl.Items.Insert(System.Math.Max(Index - 1, 0), CType(IndexItem, ListViewItem))
                 ItemIndex = System.Math.Max(Index - 1, 0)
+                ListViewControl.Items.Insert(ItemIndex, CType(IndexItem, ListViewItem))
             Else
-                ListViewControl.Items.Insert(System.Math.Min(Index + 1, ListViewControl.Items.Count), CType(IndexItem, ListViewItem))
-                ItemIndex = System.Math.Min(Index + 1, ListViewControl.Items.Count - 1)
+                ItemIndex = System.Math.Min(Index + 1, ListViewControl.Items.Count)
+                ListViewControl.Items.Insert(ItemIndex, CType(IndexItem, ListViewItem))
             End If
 
             ListViewControl.Items(ItemIndex).Selected = True
