@@ -322,11 +322,13 @@ Partial Public Class QueryDesignerDataSource
         ' Operations numbered below 10 require a first operand.
         If MathOperation < 10 AndAlso M_1 Is Nothing Then Exit Sub
 
-        CreateMathMeasure.SimpleCalculationMeasure1 = M_1.UniqueName
-        CreateMathMeasure.SimpleCalculationMeasure1withexpression = M_1.MemberExpression
-        CreateMathMeasure.SimpleCalculationMeasure1withexpressionAll = M_1.ExtractRelatedWithExpression()
+        If M_1 IsNot Nothing Then
+            CreateMathMeasure.SimpleCalculationMeasure1 = M_1.UniqueName
+            CreateMathMeasure.SimpleCalculationMeasure1withexpression = M_1.MemberExpression
+            CreateMathMeasure.SimpleCalculationMeasure1withexpressionAll = M_1.ExtractRelatedWithExpression()
 
-        CreateMathMeasure.SimpleCalculationMeasure2 = M_1.Caption
+            CreateMathMeasure.SimpleCalculationMeasure2 = M_1.Caption
+        End If
 
         CreateMathMeasure.FormatString = myFormatString
         CreateMathMeasure.SolveOrder = mySolverOrder
@@ -343,9 +345,11 @@ Partial Public Class QueryDesignerDataSource
         newMeasure2.Caption = CreateMathMeasure.Caption
         newMeasure2.MemberCaption = CreateMathMeasure.MemberCaption
         newMeasure2.UniqueName = CreateMathMeasure.UniqueName
-        newMeasure2.SimpleCalculationMeasure1 = M_1.UniqueName
-        newMeasure2.SimpleCalculationMeasure1withexpression = M_1.WithMemberExpression
-        newMeasure2.SimpleCalculationMeasure1withexpressionAll = M_1.ExtractRelatedWithExpression()
+        If M_1 IsNot Nothing Then
+            newMeasure2.SimpleCalculationMeasure1 = M_1.UniqueName
+            newMeasure2.SimpleCalculationMeasure1withexpression = M_1.WithMemberExpression
+            newMeasure2.SimpleCalculationMeasure1withexpressionAll = M_1.ExtractRelatedWithExpression()
+        End If
 
         newMeasure2.FormatString = myFormatString
         newMeasure2.SolveOrder = mySolverOrder
