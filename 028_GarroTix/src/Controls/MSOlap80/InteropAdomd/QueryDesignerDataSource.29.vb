@@ -56,6 +56,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' result; otherwise measureName stays empty and the check below exits.
                 If dlg.DialogOk Then
                     measureName = dlg.MeasureName
+                    captionDefault = measureName
                     folder2 = folder2default
                     iOperation = dlg.Operation
                     formatString = dlg.myFormatString
@@ -96,7 +97,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 results.Items.Add(lvi2)
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
         End Sub
