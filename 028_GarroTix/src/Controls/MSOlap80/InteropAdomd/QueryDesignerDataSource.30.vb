@@ -802,7 +802,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                     ' A format string only has an effect once cell properties are in use. When
                     ' they are off, the user is asked whether to switch them on.
                     If Not MojFormatstring = "" Then
-                        If CPParentForm.IsUseCell_Properties = False Then
+                        If CPParentForm IsNot Nothing AndAlso CPParentForm.IsUseCell_Properties = False Then
                             If Windows.Forms.MessageBox.Show(My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER _
                                 & "." & vbCrLf & My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER_1 & vbCrLf _
                                  & My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER_2 _
@@ -811,7 +811,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                                 Dim f As Form = Me.FindForm
                                 ' The container is reached seven parents up from this control.
-                                Dim CubePlayerCntr As Form = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent
+                                Dim CntrWalk As Control = Me
+                                For i As Integer = 1 To 7
+                                    If CntrWalk Is Nothing Then Exit For
+                                    CntrWalk = CntrWalk.Parent
+                                Next
+                                Dim CubePlayerCntr As Form = TryCast(CntrWalk, Form)
                                 ' Leaving here also skips adding the new item to the list.
                                 If CubePlayerCntr Is Nothing Then Exit Sub
 
