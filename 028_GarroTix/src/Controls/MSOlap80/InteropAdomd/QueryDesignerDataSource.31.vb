@@ -200,7 +200,7 @@ Partial Public Class QueryDesignerDataSource
             ' No answer still stores the values.
             If MathFORMAT_STRING_BY_USER1 <> "" Then
 
-                If Not CPParentForm.IsUseCell_Properties Then
+                If CPParentForm IsNot Nothing AndAlso Not CPParentForm.IsUseCell_Properties Then
                     If MessageBox.Show(My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER & "." & vbCrLf &
                     My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER_1 & vbCrLf &
                     My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER_2 & "." & vbCrLf & vbCrLf &
@@ -265,12 +265,12 @@ Partial Public Class QueryDesignerDataSource
 
             ListViewControl.Refresh()
 
-            ' This is raised only after the member was updated. Any earlier exception is swallowed
-            ' by the outer Catch, so no ItemModified is reported.
+            ' This is raised only after the member was updated. Any earlier exception is reported
+            ' by the outer Catch, so no ItemModified is raised.
             RaiseEvent PropertyChanged(Me, PropertyEnum.ItemModified, Nothing)
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub
