@@ -187,7 +187,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' together. If the user answers No, the member is still created.
                 If lFormatString <> "" Then
 
-                    If Not CPParentForm.IsUseCell_Properties Then
+                    If CPParentForm IsNot Nothing AndAlso Not CPParentForm.IsUseCell_Properties Then
 
                         If MessageBox.Show(String.Concat(My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER, ".", vbCrLf, _
                                                          My.Resources.CubePlayerLocalization.Z0066_FORMAT_STRING_IN_DESIGNER_1, vbCrLf, _
@@ -271,6 +271,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
             Catch ex As Exception
+
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                GoTo FinishButton
 
             End Try
 
@@ -407,6 +410,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                     If lLCalculate Is Nothing Then
                         Exit Sub
                     End If
+
+                    lNewCPMember = CPMember.CreateCPMemberLCM(CType(lLCalculate, IHierarchy))
 
 
                     lCPMember = CheckCPmember(lNewCPMember)
@@ -601,7 +606,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             ' In Param mode the formula is stored behind a fixed prefix, for example formula "A*2"
             ' gives MathOperationType "6|||A*2".
-            If myOp = DialogMeasureCalculateSimple.OperatorEnum.Param Then
+            If myOp = DialogMeasureCalculateSimple.OperatorEnum.Param AndAlso lCPMember IsNot Nothing Then
                 lCPMember.MathOperationType = "6|||" + FormulaDefinition
             End If
 
