@@ -198,7 +198,7 @@ Partial Public Class QueryDesignerDataSource
 
                 If oCalculatedMember Is Nothing Then Exit Sub
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(Measure) Then
             Try
@@ -274,7 +274,7 @@ Partial Public Class QueryDesignerDataSource
                 If oCalculatedMember Is Nothing Then Exit Sub
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(Member) Then
             Try
@@ -333,6 +333,7 @@ Partial Public Class QueryDesignerDataSource
 
                 If oCalculatedMember Is Nothing Then Exit Sub
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(RangeMember) Then
             Dim oRangeMember As RangeMember
@@ -401,6 +402,7 @@ Partial Public Class QueryDesignerDataSource
 
                 If oCalculatedMember Is Nothing Then Exit Sub
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(TimeMember) Then
             Dim oRangeMember As TimeMember
@@ -470,6 +472,7 @@ Partial Public Class QueryDesignerDataSource
 
                 If oCalculatedMember Is Nothing Then Exit Sub
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(Level) Then
             Try
@@ -534,6 +537,7 @@ Partial Public Class QueryDesignerDataSource
 
                 If oCalculatedMember Is Nothing Then Exit Sub
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(CPLevel) Then
             Try
@@ -593,6 +597,7 @@ Partial Public Class QueryDesignerDataSource
                 If oCalculatedMember Is Nothing Then Exit Sub
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(LocalCalculatedMember) Then
             Try
@@ -660,6 +665,7 @@ Partial Public Class QueryDesignerDataSource
                 oCalculatedMember.TupleMembersUN = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName
                 oCalculatedMember.TupleWithMemberExpression = OlapElement.WithMemberExpression
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf mvarSelectedItem.GetType Is GetType(LocalCalculatedSet) Then
             Try
@@ -726,6 +732,7 @@ Partial Public Class QueryDesignerDataSource
                 oCalculatedMember.TupleMembersUN = CType(OlapElement, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.BaseObject).UniqueName
                 oCalculatedMember.TupleWithMemberExpression = OlapElement.WithMemberExpression
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
 
