@@ -84,7 +84,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 					For Each lvitm As ListViewItem In ListViewControl.SelectedItems
 						Dim lvCopyItm As New ListViewItem
 						lvCopyItm = CloneListViewItem(lvitm)
-						If lvCopyItm Is Nothing Then Continue For
+						If lvCopyItm Is Nothing OrElse lvCopyItm.Tag Is Nothing Then Continue For
 						lvClpBrdData.Items.Add(lvCopyItm)
 					Next
 					DesignerClpBrdParam = "COPY"
