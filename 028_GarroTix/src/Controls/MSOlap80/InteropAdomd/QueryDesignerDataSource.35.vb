@@ -36,8 +36,10 @@ Namespace Controls.MSOlap80.InteropAdomd
             ElseIf myOperator = vbCrLf & "- |" Then
                 myOption = Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember.CPOption.rsDimensionsTreeOperatorMinus
             End If
-            ' The Catch is empty, so an exception leaves MyMDXx and WithMDXx partly built and
-            ' still returns myNewCPmember as it stands.
+            ' On an exception, MyMDXx and WithMDXx are put back as they were and the exception is
+            ' passed on to the caller.
+            Dim myOldMDXx As String = MyMDXx
+            Dim myOldWithMDXx As String = WithMDXx
             Try
                 ' MyMDXx is restarted on every call, but WithMDXx is not, so its definitions build
                 ' up across calls.
@@ -187,6 +189,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                     WithMDXx = WithMDXx.Substring(0, WithMDXx.Length - 2)
                 End If
             Catch ex As Exception
+                MyMDXx = myOldMDXx
+                WithMDXx = myOldWithMDXx
+                Throw
             End Try
 
             Return myNewCPmember
