@@ -203,10 +203,10 @@ Partial Public Class QueryDesignerDataSource
                         CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathBaseMemberUniqueName = myCPmember.UniqueName
                         CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathBaseMemberWithExpression = myCPmember.WithMemberExpression
 
-                        ' The added fields here are taken from myChildCPMember itself.
-                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberCaption = myChildCPMember.Caption
-                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberUniqueName = myChildCPMember.UniqueName
-                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberWithExpression = myChildCPMember.WithMemberExpression
+                        ' The added fields here are taken from myCPmemberAggregate, as for a range.
+                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberCaption = myCPmemberAggregate.Caption
+                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberUniqueName = myCPmemberAggregate.UniqueName
+                        CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberWithExpression = myCPmemberAggregate.WithMemberExpression
 
                         myCPmember = newCPmember
 
@@ -278,6 +278,8 @@ Partial Public Class QueryDesignerDataSource
                             CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberCaption = DirectCast(lviItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).Caption
                             CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberUniqueName = DirectCast(lviItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).UniqueName
                             CType(newCPmember, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).MathAddedMemberWithExpression = DirectCast(lviItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember).WithMemberExpression
+
+                            myCPmember = newCPmember
 
                         End If
 
