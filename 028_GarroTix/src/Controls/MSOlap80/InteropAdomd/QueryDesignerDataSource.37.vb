@@ -117,7 +117,7 @@ Partial Public Class QueryDesignerDataSource
                         Dim MyMemberName As String = CheckAndReturnWithName("")
                         ' The set is collapsed into one named aggregate member so it can be used
                         ' where a single member is expected.
-                        Dim MyTestMemberMDX As String = "| MEMBER | " & mymember.TupleMembersUN & ".[" & MyMemberName & "]" & "| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & mymember.TupleMembersUN & vbCrLf & ")'| |"
+                        Dim MyTestMemberMDX As String = "| MEMBER | " & mymember.Heirarchy.UniqueName & ".[" & MyMemberName & "]" & "| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & mymember.TupleMembersUN & vbCrLf & ")'| |"
                         WithMDXx &= MyTestMemberMDX & " |"
                         MyMDXx &= "[" & MyMemberName & "]" & myOperator
                         If mymember.WithMemberExpression <> "" Then
@@ -127,7 +127,7 @@ Partial Public Class QueryDesignerDataSource
                     Case item.Tag.GetType Is GetType(AdomdServer.NamedSet)
                         mymember = AdomdServer.CPMember.CreateCPSet(CType(item.Tag, AdomdServer.NamedSet), IsAllMember, Nothing)
                         Dim MyMemberName As String = CheckAndReturnWithName("")
-                        Dim MyTestMemberMDX As String = "| MEMBER | " & mymember.TupleMembersUN & ".[" & MyMemberName & "]" & "| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & mymember.TupleMembersUN & vbCrLf & ")'| |"
+                        Dim MyTestMemberMDX As String = "| MEMBER | " & mymember.Heirarchy.UniqueName & ".[" & MyMemberName & "]" & "| AS | '|Aggregate" & vbCrLf & "(" & vbCrLf & mymember.TupleMembersUN & vbCrLf & ")'| |"
                         WithMDXx &= MyTestMemberMDX & " |"
                         MyMDXx &= "[" & MyMemberName & "]" & myOperator
                         If mymember.WithMemberExpression <> "" Then
@@ -139,7 +139,7 @@ Partial Public Class QueryDesignerDataSource
             ' example, "{" & "[a]" & op & "[b]" & op becomes "{" & "[a]" & op & "[b]". Any
             ' exception, such as a selected item with no Tag, leaves MyMDXx and WithMDXx as far as
             ' they were built.
-            MyMDXx = MyMDXx.Substring(0, MyMDXx.Length - 3)
+            If MyMDXx.Length > myfunctionStart.Length Then MyMDXx = MyMDXx.Substring(0, MyMDXx.Length - 3)
             MyMDXx &= myFunctionEnd
             ' Drops the final " |" separator, for example "X |Y |" becomes "X |Y". A value of
             ' three characters or fewer is left unchanged.
