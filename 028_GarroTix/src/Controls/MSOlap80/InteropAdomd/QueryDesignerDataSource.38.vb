@@ -23,8 +23,10 @@ Namespace Controls.MSOlap80.InteropAdomd
             Else
                 MDXItem = ".Members"
             End If
-            ' With no handler in the Catch, an exception (such as an item whose Tag is Nothing or
-            ' a failed cast) ends the loop silently. Whatever was appended before it is kept.
+            ' An exception (such as an item whose Tag is Nothing or a failed cast) ends the loop,
+            ' puts MyMDXx and WithMDXx back to their values before the loop and is thrown again.
+            Dim StartMDXx As String = MyMDXx
+            Dim StartWithMDXx As String = WithMDXx
             Try
                 For Each Item In Me.ListViewControl.SelectedItems
                     ' The types are compared exactly, so a subclass of a listed type, or any other
@@ -112,6 +114,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                     End Select
                 Next
             Catch ex As Exception
+                MyMDXx = StartMDXx
+                WithMDXx = StartWithMDXx
+                Throw
             End Try
         End Sub
         
