@@ -215,7 +215,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member))) Then
@@ -297,13 +298,15 @@ Namespace Controls.MSOlap80.InteropAdomd
               CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
             Catch ex As Exception
-
+              CloneNewCPMember = Nothing
+              System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
           End If
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember))) Then
@@ -390,7 +393,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember))) Then
@@ -472,7 +476,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy))) Then
@@ -547,7 +552,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)) Then
@@ -621,7 +627,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel)) Then
@@ -700,7 +707,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember))) Then
@@ -778,7 +786,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet))) Then
@@ -861,7 +870,8 @@ Namespace Controls.MSOlap80.InteropAdomd
           CloneNewCPMember.TupleWithMemberExpression = CType(ObjLocalCalcSet, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet).WithMemberExpression
 
         Catch ex As Exception
-
+          CloneNewCPMember = Nothing
+          System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
       ElseIf (HType = (mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet))) Then
