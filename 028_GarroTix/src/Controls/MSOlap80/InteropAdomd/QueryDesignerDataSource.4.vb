@@ -43,10 +43,11 @@ Namespace Controls.MSOlap80.InteropAdomd
                 ' file-name prefix for sources not handled below.
                 Dim DBFname As String = Replace(Server.DisplayName, "\", ".", , , CompareMethod.Binary)
 
-                ' Leaving here for http/https sources also skips the DateFormats load and the
-                ' title-click and resize handlers below, so DateFormats stays Nothing for these
-                ' sources.
+                ' Leaving here for http/https sources skips the DateFormats file, so DateFormats
+                ' stays Nothing. The title-click and resize handlers are still attached.
                 If (DBFname.ToLower.StartsWith("http:") Or DBFname.ToLower.StartsWith("https:")) Then
+                    AddHandler SHTitle.Click, AddressOf Me.KlikNaLabel
+                    AddHandler ListViewControl.Resize, AddressOf Me.ListViewControl_Resize
                     Exit Sub
                 End If
                 ' Definitions live under Documents\GarroTix.CubePlayer\DTF, one file per server,
@@ -159,8 +160,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                 DateFormats = DateFormatDefinition.Load(DBFname, Database.Name, Cube.Name)
                 If DateFormats Is Nothing Then DateFormats = New DateFormatDefinition(DBFname, Database.Name, Cube.Name)
 
-                ' These handlers are attached last. An exception anywhere above, or the http/https
-                ' early exit, leaves title clicks and resizing unhandled.
+                ' These handlers are attached last. An exception anywhere above leaves title clicks
+                ' and resizing unhandled.
                 AddHandler SHTitle.Click, AddressOf Me.KlikNaLabel
 
                 AddHandler ListViewControl.Resize, AddressOf Me.ListViewControl_Resize
@@ -428,7 +429,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 Return Nothing
             Else
                 Dim metod As Reflection.MethodInfo = parentc1.GetType().GetMethod("ExtractWithMemberExpression_Expression")
-                metod.Invoke(parentc1, New Object() {uniquename, mvarQueryDesigner.MdxCommand})
+                Return CStr(metod.Invoke(parentc1, New Object() {uniquename, mvarQueryDesigner.MdxCommand}))
             End If
         End Function
 
