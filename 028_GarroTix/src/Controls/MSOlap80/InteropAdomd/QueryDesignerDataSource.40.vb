@@ -270,6 +270,7 @@ Partial Public Class QueryDesignerDataSource
 
             End If
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -364,7 +365,7 @@ Public Sub OnToolButtonOrganizeDimensions(sender As Object, e As EventArgs) Hand
 
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -453,7 +454,7 @@ Public Sub OnToolButtonOrganizeDimensions(sender As Object, e As EventArgs) Hand
 
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub
