@@ -27,7 +27,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
     ''' <summary>
     ''' Builds a set of tuples from the arranged hierarchies, asks for a named-set group, then opens
-    ''' the named-set editor with that text. Any exception ends the command with no message, and
+    ''' the named-set editor with that text. Any exception ends the command, and
     ''' nothing is returned to the caller.
     ''' </summary>
     Friend Sub CreateTupleSetCommand(ByRef MySource As GarroTix.Forms.MSOlap80.InteropAdomd.FormQueryDesignerSource)
@@ -207,7 +207,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             End Try
             If myResultNamedSetGroup Is Nothing Then Return
 
-            Dim frmTuple As DialogNamedSetEditor
+            Dim frmTuple As DialogNamedSetEditor = Nothing
             Dim myResultTuple As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet = Nothing
             Try
                 ' The editor receives a default name built from the item name plus ".NamedSet",
@@ -239,11 +239,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                 frmTuple.Dispose()
                 frmTuple = Nothing
             Catch ex As Exception
-
+                If frmTuple IsNot Nothing Then frmTuple.Dispose()
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -573,7 +574,7 @@ KNothing:
             End Try
             If myResultNamedSetGroup Is Nothing Then Return
 
-            Dim frmTuple As DialogNamedSetEditor
+            Dim frmTuple As DialogNamedSetEditor = Nothing
             Dim myResultTuple As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet = Nothing
             Try
                 ' FormatMdxSyntax runs only on this path, after a group was chosen and just before
@@ -607,11 +608,12 @@ KNothing:
                 frmTuple.Dispose()
                 frmTuple = Nothing
             Catch ex As Exception
-
+                If frmTuple IsNot Nothing Then frmTuple.Dispose()
+                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
