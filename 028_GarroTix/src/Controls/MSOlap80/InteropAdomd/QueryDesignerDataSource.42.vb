@@ -177,9 +177,9 @@ Partial Public Class QueryDesignerDataSource
             If MyIncludeFunctionMdx Then
                 HFM = GetCPHierarchyFunctionMdx(MyHierarchy, TmpSetCode)
             End If
-            ' Braces are added only when the code does not already start with "{" and no hierarchy
-            ' function wraps it. For example, "A,|B" becomes "{|A,|B|}".
-            If InStr(TmpSetCode.Trim, "{") <> 1 AndAlso HFM = "" Then
+            ' Braces are added when no hierarchy function wraps the code and it has several items or
+            ' does not already start with "{". For example, "A,|B" becomes "{|A,|B|}".
+            If (InStr(TmpSetCode.Trim, "{") <> 1 OrElse MyArrayList.Count > 1) AndAlso HFM = "" Then
                 TmpSetCode = "{|" & TmpSetCode & "|}"
             End If
             ' A non-empty hierarchy function result replaces the joined set code entirely.
@@ -243,6 +243,7 @@ Partial Public Class QueryDesignerDataSource
             locSource = DirectCast(sender, FormQueryDesignerSource)
         Catch ex As Exception
         End Try
+        If locSource Is Nothing Then Exit Sub
 
         Dim MyTupleMembers As New CPStrings
         Dim MyTupleHierarchies As New CPStrings
@@ -353,10 +354,15 @@ Partial Public Class QueryDesignerDataSource
 
             Dim intCounter As Integer
 
+            TupleUn = ""
+            TupleH = ""
+            TupleC = ""
+            TupleMembers = New CPStrings
+            TupleHierarchies = New CPStrings
+
             If Me.ListViewControl.Items.Count <= 0 Then Exit Sub
 
-            ' These two exits come before the tuple fields are reset below, so the fields keep
-            ' whatever an earlier call left in them.
+            ' The tuple fields are reset above, so these two exits leave them empty.
             If mvarOrganizeDimensions.Count <= 0 Then Exit Sub
 
             Dim HeirarchiesString, MeasuresString As String
@@ -365,11 +371,6 @@ Partial Public Class QueryDesignerDataSource
             Dim MyArrayList As New ArrayList
 
             Dim TmpSetCode As String = ""
-            TupleUn = ""
-            TupleH = ""
-            TupleC = ""
-            TupleMembers = New CPStrings
-            TupleHierarchies = New CPStrings
             For intCounter = 0 To mvarOrganizeDimensions.Count - 1
                 Dim MyHierarchy As Heirarchy = Nothing
                 ' Names that do not resolve to a hierarchy of the cube are skipped without
