@@ -347,7 +347,6 @@ Partial Public Class QueryDesignerDataSource
                         If PF.FunctionParameters IsNot Nothing AndAlso PF.FunctionParameters.Count > 0 Then
                             If PF.FunctionParameters.Count > 0 Then
                                 str &= ", "
-                                str &= PF.FunctionParameters.Item(0).ParameterTupleExpression
                                 str &= PF.FunctionParameters.Item(0).ParameterTupleExpression & "|"
                                 Select Case PF.FunctionParameters.Count - 1
                                     Case 0
@@ -407,6 +406,7 @@ Partial Public Class QueryDesignerDataSource
 
     Public Sub SortElements(Optional ByVal sortedList As Strings.CPStrings = Nothing)
 
+        Dim updateBegun As Boolean = False
         Try
             Dim mvarHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = Nothing
             ' Sorting is skipped while a checked-state change is being handled.
@@ -430,6 +430,7 @@ Partial Public Class QueryDesignerDataSource
             Dim tempArray As New ArrayList
 
             ListViewControl.BeginUpdate()
+            updateBegun = True
 
             'SORTED LIST VEĆ SADRŽI SAMO JEDAN PUT UniqueName KORIŠTENE HIJERARHIJE, NASUPROT TOME,
             ' NA LISTVIEWCONTROL-U IMA REDUNDANTNO RAZMJEŠTENIH ITEMA PO HIJERARHIJAMA. ONAJ TKO NAĐE ELEGANTNIJE
@@ -446,7 +447,7 @@ Partial Public Class QueryDesignerDataSource
                     Dim tempType As System.Type = LBLVI.Tag.GetType
                     Dim tempLBLVI As ListViewItem = LBLVI
                     Dim ih As IHierarchy = CType(LBLVI.Tag, IHierarchy)
-                    If ih.Heirarchy.UniqueName = HEIRARCHYABBR Then
+                    If ih.Heirarchy.UniqueName = HEIRARCHYABBR AndAlso tempType IsNot GetType(Measure) Then
                         tempArray.Add(tempLBLVI)
                     End If
                 Next
@@ -476,10 +477,11 @@ Partial Public Class QueryDesignerDataSource
                 MarkSelectedIndex = True
             End If
 
-            ListViewControl.EndUpdate()
         Catch ex As Exception
             Dim s As String = ""
         End Try
+
+        If updateBegun = True Then ListViewControl.EndUpdate()
 
 
         MarkSelectedIndex = True
