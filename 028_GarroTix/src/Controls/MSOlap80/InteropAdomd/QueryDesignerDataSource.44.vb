@@ -191,10 +191,11 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                     End If
                 Next
-                Me.ListViewControl.EndUpdate()
-                Me.ListViewControl.Refresh()
             Catch ex As Exception
                 MessageBox.Show("Hot_Fix Paint Elements - QueryDesignerDataSource", "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                Me.ListViewControl.EndUpdate()
+                Me.ListViewControl.Refresh()
             End Try
 
         End Sub
