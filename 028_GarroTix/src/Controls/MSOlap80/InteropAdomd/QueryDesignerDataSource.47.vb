@@ -174,7 +174,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)) Then
@@ -227,7 +228,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.RangeMember)) Then
@@ -278,7 +280,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)) Then
@@ -325,7 +328,8 @@ Partial Public Class QueryDesignerDataSource
 
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)) Then
@@ -388,7 +392,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet)) Then
@@ -448,7 +453,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPLevel)) Then
@@ -507,7 +513,8 @@ Partial Public Class QueryDesignerDataSource
                     RaiseEvent PropertyChanged(Me, PropertyEnum.MemberAdded, Nothing)
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf isLClevelMember = (menu.OwnerItem.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMember)) Then
@@ -557,7 +564,8 @@ Partial Public Class QueryDesignerDataSource
 
 
                 Catch ex As Exception
-
+                    newMemberListItem = Nothing
+                    MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
 
