@@ -73,6 +73,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                         dlg.Dispose()
                         dlg = Nothing
 
+                        If lto Is Nothing Then Exit Sub
 
                         Dim cp As New CPMember(CType(tsmItem.Tag, Member), True, True)
                         Dim cpbase As New CPMember(CType(tsmItem.Tag, Member), True, True)
@@ -96,17 +97,10 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
                         Next
 
-                        If hasAlreadyParallel AndAlso itemSelect IsNot Nothing Then
-                            ' The earlier row stays in the list. Only its check box and the source
-                            ' member's IsIncluded are cleared.
-                            Me.BlocCheckedChange = True
-                            itemSelect.Checked = False
-                            CType(tsmItem.Tag, Member).IsIncluded = False
-                            Me.BlocCheckedChange = False
-                        End If
+                        Dim itemPrevious As ListViewItem = itemSelect
 
                         ' BeginUpdate is inside the Try, but EndUpdate is after End Select, so it
-                        ' runs on every path, including after an exception the Catch swallows.
+                        ' runs on every path, including after an exception the Catch reports.
                         ListViewControl.BeginUpdate()
                         cp.MCPBaseElement = cpbase
                         ' The image index depends only on whether the hierarchy belongs to the
@@ -117,11 +111,20 @@ Namespace Controls.MSOlap80.InteropAdomd
                             itemSelect = AddListItem(cp.Caption, cp, 34)
                         End If
 
+                        If hasAlreadyParallel AndAlso itemPrevious IsNot Nothing Then
+                            ' The earlier row stays in the list. Only its check box and the source
+                            ' member's IsIncluded are cleared.
+                            Me.BlocCheckedChange = True
+                            itemPrevious.Checked = False
+                            CType(tsmItem.Tag, Member).IsIncluded = False
+                            Me.BlocCheckedChange = False
+                        End If
+
                         'raise the event 
                         RaiseEvent PropertyChanged(Me, PropertyEnum.ItemsChanged, Nothing)
 
                     Catch ex As Exception
-
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
 
                 ' Same flow for a computed member. cpbase and mparent are the same object. A match
@@ -158,6 +161,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                         dlg.Dispose()
                         dlg = Nothing
 
+                        If lto Is Nothing Then Exit Sub
+
                         Dim cp As CPMember
                         cp = CPMember.CreateCPParallelMember(CType(CType(tsmItem.Tag, CPMember), IHierarchy), lto.UniqueName, lto.Caption)
 
@@ -172,12 +177,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
                         Next
 
-                        If hasAlreadyParallel AndAlso itemSelect IsNot Nothing Then
-                            Me.BlocCheckedChange = True
-                            itemSelect.Checked = False
-                            CType(tsmItem.Tag, CPMember).IsIncluded = False
-                            Me.BlocCheckedChange = False
-                        End If
+                        Dim itemPrevious As ListViewItem = itemSelect
 
                         ListViewControl.BeginUpdate()
 
@@ -188,11 +188,18 @@ Namespace Controls.MSOlap80.InteropAdomd
                             itemSelect = AddListItem(cp.Caption, cp, 34)
                         End If
 
+                        If hasAlreadyParallel AndAlso itemPrevious IsNot Nothing Then
+                            Me.BlocCheckedChange = True
+                            itemPrevious.Checked = False
+                            CType(tsmItem.Tag, CPMember).IsIncluded = False
+                            Me.BlocCheckedChange = False
+                        End If
+
                         'raise the event 
                         RaiseEvent PropertyChanged(Me, PropertyEnum.ItemsChanged, Nothing)
 
                     Catch ex As Exception
-
+                        MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
             End Select
 
