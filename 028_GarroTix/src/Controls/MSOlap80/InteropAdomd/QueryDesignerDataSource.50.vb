@@ -63,6 +63,8 @@ Partial Public Class QueryDesignerDataSource
                     ListViewSelectItem()
                 End If
             Catch ex As Exception
+                iItem = Nothing
+                Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             End Try
         Else
             If keyCanExecute = (tStripItem.Tag.GetType Is GetType(CPMember)) Then
@@ -72,6 +74,7 @@ Partial Public Class QueryDesignerDataSource
                     oCPMember.CPMemberOption = CPMember.CPOption.UpToEnd
                     If oCPMember.UniqueName <> "" Then bExist = IsItemPresent("", oCPMember.UniqueName)
                     ListViewControl.BeginUpdate()
+                    bExist = False
                     For Each iItem In ListViewControl.Items
                         If ((Not iItem.Tag Is Nothing) AndAlso (iItem.Tag.GetType Is GetType(CPMember))) Then
                             If CType(iItem.Tag, Member).ObjectID.Equals(CType(tStripItem.Tag, CPMember).ObjectID) = True Then
@@ -95,11 +98,13 @@ Partial Public Class QueryDesignerDataSource
                     End If
                     RaiseEvent PropertyChanged(Me, PropertyEnum.NothingSpecial, Nothing)
                 Catch ex As Exception
+                    iItem = Nothing
+                    Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                 End Try
             End If
         End If
-        ' This runs outside the Try blocks, so it also runs after a swallowed exception. iItem may
-        ' then still refer to a matched or last existing item rather than a new one.
+        ' This runs outside the Try blocks, so it also runs after an exception. The Catch then
+        ' clears iItem, so no matched or last existing item is selected.
         If iItem IsNot Nothing Then ListViewControl_Selection(iItem.Index)
         ListViewControl.EndUpdate()
     End Sub
@@ -148,6 +153,8 @@ Partial Public Class QueryDesignerDataSource
                 End If
                 RaiseEvent PropertyChanged(Me, PropertyEnum.NothingSpecial, Nothing)
             Catch ex As Exception
+                iItem = Nothing
+                Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             End Try
         Else
             If keyCanExecute = (tStripItem.Tag.GetType Is GetType(CPMember)) Then
@@ -182,6 +189,8 @@ Partial Public Class QueryDesignerDataSource
                     End If
                     RaiseEvent PropertyChanged(Me, PropertyEnum.NothingSpecial, Nothing)
                 Catch ex As Exception
+                    iItem = Nothing
+                    Windows.Forms.MessageBox.Show(ex.Message, "CubePlayer", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                 End Try
             End If
         End If
