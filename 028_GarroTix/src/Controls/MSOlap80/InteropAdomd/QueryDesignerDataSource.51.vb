@@ -89,11 +89,13 @@ Namespace Controls.MSOlap80.InteropAdomd
                             End If
 
                             ' This is raised only after AddListItem returns. A failure anywhere in
-                            ' the Try is swallowed, so nothing is raised and the list is left as
+                            ' the Try is shown in a message box, nothing is raised and the list is left as
                             ' far as it got.
                             RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                         Catch ex As Exception
+                            i = Nothing
+                            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
 
                     Case False
@@ -139,6 +141,8 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                             Catch ex As Exception
+                                i = Nothing
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
 
                         End If
@@ -226,6 +230,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
 
                     Case False
@@ -267,6 +272,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                             Catch ex As Exception
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
 
                         End If
@@ -354,6 +360,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                             RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
 
                     Case False
@@ -399,6 +406,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                 RaiseEvent PropertyChanged(Me, PropertyEnum.BlocCheckedChangeProperty, Nothing)
 
                             Catch ex As Exception
+                                MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
 
                         End If
