@@ -451,8 +451,8 @@ Partial Public Class QueryDesignerDataSource
         ' When the folder is missing it is only created, so the call that creates it never loads
         ' formats. DateFormats keeps its previous value whenever no file is found.
         If System.IO.Directory.Exists(CubeDateFormatptr) Then
-            If System.IO.File.Exists(CubeDateFormat) Then
-                DateFormats = DateFormatDefinition.Load(CubeDateFormat)
+            If System.IO.File.Exists(CubeDateFormatptr + "\" + CubeDateFormat) Then
+                DateFormats = DateFormatDefinition.Load(CubeDateFormatptr + "\" + CubeDateFormat)
             End If
         Else
             System.IO.Directory.CreateDirectory(CubeDateFormatptr)
