@@ -648,13 +648,15 @@ Namespace Controls.MSOlap80.InteropAdomd
                         ' non-digit in a row.
                         If Brojac = Caption.Length Then
                             CellSetup = CellSetup + """"
-                            FormatZaJuru = FormatZaJuru + """"
                         End If
                     ElseIf Stanje = "Brojeve" Then
                         ' Ends a digit group and opens a quoted literal in the pattern.
                         CellSetup = CellSetup + "|"
                         CellSetup = CellSetup + """"
                         CellSetup = CellSetup + Karakter
+                        If Brojac = Caption.Length Then
+                            CellSetup = CellSetup + """"
+                        End If
                         FormatZaJuru = FormatZaJuru + "|"
                         MogiCaption = MogiCaption + "|"
                     End If
