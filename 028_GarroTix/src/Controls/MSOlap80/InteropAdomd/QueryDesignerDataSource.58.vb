@@ -151,7 +151,7 @@ Partial Public Class QueryDesignerDataSource
                         ' The index is set to 6 whether the dialog was accepted or cancelled, so
                         ' the next dialog opens from 6.
                         OdabraniVremenskiIndeks = 6
-                        If String.IsNullOrEmpty(myNewFormat) = False Then
+                        If String.IsNullOrEmpty(myNewFormat) = False AndAlso Not DateFormats Is Nothing Then
                             DateFormats.AddFormat(mymember.HierarchyUniqueName, mymember.LevelUniqueName, myNewFormat)
                             DateFormats.Save()
                         End If
@@ -202,7 +202,7 @@ Partial Public Class QueryDesignerDataSource
 
                 VremenskiPomak(MyForm)
                 OdabraniVremenskiIndeks = 6
-                If String.IsNullOrEmpty(myNewFormat) = False Then
+                If String.IsNullOrEmpty(myNewFormat) = False AndAlso Not DateFormats Is Nothing Then
                     DateFormats.AddFormat(mymember.HierarchyUniqueName, mymember.LevelUniqueName, myNewFormat)
                     DateFormats.Save()
                 End If
@@ -239,7 +239,7 @@ Partial Public Class QueryDesignerDataSource
             Dim NewUniqueName As String = ""
             NewUniqueName = MyCPMember.UniqueName
             If NewUniqueName <> "" Then
-                OK = IsItemPresent("", NewUniqueName)
+                If IsItemPresent("", NewUniqueName) Then Exit Sub
             End If
             If OK = True Then
             End If
@@ -280,6 +280,9 @@ Partial Public Class QueryDesignerDataSource
             End If
 
         Catch Ex As Exception
+        Finally
+            If Not MyForm Is Nothing Then MyForm.Dispose()
+            If Not MyForm2 Is Nothing Then MyForm2.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -349,7 +352,7 @@ Partial Public Class QueryDesignerDataSource
             MyCPMember.Lag = myLag
             OK = True
             If MyCPMember.UniqueName <> "" Then
-                OK = IsItemPresent("", MyCPMember.UniqueName)
+                If IsItemPresent("", MyCPMember.UniqueName) Then Exit Sub
             End If
             ' The icon is always LastNPeriodsIcon here, whatever the dimension type.
             myListViewItem = AddListItem(MyCPMember.Caption, MyCPMember, GarroTix.Controls.MSOlap80.AdomdControlBase.OlapIcons16.LastNPeriodsIcon)
