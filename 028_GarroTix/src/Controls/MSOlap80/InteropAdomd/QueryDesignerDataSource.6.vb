@@ -88,7 +88,7 @@ Partial Public Class QueryDesignerDataSource
                                         Try
                                             For Each sHeirarchyUniqueName As String In MyCPMember.TupleHierarchiesStrings
                                                 Li1 += 1
-                                                If MyCPMember.TupleDimensionsStrings.Count > Li1 Then
+                                                If MyCPMember.TupleDimensionsStrings.Count > Li Then
                                                     MyDimensions(Li1) = MyCPMember.TupleDimensionsStrings(Li)
                                                 Else
                                                     MyDimensions(Li1) = Cube.GetDimensionFromString(sHeirarchyUniqueName).UniqueName
@@ -292,9 +292,12 @@ Partial Public Class QueryDesignerDataSource
                         End Select
                     Next
 
-                    ' Nothing collected leaves the list as it is. An equal count means every item
+                    ' Nothing collected empties the list. An equal count means every item
                     ' was kept, so the rebuild is skipped.
                     If MyListViewItems Is Nothing OrElse MyListViewItems.Length <= 0 Then
+                        ListViewControl.BeginUpdate()
+                        ListViewControl.Items.Clear()
+                        ListViewControl.EndUpdate()
 
                     ElseIf MyListViewItems.Length = ListViewControl.Items.Count Then
                     Else
