@@ -220,9 +220,9 @@ Partial Public Class QueryDesignerDataSource
         If MySender Is Nothing Then Exit Sub
 
         ' FunctionType 200 through 212 inclusive goes to OnMenuExternal_CreateMathMeasure2, and
-        ' this method adds nothing itself. CInt runs before the Try below, so FunctionType must be
-        ' a numeric string here.
-        If CInt(FunctionType) >= 200 AndAlso CInt(FunctionType) <= 212 Then
+        ' this method adds nothing itself. CInt runs before the Try below, so a non-empty
+        ' FunctionType must be a numeric string here.
+        If FunctionType <> "" AndAlso CInt(FunctionType) >= 200 AndAlso CInt(FunctionType) <= 212 Then
             OnMenuExternal_CreateMathMeasure2(Me,
                                               Nothing,
                                               MyCommand,
