@@ -292,6 +292,9 @@ Partial Public Class QueryDesignerDataSource
                        (SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) AndAlso ReturnObjectType = "Members") Then
 
                         MemberObject = Cube.MemberFromUniqueName(ElementName)
+                        If MemberObject Is Nothing Then
+                            Exit Sub
+                        End If
                         SelectedItem.Text = MemberObject.Caption
                         SelectedItem.Tag = MemberObject
 
@@ -335,6 +338,9 @@ Partial Public Class QueryDesignerDataSource
                            (SelectedItem.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member) Or ReturnObjectType = "Levels") Then
 
                         LevelObject = Cube.LevelFromUniqueName(ElementName)
+                        If LevelObject Is Nothing Then
+                            Exit Sub
+                        End If
                         With LevelObject
                             ' Depths 0 to 15 have their own icons; deeper levels use LevelOther.
                             Select Case .Depth
@@ -510,6 +516,8 @@ Partial Public Class QueryDesignerDataSource
 
         Catch ex As Exception
 
+        Finally
+            Me.ListViewControl.EndUpdate()
         End Try
 
         Dim SelectedIndex As Integer = 0
