@@ -78,11 +78,11 @@ Partial Public Class QueryDesignerDataSource
                             If CType(ListViewItem.Tag, NamedSet).UniqueName.Equals(MyUniqueName) Then
                                 Return True
                             End If
-                        ' Reaching an inner query ends the whole scan with False, so items listed
-                        ' after it are never compared.
+                        ' An inner query is skipped, and the scan goes on with the items listed
+                        ' after it.
                         Case GetType(DesignerInnerQuery)
                             'We do not propose this type of objects in CubesPlayer because no Internal Query can be repeated
-                            Return False
+                            Continue For
                         ' A tag of any type not listed above ends the scan and reports the item as
                         ' present.
                         Case Else
