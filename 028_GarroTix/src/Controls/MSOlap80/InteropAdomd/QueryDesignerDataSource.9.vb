@@ -210,6 +210,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         o = CompleteTimeMember
                     Catch ex As Exception
+                        Return Nothing
                     End Try
                 Case t Is GetType(RangeMember)
                     Dim r As RangeMember = o
