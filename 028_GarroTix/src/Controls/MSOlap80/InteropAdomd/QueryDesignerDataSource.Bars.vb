@@ -222,7 +222,7 @@ Partial Public Class QueryDesignerDataSource
                                 MyItem.Tag = MyMember
                                 MyMenu.DropDownItems.Add(MyItem)
 
-                                MyItem = New ToolStripMenuItem("     " & My.Resources.CubePlayerLocalization.Z0015_LAST_YEAR, Nothing, AddressOf OnMenuLastYearExternal)
+                                MyItem = New ToolStripMenuItem("     " & My.Resources.CubePlayerLocalization.Z0015_LAST_YEAR, Nothing, AddressOf OnMenuLastYearClicked)
                                 MyItem.Tag = MyMember
                                 MyMenu.DropDownItems.Add(MyItem)
 
@@ -276,7 +276,7 @@ Partial Public Class QueryDesignerDataSource
                                                 MyItem.Tag = MyMember
                                                 MyMenu.DropDownItems.Add(MyItem)
 
-                                                MyItem = New ToolStripMenuItem("     " & My.Resources.CubePlayerLocalization.Z0015_LAST_YEAR, Nothing, AddressOf OnMenuLastYearExternal)
+                                                MyItem = New ToolStripMenuItem("     " & My.Resources.CubePlayerLocalization.Z0015_LAST_YEAR, Nothing, AddressOf OnMenuLastYearClicked)
                                                 MyItem.Tag = MyMember
                                                 MyMenu.DropDownItems.Add(MyItem)
 
@@ -429,7 +429,7 @@ Partial Public Class QueryDesignerDataSource
 
     ''' <summary>
     ''' The values stored by these handlers are the ComboBoxPeriod indices that VremenskiPomak
-    ''' reads: 0 date calculate, 1 today, 2 yesterday, 3 last week, 4 last month, 5 last quarter, 7
+    ''' reads: 0 date calculate, 1 today, 2 yesterday, 3 last week, 4 last month, 5 last quarter, 6 last year, 7
     ''' this week, 8 this month, 9 this quarter, 10 this year. Keep both sides in step when adding a
     ''' period.
     ''' </summary>
@@ -482,6 +482,11 @@ Partial Public Class QueryDesignerDataSource
 
     Private Sub OnMenuThisYearExternal(ByVal MySender As Object, ByVal e As System.EventArgs)
         PostaviIndeksVremenskogPomaka = 10
+        OnMenuLastYearExternal(MySender, e)
+    End Sub
+
+    Private Sub OnMenuLastYearClicked(ByVal MySender As Object, ByVal e As System.EventArgs)
+        PostaviIndeksVremenskogPomaka = 6
         OnMenuLastYearExternal(MySender, e)
     End Sub
 
