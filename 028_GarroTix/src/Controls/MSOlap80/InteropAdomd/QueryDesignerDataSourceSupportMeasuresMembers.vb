@@ -189,7 +189,8 @@ Partial Public Class QueryDesignerDataSource
 
 
         Catch ex As Exception
-
+            mainNewMeasure = Nothing
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return mainNewMeasure
 
@@ -214,7 +215,11 @@ Partial Public Class QueryDesignerDataSource
             frmxx.ImageList16 = Me.ImageList16
             frmxx.ImageList16Olap = Me.ImageList16Olap
             frmxx.SetButtonIcons()
-            frmxx.SolveOrder = mm.SolveOrder.ToString
+            If Not String.IsNullOrEmpty(mm.SolveOrder) Then
+                frmxx.SolveOrder = mm.SolveOrder.ToString
+            Else
+                frmxx.SolveOrder = 0
+            End If
             frmxx.FormatString = mm.FormatString
             frmxx.MeasureName = mm.Caption
             If Not CPParentForm Is Nothing Then
@@ -261,7 +266,8 @@ Partial Public Class QueryDesignerDataSource
             mainNewMeasure.TupleWithMemberExpressionMDX = mm.TupleWithMemberExpressionMDX
 
         Catch ex As Exception
-
+            mainNewMeasure = Nothing
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return mainNewMeasure
 
