@@ -208,6 +208,11 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim myhier As IHierarchy = LV.Items(lin).Tag
 
+                    mycurrent = ""
+                    If TypeOf mymem Is LocalCalculatedMember AndAlso Not CType(mymem, LocalCalculatedMember).ParentMember Is Nothing Then
+                        mycurrent = CType(mymem, LocalCalculatedMember).ParentMember.UniqueName & ".[" & CType(mymem, LocalCalculatedMember).Name & "]"
+                    End If
+
                     If myhier.Heirarchy.UniqueName = DimAttr AndAlso (mymem.UniqueName = Members Or mycurrent = Members) Then
                         ' The selection is cleared before the match is selected, so only the
                         ' target item and mvarSelectedItem are set when MoveDimension runs.
@@ -247,6 +252,11 @@ Partial Public Class QueryDesignerDataSource
                     End If
 
                     Dim myhier As IHierarchy = LV.Items(lin).Tag
+
+                    mycurrent = ""
+                    If TypeOf mymem Is LocalCalculatedMember AndAlso Not CType(mymem, LocalCalculatedMember).ParentMember Is Nothing Then
+                        mycurrent = CType(mymem, LocalCalculatedMember).ParentMember.UniqueName & ".[" & CType(mymem, LocalCalculatedMember).Name & "]"
+                    End If
 
                     If myhier.Heirarchy.UniqueName = DimAttr AndAlso (mymem.UniqueName = Members Or mycurrent = Members) Then
                         LV.SelectedItems.Clear()
