@@ -132,9 +132,10 @@ Namespace Controls.MSOlap80.InteropAdomd
     Friend Sub PrepareKPIMenus(ByRef MySource As Forms.MSOlap80.InteropAdomd.FormQueryDesignerSource, ByRef MyKPI As AdomdInterop.Server.KPI)
       Try
         menuOlapAddToMeasures.DropDownItems.Clear()
+        menuOlapAddToMeasures.Enabled = False
 
-        ' With no KPI members the submenu is left empty, and the enabled state of
-        ' menuOlapAddToMeasures is not updated.
+        ' With no KPI members the submenu is left empty and menuOlapAddToMeasures stays
+        ' disabled.
         If MyKPI.KPIMembers Is Nothing Then Exit Sub
         If MyKPI.KPIMembers.Count <= 0 Then Exit Sub
 
@@ -177,9 +178,9 @@ Namespace Controls.MSOlap80.InteropAdomd
           menuOlapAddToMeasures.DropDownItems.Add(MenuItem)
           MenuItem.Enabled = Not (MySource.MeasureDataSource.IsItemPresent(MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember).ObjectID, MyKPI.KPIMembers.ItembyOption(AdomdInterop.Server.KPIMember.CPOption.TrendMember).UniqueName))
         End If
-        ' The menu is enabled only with more than one entry. "All" plus the separator already
-        ' makes two. A single part without "All" gives one entry, so the menu stays disabled.
-        menuOlapAddToMeasures.Enabled = (menuOlapAddToMeasures.DropDownItems.Count > 1)
+        ' The menu is enabled when it has at least one entry. A single part without "All"
+        ' gives one entry, which is enough.
+        menuOlapAddToMeasures.Enabled = (menuOlapAddToMeasures.DropDownItems.Count > 0)
 
       Catch ex As Exception
 
