@@ -104,7 +104,9 @@ Partial Public Class QueryDesignerDimensionSource
             If Not Me.mvarQueryDesigner.CachedCubeView Is Nothing Then
                 If mvarCube.CubeViews.Contains(Me.mvarQueryDesigner.CachedCubeView.GUID) Then
                     newMenuItem = New System.Windows.Forms.ToolStripMenuItem(Me.mvarQueryDesigner.CachedCubeView.Name)
-                    newMenuItem.Image = Me.ImageList16Olap.Images(32)
+                    If Not (Me.ImageList16Olap Is Nothing) AndAlso Me.ImageList16Olap.Images.Count > 32 Then
+                        newMenuItem.Image = Me.ImageList16Olap.Images(32)
+                    End If
                     ' Cube view entries carry the view object in Tag. The two fixed entries below
                     ' carry strings instead, which tells them apart.
                     newMenuItem.Tag = Me.mvarQueryDesigner.CachedCubeView
