@@ -434,7 +434,7 @@ Public Class QueryDesignerFunctionSelector
                             ' "POST" is added only for "DESC". Any other value leaves just
                             ' "Hierarchize(<<Set Expression>>)".
                             If MyParserFunction.FunctionParameters(0).ParameterValueExpression = "DESC" Then
-                                ReturnVal &= "POST"
+                                ReturnVal &= ", POST"
                             End If
                         End If
                     End If
