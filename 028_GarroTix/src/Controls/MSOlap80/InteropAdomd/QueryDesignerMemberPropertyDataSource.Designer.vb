@@ -15,8 +15,11 @@ Partial Class QueryDesignerMemberPropertyDataSource
                         'Dispose items on popup menu
                         If PopupMenu.Items.Count > 0 Then
                             Dim MyItem As ToolStripItem
-                            For Each MyItem In PopupMenu.Items
+                            Dim MyItems(PopupMenu.Items.Count - 1) As ToolStripItem
+                            PopupMenu.Items.CopyTo(MyItems, 0)
+                            For Each MyItem In MyItems
                                 If Not MyItem.Tag Is Nothing Then MyItem.Tag = Nothing
+                                MyItem.Dispose()
                             Next
                         End If
                     Catch ex As Exception
