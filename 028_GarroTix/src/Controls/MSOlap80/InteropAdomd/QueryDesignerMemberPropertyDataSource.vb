@@ -955,6 +955,7 @@ Partial Public Class QueryDesignerMemberPropertyDataSource
         PopupMenu.Items.Add(New ToolStripSeparator)
         PopupMenu.Items.Add(menuMoveUp)
         PopupMenu.Items.Add(menuMoveDown)
+        PopupMenu.Items.Add(menuIncludeInMeasure)
 
         ' Only emptiness of the image list is checked. The image indexes below need at least 36
         ' images.
