@@ -769,7 +769,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                             Next
                         Next
 
-                    ' Properties found here use the Columns axis and the column caption in their
+                    ' Properties found here use the Rows axis and the row caption in their
                     ' group key.
                     Case nd.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.TimeMember)
                         ' Member Selected
@@ -786,8 +786,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                                     'parent/child level
                                     If lp.Count > 0 Then
                                         'create group, use hierarchy caption
-                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Columns.ToString, _
-                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_COLUMN, lp.Heirarchy.Name & "." & lp.Level.Heirarchy.Caption))
+                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Rows.ToString, _
+                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_ROW, lp.Heirarchy.Name & "." & lp.Level.Heirarchy.Caption))
 
                                         'add items to the group
                                         Dim nli As ListViewItem
@@ -798,7 +798,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                                             If Not CheckItemExists(mp.HierarchyUniqueName & ".[" & mp.Name & "]") Then
 
                                                 md = New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(mp)
-                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Columns
+                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Rows
 
                                                 'create a listviewitem for the property
                                                 nli = New System.Windows.Forms.ListViewItem
@@ -818,8 +818,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                                     'normal level
                                     If lp.Count > 0 Then
                                         'create group
-                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Columns.ToString, _
-                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_COLUMN, lp.Heirarchy.Name & "." & lp.Level.Name))
+                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Rows.ToString, _
+                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_ROW, lp.Heirarchy.Name & "." & lp.Level.Name))
 
                                         'add items to the group
                                         Dim nli As ListViewItem
@@ -829,7 +829,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                                             ' Confirm that if the name of the Member Property requested has already been extracted and is in the list
                                             If Not CheckItemExists_ParentChilde(mp.UniqueName) Then
                                                 md = New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(mp)
-                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Columns
+                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Rows
 
                                                 'create a listviewitem for the property
                                                 nli = New System.Windows.Forms.ListViewItem
@@ -1018,8 +1018,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                         Next
 
                     Case nd.Tag.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level)
-                        If Not DirectCast(nd.Tag, AdomdInterop.Server.Level).LevelProperties Is Nothing Then
-                            For Each MyLevel As AdomdInterop.Server.Level In DirectCast(nd.Tag, AdomdInterop.Server.Level).Heirarchy.Levels 'this level defines teh hierarchy that is tested
+                        For Each MyLevel As AdomdInterop.Server.Level In DirectCast(nd.Tag, AdomdInterop.Server.Level).Heirarchy.Levels 'this level defines teh hierarchy that is tested
+                            If Not MyLevel.LevelProperties Is Nothing Then
                                 
                                 Dim lp As AdomdInterop.Server.LevelProperties = MyLevel.LevelProperties
                                 If DirectCast(nd.Tag, AdomdInterop.Server.Level).Heirarchy.IsParentChildHierarchy Then
@@ -1081,8 +1081,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                                         Next
                                     End If
                                 End If
-                            Next
-                        End If
+                            End If
+                        Next
 
                     ' A member on columns has the same early stop as on rows: the first
                     ' already-listed property ends the scan of that level.
@@ -1247,7 +1247,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                         Dim mlv As AdomdInterop.Server.CPLevel = DirectCast(nd.Tag, AdomdInterop.Server.CPLevel)
                         Dim hh As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = mlv.Heirarchy
                         ' Continue For skips this selected level when it has no hierarchy. Its
-                        ' properties are keyed with the Rows axis and grouped under the row
+                        ' properties are keyed with the Columns axis and grouped under the column
                         ' caption.
                         If hh Is Nothing Then Continue For
 
@@ -1261,8 +1261,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                                     'parent/child level
                                     If lp.Count > 0 Then
                                         'create group, use hierarchy caption
-                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Rows.ToString, _
-                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_ROW, lp.Heirarchy.Name & "." & lp.Level.Heirarchy.Caption))
+                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Columns.ToString, _
+                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_COLUMN, lp.Heirarchy.Name & "." & lp.Level.Heirarchy.Caption))
 
                                         'add items to the group
                                         Dim nli As ListViewItem
@@ -1273,7 +1273,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                                             If Not CheckItemExists(mp.HierarchyUniqueName & ".[" & mp.Name & "]") Then
 
                                                 md = New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(mp)
-                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Rows
+                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Columns
 
                                                 'create a listviewitem for the property
                                                 nli = New System.Windows.Forms.ListViewItem
@@ -1293,8 +1293,8 @@ Partial Public Class QueryDesignerMemberPropertySource
                                     'normal level
                                     If lp.Count > 0 Then
                                         'create group
-                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Rows.ToString, _
-                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_ROW, lp.Heirarchy.Name & "." & lp.Level.Name))
+                                        newGrp = GetMemberGroup(AdomdInterop.Parser.ParserAxisIndex.Columns.ToString, _
+                                                                String.Format("{0} - {1}", My.Resources.CubePlayerLocalization.Z0000_ELEMENT_COLUMN, lp.Heirarchy.Name & "." & lp.Level.Name))
 
                                         'add items to the group
                                         Dim nli As ListViewItem
@@ -1304,7 +1304,7 @@ Partial Public Class QueryDesignerMemberPropertySource
                                             ' Confirm that if the name of the Member Property requested has already been extracted and is in the list
                                             If Not CheckItemExists_ParentChilde(mp.UniqueName) Then
                                                 md = New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(mp)
-                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Rows
+                                                md.AxisIndex = AdomdInterop.Parser.ParserAxisIndex.Columns
 
                                                 'create a listviewitem for the property
                                                 nli = New System.Windows.Forms.ListViewItem
