@@ -176,9 +176,10 @@ Public Class DateFormatDefinition
     End Function
 
     Public Sub Save(ByVal directory As String)
-        ' The file name is Server.Database.Cube.xml, e.g. "srv.Sales.Orders.xml". Load(Server,
-        ' Database, Cube) builds the same name, so the two must change together.
-        Dim fname As String = Me.Server + "." + Me.Database + "." + Me.Cube + ".xml"
+        ' The file name is Server.Database.Cube.xml, e.g. "srv.Sales.Orders.xml", with a "\" in
+        ' Server written as "." as the designer does. Load(Server, Database, Cube) builds the same
+        ' name, so the two must change together.
+        Dim fname As String = Me.Server.Replace("\", ".") + "." + Me.Database + "." + Me.Cube + ".xml"
         Dim fpath As String = directory + "\" + fname
         Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
         ' StreamWriter replaces any existing file at this path.
@@ -205,10 +206,11 @@ Public Class DateFormatDefinition
     ''' </summary>
     Public Shared Function Load(ByVal filepath As String) As DateFormatDefinition
         Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
-        Dim tr As TextReader = New StreamReader(filepath)
-        Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
-        tr.Close()
-        Return dtf
+        Using tr As TextReader = New StreamReader(filepath)
+            Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
+            tr.Close()
+            Return dtf
+        End Using
     End Function
 
     Public Shared Function Load(ByVal Server As String, ByVal Database As String, ByVal Cube As String) As DateFormatDefinition
@@ -221,7 +223,7 @@ Public Class DateFormatDefinition
         ' If the folder is missing, try to create it. If that fails, show the error and return
         ' Nothing without reading anything.
         If (System.IO.Directory.Exists(appDir)) Then
-            appDir = appDir & "\" & Server & "." & Database & "." & Cube & ".xml"
+            appDir = appDir & "\" & Server.Replace("\", ".") & "." & Database & "." & Cube & ".xml"
         Else
             Try
                 System.IO.Directory.CreateDirectory(appDir)
@@ -231,10 +233,10 @@ Public Class DateFormatDefinition
             End Try
 
             If (System.IO.Directory.Exists(appDir)) Then
-                appDir = appDir & "\" & Server & "." & Database & "." & Cube & ".xml"
+                appDir = appDir & "\" & Server.Replace("\", ".") & "." & Database & "." & Cube & ".xml"
                 ' Create was ok,
             Else
-                MessageBox.Show("Can not create DTF folder > Load.", "CubePlayer" & vbCrLf & vbCrLf & errorInfo.ToString, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                MessageBox.Show("Can not create DTF folder > Load." & vbCrLf & vbCrLf & errorInfo.ToString, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Return Nothing
             End If
         End If
@@ -244,10 +246,11 @@ Public Class DateFormatDefinition
             ' A missing file, such as the first load for a cube, or unreadable XML ends in the
             ' catch below. It shows a message and the method returns Nothing.
             Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
-            Dim tr As TextReader = New StreamReader(appDir)
-            Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
-            tr.Close()
-            Return dtf
+            Using tr As TextReader = New StreamReader(appDir)
+                Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
+                tr.Close()
+                Return dtf
+            End Using
         Catch ex As Exception
             MessageBox.Show("Can not save DTF definition file > Load & Save." & vbCrLf & vbCrLf & "Fpath > " & appDir & vbCrLf & vbCrLf & ex.Message.ToString, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Exit Try
