@@ -40,7 +40,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
             'discard all keys except enter
             Select Case e.KeyCode
                 Case System.Windows.Forms.Keys.Enter
-                    ' OnButtonOkClick does not check FunctionT, so the Enabled test here is what
+                    ' OnButtonOkClick checks FunctionT only for levels, so the Enabled test here is what
                     ' applies the UpdateButtonStatus rules to Enter.
                     If ButtonOk.Enabled = True Then OnButtonOkClick(Nothing, System.EventArgs.Empty)
                 Case System.Windows.Forms.Keys.Escape
@@ -128,6 +128,15 @@ Namespace Dialogs.MSOlap80.InteropAdomd
             ' A failure while building either tree is swallowed, so the localized texts below are
             ' still applied.
             Try
+
+                If mvarStandardDimensionSource IsNot Nothing Then
+                    STPStandard.Controls.Remove(mvarStandardDimensionSource)
+                    mvarStandardDimensionSource.Dispose()
+                End If
+                If mvarTimeDimensionSource IsNot Nothing Then
+                    STPTime.Controls.Remove(mvarTimeDimensionSource)
+                    mvarTimeDimensionSource.Dispose()
+                End If
 
                 mvarStandardDimensionSource = New CalculatedDimensionSource(Cube, DimensionSource.DisplayModeEnum.DisplayMemberTree, DimensionSource.DisplayDepthEnum.All, True, True, True, False, True, True)
                 mvarStandardDimensionSource.ImageList16 = ImageList16
@@ -294,9 +303,10 @@ Namespace Dialogs.MSOlap80.InteropAdomd
             If mvarSelectedItem Is Nothing Then
                 'do nothing
             ElseIf mvarSelectedItem.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level) Then
-                ' A level closes the dialog here only on a non-RelationalOLAP server. Otherwise
-                ' the dialog stays open and mvarDialogOk keeps its previous value.
-                If mvarCube.ServerType <> GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.RelationalOLAP Then
+                ' A level closes the dialog here only on a non-RelationalOLAP server or when
+                ' FunctionT is "DDLevel". Otherwise the dialog stays open and mvarDialogOk keeps
+                ' its previous value.
+                If mvarCube.ServerType <> GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.RelationalOLAP OrElse FunctionT = "DDLevel" Then
                     mvarDialogOk = True
                     Me.Hide()
                     'do nothing
