@@ -89,6 +89,9 @@ Namespace Forms.MSOlap80.InteropAdomd
 								End If
 								firstItemIndex = firstItemIndex + 1
 							Next
+							If Not AllLevelsSequenceMatches Then
+								firstItemIndex = CPcolrow.Count - 1
+							End If
 							'Insert the elements right after the first one of the sequence
 							For j As Integer = hTupleSliceSplit.Length - 1 To 1 Step -1
 								tmphierarchy = mvarQueryDesigner.Cube.HeirarchyFromUniqueName(hTupleSliceSplit(j))
