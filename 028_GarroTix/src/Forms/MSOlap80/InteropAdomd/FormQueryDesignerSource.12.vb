@@ -195,8 +195,8 @@ Namespace Forms.MSOlap80.InteropAdomd
        mvarQueryDesigner.AddColumnCPHeirarchies(Nothing, ColumnDataSource.UseGenerateFunction)
       End If
      End If
-     ' An exception from any ExtractWithExpression call is swallowed so that query building
-     ' continues. The remaining functions in both lists are then skipped for this pass.
+     ' An exception from any ExtractWithExpression call is passed to the outer handler, which
+     ' reports it and stops building the query for this pass.
      Try
       If ParserFunctionsRows IsNot Nothing AndAlso ParserFunctionsRows.Count > 0 Then
        For Each Fnc As ParserFunction In ParserFunctionsRows
@@ -209,6 +209,7 @@ Namespace Forms.MSOlap80.InteropAdomd
        Next
       End If
      Catch ex As Exception
+      Throw
      End Try
 
      ' Measures are not a separate axis in the SELECT. They are appended to the column list when
@@ -533,6 +534,8 @@ Namespace Forms.MSOlap80.InteropAdomd
 
           End If
          Next
+        Else
+         Filter = FilterDataSource.InnerClause
         End If
        Else
         If Not FilterDataSource.UseFilter Then
