@@ -104,6 +104,7 @@ Partial Public Class FormQueryDesignerSource
             For Each obj In parserObjs
                 Dim b = obj.ServerObject
                 Dim key As Boolean = True
+                myWE = ""
                 ' Select Case on True runs the first Case whose condition is True. The Is
                 ' comparison matches the exact runtime type only, so a subclass of a listed type
                 ' matches no Case.
@@ -137,7 +138,7 @@ Partial Public Class FormQueryDesignerSource
                     myW = myW & myWE & "|"
                 End If
             Next
-            If (myW.Length > 5) Then
+            If (myW.Length > 0) Then
                 myW = myW.Substring(0, myW.Length - 1)
             End If
         End If
