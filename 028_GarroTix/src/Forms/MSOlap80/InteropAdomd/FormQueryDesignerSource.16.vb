@@ -191,7 +191,7 @@ Partial Public Class FormQueryDesignerSource
                             For Each parserSourceMemberProperty In parserSourceMemberPropertiesMes
                                 If (parserSourceMemberProperty.IncludeInMeasure) Then
                                     Dim parserObject As New Connectors.MSOlap80.AdomdInterop.Parser.ParserObject(parserSourceMemberProperty)
-                                    If (parserObject.IsValidObject) Then colParserObjectsC.Add(parserObject)
+                                    If (parserObject.IsValidObject) AndAlso (Not colParserObjectsC Is Nothing) Then colParserObjectsC.Add(parserObject)
                                 End If
                             Next
                         End If
@@ -296,8 +296,7 @@ Partial Public Class FormQueryDesignerSource
                         End If
                     End If
 
-                    ' When filter objects exist, a WHERE is built only if UseFilter is on; with it
-                    ' off, the filter adds nothing at all. When there are no filter objects and
+                    ' When filter objects exist, a WHERE is built only if UseFilter is on. When
                     ' UseFilter is off, the inner clause becomes a subquery FROM at 372.
                     If (Not filterParserObjectsF Is Nothing) AndAlso (filterParserObjectsF.Count > 0) Then
                         If (FilterDataSource.UseFilter) Then
@@ -353,6 +352,8 @@ Partial Public Class FormQueryDesignerSource
                                     End If
                                 End If
                             Next
+                        Else
+                            fromClause = FilterDataSource.InnerClause
                         End If
                     Else
                         ' UseFilter is checked again here; when it is on and the list is empty, no
