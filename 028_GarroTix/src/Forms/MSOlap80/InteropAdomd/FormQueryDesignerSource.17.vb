@@ -118,17 +118,23 @@ Partial Public Class FormQueryDesignerSource
             End If
         End If
 
-        ' Any exception from ExtractWithExpression is swallowed. A failure in the row loop also
-        ' skips every remaining row function and the whole column loop.
+        ' Any exception from ExtractWithExpression is swallowed. A failure for one function does
+        ' not stop the remaining row or column functions.
         Try
             If Not rowParserFunctions Is Nothing AndAlso rowParserFunctions.Count > 0 Then
                 For Each rowParserFunction As ParserFunction In rowParserFunctions
-                    rowParserFunction.ExtractWithExpression(Me.QueryDesigner.Cube)
+                    Try
+                        rowParserFunction.ExtractWithExpression(Me.QueryDesigner.Cube)
+                    Catch exRow As Exception
+                    End Try
                 Next
             End If
             If Not colParserFunctions Is Nothing AndAlso colParserFunctions.Count > 0 Then
                 For Each colParserFunction As ParserFunction In colParserFunctions
-                    colParserFunction.ExtractWithExpression(Me.QueryDesigner.Cube)
+                    Try
+                        colParserFunction.ExtractWithExpression(Me.QueryDesigner.Cube)
+                    Catch exCol As Exception
+                    End Try
                 Next
             End If
         Catch ex As Exception
@@ -280,11 +286,13 @@ Partial Public Class FormQueryDesignerSource
                         If Me.IsMeasureInColumn Then
                             If mdxDesigner.PrepareNonEmptyCrossJoinMdxCommand(ParserAxisIndex.Row) Then
                                 fromHidenWithMembers &= mdxDesigner.SelectClause
-                                ' In the cross join branch, the row WITH clause is used only when
-                                ' the column side produced none. The PrepareMdxCommand branch
-                                ' below joins both with "|".
+                                ' As in the PrepareMdxCommand branch below, the row WITH clause
+                                ' is joined to the column one with "|", or used alone when the
+                                ' column side produced none.
                                 If strWithClause.Equals(String.Empty) Then
                                     strWithClause = mdxDesigner.WithClause
+                                Else
+                                    strWithClause &= "|" & mdxDesigner.WithClause
                                 End If
                                 If mdxDesigner.WithMemberClause <> "" Then
                                     If strWithMemberClause <> "" Then
@@ -303,6 +311,18 @@ Partial Public Class FormQueryDesignerSource
                                         strWithSetClause = mdxDesigner.WithSetClause & "|"
                                     End If
                                 End If
+
+                                hierarchyTupleList = cubeRowParserObjects.HierarchyTuplesList
+                                measureTupleList = cubeRowParserObjects.MeasureTupleList
+                                'BEGIN: CPHeirarchies for Row
+                                For Each parserHeirarchyItem As ParserHeirarchy In mdxDesigner.ParserHeirarchies
+                                    Dim cubeHeirarchy As Heirarchy = mvarQueryDesigner.Cube.HeirarchyFromUniqueName(parserHeirarchyItem.UniqueName)
+                                    cPHeirarchies_Row.Add(cubeHeirarchy)
+                                Next
+                                'END: CPHeirarchies for Row
+
+                                measuresTupleInColumn = Me.TupleMeasuresExtract(measureTupleList, measureTupleDictionary)
+                                Me.TupleHierarchiesExtract(hierarchyTupleList, cPHeirarchies_Row)
                             End If
                         Else
                             If cubeFilterParserFilterFunctionsParserMemberProperties.Count > 0 Then
@@ -416,12 +436,13 @@ Partial Public Class FormQueryDesignerSource
 
                             End If
                         Next
+                    Else
+                        strInnerClause = Me.FilterDataSource.InnerClause
                     End If
                 Else
                     ' This Else runs only when there are no filter objects. The inner clause is
                     ' used only if UseFilter is off, and it then replaces the plain FROM cube
-                    ' clause with a subselect. When filter objects exist but UseFilter is off,
-                    ' neither a WHERE nor an inner clause is produced.
+                    ' clause with a subselect, as it does when filter objects exist.
                     If Not Me.FilterDataSource.UseFilter Then
                         strInnerClause = Me.FilterDataSource.InnerClause
                     End If
@@ -516,11 +537,14 @@ Partial Public Class FormQueryDesignerSource
             'END: Task-4147: Add cell properties to "with statement"
             '---------------------------------------------------------------------------------------
         End If
-        ' The table operations list is rebuilt from its packed form on every call.
-        mvarQueryDesigner.TableOperationsList = Me.CubePlayerResultsTableSource.TableOperationsList_UnPack(mvarQueryDesigner.TableOperationsListPacked)
+        ' The table operations list is rebuilt from its packed form on every call that has a
+        ' designer and a results table.
+        If Not mvarQueryDesigner Is Nothing AndAlso Not CubePlayerResultsTableSource Is Nothing Then
+            mvarQueryDesigner.TableOperationsList = Me.CubePlayerResultsTableSource.TableOperationsList_UnPack(mvarQueryDesigner.TableOperationsListPacked)
+        End If
         ' Table operations apply only when a command exists and the list is not empty. Otherwise
         ' the list is stored on the table style.
-        If Not CubePlayerResultsTableSource Is Nothing AndAlso mdxCommand <> "" AndAlso mvarQueryDesigner.TableOperationsList.Count > 0 Then
+        If Not mvarQueryDesigner Is Nothing AndAlso Not CubePlayerResultsTableSource Is Nothing AndAlso mdxCommand <> "" AndAlso mvarQueryDesigner.TableOperationsList.Count > 0 Then
             Dim additionalMDX As String = ""
             If Not Me.CubePlayerResultsTableSource.QueryTableResult Is Nothing AndAlso IsAutoExecution AndAlso False Then
 
@@ -561,7 +585,7 @@ Partial Public Class FormQueryDesignerSource
             mvarQueryDesigner.MdxCommand = mdxCommand
             '===========================================================================================
 
-        ElseIf Not Me.CubePlayerResultsTableSource.IQueryTableStyle Is Nothing Then
+        ElseIf Not mvarQueryDesigner Is Nothing AndAlso Not Me.CubePlayerResultsTableSource.IQueryTableStyle Is Nothing Then
             '===========================================================================================
             'Case-112: Setting designer MDX to Table Style for saving to project
             Me.CubePlayerResultsTableSource.IQueryTableStyle.SetValue("TableOperationsList", mvarQueryDesigner.TableOperationsList)
