@@ -213,8 +213,8 @@ Partial Public Class FormQueryDesignerSource
             End If
         End If
 
-        ' A failure while extracting function WITH expressions is swallowed, and query building
-        ' continues with whatever was extracted.
+        ' A failure while extracting function WITH expressions is reported, and query building
+        ' stops.
         Try
 
             If Not objectsFunctionRowOriginal Is Nothing AndAlso _
@@ -238,7 +238,8 @@ Partial Public Class FormQueryDesignerSource
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Dim measures As CPStrings
@@ -570,11 +571,12 @@ Partial Public Class FormQueryDesignerSource
                                 End Select
                             End If
                         Next
+                    Else
+                        fromClause = FilterDataSource.InnerClause
                     End If
                 ElseIf Not FilterDataSource.UseFilter Then
                     ' This branch runs only when there are no filter objects and UseFilter is off.
-                    ' With filter objects and UseFilter off, neither branch runs and no filter
-                    ' text enters the query.
+                    ' With filter objects and UseFilter off, the inner clause is taken above.
                     fromClause = FilterDataSource.InnerClause
                 End If
 
