@@ -339,7 +339,8 @@ Partial Public Class FormQueryDesignerSource
 
                 myItemPresent = Me.mvarMemberPropertyDataSource.IsItemPresent(CType(MyData, Parser.ParserMemberProperty))
                 ' An item already in the member property list cannot be added again. It can still
-                ' show its properties, and it can be added as a measure when it maps to one.
+                ' show its properties, and it can be added as a measure when it maps to one that
+                ' is not already in the measure list.
                 If myItemPresent Then
                     MySender.AllowDrag = False
                     Me.mvarMemberPropertyDataSource.AllowDragDrop = False
@@ -350,7 +351,7 @@ Partial Public Class FormQueryDesignerSource
 
                     Dim MyMeasure As Server.Measure = Nothing
                     MyMeasure = CType(MyData, Parser.ParserMemberProperty).GetMeasure
-                    If Not (MyMeasure Is Nothing) Then
+                    If Not (MyMeasure Is Nothing) AndAlso Not Me.mvarMeasureDataSource.IsMeasureItemPresent(CType(MyData, Parser.ParserMemberProperty)) Then
                         Me.StandardDimensionSource.menuOlapAddToMeasures.Enabled = True
                         Me.StandardDimensionSource.menuOlapAddToMeasures.Tag = MyMeasure
                     End If
