@@ -317,7 +317,7 @@ Partial Public Class FormQueryDesignerSource
 				Dim DoWeHaveTuples As Boolean = False
 				DoWeHaveTuples = Me.ColumnDataSource.DoWeHaveTuples(Me.ColumnDataSource.ListViewControl, False, 0)
 
-				Dim FunctionSelector_ As New FormOlapFunctionSelector(Me.QueryDesigner.Cube, ClipBoard, ClipBoard, "", G1, "Column", Nothing, DoWeHaveTuples, MySender.DesignerClipboard)
+				Dim FunctionSelector_ As New FormOlapFunctionSelector(Me.QueryDesigner.Cube, ClipBoard, ClipBoard, "", G1, "Column", MyFunctionTupleMeasure, DoWeHaveTuples, MySender.DesignerClipboard)
 				FunctionSelector_.ImageList16 = Me.ImageList16
 				FunctionSelector_.ImageList16Olap = Me.ImageList16Olap
 				FunctionSelector_.SetButtonIcons()
@@ -1077,6 +1077,7 @@ Partial Public Class FormQueryDesignerSource
 				If MyData.GetType Is GetType(Server.Heirarchy) = bConstraint Then
 					Dim MyHeirarchy As Server.Heirarchy
 					MyHeirarchy = CType(MyData, Server.Heirarchy)
+					MySender.CreateSetCommand(Me, MyHeirarchy, True)
 				Else
 
 					If MyData.GetType Is GetType(Server.Dimension) = bConstraint Then
