@@ -32,7 +32,9 @@ Partial Public Class FormQueryDesignerSource
                     RowStrings = Split(QueryDesigner.MeasurePosition, " | ")
                     If RowStrings.Length > 0 Then
                         For RowI = 0 To RowStrings.Length - 1
-                            ColStrings.Add(RowStrings(RowI))
+                            If String.IsNullOrEmpty(RowStrings(RowI)) = False Then
+                                ColStrings.Add(RowStrings(RowI))
+                            End If
                         Next
                     End If
                 End If
@@ -50,8 +52,7 @@ Partial Public Class FormQueryDesignerSource
                         ColStringsX = Split(QueryDesigner.MeasurePosition, " | ")
                         If ColStringsX.Length > 0 Then
                             For RowIX = 0 To ColStringsX.Length - 1
-                                ' Empty pieces are dropped on the column side only; the row branch
-                                ' above keeps them.
+                                ' Empty pieces are dropped, as in the row branch above.
                                 If String.IsNullOrEmpty(ColStringsX(RowIX)) = False Then
                                     ColStrings.Add(ColStringsX(RowIX))
                                 End If
