@@ -387,8 +387,7 @@ Partial Public Class FormQueryDesignerSource
         Dim ParserObject As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserObject = Nothing
         eIsOk = False
 
-        ' StartIndex carries over between hierarchies, so each search begins where the previous
-        ' one stopped rather than at 0.
+        ' StartIndex is reset after each hierarchy, so every search begins at 0.
         Dim StartIndex As Integer = 0
 
         ii = 0
@@ -409,11 +408,9 @@ Partial Public Class FormQueryDesignerSource
                             Exit For
                         End If
                     Next
-                    ' StartIndex becomes the matching index, or the last index when nothing
-                    ' matched. A later hierarchy is kept only if its match lies at or after that
-                    ' point. For example, with 4 parser objects and a match at 1, the next search
-                    ' covers indexes 1 to 3. With no match, it covers only index 3.
-                    StartIndex = ii
+                    ' StartIndex goes back to 0, so the next search covers every parser object
+                    ' and a hierarchy is kept whenever any parser object matches it.
+                    StartIndex = 0
                     If eIsOk = False Then
                         Me.ColumnDataSource.CPHeirarchies.Remove(Me.ColumnDataSource.CPHeirarchies(i))
                     End If
@@ -432,7 +429,7 @@ Partial Public Class FormQueryDesignerSource
                             Exit For
                         End If
                     Next
-                    StartIndex = ii
+                    StartIndex = 0
                     If eIsOk = False Then
                         Me.RowDataSource.CPHeirarchies.Remove(Me.RowDataSource.CPHeirarchies(i))
                     End If
