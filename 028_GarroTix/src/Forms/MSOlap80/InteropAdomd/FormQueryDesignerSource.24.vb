@@ -289,6 +289,7 @@ Partial Public Class FormQueryDesignerSource
             ' Compatibility is applied last, after both axes have been notified.
             If mvarQueryDesigner.UseDimensionMeasureCompatibility Then m_SetDimensionMeasureCompatibility()
         Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
         End Try
 
     End Sub
