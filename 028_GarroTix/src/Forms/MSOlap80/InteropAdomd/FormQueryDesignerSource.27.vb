@@ -74,7 +74,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                                         TokenStr = strMdxArray(i).Substring(1, InStr(strMdxArray(i), "'", vbTextCompare))
                                         If TokenStr <> "" Then
                                             strWithMember = String.Empty
-                                            strWithMember = Mid(TokenStr, (InStr(TokenStr, "[") - 1), ((InStrRev(TokenStr, "]")) + 2 - InStr(TokenStr, "[")))
+                                            strWithMember = If(InStr(TokenStr, "[") > 1, Mid(TokenStr, (InStr(TokenStr, "[") - 1), ((InStrRev(TokenStr, "]")) + 2 - InStr(TokenStr, "["))), m_GetUnbracketedWithName(TokenStr))
                                             If TokenStr.Contains("[Measures]") Then
                                                 objOlapWith = New QueryWithMember
                                                 objOlapWith.QueryWithType = QueryWithTypeEnum.Measure
@@ -108,7 +108,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                                         TokenStr = strMdxArray(i).Substring(1, InStr(strMdxArray(i), "'", vbTextCompare))
                                         If TokenStr <> "" Then
                                             strWithSet = String.Empty
-                                            strWithSet = Mid(TokenStr, (InStr(TokenStr, "[") - 1), ((InStrRev(TokenStr, "]")) + 2 - InStr(TokenStr, "[")))
+                                            strWithSet = If(InStr(TokenStr, "[") > 1, Mid(TokenStr, (InStr(TokenStr, "[") - 1), ((InStrRev(TokenStr, "]")) + 2 - InStr(TokenStr, "["))), m_GetUnbracketedWithName(TokenStr))
                                             objOlapWith = New QueryWithMember
                                             objOlapWith.QueryWithType = QueryWithTypeEnum.NamedSet
                                             objOlapWith.Name = strWithSet.Trim
@@ -150,6 +150,14 @@ Namespace Forms.MSOlap80.InteropAdomd
             End If
 
         End Sub
+
+        Private Function m_GetUnbracketedWithName(ByVal TokenStr As String) As String
+            Dim strParts() As String = TokenStr.Trim.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If strParts.Length > 1 Then
+                Return strParts(1)
+            End If
+            Return TokenStr.Trim
+        End Function
 #End Region
 #Region "Overloaded Event Declarations"
         Protected Overridable Overloads Sub OnSelectedItem(ByVal MySender As QueryDesignerDimensionSource, ByRef MyItem As Dimension)
@@ -275,7 +283,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                         For Each objChildNode In Me.mvarMeasureDimensionSource.TreeViewControl.Nodes(0).Nodes(0).Nodes
                             If (objChildNode.Tag) Is Nothing OrElse (objChildNode.Tag.GetType Is GetType(CPMeasureGroup)) = False Then
                                 objLocalName = ""
-                                If objChildNode.Tag.GetType Is GetType(Measure) Then
+                                If objChildNode.Tag IsNot Nothing AndAlso objChildNode.Tag.GetType Is GetType(Measure) Then
                                     objMeasure = CType(objChildNode.Tag, Measure)
                                     If objMeasure Is Nothing = False Then
                                         If objMeasure.MeasureGroup Is Nothing = False Then
