@@ -47,8 +47,8 @@ Partial Public Class FormQueryDesignerSource
         End If
 
         ' The match uses the exact runtime type, so subclasses do not match. For Nothing or any
-        ' other type, including calculated members and sets, the "add members" entries keep
-        ' whatever state and Tag a previous call left.
+        ' other type, including calculated members and sets, the "add members" entries are
+        ' disabled and their Tag cleared.
         If Not MyData Is Nothing AndAlso MyData.GetType() Is GetType(Member) Then
             ' The parent submenu is enabled when at least one target is allowed.
             MySender.menuOlapAddMembers.Enabled = MyAllowRow OrElse MyAllowColumn OrElse MyAllowFilter
@@ -75,6 +75,14 @@ Partial Public Class FormQueryDesignerSource
             MySender.menuOlapAddMembersToColumns.Tag = MyData
             MySender.menuOlapAddMembersToFilter.Tag = MyData
 
+        Else
+            MySender.menuOlapAddMembers.Enabled = False
+            MySender.menuOlapAddMembersToRows.Enabled = False
+            MySender.menuOlapAddMembersToColumns.Enabled = False
+            MySender.menuOlapAddMembersToFilter.Enabled = False
+            MySender.menuOlapAddMembersToRows.Tag = Nothing
+            MySender.menuOlapAddMembersToColumns.Tag = Nothing
+            MySender.menuOlapAddMembersToFilter.Tag = Nothing
         End If
 
         If MySender.menuOlapAddToRows.Enabled Then
