@@ -123,11 +123,11 @@ Partial Public Class FormQueryDesignerSource
             'Controllo unico
             mPass = True
             ' An inner query can never be moved to any list.
-            If srcElement.ServerObject.GetType Is GetType(DesignerInnerQuery) Then Return False
+            If Not srcElement.ServerObject Is Nothing AndAlso srcElement.ServerObject.GetType Is GetType(DesignerInnerQuery) Then Return False
             'Controllo LRS
             If dstListType = QueryDesignerDataSource.DataTypeEnum.FilterData Then
                 ' A named set can never go to filters; both server-type branches return False.
-                If srcElement.ServerObject.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet) Then
+                If Not srcElement.ServerObject Is Nothing AndAlso srcElement.ServerObject.GetType Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.NamedSet) Then
                     If Not QueryDesigner.Server.ServerType = GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.esType_AnalysisServices Then
 
                         Return False
