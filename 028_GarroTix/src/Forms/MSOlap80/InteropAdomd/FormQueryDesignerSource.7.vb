@@ -389,9 +389,9 @@ Namespace Forms.MSOlap80.InteropAdomd
 #Region "LOCAL_CUBE"
         Private Sub LOCAL_CUBE_Create()
             Dim CONN_STRING As String
-            Dim ACTIVE_SSAS_DB_CONN As AdomdConnection
+            Dim ACTIVE_SSAS_DB_CONN As AdomdConnection = Nothing
             Dim CREATE_CUBE_MDX As String
-            Dim ACTIVE_SSAS_DB_CMD As AdomdCommand
+            Dim ACTIVE_SSAS_DB_CMD As AdomdCommand = Nothing
 
             Dim QueryPlan As String
             Dim Dialog_OK As Boolean
@@ -642,6 +642,14 @@ Namespace Forms.MSOlap80.InteropAdomd
             Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show(ex.Message)
                 Me.Cursor = System.Windows.Forms.Cursors.Default
+            Finally
+                If Not ACTIVE_SSAS_DB_CMD Is Nothing Then
+                    ACTIVE_SSAS_DB_CMD.Dispose()
+                End If
+                If Not ACTIVE_SSAS_DB_CONN Is Nothing Then
+                    ACTIVE_SSAS_DB_CONN.Close()
+                    ACTIVE_SSAS_DB_CONN.Dispose()
+                End If
             End Try
 
             ' Every Exit Sub inside the Try is reached before the wait cursor is set, so those
