@@ -149,15 +149,14 @@ Partial Public Class FormQueryDesignerSource
                     Else
                         MDX_PART_OLAP_LocalCube_Rows += vbCrLf + line3tab + "," + vbCrLf + line3tab + "DIMENSION " + BaseCubeName + "." + CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).UniqueName
                     End If
+                    ' Counts only hierarchies, so the first DIMENSION entry gets no leading comma.
+                    ItemCount += 1
 
                 ElseIf TypeOf (ParserObj.ServerObject) Is Connectors.MSOlap80.AdomdInterop.Server.Member Then
                     LOCAL_CUBE_MESSAGE(0, (CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Member).Caption))
                 ElseIf TypeOf (ParserObj.ServerObject) Is Connectors.MSOlap80.AdomdInterop.Server.Level Then
                     LOCAL_CUBE_MESSAGE(0, (CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Level).Caption))
                 End If
-                ' Counts every row item, including reported members and levels. A hierarchy that
-                ' follows one of them therefore still gets a leading comma.
-                ItemCount += 1
             Next
 
             ItemCount = 0
@@ -168,12 +167,12 @@ Partial Public Class FormQueryDesignerSource
                     Else
                         MDX_PART_OLAP_LocalCube_Columns += vbCrLf + line3tab + "," + vbCrLf + line3tab + "DIMENSION " + BaseCubeName + "." + CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).UniqueName
                     End If
+                    ItemCount += 1
                 ElseIf TypeOf (ParserObj.ServerObject) Is Connectors.MSOlap80.AdomdInterop.Server.Member Then
                     LOCAL_CUBE_MESSAGE(1, (CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Member).Caption))
                 ElseIf TypeOf (ParserObj.ServerObject) Is Connectors.MSOlap80.AdomdInterop.Server.Level Then
                     LOCAL_CUBE_MESSAGE(1, (CType(ParserObj.ServerObject, Connectors.MSOlap80.AdomdInterop.Server.Level).Caption))
                 End If
-                ItemCount += 1
             Next
 
             ItemCount = 0
@@ -269,13 +268,14 @@ Partial Public Class FormQueryDesignerSource
             Dim Level_Counter As Integer = 0
             MDX_PART_OLAP_LocalCube_Level_MEMBER_String = ""
             Dim PreviousHirName As String = ""
-            ' Opens one DIMENSION block for each run of consecutive levels from the same
-            ' hierarchy. If two levels of one hierarchy are not adjacent in HAllLevels, that
-            ' hierarchy gets a second block.
+            Dim DoneHirNames As New List(Of String)
+            ' Opens one DIMENSION block for each hierarchy that has levels in HAllLevels, even
+            ' when its levels are not adjacent there.
             For Each ParserObj In HAllLevels
-                If PreviousHirName = ParserObj.HierarchyUniqueName Then
+                If PreviousHirName = ParserObj.HierarchyUniqueName OrElse DoneHirNames.Contains(ParserObj.HierarchyUniqueName) Then
                 Else
                     PreviousHirName = ParserObj.HierarchyUniqueName
+                    DoneHirNames.Add(ParserObj.HierarchyUniqueName)
                     If Level_Counter = 0 Then
                         MDX_PART_OLAP_LocalCube_Level_MEMBER_String += vbCrLf + line3tab + "DIMENSION " + BaseCubeName + "." + ParserObj.HierarchyUniqueName + vbCrLf + line3tab + "("
                     Else
