@@ -204,7 +204,9 @@ Namespace Forms.MSOlap80.InteropAdomd
                                 If (pom.IncludeInMeasure) Then
                                     Dim po As New ParserObject(pom)
                                     If (po.IsValidObject) Then
-                                        pof.Add(po)
+                                        If (Not pof Is Nothing) Then
+                                            pof.Add(po)
+                                        End If
                                     End If
                                 End If
                             Next
