@@ -269,7 +269,7 @@ Partial Public Class DialogCreateQueryParameter
                                     ' "@Param#1#MEMBER@" gives the name "@Param#1". The '#'
                                     ' itself only sets bParamStarted, and what follows goes to
                                     ' paramTypeStr.
-                                    If bParamStopped = False AndAlso (paramField <> "@" Or paramField <> vbCrLf) Then
+                                    If bParamStopped = False AndAlso (paramField <> "@" AndAlso paramField <> vbCrLf) Then
                                         paramTypeStr += paramField
                                     Else
                                         bParamStopped = True
@@ -416,6 +416,7 @@ Partial Public Class DialogCreateQueryParameter
                 s = My.Resources.CubePlayerLocalization.Z00001_ERROR_NO_DATA
                 s &= My.Resources.CubePlayerLocalization.Z00001_ERROR_NO_DATA1
             ElseIf resultAxisCount > 2 Then
+                bError = True
                 s = My.Resources.CubePlayerLocalization.Z00001_ERROR_MORE_THEN_TWO_AXIS
                 s &= My.Resources.CubePlayerLocalization.Z00001_ERROR_NO_DATA1
             End If
@@ -624,6 +625,8 @@ Partial Public Class DialogCreateQueryParameter
             ButtonOk.Enabled = GetStatus
         Catch ex As Exception
             Me.Cursor = Cursors.Default
+            ButtonOk.Enabled = GetStatus
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
         Me.Cursor = Cursors.Default
@@ -732,7 +735,7 @@ Partial Public Class DialogCreateQueryParameter
                         s &= " " & vbCrLf
                         s = s & My.Resources.CubePlayerLocalization.Z00001_MP211
                         s &= " " & vbCrLf
-                        txtMemberPropertyName.Text = DialogCreateQueryParameter.MEMBER_PROPERTY_MISSING_LEVEL_NAME
+                        txtMemberPropertyLevelName.Text = DialogCreateQueryParameter.MEMBER_PROPERTY_MISSING_LEVEL_NAME
                     End If
 
                     If s <> "" Then
