@@ -149,7 +149,7 @@ Partial Public Class DialogCreateQueryParameter
                             ' character classes. The value must be braces around hex groups of
                             ' 8-4-4-4-12 digits. UCase lets lowercase hex digits match the
                             ' uppercase ranges.
-                            blnValid = UCase(Trim(Me.selectedMdxFragmend)) Like Replace("{########-####-####-####-############}", "#", "[0-9,A-F]")
+                            blnValid = UCase(Trim(Me.selectedMdxFragmend)) Like Replace("{########-####-####-####-############}", "#", "[0-9A-F]")
                         Catch ex As Exception
                             blnValid = False
                         End Try
