@@ -52,20 +52,24 @@ Partial Public Class DialogCreateQueryParameter
         ' Clear servers list
         cboServers.Items.Clear()
 
-        ' These early exits return with mvarFirstPass still True and with no server entries in
-        ' the combo box.
-        If mvarParent.Client Is Nothing Then Exit Sub
-        If mvarParent.Client.InteropAdomdServerClient Is Nothing Then Exit Sub
-
-        If mvarParent.Client.InteropAdomdServerClient.Connections Is Nothing Then Exit Sub
+        ' Without a client or open connections, only the local machine and the browse entry
+        ' are listed.
+        Dim blnHasConnections As Boolean = False
+        If Not mvarParent.Client Is Nothing Then
+            If Not mvarParent.Client.InteropAdomdServerClient Is Nothing Then
+                blnHasConnections = Not mvarParent.Client.InteropAdomdServerClient.Connections Is Nothing
+            End If
+        End If
 
         ' Add other servers
         Dim Con As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection
         ' Servers from the client's open connections follow the local machine, in the
         ' collection's order.
-        For Each Con In mvarParent.Client.InteropAdomdServerClient.Connections
-            mvarStrings.Add(Con.ServerName)
-        Next Con
+        If blnHasConnections Then
+            For Each Con In mvarParent.Client.InteropAdomdServerClient.Connections
+                mvarStrings.Add(Con.ServerName)
+            Next Con
+        End If
 
         ' Add browse
         mvarStrings.Add("<Browse servers>")
@@ -330,8 +334,8 @@ Partial Public Class DialogCreateQueryParameter
                     objSub = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryParameterSubstitutionItem()
                     ' Column 1 holds the display name and column 2 the key. Column 0 is not
                     ' read.
-                    objSub.MdxSubstitutionDisplayName = CStr(C1FlexSubstitutionList(intBase, 1)).Trim()
-                    objSub.MdxSubstitutionKeyName = CStr(C1FlexSubstitutionList(intBase, 2)).Trim()
+                    objSub.MdxSubstitutionDisplayName = Trim(CStr(C1FlexSubstitutionList(intBase, 1)))
+                    objSub.MdxSubstitutionKeyName = Trim(CStr(C1FlexSubstitutionList(intBase, 2)))
                     objResult.MdxParameterSubstitutionList.Add(objSub)
                 Next
 
