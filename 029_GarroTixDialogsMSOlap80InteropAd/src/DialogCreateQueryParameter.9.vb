@@ -119,13 +119,13 @@ Partial Public Class DialogCreateQueryParameter
                 ' still inserted.
                 Try
                     For Each MyQueryEditor As QueryEditor In MySolution.QueryEditors
-                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyQueryEditor, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyQueryEditor, "MdxCommand").ToString.ToLower
+                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyQueryEditor, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyQueryEditor, "MdxCommand").ToString
                     Next
                     For Each MyDesigner As QueryDesigner In MySolution.QueryDesigners
-                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyDesigner, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyDesigner, "MdxCommand").ToString.ToLower
+                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyDesigner, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyDesigner, "MdxCommand").ToString
                     Next
                     For Each MyDashBoard As QueryDashBoard In MySolution.QueryDashboards
-                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyDashBoard, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyDashBoard, "MdxCommand").ToString.ToLower
+                        MyMDX &= vbNewLine & "/*** " & GetPropertyValue(MyDashBoard, "ItemName").ToString & " ***/" & vbNewLine & GetPropertyValue(MyDashBoard, "MdxCommand").ToString
                     Next
                 Catch ex As System.Exception
                 End Try
@@ -206,9 +206,9 @@ Partial Public Class DialogCreateQueryParameter
         ' Clearing the resolver keeps Load from fetching DTDs or entities that the file
         ' references.
         MyDoc.XmlResolver = Nothing
-        ' Load runs before the extension check, so even a file read as plain text must be
-        ' well-formed XML or this throws.
-        MyDoc.Load(fn)
+        ' Load runs only for the -cfg formats, so a file read as plain text need not be
+        ' well-formed XML.
+        If fn.EndsWith("-cfg") Then MyDoc.Load(fn)
 
         If fn.EndsWith(".member-cfg") Then
             ' A missing DisplayName or MdxCommand node throws here, and ImportFile does not catch
