@@ -15,14 +15,14 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         Inherits System.Collections.CollectionBase
 
         Public Function Add(ByVal MyCategory As Measure) As Integer
-            ' Duplicates are found by UniqueName, but the index returned for a duplicate comes
-            ' from IndexOf, which compares the object itself rather than the name.
+            ' Duplicates are found by UniqueName, and the index returned for a duplicate is that
+            ' of the stored item with the same name.
             If CheckingExistingItem(MyCategory.UniqueName) = False Then
                 ' Inserting at Count appends, so items keep the order in which they were added.
                 Me.Insert(Me.List.Count, MyCategory)
                 Return (Me.List.Count - 1)
             Else
-                Return IndexOf(MyCategory)
+                Return IndexOf(Me.Item(MyCategory.UniqueName))
             End If
         End Function
 
