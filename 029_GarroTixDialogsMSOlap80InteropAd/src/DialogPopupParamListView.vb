@@ -172,7 +172,7 @@ Public Class DialogPopupParamListView
             End If
         Catch ex As Exception
         End Try
-        mvarFirstPass = True
+        mvarFirstPass = False
     End Sub
 
     Private Sub txtStringValue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtStringValue.TextChanged
