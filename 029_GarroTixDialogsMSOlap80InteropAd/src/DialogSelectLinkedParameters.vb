@@ -163,7 +163,7 @@ Public Class DialogSelectLinkedParameters
             ' differs from the default only in case still counts as changed.
             If Not oParameter.MdxParameterDefaultValue.Equals(oParameter.MdxParameterCurrentValue) AndAlso _
                     oParameter.MdxParameterIsIncluded AndAlso Not (oParameter.Parent Is Nothing) Then
-                If oParameter.LinkedParameters.Count > 0 Then
+                If Not oParameter.LinkedParameters Is Nothing AndAlso oParameter.LinkedParameters.Count > 0 Then
                     oLinkedEnumerator = oParameter.LinkedParameters.GetEnumerator()
                     While oLinkedEnumerator.MoveNext()
                         ' Only the exact QueryParameter type passes this test. Subclass instances
