@@ -79,7 +79,7 @@ Partial Public Class DialogSelectQueryParameters1
                     comparison = qp.MdxParameterCurrentValue = qp.MdxParameterDefaultValue
                     If comparison Then
                         ' Caption precedence for an unchanged value: Caption first, then a cached
-                        ' DefaultCaption, then a lookup. The lookup result is cached, so reopening
+                        ' DefaultCaption, then a lookup. A successful lookup is cached, so reopening
                         ' the dialog does not query again.
                         If Not String.IsNullOrEmpty(qp.Caption) Then
                             dp.Value.DisplayValue = qp.Caption
@@ -111,11 +111,17 @@ Partial Public Class DialogSelectQueryParameters1
                         End If
 
                     Else
-                        ' The lookup result is cached in CurrentCaption and shown as returned.
+                        ' A successful lookup result is cached in CurrentCaption and shown as returned.
                         If String.IsNullOrEmpty(qp.CurrentCaption) Then
                             qp.CurrentCaption = Me.GetStringCaption(qp)
                         End If
-                        dp.Value.DisplayValue = qp.CurrentCaption
+                        If qp.CurrentCaption = ErrorMessage_NoConnectionForGetCaption Then
+                            MessageBox.Show(My.Resources.CubePlayerLocalization.Z00050_CANNOT_CONNECT, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            qp.CurrentCaption = Nothing
+                            dp.Value.DisplayValue = qp.MdxParameterCurrentValue
+                        Else
+                            dp.Value.DisplayValue = qp.CurrentCaption
+                        End If
                     End If
 
                     ' Grid rows follow the order of the visible parameters in mvarQueryParameters.
@@ -194,8 +200,8 @@ Partial Public Class DialogSelectQueryParameters1
 
             Try
                 'image/graphics to measure strings
-                Dim oImage As New System.Drawing.Bitmap(500, 500)
-                Dim oGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(oImage)
+                Using oImage As New System.Drawing.Bitmap(500, 500)
+                Using oGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(oImage)
                 ' Uses the font assigned to column 1 in the styling block above, so this sizing
                 ' depends on that block having completed.
                 Dim oFont As System.Drawing.Font = Me.grid.Cols(1).Style.Font
@@ -213,6 +219,8 @@ Partial Public Class DialogSelectQueryParameters1
                 ' width is 5, which the next line raises to the 40 minimum.
                 Me.grid.Cols(1).Width = Convert.ToInt32(dWidthMax) + 5
                 If Me.grid.Cols(1).Width < 40 Then Me.grid.Cols(1).Width = 40
+                End Using
+                End Using
             Catch ex As Exception
                 MessageBox.Show("2", "CP", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
@@ -230,7 +238,7 @@ Partial Public Class DialogSelectQueryParameters1
                     Me.grid_AfterSelChange(Me.grid, New RangeEventArgs(Nothing, Me.grid.Selection))
                 End If
 
-                If Me.mvarQueryParameters.Item(0).IsExecuted Then
+                If Me.mvarQueryParameters.Count > 0 AndAlso Me.mvarQueryParameters.Item(0).IsExecuted Then
                     Dim i As Integer = 0
                 Else
                     Dim i As Integer = 0
@@ -308,7 +316,13 @@ Partial Public Class DialogSelectQueryParameters1
                     If String.IsNullOrEmpty(qp.CurrentCaption) Then
                         qp.CurrentCaption = Me.GetStringCaption(qp)
                     End If
-                    dp.Value.DisplayValue = qp.CurrentCaption
+                    If qp.CurrentCaption = ErrorMessage_NoConnectionForGetCaption Then
+                        MessageBox.Show(My.Resources.CubePlayerLocalization.Z00050_CANNOT_CONNECT, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        qp.CurrentCaption = Nothing
+                        dp.Value.DisplayValue = qp.MdxParameterCurrentValue
+                    Else
+                        dp.Value.DisplayValue = qp.CurrentCaption
+                    End If
                 End If
 
                 Me.dataSource.Add(dp)
@@ -387,8 +401,8 @@ Partial Public Class DialogSelectQueryParameters1
 
         Try
             'image/graphics to measure strings
-            Dim oImage As New System.Drawing.Bitmap(500, 500)
-            Dim oGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(oImage)
+            Using oImage As New System.Drawing.Bitmap(500, 500)
+            Using oGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(oImage)
             Dim oFont As System.Drawing.Font = Me.grid.Cols(1).Style.Font
             Dim dWidthMax As Double = 0
             For Each qpltmp As QueryParameter In mvarQueryParameters
@@ -400,6 +414,8 @@ Partial Public Class DialogSelectQueryParameters1
             ' Same sizing as the main path: the longest name plus 5, with a minimum of 40.
             Me.grid.Cols(1).Width = Convert.ToInt32(dWidthMax) + 5
             If Me.grid.Cols(1).Width < 40 Then Me.grid.Cols(1).Width = 40
+            End Using
+            End Using
         Catch ex As System.Exception
             MessageBox.Show("2", "CP", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -413,7 +429,7 @@ Partial Public Class DialogSelectQueryParameters1
                 Me.grid_AfterSelChange(Me.grid, New RangeEventArgs(Nothing, Me.grid.Selection))
             End If
 
-            If Me.mvarQueryParameters.Item(0).IsExecuted Then
+            If Me.mvarQueryParameters.Count > 0 AndAlso Me.mvarQueryParameters.Item(0).IsExecuted Then
                 Dim i As Integer = 0
             Else
                 Dim i As Integer = 0
@@ -484,7 +500,7 @@ Partial Public Class DialogSelectQueryParameters1
                 Case QueryParameterTypeEnumeration.PT_RealNumber
                     Me.txtDataType.Text = "Real number"
                 Case QueryParameterTypeEnumeration.PT_Number
-                    Me.txtDataType.Text = "Logical operator"
+                    Me.txtDataType.Text = "Number"
                 Case QueryParameterTypeEnumeration.PT_Integer
                     Me.txtDataType.Text = "Integer or long number"
                 Case QueryParameterTypeEnumeration.PT_String
