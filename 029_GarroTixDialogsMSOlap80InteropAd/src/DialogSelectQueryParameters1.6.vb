@@ -42,6 +42,7 @@ Partial Public Class DialogSelectQueryParameters1
         If qp.MdxParameterItemType = Solutions.QueryParameterItemTypeEnumeration.MemberProperty Then
             Dim qpLevel As Server.Level = cube.GetLevelFromString(qp.MdxParameterMemberPropertyLevelName)
             Dim qpMemberProperty As Server.LevelProperty = Nothing
+            If qpLevel Is Nothing Then Return newValue
             For Each mp As Server.LevelProperty In qpLevel.LevelProperties
                 If mp.UniqueName = qp.MdxParameterDefaultValue Then
                     qpMemberProperty = mp
@@ -49,7 +50,9 @@ Partial Public Class DialogSelectQueryParameters1
                 End If
             Next
 
-            If String.IsNullOrEmpty(qp.Caption) Then qp.CurrentCaption = qpMemberProperty.Caption.ToString
+            If qpMemberProperty Is Nothing Then Return newValue
+
+            If String.IsNullOrEmpty(qp.CurrentCaption) Then qp.CurrentCaption = qpMemberProperty.Caption.ToString
 
             Return qpMemberProperty.Caption
         ElseIf qp.MdxParameterItemType = Solutions.QueryParameterItemTypeEnumeration.Measure Then
