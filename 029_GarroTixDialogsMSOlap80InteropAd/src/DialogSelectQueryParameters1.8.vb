@@ -543,7 +543,7 @@ Partial Public Class DialogSelectQueryParameters1
                 ' chosen.
                 If hasMembers And Not item.ToUpper.EndsWith(".MEMBERS") Then
                     qp.MdxParameterCurrentValue += String.Format("{0}{1},{2}", item, ".Members", vbCrLf)
-                ElseIf (hasAllMembers And Not item.ToUpper.EndsWith(".MEMBERS")) Then
+                ElseIf (hasAllMembers And Not item.ToUpper.EndsWith(".ALLMEMBERS")) Then
                     qp.MdxParameterCurrentValue += String.Format("{0}{1},{2}", item, ".AllMembers", vbCrLf)
                 Else
                     qp.MdxParameterCurrentValue += String.Format("{0},{1}", item, vbCrLf)
