@@ -76,7 +76,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits GarroTix.Forms.Form
                                 If Not endParamCPart Then
                                     endParamCPart = True
                                 Else
-                                    If Not inParamDefaultValue AndAlso (Not paramCpart = "@" Or Not paramCpart = vbCrLf) Then
+                                    If Not inParamDefaultValue AndAlso (Not paramCpart = "@" AndAlso Not paramCpart = vbCrLf) Then
                                         params &= paramCpart
                                     Else
                                         inParamDefaultValue = True
@@ -218,6 +218,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits GarroTix.Forms.Form
                             ' message.
                             MessageBox.Show(String.Format("Excel file {0} is unavailable.", excelFilePath))
                         End If
+                        grid1.Dispose()
                     End If
                 End If
                 elementFinder.SetElements(qdls)
@@ -298,7 +299,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits GarroTix.Forms.Form
 
     ''' <summary>
     ''' Same logic as ef_OnNeedElements, but it also runs while the dialog is hidden. In MDX
-    ''' mode it passes the stored query to GetMembers without substituting parameter tokens.
+    ''' mode it substitutes parameter tokens before passing the query to GetMembers.
     ''' </summary>
     Public Sub ef_OnNeedElements_RAG(ByVal forView As WinForms.ElementFinderView, Optional xx As Boolean = False)
         Dim qp As QueryParameter
@@ -356,6 +357,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits GarroTix.Forms.Form
                                 Else
                                     MessageBox.Show(String.Format("Excel file {0} is unavailable.", excelFilePath))
                                 End If
+                                grid1.Dispose()
                             End If
                         End If
                         elementFinder.SetElements(qdls)
@@ -364,9 +366,12 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits GarroTix.Forms.Form
                     Else
                         If qp.MdxParameterSubstitutionMode = QueryParameterSubstitutionModeEnumeration.EIDS_MdxSubstitutionModeMDX Then
 
-                            ' The query text is used as stored, so any "(@CParamStart@" block
-                            ' and "@Param#" tokens are passed on without substitution.
-                            Dim sib As IList = qp.Parent.Cube.GetMembers(qp.QueryParameterSubstitutionMDX.MdxSubstitutionMDX, 0)
+                            ' The query text is trimmed and its parameter tokens are substituted
+                            ' as in ef_OnNeedElements.
+                            pureMDX = ""
+                            tempMDX = qp.QueryParameterSubstitutionMDX.MdxSubstitutionMDX.Trim
+                            tempMDX = convertMDX(tempMDX)
+                            Dim sib As IList = qp.Parent.Cube.GetMembers(tempMDX, 0)
                             elementFinder.SetElements(sib)
                             elementFinder.ShowElements()
                             zadnjiProcesiraniParametar = ""
