@@ -34,16 +34,19 @@ Partial Public Class DialogSelectQueryParameters2
                 Dim lvl As Level = c.GetLevelFromString(qp.MdxParameterMemberPropertyLevelName)
                 Dim lp As LevelProperty = Nothing
 
-                For Each n As LevelProperty In lvl.LevelProperties
-                    If n.UniqueName = qp.MdxParameterDefaultValue Then
-                        lp = n
-                        Exit For
-                    End If
-                Next
+                If Not lvl Is Nothing Then
+                    For Each n As LevelProperty In lvl.LevelProperties
+                        If n.UniqueName = qp.MdxParameterDefaultValue Then
+                            lp = n
+                            Exit For
+                        End If
+                    Next
+                End If
+                If lp Is Nothing Then Return result
 
                 ' The property is matched on its unique name against the default value, not the
                 ' current value.
-                If String.IsNullOrEmpty(qp.Caption) Then qp.CurrentCaption = lp.Caption.ToString
+                If String.IsNullOrEmpty(qp.CurrentCaption) Then qp.CurrentCaption = lp.Caption.ToString
                 Return lp.Caption
             End If
 
@@ -516,11 +519,12 @@ LBL_Skip_member:
     End Function
 
     ''' <summary>
-    ''' ExtractLevel shows its own messages on failure. Its result, including Nothing, goes straight
-    ''' into GetLevelMdxCommand.
+    ''' ExtractLevel shows its own messages on failure. When it returns Nothing the result is empty,
+    ''' which callers treat as no selection.
     ''' </summary>
     Private Function GetAvailableMemberNames(ByRef qp As QueryParameter) As String
         Dim MyLevel As Level = ExtractLevel(qp)
+        If MyLevel Is Nothing Then Return ""
         Dim mdxCommand As String = GetLevelMdxCommand(MyLevel, True)
         Return mdxCommand
     End Function
