@@ -172,8 +172,11 @@ Partial Public Class DialogSelectQueryParameters2
             ' When extended selection is allowed, the level picked last in the finder takes
             ' precedence over the level stored in the parameter.
             If qp.MdxParameterAllowExtendedLevelMember And Not lastSelectedLevel = [String].Empty Then
-                prevLevels = New List(Of IBaseOlapElement)
-                prevLevels.Add(qp.Parent.Cube.GetLevelFromString(lastSelectedLevel))
+                Dim extendedLevel As Level = qp.Parent.Cube.GetLevelFromString(lastSelectedLevel)
+                If Not extendedLevel Is Nothing Then
+                    prevLevels = New List(Of IBaseOlapElement)
+                    prevLevels.Add(extendedLevel)
+                End If
             End If
             If prevLevels Is Nothing Then
 
@@ -264,9 +267,9 @@ Partial Public Class DialogSelectQueryParameters2
 
     Private Sub grid_AfterSelChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs)
 
-        ' The level chosen in the finder belongs to one parameter, so it is cleared on every
-        ' selection change.
-        lastSelectedLevel = String.Empty
+        ' The level chosen in the finder belongs to one parameter, so it is cleared whenever the
+        ' row changes.
+        If Not e.OldRange.r1 = e.NewRange.r1 Then lastSelectedLevel = String.Empty
         txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
 
 
@@ -640,6 +643,7 @@ Partial Public Class DialogSelectQueryParameters2
             End Try
 
         Catch ex As Exception
+            GarroTix.Utility.Ostalo.E(ex)
         End Try
     End Sub
 
