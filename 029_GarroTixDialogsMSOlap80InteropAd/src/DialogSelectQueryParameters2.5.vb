@@ -74,7 +74,7 @@ Partial Public Class DialogSelectQueryParameters2
         End If
 
         ' The joined caption is kept only when it equals DefaultCaption. Otherwise it is
-        ' rebuilt from the same captions with a vbCrLf after every one, the last included.
+        ' rebuilt from the same captions with a vbCrLf between each one.
         ' With nothing selected, the comparison uses the caption left from before.
         If qp.CurrentCaption = qp.DefaultCaption Then
             ' Do not change cap
@@ -84,6 +84,9 @@ Partial Public Class DialogSelectQueryParameters2
                 qp.CurrentCaption &= it
                 qp.CurrentCaption &= vbCrLf
             Next
+            If captions.Count > 0 Then
+                qp.CurrentCaption = qp.CurrentCaption.Substring(0, qp.CurrentCaption.Length - vbCrLf.Length)
+            End If
         End If
 
 
@@ -337,6 +340,7 @@ Partial Public Class DialogSelectQueryParameters2
                         ' The user is told, and the finder then gets the empty list.
                         MessageBox.Show(String.Format("Excel file {0} is unavailable.", substitutionPath))
                     End If
+                    XlsGrid.Dispose()
 
                 End If
             End If
