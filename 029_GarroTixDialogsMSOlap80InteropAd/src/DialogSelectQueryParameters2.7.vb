@@ -9,7 +9,7 @@ Partial Public Class DialogSelectQueryParameters2
 
     Private Function GetAvailableFunctions(ByVal MdxCValue As String) As List(Of String)
         Dim ret As New List(Of String)
-        Dim mdxFunctionsToAdd() As String = Nothing
+        Dim mdxFunctionsToAdd() As String = New String() {}
         ' The match ignores case because both sides are upper-cased, but the returned names
         ' keep the casing written in each group.
         Select Case UCase(MdxCValue)
