@@ -130,14 +130,14 @@ Partial Class DialogSelectQueryParameters_2
         End Try
 
         Try
-            Dim img As Image = New Bitmap(500, 500)
-            Dim gr As Graphics = Graphics.FromImage(img)
             Dim fnt As Font = grid.Cols(1).Style.Font
             Dim maxWidth As Double = 0
-            For Each param As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryParameter In mvarQueryParameters
-                Dim textSize As SizeF = gr.MeasureString(param.MdxParameterName, fnt, 1000)
-                If textSize.Width > maxWidth Then maxWidth = textSize.Width
-            Next
+            Using img As Image = New Bitmap(500, 500), gr As Graphics = Graphics.FromImage(img)
+                For Each param As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryParameter In mvarQueryParameters
+                    Dim textSize As SizeF = gr.MeasureString(param.MdxParameterName, fnt, 1000)
+                    If textSize.Width > maxWidth Then maxWidth = textSize.Width
+                Next
+            End Using
             grid.Cols(1).Width = Convert.ToInt32(maxWidth) + 5
             If grid.Cols(1).Width < 40 Then grid.Cols(1).Width = 40
         Catch ex As Exception
