@@ -42,9 +42,9 @@ Partial Public Class DialogSelectQueryParameters_2
         ' example, "[Time].[Year].Members" becomes "[Time].[Year]". The test is case-insensitive
         ' and ignores surrounding spaces.
         If (Microsoft.VisualBasic.Right(MyMemberCurrentValue.ToUpper().Trim(), Microsoft.VisualBasic.Len(".ALLMEMBERS")) = UCase(".ALLMEMBERS")) Then
-            MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue, Microsoft.VisualBasic.Len(MyMemberCurrentValue.Trim()) - Microsoft.VisualBasic.Len(".ALLMEMBERS"))
+            MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue.Trim(), Microsoft.VisualBasic.Len(MyMemberCurrentValue.Trim()) - Microsoft.VisualBasic.Len(".ALLMEMBERS"))
         ElseIf (Microsoft.VisualBasic.Right(MyMemberCurrentValue.ToUpper().Trim(), Microsoft.VisualBasic.Len(".MEMBERS")) = UCase(".MEMBERS")) Then
-            MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue, Microsoft.VisualBasic.Len(MyMemberCurrentValue.Trim()) - Microsoft.VisualBasic.Len(".MEMBERS"))
+            MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue.Trim(), Microsoft.VisualBasic.Len(MyMemberCurrentValue.Trim()) - Microsoft.VisualBasic.Len(".MEMBERS"))
         Else
             MemberCurrentName = MyMemberCurrentValue.Trim()
             ' ".MEMBERS" appears inside the value but not at its end. The value is cut only when
@@ -339,6 +339,7 @@ Partial Public Class DialogSelectQueryParameters_2
 
     Private Function GetAvailableMemberNames(ByRef qp As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryParameter) As String
         Dim myLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = Me.ExtractLevel(qp)
+        If myLevel Is Nothing Then Return ""
         Dim mdx As String = Me.GetLevelMdxCommand(myLevel, True)
         Return mdx
     End Function
@@ -497,8 +498,11 @@ Partial Public Class DialogSelectQueryParameters_2
             ' In VB a Nothing string equals String.Empty, so an unset lastSelectedLevel counts as
             ' empty. Both operands of And are always evaluated.
             If qp.MdxParameterAllowExtendedLevelMember And lastSelectedLevel <> String.Empty Then
-                initialLevels = New List(Of GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement)
-                initialLevels.Add(qp.Parent.Cube.GetLevelFromString(lastSelectedLevel))
+                Dim extendedLevel As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = qp.Parent.Cube.GetLevelFromString(lastSelectedLevel)
+                If Not extendedLevel Is Nothing Then
+                    initialLevels = New List(Of GarroTix.Connectors.MSOlap80.AdomdInterop.Server.IBaseOlapElement)
+                    initialLevels.Add(extendedLevel)
+                End If
             End If
             If initialLevels Is Nothing Then
                 initialLevels = Me.GetLevelsFromParameter(qp)
@@ -517,7 +521,7 @@ Partial Public Class DialogSelectQueryParameters_2
         Else
             Dim initialMembers = Me.GetMembersFromParameter(qp, False)
             For Each m As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member In initialMembers
-                retVal.AddRange(Me.FindMembers(m, func, maxItems, criteria, includeMemberProperties:=False))
+                retVal.AddRange(Me.FindMembers(m, func, maxItems, criteria, includeMemberProperties:=includeMemberProperties))
             Next
         End If
         Return retVal
