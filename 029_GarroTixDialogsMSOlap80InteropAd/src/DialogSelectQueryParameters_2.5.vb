@@ -13,7 +13,7 @@ Partial Public Class DialogSelectQueryParameters_2
     Implements ILocalization
 
     Private Sub grid_AfterSelChange(sender As System.Object, e As C1.Win.C1FlexGrid.RangeEventArgs)
-        lastSelectedLevel = String.Empty
+        If e.OldRange.r1 <> e.NewRange.r1 Then lastSelectedLevel = String.Empty
         Me.txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
         ' The description follows every selection change. The finder or editor is rebuilt only
         ' when the row changes, so moving between columns of one row does not reset it.
@@ -335,15 +335,16 @@ Partial Public Class DialogSelectQueryParameters_2
 
 
             Me.elementFinder.AllowedViews = allowedSelection
-            ' A SetView failure is reported on its own. Any other failure in this method is
-            ' swallowed and leaves the finder partly configured.
+            ' A SetView failure is reported on its own. Any other failure in this method goes to
+            ' Ostalo.E.
             Try
                 Me.elementFinder.SetView(envView)
             Catch ex As Exception
                 MessageBox.Show("ElementFinder SetView" & vbCrLf & ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
-        Catch
+        Catch ex As Exception
+            Ostalo.E(ex)
         End Try
     End Sub
 
@@ -505,9 +506,11 @@ Partial Public Class DialogSelectQueryParameters_2
 
     Private Sub ef_OnReset() Handles elementFinder.OnReset
         Dim dp As DocumentParameter = Me.CurrentParameter
-        ' When both AutoSelect and AutoSearch are set, reset reruns the finder setup instead of
-        ' restoring the defaults directly.
+        ' When both AutoSelect and AutoSearch are set, reset restores the default value and then
+        ' reruns the finder setup, which applies the criteria and AutoSelect again.
         If Me.CurrentQueryParameter.AutoSelect And Me.CurrentQueryParameter.AutoSearch Then
+            Me.CurrentQueryParameter.MdxParameterCurrentValue = Me.CurrentQueryParameter.MdxParameterDefaultValue
+            dp.Value.CurrentValue = dp.Value.InitialValue
             ShowElementFinder(dp, Me.CurrentQueryParameter)
         Else
             ' DefaultDisplayName takes precedence over DefaultCaption.
