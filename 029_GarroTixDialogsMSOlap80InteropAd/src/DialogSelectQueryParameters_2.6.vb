@@ -158,6 +158,7 @@ Partial Public Class DialogSelectQueryParameters_2
                         ' Ostalo.E without a message box.
                         MessageBox.Show(String.Format("Excel file {0} is unavailable.", excelPath))
                     End If
+                    flex.Dispose()
 
                 End If
 
@@ -373,6 +374,7 @@ Partial Public Class DialogSelectQueryParameters_2
 
                         MessageBox.Show(String.Format("Excel file {0} is unavailable.", excelPath))
                     End If
+                    flex.Dispose()
 
                 End If
 
