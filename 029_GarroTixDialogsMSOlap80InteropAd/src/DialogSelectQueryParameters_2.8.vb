@@ -22,7 +22,7 @@ Partial Public Class DialogSelectQueryParameters_2
     Private Function GetAvailableFunctions(ByVal MdxCValue As String) As List(Of String)
         GetAvailableFunctions = New List(Of String)
         Dim m As Integer = 0
-        Dim MDXCFunctions As String() = Nothing
+        Dim MDXCFunctions As String() = New String() {}
         ' Both sides go through UCase, so the match ignores case, while the returned names keep
         ' the casing written below.
         Select Case UCase(MdxCValue)
