@@ -171,6 +171,8 @@ Partial Public Class DialogSelectQueryParameters2
                 maxW = sz.Width
             End If
         Next
+        g.Dispose()
+        bmp.Dispose()
 
         ' A longest name of 123.4 px gives 123 + 5 = 128. The width never goes below 40.
         grid.Cols(1).Width = Convert.ToInt32(maxW) + 5
