@@ -1165,7 +1165,7 @@ Friend Class ParameterCommonRoutines
                         ' fetch the position of the token in "StringToSplit"
                         tempInStrPosition = CInt(PrimaryArray.GetValue(p, 1)) + Len(PrimaryArray.GetValue(p, 2))
                         ' compute the length up to the start of the ensuing token
-                        m = CInt(PrimaryArray.GetValue(p + 1, 1)) - (Len(PrimaryArray.GetValue(p, 2)) + 1)
+                        m = CInt(PrimaryArray.GetValue(p + 1, 1)) - tempInStrPosition
                         ' take the text from the end of the token to the start
                         ' of the ensuing token
                         myResult(p - 1) = CStr(PrimaryArray.GetValue(p, 2)) + " " + Trim(Mid(StringToSplit, tempInStrPosition, m))
@@ -1341,7 +1341,7 @@ Friend Class ParameterCommonRoutines
                 Else
                     EndFoundPos = InStr(FoundPos + Len("//") - 1, CurrentCommand, vbLf, vbBinaryCompare)
                     If EndFoundPos > 0 Then
-                        CurrentCommand = Left(CurrentCommand, FoundPos - 1) + Mid(CurrentCommand, EndFoundPos + Len("//") + Len(vbLf)) + " "
+                        CurrentCommand = Left(CurrentCommand, FoundPos - 1) + Mid(CurrentCommand, EndFoundPos + Len(vbLf)) + " "
                     Else
                         CurrentCommand = Left(CurrentCommand, FoundPos - 1)
                     End If
@@ -1365,7 +1365,7 @@ Friend Class ParameterCommonRoutines
                 Else
                     EndFoundPos = InStr(FoundPos + Len("--") - 1, CurrentCommand, vbLf, vbBinaryCompare)
                     If EndFoundPos > 0 Then
-                        CurrentCommand = Left(CurrentCommand, FoundPos - 1) + Mid(CurrentCommand, EndFoundPos + Len("--") + Len(vbLf)) + " "
+                        CurrentCommand = Left(CurrentCommand, FoundPos - 1) + Mid(CurrentCommand, EndFoundPos + Len(vbLf)) + " "
                     Else
                         CurrentCommand = Left(CurrentCommand, FoundPos - 1)
                     End If
