@@ -141,7 +141,7 @@ Friend Class ParameterObjectCollection
                 mvarValues(currentLen).Key = Key
             End If
             ' Inserting at List.Count appends, so the item lands at the position recorded above.
-            Me.Insert(List.Count, Category)
+            List.Insert(List.Count, Category)
             Add = List.Count - 1
         Else
             'Duplicate of key
@@ -150,10 +150,32 @@ Friend Class ParameterObjectCollection
 
     Public Sub Insert(ByVal Index As Integer, ByVal Category As Object)
         List.Insert(Index, Category)
+        If Not mvarValues Is Nothing Then
+            For Each varKeyItem As InternalCollectionObject In mvarValues
+                If varKeyItem.Value >= Index Then varKeyItem.Value += 1
+            Next varKeyItem
+        End If
     End Sub
 
     Public Sub Remove(ByVal Category As Object)
+        Dim removedIndex As Integer = List.IndexOf(Category)
         List.Remove(Category)
+        If removedIndex >= 0 AndAlso Not mvarValues Is Nothing Then
+            Dim kept As New System.Collections.Generic.List(Of InternalCollectionObject)
+            For Each varKeyItem As InternalCollectionObject In mvarValues
+                If varKeyItem.Value > removedIndex Then
+                    varKeyItem.Value -= 1
+                    kept.Add(varKeyItem)
+                ElseIf varKeyItem.Value < removedIndex Then
+                    kept.Add(varKeyItem)
+                End If
+            Next varKeyItem
+            If kept.Count > 0 Then
+                mvarValues = kept.ToArray()
+            Else
+                mvarValues = Nothing
+            End If
+        End If
     End Sub
 
     Public Function Contains(ByVal Category As Object) As Boolean
