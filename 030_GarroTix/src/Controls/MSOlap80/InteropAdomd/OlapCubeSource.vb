@@ -51,7 +51,7 @@ Public Class OlapCubeSource
         Me.ShowHeaders = MyShowHeaders
         Me.ShowMenu = MyShowMenu
         Me.ShowToolTip = MyShowTooltip
-        mvarServer = MyServer
+        Me.Server = MyServer
     End Sub
 
     Private Sub InitialiseControlState()
