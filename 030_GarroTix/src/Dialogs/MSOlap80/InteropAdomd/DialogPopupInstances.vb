@@ -84,7 +84,7 @@ Public Class DialogPopupInstances
                     If drw(0).ToString().ToLower() = MyServerName.ToLower() Then
                         ' Column 3 of the discovery table is Version and column 1 is InstanceName;
                         ' rows whose version text begins with "8" are left out.
-                        If Not drw(3).ToString()(0) = "8"c Then mvarListOfAnalysisServices.Add(drw(1).ToString)
+                        If Not drw(3).ToString().StartsWith("8", StringComparison.Ordinal) Then mvarListOfAnalysisServices.Add(drw(1).ToString)
                     End If
                 Next
                 Dim mvarInstance As String
