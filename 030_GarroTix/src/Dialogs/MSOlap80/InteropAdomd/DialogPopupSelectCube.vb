@@ -329,7 +329,7 @@ Public Class DialogPopupSelectCube
         'MEM_KOCKA
         If myDatabase.MemoryCubes.Count > 0 Then
             Dim myCubes As TreeNode
-            myCubes = New TreeNode("Standard cubes", 0, 0)
+            myCubes = New TreeNode("Memory cubes", 0, 0)
             myCubes.Tag = myDatabase.MemoryCubes
             myNode.Nodes.Add(myCubes)
             Dim myTreeNode As TreeNode
@@ -392,7 +392,7 @@ Public Class DialogPopupSelectCube
         If mvarSelectedNode Is Nothing Then Exit Sub
         If mvarSelectedNode.Tag Is Nothing Then Exit Sub
         If mvarSelectedNode.Tag.GetType() IsNot GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube) _
-            Or mvarSelectedNode.Tag.GetType() IsNot GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database) Then Exit Sub
+            AndAlso mvarSelectedNode.Tag.GetType() IsNot GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database) Then Exit Sub
         Me.ButtonOk.Enabled = mvarSelectedNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube) _
           Or mvarSelectedNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database)
         ButtonOk_Click(Nothing, EventArgs.Empty)
@@ -433,8 +433,8 @@ Public Class DialogPopupSelectCube
     ''' <summary>
     ''' This has two roles. For a Database node it loads that database's cubes under the node and
     ''' expands it, and the dialog stays open. Only for a Cube node does it store the result, set
-    ''' DialogOk and hide the form. Exceptions are swallowed, so the dialog stays open in whatever
-    ''' state it reached.
+    ''' DialogOk and hide the form. An exception restores the cursor and is shown in a message box;
+    ''' the dialog stays open in whatever state it reached.
     ''' </summary>
     Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOk.Click
         Try
@@ -488,6 +488,8 @@ Public Class DialogPopupSelectCube
             mvarDialogOk = True
             Me.Hide()
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -576,6 +578,8 @@ Public Class DialogPopupSelectCube
                 mvarSelectedNode.Expand()
             End If
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
