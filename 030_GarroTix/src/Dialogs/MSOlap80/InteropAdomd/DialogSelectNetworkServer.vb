@@ -43,10 +43,11 @@ Public Class DialogSelectNetworkServer
                 ' value from the line above is always replaced.
                 mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
 
-                ' The resource culture is assigned only here, and only when the SelectedLanguage
-                ' setter has not already filled mvarCulture.
-                My.Resources.CubePlayerLocalization.Culture = mvarCulture
             End If
+
+            ' The resource culture is assigned here whether or not the SelectedLanguage
+            ' setter has already filled mvarCulture.
+            My.Resources.CubePlayerLocalization.Culture = mvarCulture
 
             ' A missing resource string leaves the designer captions as they are, because the
             ' exception is swallowed.
@@ -60,6 +61,7 @@ Public Class DialogSelectNetworkServer
     End Sub
 
     Private Sub OnLabelNetworkRefresh(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelNetworkRefresh.Click
+        If mvarWorkerThread IsNot Nothing AndAlso mvarWorkerThread.IsAlive Then mvarWorkerThread.Abort()
         tvNetworkBrowser.Nodes.Clear()
 
         cmdOK.ButtonEnabled = False
@@ -67,6 +69,7 @@ Public Class DialogSelectNetworkServer
 
         ' Each refresh starts a new thread, and the form field then refers only to the newest one.
         mvarWorkerThread = New Threading.Thread(AddressOf EnumerateResources)
+        mvarWorkerThread.IsBackground = True
         mvarWorkerThread.Start()
     End Sub
 
@@ -114,6 +117,16 @@ Public Class DialogSelectNetworkServer
 
         ' Passing Nothing as the resource starts the enumeration at the top of the network.
         EnumResources(Nothing, MyNode)
+
+        ' A form closed and disposed during the scan has no handle left to invoke on.
+        Try
+            Me.Invoke(New MethodInvoker(AddressOf DisableStop))
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub DisableStop()
+        LabelNetworkStop.Enabled = False
     End Sub
 
     ''' <summary>
@@ -122,6 +135,7 @@ Public Class DialogSelectNetworkServer
     ''' </summary>
     Private Sub EnumResources(ByVal myObject As Object, ByVal Node As Object)
         Dim hEnum As IntPtr = IntPtr.Zero
+        Dim buffer As IntPtr = IntPtr.Zero
         Try
             Dim res As Int32 = Mprdll.WNetOpenEnum(ResourceScopes.RESOURCE_GLOBALNET, ResourceTypes.RESOURCETYPE_ANY, ResourceUsages.RESOURCEUSAGE_ALL, myObject, hEnum)
             ' If the open fails, no buffer has been allocated yet and no handle needs closing.
@@ -129,7 +143,7 @@ Public Class DialogSelectNetworkServer
 
             Dim EntriesRead As Int32
             Dim BufferSize As Int32 = 16384
-            Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(BufferSize)
+            buffer = Runtime.InteropServices.Marshal.AllocHGlobal(BufferSize)
 
             While True
                 ' -1 asks for as many entries as fit in the buffer. BufferSize is reset on every
@@ -194,11 +208,11 @@ Public Class DialogSelectNetworkServer
                 Next
             End While
 
-            Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
-
-            res = Mprdll.WNetCloseEnum(hEnum)
         Catch ex As Exception
 
+        Finally
+            If Not buffer = IntPtr.Zero Then Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+            If Not hEnum = IntPtr.Zero Then Mprdll.WNetCloseEnum(hEnum)
         End Try
     End Sub
 
@@ -212,7 +226,7 @@ Public Class DialogSelectNetworkServer
 
         ' Matches on the enum member name produced by ToString, so renaming a ResourceDisplayTypes
         ' member breaks this match. Unlisted types create no node, and the function returns
-        ' Nothing.
+        ' the parent node, so their children attach to it.
         Select Case dwDisplayType.ToString
             Case "RESOURCEDISPLAYTYPE_ROOT"
                 MyTreeNode = tvNetworkBrowser.Nodes.Add(myResourceName)
@@ -236,6 +250,7 @@ Public Class DialogSelectNetworkServer
                 MyTreeNode.SelectedImageIndex = IconIndex.icoComputer
                 MyTreeNode.Tag = IconIndex.icoComputer
             Case Else
+                MyTreeNode = CType(Node, TreeNode)
         End Select
 
         ' The tree is fully expanded again after every single node is added.
@@ -446,8 +461,8 @@ Public Class DialogSelectNetworkServer
             Return mvarSelectedLanguage
         End Get
         Set(ByVal value As GarroTix.Connectors.MSOlap80.Constants.LanguageEnum)
-            ' Setting the current value again does nothing. The setter only stores the culture and
-            ' neither assigns it to the resources nor calls ResetLocalization.
+            ' Setting the current value again does nothing. A change assigns the culture to the
+            ' resources and calls ResetLocalization.
             If Not mvarSelectedLanguage = value Then
                 mvarSelectedLanguage = value
 
@@ -474,6 +489,9 @@ Public Class DialogSelectNetworkServer
                     ' Any other language keeps the previous culture.
                     Case Else
                 End Select
+
+                My.Resources.CubePlayerLocalization.Culture = mvarCulture
+                ResetLocalization()
             End If
         End Set
     End Property
