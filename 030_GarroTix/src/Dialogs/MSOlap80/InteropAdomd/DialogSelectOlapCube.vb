@@ -186,6 +186,7 @@ Public Class DialogSelectOlapCube
         icon = New System.Drawing.Icon(stream)
         GarroTix.Common.AlphaImagelist.AddFromImage(icon, ImageListHeader)
         icon.Dispose()
+        stream.Dispose()
 
         ' assign to panel
         PanelTop.Image = ImageListHeader.Images(0)
