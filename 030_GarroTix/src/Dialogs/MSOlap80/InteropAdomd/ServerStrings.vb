@@ -18,7 +18,7 @@ Public Class ServerStrings
             ' returns 2.
             Return List.Count - 1
         Else
-            Return Me.IndexOf(MyCategory)
+            Return Me.IndexOf(Me.Item(MyCategory))
         End If
     End Function
 
@@ -27,7 +27,7 @@ Public Class ServerStrings
             Me.Insert(Me.List.Count, MyCategory)
             Return List.Count - 1
         Else
-            Return Me.IndexOf(MyCategory)
+            Return Me.IndexOf(Me.Item(MyCategory))
         End If
     End Function
     Public Sub Insert(ByVal MyIndex As Integer, ByVal MyCategory As String)
