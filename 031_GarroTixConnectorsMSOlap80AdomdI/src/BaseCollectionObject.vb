@@ -109,8 +109,8 @@ Public MustInherit Class CPBaseCollection(Of T As IBaseObject)
       Me.Insert(Me.Count, MyCategory)
       Return Me.Count - 1
     Else
-      ' Looks up the object passed in, not the stored item whose name matched.
-      Add = Me.IndexOf(MyCategory)
+      ' Looks up the stored item whose name matched, ignoring case.
+      Add = Me.FindIndex(Function(oTmpO As T) oTmpO.ItemName.ToUpper.Equals(MyCategory.ItemName.ToUpper))
     End If
   End Function
   ''' <summary>
