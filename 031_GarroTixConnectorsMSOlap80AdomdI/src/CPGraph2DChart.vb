@@ -27,7 +27,9 @@ Public Class CPGraph2DChart
                 Call mvarItemRoot.AppendChild(mvarItemElement)
             End If
             If mvarItemRoot.ChildNodes.Count > 0 Then
-                For Each mvarItemElement In mvarItemRoot.ChildNodes
+                For Each mvarItemNode As XmlNode In mvarItemRoot.ChildNodes
+                    mvarItemElement = TryCast(mvarItemNode, XmlElement)
+                    If mvarItemElement Is Nothing Then Continue For
                     mvarItemElementName = mvarItemElement.Name
                     ' The loop does not stop at the first match, so when there are several
                     ' style children the last one is used.
