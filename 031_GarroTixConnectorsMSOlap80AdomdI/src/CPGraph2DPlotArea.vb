@@ -46,7 +46,9 @@ Public Class CPGraph2DPlotArea
 				Dim mvarNodeName As String
 				' Children are matched by exact name, and unrecognised elements are left in place
 				' and ignored. If the same name appears twice, the later element wins.
-				For Each mvarItemNode In Me.mvarItemRoot.ChildNodes
+				For Each mvarChildNode As XmlNode In Me.mvarItemRoot.ChildNodes
+					mvarItemNode = TryCast(mvarChildNode, XmlElement)
+					If (mvarItemNode Is Nothing) Then Continue For
 					mvarNodeName = mvarItemNode.Name
 					If (mvarNodeName = GetType(CPGraph2DStyle).Name) Then
 						Me.mvarCPGraph2DStyle = New CPGraph2DStyle(Me.CPGraph2DSetting, mvarItemNode, "")
@@ -59,7 +61,7 @@ Public Class CPGraph2DPlotArea
 					ElseIf (mvarNodeName = GetType(CPGraph2DPlotAreaFillStyle).Name) Then
 						Me.mvarCPGraph2DPlotAreaFillStyle = New CPGraph2DPlotAreaFillStyle(Me.CPGraph2DSetting, mvarItemNode)
 					End If
-				Next mvarItemNode
+				Next mvarChildNode
 			End If
 			' Any section still missing after the scan, for example one the stored document never
 			' had, is appended here with default values.
