@@ -88,9 +88,10 @@ Public Class CPGraph2DSetting
             ' An empty root without an OwnerDocument gets no elements, so this block is skipped
             ' and all parts stay Nothing.
             If (mvarItemRoot.ChildNodes.Count > 0) Then
-                ' Every child of the root must be an element. Any other node type fails the cast,
-                ' and the exception ends initialisation through the outer Catch.
-                For Each xmlItemNode As Xml.XmlElement In mvarItemRoot.ChildNodes
+                ' Children that are not elements, such as comments or whitespace, are skipped.
+                For Each xmlChildNode As Xml.XmlNode In mvarItemRoot.ChildNodes
+                    Dim xmlItemNode As Xml.XmlElement = TryCast(xmlChildNode, Xml.XmlElement)
+                    If xmlItemNode Is Nothing Then Continue For
 
                     Dim xmlItemNodeName As String = xmlItemNode.Name
 
@@ -228,6 +229,7 @@ Public Class CPGraph2DSetting
                 Exit Property
             Else
                 mvarItemRoot.SetAttribute("name", value)
+                mvarItemRoot.Attributes.Prepend(mvarItemRoot.GetAttributeNode("name"))
 
                 SaveDocument()
             End If
@@ -337,9 +339,16 @@ Public Class CPGraph2DSetting
         If (mvarCPGraph2DVisualEffects IsNot Nothing) Then : mvarCPGraph2DVisualEffects = Nothing : End If
 
         ' Replaces all children but keeps the root's attributes, so ItemName survives. Malformed
-        ' XML throws here after the parts were cleared, which leaves every part Nothing and
-        ' nothing saved.
-        mvarItemRoot.InnerXml = MyInnerXml
+        ' XML throws here; the previous children and parts are restored before the exception is
+        ' passed on.
+        Dim oldInnerXml As String = mvarItemRoot.InnerXml
+        Try
+            mvarItemRoot.InnerXml = MyInnerXml
+        Catch ex As Exception
+            mvarItemRoot.InnerXml = oldInnerXml
+            InitialiseDocument()
+            Throw
+        End Try
 
         ' The document is saved here and again by InitialiseDocument, whose second save also
         ' records any part elements it had to append.
@@ -372,6 +381,7 @@ Public Class CPGraph2DSetting
         If (mvarCPGraph2DVisualEffects IsNot Nothing) Then : mvarCPGraph2DVisualEffects = Nothing : End If
 
         mvarItemRoot.InnerXml = MyInnerXml
+        Me.ItemName = MyNewName
 
         SaveDocument()
 
