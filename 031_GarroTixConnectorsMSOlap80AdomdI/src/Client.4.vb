@@ -485,9 +485,20 @@ Partial Public Class Client
         Try
             Dim DefaultTableSetting As String = GetDefaultTableSettingsInnerXML()
 
-            ' LoadXml replaces the whole document, so whatever it held before is gone once the
-            ' file is saved below.
-            myXMLDoc.LoadXml(DefaultTableSetting)
+            ' A document without Root/Users is replaced by the default. Otherwise only the current
+            ' user's entry is replaced by the default one, and other users' entries are kept.
+            Dim myUsersNode As XmlNode = myXMLDoc.SelectSingleNode("Root/Users")
+            If myUsersNode Is Nothing Then
+                myXMLDoc.LoadXml(DefaultTableSetting)
+            Else
+                Dim myDefaultDoc As New Orion.Core.CubePlayerXmlDocument
+                myDefaultDoc.XmlResolver = Nothing
+                myDefaultDoc.LoadXml(DefaultTableSetting)
+                If mvarRegisteredTableStylesUserNode IsNot Nothing AndAlso mvarRegisteredTableStylesUserNode.OwnerDocument Is myXMLDoc Then
+                    mvarRegisteredTableStylesUserNode.ParentNode.RemoveChild(mvarRegisteredTableStylesUserNode)
+                End If
+                myUsersNode.PrependChild(myXMLDoc.ImportNode(myDefaultDoc.SelectSingleNode("Root/Users/User"), True))
+            End If
 
             ' The default resource must contain a Root/Users/User element with name and account
             ' attributes. Otherwise the lookup yields nothing, and the exception ends the method
@@ -535,8 +546,8 @@ Partial Public Class Client
             If System.IO.File.Exists(mvarRegisteredTableStylesFileName) Then
                 ' A malformed file makes Load throw, and then no table style fields are set.
                 mvarXMLDoc.Load(mvarRegisteredTableStylesFileName)
-                ' A file without an entry or a style for the current user is rebuilt from the
-                ' default and read again.
+                ' A file without an entry or a style for the current user gets that user's entry
+                ' rebuilt from the default and is read again.
                 If Not ReadTableStyleXML(mvarXMLDoc) Then
                     CreateTableStyleConfigurationFile(mvarXMLDoc)
                     ReadTableStyleXML(mvarXMLDoc)
@@ -563,8 +574,8 @@ Partial Public Class Client
                     System.IO.File.Copy(myFilename, mvarRegisteredTableStylesFileName)
 
                     mvarXMLDoc.Load(mvarRegisteredTableStylesFileName)
-                    ' A shipped template without the current user is replaced by the default in
-                    ' the same way as an existing file.
+                    ' A shipped template without the current user gets the default entry in the
+                    ' same way as an existing file.
                     If Not ReadTableStyleXML(mvarXMLDoc) Then
                         CreateTableStyleConfigurationFile(mvarXMLDoc)
                         ReadTableStyleXML(mvarXMLDoc)
@@ -587,14 +598,14 @@ Partial Public Class Client
 
         ' The lookup matches the stored attributes exactly against the upper-cased names, so
         ' entries must be stored upper-cased, as the create methods do.
-        mvarRegisteredTableStylesUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']", "name", mvarUserName.ToUpper, "account", mvarAccountName.ToUpper))
+        mvarRegisteredTableStylesUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper)))
 
         ' The style named DEFAULT is preferred as the node under which styles are registered and
         ' removed.
-        mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/QueryTableStyles/QueryTableStyle[@{4}='DEFAULT']", "name", mvarUserName.ToUpper, "account", mvarAccountName.ToUpper, "name"))
+        mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[@{4}='DEFAULT']", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper), "name"))
 
         If mvarRegisteredTableStylesNode Is Nothing Then
-            mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/QueryTableStyles/QueryTableStyle[0]", "name", mvarUserName.ToUpper, "account", mvarAccountName.ToUpper))
+            mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[1]", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper)))
         End If
 
         ' This returns False when either the user node or the style node is missing, and the
@@ -607,6 +618,13 @@ Partial Public Class Client
 
     End Function
 
+    ' Build an XPath string literal for a value that may contain quotes
+    Private Shared Function TableStyleXPathLiteral(ByVal Value As String) As String
+        If Not Value.Contains("'") Then Return "'" & Value & "'"
+        If Not Value.Contains("""") Then Return """" & Value & """"
+        Return "concat('" & Value.Replace("'", "',""'"",'") & "')"
+    End Function
+
     ' Read the application-wide table style configuration out of the XML document
     Private Function ReadTableStyleXMLApp(ByRef XMLData As Orion.Core.CubePlayerXmlDocument) As Boolean
         mvarRegisteredTableStylesDocumentApp = XMLData
@@ -616,7 +634,7 @@ Partial Public Class Client
         mvarRegisteredTableStylesNodeApp = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/QueryTableStyles/QueryTableStyle[@{4}='DEFAULT']", "name", "", "account", "", "name"))
 
         If mvarRegisteredTableStylesNodeApp Is Nothing Then
-            mvarRegisteredTableStylesNodeApp = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/QueryTableStyles/QueryTableStyle[0]", "name", mvarUserName.ToUpper, "account", mvarAccountName.ToUpper))
+            mvarRegisteredTableStylesNodeApp = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/QueryTableStyles/QueryTableStyle[1]", "name", "", "account", ""))
         End If
 
         If mvarRegisteredTableStylesUserNodeApp Is Nothing Or mvarRegisteredTableStylesNodeApp Is Nothing Then
