@@ -74,7 +74,7 @@ Partial Public Class Client
                     ' "C:\Reports\Sales.project-cfg".
                     NewFileName = MyProject.ItemLocation & "\" & MyNewName & ".project-cfg"
                     If File.Exists(OldFileName) Then
-                        If File.Exists(NewFileName) Then
+                        If File.Exists(NewFileName) AndAlso Not OldFileName.ToUpper.Equals(NewFileName.ToUpper) Then
                             DialogText = "project " & vbCrLf
                             DialogText += "'" & NewFileName & "'" & vbCrLf
                             DialogText += "already exists. " & vbCrLf
@@ -154,9 +154,6 @@ Partial Public Class Client
       MyDashBoardElement.SetAttribute("name", MyDashBoardItemName)
       MyDashBoardElement.SetAttribute("location", MyFileInfo.DirectoryName)
       MyDashBoardElement.SetAttribute("description", "")
-      Me.mvarRegisteredDashBoardsNode.AppendChild(MyDashBoardElement)
-      ' save the change to the preferences file
-      Me.mvarRegisteredDashBoardsDocument.Save(Me.mvarRegisteredDashBoardsFileName)
 
       ' dashboard can now be loaded
       ' to load the dashboard and construct all metadata for it 
@@ -167,6 +164,9 @@ Partial Public Class Client
         ' if it is a valid dashboard set the client solution element to MyDashBoardElement
         ' this is important for coordination between metadata and client
         MyQueryDashBoard.ClientElement = MyDashBoardElement
+        Me.mvarRegisteredDashBoardsNode.AppendChild(MyDashBoardElement)
+        ' save the change to the preferences file
+        Me.mvarRegisteredDashBoardsDocument.Save(Me.mvarRegisteredDashBoardsFileName)
         ' add it to collection of dashboards
         Me.mvarQueryDashBoards.Add(MyQueryDashBoard)
         Return MyQueryDashBoard
@@ -185,17 +185,15 @@ Partial Public Class Client
         Dim MyQueryDashBoard As QueryDashBoard
         Dim MyQueryDashBoardElement As XmlElement
       If Me.mvarQueryDashBoards Is Nothing Then Return False
-      ' The temporary shortcut and the duplicate check only run when the collection already holds
-      ' items. With an empty collection, a temporary dashboard goes through the full registration
-      ' below and is written to the preferences file.
+      ' The duplicate check only runs when the collection already holds items.
+      If MyDashBoard.IsTempDashBoard Then
+          ' Temporary dashboards are kept in memory only. No element is written to the
+          ' preferences file.
+          Me.mvarQueryDashBoards.Add(MyDashBoard)
+          Return True
+      End If
       If Me.mvarQueryDashBoards.Count > 0 Then
           ' if a dashboard exists with the same name return 
-          If MyDashBoard.IsTempDashBoard Then
-              ' Temporary dashboards are kept in memory only. No element is written to the
-              ' preferences file.
-              Me.mvarQueryDashBoards.Add(MyDashBoard)
-              Return True
-          End If
           For Each MyQueryDashBoard In Me.mvarQueryDashBoards
               If MyQueryDashBoard.ItemName = MyDashBoard.ItemName Then
                   Return True
@@ -407,14 +405,11 @@ Partial Public Class Client
     End If
 
     Try
+      Dim MyOverwrite As Boolean = False
       If IsRegisteredDashboard Then
-        If Not (MyQueryDashBoard Is Nothing) Then
-          mvarQueryDashBoards.Remove(MyQueryDashBoard)
-        End If
         If Not (MyRegisteredDashBoard = "") Then
-          If File.Exists(MyRegisteredDashBoard) Then
-            File.Delete(MyRegisteredDashBoard)
-          End If
+          ' the registered file is replaced by the copy below
+          MyOverwrite = True
         Else
           ' A matched dashboard with no file path gets the target DashBoardDirectory plus
           ' ItemName, with no extension added.
@@ -423,18 +418,21 @@ Partial Public Class Client
       End If
       ' When no registered dashboard matched MyNewName the destination is still an empty string,
       ' File.Copy throws ArgumentException, and the function returns False before any collection
-      ' or XML change. File.Copy does not overwrite, so any existing file at the destination also
-      ' makes the copy fail. If the copy fails after a match, the matched dashboard has already
-      ' been removed from the collection and its file deleted.
-      File.Copy(MyDashBoard.ItemFile, MyRegisteredDashBoard)
+      ' or XML change. File.Copy overwrites only the matched dashboard's registered file; any other
+      ' existing file at the destination makes the copy fail. The matched dashboard is removed
+      ' from the collection only after the copy succeeds.
+      File.Copy(MyDashBoard.ItemFile, MyRegisteredDashBoard, MyOverwrite)
+      If Not (MyQueryDashBoard Is Nothing) Then
+        mvarQueryDashBoards.Remove(MyQueryDashBoard)
+      End If
       If MyRegister Then
         ' With MyRegister False, the matched dashboard is removed and nothing takes its place, so
         ' the rebuilt XML no longer lists it.
         mvarQueryDashBoards.Add(MyDashBoard)
       End If
       ' The registered node is cleared and rebuilt from the collection, so the saved order and
-      ' contents follow the collection exactly. Each pass assigns MyDashBoard.ClientElement, so it
-      ' ends holding the element of the last item in the collection.
+      ' contents follow the collection exactly. Each pass assigns the new element to the
+      ' ClientElement of that item in the collection.
       Me.mvarRegisteredDashBoardsNode.RemoveAll()
       If Not (mvarQueryDashBoards Is Nothing) Then
         If mvarQueryDashBoards.Count > 0 Then
@@ -444,7 +442,7 @@ Partial Public Class Client
             MyDashBoardElement.SetAttribute("location", mvarQueryDashBoards.Item(index).ItemLocation)
             MyDashBoardElement.SetAttribute("description", mvarQueryDashBoards.Item(index).ItemDescription)
             Me.mvarRegisteredDashBoardsNode.AppendChild(MyDashBoardElement)
-            MyDashBoard.ClientElement = MyDashBoardElement
+            mvarQueryDashBoards.Item(index).ClientElement = MyDashBoardElement
           Next
         End If
       End If
