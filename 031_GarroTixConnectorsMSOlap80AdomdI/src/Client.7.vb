@@ -84,6 +84,8 @@ Partial Public Class Client
                 mvarStaticReports.Add(MyStaticReport)
                 Return MyStaticReport
             End If
+            mvarRegisteredStaticReportsNode.RemoveChild(MyDashBoardElement)
+            StaticReportsDocument.Save(mvarRegisteredStaticReportsFileName)
 
         Catch ex As Exception
             ' Nothing. Just return nothing
@@ -106,8 +108,8 @@ Partial Public Class Client
 
         ' If anything here throws, the function ends without a Return and so yields False, the
         ' Boolean default.
+        Dim MyDashBoardElement As XmlElement = Nothing
         Try
-            Dim MyDashBoardElement As XmlElement
             MyDashBoardElement = StaticReportsDocument.CreateElement("StaticReport")
             MyDashBoardElement.SetAttribute("name", MyStaticReport.ItemName)
             MyDashBoardElement.SetAttribute("location", MyStaticReport.ItemLocation)
@@ -121,7 +123,9 @@ Partial Public Class Client
 
             Return True
         Catch ex As Exception
-
+            If Not MyDashBoardElement Is Nothing AndAlso Not MyDashBoardElement.ParentNode Is Nothing Then
+                mvarRegisteredStaticReportsNode.RemoveChild(MyDashBoardElement)
+            End If
         End Try
     End Function
 
@@ -230,6 +234,11 @@ Partial Public Class Client
             If File.Exists(ReportFileOriginal) Then
                 ReportFileTarget = MyStaticReport.ItemLocation & "\" & MyNewName & ".sreport-cfg"
                 Rename(ReportFileOriginal, ReportFileTarget)
+                OriginalStaticReportPath = MyStaticReport.ItemLocation & "\" & OldName
+                TargetStaticReportPath = MyStaticReport.ItemLocation & "\" & MyNewName
+                If Directory.Exists(OriginalStaticReportPath) Then
+                    Rename(OriginalStaticReportPath, TargetStaticReportPath)
+                End If
             Else
                 MessageOutput = "Static Report file " & ControlChars.NewLine
                 MessageOutput = MessageOutput & "'" & MyStaticReport.ItemFile & "'" & ControlChars.NewLine
