@@ -321,7 +321,7 @@ Partial Public Class QueryBase
                 Me.CreateMeasureSyleRoot()
             End If
 
-            Dim mc As XmlNode = mvarItemQueryMeasuresStyle.SelectSingleNode(String.Format("QueryAxisMember/MemberUniqueName[text()='{0}']", m.MeasureName))
+            Dim mc As XmlNode = mvarItemQueryMeasuresStyle.SelectSingleNode(String.Format("QueryAxisMember/MemberUniqueName[text()={0}]", ExceptionNameXPathLiteral(m.MeasureName)))
 
             If mc Is Nothing Then
                 ' A new element already carries its DisplayType, so no separate write is needed
@@ -475,8 +475,24 @@ Partial Public Class QueryBase
     Public Sub RemoveValue(ByVal key As String) Implements IQueryTableStyle.RemoveValue
 
         Dim mystr As String = Nothing
-        ' The configuration must already be loaded by GetValue or SetValue, because this method
-        ' does not read it from the document.
+        ' The configuration is read from the document if GetValue or SetValue has not loaded it yet.
+        If varExtendedConfiguration Is Nothing Then
+            Try
+                Dim mylst As System.Xml.XmlNodeList
+                mylst = mvarItemRoot.GetElementsByTagName("ExtendedConfiguration")
+                If mylst.Count > 0 Then
+                    mystr = mylst(0).InnerText
+                    If mystr IsNot Nothing AndAlso mystr <> String.Empty Then
+                        varExtendedConfiguration = Orion.Poly.ObjectFromBase64(Of Orion.Configuration.GenericConfiguration)(mystr)
+                    End If
+                End If
+                If varExtendedConfiguration Is Nothing Then
+                    varExtendedConfiguration = New GarroTix.Orion.Configuration.GenericConfiguration
+                End If
+            Catch ex As Exception
+                GarroTix.Orion.Utility.E(ex)
+            End Try
+        End If
         varExtendedConfiguration.Values.Remove(key)
 
         Dim mynd As System.Xml.XmlNode = mvarItemRoot.SelectSingleNode("ExtendedConfiguration")
