@@ -306,14 +306,14 @@ Partial Public Class QueryDesignerDataSource
             Dim myFunctionString As String
             myFunctionString = ""
             ' With MyIncludeFunctionMdx False, the hierarchy function step is skipped and the
-            ' items are always wrapped in braces, unless they already start with one.
+            ' items are always wrapped in braces, unless a single item already starts with one.
             If MyIncludeFunctionMdx = True Then
                 myFunctionString = GetCPHierarchyFunctionMdx(MyHierarchy, mystring)
             End If
             ' Braces are added only when no hierarchy function string was produced and the text
-            ' does not already begin with "{". InStr returns 1 only for a leading brace and 0 when
-            ' there is none.
-            If InStr(mystring.Trim, "{") <> 1 And myFunctionString = "" Then mystring = "{" + "|" + mystring + "|" + "}"
+            ' has several items or does not already begin with "{". InStr returns 1 only for a
+            ' leading brace and 0 when there is none.
+            If (InStr(mystring.Trim, "{") <> 1 Or mymembers.Count > 1) And myFunctionString = "" Then mystring = "{" + "|" + mystring + "|" + "}"
             If myFunctionString <> "" Then mystring = myFunctionString
             '**********************************************
             Dim myAggregate As String
