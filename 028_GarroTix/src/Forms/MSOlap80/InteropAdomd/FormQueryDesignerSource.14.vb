@@ -167,8 +167,8 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                 End If
 
-                ' Any exception while extracting function WITH expressions is swallowed. The
-                ' remaining functions in that loop are skipped, but the query build continues.
+                ' An exception while extracting function WITH expressions is passed to the outer
+                ' handler, which reports it and stops building the query for this pass.
                 Try
                     If Not rowFunkcije Is Nothing AndAlso rowFunkcije.Count > 0 Then
                         For Each pf As ParserFunction In rowFunkcije
@@ -183,7 +183,7 @@ Namespace Forms.MSOlap80.InteropAdomd
                     End If
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
 
@@ -362,7 +362,7 @@ Namespace Forms.MSOlap80.InteropAdomd
 
 
                         ' With filter items but UseFilter off, the filters contribute neither a
-                        ' WHERE clause nor WITH fragments.
+                        ' WHERE clause nor WITH fragments; the inner clause is used instead.
                         If Not filterItems Is Nothing AndAlso filterItems.Count > 0 Then
 
 
@@ -427,11 +427,13 @@ Namespace Forms.MSOlap80.InteropAdomd
                                     End If
 
                                 Next
+                            Else
+                                strFRomFilterWithCommand = FilterDataSource.InnerClause
                             End If
 
                         Else
-                            ' The inner clause is used only when there are no filter items and
-                            ' filtering is off. It then becomes a sub-select FROM in place of the
+                            ' Without filter items the inner clause is used only when filtering
+                            ' is off. It then becomes a sub-select FROM in place of the
                             ' normal FROM and WHERE.
                             If FilterDataSource.UseFilter = False Then
                                 strFRomFilterWithCommand = FilterDataSource.InnerClause
