@@ -160,8 +160,8 @@ Partial Public Class FormQueryDesignerSource
 
             End If
 
-            ' With-expressions are extracted before the designers receive these functions. Any
-            ' failure is swallowed, so the query is still built without them.
+            ' With-expressions are extracted before the designers receive these functions. A
+            ' failure is passed to the outer handler, which reports it and stops the build.
             Try
                 If _ParserFunctions IsNot Nothing AndAlso _ParserFunctions.Count > 0 Then
                     Dim a As ParserFunction
@@ -176,7 +176,7 @@ Partial Public Class FormQueryDesignerSource
                     Next
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
             ' Measures join whichever axis IsMeasureInColumn selects. If that axis has no
@@ -349,8 +349,7 @@ Partial Public Class FormQueryDesignerSource
                     End If
                     ' Filters go one of two ways. With UseFilter on and filter objects present,
                     ' they become a WHERE clause (innerquery) plus WITH members. The subselect
-                    ' text from FilterDataSource.InnerClause is taken only when there are no
-                    ' filter objects and UseFilter is off.
+                    ' text from FilterDataSource.InnerClause is taken when UseFilter is off.
                     If _FilterParserObjects IsNot Nothing AndAlso _FilterParserObjects.Count > 0 Then
                         If FilterDataSource.UseFilter Then
                             _ParserDesigner = New ParserDesigner(IsAllMembers, True)
@@ -492,6 +491,8 @@ Partial Public Class FormQueryDesignerSource
                                     End Select
                                 End If
                             Next
+                        Else
+                            q = FilterDataSource.InnerClause
                         End If
                     Else
                         If Not FilterDataSource.UseFilter Then q = FilterDataSource.InnerClause
