@@ -510,11 +510,12 @@ Partial Public Class FormQueryDesignerSource
 
                         Next l_nParserObject
 
+                    Else
+                        l_sExistingFromClause = FilterDataSource.InnerClause
                     End If
                 Else
-                    ' The existing inner clause is used only when there are no filter items and
-                    ' the filter is off. Filter items with the filter off add nothing to the
-                    ' query.
+                    ' The existing inner clause is used whenever the filter is off, with or
+                    ' without filter items.
                     If Not Me.FilterDataSource.UseFilter Then
                         l_sExistingFromClause = FilterDataSource.InnerClause
                     End If
