@@ -134,10 +134,9 @@ Partial Public Class DialogCreateQueryParameter
             ' display name and column 2 the key, and column 0 is never read.
             For iCount As Integer = 1 To Me.C1FlexSubstitutionList.Rows.Count - 1
                 substitutionItem = New QueryParameterSubstitutionItem
-                ' Both cells of every data row must hold text, because the cast value is
-                ' trimmed directly.
-                substitutionItem.MdxSubstitutionDisplayName = CType(Me.C1FlexSubstitutionList(iCount, 1), String).Trim
-                substitutionItem.MdxSubstitutionKeyName = CType(Me.C1FlexSubstitutionList(iCount, 2), String).Trim
+                ' VB Trim turns an empty cell into an empty string.
+                substitutionItem.MdxSubstitutionDisplayName = Trim(CType(Me.C1FlexSubstitutionList(iCount, 1), String))
+                substitutionItem.MdxSubstitutionKeyName = Trim(CType(Me.C1FlexSubstitutionList(iCount, 2), String))
                 ' Items are appended to the list already on the parameter, which is not
                 ' cleared here. Pass a parameter whose substitution list holds only what
                 ' should stay.
