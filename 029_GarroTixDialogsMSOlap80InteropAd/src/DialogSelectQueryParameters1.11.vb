@@ -166,6 +166,11 @@ Partial Public Class DialogSelectQueryParameters1
             For Each tempQueryParameter As QueryParameter In mvarQueryParameters
                 'check if connection exist 
                 If tempQueryParameter.DefaultCaption = ErrorMessage_NoConnectionForGetCaption Then
+                    ' The failure text is not kept as a caption, so the next open looks the
+                    ' captions up again.
+                    For Each MyParameter As QueryParameter In mvarQueryParameters
+                        If MyParameter.DefaultCaption = ErrorMessage_NoConnectionForGetCaption Then MyParameter.DefaultCaption = Nothing
+                    Next
                     ' The result is set before Close so the caller reads Cancel rather than
                     ' the default result.
                     DialogResult = System.Windows.Forms.DialogResult.Cancel
