@@ -44,13 +44,15 @@ Partial Public Class DialogSelectQueryParameters_2
 
 			Dim lvl As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Level = c.GetLevelFromString(qp.MdxParameterMemberPropertyLevelName)
 			Dim lp As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelProperty = Nothing
+			If lvl Is Nothing Then Return arName
 			For Each l As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelProperty In lvl.LevelProperties
 				If l.UniqueName = qp.MdxParameterDefaultValue Then
 					lp = l : Exit For
 				End If
 			Next
+			If lp Is Nothing Then Return arName
 
-			If String.IsNullOrEmpty(qp.Caption) Then _
+			If String.IsNullOrEmpty(qp.CurrentCaption) Then _
 			  qp.CurrentCaption = lp.Caption.ToString()
 			Return lp.Caption
 		ElseIf qp.MdxParameterItemType = MdxUserDomainNameExpression Then
