@@ -195,31 +195,29 @@ Partial Public Class Client
     End Sub
 
     ''' <summary>
-    ''' True only when both the User element and a setting under it are found. The values sit
-    ''' inside single-quoted XPath literals, so a user or account name containing an apostrophe
-    ''' makes SelectSingleNode throw.
+    ''' True only when both the User element and a setting under it are found.
     ''' </summary>
     Private Function ReadGraphSettingsXML(ByRef XMLData As CubePlayerXmlDocument) As Boolean
 
-        mvarRegisteredGraphSettingsUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']", _
+        mvarRegisteredGraphSettingsUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]", _
                                                                     "name", _
-                                                                    mvarUserName.ToUpper, _
+                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    mvarAccountName.ToUpper))
+                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper)))
 
-        mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/CPGraph2DSettings/CPGraph2DSetting[@{4}='DEFAULT']", _
+        mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/CPGraph2DSettings/CPGraph2DSetting[@{4}='DEFAULT']", _
                                                                     "name", _
-                                                                    mvarUserName.ToUpper, _
+                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    mvarAccountName.ToUpper, _
+                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper), _
                                                                     "name"))
 
         If mvarRegisteredGraphSettingsNode Is Nothing Then
-            mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}='{1}' and @{2}='{3}']/CPGraph2DSettings/CPGraph2DSetting[0]", _
+            mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/CPGraph2DSettings/CPGraph2DSetting[1]", _
                                                                     "name", _
-                                                                    mvarUserName.ToUpper, _
+                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    mvarAccountName.ToUpper))
+                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper)))
         End If
 
         If mvarRegisteredGraphSettingsUserNode Is Nothing Or mvarRegisteredGraphSettingsNode Is Nothing Then
