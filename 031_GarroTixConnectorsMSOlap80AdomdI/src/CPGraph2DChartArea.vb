@@ -79,7 +79,9 @@ Public Class CPGraph2DChartArea
             ' a matching name, the last one becomes the bound wrapper.
             If mvarItemRoot.ChildNodes.Count > 0 Then
 
-                For Each n In mvarItemRoot.ChildNodes
+                For Each nNode As Xml.XmlNode In mvarItemRoot.ChildNodes
+                    n = TryCast(nNode, Xml.XmlElement)
+                    If n Is Nothing Then Continue For
 
                     Select Case n.Name
                         Case GetType(CPGraph2DStyle).Name
@@ -90,7 +92,7 @@ Public Class CPGraph2DChartArea
                             mvarCPGraph2DChartAreaAxisY = New CPGraph2DChartAreaAxis(Me.CPGraph2DSetting, n)
                     End Select
 
-                Next n
+                Next nNode
 
             End If
 
@@ -524,7 +526,9 @@ Public Class CPGraph2DChartLabel
 
             If mvarItemRoot.ChildNodes.Count > 0 Then
 
-                For Each n In mvarItemRoot.ChildNodes
+                For Each nNode As Xml.XmlNode In mvarItemRoot.ChildNodes
+                    n = TryCast(nNode, Xml.XmlElement)
+                    If n Is Nothing Then Continue For
 
                     Select Case n.Name
                         Case GetType(CPGraph2DStyle).Name
@@ -535,7 +539,7 @@ Public Class CPGraph2DChartLabel
                             mvarCPGraph2DlabelProperty = New CPGraph2DLabelProperty(Me.CPGraph2DSetting, n)
                     End Select
 
-                Next n
+                Next nNode
 
             End If
 
