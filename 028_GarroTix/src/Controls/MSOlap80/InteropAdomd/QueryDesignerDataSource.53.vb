@@ -540,11 +540,16 @@ Partial Public Class QueryDesignerDataSource
 
     End Sub
 
+    Private Sub OnMenuTimeFunctionLastYear(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuTimeFunction_LastYear.Click
+        PostaviIndeksVremenskogPomaka = 6
+        OnMenuLastYear(sender, e)
+    End Sub
+
     ''' <summary>
-    ''' This handler does not set PostaviIndeksVremenskogPomaka. The other period handlers set it
-    ''' before they call here, and a direct click uses its current value.
+    ''' This handler does not set PostaviIndeksVremenskogPomaka. The other period handlers, and
+    ''' the Last Year click above, set it before they call here.
     ''' </summary>
-    Private Sub OnMenuLastYear(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuTimeFunction_LastYear.Click
+    Private Sub OnMenuLastYear(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim MMtm As Member
 
         If mvarSelectedItem Is Nothing Then Exit Sub
