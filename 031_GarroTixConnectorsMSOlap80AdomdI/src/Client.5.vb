@@ -81,17 +81,30 @@ Partial Public Class Client
     End Function
 
     ''' <summary>
-    ''' LoadXml replaces the whole content of the passed document with the template, and Save
-    ''' then overwrites the per-user file. Any user sections the file held before are lost.
+    ''' A document without Root/Users is replaced by the template. Otherwise only the current
+    ''' user's entry is replaced by the template one, and other users' entries are kept. Save
+    ''' then overwrites the per-user file.
     ''' </summary>
     Private Sub CreateGraphSettingsConfigurationFile(ByRef myXMLDoc As CubePlayerXmlDocument)
 
         Try
             Dim myXMLTemp As String
             Dim nNewUserNode As XmlNode
+            Dim myUsersNode As XmlNode
 
             myXMLTemp = Me.GetDefaultGraphSettingsInnerXML
-            myXMLDoc.LoadXml(myXMLTemp)
+            myUsersNode = myXMLDoc.SelectSingleNode("Root/Users")
+            If myUsersNode Is Nothing Then
+                myXMLDoc.LoadXml(myXMLTemp)
+            Else
+                Dim myDefaultDoc As New CubePlayerXmlDocument
+                myDefaultDoc.XmlResolver = Nothing
+                myDefaultDoc.LoadXml(myXMLTemp)
+                If mvarRegisteredGraphSettingsUserNode IsNot Nothing AndAlso mvarRegisteredGraphSettingsUserNode.OwnerDocument Is myXMLDoc Then
+                    mvarRegisteredGraphSettingsUserNode.ParentNode.RemoveChild(mvarRegisteredGraphSettingsUserNode)
+                End If
+                myUsersNode.PrependChild(myXMLDoc.ImportNode(myDefaultDoc.SelectSingleNode("Root/Users/User"), True))
+            End If
             nNewUserNode = myXMLDoc.SelectSingleNode("Root/Users/User")
 
             ' Upper case matches the ToUpper values in the ReadGraphSettingsXML query; without
@@ -131,7 +144,7 @@ Partial Public Class Client
 
     ''' <summary>
     ''' The per-user file is RootFolder plus the constant file name. If that file exists but
-    ''' holds no entry for this user, it is rebuilt from the template and read again. If it is
+    ''' holds no entry for this user, one is built from the template and read again. If it is
     ''' missing, a copy beside the assembly seeds it; without one, it is built from the
     ''' template. Every failure is swallowed, so callers must check the node fields for Nothing.
     ''' </summary>
