@@ -323,8 +323,8 @@ Namespace Forms.MSOlap80.InteropAdomd
                     End If
 
                     ' The filter objects become a WHERE text (withWith) only when the filter is in
-                    ' use. With no filter objects and the filter off, the inner clause becomes a
-                    ' subselect. Filter objects with the filter off contribute nothing.
+                    ' use. With the filter off, the inner clause becomes a subselect, with or
+                    ' without filter objects.
                     If (Not pobf Is Nothing) AndAlso (pobf.Count > 0) Then
                         If (Me.FilterDataSource.UseFilter) Then
 
@@ -374,6 +374,8 @@ Namespace Forms.MSOlap80.InteropAdomd
                                     End Select
                                 End If
                             Next
+                        Else
+                            InnerQuery = FilterDataSource.InnerClause
                         End If
                     Else
                         If (Not FilterDataSource.UseFilter) Then
