@@ -179,6 +179,23 @@ Public Class SolutionFileTests
         Assert.Equal("DEFAULT", MyClient.CPGraph2DSettings(0).ItemName)
     End Sub
 
+    ' Table style and graph settings files that hold only another user's entry get the current
+    ' user's default entry beside it; the other user's styles stay in the files.
+    <Fact>
+    Public Sub NewUserKeepsOtherUsersTableAndGraphSettings()
+        Dim MyTableFile As String = Path.Combine(mvarRoot, "RegisteredTableStyles.spm-cfg")
+        Dim MyGraphFile As String = Path.Combine(mvarRoot, "RegisteredGraphSetings.spm-cfg")
+        File.WriteAllText(MyTableFile, "<Root><Users><User name=""OTHER"" account=""OTHER""><QueryTableStyles><QueryTableStyle name=""Mine"" /></QueryTableStyles></User></Users></Root>")
+        File.WriteAllText(MyGraphFile, "<Root><Users><User name=""OTHER"" account=""OTHER""><CPGraph2DSettings><CPGraph2DSetting name=""Mine"" /></CPGraph2DSettings></User></Users></Root>")
+
+        Dim MyClient As New Client(mvarRoot)
+
+        Assert.Equal("DEFAULT", MyClient.TableStyles(0).ItemName)
+        Assert.Equal("DEFAULT", MyClient.CPGraph2DSettings(0).ItemName)
+        Assert.Contains("<QueryTableStyle name=""Mine""", File.ReadAllText(MyTableFile))
+        Assert.Contains("<CPGraph2DSetting name=""Mine""", File.ReadAllText(MyGraphFile))
+    End Sub
+
     ' A solution one of whose query files is damaged still lists its other query: the damaged
     ' one is skipped as invalid instead of its load throwing out of the list.
     <Fact>
