@@ -44,7 +44,7 @@ Partial Public Class DialogSelectQueryParameters1
 #End Region ' Functions
 
     Private Sub grid_AfterSelChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs)
-        lastSelectedLevel = String.Empty
+        If e.OldRange.r1 <> e.NewRange.r1 Then lastSelectedLevel = String.Empty
         txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
 
         ' The description follows every selection change, but the finder or editor is swapped
@@ -455,6 +455,7 @@ Partial Public Class DialogSelectQueryParameters1
             End Try
 
         Catch ex As Exception
+            GarroTix.Utility.Ostalo.E(ex)
         End Try
 
 
@@ -641,9 +642,11 @@ Partial Public Class DialogSelectQueryParameters1
 
     Private Sub ef_OnReset() Handles elementFinder.OnReset
         Dim dp As GarroTix.Utility.Documents.Parameters.DocumentParameter = CurrentParameter
-        ' When both AutoSelect and AutoSearch are on, reset re-runs the finder setup instead
-        ' of restoring defaults, and the current values stay as they are.
+        ' When both AutoSelect and AutoSearch are on, reset restores the default value and then
+        ' re-runs the finder setup, which applies the criteria and AutoSelect again.
         If Me.CurrentQueryParameter.AutoSelect And Me.CurrentQueryParameter.AutoSearch Then
+            Me.CurrentQueryParameter.MdxParameterCurrentValue = Me.CurrentQueryParameter.MdxParameterDefaultValue
+            dp.Value.CurrentValue = dp.Value.InitialValue
             ShowElementFinder(dp, Me.CurrentQueryParameter)
             Exit Sub
         End If
