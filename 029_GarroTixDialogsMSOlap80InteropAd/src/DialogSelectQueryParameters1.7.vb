@@ -338,6 +338,7 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits DialogPopupBaseNoTa
 
     Private Function GetAvailableMemberNames(ByRef qp As QueryParameter) As String
         Dim MyLevel As Level = ExtractLevel(qp)
+        If MyLevel Is Nothing Then Return ""
         Dim mdxString As String = GetLevelMdxCommand(MyLevel)
 
         Return mdxString
@@ -520,8 +521,11 @@ Partial Public Class DialogSelectQueryParameters1 : Inherits DialogPopupBaseNoTa
             ' as empty. When this path is taken, GetLevelsFromParameter is skipped and qp's
             ' hierarchy and level are not updated.
             If qp.MdxParameterAllowExtendedLevelMember And (lastSelectedLevel <> String.Empty) Then  'if allowed and this is set then check level selection using shift key
-                MyLevels = New List(Of IBaseOlapElement)
-                MyLevels.Add(qp.Parent.Cube.GetLevelFromString(lastSelectedLevel))
+                Dim extendedLevel As Level = qp.Parent.Cube.GetLevelFromString(lastSelectedLevel)
+                If Not extendedLevel Is Nothing Then
+                    MyLevels = New List(Of IBaseOlapElement)
+                    MyLevels.Add(extendedLevel)
+                End If
             End If
 
             If MyLevels Is Nothing Then
