@@ -18,9 +18,8 @@ Partial Public Class DialogSelectQueryParameters1
     ''' </summary>
     Private Function GetAvailableFunctions(ByVal MdxCValue As String) As List(Of String)
 
-        ' Stays Nothing when the name fits no family, and For Each cannot enumerate Nothing,
-        ' so callers must pass a listed name.
-        Dim ReservedFunctions() As String = Nothing
+        ' Stays empty when the name fits no family, so the list returned is then empty.
+        Dim ReservedFunctions() As String = New String() {}
         Select Case UCase(MdxCValue)
             Case UCase("IsAncestor"), UCase("IsSibling"), _
                  UCase("Cousin"), UCase("Siblings")
