@@ -421,7 +421,7 @@ Partial Public Class DialogSelectQueryParameters_2
                     ' An element that already ends in .Members is not suffixed again.
                     If setAllMembersAtDefaultLevel = True And Not el.ToUpper.EndsWith(".MEMBERS") Then
                         qp.MdxParameterCurrentValue += String.Format("{0}{1},{2}", el, ".Members", vbNewLine)
-                    ElseIf selectAllMemmbers = True And Not el.ToUpper.EndsWith(".MEMBERS") Then
+                    ElseIf selectAllMemmbers = True And Not el.ToUpper.EndsWith(".ALLMEMBERS") Then
                         qp.MdxParameterCurrentValue += String.Format("{0}{1},{2}", el, ".AllMembers", vbNewLine)
                     Else
                         qp.MdxParameterCurrentValue += String.Format("{0},{1}", el, vbNewLine)
