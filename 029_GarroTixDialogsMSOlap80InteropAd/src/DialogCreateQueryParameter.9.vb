@@ -22,7 +22,7 @@ Partial Public Class DialogCreateQueryParameter
                 Insert(Me.List.Count, MyCategory)
                 Return Me.List.Count - 1
             Else
-                Return Me.IndexOf(MyCategory)
+                Return Me.IndexOf(Me.Item(MyCategory))
             End If
         End Function
 
