@@ -598,14 +598,14 @@ Partial Public Class Client
 
         ' The lookup matches the stored attributes exactly against the upper-cased names, so
         ' entries must be stored upper-cased, as the create methods do.
-        mvarRegisteredTableStylesUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper)))
+        mvarRegisteredTableStylesUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]", "name", QueryBase.XPathStringLiteral(mvarUserName.ToUpper), "account", QueryBase.XPathStringLiteral(mvarAccountName.ToUpper)))
 
         ' The style named DEFAULT is preferred as the node under which styles are registered and
         ' removed.
-        mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[@{4}='DEFAULT']", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper), "name"))
+        mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[@{4}='DEFAULT']", "name", QueryBase.XPathStringLiteral(mvarUserName.ToUpper), "account", QueryBase.XPathStringLiteral(mvarAccountName.ToUpper), "name"))
 
         If mvarRegisteredTableStylesNode Is Nothing Then
-            mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[1]", "name", TableStyleXPathLiteral(mvarUserName.ToUpper), "account", TableStyleXPathLiteral(mvarAccountName.ToUpper)))
+            mvarRegisteredTableStylesNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/QueryTableStyles/QueryTableStyle[1]", "name", QueryBase.XPathStringLiteral(mvarUserName.ToUpper), "account", QueryBase.XPathStringLiteral(mvarAccountName.ToUpper)))
         End If
 
         ' This returns False when either the user node or the style node is missing, and the
@@ -616,13 +616,6 @@ Partial Public Class Client
             Return True
         End If
 
-    End Function
-
-    ' Build an XPath string literal for a value that may contain quotes
-    Private Shared Function TableStyleXPathLiteral(ByVal Value As String) As String
-        If Not Value.Contains("'") Then Return "'" & Value & "'"
-        If Not Value.Contains("""") Then Return """" & Value & """"
-        Return "concat('" & Value.Replace("'", "',""'"",'") & "')"
     End Function
 
     ' Read the application-wide table style configuration out of the XML document

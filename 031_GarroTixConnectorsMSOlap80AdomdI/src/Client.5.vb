@@ -214,23 +214,23 @@ Partial Public Class Client
 
         mvarRegisteredGraphSettingsUserNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]", _
                                                                     "name", _
-                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
+                                                                    QueryBase.XPathStringLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper)))
+                                                                    QueryBase.XPathStringLiteral(mvarAccountName.ToUpper)))
 
         mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/CPGraph2DSettings/CPGraph2DSetting[@{4}='DEFAULT']", _
                                                                     "name", _
-                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
+                                                                    QueryBase.XPathStringLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper), _
+                                                                    QueryBase.XPathStringLiteral(mvarAccountName.ToUpper), _
                                                                     "name"))
 
         If mvarRegisteredGraphSettingsNode Is Nothing Then
             mvarRegisteredGraphSettingsNode = XMLData.SelectSingleNode(String.Format("Root/Users/User[@{0}={1} and @{2}={3}]/CPGraph2DSettings/CPGraph2DSetting[1]", _
                                                                     "name", _
-                                                                    TableStyleXPathLiteral(mvarUserName.ToUpper), _
+                                                                    QueryBase.XPathStringLiteral(mvarUserName.ToUpper), _
                                                                     "account", _
-                                                                    TableStyleXPathLiteral(mvarAccountName.ToUpper)))
+                                                                    QueryBase.XPathStringLiteral(mvarAccountName.ToUpper)))
         End If
 
         If mvarRegisteredGraphSettingsUserNode Is Nothing Or mvarRegisteredGraphSettingsNode Is Nothing Then

@@ -321,7 +321,7 @@ Partial Public Class QueryBase
                 Me.CreateMeasureSyleRoot()
             End If
 
-            Dim mc As XmlNode = mvarItemQueryMeasuresStyle.SelectSingleNode(String.Format("QueryAxisMember/MemberUniqueName[text()={0}]", ExceptionNameXPathLiteral(m.MeasureName)))
+            Dim mc As XmlNode = mvarItemQueryMeasuresStyle.SelectSingleNode(String.Format("QueryAxisMember/MemberUniqueName[text()={0}]", XPathStringLiteral(m.MeasureName)))
 
             If mc Is Nothing Then
                 ' A new element already carries its DisplayType, so no separate write is needed

@@ -125,7 +125,7 @@ Partial Public Class QueryBase
                 End If
             End If
         End If
-        nodeList = mvarQueryDocument.SelectNodes(String.Format("//QueryEditor/QueryExceptionsStyles/QueryAxisMember[MemberUniqueName = {0}]", ExceptionNameXPathLiteral(MyMember.MeasureName)))
+        nodeList = mvarQueryDocument.SelectNodes(String.Format("//QueryEditor/QueryExceptionsStyles/QueryAxisMember[MemberUniqueName = {0}]", XPathStringLiteral(MyMember.MeasureName)))
         If nodeList.Count > 0 Then 'ima update
             For Each node In nodeList
                 SetExceptionMember(node, MyMember, MyMaxStyle, MyMinStyle)
@@ -239,7 +239,8 @@ Partial Public Class QueryBase
         End If
     End Sub
 
-    Private Shared Function ExceptionNameXPathLiteral(ByVal value As String) As String
+    ' An XPath string literal for a value that may hold quotes (an exception, measure or user name).
+    Friend Shared Function XPathStringLiteral(ByVal value As String) As String
         If value Is Nothing Then
             Return "''"
         End If
