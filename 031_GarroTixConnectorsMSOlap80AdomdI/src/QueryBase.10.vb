@@ -408,56 +408,45 @@ Partial Public Class QueryBase
 #Region "Properties"
 
     ''' <summary>
+    ''' Reads the configuration from the document the first time GetValue, SetValue or RemoveValue
+    ''' needs it; a missing or empty element gives an empty configuration.
+    ''' </summary>
+    Private Sub LoadExtendedConfiguration()
+        If varExtendedConfiguration IsNot Nothing Then Return
+        Try
+            Dim mylst As System.Xml.XmlNodeList
+            mylst = mvarItemRoot.GetElementsByTagName("ExtendedConfiguration")
+            If mylst.Count > 0 Then
+                Dim mystr As String = mylst(0).InnerText
+                If mystr IsNot Nothing Then
+                    If mystr <> String.Empty Then
+                        varExtendedConfiguration = Orion.Poly.ObjectFromBase64(Of Orion.Configuration.GenericConfiguration)(mystr)
+                    End If
+                End If
+            End If
+            If varExtendedConfiguration Is Nothing Then
+                varExtendedConfiguration = New GarroTix.Orion.Configuration.GenericConfiguration
+            End If
+        Catch ex As Exception
+            GarroTix.Orion.Utility.E(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The configuration is read from the document once and then kept in memory, so later changes
     ''' to the XML are not read again.
     ''' </summary>
     Public Function GetValue(Of T)(ByVal key As String) As T Implements IQueryTableStyle.GetValue
-        If varExtendedConfiguration Is Nothing Then
-            Try
-                Dim mylst As System.Xml.XmlNodeList
-                mylst = mvarItemRoot.GetElementsByTagName("ExtendedConfiguration")
-                If mylst.Count > 0 Then
-                    Dim mystr As String = mylst(0).InnerText
-                    If mystr IsNot Nothing Then
-                        If mystr <> String.Empty Then
-                            varExtendedConfiguration = Orion.Poly.ObjectFromBase64(Of Orion.Configuration.GenericConfiguration)(mystr)
-                        End If
-                    End If
-                End If
-                If varExtendedConfiguration Is Nothing Then
-                    varExtendedConfiguration = New GarroTix.Orion.Configuration.GenericConfiguration
-                End If
-            Catch ex As Exception
-                GarroTix.Orion.Utility.E(ex)
-            End Try
-        End If
+        LoadExtendedConfiguration()
         Return varExtendedConfiguration.GetValue(Of T)(key)
     End Function
 
     Public Sub SetValue(ByVal key As String, ByVal value As Object) Implements IQueryTableStyle.SetValue
         Dim mystr As String = Nothing
-        If varExtendedConfiguration Is Nothing Then
-            Try
-                Dim mylst As System.Xml.XmlNodeList
-                mylst = mvarItemRoot.GetElementsByTagName("ExtendedConfiguration")
-                If mylst.Count > 0 Then
-                    mystr = mylst(0).InnerText
-                    If mystr IsNot Nothing Then
-                        If mystr <> String.Empty Then
-                            varExtendedConfiguration = Orion.Poly.ObjectFromBase64(Of Orion.Configuration.GenericConfiguration)(mystr)
-                        End If
-                    End If
-                End If
-                If varExtendedConfiguration Is Nothing Then
-                    varExtendedConfiguration = New GarroTix.Orion.Configuration.GenericConfiguration
-                End If
-            Catch ex As Exception
-                GarroTix.Orion.Utility.E(ex)
-            End Try
-        End If
+        LoadExtendedConfiguration()
         varExtendedConfiguration.SetValue(key, value)
         ' With a bare name, SelectSingleNode only matches a direct child of the root.
-        ' GetElementsByTagName above searches all descendants.
+        ' GetElementsByTagName in LoadExtendedConfiguration searches all descendants.
         Dim mynd As System.Xml.XmlNode = mvarItemRoot.SelectSingleNode("ExtendedConfiguration")
         If mynd Is Nothing Then
             mynd = mvarQueryDocument.CreateElement("ExtendedConfiguration")
@@ -475,24 +464,7 @@ Partial Public Class QueryBase
     Public Sub RemoveValue(ByVal key As String) Implements IQueryTableStyle.RemoveValue
 
         Dim mystr As String = Nothing
-        ' The configuration is read from the document if GetValue or SetValue has not loaded it yet.
-        If varExtendedConfiguration Is Nothing Then
-            Try
-                Dim mylst As System.Xml.XmlNodeList
-                mylst = mvarItemRoot.GetElementsByTagName("ExtendedConfiguration")
-                If mylst.Count > 0 Then
-                    mystr = mylst(0).InnerText
-                    If mystr IsNot Nothing AndAlso mystr <> String.Empty Then
-                        varExtendedConfiguration = Orion.Poly.ObjectFromBase64(Of Orion.Configuration.GenericConfiguration)(mystr)
-                    End If
-                End If
-                If varExtendedConfiguration Is Nothing Then
-                    varExtendedConfiguration = New GarroTix.Orion.Configuration.GenericConfiguration
-                End If
-            Catch ex As Exception
-                GarroTix.Orion.Utility.E(ex)
-            End Try
-        End If
+        LoadExtendedConfiguration()
         varExtendedConfiguration.Values.Remove(key)
 
         Dim mynd As System.Xml.XmlNode = mvarItemRoot.SelectSingleNode("ExtendedConfiguration")
