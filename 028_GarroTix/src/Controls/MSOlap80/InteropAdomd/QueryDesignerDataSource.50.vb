@@ -72,9 +72,7 @@ Partial Public Class QueryDesignerDataSource
                     Dim oTmp As CPMember = CType(tStripItem.Tag, CPMember)
                     Dim oCPMember As New CPMember(oTmp.Parent, oTmp, True, True)
                     oCPMember.CPMemberOption = CPMember.CPOption.UpToEnd
-                    If oCPMember.UniqueName <> "" Then bExist = IsItemPresent("", oCPMember.UniqueName)
                     ListViewControl.BeginUpdate()
-                    bExist = False
                     For Each iItem In ListViewControl.Items
                         If ((Not iItem.Tag Is Nothing) AndAlso (iItem.Tag.GetType Is GetType(CPMember))) Then
                             If CType(iItem.Tag, Member).ObjectID.Equals(CType(tStripItem.Tag, CPMember).ObjectID) = True Then
