@@ -43,11 +43,10 @@ Public Class DialogSelectNetworkServer
                 ' value from the line above is always replaced.
                 mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
 
+                ' The SelectedLanguage setter assigns the resource culture itself when it fills
+                ' mvarCulture, so only this default needs assigning here.
+                My.Resources.CubePlayerLocalization.Culture = mvarCulture
             End If
-
-            ' The resource culture is assigned here whether or not the SelectedLanguage
-            ' setter has already filled mvarCulture.
-            My.Resources.CubePlayerLocalization.Culture = mvarCulture
 
             ' A missing resource string leaves the designer captions as they are, because the
             ' exception is swallowed.
