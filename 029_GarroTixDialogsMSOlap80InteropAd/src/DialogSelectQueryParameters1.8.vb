@@ -44,12 +44,12 @@ Partial Public Class DialogSelectQueryParameters1
 #End Region ' Functions
 
     Private Sub grid_AfterSelChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs)
-        If e.OldRange.r1 <> e.NewRange.r1 Then lastSelectedLevel = String.Empty
         txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
 
         ' The description follows every selection change, but the finder or editor is swapped
-        ' only when the row changes.
+        ' only when the row changes; the level chosen in the finder belongs to the row left.
         If e.OldRange.r1 <> e.NewRange.r1 Then
+            lastSelectedLevel = String.Empty
             Dim dp As GarroTix.Utility.Documents.Parameters.DocumentParameter = CType(binder.Current, GarroTix.Utility.Documents.Parameters.DocumentParameter)
 
             Dim qp As QueryParameter = Me.mvarQueryParameters(dp.Name)

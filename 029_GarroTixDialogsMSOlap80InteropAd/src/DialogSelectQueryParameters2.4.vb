@@ -267,15 +267,13 @@ Partial Public Class DialogSelectQueryParameters2
 
     Private Sub grid_AfterSelChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs)
 
-        ' The level chosen in the finder belongs to one parameter, so it is cleared whenever the
-        ' row changes.
-        If Not e.OldRange.r1 = e.NewRange.r1 Then lastSelectedLevel = String.Empty
         txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
 
 
         ' The finder is rebuilt only when the row changes; moving between columns of the same row
-        ' keeps the current search.
+        ' keeps the current search. The level chosen in the finder belongs to the row left.
         If Not e.OldRange.r1 = e.NewRange.r1 Then
+            lastSelectedLevel = String.Empty
             Dim dp As DocumentParameter = CType(binder.Current, DocumentParameter)
             ' The document parameter's name must match a query parameter name, because the lookup
             ' uses it as the key.

@@ -13,11 +13,12 @@ Partial Public Class DialogSelectQueryParameters_2
     Implements ILocalization
 
     Private Sub grid_AfterSelChange(sender As System.Object, e As C1.Win.C1FlexGrid.RangeEventArgs)
-        If e.OldRange.r1 <> e.NewRange.r1 Then lastSelectedLevel = String.Empty
         Me.txtDescription.Text = CurrentQueryParameter.MdxParameterDescription.ToString
         ' The description follows every selection change. The finder or editor is rebuilt only
-        ' when the row changes, so moving between columns of one row does not reset it.
+        ' when the row changes, so moving between columns of one row does not reset it; the level
+        ' chosen in the finder belongs to the row left.
         If e.OldRange.r1 <> e.NewRange.r1 Then
+            lastSelectedLevel = String.Empty
             Dim dp As DocumentParameter = DirectCast(Me.binder.Current, DocumentParameter)
             Dim qp As QueryParameter = mvarQueryParameters.Item(dp.Name)
             Select Case qp.MdxParameterItemType
