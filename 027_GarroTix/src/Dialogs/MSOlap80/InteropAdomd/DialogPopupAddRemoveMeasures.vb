@@ -654,27 +654,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
 
                     Next
 
-                    ' now check for internal measures
-                    For Each myNode As System.Windows.Forms.TreeNode In TreeViewControl.Nodes
-
-                        If Not myNode.Tag Is Nothing AndAlso myNode.Checked AndAlso _
-                            myNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure) Then
-                            ' A measure already in the query is reported through its QueryMeasure
-                            ' node. Only measures the query lookup returns Nothing for are
-                            ' collected as internal measures.
-                            If QueryTableResult.QueryMeasures Is Nothing OrElse QueryTableResult.QueryMeasures(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure).UniqueName) Is Nothing Then
-                                ' The list is created on first use and emptied at the start of
-                                ' each OK click.
-                                If mvarInternalMeasures Is Nothing Then mvarInternalMeasures = New InternalMeasures
-                                mvarInternalMeasures.Add(DirectCast(myNode.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure))
-                            End If
-                        End If
-
-                        ' Top-level nodes carry the Dimension tag, so selections are found by this
-                        ' recursive walk.
-                        If myNode.GetNodeCount(False) > 0 Then CheckMeasureNodeSelected(myNode.Nodes)
-
-                    Next
+                    ' now check for internal measures: a checked Measure that the query lookup returns
+                    ' Nothing for, at any depth (top-level nodes carry the Dimension tag).
+                    CheckMeasureNodeSelected(TreeViewControl.Nodes)
 
                 End If
 
@@ -751,7 +733,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
         End Sub
 
         ''' <summary>
-        ''' Recursive. Mirrors the top-level internal-measure test for every descendant.
+        ''' Recursive. A measure already in the query is reported through its QueryMeasure node, so
+        ''' only measures the query lookup returns Nothing for are collected as internal measures. The
+        ''' list is created on first use and emptied at the start of each OK click.
         ''' </summary>
         Private Sub CheckMeasureNodeSelected(ByVal MyNodes As System.Windows.Forms.TreeNodeCollection)
             For Each myNode As System.Windows.Forms.TreeNode In MyNodes
