@@ -271,7 +271,6 @@ Partial Public Class FormQueryDashBoardSource
         Dim withMember As QueryWithMember
         Dim myMembers As CPStrings
         Dim myExpression As String = ""
-        Dim bFound As Boolean
 
 
         If MyQueryClipBoardMember Is Nothing Then Return strReturn
@@ -294,20 +293,10 @@ Partial Public Class FormQueryDashBoardSource
             Next
 
 
-            ' When the clipboard member's only WITH member is itself and there is no target result,
-            ' there is nothing to prune or merge.
-            If myMembers.Count = 0 AndAlso MyQueryTableResult Is Nothing Then Return strReturn
-
             ' Drops clipboard WITH members whose unique name does not appear in the pasted
             ' member's own expression. Contains is case-sensitive, unlike the ToUpper match above.
             For i = 0 To myMembers.Count - 1
-                bFound = False
-
-                If myExpression.Contains(myMembers(i)) Then
-                    bFound = True
-                End If
-
-                If Not bFound Then
+                If Not myExpression.Contains(myMembers(i)) Then
                     If Not (MyQueryClipBoardMember.WithMembers(myMembers(i)) Is Nothing) Then MyQueryClipBoardMember.WithMembers.Remove(MyQueryClipBoardMember.WithMembers(myMembers(i)))
                 End If
             Next
