@@ -127,12 +127,9 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                 ' False overwrites any existing file with this name.
                 Using STXT As System.IO.StreamWriter = New System.IO.StreamWriter(MyFilename, False, Garrotix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-
-                oXmlDoc.Save(STXT)
-
-                ' The writer must be closed before QueryEditor is built from the file, or the
-                ' content may not be on disk yet.
-                If Not STXT Is Nothing Then STXT.Close()
+                    oXmlDoc.Save(STXT)
+                    ' The writer must be closed (End Using) before QueryEditor is built from the
+                    ' file, or the content may not be on disk yet.
                 End Using
 
                 Dim MyQueryEditor As New QueryEditor(MySolution, MyFilename)

@@ -243,14 +243,9 @@ Partial Public Class FormQueryDashBoardSource
 
             ' Saving through a TextWriter writes the writer's encoding into the declaration, so
             ' the UTF-16 given above is replaced by the default CubePlayer encoding.
-            Dim vwWriter As New System.IO.StreamWriter(MyFilename, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
-            Try
+            Using vwWriter As New System.IO.StreamWriter(MyFilename, False, GarroTix.Orion.Core.EncodingUtility.GetDefaultCubePlayerEncoding)
                 userXmlDocument.Save(vwWriter)
-            Finally
-                If Not vwWriter Is Nothing Then
-                    vwWriter.Close()
-                End If
-            End Try
+            End Using
             Dim itemQueryEditor As Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor = New Connectors.MSOlap80.AdomdInterop.Solutions.QueryEditor(MySolution, MyFilename)
             ' Nothing is returned when the written file does not load as a valid document or the
             ' solution refuses to register it. Any exception also ends in Nothing.
