@@ -207,9 +207,7 @@ Public Class DateFormatDefinition
     Public Shared Function Load(ByVal filepath As String) As DateFormatDefinition
         Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
         Using tr As TextReader = New StreamReader(filepath)
-            Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
-            tr.Close()
-            Return dtf
+            Return CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
         End Using
     End Function
 
@@ -247,9 +245,7 @@ Public Class DateFormatDefinition
             ' catch below. It shows a message and the method returns Nothing.
             Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
             Using tr As TextReader = New StreamReader(appDir)
-                Dim dtf As DateFormatDefinition = CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
-                tr.Close()
-                Return dtf
+                Return CType(xmlSerial.Deserialize(tr), DateFormatDefinition)
             End Using
         Catch ex As Exception
             MessageBox.Show("Can not save DTF definition file > Load & Save." & vbCrLf & vbCrLf & "Fpath > " & appDir & vbCrLf & vbCrLf & ex.Message.ToString, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
