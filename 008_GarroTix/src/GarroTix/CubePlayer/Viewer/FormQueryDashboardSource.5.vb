@@ -206,21 +206,13 @@ Namespace GarroTix.CubePlayer.Viewer
                     If MyCPPlayer.QueryDashBoardPanel IsNot Nothing Then
                         If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard IsNot Nothing Then
                             ' The hosting panel is renamed only when the names differ.
-                            ' mvarIsPanelNameChanged records that a rename took place.
-                            If If(MyUseParentName AndAlso MyItem.QueryStaticReport IsNot Nothing, MyItem.QueryStaticReport.ItemName, MyItem.ItemName).Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
+                            ' mvarIsPanelNameChanged records that a rename took place. The parent
+                            ' report name is used only when the dialog asked for it and the panel
+                            ' has a parent report. Otherwise the panel keeps its own item name.
+                            Dim MyNewName As String = If(MyUseParentName AndAlso MyItem.QueryStaticReport IsNot Nothing, MyItem.QueryStaticReport.ItemName, MyItem.ItemName)
+                            If MyNewName.Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
                                 Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
-                                ' The parent report name is used only when the dialog asked for it
-                                ' and the panel has a parent report. Otherwise the panel keeps its
-                                ' own item name.
-                                If MyUseParentName Then
-                                    If MyItem.QueryStaticReport IsNot Nothing Then
-                                        If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.QueryStaticReport.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
-                                    Else
-                                        If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
-                                    End If
-                                Else
-                                    If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyItem.ItemName, MyError, False) Then mvarIsPanelNameChanged = True
-                                End If
+                                If MyCPPlayer.QueryDashBoardPanel.QueryDashBoard.RenameQueryDocumentPanel(MyCPPlayer.QueryDashBoardPanel, MyNewName, MyError, False) Then mvarIsPanelNameChanged = True
                             End If
                         End If
 
