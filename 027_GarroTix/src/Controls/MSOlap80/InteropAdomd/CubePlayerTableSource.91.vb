@@ -295,12 +295,6 @@ Partial Public Class CubePlayerTableSource
                     MyCommandCaptionSource = MLevel
                 End If
             End If
-            If bOperationTypeExtended Then
-                ' The extended flag is passed on as a "€€" suffix on the operation name. The
-                ' pivot swap below matches both the plain and the suffixed names.
-                OperationTYpe &= "€€"
-            End If
-
             If (MyMembersString <> "") Then MyMembersString0 = MyMembersString
             'TA+
             If (MyCommandCaptionSource IsNot Nothing) Then
@@ -314,12 +308,16 @@ Partial Public Class CubePlayerTableSource
                 ThisObjectForCellProperties = sender
             End If
 
-            If OperationTYpe = "PivotExpandRows" OrElse OperationTYpe = "PivotExpandCols" _
-            OrElse OperationTYpe = "PivotExpandRows€€" OrElse OperationTYpe = "PivotExpandCols€€" Then
+            If OperationTYpe = "PivotExpandRows" OrElse OperationTYpe = "PivotExpandCols" Then
                 ' For pivot expansion the two values trade places. The members string is sent as
                 ' the axis and MyAxisSource as the members.
                 MyAxis = MyMembersString0
                 MyMembersString0 = MyAxisSource
+            End If
+            If bOperationTypeExtended Then
+                ' The extended flag is passed on as a "€€" suffix on the operation name, after the
+                ' pivot swap above has matched the plain name.
+                OperationTYpe &= "€€"
             End If
 
             ' The order and count of these 13 arguments must match the DesignerCommandDispatcher
