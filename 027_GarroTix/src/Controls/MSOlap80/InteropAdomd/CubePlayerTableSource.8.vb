@@ -343,11 +343,7 @@ Partial Public Class CubePlayerTableSource
             End If
 
             If Not mvarQueryInternalBase Is Nothing Then mvarQueryInternalBase = Nothing
-            If HistriSad Is Nothing Then
-                mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(mvarQueryHistories.Parent, IDT)
-            Else
-                mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(HistriSad.Parent, IDT)
-            End If
+            mvarQueryInternalBase = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryHistory(If(HistriSad Is Nothing, mvarQueryHistories.Parent, HistriSad.Parent), IDT)
 
             mvarQueryInternalBase.ItemName = ""
             ' Example: an old name of Sales gives the localized go-to text followed by "(Sales)"
