@@ -381,17 +381,13 @@ Partial Public Class FormQueryDesignerSource
 
     Private Sub ClearHierarchyAndFunctions(ByVal MySource As String)
 
-        Dim ii As Integer
         Dim CheckHierarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPHeirarchy = Nothing
         Dim eIsOk As Boolean
         Dim ParserObject As GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserObject = Nothing
         eIsOk = False
 
-        ' StartIndex is reset after each hierarchy, so every search begins at 0.
-        Dim StartIndex As Integer = 0
-
-        ii = 0
-
+        ' Every search covers all parser objects, so a hierarchy is kept whenever any parser
+        ' object matches it.
         Try
             If MySource.ToUpper = "COLUMN" Then
 
@@ -400,17 +396,13 @@ Partial Public Class FormQueryDesignerSource
                     If Not Me.ColumnDataSource.CPHeirarchies(i).CPInnerFunctions Is Nothing AndAlso Me.ColumnDataSource.CPHeirarchies(i).CPInnerFunctions.Count = 0 Then Continue For
                     ' With no parser objects this loop never runs, eIsOk stays False, and every
                     ' hierarchy that reaches it is removed.
-                    For me_Ndx As Integer = StartIndex To QueryDesigner.ColumnParserObjects.Count - 1
+                    For me_Ndx As Integer = 0 To QueryDesigner.ColumnParserObjects.Count - 1
                         ParserObject = QueryDesigner.ColumnParserObjects(me_Ndx)
-                        ii = me_Ndx
                         If ParserObject.HierarchyUniqueName = Me.ColumnDataSource.CPHeirarchies(i).UniqueName Then
                             eIsOk = True
                             Exit For
                         End If
                     Next
-                    ' StartIndex goes back to 0, so the next search covers every parser object
-                    ' and a hierarchy is kept whenever any parser object matches it.
-                    StartIndex = 0
                     If eIsOk = False Then
                         Me.ColumnDataSource.CPHeirarchies.Remove(Me.ColumnDataSource.CPHeirarchies(i))
                     End If
@@ -421,15 +413,13 @@ Partial Public Class FormQueryDesignerSource
                 For i As Integer = Me.RowDataSource.CPHeirarchies.Count - 1 To 0 Step -1
                     eIsOk = False
                     If Not Me.RowDataSource.CPHeirarchies(i).CPInnerFunctions Is Nothing AndAlso Me.RowDataSource.CPHeirarchies(i).CPInnerFunctions.Count = 0 Then Continue For
-                    For me_Ndx As Integer = StartIndex To Me.QueryDesigner.RowParserObjects.Count - 1
+                    For me_Ndx As Integer = 0 To Me.QueryDesigner.RowParserObjects.Count - 1
                         ParserObject = Me.QueryDesigner.RowParserObjects(me_Ndx)
-                        ii = me_Ndx
                         If ParserObject.HierarchyUniqueName = Me.RowDataSource.CPHeirarchies(i).UniqueName Then
                             eIsOk = True
                             Exit For
                         End If
                     Next
-                    StartIndex = 0
                     If eIsOk = False Then
                         Me.RowDataSource.CPHeirarchies.Remove(Me.RowDataSource.CPHeirarchies(i))
                     End If
