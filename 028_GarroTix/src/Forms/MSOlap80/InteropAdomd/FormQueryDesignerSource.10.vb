@@ -162,22 +162,18 @@ Partial Public Class FormQueryDesignerSource
 
             ' With-expressions are extracted before the designers receive these functions. A
             ' failure is passed to the outer handler, which reports it and stops the build.
-            Try
-                If _ParserFunctions IsNot Nothing AndAlso _ParserFunctions.Count > 0 Then
-                    Dim a As ParserFunction
-                    For Each a In _ParserFunctions
-                        a.ExtractWithExpression(QueryDesigner.Cube)
-                    Next
-                End If
-                If _ParserFunctionsColumn IsNot Nothing AndAlso _ParserFunctionsColumn.Count > 0 Then
-                    Dim aa As ParserFunction
-                    For Each aa In _ParserFunctionsColumn
-                        aa.ExtractWithExpression(QueryDesigner.Cube)
-                    Next
-                End If
-            Catch ex As Exception
-                Throw
-            End Try
+            If _ParserFunctions IsNot Nothing AndAlso _ParserFunctions.Count > 0 Then
+                Dim a As ParserFunction
+                For Each a In _ParserFunctions
+                    a.ExtractWithExpression(QueryDesigner.Cube)
+                Next
+            End If
+            If _ParserFunctionsColumn IsNot Nothing AndAlso _ParserFunctionsColumn.Count > 0 Then
+                Dim aa As ParserFunction
+                For Each aa In _ParserFunctionsColumn
+                    aa.ExtractWithExpression(QueryDesigner.Cube)
+                Next
+            End If
 
             ' Measures join whichever axis IsMeasureInColumn selects. If that axis has no
             ' collection yet, one is created. So measures on columns with nothing else still

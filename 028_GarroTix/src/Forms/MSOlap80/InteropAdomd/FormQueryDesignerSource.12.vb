@@ -197,20 +197,16 @@ Namespace Forms.MSOlap80.InteropAdomd
      End If
      ' An exception from any ExtractWithExpression call is passed to the outer handler, which
      ' reports it and stops building the query for this pass.
-     Try
-      If ParserFunctionsRows IsNot Nothing AndAlso ParserFunctionsRows.Count > 0 Then
-       For Each Fnc As ParserFunction In ParserFunctionsRows
-        Fnc.ExtractWithExpression(QueryDesigner.Cube)
-       Next
-      End If
-      If ParserFunctionsColumns IsNot Nothing AndAlso ParserFunctionsColumns.Count > 0 Then
-       For Each Fnc As ParserFunction In ParserFunctionsColumns
-        Fnc.ExtractWithExpression(QueryDesigner.Cube)
-       Next
-      End If
-     Catch ex As Exception
-      Throw
-     End Try
+     If ParserFunctionsRows IsNot Nothing AndAlso ParserFunctionsRows.Count > 0 Then
+      For Each Fnc As ParserFunction In ParserFunctionsRows
+       Fnc.ExtractWithExpression(QueryDesigner.Cube)
+      Next
+     End If
+     If ParserFunctionsColumns IsNot Nothing AndAlso ParserFunctionsColumns.Count > 0 Then
+      For Each Fnc As ParserFunction In ParserFunctionsColumns
+       Fnc.ExtractWithExpression(QueryDesigner.Cube)
+      Next
+     End If
 
      ' Measures are not a separate axis in the SELECT. They are appended to the column list when
      ' IsMeasureInColumn is set and to the row list otherwise. A missing list is created first, so

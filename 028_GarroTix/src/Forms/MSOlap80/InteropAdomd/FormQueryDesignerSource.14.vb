@@ -169,22 +169,17 @@ Namespace Forms.MSOlap80.InteropAdomd
 
                 ' An exception while extracting function WITH expressions is passed to the outer
                 ' handler, which reports it and stops building the query for this pass.
-                Try
-                    If Not rowFunkcije Is Nothing AndAlso rowFunkcije.Count > 0 Then
-                        For Each pf As ParserFunction In rowFunkcije
-                            pf.ExtractWithExpression(QueryDesigner.Cube)
-                        Next
-                    End If
+                If Not rowFunkcije Is Nothing AndAlso rowFunkcije.Count > 0 Then
+                    For Each pf As ParserFunction In rowFunkcije
+                        pf.ExtractWithExpression(QueryDesigner.Cube)
+                    Next
+                End If
 
-                    If Not colFunkcije Is Nothing AndAlso colFunkcije.Count > 0 Then
-                        For Each pf As ParserFunction In colFunkcije
-                            pf.ExtractWithExpression(QueryDesigner.Cube)
-                        Next
-                    End If
-
-                Catch ex As Exception
-                    Throw
-                End Try
+                If Not colFunkcije Is Nothing AndAlso colFunkcije.Count > 0 Then
+                    For Each pf As ParserFunction In colFunkcije
+                        pf.ExtractWithExpression(QueryDesigner.Cube)
+                    Next
+                End If
 
 
                 ' Measures are appended to the column or row items depending on IsMeasureInColumn.
