@@ -131,8 +131,9 @@ Public Class FormParallelPeriod
                 Dim CPLevel As Server.Level = CPPTD.Level
                 ' When it is set, mvarLevel becomes the period-to-date level. New rows default to it, and
                 ' level lookup on OK searches its hierarchy.
-                If Not CPLevel Is Nothing Then mvarLevel = CPLevel
-                If Not CPLevel Is Nothing AndAlso Not mvarLevel.Heirarchy Is Nothing AndAlso Not mvarLevel.Heirarchy.Levels Is Nothing AndAlso mvarLevel.Heirarchy.Levels.Count > 0 Then
+                If CPLevel Is Nothing Then Exit Try
+                mvarLevel = CPLevel
+                If Not mvarLevel.Heirarchy Is Nothing AndAlso Not mvarLevel.Heirarchy.Levels Is Nothing AndAlso mvarLevel.Heirarchy.Levels.Count > 0 Then
                     ' The list stops after the level whose caption matches the period-to-date
                     ' level. Levels after it in the collection are not offered.
                     For n As Integer = 0 To mvarLevel.Heirarchy.Levels.Count - 1
