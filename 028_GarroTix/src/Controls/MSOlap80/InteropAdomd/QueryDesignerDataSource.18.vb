@@ -685,7 +685,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     ' drop.
                                                     Dim NotSupportedMeasureTupleCP As CPMember = Nothing
                                                     NotSupportedMeasureTupleCP = Nothing
-                                                    resultMember = Nothing
 
                                                     ' < START Non tuple measure >
 
