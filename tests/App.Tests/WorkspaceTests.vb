@@ -443,7 +443,7 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
-    ''' A query parameter: New Parameter on a query of the workspace tree opens part 029's dialog,
+    ''' A query parameter: New Parameter on a query of the workspace tree opens the parameter dialog,
     ''' which refuses an empty name; the parameter defined on the query's category member gets its
     ''' node, and run from it with two values the query shows each value's numbers.
     ''' </summary>

@@ -3,7 +3,7 @@ Imports GarroTix.Controls.ControlBase
 Imports GarroTix.Controls.MSOlap80.AdomdControlBase
 Imports Xunit
 
-' 011 and 019: the tab control of the dialogs, the dimension trees and the main window's icons.
+' The tab control of the dialogs, the dimension trees and the main window's icons.
 Public Class ControlTests
     <Fact>
     Public Sub TabControlSelectsFirstPageAndMovesSelectionOnRemove()
@@ -118,7 +118,7 @@ Public Class ControlTests
             Application.DoEvents()
             popup.Close()
         End Using
-        ' The header trees make their tooltip window through 005's Win32 calls, which the shipped
+        ' The header trees make their tooltip window through the tooltip control's Win32 calls, which the shipped
         ' dll.config maps on Mono.
         Using tree As New GarroTix.Controls.MSOlap80.AdomdControlBase.BaseHeaderTree()
             Assert.True(tree.Controls.Count > 0)

@@ -1,7 +1,7 @@
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryFunction
 Imports Xunit
 
-' 024: the query-function catalogue that the MDX editor and the designer offer.
+' The query-function catalogue that the MDX editor and the designer offer.
 Public Class QueryFunctionTests
     <Fact>
     Public Sub CatalogueListsFunctionsByCategory()

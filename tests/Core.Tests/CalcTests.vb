@@ -1,6 +1,6 @@
 Imports Xunit
 
-' 017: formulas of the calculation engine and of the result grid's Excel mode.
+' Formulas of the calculation engine and of the result grid's Excel mode.
 Public Class CalcTests
     <Fact>
     Public Sub FormulaIsEvaluatedWithPrecedenceFunctionsAndText()

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports Xunit
 
-' 014/015/016: how documents and recovery files keep objects as XML and Base64.
+' How documents and recovery files keep objects as XML and Base64.
 Public Class SerializationTests
     <Fact>
     Public Sub ExtendedConfigurationSurvivesBase64()

@@ -3,7 +3,7 @@ Imports GarroTix.Math.Statistics
 Imports GarroTix.Strings
 Imports Xunit
 
-' 021: the statistics behind the range and distribution analyses, and the string and network helpers.
+' The statistics behind the range and distribution analyses, and the string and network helpers.
 Public Class StatisticsTests
     <Fact>
     Public Sub DescriptiveStatisticsGivesMedianOfOddAndEvenSeries()

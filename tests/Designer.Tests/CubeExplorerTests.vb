@@ -90,7 +90,7 @@ Public Class CubeExplorerTests
         GetType(QueryDesignerDimensionSource).GetMethod("OnTreeViewMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {tree.TreeViewControl, MyEvent})
     End Sub
 
-    ''' <summary>One of the tree's menu items (Friend fields of 028), by its field's name.</summary>
+    ''' <summary>One of the tree's menu items (Friend fields of the designer), by its field's name.</summary>
     Private Shared Function Item(ByVal tree As QueryDesignerDimensionSource, ByVal name As String) As ToolStripMenuItem
         Return CType(GetType(QueryDesignerDimensionSource).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tree), ToolStripMenuItem)
     End Function

@@ -6,7 +6,7 @@ Imports Server = GarroTix.Connectors.MSOlap80.AdomdInterop.Server
 Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 
 ''' <summary>
-''' Part 028's query designer over a designer item of a solution whose connection is the
+''' The query designer over a designer item of a solution whose connection is the
 ''' stand-in server: items put on the row, column, measure and filter lists become the
 ''' designer's MDX, which the stand-in answers.
 ''' </summary>
@@ -68,7 +68,7 @@ Public Class QueryDesignerTests
         Dim MyConnection As New Server.Connection(MyClient.InteropAdomdServerClient, "Sales " & mvarServer.Port, "", MySolution.ServerName, "", "Sales", "Sales", Date.Now, "u")
         ' The server client is shared by the tests: a later test's registration of the same name is refused.
         MyClient.InteropAdomdServerClient.RegisterConnection(MyConnection, MyError)
-        ' The file as the program's new-designer writer leaves it (008 HelperClass).
+        ' The file as the program's new-designer writer leaves it (HelperClass).
         Dim MyFile As String = Path.Combine(mvarRoot, "Main", "Designers", "Layout.designer-cfg")
         File.WriteAllText(MyFile, String.Format("<QueryDesigner name=""Layout"" description=""""><Server name=""{0}"" /><Database name=""Sales"" /><Cube name=""Sales"" /><QueryCommand /><QueryParameters /></QueryDesigner>", MySolution.ServerName))
         Dim MyDesigner As QueryDesigner = New QueryDesigner(MySolution, MyFile)
@@ -98,7 +98,7 @@ Public Class QueryDesignerTests
         Dim MyDesigner As QueryDesigner = NewDesigner()
         Dim MyCube As Server.Cube = MyDesigner.Cube
         Dim MyWindow As New DesignerWindow(MyDesigner)
-        ' 027's results table runs the designer's query on its own thread (ExecuteQueryInNewThread)
+        ' The results table runs the designer's query on its own thread (ExecuteQueryInNewThread)
         ' and its grid stays empty here; the MDX is run below.
         MyWindow.IsAutoExecution = False
 

@@ -4,7 +4,7 @@ Imports GarroTix.Dialogs.MSOlap80.InteropAdomd
 Imports Xunit
 
 ''' <summary>
-''' The dialogs and controls of parts 023 and 032 over the stand-in server's cube Sales: the
+''' The dialogs and controls over the stand-in server's cube Sales: the
 ''' members picked in the member dialog come back as an MDX set, a calculated measure defined in
 ''' its editor runs in a query, and the KPI table shows the cube's KPI with its computed goal.
 ''' </summary>

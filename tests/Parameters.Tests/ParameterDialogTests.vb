@@ -7,7 +7,7 @@ Imports Xunit
 Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 
 ''' <summary>
-''' Part 029's parameter dialogs over a query editor of a solution whose connection is the
+''' The parameter dialogs over a query editor of a solution whose connection is the
 ''' stand-in server, driven as a user drives them; a timer answers the modal windows they open.
 ''' </summary>
 Public Class ParameterDialogTests

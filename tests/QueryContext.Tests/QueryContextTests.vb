@@ -6,7 +6,7 @@ Imports Xunit
 Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 
 ''' <summary>
-''' The MDX parser (part 025) and the query context (part 026) against the stand-in server: the
+''' The MDX parser and the query context against the stand-in server: the
 ''' designer writes a query from its axis objects, the query context parses it back, builds the
 ''' headers of its result and derives filtered and sorted queries from it.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports Xunit
 Imports Adomd = Microsoft.AnalysisServices.AdomdClient
 
 ''' <summary>
-''' Part 027's result table over a query editor of a solution whose connection is the stand-in
+''' The result table over a query editor of a solution whose connection is the stand-in
 ''' server: the table source parses the editor's query and fills its grid from the cell set.
 ''' </summary>
 Partial Public Class ResultTableTests
