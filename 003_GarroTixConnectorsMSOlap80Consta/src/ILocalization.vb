@@ -46,7 +46,7 @@ Public Enum LanguageEnum
     Ge_GE = German
     GR = German
     LanguageGerman = German
-    ' The MDX popup's element finder (part 008) names the default this way.
+    ' The MDX popup's element finder names the default this way.
     VB = [Default]
 End Enum
 

@@ -1501,7 +1501,7 @@ nextItem:
 		' Names the upper parts use for the same values.
 		NONE_CP = ExpressionNone
 		ConnectorNone = ExpressionNone
-		' Names the solutions part (031) uses for the same values.
+		' Names the solutions code uses for the same values.
 		[DEFAULT] = ExpressionNone
 		LogicalAnd = ExpressionAnd
 		[And] = ExpressionAnd
@@ -1513,7 +1513,7 @@ nextItem:
 		AndNot = ExpressionAndNot
 		ConnectorAndNot = ExpressionAndNot
 		ConnectorOrNot = ExpressionOrNot
-		' Connectors 031 sets that had no value here; each gets its own.
+		' Connectors the solutions code sets that had no value here; each gets its own.
 		LogicalXor = 5
 		OperatorIncrement = 6
 		OperatorDecrement = 7
@@ -1561,7 +1561,7 @@ nextItem:
 		' Ordering and removing, which the function selector sets and had no value here.
 		Order_CP = 10
 		REMOVE_CP = 11
-		' Names the solutions part (031) uses for the same values.
+		' Names the solutions code uses for the same values.
 		_none = OperatorNone
 		INLINE_OPERATOR_EQUAL = OperatorEqual
 		NotEqual = OperatorDifferent
@@ -1580,7 +1580,7 @@ nextItem:
 		OperatorGreaterOrEqual = OperatorMoreOrEqual
 		INLINE_OPERATOR_GREATER_THAN_OR_EQUAL = OperatorMoreOrEqual
 		IsNotNullOrEmpty = OperatorNotIsEmpty
-		' Operators 031 sets that had no value here; each gets its own.
+		' Operators the solutions code sets that had no value here; each gets its own.
 		IsNullOrEmpty = 12
 		Containing = 13
 		[Like] = 14

@@ -49,7 +49,7 @@ Public Class CPParallelPeriod
 		Parallel_Period_Expression = CPOption_Single
 		MemberExpression1Only = MemberExpression
 		PPWithMemberExpressionOnly = MemberExpression
-		' Names the solutions part (031) uses: the default is the single period; a shared chain
+		' Names the solutions code uses: the default is the single period; a shared chain
 		' length is a kind of its own.
 		[Default] = CPOption_Single
 		SharedChainLength = 9

@@ -23,7 +23,7 @@ Public Class CubeView
         Persistent = UserDefined
         UserDefinedCubeView = UserDefined
         VisualMDX = MDX
-        ' A cached view, which the solutions part (031) tests for; a kind of its own.
+        ' A cached view, which the solutions code tests for; a kind of its own.
         Cached = 8
     End Enum
 

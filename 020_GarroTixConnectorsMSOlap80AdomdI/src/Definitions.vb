@@ -30,7 +30,7 @@ Public Enum ActionTypeEnum
     ' Kinds the upper parts name that had no value here; each gets its own.
     Standard = 4097
     Menu = 4098
-    ' The results window's action menu tells a drill apart from a drill-through (008).
+    ' The results window's action menu tells a drill apart from a drill-through.
     Drill = 4099
     ' Names the upper parts use for the same values.
     adActionTypeHtml = HTML

@@ -434,7 +434,7 @@ Public Enum AxisIndexEnum
     RowAxisIndex = AxisIndexRow
     PageAxisIndex = AxisIndexFilter
     FilterAxisIndex = AxisIndexFilter
-    ' Names the solutions part (031) uses for the same values.
+    ' Names the solutions code uses for the same values.
     AXIS0 = AxisIndexColumn
     xAxisEnum = AxisIndexColumn
     FilterAxisEnum = AxisIndexFilter

@@ -62,10 +62,10 @@ Public Enum ParserParameterOperator
     ISNOTNULL = OperatorNotNull
     optionOperatorNot = OperatorNot
     ParserParameterOperatorIsNot = OperatorNot
-    ' The set function list's caption writer (028) shows the NOT member list under this name.
+    ' The set function list's caption writer shows the NOT member list under this name.
     _IN = OperatorNot
     optionOperatorNULL = IsNull
-    ' Names the solutions part (031) uses for the same values.
+    ' Names the solutions code uses for the same values.
     NoOperator = OperatorNone
     _none = OperatorNone
     INLINE_OPERATOR_EQUAL = OperatorEqual
@@ -96,7 +96,7 @@ Public Enum ParserParameterOperator
     INLINE_OPERATOR_LIKE = [LIKE]
     ParameterValue = Value
     [Equals] = OperatorEqual
-    ' Operators 031 uses that had no value here; each gets its own.
+    ' Operators the solutions code uses that had no value here; each gets its own.
     Containing = 17
     Contains = Containing
     ConsistsOf = Containing
@@ -126,7 +126,7 @@ Public Enum ParserAxisIndex
     olapRowAxis = AxisIndexRows
     ParserAxisRow = AxisIndexRows
     AxisRow = AxisIndexRows
-    ' Names the solutions part (031) uses for the same axes.
+    ' Names the solutions code uses for the same axes.
     onColumns = AxisIndexColumns
     onRows = AxisIndexRows
 End Enum
@@ -163,7 +163,7 @@ Public Enum ParserObjectEnum
     CPInnerQuery
     ' Name the upper parts use for the same object.
     pot_MEMBER = Member
-    ' Names the solutions part (031) uses for the same objects, and one of its own.
+    ' Names the solutions code uses for the same objects, and one of its own.
     Child = ChildMember
     Range = RangeMember
     PeriodToDate = 18
@@ -182,7 +182,7 @@ Public Enum ParserParameterExpressionConnector
     E_ANDNOT = ExpressionAndNot
     E_OR = ExpressionOr
     E_ORNOT = ExpressionOrNot
-    ' Names the solutions part (031) uses for the same connectors.
+    ' Names the solutions code uses for the same connectors.
     NoExpression = ExpressionNone
     ConnectorNone = ExpressionNone
     [DEFAULT] = ExpressionNone
@@ -197,7 +197,7 @@ Public Enum ParserParameterExpressionConnector
     AndNot = ExpressionAndNot
     ConnectorAndNot = ExpressionAndNot
     ConnectorOrNot = ExpressionOrNot
-    ' Connectors, arithmetic and brackets 031 uses that had no value here; each gets its own.
+    ' Connectors, arithmetic and brackets the solutions code uses that had no value here; each gets its own.
     LogicalXor = 5
     OperatorIncrement = 6
     OperatorDecrement = 7

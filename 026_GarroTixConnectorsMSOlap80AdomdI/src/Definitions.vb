@@ -70,11 +70,11 @@ Public Enum TableAxisIndexEnum
     PageAxis = AxisIndexFilter
     IndexFilter = AxisIndexFilter
     FilterIndex = AxisIndexFilter
-    ' Names of part 031's repeat of this enum, so that one copy can serve both.
+    ' Names of the solutions code's repeat of this enum, so that one copy can serve both.
     heMyTableAxisCols = AxisIndexColumn
     XAxis = AxisIndexColumn
     heMyTableAxisRows = AxisIndexRow
-    ' Names part 027's files use for the same axes.
+    ' Names the result views' files use for the same axes.
     ColumnTableAxis = AxisIndexColumn
     cpColumnOnCube = AxisIndexColumn
     tiColumnIndex = AxisIndexColumn
@@ -101,7 +101,7 @@ Public Enum TableAxisIndexEnum
     None = AxisIndexUndefined
     NO_AXIS = AxisIndexUndefined
     Undefined = AxisIndexUndefined
-    ' The columns axis when it also holds the measures (part 027), told apart from the plain columns.
+    ' The columns axis when it also holds the measures, told apart from the plain columns.
     ColumnsAndMeasures = 3
 End Enum
 

@@ -55,7 +55,7 @@ End Enum
 ''' </summary>
 Public Enum DisplayModeEnum
     Undefined = -1
-    ' The result table's modes (part 027): their values are kept as they were there.
+    ' The result table's modes: their values are kept as they were there.
     Normal = 0
     Master = 1
     Detailed = 2
@@ -89,7 +89,7 @@ Public Enum DisplayModeEnum
     DisplayModePivotTable = dmFullMode
     GridBrowser = dmFullMode
     PreviewAll = dmFullMode
-    ' Names the analysis views of part 008 use: the first of each pair reads the grid's cell set
+    ' Names the application's analysis views use: the first of each pair reads the grid's cell set
     ' cells (fast mode; Matrix the partial grid's indented rows), the second its QueryTableCell
     ' objects (full mode).
     Personalized = dmFastMode
@@ -102,7 +102,7 @@ Public Enum DisplayModeEnum
     Live = dmFullMode
     PivotTable = dmFastMode
     CrossJoin = dmFullMode
-    ' The static range analysis (008) reads the rows of the static table's partial grid (indented,
+    ' The static range analysis reads the rows of the static table's partial grid (indented,
     ' as Matrix) and simple one (as Classic).
     PropertiesOnColumns = dmTableMode
     PropertiesOnColumnsAndProperties = dmFastMode
@@ -123,11 +123,11 @@ Public Enum DisplayModeEnum
     DisplayModeTable = dmTableMode
     QueryTable = dmTableMode
     Rendering = dmTableMode
-    ' How the solutions part (031) shows members in a query's table; its query files store the
-    ' member name. A history item's default (Mixed, 031 QueryHistory) is the mode its query had by
+    ' How the solutions code shows members in a query's table; its query files store the
+    ' member name. A history item's default (Mixed, QueryHistory) is the mode its query had by
     ' default, Dynamic: the result table's partial grid. Its reader reads None and MemberIdMemberCaption
     ' too: the simple and full grids its window is set to (Display > Simple / Full). A designer's
-    ' reader (031 QueryBase) reads Static and Transpose for the same two grids.
+    ' reader (QueryBase) reads Static and Transpose for the same two grids.
     Mixed = Dynamic
     [Static] = DisplayMode_Simple
     Transpose = Full
@@ -141,16 +141,16 @@ Public Enum DisplayModeEnum
     NamePlusSize = 18
     Name = 19
     Caption = 20
-    ' A static report panel's modes (031) are the result table's partial (its default), simple
+    ' A static report panel's modes are the result table's partial (its default), simple
     ' and full grids it was saved from.
     DimensionInRows = PartialGrid
     MeasureInRows = SimpleGrid
     GridWithCascadingCaptions = FullGrid
     Unkown = Unknown
-    ' Names part 027's files use for its result views.
+    ' Names the result views' files use.
     Table_B = 31
     Table_A
-    ' The static report table's (027) simple, partial and full displays are the result table's
+    ' The static report table's simple, partial and full displays are the result table's
     ' grids, whose mode its panels keep.
     PartialMember = PartialGrid
     MembersOnly = SimpleGrid
@@ -175,17 +175,17 @@ Public Enum DisplayModeEnum
     eVariableLayout
     eFullLayout
     Standard
-    ' The result graph's (027) tooltip reads the grid's cell set cells in the partial and simple
+    ' The result graph's tooltip reads the grid's cell set cells in the partial and simple
     ' grids, and the QueryTableCell objects of the data array in the full one.
     ModeGridAndGraph = PartialGrid
     ModeNone = SimpleGrid
     ModeGraph = FullGrid
-    ' The analyses' (008) and the result's (027) fast readers read the cell set cells of the
+    ' The analyses' and the result's fast readers read the cell set cells of the
     ' partial grid (Fast) and of the simple one (Color).
     Fast = dmTableMode
     Fast_Teoriman = Standard + 5
     FULL_VIEW
-    ' The static result's (027) column colours paint the static table's simple and partial
+    ' The static result's column colours paint the static table's simple and partial
     ' displays, as its row colours (TopLevelRowsLandscape, CompactPivot) do.
     DrillRowsMembersByIndex = SimpleGrid
     DrillRowsMembersUniqueName = PartialGrid
@@ -208,13 +208,13 @@ Public Enum DisplayModeEnum
     [Text]
     ChartAndNormal
     DMProgressiv
-    ' The static result's (027) row colours paint the static table's simple and partial displays,
+    ' The static result's row colours paint the static table's simple and partial displays,
     ' whose header cells hold the row hierarchies and their members.
     TopLevelRowsLandscape = SimpleGrid
     CompactPivot = PartialGrid
     ecdsmNONE = DMProgressiv + 3
     ecdsmGrid
-    ' The result table's (027) row and column colours paint the full grid (its parser members,
+    ' The result table's row and column colours paint the full grid (its parser members,
     ' Flattened), the partial and the simple one (their header cells' members, Columns and Classic).
     Flattened = dmFullMode
     Columns = dmTableMode
@@ -224,18 +224,18 @@ Public Enum DisplayModeEnum
     Display_Topdown
     Display_Bottomup
     Display_columnsTotal
-    ' The static result's (027) chart groups are made in its simple, partial and full displays.
+    ' The static result's chart groups are made in its simple, partial and full displays.
     Members = SimpleDisplay
     UniqueNames = PartialDisplay
     MembersAndUniqueNames = FullDisplay
     TotalOnly = Display_columnsTotal + 4
-    ' The static result's (027) measure reader reads the simple grid's cells under this name.
+    ' The static result's measure reader reads the simple grid's cells under this name.
     FastOnDemand = dmFastMode
     FastDisplay = TotalOnly + 2
     BasicMultiCube
     PivotGrid
     Designer
-    ' The static result's (027) displays of the same three grids.
+    ' The static result's displays of the same three grids.
     SimpleDisplay = SimpleGrid
     PartialDisplay = PartialGrid
     FullDisplay = FullGrid
@@ -246,7 +246,7 @@ Public Enum DisplayModeEnum
     GraphModeTable
     Value
     Current_Level
-    ' The subtotal view (027's QueryTableResult) lays out the result tables' simple and partial grids,
+    ' The subtotal view (QueryTableResult) lays out the result tables' simple and partial grids,
     ' and the full one (its tree in the first column, the row headers from the second).
     ShowHierarchicalMeasureRows = dmFastMode
     ShowAllMeasureRows = dmTableMode
@@ -265,43 +265,43 @@ Public Enum DisplayModeEnum
     StandardReportView
     ShowAll
     OLAPOnly
-    ' The static result's header layouts (part 027).
+    ' The static result's header layouts.
     ClassicModeWithLongCaption
     ClassicModeWithOutCaption
     ModernMode1
     ModernMode2
     ModernMode3
-    ' The main window's modes (part 008): a line-wise OLAP view, a result with its pivot hidden, and
+    ' The main window's modes: a line-wise OLAP view, a result with its pivot hidden, and
     ' the two views that show the measures tab: a static table's partial (its default) and simple
     ' grids, whose cells its mini graphs are drawn over.
     ModeLineOLAP
     DoNotShowPivot
     DisplayMeasures = PartialGrid
     DisplayMeasuresMembers = SimpleGrid
-    ' The result grid's kinds the application's results window (part 008) sizes report columns for.
+    ' The result grid's kinds the application's results window sizes report columns for.
     ResultsGridCubes = DoNotShowPivot + 3
     ResultsGridDimensions
     ResultsGridParameters
-    ' The configuration's table layouts (008 CPConfiguration): the corners the row and column headers take.
+    ' The configuration's table layouts (CPConfiguration): the corners the row and column headers take.
     TopLeft_TopRight
     TopLeft_BottomRight
     BottomLeft_TopRight
     BottomLeft_BottomRight
-    ' The table settings dialog's modes (008) whose sample style is the displayed one.
+    ' The table settings dialog's modes whose sample style is the displayed one.
     Code
     Calculations
     ' The multidimensional results grid the main window locks, under both names it uses.
     GridMDResults
     DisplayResults = GridMDResults
-    ' The dashboard's column-width measure (part 008) tells a relational table and an Excel view.
+    ' The dashboard's column-width measure tells a relational table and an Excel view.
     AccessDB
     Excel
-    ' A query's default mode (031) is the result table's own default layout, the partial one.
+    ' A query's default mode is the result table's own default layout, the partial one.
     Dynamic = Table_B
-    ' The modes the result tables (027) give their query result are the ones it prepares a grid for.
+    ' The modes the result tables give their query result are the ones it prepares a grid for.
     Simple = SimpleGrid
     [Partial] = PartialGrid
-    ' The result table's (027) three displays under the names its display commands, its display
+    ' The result table's three displays under the names its display commands, its display
     ' and its right-click handler use: simple, partial (the default, Dynamic) and full.
     DisplayMode_Simple = Table_A
     PrintMode = Table_A

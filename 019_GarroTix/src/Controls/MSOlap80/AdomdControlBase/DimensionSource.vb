@@ -66,7 +66,7 @@ Public Class DimensionSource
         Measures = 3
         NamedSets = 4
         KPIs = 5
-        ' The mode in which the ABC analysis browser's double-click adds the item (018).
+        ' The mode in which the ABC analysis browser's double-click adds the item.
         OlapDatasource = 6
         ' The other names the callers use for the same modes.
         StandardDimension = Standard
@@ -80,9 +80,9 @@ Public Class DimensionSource
         DimensionDisplayMode_NamedSets = NamedSets
         KpiDimension = KPIs
         DimensionDisplayMode_KPIs = KPIs
-        ' The cube view (008) browses the whole object model.
+        ' The cube view browses the whole object model.
         ObjectModel = All
-        ' The query designer's (028) names for the modes of its tabs. Where its tests name two
+        ' The query designer's names for the modes of its tabs. Where its tests name two
         ' modes together, they are its standard and time tabs, which both show hierarchies with
         ' their member and set definitions; the measure items are the measures tab's.
         MeasureSelector = Measures
@@ -100,9 +100,9 @@ Public Class DimensionSource
         Kpi_Viewer = KPIs
         DimensionDisplayMode_AutoLayout = Standard
         DimensionDisplayMode_ExtendedView = Time
-        ' The member picker's (028) tree of the standard dimensions.
+        ' The member picker's tree of the standard dimensions.
         DisplayMemberTree = Standard
-        ' Modes of the query designer's selectors (028) with no meaning above.
+        ' Modes of the query designer's selectors with no meaning above.
         Ordinal = 23
     End Enum
 

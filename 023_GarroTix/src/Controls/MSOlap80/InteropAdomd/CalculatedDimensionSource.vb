@@ -19,7 +19,7 @@ Public Class CalculatedDimensionSource
         CopyLevelFunction
         CopySearchLevelMembers
         CopyDrillDownMemberDescendantLevel
-        ' The names the member selection dialog (028) reads: a double-clicked item is chosen,
+        ' The names the member selection dialog reads: a double-clicked item is chosen,
         ' and the Properties menu shows the item's properties.
         DialogOk = AddSelectedItem
         ShowProperty = Properties

@@ -156,7 +156,7 @@ Partial Public Class CubePlayerBaseSource
         GoBackAdd
         PropertyMiniGraphCalculatingValues
         ProgressStatusMessage
-        ' Names the application's result and designer windows (008) answer.
+        ' Names the application's result and designer windows answer.
         ' Those of the table's exceptions, Run action, title header and selection statistics are the
         ' names it raises, by value; the member after each keeps its own number.
         AfterBeginQueryGraph2DSource

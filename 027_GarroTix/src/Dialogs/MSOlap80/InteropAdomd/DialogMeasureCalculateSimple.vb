@@ -22,7 +22,7 @@ Public Class DialogMeasureCalculateSimple
 		Product
 		Relative
 		Math
-		' The other names the query designer (028) uses for the same operators.
+		' The other names the query designer uses for the same operators.
 		Add = Sum
 		diff = Difference
 		CalculationRelative = Relative

@@ -8,7 +8,7 @@ Namespace Forms.MSOlap80.InteropAdomd
     ''' <summary>
     ''' The results window of one query: a docked document whose table panel holds a
     ''' CubePlayerResultsTableSource, with an optional 2D graph panel beside it. The query
-    ''' designer (028) and the viewer's results window (008) inherit it; written from what they
+    ''' designer and the viewer's results window inherit it; written from what they
     ''' call, after the static-report window FormQueryStaticReportSingleSource.
     ''' </summary>
     Partial Public Class FormQueryResultsSource

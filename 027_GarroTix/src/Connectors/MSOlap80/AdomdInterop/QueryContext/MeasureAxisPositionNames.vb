@@ -43,7 +43,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
         ColumnPosition_ROW = 1
     End Enum
 
-    ' The ABC view of part 008 names the measures' axis by the position its members take along
+    ' The application's ABC view names the measures' axis by the position its members take along
     ' the other axis: RowAxisPosition when the measures run along the columns.
     Public Enum ColumnAxisPositionEnum
         RowAxisPosition = 0
