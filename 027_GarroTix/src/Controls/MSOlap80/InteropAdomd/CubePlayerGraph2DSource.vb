@@ -1400,7 +1400,7 @@ Public Class CubePlayerGraph2DSource
                                             Else
                                                 If ((MyCPGraph2DLabelProperty.Compass >= 0) AndAlso (MyCPGraph2DLabelProperty.Compass <= 10)) Then OneLabel.Compass = 4
                                                 If (Not (MyCPGraph2DLabelProperty.Offset = 10)) Then OneLabel.Offset = 10
-                                                OneLabel.Connected = CBool(0)
+                                                OneLabel.Connected = False
                                             End If
                                         Next
                                     Else
@@ -1416,7 +1416,7 @@ Public Class CubePlayerGraph2DSource
                                             Else
                                                 If ((MyCPGraph2DLabelProperty.Compass >= 0) AndAlso (MyCPGraph2DLabelProperty.Compass <= 10)) Then OneLabel.Compass = 4
                                                 If (Not (MyCPGraph2DLabelProperty.Offset = 10)) Then OneLabel.Offset = 10
-                                                OneLabel.Connected = CBool(0)
+                                                OneLabel.Connected = False
                                             End If
                                         Next
                                     End If
