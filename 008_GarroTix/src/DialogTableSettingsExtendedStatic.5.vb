@@ -1,4 +1,4 @@
-' The Static dialog's counterpart of what DialogTableSettingsExtended.6.vb gives that dialog and
+' The Static dialog's counterpart of what DialogTableSettingsExtended.RestrictionsAndTabs.vb gives that dialog and
 ' the Static dialog's code calls: the colour grids' edit restrictions, the option checkboxes and
 ' the last tab.
 Partial Public Class DialogTableSettingsExtendedStatic
