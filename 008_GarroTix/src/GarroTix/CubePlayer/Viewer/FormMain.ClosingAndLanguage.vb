@@ -186,7 +186,7 @@ Namespace GarroTix.CubePlayer.Viewer
             If mvarFirstPass Then
                 mvarFirstPass = False
 
-                ' 04.02.2009 - Fixed Issue 1685
+                ' On the first activation the main window is brought to the foreground.
                 Dim HWndPrev As New IntPtr
                 ' HWndPrev is a new IntPtr, which is zero, so the window is brought to the
                 ' foreground whenever its handle is non-zero.
