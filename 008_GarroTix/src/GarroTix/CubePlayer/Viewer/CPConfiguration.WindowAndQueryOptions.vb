@@ -476,7 +476,7 @@ Partial Public Class CPConfiguration
         Get
             ' The getter returns the cached field and never reads the XML element. A value changed
             ' in the document by other means is not seen here until this setter runs.
-            Return CType(mvarExchangeServer, String)
+            Return mvarExchangeServer
         End Get
         Set(ByVal Value As String)
             Dim cds As XmlCDataSection
@@ -489,7 +489,7 @@ Partial Public Class CPConfiguration
 
                 ' The value goes into a CDATA section rather than an attribute, so characters such
                 ' as < or & are kept as typed without entity escaping.
-                cds = mvarConfigurationDocument.CreateCDataSection(CType(Value, String))
+                cds = mvarConfigurationDocument.CreateCDataSection(Value)
                 mvarItemExchangeServer.AppendChild(cds)
                 mvarConfigurationDocument.Save(mvarConfigurationFileName)
                 ' The cached value is updated only after Save returns, so if the write throws, the
@@ -499,14 +499,14 @@ Partial Public Class CPConfiguration
                 ' An element that exists but is empty gets a new CDATA child. Otherwise the first
                 ' child is reused, so repeated assignments never add extra sections.
                 If mvarItemExchangeServer.ChildNodes Is Nothing Or mvarItemExchangeServer.ChildNodes.Count <= 0 Then
-                    cds = mvarConfigurationDocument.CreateCDataSection(CType(Value, String))
+                    cds = mvarConfigurationDocument.CreateCDataSection(Value)
                     mvarItemExchangeServer.AppendChild(cds)
                     mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     mvarExchangeServer = Value
                 Else
                     If mvarItemExchangeServer.ChildNodes(0).GetType() Is GetType(XmlCDataSection) Then
                         cds = CType(mvarItemExchangeServer.ChildNodes(0), XmlCDataSection)
-                        cds.Value = CType(Value, String)
+                        cds.Value = Value
                         mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     End If
                     mvarExchangeServer = Value
@@ -520,7 +520,7 @@ Partial Public Class CPConfiguration
 
         Get
             ' The cached value is returned as is, with no fallback applied if it was never set.
-            Return CType(mvarControlPanel, String)
+            Return mvarControlPanel
         End Get
         Set(ByVal Value As String)
             Dim cds As XmlCDataSection
@@ -528,13 +528,13 @@ Partial Public Class CPConfiguration
                 mvarItemControlPanel = mvarConfigurationDocument.CreateElement(CP_CONTROL_PANEL)
                 mvarConfigurationRootNode.AppendChild(mvarItemControlPanel)
 
-                cds = mvarConfigurationDocument.CreateCDataSection(CType(Value, String))
+                cds = mvarConfigurationDocument.CreateCDataSection(Value)
                 mvarItemControlPanel.AppendChild(cds)
                 mvarConfigurationDocument.Save(mvarConfigurationFileName)
                 mvarControlPanel = Value
             Else
                 If mvarItemControlPanel.ChildNodes Is Nothing Or mvarItemControlPanel.ChildNodes.Count <= 0 Then
-                    cds = mvarConfigurationDocument.CreateCDataSection(CType(Value, String))
+                    cds = mvarConfigurationDocument.CreateCDataSection(Value)
                     mvarItemControlPanel.AppendChild(cds)
                     mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     mvarControlPanel = Value
@@ -543,7 +543,7 @@ Partial Public Class CPConfiguration
                         cds = CType(mvarItemControlPanel.ChildNodes(0), XmlCDataSection)
                         ' The existing CDATA section is overwritten in place rather than replaced,
                         ' so the element keeps a single child.
-                        cds.Value = CType(Value, String)
+                        cds.Value = Value
                         mvarConfigurationDocument.Save(mvarConfigurationFileName)
                     End If
                     mvarControlPanel = Value
