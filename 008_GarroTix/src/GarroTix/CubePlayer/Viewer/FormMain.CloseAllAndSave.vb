@@ -204,16 +204,16 @@ Namespace GarroTix.CubePlayer.Viewer
 
 
             Select Case True
-                Case CBool(ff.mvarQueryDesigner IsNot Nothing)
+                Case ff.mvarQueryDesigner IsNot Nothing
                     sol = ff.mvarQueryDesigner.Solution
                     sourcename = ff.mvarQueryDesigner.ItemName
-                Case CBool(ff.mvarQueryEditor IsNot Nothing)
+                Case ff.mvarQueryEditor IsNot Nothing
                     Dim SourceQuery As QueryEditor = ff.mvarQueryEditor
                     xml = SourceQuery.GetQueryExceptionsInnerXML
 
                     sol = ff.mvarQueryEditor.Solution
                     sourcename = ff.mvarQueryEditor.ItemName
-                Case CBool(ff.mvarQueryPanel IsNot Nothing)
+                Case ff.mvarQueryPanel IsNot Nothing
                     sol = ff.mvarQueryPanel.Solution
                     sourcename = ff.mvarQueryPanel.ItemName
                 Case Else
@@ -245,7 +245,7 @@ Namespace GarroTix.CubePlayer.Viewer
             Dim ErrorInfo As VirtualErrorInfoBase = Nothing
 
             Select Case True
-                Case CBool(ff.mvarQueryDesigner IsNot Nothing)
+                Case ff.mvarQueryDesigner IsNot Nothing
                     ' Errors from Paste and Show2DGraph are swallowed, so a query file that was
                     ' already created stays in qedd even if those steps fail.
                     qedd = CreateQueryFileFromDesigner(sol, sourcefile, sourcename, ErrorInfo, ff.mvarQueryDesigner)
@@ -256,7 +256,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         Catch ex As Exception
                         End Try
                     End If
-                Case CBool(ff.mvarQueryPanel IsNot Nothing)
+                Case ff.mvarQueryPanel IsNot Nothing
                     qedd = CreateQueryFileFromDasboardPanel(sol, sourcefile, sourcename, ErrorInfo, ff.mvarQueryPanel)
                     If qedd IsNot Nothing Then
                         Try
