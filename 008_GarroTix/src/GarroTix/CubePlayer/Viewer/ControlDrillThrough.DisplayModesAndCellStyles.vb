@@ -113,7 +113,7 @@ Namespace GarroTix.CubePlayer.Viewer
                                 ' dividing. This keeps Infinity and NaN out of the grid. A column
                                 ' whose values cancel out, such as 5 and -5, shows 0 everywhere.
                                 If Not .Item(IEnumRow, IenumCol) Is Nothing AndAlso Not MySumValue = 0 AndAlso Not MyTotal = 0 Then
-                                    MySumValue = CDbl(MySumValue / MyTotal)
+                                    MySumValue = MySumValue / MyTotal
                                     ' The raw number is overwritten by its fraction of the column
                                     ' total, so after this pass the grid no longer holds the
                                     ' source value for this cell.
