@@ -92,8 +92,7 @@ Namespace GarroTix.CubePlayer.Viewer
             ' types "excel", "documentation", "mg" and "help" replace it.
             Dim MyString As String = My.Resources.CubePlayerLocalization.Z00139_LOCAL_REPOSITORY
             If IsValidRootFolder(fullPath) = True Then
-                Dim MyDir As New DirectoryInfo(fullPath)
-                Return MyDir
+                Return New DirectoryInfo(fullPath)
             Else
                 If type = "excel" Then
                     MyString = My.Resources.CubePlayerLocalization.Z00140_EXCEL_FILE_PATH
@@ -110,11 +109,9 @@ Namespace GarroTix.CubePlayer.Viewer
                                    "                                            " & My.Resources.CubePlayerLocalization.Z00139_LOCAL_REPOSITORY_2 & "?" & _
                                    "                                            ", "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     Try
-                        Dim MyDir As DirectoryInfo
                         ' CreateDirectory also creates any missing parent folders in the path.
                         Directory.CreateDirectory(fullPath)
-                        MyDir = New DirectoryInfo(fullPath)
-                        Return MyDir
+                        Return New DirectoryInfo(fullPath)
                     Catch ex As Exception
                         ' After the error is shown, execution falls through to the final return,
                         ' so the caller gets Nothing both when the user declines and when creation
