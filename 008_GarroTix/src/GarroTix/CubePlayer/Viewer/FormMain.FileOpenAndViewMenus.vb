@@ -675,7 +675,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' Applies the preset Zoom1 to the table of the active document. It handles the same
         ''' document types as the table style menu, and static reports again take their own routine.
         ''' </summary>
-        Private Sub OnMenuA(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBA.Click
+        Private Sub OnMenuZoom1(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBA.Click
             Dim CurentTableSource As CubePlayerResultsTableSource
             Dim CurentTableSourceAlpha As CubePlayerStaticReportTableSource
             Dim FoundtableStyle As QueryTableSetting

@@ -30,14 +30,14 @@ Partial Public Class FormMain
     Private Zoom2 As Single
     Private Zoom3 As Single
 
-#Region "Method OnMenuAA"
+#Region "Method OnMenuZoom2"
     ''' <summary>
     ''' Zoom button handler: applies Zoom2 to the table of the active document and records the level
     ''' it replaces in ZoomPrevious. Static reports are restyled through
     ''' LoadTableSettingsForStaticReport_A; the other three form types are restyled directly under a
     ''' wait cursor.
     ''' </summary>
-    Private Sub OnMenuAA(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBAA.Click
+    Private Sub OnMenuZoom2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBAA.Click
         ' Both handlers need an active document whose form carries a Tag. Without one nothing
         ' changes, not even the toggle states.
         If Me.DockingManager.ActiveDocument Is Nothing Then
@@ -128,11 +128,11 @@ Partial Public Class FormMain
 #End Region
 
 
-#Region "Method OnMenuAAA"
+#Region "Method OnMenuZoom3"
     ''' <summary>
-    ''' Mirror of OnMenuAA that applies Zoom3 instead of Zoom2 and clears RBAA and RBA.
+    ''' Mirror of OnMenuZoom2 that applies Zoom3 instead of Zoom2 and clears RBAA and RBA.
     ''' </summary>
-    Private Sub OnMenuAAA(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBAAA.Click
+    Private Sub OnMenuZoom3(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBAAA.Click
         If Me.DockingManager.ActiveDocument Is Nothing Then
             Exit Sub
         ElseIf Me.DockingManager.ActiveDocument.DockHandler.Form.Tag Is Nothing Then
@@ -140,7 +140,7 @@ Partial Public Class FormMain
         End If
 
         Dim _MyQueryTableSource As CubePlayerResultsTableSource = Nothing
-        ' Keeps RBAA, RBAAA and RBA exclusive, as in OnMenuAA.
+        ' Keeps RBAA, RBAAA and RBA exclusive, as in OnMenuZoom2.
         RBAA.Pressed = False
         RBA.Pressed = False
 
