@@ -173,7 +173,7 @@ Partial Public Class DialogTableSettingsExtended
         , "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
-    Private Sub CheckP()
+    Private Sub UpdateProtectionControls()
         TextBoxP.PasswordChar = "*"c
         TextBoxNewP.PasswordChar = "*"c
         TextBoxConfirmP.PasswordChar = "*"c
@@ -186,20 +186,20 @@ Partial Public Class DialogTableSettingsExtended
             TextBoxP.Enabled = False
             TextBoxNewP.Enabled = True
             TextBoxConfirmP.Enabled = True
-            ProtUnProt(True)
+            SetActionCheckBoxesEnabled(True)
         Else
             ButtonProtect.Enabled = False
             ButtonUnprotect.Enabled = True
             TextBoxP.Enabled = True
             TextBoxNewP.Enabled = False
             TextBoxConfirmP.Enabled = False
-            ProtUnProt(False)
+            SetActionCheckBoxesEnabled(False)
         End If
     End Sub
     ''' <summary>
     ''' True enables and False disables all eighteen action check boxes together.
     ''' </summary>
-    Private Sub ProtUnProt(ByVal X As Boolean)
+    Private Sub SetActionCheckBoxesEnabled(ByVal X As Boolean)
         ChkbAddDimension.Enabled = X
         ChkbRemoveDimension.Enabled = X
         ChkbRemove.Enabled = X

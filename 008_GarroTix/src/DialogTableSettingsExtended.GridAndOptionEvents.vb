@@ -328,7 +328,7 @@ Partial Public Class DialogTableSettingsExtended
             TextBoxNewP.Text = ""
             TextBoxConfirmP.Text = ""
         End If
-        CheckP()
+        UpdateProtectionControls()
     End Sub
 
     Private Sub UnProtect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonUnprotect.Click
@@ -341,7 +341,7 @@ Partial Public Class DialogTableSettingsExtended
         Else
             DisplayMessage(2)
         End If
-        CheckP()
+        UpdateProtectionControls()
     End Sub
 #End Region
 #Region " Restrictions "

@@ -322,7 +322,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
             TextBoxNewP.Text = ""
             TextBoxConfirmP.Text = ""
         End If
-        CheckP()
+        UpdateProtectionControls()
     End Sub
 
     Private Sub UnProtect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonUnprotect.Click
@@ -335,7 +335,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
         Else
             DisplayMessage(2)
         End If
-        CheckP()
+        UpdateProtectionControls()
     End Sub
 
     Private Sub RestrictionsCheckAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _

@@ -32,7 +32,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
         If String.IsNullOrEmpty(sPswd) Then sPswd = ""
 
         ' sPswd and sDoWeHaveRestrictions are already set for this report when this runs.
-        CheckP() '--- check if I need to show passw enter dialog
+        UpdateProtectionControls() '--- check if I need to show passw enter dialog
 
         If sDoWeHaveRestrictions = "1" Then
 

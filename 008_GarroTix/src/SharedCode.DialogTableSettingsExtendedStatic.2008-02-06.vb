@@ -175,7 +175,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
     ''' An empty password means the table is unprotected: a new password can be set and the action
     ''' options are editable. Any other value allows only unprotecting, and the options stay locked.
     ''' </summary>
-    Private Sub CheckP()
+    Private Sub UpdateProtectionControls()
 
 
         ' Typing in all three password boxes is masked.
@@ -193,14 +193,14 @@ Partial Public Class DialogTableSettingsExtendedStatic
 
             TextBoxNewP.Enabled = True
             TextBoxConfirmP.Enabled = True
-            ProtUnProt(True)
+            SetActionCheckBoxesEnabled(True)
         Else
             ButtonProtect.Enabled = False
             ButtonUnprotect.Enabled = True
             TextBoxP.Enabled = True
             TextBoxNewP.Enabled = False
             TextBoxConfirmP.Enabled = False
-            ProtUnProt(False)
+            SetActionCheckBoxesEnabled(False)
         End If
     End Sub
 
@@ -208,7 +208,7 @@ Partial Public Class DialogTableSettingsExtendedStatic
     ''' True enables every action option and False disables them all. Any new action checkbox must
     ''' be added here to follow the lock.
     ''' </summary>
-    Private Sub ProtUnProt(ByVal X As Boolean)
+    Private Sub SetActionCheckBoxesEnabled(ByVal X As Boolean)
         'Riabilita i pulsanti 
 
         ChkbAddDimension.Enabled = X

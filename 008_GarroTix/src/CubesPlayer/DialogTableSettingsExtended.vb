@@ -401,12 +401,12 @@ Partial Public Class DialogTableSettingsExtended
 
 		sPswd = varTableStyle.GetValue(Of String)("sPswd")
 
-		' sPswd is made non-null before CheckP runs.
+		' sPswd is made non-null before UpdateProtectionControls runs.
 		If String.IsNullOrEmpty(sPswd) Then
 			sPswd = ""
 		End If
 
-		CheckP()
+		UpdateProtectionControls()
 
 		' Stored permission flags are read only when the flag is exactly "1". Any other value
 		' leaves every operation at its field default of True, so a table without restrictions
