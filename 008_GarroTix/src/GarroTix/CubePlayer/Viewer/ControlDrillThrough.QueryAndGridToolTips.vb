@@ -290,7 +290,7 @@ Partial Public Class ControlDrillThrough
     ''' <summary>
     ''' Same steps as VratiMjeru. Change both together.
     ''' </summary>
-    Private Function VratiString(ByVal Name As String) As String
+    Private Function CaptionFromUniqueName(ByVal Name As String) As String
         Dim strTmp As String = Name
         Dim str_tmp As String = ""
         Dim i As Integer = 0
@@ -375,7 +375,7 @@ Partial Public Class ControlDrillThrough
     ''' Handles only "[$" names, matched against hierarchy unique names with no segment split.
     ''' Anything else returns Nothing.
     ''' </summary>
-    Private Function VratiQueryHierarchy(ByVal Name As String) As AdomdInterop.Server.Heirarchy
+    Private Function HierarchyFromUniqueName(ByVal Name As String) As AdomdInterop.Server.Heirarchy
         Dim strTmp As String = Name
         Dim str_tmp As String = ""
         Dim i As Integer = 0

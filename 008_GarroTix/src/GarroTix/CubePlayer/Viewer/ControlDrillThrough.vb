@@ -391,7 +391,7 @@ Partial Public Class ControlDrillThrough
                         Try
                             utab = VratiQueryMjeru(GridQueryResults(0, i).ToString)
                             If utab Is Nothing Then
-                                utab = VratiQueryHierarchy(GridQueryResults(0, i).ToString)
+                                utab = HierarchyFromUniqueName(GridQueryResults(0, i).ToString)
                                 If utab Is Nothing Then
                                     utab = GridQueryResults(0, i).ToString
                                 End If
