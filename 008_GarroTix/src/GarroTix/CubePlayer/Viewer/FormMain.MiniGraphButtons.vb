@@ -68,7 +68,7 @@ Partial Public Class FormMain
         Dim clist As New Generic.List(Of IMiniGraphConfiguration)
 
         Dim querymes = myCubePlayerResultsTableSource.QueryStaticResult.QueryMeasures(mesurename)
-        Dim mes_prikaz = querymes.Display
+        Dim measureDisplay = querymes.Display
 
         Dim manualcngs As Boolean = False
         Dim renderer As IGraphRenderer = Nothing
@@ -79,7 +79,7 @@ Partial Public Class FormMain
             End If
         Next
         Try
-            Dim frm As New FrmMiniGraphConfiguration(Nothing, myCubePlayerResultsTableSource, renderer, mes_prikaz, querymes.FormatString, "", MainForm, rprt.ServerName, rprt.DatabaseName, rprt.CubeName)
+            Dim frm As New FrmMiniGraphConfiguration(Nothing, myCubePlayerResultsTableSource, renderer, measureDisplay, querymes.FormatString, "", MainForm, rprt.ServerName, rprt.DatabaseName, rprt.CubeName)
             Dim setchanges As Boolean = False
             Dim samoRender As Boolean = False
             Dim rr As System.Windows.Forms.DialogResult = Windows.Forms.DialogResult.Cancel
@@ -101,10 +101,10 @@ Partial Public Class FormMain
                 bSamoRendaj = False
             End If
             If setchanges Then
-                querymes.Display = mes_prikaz
+                querymes.Display = measureDisplay
                 ' The edited measure goes first in the list; the other measures with a chart
                 ' follow.
-                clist.Add(mes_prikaz)
+                clist.Add(measureDisplay)
                 ' Every measure ends up with the same height. It is the edited measure's height
                 ' when that is manual and 0 otherwise. For example, manual with hight 40 gives all
                 ' measures 40 with manual_hight True. Non-manual gives all measures 0 with
@@ -114,7 +114,7 @@ Partial Public Class FormMain
                 If Not manualcngs Then
                     heightchange = 0
                 End If
-                MiniGraph_SetMenuState(mesurename, mes_prikaz)
+                MiniGraph_SetMenuState(mesurename, measureDisplay)
                 For Each measur As QueryMeasure In myCubePlayerResultsTableSource.QueryStaticResult.QueryMeasures
                     If measur.MeasureName <> mesurename Then
                         If measur.Display IsNot Nothing Then
@@ -190,12 +190,12 @@ Partial Public Class FormMain
         Dim clist As New Generic.List(Of IMiniGraphConfiguration)
 
         Dim querymes = DirectCast(ActiveCubePlayerResultsTableSource, CubePlayerResultsTableSource).QueryTableResult.QueryMeasures(mesurename)
-        Dim mes_prikaz = querymes.Display
+        Dim measureDisplay = querymes.Display
         Try
             ' The type is written into the measure's existing configuration object before the
             ' dialog opens, so it stays there even if the dialog is cancelled. A measure without a
             ' configuration throws here, and the handler below reports it.
-            mes_prikaz.MiniGraphType = CType(gb.SelectedIndex, MiniGraphType)
+            measureDisplay.MiniGraphType = CType(gb.SelectedIndex, MiniGraphType)
 
             Dim renderer As IGraphRenderer = Nothing
             For Each [const] As IGraphRenderer In DirectCast(ActiveCubePlayerResultsTableSource, CubePlayerResultsTableSource).MiniGraph.Renderers
@@ -207,11 +207,11 @@ Partial Public Class FormMain
 
             Dim frm As FrmMiniGraphConfiguration
             ' The selected gallery item's Tag must be a string.
-            frm = New FrmMiniGraphConfiguration(ActiveCubePlayerResultsTableSource, Nothing, renderer, mes_prikaz, querymes.FormatString, CStr(DirectCast(gb.SelectedItem, RibbonItem).Tag).ToString, Nothing, "", "", "")
+            frm = New FrmMiniGraphConfiguration(ActiveCubePlayerResultsTableSource, Nothing, renderer, measureDisplay, querymes.FormatString, CStr(DirectCast(gb.SelectedItem, RibbonItem).Tag).ToString, Nothing, "", "", "")
             If frm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                querymes.Display = mes_prikaz
-                clist.Add(mes_prikaz)
-                MiniGraph_SetMenuState(mesurename, mes_prikaz)
+                querymes.Display = measureDisplay
+                clist.Add(measureDisplay)
+                MiniGraph_SetMenuState(mesurename, measureDisplay)
                 For Each measur As QueryMeasure In DirectCast(ActiveCubePlayerResultsTableSource, CubePlayerResultsTableSource).QueryTableResult.QueryMeasures
                     If measur.MeasureName <> mesurename Then
                         If measur.Display IsNot Nothing Then

@@ -108,7 +108,7 @@ Partial Public Class FormMain
         If source Is Nothing Then Return
         Dim mesurename As String = DirectCast(sender, RibbonItem).Group.Tag.ToString
         Dim querymes As QueryMeasure = DirectCast(source.QueryTableResult, QueryResult).QueryMeasures(mesurename)
-        Dim mes_prikaz As IMiniGraphConfiguration = querymes.Display
+        Dim measureDisplay As IMiniGraphConfiguration = querymes.Display
         Dim renderer As IGraphRenderer = Nothing
         For Each [const] As IGraphRenderer In source.MiniGraph.Renderers
             If [const].Configuration.GetValue(Of String)("measure") = querymes.MeasureName Then
@@ -117,7 +117,7 @@ Partial Public Class FormMain
             End If
         Next
         Try
-            Dim frm As New FrmMiniGraphConfiguration(source, Nothing, renderer, mes_prikaz, querymes.FormatString, "", MainForm)
+            Dim frm As New FrmMiniGraphConfiguration(source, Nothing, renderer, measureDisplay, querymes.FormatString, "", MainForm)
             Dim rr As System.Windows.Forms.DialogResult = frm.ShowDialog(Me)
             If frm.MGDefaultsSettings_Chganged Then
                 RefreshActiveDocument()
@@ -125,14 +125,14 @@ Partial Public Class FormMain
             End If
             If rr = Windows.Forms.DialogResult.OK Then
                 bSamoRendaj = frm.bSamoRenderiraj
-                querymes.Display = mes_prikaz
+                querymes.Display = measureDisplay
                 ' Every charted measure takes the edited measure's height when that is manual, 0
                 ' otherwise, as in the static report path.
-                Dim manualcngs As Boolean = mes_prikaz.GetValue(Of Boolean)("manual_hight")
-                Dim heightchange As Decimal = If(manualcngs, mes_prikaz.GetValue(Of Decimal)("hight"), 0D)
+                Dim manualcngs As Boolean = measureDisplay.GetValue(Of Boolean)("manual_hight")
+                Dim heightchange As Decimal = If(manualcngs, measureDisplay.GetValue(Of Decimal)("hight"), 0D)
                 Dim clist As New Generic.List(Of IMiniGraphConfiguration)
-                clist.Add(mes_prikaz)
-                MiniGraph_SetMenuState(mesurename, mes_prikaz)
+                clist.Add(measureDisplay)
+                MiniGraph_SetMenuState(mesurename, measureDisplay)
                 For Each measur As QueryMeasure In DirectCast(source.QueryTableResult, QueryResult).QueryMeasures
                     If measur.Display IsNot Nothing Then
                         If measur.MeasureName <> mesurename Then clist.Add(measur.Display)
