@@ -82,7 +82,7 @@ Namespace GarroTix.CubePlayer.Viewer
                         MyTotal = 0
                         ' Columns whose data type is not numeric are skipped and keep their text
                         ' and format.
-                        If Not MyIsNumeric(.Cols(IenumCol).DataType) Then Continue For 'Part of a patch and a must.
+                        If Not MyIsNumeric(.Cols(IenumCol).DataType) Then Continue For
                         .Cols(IenumCol).Format = "#,#0.00%"
                         Dim MyQMHack As QueryMeasure = Nothing
                         Dim MyTableCellHack As Microsoft.AnalysisServices.AdomdClient.Cell = Nothing
@@ -254,7 +254,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' maximum match.
                             Dim MinimumValue As Double = 1.0E+30
                             Dim MaximumValue As Double = -1.0E+30
-                            If Not MyIsNumeric(.Cols(IenumCol).DataType) Then Continue For 'Part of a patch and a must.
+                            If Not MyIsNumeric(.Cols(IenumCol).DataType) Then Continue For ' Columns that are not numeric are skipped.
                             'Get the Min/Max Values.
                             For IEnumRow As Integer = mvarFixedRowCount To (.Rows.Count - 1) - mvarSumRowCount
                                 If Not .Item(IEnumRow, IenumCol) Is Nothing Then
