@@ -1,4 +1,4 @@
-' InitializeComponent of DialogTableSettingsExtended, which the sources left without one: the layout
+' InitializeComponent of DialogTableSettingsExtended: the layout
 ' of DialogTableSettingsExtendedStatic's (same controls, DialogTableSettingsExtendedStatic.Designer.vb)
 ' plus what only this dialog has: the display-mode placeholder option and the performance tab.
 Partial Class DialogTableSettingsExtended
