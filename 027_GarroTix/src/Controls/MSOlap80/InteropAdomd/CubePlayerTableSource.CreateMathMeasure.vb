@@ -223,8 +223,8 @@ Partial Public Class CubePlayerTableSource
                     'Set the Query Measures
                     For Each existingQueryMeasure As QueryMeasure In QueryTableResult.QueryMeasures
                         ' Measures whose captions contain SUMA_STRING or AVG_STRING are the
-                        ' generated sum and average measures; they are left out here because step
-                        ' 409 generates them again.
+                        ' generated sum and average measures; they are left out here because
+                        ' AdditionalRowsAndColumnsCalculation below generates them again.
                         If existingQueryMeasure.MeasureCaption.Contains(SUMA_STRING) = False AndAlso existingQueryMeasure.MeasureCaption.Contains(AVG_STRING) = False Then
                             mvarUseTableQueryResult.QueryMeasures.Add(existingQueryMeasure)
                         End If
@@ -390,7 +390,7 @@ Partial Public Class CubePlayerTableSource
             Dim mvarOutMdx As String = ""
 
             Dim mvarMeasureCaption As String = ""
-            ' This test always passes, because step 135 already returned on an empty unique name.
+            ' This test always passes, because the method already returned above on an empty unique name.
             If MathNewMdx <> "" Then
 
                 Select Case True
@@ -450,7 +450,7 @@ Partial Public Class CubePlayerTableSource
 
                     If mvarUseTableQueryResult.TableOperationsList.Count > 0 Then
                         ' The base MDX is stored before the sum and average rows and columns are
-                        ' added, so the next calculation (step 197) starts from the query without
+                        ' added, so the next calculation starts from the query without
                         ' them.
                         IQueryTableStyle.SetValue("TableOperationsBaseMDX", mvarOutMdx)
                         TableOperationsBaseMDX = mvarOutMdx

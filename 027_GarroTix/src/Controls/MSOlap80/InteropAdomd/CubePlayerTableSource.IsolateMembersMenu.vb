@@ -55,7 +55,6 @@ Namespace Controls.MSOlap80.InteropAdomd
             If (sender.GetType IsNot GetType(ToolStripMenuItem)) Then Return
             Dim item As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
 
-            'FEATURE (860)
             If (item Is Nothing) Then Return
             If (item.Tag Is Nothing) Then Return
 
