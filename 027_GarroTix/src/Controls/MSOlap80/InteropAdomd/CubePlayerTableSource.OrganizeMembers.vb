@@ -179,7 +179,7 @@ Partial Public Class CubePlayerTableSource
 
         ' Select Case True runs the first case whose test is True. Because the GetType checks are
         ' exact, a subclass of either tag type matches neither case.
-        Select Case CBool(True)
+        Select Case True
             Case MyMenuItem.Tag.GetType Is GetType(QueryTableParserMember)
 
                 MyMdxTableCellMember = CType(MyMenuItem.Tag, QueryTableParserMember)
@@ -210,7 +210,7 @@ Partial Public Class CubePlayerTableSource
         MyDialog.SetButtonIcons()
 
         ' Only one of the two member sets can be set, because only one tag branch runs above.
-        Select Case CBool(True)
+        Select Case True
             Case Not MyMdxTableCellMemebers Is Nothing
                 MyDialog.Members = MyMdxTableCellMemebers
             Case Not MyMemberSet Is Nothing

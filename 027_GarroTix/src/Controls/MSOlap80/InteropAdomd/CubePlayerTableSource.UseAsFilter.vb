@@ -199,7 +199,7 @@ Partial Public Class CubePlayerTableSource
                 QueryTableResult.WhereClause = MyDashboardSource.QueryDashBoardPanel.MDXWhereStringOriginal
                 QueryTableResult.WithClause = MyDashboardSource.QueryDashBoardPanel.MDXWithStringOriginal
 
-                strLevelUniqueName = CType(mdFilters.MdxCommand, String)
+                strLevelUniqueName = mdFilters.MdxCommand
                 MyTableAxisIndex = TableAxisIndexEnum.Filter
 
 
@@ -466,7 +466,7 @@ Partial Public Class CubePlayerTableSource
                     ' The flag is cleared before dispatch, and CheckForDesigner runs at the start
                     ' of every call.
                     IsItDesigner = False
-                    strHN = CType(MyLevel.HierarchyUniqueName, String)
+                    strHN = MyLevel.HierarchyUniqueName
                     ' A hierarchy whose unique name contains the measures hierarchy name, compared
                     ' case-insensitively, is removed as a measure filter.
                     If strHN.ToUpper().Contains(measuresHUn.ToUpper) Then
