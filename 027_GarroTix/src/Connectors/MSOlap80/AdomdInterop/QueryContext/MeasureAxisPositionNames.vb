@@ -148,7 +148,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     Public NotInheritable Class QueryEnums
         ' Named for the grid line the measure captions lie along, as the partial display's sums
-        ' (QueryTableResult.69) read them: a header row when the measures are on the columns axis
+        ' (QueryTableResult.SummaryFast.vb) read them: a header row when the measures are on the columns axis
         ' (0), a header column when they are on the rows axis (1).
         Public Enum Table_Results_Measures_Position
             MeasuresOnColumns = 1
