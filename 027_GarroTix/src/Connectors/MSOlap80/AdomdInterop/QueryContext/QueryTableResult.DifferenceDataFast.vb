@@ -221,7 +221,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 ' The first cell is written back with its own raw
                                                 ' value, not a change, so the series has a starting
                                                 ' point.
-                                                SumRange = CType(DifferenceSetterLast.Value, Double)
+                                                SumRange = DifferenceSetterLast.Value
 
                                                 If Me.QueryMeasures(i).IsNumeric Then
 
@@ -232,7 +232,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If SumRange.Equals(System.Double.NaN) Then
                                                         .Item(DifferenceSetterLast.Row, DifferenceSetterLast.Column) = Nothing
                                                     Else
-                                                        .Item(DifferenceSetterLast.Row, DifferenceSetterLast.Column) = CType(SumRange, Double)
+                                                        .Item(DifferenceSetterLast.Row, DifferenceSetterLast.Column) = SumRange
                                                     End If
 
                                                 End If
@@ -281,7 +281,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If SumRange.Equals(System.Double.NaN) Then
                                                         .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                     Else
-                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                     End If
 
                                                     If Not tempstyle Is Nothing Then
@@ -320,7 +320,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 If Not DifferenceSetterNext Is Nothing AndAlso Not DifferenceSetterThis Is Nothing Then
 
-                                                    SumRange = CType(DifferenceSetterNext.Value, Double)
+                                                    SumRange = DifferenceSetterNext.Value
 
                                                     Dim tempstyle As C1.Win.C1FlexGrid.CellStyle = .GetCellStyle(DifferenceSetterNext.Row, DifferenceSetterNext.Column)
 
@@ -329,7 +329,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
                                                     Else
@@ -387,7 +387,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If SumRange.Equals(System.Double.NaN) Then
                                                         .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                     Else
-                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                     End If
 
                                                     Dim tempstyle As C1.Win.C1FlexGrid.CellStyle = .GetCellStyle(DifferenceSetterNext.Row, DifferenceSetterNext.Column)
@@ -399,7 +399,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
 
@@ -588,7 +588,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If SumRange.Equals(System.Double.NaN) Then
                                                     .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                 Else
-                                                    .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                    .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                 End If
 
 
@@ -618,7 +618,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If SumRange.Equals(System.Double.NaN) Then
                                                     .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                 Else
-                                                    .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                    .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                 End If
 
                                             End If
@@ -740,7 +740,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 If Not DifferenceSetterNext Is Nothing AndAlso Not DifferenceSetterThis Is Nothing Then
 
-                                                    SumRange = CType(DifferenceSetterNext.Value, Double)
+                                                    SumRange = DifferenceSetterNext.Value
 
                                                     Dim tempstyle As C1.Win.C1FlexGrid.CellStyle = .GetCellStyle(DifferenceSetterNext.Row, DifferenceSetterNext.Column)
 
@@ -749,7 +749,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
                                                     End If
@@ -805,7 +805,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
                                                     End If
@@ -844,7 +844,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 If Not DifferenceSetterNext Is Nothing AndAlso Not DifferenceSetterThis Is Nothing Then
 
-                                                    SumRange = CType(DifferenceSetterNext.Value, Double)
+                                                    SumRange = DifferenceSetterNext.Value
 
                                                     Dim tempstyle As C1.Win.C1FlexGrid.CellStyle = .GetCellStyle(DifferenceSetterNext.Row, DifferenceSetterNext.Column)
 
@@ -853,7 +853,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
                                                     End If
@@ -905,7 +905,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         If SumRange.Equals(System.Double.NaN) Then
                                                             .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                         Else
-                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                            .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                         End If
 
                                                     End If
@@ -1089,7 +1089,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If SumRange.Equals(System.Double.NaN) Then
                                                         .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                     Else
-                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                     End If
 
                                                 End If
@@ -1124,7 +1124,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If SumRange.Equals(System.Double.NaN) Then
                                                         .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = Nothing
                                                     Else
-                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = CType(SumRange, Double)
+                                                        .Item(DifferenceSetterNext.Row, DifferenceSetterNext.Column) = SumRange
                                                     End If
 
                                                 End If
