@@ -31,8 +31,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         Public Function GetDataStyle(ByRef grid As C1FlexGrid) As C1.Win.C1FlexGrid.CellStyle
 
-            Dim DataStyle As CellStyle = grid.Styles("DataStyle")
-            Return DataStyle
+            Return grid.Styles("DataStyle")
 
         End Function
 
@@ -145,8 +144,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         Private ReadOnly Property GridRowSumsNumberCorrection() As Integer
             Get
-                Dim iReturnNumber As Integer = GridRowNumberCorrection
-                Return iReturnNumber
+                Return GridRowNumberCorrection
             End Get
         End Property
 
