@@ -5,8 +5,8 @@ Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     ''' <summary>
-    ''' The ITableResult members the table result has and the static result lacked, read from what
-    ''' the static result holds: its grid, its row, column and filter hierarchies.
+    ''' ITableResult members that QueryTableResult also has, read from what the static result
+    ''' holds: its grid, its row, column and filter hierarchies.
     ''' </summary>
     Partial Public Class QueryStaticResult
 

@@ -1,8 +1,8 @@
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
     ''' <summary>
-    ''' The ITableResult state that QueryTableResult keeps and the static result lacked: the
-    ''' same stored values, kept the same way.
+    ''' ITableResult state kept as QueryTableResult keeps it: the same stored values, kept the
+    ''' same way.
     ''' </summary>
     Partial Public Class QueryStaticResult
 
