@@ -51,7 +51,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         Dim ItemUniqueName As String = ""
         Dim ItemCaption As String = ""
         ' -1 marks "axis not found". It is checked again after the base result is chosen.
-        Dim ItemTableAxisIndex As TableAxisIndexEnum = CType(-1, TableAxisIndexEnum)
+        Dim ItemTableAxisIndex As TableAxisIndexEnum = TableAxisIndexEnum.AxisIndexUndefined
         Dim DifferenceSetCaption As String = ""
         Dim DifferenceMeasureCaption As String = ""
         Dim DifferencePercentCaption As String = ""
@@ -117,7 +117,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         If ItemUniqueName = "" Then Exit Sub
         If ItemCaption = "" Then Exit Sub
         ' Also catches a resolved measure whose axis lookup failed.
-        If ItemTableAxisIndex = CType(-1, TableAxisIndexEnum) Then Exit Sub
+        If ItemTableAxisIndex = TableAxisIndexEnum.AxisIndexUndefined Then Exit Sub
         DifferenceHierarchyUniqueName = ""
         DifferenceHierarchyUniqueName = CType(menuItem.Tag, GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).UniqueName
         CustomExpressionMDX = ""

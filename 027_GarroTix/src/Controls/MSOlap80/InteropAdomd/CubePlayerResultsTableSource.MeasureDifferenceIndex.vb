@@ -20,7 +20,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 			Dim strMeasureCaption As String = ""
 			Dim strAggregation As String = ""
 			' -1 means no axis was found. The check before building the query rejects it.
-			Dim iTableAxisIndex As TableAxisIndexEnum = CType(-1, TableAxisIndexEnum)
+			Dim iTableAxisIndex As TableAxisIndexEnum = TableAxisIndexEnum.AxisIndexUndefined
 
 			If sender Is Nothing Then
 				Exit Sub
@@ -119,7 +119,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 					Exit Sub
 				End If
 
-				If iTableAxisIndex = CType(-1, TableAxisIndexEnum) Then
+				If iTableAxisIndex = TableAxisIndexEnum.AxisIndexUndefined Then
 					Exit Sub
 				End If
 

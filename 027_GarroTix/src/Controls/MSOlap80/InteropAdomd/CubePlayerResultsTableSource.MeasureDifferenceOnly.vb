@@ -41,7 +41,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim sMultidimensionalExpression As String = ""
             ' -1 marks "axis not determined"; the checks after the Select exit while it is still
             ' -1.
-            Dim oTableAxisIndex As QueryContext.TableAxisIndexEnum = CType(-1, QueryContext.TableAxisIndexEnum)
+            Dim oTableAxisIndex As QueryContext.TableAxisIndexEnum = QueryContext.TableAxisIndexEnum.AxisIndexUndefined
             Dim oHeirarchy As Heirarchy = Nothing
             Dim sSetUniqueName As String
             Dim oItem As ToolStripMenuItem

@@ -40,7 +40,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim calculatemeasureMDX As String = ""
             ' A value of -1 means no axis was found for the measure, and the command exits further
             ' down.
-            Dim measureInternalTableAxisIndex As QueryContext.TableAxisIndexEnum = CType(-1, QueryContext.TableAxisIndexEnum)
+            Dim measureInternalTableAxisIndex As QueryContext.TableAxisIndexEnum = QueryContext.TableAxisIndexEnum.AxisIndexUndefined
             Dim dimensionObject As Heirarchy = Nothing
 
             If sender Is Nothing Then Exit Sub

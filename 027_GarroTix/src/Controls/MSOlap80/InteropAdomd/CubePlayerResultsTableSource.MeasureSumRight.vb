@@ -48,7 +48,7 @@ Partial Public Class CubePlayerResultsTableSource
             Dim pstrCubePlayerOperationsString As String = ""
             ' -1 marks "no axis found". It is tested after the Select Case so that an unrecognised
             ' Tag type also ends the method.
-            Dim pTableAxisIndex As TableAxisIndexEnum = CType(-1, TableAxisIndexEnum)
+            Dim pTableAxisIndex As TableAxisIndexEnum = TableAxisIndexEnum.AxisIndexUndefined
 
             Dim pParentHeirarchy As Heirarchy = Nothing
 
@@ -122,7 +122,7 @@ Partial Public Class CubePlayerResultsTableSource
 
             End If
 
-            If pTableAxisIndex = CType(-1, TableAxisIndexEnum) Then
+            If pTableAxisIndex = TableAxisIndexEnum.AxisIndexUndefined Then
                 Exit Sub
 
             End If

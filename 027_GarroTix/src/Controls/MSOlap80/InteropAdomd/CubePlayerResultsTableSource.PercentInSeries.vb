@@ -35,7 +35,7 @@ Partial Public Class CubePlayerResultsTableSource
 		Dim ACaption As String = ""
 		Dim UChildren As String = ""
 		' -1 marks "no axis found". It is checked before any MDX is built.
-		Dim TableAxisIndex As QueryContext.TableAxisIndexEnum = CType(-1, QueryContext.TableAxisIndexEnum)
+		Dim TableAxisIndex As QueryContext.TableAxisIndexEnum = QueryContext.TableAxisIndexEnum.AxisIndexUndefined
 		Dim CHeirarchy As Server.Heirarchy = Nothing
 
 		If sender Is Nothing Then
@@ -170,7 +170,7 @@ Partial Public Class CubePlayerResultsTableSource
 				Return
 			End If
 
-			If TableAxisIndex = CType(-1, QueryContext.TableAxisIndexEnum) Then
+			If TableAxisIndex = QueryContext.TableAxisIndexEnum.AxisIndexUndefined Then
 				Return
 			End If
 
