@@ -141,7 +141,7 @@ Partial Public Class QueryContextTableProperty
         If cboTextAlign.SelectedIndex >= 0 Then
             ' The combo text is matched against ContentAlignment member names, for example
             ' "MiddleLeft". Text that matches no name leaves the alignment unchanged.
-            value = CType(Me.cboTextAlign.Text, String)
+            value = Me.cboTextAlign.Text
             If value = ContentAlignment.BottomCenter.ToString Then
                 Me.LabelPreviewHeader.TextAlign = ContentAlignment.BottomCenter
             ElseIf value = ContentAlignment.BottomLeft.ToString Then
