@@ -422,7 +422,7 @@ Partial Public Class CubePlayerResultsGraph2DSource
                       End If
 
                       If (Not MyLabel Is Nothing) Then
-                        AxisRow = CInt(MyLabel.Index)
+                        AxisRow = MyLabel.Index
                       End If
 
 
