@@ -198,7 +198,7 @@ Partial Public Class DialogSelectDimension
         If ((mvarCube.Caption = "")) OrElse mvarCube.Name.Equals(mvarCube.Caption) Then
             'do nothing
         Else
-            CubeNode.Text = CStr(mvarCube.Caption)
+            CubeNode.Text = mvarCube.Caption
         End If
 
         CubeNode.Tag = mvarCube
@@ -345,7 +345,7 @@ Partial Public Class DialogSelectDimension
                         If ((MyDimension.Caption = "")) OrElse MyDimension.Name.Equals(MyDimension.Caption) Then
                             'do nothing
                         Else
-                            mvarDimensionNode.Text = CStr(MyDimension.Caption)
+                            mvarDimensionNode.Text = MyDimension.Caption
                         End If
 
                         MyCubeNode.Nodes.Add(mvarDimensionNode)
@@ -400,7 +400,7 @@ Partial Public Class DialogSelectDimension
                         If ((MyDimension.Caption = "")) OrElse MyDimension.Name.Equals(MyDimension.Caption) Then
                             'do nothing
                         Else
-                            mvarDimensionNode.Text = CStr(MyDimension.Caption)
+                            mvarDimensionNode.Text = MyDimension.Caption
                         End If
 
                         MyCubeNode.Nodes.Add(mvarDimensionNode)
