@@ -300,8 +300,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
         Private ReadOnly Property GridRowSumsNumberCorrection() As Integer
             Get
-                Dim iRowSumsNumberCorrection As Integer = GridRowNumberCorrection
-                Return iRowSumsNumberCorrection
+                Return GridRowNumberCorrection
             End Get
 
         End Property
