@@ -197,7 +197,7 @@ Partial Public Class FormQueryDashBoardSource
 
                                 ' Measure styles are cleared before the panel null check, so they
                                 ' are cleared even when the drop then exits.
-                                ClearFuckingMeasuresStyles(MyDashBoardSource)
+                                ClearMeasureStyles(MyDashBoardSource)
 
                                 Select Case True
 
@@ -249,7 +249,7 @@ Partial Public Class FormQueryDashBoardSource
                     End If
                     If MyDashBoardSource Is Nothing = False Then
 
-                        ClearFuckingMeasuresStyles(MyDashBoardSource)
+                        ClearMeasureStyles(MyDashBoardSource)
 
                         Select Case True
 

@@ -492,7 +492,7 @@ Partial Public Class FormQueryDashBoardSource
     ''' This blanks the Style of every measure in the result. It returns quietly when the source,
     ''' its result or its measure list is Nothing.
     ''' </summary>
-    Private Sub ClearFuckingMeasuresStyles(ByVal myQueryDocumentDataSource As Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)
+    Private Sub ClearMeasureStyles(ByVal myQueryDocumentDataSource As Controls.MSOlap80.InteropAdomd.CubePlayerDashboardDataSource)
         If (myQueryDocumentDataSource Is Nothing OrElse myQueryDocumentDataSource.QueryTableResult Is Nothing OrElse _
              myQueryDocumentDataSource.QueryTableResult.QueryMeasures Is Nothing) Then
             Exit Sub
