@@ -45,7 +45,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 	Private mvarMouseRow As Integer = -1
 	Private mvarMouseCol As Integer = -1
 	Private mvarPerFormsort As Boolean = True			 'Private Declarations for Sort On Form Basis
-	Private Istina As Boolean = False
+	Private MeasureFound As Boolean = False
 	Public bRestrictionsFirstPass As Boolean = False
 	''' <summary>
 	''' A zoom factor of 1 is actual size; 1.5 would be 150 percent.

@@ -614,7 +614,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
         End Sub
 
-        Private Sub gvrid_do_drag(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles GridQueryResults_MULTI.AfterDragColumn
+        Private Sub OnGridQueryResultsAfterDragColumn(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles GridQueryResults_MULTI.AfterDragColumn
             Dim sFall As String = ""
             Dim szovegcsere As String = ""
             Dim kilep As Integer

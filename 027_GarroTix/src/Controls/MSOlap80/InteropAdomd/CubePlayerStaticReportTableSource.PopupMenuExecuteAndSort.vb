@@ -335,7 +335,7 @@ Partial Public Class CubePlayerStaticReportTableSource
 
     Private Sub OnMenuSortAsc(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuSortAsc.Click
         Dim tcVar1 As String = ""
-        Istina = False
+        MeasureFound = False
         Dim foundMeasure As QueryMeasure = Nothing
         foundMeasure = Me.QueryStaticResult.GetFastQueryMeasure(Me.GridQueryResults, Me.mvarMouseRow, Me.mvarMouseCol)
         If foundMeasure Is Nothing Then
@@ -345,14 +345,14 @@ Partial Public Class CubePlayerStaticReportTableSource
                     ser = ser.Substring(0, ser.Length - 3)
                     For Each foundMeasure In Me.QueryStaticResult.QueryMeasures
                         If foundMeasure.MeasureCaption = ser Then
-                            Istina = True
+                            MeasureFound = True
                             Exit For
                         End If
                     Next
                 Catch ex As Exception
 
                 End Try
-                If Not Istina Then foundMeasure = Nothing
+                If Not MeasureFound Then foundMeasure = Nothing
             End If
         End If
 
@@ -374,7 +374,7 @@ Partial Public Class CubePlayerStaticReportTableSource
     End Sub
     Private Sub OnMenuSortDesc(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuSortDesc.Click
         Dim tcVar1 As String = ""
-        Istina = False
+        MeasureFound = False
         Dim foundMeasure As QueryMeasure = Nothing
         foundMeasure = Me.QueryStaticResult.GetFastQueryMeasure(Me.GridQueryResults, Me.mvarMouseRow, Me.mvarMouseCol)
         If foundMeasure Is Nothing Then
@@ -384,14 +384,14 @@ Partial Public Class CubePlayerStaticReportTableSource
                     ser = ser.Substring(0, ser.Length - 3)
                     For Each foundMeasure In Me.QueryStaticResult.QueryMeasures
                         If foundMeasure.MeasureCaption = ser Then
-                            Istina = True
+                            MeasureFound = True
                             Exit For
                         End If
                     Next
                 Catch ex As Exception
 
                 End Try
-                If Not Istina Then foundMeasure = Nothing
+                If Not MeasureFound Then foundMeasure = Nothing
             End If
         End If
         If foundMeasure Is Nothing AndAlso Me.mvarMouseCol >= Me.QueryStaticResult.FixedColumnCount Then
