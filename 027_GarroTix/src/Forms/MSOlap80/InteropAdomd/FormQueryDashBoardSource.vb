@@ -486,7 +486,7 @@ Partial Public Class FormQueryDashBoardSource
 
 #End Region
 
-#Region "Clearning Fucking Measures 0971"
+#Region "Clearing measure styles"
 
     ''' <summary>
     ''' This blanks the Style of every measure in the result. It returns quietly when the source,
