@@ -14,7 +14,7 @@ Namespace Controls.MSOlap80.InteropAdomd
     Partial Public Class CubePlayerResultsTableSource
         Inherits CubePlayerTableSource
 
-#Region "test new method"
+#Region " Isolate MemberWorst Fast Method "
 
         ''' <summary>
         ''' Handles a popup item whose Tag is an ADOMD Cell and whose grandparent item's Tag is an
@@ -178,7 +178,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         End Sub
 #End Region
 
-#Region "test new method - part 1"
+#Region " Isolate DescendantLevelBest Method "
 
         ''' <summary>
         ''' Handles a popup item whose Tag is a QueryTableCell and whose parent item's Tag is the
