@@ -17,7 +17,7 @@ Imports GarroTix.Database
 Imports GarroTix.CP3.Expressions
 
 Namespace Controls.MSOlap80.InteropAdomd
-Partial Public Class CubePlayerResultsGraph2DSource 'v048
+Partial Public Class CubePlayerResultsGraph2DSource
     Inherits CubePlayerGraph2DSource
 
 #Region "Declarations"
@@ -30,7 +30,7 @@ Partial Public Class CubePlayerResultsGraph2DSource 'v048
     ''' Builds the popup menu for a clicked 3D chart point at MyRow/MyColumn. It does nothing when
     ''' there is no table source, no grid control, or no members behind the cell.
     ''' </summary>
-    Private Sub OnFastMouseUp3D(ByRef MyGraphControl As C1Chart3D, ByVal MyRow As Integer, ByVal MyColumn As Integer, ByVal e As MouseEventArgs) 'v048
+    Private Sub OnFastMouseUp3D(ByRef MyGraphControl As C1Chart3D, ByVal MyRow As Integer, ByVal MyColumn As Integer, ByVal e As MouseEventArgs)
         If QueryTableSource Is Nothing Then
         Else
             If QueryTableSource.GridQueryControl Is Nothing Then
@@ -76,13 +76,13 @@ Partial Public Class CubePlayerResultsGraph2DSource 'v048
 
                 ' The resource culture is set only on the first build and is reused by later
                 ' calls.
-                If mvarCulture Is Nothing Then 'v045
+                If mvarCulture Is Nothing Then
                     mvarCulture = System.Globalization.CultureInfo.CurrentCulture
                     mvarCulture = System.Globalization.CultureInfo.CreateSpecificCulture("")
                     My.Resources.CubePlayerLocalization.Culture = mvarCulture
-                End If 'v045
+                End If
 
-                If QueryTableResult.IsItDashboard AndAlso QueryTableResult.IsItDAmode Then 'v045
+                If QueryTableResult.IsItDashboard AndAlso QueryTableResult.IsItDAmode Then
                     menuPushToFilter.Image = ImageList16.Images(206)
                 Else
                     menuPushToFilter.Image = ImageList16.Images(11)
@@ -90,7 +90,7 @@ Partial Public Class CubePlayerResultsGraph2DSource 'v048
 
                 ' Every member gets one entry each in push-to-filter, filter and isolate. Each Tag
                 ' holds the member for the click handlers.
-                For Each MyMember As Member In MyQueryCellMembers 'v001
+                For Each MyMember As Member In MyQueryCellMembers
 
                     Dim ToolStripItem As ToolStripItem
                     ToolStripItem = New ToolStripMenuItem(MyMember.Caption, ImageList16Olap.Images(33), AddressOf OnMenuPushToFilter)
