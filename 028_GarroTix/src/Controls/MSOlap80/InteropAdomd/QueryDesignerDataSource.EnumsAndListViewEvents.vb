@@ -64,7 +64,7 @@ Partial Public Class QueryDesignerDataSource
         ColumnFunction_External = 30
         Item_UseTuple = 31
         RepaintRows = 32
-        ' Names the files of this part use that were not declared.
+        ' Further changes the list reports, numbered on from RepaintRows.
         ListViewItems
         ItemModified
         InnerQueries
@@ -202,7 +202,7 @@ Partial Public Class QueryDesignerDataSource
         ColumnData = 1
         MeasureData = 2
         FilterData = 3
-        ' Names the files of this part use that were not declared.
+        ' Further data kinds, numbered on from FilterData.
         RowsData
         ColumnsData
         Column

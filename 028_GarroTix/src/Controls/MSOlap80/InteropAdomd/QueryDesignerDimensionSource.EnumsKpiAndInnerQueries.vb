@@ -39,7 +39,7 @@ Namespace Controls.MSOlap80.InteropAdomd
       InnerQueryDelete = 24
       InnerQueryGroupDelete = 25
       OlapEdit = 26
-        ' Names the files of this part use that were not declared.
+        ' Further changes this source and the designer report, numbered on from OlapEdit.
         IsAddinChanging
         AlteredCalculatedMember
         QueryDesignerEditorInnerQuery
@@ -102,7 +102,7 @@ Namespace Controls.MSOlap80.InteropAdomd
       ImportMasterMeasure = 5
       ImportMasterLocalSet = 6
       ImportMasterNamedSet = 7
-        ' Names the files of this part use that were not declared.
+        ' The groups the import menus report, read from the local or the master catalogue.
         MasterCPMeasureGroup
         MasterLocalCalculatedMembers
         MasterLocalCalculatedSets
@@ -111,7 +111,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         LocalCalculatedMembers
         LocalCalculatedSets
         NamedSetGroup
-        ' The names the application's designer (008) answers these imports under.
+        ' The same groups under the names the application's query designer window handles them by.
         LocalMeasuresInfo = CPMeasureGroup
         LocalMembersInfo = LocalCalculatedMembers
         LocalSetsInfo = LocalCalculatedSets

@@ -45,7 +45,7 @@ Partial Public Class QueryDesignerMemberPropertyDataSource
         Properties = 8
         StatusInfo = 9
         ItemClearAll = 10
-        ' Names the files of this part use that were not declared.
+        ' Further changes the list reports, numbered on from ItemClearAll.
         DragDropOnRows
         DragDropOnColumns
         DragDropOnFilters

@@ -14,7 +14,7 @@ Partial Public Class QueryDesignerMemberPropertySource
         ItemSelected
         Properties
         StatusInfo
-        ' Names the files of this part use that were not declared.
+        ' Further changes this source reports, numbered on from StatusInfo.
         DragDropOnRows
         SelectPopupMenu
         ShowProperty

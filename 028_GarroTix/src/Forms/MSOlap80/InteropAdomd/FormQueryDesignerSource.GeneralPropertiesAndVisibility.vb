@@ -66,7 +66,7 @@ Partial Public Class FormQueryDesignerSource
         PivotTable
         MixedTable_ON
         MixedTable_OFF
-        ' Names the files of this part use that were not declared.
+        ' Further general properties, numbered on from MixedTable_OFF.
         FontBold
         FontItalic
         FontUnderline
