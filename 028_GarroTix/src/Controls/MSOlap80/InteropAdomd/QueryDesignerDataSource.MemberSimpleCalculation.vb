@@ -232,11 +232,11 @@ Partial Public Class QueryDesignerDataSource
                         If oMeasure.TupleWithMemberExpressionMDX <> "" Then
                             ' The trailing "|" separates this expression from any that follow, and
                             ' it becomes a line break wherever the text is split on "|".
-                            WithMDXx = WithMDXx & CType(oMeasure.TupleWithMemberExpressionMDX, String) & " |"
+                            WithMDXx = WithMDXx & oMeasure.TupleWithMemberExpressionMDX & " |"
                         End If
                     Else
                         If oMeasure.WithMemberExpression <> "" Then
-                            WithMDXx = WithMDXx & CType(oMeasure.WithMemberExpression, String) & " |"
+                            WithMDXx = WithMDXx & oMeasure.WithMemberExpression & " |"
                         End If
                     End If
                 End If

@@ -208,7 +208,7 @@ Partial Public Class QueryDesignerDimensionSource
                 ' and parallel periods are anchored on that looked-up member.
                 oMember = _
                     Cube.MemberFromUniqueName( _
-                        CType(oTIUiUC.Member.UniqueName, String))
+                        oTIUiUC.Member.UniqueName)
 
                 oTMnew = New TimeMember(oMember)
 
