@@ -92,14 +92,14 @@ Partial Public Class FormOlapFunctionSelector
         ' so the user can add one.
         If (mymembercount Is Nothing Or mymembercount = "") AndAlso cmbCondition.SelectedIndex = 6 Then
 
-            Dim messy As String = ""
+            Dim messageText As String = ""
 
-            messy = My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER + vbCrLf
-            messy = messy + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER1 + vbCrLf
-            messy &= vbCrLf
-            messy = messy + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER2 + vbCrLf
-            messy &= vbCrLf
-            MessageBox.Show(messy, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            messageText = My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER + vbCrLf
+            messageText = messageText + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER1 + vbCrLf
+            messageText &= vbCrLf
+            messageText = messageText + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER2 + vbCrLf
+            messageText &= vbCrLf
+            MessageBox.Show(messageText, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             mvarDialogOk = False
 
             Exit Sub
@@ -134,14 +134,14 @@ Partial Public Class FormOlapFunctionSelector
 
         If (mymembercount Is Nothing Or mymembercount = "") AndAlso cmbCondition.SelectedIndex = 6 Then
 
-            Dim messy As String = ""
+            Dim messageText As String = ""
 
-            messy = My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER + vbCrLf
-            messy = messy + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER1 + vbCrLf
-            messy &= vbCrLf
-            messy = messy + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER2 + vbCrLf
-            messy &= vbCrLf
-            MessageBox.Show(messy, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            messageText = My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER + vbCrLf
+            messageText = messageText + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER1 + vbCrLf
+            messageText &= vbCrLf
+            messageText = messageText + My.Resources.CubePlayerLocalization.Z0004_SELECT_ONE_MEMBER2 + vbCrLf
+            messageText &= vbCrLf
+            MessageBox.Show(messageText, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             mvarDialogOk = False
 
             Exit Sub

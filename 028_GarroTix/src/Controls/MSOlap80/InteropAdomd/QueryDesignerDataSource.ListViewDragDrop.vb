@@ -980,38 +980,38 @@ Namespace Controls.MSOlap80.InteropAdomd
                                             If toolBarMember.Level.UniqueName = droppedMember.Level.UniqueName Then
                                                 'are call renge or set
 
-                                                Dim asingeToRange As Boolean = False
-                                                Dim asingeToSet As FormMemberDialogsOption = New FormMemberDialogsOption("SetOrRange", "")
-                                                asingeToSet.ImageList16 = ImageList16
-                                                asingeToSet.ImageList16Olap = ImageList16Olap
-                                                asingeToSet.SetButtonIcons()
+                                                Dim dialogAccepted As Boolean = False
+                                                Dim setOrRangeDialog As FormMemberDialogsOption = New FormMemberDialogsOption("SetOrRange", "")
+                                                setOrRangeDialog.ImageList16 = ImageList16
+                                                setOrRangeDialog.ImageList16Olap = ImageList16Olap
+                                                setOrRangeDialog.SetButtonIcons()
 
                                                 If Not CPParentForm Is Nothing Then
-                                                    CType(asingeToSet, System.Windows.Forms.Form).ShowDialog(CPParentForm)
-                                                    CType(asingeToSet, System.Windows.Forms.Control).SendToBack()
+                                                    CType(setOrRangeDialog, System.Windows.Forms.Form).ShowDialog(CPParentForm)
+                                                    CType(setOrRangeDialog, System.Windows.Forms.Control).SendToBack()
                                                     CType(CPParentForm, System.Windows.Forms.Control).BringToFront()
                                                 Else
-                                                    CType(asingeToSet, System.Windows.Forms.Form).ShowDialog(Me)
-                                                    CType(asingeToSet, System.Windows.Forms.Control).SendToBack()
+                                                    CType(setOrRangeDialog, System.Windows.Forms.Form).ShowDialog(Me)
+                                                    CType(setOrRangeDialog, System.Windows.Forms.Control).SendToBack()
                                                     Me.BringToFront()
                                                 End If
 
-                                                Dim gayOrlessbian As Boolean = False
-                                                If asingeToSet.DialogOk Then
-                                                    asingeToRange = True
+                                                Dim isRange As Boolean = False
+                                                If setOrRangeDialog.DialogOk Then
+                                                    dialogAccepted = True
                                                     ' Math True means range. False continues to the
                                                     ' set-building code below.
-                                                    gayOrlessbian = asingeToSet.Math
+                                                    isRange = setOrRangeDialog.Math
                                                 End If
 
-                                                CType(asingeToSet, System.Windows.Forms.Form).Close()
-                                                CType(asingeToSet, System.ComponentModel.Component).Dispose()
-                                                asingeToSet = Nothing
+                                                CType(setOrRangeDialog, System.Windows.Forms.Form).Close()
+                                                CType(setOrRangeDialog, System.ComponentModel.Component).Dispose()
+                                                setOrRangeDialog = Nothing
 
                                                 ' Cancel ends the drop with nothing added.
-                                                If Not asingeToRange Then Exit Sub
+                                                If Not dialogAccepted Then Exit Sub
 
-                                                If gayOrlessbian Then
+                                                If isRange Then
 
                                                     ' < START RANGE DND CHECK >
 
@@ -1062,36 +1062,36 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 If result = True Then
 
                                                     ' if they picked range
-                                                    Dim asingeToRange As Boolean = False
-                                                    Dim asingeToSet As FormMemberDialogsOption = New FormMemberDialogsOption("SetOrRange", "")
+                                                    Dim dialogAccepted As Boolean = False
+                                                    Dim setOrRangeDialog As FormMemberDialogsOption = New FormMemberDialogsOption("SetOrRange", "")
 
-                                                    asingeToSet.ImageList16 = ImageList16
-                                                    asingeToSet.ImageList16Olap = ImageList16Olap
-                                                    asingeToSet.SetButtonIcons()
+                                                    setOrRangeDialog.ImageList16 = ImageList16
+                                                    setOrRangeDialog.ImageList16Olap = ImageList16Olap
+                                                    setOrRangeDialog.SetButtonIcons()
 
                                                     If Not CPParentForm Is Nothing Then
-                                                        CType(asingeToSet, System.Windows.Forms.Form).ShowDialog(CPParentForm)
-                                                        CType(asingeToSet, System.Windows.Forms.Control).SendToBack()
+                                                        CType(setOrRangeDialog, System.Windows.Forms.Form).ShowDialog(CPParentForm)
+                                                        CType(setOrRangeDialog, System.Windows.Forms.Control).SendToBack()
                                                         CType(CPParentForm, System.Windows.Forms.Control).BringToFront()
                                                     Else
-                                                        CType(asingeToSet, System.Windows.Forms.Form).ShowDialog(Me)
-                                                        CType(asingeToSet, System.Windows.Forms.Control).SendToBack()
+                                                        CType(setOrRangeDialog, System.Windows.Forms.Form).ShowDialog(Me)
+                                                        CType(setOrRangeDialog, System.Windows.Forms.Control).SendToBack()
                                                         Me.BringToFront()
                                                     End If
 
-                                                    Dim gayOrlessbian As Boolean = False
-                                                    If asingeToSet.DialogOk Then
-                                                        asingeToRange = True
-                                                        gayOrlessbian = asingeToSet.Math
+                                                    Dim isRange As Boolean = False
+                                                    If setOrRangeDialog.DialogOk Then
+                                                        dialogAccepted = True
+                                                        isRange = setOrRangeDialog.Math
                                                     End If
 
-                                                    CType(asingeToSet, System.Windows.Forms.Form).Close()
-                                                    CType(asingeToSet, System.ComponentModel.Component).Dispose()
-                                                    asingeToSet = Nothing
+                                                    CType(setOrRangeDialog, System.Windows.Forms.Form).Close()
+                                                    CType(setOrRangeDialog, System.ComponentModel.Component).Dispose()
+                                                    setOrRangeDialog = Nothing
 
-                                                    If Not asingeToRange Then Exit Sub
+                                                    If Not dialogAccepted Then Exit Sub
 
-                                                    If gayOrlessbian Then
+                                                    If isRange Then
                                                         ' if they picked range
 
                                                         Dim RangeTempHolder As CPMember = Nothing

@@ -196,30 +196,30 @@ Partial Public Class QueryDesignerDimensionSource
                 objLVI.Tag = oRMnew
 
             ElseIf lv.Tag.GetType Is GetType(TimeMember) Then
-                Dim oTIUiUC, oTMnew As TimeMember
+                Dim oTimeMember, oTMnew As TimeMember
                 Dim oMember As Member
                 Dim oPTD, oPTDnm As CPPeriodsToDate
                 Dim oPP, oPPnm As CPParallelPeriod
                 Dim oL As Level
 
-                oTIUiUC = CType(lv.Tag, TimeMember)
-                If oTIUiUC Is Nothing Then Return objLVI
+                oTimeMember = CType(lv.Tag, TimeMember)
+                If oTimeMember Is Nothing Then Return objLVI
                 ' The time member is looked up again by unique name. All copied periods-to-date
                 ' and parallel periods are anchored on that looked-up member.
                 oMember = _
                     Cube.MemberFromUniqueName( _
-                        oTIUiUC.Member.UniqueName)
+                        oTimeMember.Member.UniqueName)
 
                 oTMnew = New TimeMember(oMember)
 
-                For Each oPTD In oTIUiUC.CPPeriodsToDates
+                For Each oPTD In oTimeMember.CPPeriodsToDates
                     oL = Nothing
                     oPTDnm = New CPPeriodsToDate(oMember, oL)
                     oPTDnm.Level = oPTD.Level
                     oTMnew.CPPeriodsToDates.Add(oPTDnm)
                 Next
 
-                For Each oPP In oTIUiUC.CPParallelPeriods
+                For Each oPP In oTimeMember.CPParallelPeriods
 
                     oPPnm = New CPParallelPeriod(oMember, oPP.Level, oPP.Lag)
                     oPPnm.Level = oPP.Level
@@ -227,7 +227,7 @@ Partial Public Class QueryDesignerDimensionSource
                     oTMnew.CPParallelPeriods.Add(oPPnm)
                 Next
 
-                oTMnew.DefaultAction = oTIUiUC.DefaultAction
+                oTMnew.DefaultAction = oTimeMember.DefaultAction
                 objLVI.Text = oTMnew.Caption
                 objLVI.Tag = oTMnew
 
