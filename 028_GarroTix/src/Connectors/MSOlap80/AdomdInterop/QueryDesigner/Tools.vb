@@ -79,7 +79,6 @@ Friend Module Tools
             Catch ex As Exception
                 ' At the first row, Items(-1) throws and NewIndex keeps 0, so the item goes back
                 ' to the top.
-                Dim Dsdqw As String = ""
             End Try
             ' Removal runs even after a caught exception. For upward moves NewIndex is below
             ' selectedItemIndex, so removing first does not shift it.
@@ -180,7 +179,6 @@ Friend Module Tools
                     End If
                 End If
             Catch ex As Exception
-                Dim Dsdqw As String = ""
             End Try
             lst.Items.Remove(lst.Items.Item(selectedItemIndex))
 
