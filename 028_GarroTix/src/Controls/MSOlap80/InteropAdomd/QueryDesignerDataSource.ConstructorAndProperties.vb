@@ -343,9 +343,9 @@ Namespace Controls.MSOlap80.InteropAdomd
                 If MenuUseGenerate.Checked Then
                     ' The icon shows the use-generate state. Both indices must exist in
                     ' ImageList16, or Item throws.
-                    ToolButtonOrganize.Image = ImageList16.Images.Item(202)
+                    ToolButtonOrganize.Image = ImageList16.Images.Item(ImageListMap16.Generate)
                 Else
-                    ToolButtonOrganize.Image = ImageList16.Images.Item(190)
+                    ToolButtonOrganize.Image = ImageList16.Images.Item(ImageListMap16.ChooseDimension)
                 End If
             End If
         End Sub

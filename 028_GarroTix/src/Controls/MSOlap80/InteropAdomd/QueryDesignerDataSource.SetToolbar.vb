@@ -136,7 +136,7 @@ Partial Public Class QueryDesignerDataSource
 
 
                     If ToolButtonOrganize Is Nothing Then
-                        ToolButtonOrganize = New ToolStripDropDownButton(ImageList16.Images(190))
+                        ToolButtonOrganize = New ToolStripDropDownButton(ImageList16.Images(ImageListMap16.ChooseDimension))
                         ToolStripGeneral.Items.Add(ToolButtonOrganize)
                         ToolButtonOrganize.DisplayStyle = ToolStripItemDisplayStyle.Image
                         ToolButtonOrganize.ToolTipText = msgPOPUP_MENU_ORGANIZE
@@ -759,7 +759,7 @@ Partial Public Class QueryDesignerDataSource
                             SHTitle.Visible = False
                         End If
 
-                        ToolButtonOrganize = New ToolStripDropDownButton(ImageList16.Images(190))
+                        ToolButtonOrganize = New ToolStripDropDownButton(ImageList16.Images(ImageListMap16.ChooseDimension))
                         ToolStripGeneral.Items.Add(ToolButtonOrganize)
                         ToolButtonOrganize.DisplayStyle = ToolStripItemDisplayStyle.Image
                         ToolButtonOrganize.ToolTipText = msgPOPUP_MENU_ORGANIZE
