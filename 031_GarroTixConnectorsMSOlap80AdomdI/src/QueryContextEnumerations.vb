@@ -5,7 +5,7 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
     ''' readers map each name back to its member.
     ''' </summary>
     Public Enum GridResultsModeEnum
-        ' The result views' query kinds (part 027): their values are kept as they were there.
+        ' The result views' query kinds: their values are kept as the result views number them.
         LabelQuery = 0
         TableQuery = 1
         TrendingQuery = 2
@@ -81,7 +81,7 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         TranspondedMonthAndDayHeader
         TranspondedZoomRevealPackMonths
         IndikatorTrending
-        ' Names part 027's files use for its result views.
+        ' Names the result views' files use.
         GridResultsMode_Table
         ' The plain view: QueryTableResult.SetTableResultsModeFast draws it (and its colours) for 1.
         normal = ModeFlat
@@ -227,19 +227,19 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
         ExcelMode
         ResultsActiveXMSChart
         gremGraphic
-        ' The main window's result modes (part 008); QueryResult, which the static report's mini
+        ' The main window's result modes; QueryResult, which the static report's mini
         ' graph handler compares, is the mode the static table puts its result in for its plain view.
         DrillMembers
         Array
         QueryResult = normal
-        ' The modes the Excel export (part 008) reads.
+        ' The modes the Excel export reads.
         Cube = Array + 2
         LogicalResultsView
         Banding
         MeasuresWorkflow
         PropertyWorkflow
         DimesionMeasureWorkflow
-        ' The result modes the application's designer and result windows (part 008) show a status for.
+        ' The result modes the application's designer and result windows show a status for.
         AverageField
         DifferenceField
         MaxMinField
@@ -333,7 +333,7 @@ Namespace Global.GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
             If Value = DisplayModeEnum.MemberIdMemberCaption Then Return NameOf(DisplayModeEnum.MemberIdMemberCaption)
             Return [Enum].GetName(GetType(DisplayModeEnum), Value)
         End Function
-        ' A designer's file (031 QueryBase) keeps the simple and full grids under the names its
+        ' A designer's file (QueryBase) keeps the simple and full grids under the names its
         ' reader reads, Static and Transpose.
         Public Function DesignerName(ByVal Value As DisplayModeEnum) As String
             If Value = DisplayModeEnum.Static Then Return NameOf(DisplayModeEnum.Static)
