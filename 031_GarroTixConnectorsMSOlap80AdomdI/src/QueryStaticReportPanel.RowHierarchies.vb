@@ -120,7 +120,7 @@ Partial Public Class QueryStaticReportPanel
           Dim myDimensionUniqueName As String = ""
           Dim myHeirarchyUniqueName As String = ""
           Dim myTempLevelUniqueName As String = ""
-          Dim myTempLevelDepth As Integer = CType(-1, Integer)
+          Dim myTempLevelDepth As Integer = -1
           Dim myTempLevelCaption As String = ""
           Dim myTempMemberUniqueName As String = ""
           Dim myTempMemberCaption As String = ""
@@ -183,15 +183,15 @@ Partial Public Class QueryStaticReportPanel
                 End If
               Case "LevelDepth"
                 If myItemEL.ChildNodes Is Nothing Then
-                  myTempLevelDepth = CType(-1, Integer)
+                  myTempLevelDepth = -1
                 ElseIf myItemEL.ChildNodes.Count <= 0 Then
-                  myTempLevelDepth = CType(-1, Integer)
+                  myTempLevelDepth = -1
                 ElseIf myItemEL.ChildNodes(0).GetType Is GetType(System.Xml.XmlCDataSection) Then
                   Dim myData As System.Xml.XmlCDataSection = CType(myItemEL.ChildNodes(0), XmlCDataSection)
                   Try
                     myTempLevelDepth = XmlConvert.ToInt32(myData.Value)
                   Catch Ex As Exception
-                    myTempLevelDepth = CType(-1, Integer)
+                    myTempLevelDepth = -1
                   End Try
                 End If
               Case "MemberUniqueName"
@@ -260,7 +260,7 @@ Partial Public Class QueryStaticReportPanel
           If myHeirarchyUniqueName = "" Then myHas_Required_Data_Items = False
           If myTempLevelUniqueName = "" Then myHas_Required_Data_Items = False
           ' -1 marks a LevelDepth that was missing, not CDATA, or not a valid XML integer.
-          If myTempLevelDepth = CType(-1, Integer) Then myHas_Required_Data_Items = False
+          If myTempLevelDepth = -1 Then myHas_Required_Data_Items = False
           If myTempLevelCaption = "" Then myHas_Required_Data_Items = False
           If myTempMemberCaption = "" Then myHas_Required_Data_Items = False
           If myTempMemberUniqueName = "" Then myHas_Required_Data_Items = False
