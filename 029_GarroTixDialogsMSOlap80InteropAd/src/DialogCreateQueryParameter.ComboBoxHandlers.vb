@@ -183,7 +183,7 @@ Partial Public Class DialogCreateQueryParameter
 			If tabMain.SuperTabPages.Count <= 0 Then Return
 
 			Select Case cmbSubstitutionMode.SelectedIndex
-				Case 0, 1
+				Case COMBO_SUBSTITUTION_SINGLE_INSTANCE, COMBO_SUBSTITUTION_ALL_INSTANCES
 					' Modes 0 and 1 show no substitution page. Mode 2 shows the list page and
 					' mode 3 shows the MDX command page, and each is added last.
 					For Each tp As SuperTabPage In tabMain.SuperTabPages
@@ -209,7 +209,7 @@ Partial Public Class DialogCreateQueryParameter
 					'if selectedtab swithched from substitutiontab then switch to Generaltab before prepairing the grids
 					tabMain.SelectedTabPage = tpGeneral
 					tabMain.SelectedPageIndex = 0
-				Case 2
+				Case COMBO_SUBSTITUTION_PREDEFINED_LIST
 					For Each tp As SuperTabPage In tabMain.SuperTabPages
 						Select Case tp.Title
 							Case TAB_PAGE_GENERAL
@@ -234,7 +234,7 @@ Partial Public Class DialogCreateQueryParameter
 					'if selectedtab swithched from substitutiontab then switch to Generaltab before prepairing the grids
 					tabMain.SelectedTabPage = tpGeneral
 					tabMain.SelectedPageIndex = 0
-				Case 3
+				Case COMBO_SUBSTITUTION_MDX_COMMAND
 					For Each tp As SuperTabPage In tabMain.SuperTabPages
 						Select Case tp.Title
 							Case TAB_PAGE_GENERAL

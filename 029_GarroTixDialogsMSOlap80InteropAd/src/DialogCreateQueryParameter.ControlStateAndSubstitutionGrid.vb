@@ -202,7 +202,7 @@ Partial Public Class DialogCreateQueryParameter
             ' In list mode there must be at least one data row below the header, and both the
             ' displayed and substitution cells of every row must be non-blank. Empty cells
             ' trim to "" and count as blank.
-            If cmbSubstitutionMode.SelectedIndex = 2 Then
+            If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_PREDEFINED_LIST Then
                 MyStatus = MyStatus And (C1FlexSubstitutionList.Rows.Count > 1)
                 For i As Int32 = 1 To C1FlexSubstitutionList.Rows.Count - 1
                     MyStatus = MyStatus And (Len(Trim(C1FlexSubstitutionList(i, 1))) > 0)
@@ -211,7 +211,7 @@ Partial Public Class DialogCreateQueryParameter
             End If
             ' This check has side effects. When the client returns a server for
             ' mvarServerName, it stores that server and disables the connect button.
-            If cmbSubstitutionMode.SelectedIndex = 3 Then
+            If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_MDX_COMMAND Then
 
                 If Not mvarParent Is Nothing AndAlso Not mvarParent.Client Is Nothing AndAlso Not mvarParent.Client.InteropAdomdServerClient Is Nothing Then
                     If Not mvarParent.Client.InteropAdomdServerClient.Server(mvarServerName, "", "") Is Nothing Then
@@ -232,12 +232,12 @@ Partial Public Class DialogCreateQueryParameter
             End If
             ' Item type 10 needs a level name with at least one "].[" separator, for example
             ' "[Time].[Year]". Item type 11 needs the same and also a property name.
-            If cmbItemType.SelectedIndex = 10 Then
+            If cmbItemType.SelectedIndex = COMBO_ITEM_TYPE_MEMBER_PROPERTY_UNIQUE_NAME Then
                 MyStatus = MyStatus And (Len(Trim(txtMemberPropertyLevelName.Text)) > 0)
                 MyStatus = MyStatus And (CountTokens(Trim(txtMemberPropertyLevelName.Text), _
                     TOKEN_MEMBER_SEPARATOR) >= 1)
             End If
-            If cmbItemType.SelectedIndex = 11 Then
+            If cmbItemType.SelectedIndex = COMBO_ITEM_TYPE_MEMBER_PROPERTY_VALUE Then
                 MyStatus = MyStatus And (Len(Trim(txtMemberPropertyName.Text)) > 0)
                 MyStatus = MyStatus And (Len(Trim(txtMemberPropertyLevelName.Text)) > 0)
                 MyStatus = MyStatus And (CountTokens(Trim(txtMemberPropertyLevelName.Text), _

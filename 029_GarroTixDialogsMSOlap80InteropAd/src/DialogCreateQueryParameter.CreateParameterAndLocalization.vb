@@ -128,7 +128,7 @@ Partial Public Class DialogCreateQueryParameter
                 parameter.MdxParameterType = QueryParameterTypeEnumeration.qp_member
         End Select
 
-        If cmbSubstitutionMode.SelectedIndex = 2 Then
+        If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_PREDEFINED_LIST Then
             Dim substitutionItem As QueryParameterSubstitutionItem
             ' Row 0 of the grid is the header, so data starts at row 1. Column 1 holds the
             ' display name and column 2 the key, and column 0 is never read.
@@ -143,7 +143,7 @@ Partial Public Class DialogCreateQueryParameter
                 parameter.MdxParameterSubstitutionList.Add(substitutionItem)
             Next
         End If
-        If cmbSubstitutionMode.SelectedIndex = 3 Then
+        If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_MDX_COMMAND Then
             ' The connect string is written only when a server object was chosen. A server
             ' name typed by hand is stored below, but it leaves the connect string from before
             ' in place.

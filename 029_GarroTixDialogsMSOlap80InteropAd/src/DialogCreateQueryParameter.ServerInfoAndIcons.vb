@@ -322,7 +322,7 @@ Partial Public Class DialogCreateQueryParameter
 
             ' Index 2 is the user-defined list mode. Substitution items are read from the grid
             ' only in that mode.
-            If cmbSubstitutionMode.SelectedIndex = 2 Then
+            If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_PREDEFINED_LIST Then
 
                 ' Create substitution values
                 Dim intBase As Integer
@@ -344,7 +344,7 @@ Partial Public Class DialogCreateQueryParameter
 
             ' Index 3 is the MDX mode. The server, database, cube and MDX text are saved only
             ' in that mode.
-            If cmbSubstitutionMode.SelectedIndex = 3 Then
+            If cmbSubstitutionMode.SelectedIndex = COMBO_SUBSTITUTION_MDX_COMMAND Then
 
                 ' Populate connection string
                 If Not mvarSelectedServer Is Nothing Then
