@@ -446,13 +446,13 @@ Partial Public Class QueryBase
 
             ' Working copy. Later parameters are searched for in the text that earlier
             ' parameters have already changed.
-            Dim xx As String = Me.DefaultMdxCommand
+            Dim workingMdx As String = Me.DefaultMdxCommand
 
             Dim start As Integer
-            Dim sMatchNumniczek = 0
+            Dim matchCount = 0
             Dim sMatch As Integer
             Dim xdefval As String
-            Dim len21 As Integer
+            Dim defaultValueLength As Integer
 
             ' The template is set to the plain default query first, so if substitution fails
             ' it holds that text rather than a stale one.
@@ -465,15 +465,15 @@ Partial Public Class QueryBase
                 ' upper-cased.
                 xdefval = item.MdxParameterDefaultValue.ToUpper()
                 sMatch = 0
-                sMatchNumniczek = 0
+                matchCount = 0
                 While 1 = 1
                     ' InStr is 1-based. Each search starts one character past the previous
                     ' match, so overlapping occurrences are counted too.
-                    sMatch = InStr(sMatch + 1, xx.ToUpper(), xdefval)
+                    sMatch = InStr(sMatch + 1, workingMdx.ToUpper(), xdefval)
                     If sMatch > 0 Then
-                        sMatchNumniczek = sMatchNumniczek + 1
+                        matchCount = matchCount + 1
                         'ok, mamy fragment, teraz jestli ta tabela
-                        If item.MdxParameterStartPosition = sMatchNumniczek Then
+                        If item.MdxParameterStartPosition = matchCount Then
                             start = sMatch
                             Exit While
                         End If
@@ -486,7 +486,7 @@ Partial Public Class QueryBase
                 End While
                 ' This is the length in the original casing, used to step past the matched
                 ' occurrence.
-                len21 = Len(item.MdxParameterDefaultValue)
+                defaultValueLength = Len(item.MdxParameterDefaultValue)
                 If start > 0 Then
                     Select Case item.MdxParameterSubstitutionMode
                         Case QueryParameterSubstitutionModeEnumeration.Unique ' UNIQUE
@@ -496,42 +496,42 @@ Partial Public Class QueryBase
                             ' replacement "@P", the result is "SELECT [A] ON 0 FROM [C] WHERE
                             ' @P<~~ˇˇ~~>[A]<~~ˇˇ~~>", and after cleanup "SELECT [A] ON 0 FROM
                             ' [C] WHERE @P".
-                            xdefval = xdefval & Left(xx, start - 1)
+                            xdefval = xdefval & Left(workingMdx, start - 1)
                             ' The default value stays in the text, wrapped in markers. This
                             ' keeps the occurrence count unchanged, so a later parameter's
                             ' start position still points at the same occurrence as in the
                             ' default query.
                             xdefval = xdefval & item.ReplacementDefaultValue & "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>"
-                            xdefval = xdefval & Mid(xx, start + len21)
+                            xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                            xx = xdefval
-                            item.MdxCurrent = xx
+                            workingMdx = xdefval
+                            item.MdxCurrent = workingMdx
                         Case QueryParameterSubstitutionModeEnumeration.Common  '"COMMON"
                             ' Common mode replaces every occurrence, whatever its case,
                             ' because the comparison is textual. This happens only when the
                             ' chosen occurrence was found. Each copy keeps its marked default
                             ' value, the same as in the other modes.
-                            xx = Replace(xx, xdefval, item.ReplacementDefaultValue & "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>", , , CompareMethod.Text)
+                            workingMdx = Replace(workingMdx, xdefval, item.ReplacementDefaultValue & "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>", , , CompareMethod.Text)
                             ' Common mode sets MdxCurrent to the current query, not to the
                             ' working text.
                             item.MdxCurrent = Me.MdxCommand
                         Case QueryParameterSubstitutionModeEnumeration.ReadOnly '"READONLY"
                             xdefval = ""
-                            xdefval = xdefval & Left(xx, start - 1)
+                            xdefval = xdefval & Left(workingMdx, start - 1)
                             xdefval = xdefval & item.ReplacementDefaultValue & "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>"
-                            xdefval = xdefval & Mid(xx, start + len21)
+                            xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                            xx = xdefval
-                            item.MdxCurrent = xx
+                            workingMdx = xdefval
+                            item.MdxCurrent = workingMdx
 
                         Case QueryParameterSubstitutionModeEnumeration.Hidden '"HIDDEN"
                             xdefval = ""
-                            xdefval = xdefval & Left(xx, start - 1)
+                            xdefval = xdefval & Left(workingMdx, start - 1)
                             xdefval = xdefval & item.ReplacementDefaultValue & "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>"
-                            xdefval = xdefval & Mid(xx, start + len21)
+                            xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                            xx = xdefval
-                            item.MdxCurrent = xx
+                            workingMdx = xdefval
+                            item.MdxCurrent = workingMdx
                     End Select
                 End If
             Next
@@ -540,11 +540,11 @@ Partial Public Class QueryBase
             For Each item As QueryParameter In mvarQueryParameters
                 ' Cleanup removes every marker-wrapped default, whatever its case, leaving
                 ' only the replacement values where the defaults were.
-                xx = Replace(xx, "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>", "", , , CompareMethod.Text)
+                workingMdx = Replace(workingMdx, "<~~ˇˇ~~>" & item.MdxParameterDefaultValue & "<~~ˇˇ~~>", "", , , CompareMethod.Text)
             Next
             ' The template is stored only when the whole pass succeeds. After an exception it
             ' stays as the plain default query set above.
-            MDXparamsDefault_temp = xx
+            MDXparamsDefault_temp = workingMdx
         Catch ex As Exception
             MessageBox.Show("CurrentMDX", "CP", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
@@ -563,26 +563,26 @@ Partial Public Class QueryBase
                 Return MdxCommand
             End If
 
-            Dim xx As String = Me.DefaultMdxCommand
+            Dim workingMdx As String = Me.DefaultMdxCommand
 
             Dim start As Integer
-            Dim sMatchNumniczek = 0
+            Dim matchCount = 0
             Dim sMatch As Integer
             Dim xdefval As String
-            Dim len21 As Integer
+            Dim defaultValueLength As Integer
 
             For Each item As QueryParameter In mvarQueryParameters
                 If item.MdxParameterIsIncluded Then
 
                     xdefval = item.MdxParameterDefaultValue.ToUpper()
                     sMatch = 0
-                    sMatchNumniczek = 0
+                    matchCount = 0
                     While 1 = 1
-                        sMatch = InStr(sMatch + 1, xx.ToUpper(), xdefval)
+                        sMatch = InStr(sMatch + 1, workingMdx.ToUpper(), xdefval)
                         If sMatch > 0 Then
-                            sMatchNumniczek = sMatchNumniczek + 1
+                            matchCount = matchCount + 1
                             'ok, mamy fragment, teraz jestli ta tabela
-                            If item.MdxParameterStartPosition = sMatchNumniczek Then
+                            If item.MdxParameterStartPosition = matchCount Then
                                 start = sMatch
                                 Exit While
                             End If
@@ -591,48 +591,48 @@ Partial Public Class QueryBase
                             Exit While
                         End If
                     End While
-                    len21 = Len(item.MdxParameterDefaultValue)
+                    defaultValueLength = Len(item.MdxParameterDefaultValue)
                     If start > 0 Then
                         Select Case item.MdxParameterSubstitutionMode
                             Case QueryParameterSubstitutionModeEnumeration.Unique   '"UNIQUE"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
                             Case QueryParameterSubstitutionModeEnumeration.Common  '"COMMON"
                                 ' This replacement is case-sensitive, while the occurrence
                                 ' check above ignores case. A copy that differs only in case
                                 ' is found by the check but left in place here.
-                                xx = Replace(xx, item.MdxParameterDefaultValue, item.MdxParameterCurrentValue, , , CompareMethod.Binary)
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
+                                workingMdx = Replace(workingMdx, item.MdxParameterDefaultValue, item.MdxParameterCurrentValue, , , CompareMethod.Binary)
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
                                 item.MdxCurrent = MdxCommand
                             Case QueryParameterSubstitutionModeEnumeration.ReadOnly '"READONLY"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
 
                             Case QueryParameterSubstitutionModeEnumeration.Hidden   '"HIDDEN"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
                         End Select
                     End If
 
@@ -659,26 +659,26 @@ Partial Public Class QueryBase
                 Return MdxCommand
             End If
 
-            Dim xx As String = Me.DefaultMdxCommand
+            Dim workingMdx As String = Me.DefaultMdxCommand
 
             Dim start As Integer
-            Dim sMatchNumniczek = 0
+            Dim matchCount = 0
             Dim sMatch As Integer
             Dim xdefval As String
-            Dim len21 As Integer
+            Dim defaultValueLength As Integer
 
             For Each item As QueryParameter In mvarQueryParameters
                 If item.MdxParameterIsIncluded Then
 
                     xdefval = item.MdxParameterDefaultValue.ToUpper()
                     sMatch = 0
-                    sMatchNumniczek = 0
+                    matchCount = 0
                     While 1 = 1
-                        sMatch = InStr(sMatch + 1, xx.ToUpper(), xdefval)
+                        sMatch = InStr(sMatch + 1, workingMdx.ToUpper(), xdefval)
                         If sMatch > 0 Then
-                            sMatchNumniczek = sMatchNumniczek + 1
+                            matchCount = matchCount + 1
                             'ok, mamy fragment, teraz jestli ta tabela
-                            If item.MdxParameterStartPosition = sMatchNumniczek Then
+                            If item.MdxParameterStartPosition = matchCount Then
                                 start = sMatch
                                 Exit While
                             End If
@@ -687,47 +687,47 @@ Partial Public Class QueryBase
                             Exit While
                         End If
                     End While
-                    len21 = Len(item.MdxParameterDefaultValue)
+                    defaultValueLength = Len(item.MdxParameterDefaultValue)
                     If start > 0 Then
                         Select Case item.MdxParameterSubstitutionMode
                             Case QueryParameterSubstitutionModeEnumeration.Unique '"UNIQUE"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
                             Case QueryParameterSubstitutionModeEnumeration.Common  '"COMMON"
                                 ' Case-sensitive, so only copies that exactly match the
                                 ' default value's casing are replaced.
-                                xx = Replace(xx, item.MdxParameterDefaultValue, item.MdxParameterCurrentValue, , , CompareMethod.Binary)
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
+                                workingMdx = Replace(workingMdx, item.MdxParameterDefaultValue, item.MdxParameterCurrentValue, , , CompareMethod.Binary)
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
                                 item.MdxCurrent = MdxCommand
                             Case QueryParameterSubstitutionModeEnumeration.ReadOnly '"READONLY"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
 
                             Case QueryParameterSubstitutionModeEnumeration.Hidden   '"HIDDEN"
                                 xdefval = ""
-                                xdefval = xdefval & Left(xx, start - 1)
+                                xdefval = xdefval & Left(workingMdx, start - 1)
                                 xdefval = xdefval & item.MdxParameterCurrentValue
-                                xdefval = xdefval & Mid(xx, start + len21)
+                                xdefval = xdefval & Mid(workingMdx, start + defaultValueLength)
 
-                                xx = xdefval
-                                MdxCommand = xx
-                                mvarParemeterisedMdxCommand = xx
-                                item.MdxCurrent = xx
+                                workingMdx = xdefval
+                                MdxCommand = workingMdx
+                                mvarParemeterisedMdxCommand = workingMdx
+                                item.MdxCurrent = workingMdx
                         End Select
                     End If
 
