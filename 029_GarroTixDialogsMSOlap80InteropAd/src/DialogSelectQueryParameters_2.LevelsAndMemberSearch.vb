@@ -56,8 +56,8 @@ Partial Public Class DialogSelectQueryParameters_2
                 Dim strArr As String() = Split(MyMemberCurrentValue.ToUpper(), ".MEMBERS")
 
                 If strArr.Length = 2 Then
-                    Dim fobf As String = strArr(1)
-                    If String.IsNullOrEmpty(fobf) Then
+                    Dim textAfterMembers As String = strArr(1)
+                    If String.IsNullOrEmpty(textAfterMembers) Then
                         MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue, index)
                     Else
                         MemberCurrentName = MyMemberCurrentValue
@@ -74,8 +74,8 @@ Partial Public Class DialogSelectQueryParameters_2
                 If (index > 0) Then
                     Dim strArr As String() = Split(MyMemberCurrentValue.ToUpper(), ".ALLMEMBERS")
                     If strArr.Length = 2 Then
-                        Dim fobf As String = strArr(1)
-                        If String.IsNullOrEmpty(fobf) Then
+                        Dim textAfterMembers As String = strArr(1)
+                        If String.IsNullOrEmpty(textAfterMembers) Then
                             MemberCurrentName = Microsoft.VisualBasic.Left(MyMemberCurrentValue, index)
                         Else
                             MemberCurrentName = MyMemberCurrentValue

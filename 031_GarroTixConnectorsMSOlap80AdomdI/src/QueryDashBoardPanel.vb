@@ -85,14 +85,14 @@ Public Class QueryDashBoardPanel
         If tnCube Is Nothing Then
             tnCube = document.CreateElement("MdxCommand")
             rootElement.AppendChild(tnCube)
-            Dim cilok As XmlCDataSection = document.CreateCDataSection(sValue)
-            tnCube.AppendChild(cilok)
+            Dim mdxCommandCData As XmlCDataSection = document.CreateCDataSection(sValue)
+            tnCube.AppendChild(mdxCommandCData)
         ElseIf tnCube.ChildNodes.Count > 0 Then
-            Dim cilok As XmlCDataSection = DirectCast(tnCube.ChildNodes(0), XmlCDataSection)
-            cilok.Data = sValue
+            Dim mdxCommandCData As XmlCDataSection = DirectCast(tnCube.ChildNodes(0), XmlCDataSection)
+            mdxCommandCData.Data = sValue
         Else
-            Dim cilok As XmlCDataSection = document.CreateCDataSection(sValue)
-            tnCube.AppendChild(cilok)
+            Dim mdxCommandCData As XmlCDataSection = document.CreateCDataSection(sValue)
+            tnCube.AppendChild(mdxCommandCData)
         End If
         Return document
     End Function

@@ -112,12 +112,12 @@ Partial Public Class QueryDesigner
           'Dimension Objekte finden und einsetzen
           Dim sem As Integer = 0
           Dim cSE As Integer = 0
-          Dim zwerg As Boolean = False
+          Dim hierarchyFound As Boolean = False
           ' For each listed name, the first hierarchy with that unique name in any dimension is
           ' added, compared case-insensitively. Names with no match are skipped, so Heirarchies
           ' can end up shorter than DimensionNames.
           For cSE = 0 To sSelectedAttributes.Length() - 1 Step 1
-            zwerg = False
+            hierarchyFound = False
             For Each Dim0 In Me.Cube.Dimensions
               If True Then
                 If Dim0.Heirarchies.Count > 0 Then
@@ -125,11 +125,11 @@ Partial Public Class QueryDesigner
                     If oHeirarchy.UniqueName.ToUpper = sSelectedAttributes(cSE).ToUpper Then
                       newNS.Heirarchies.Add(oHeirarchy)
                       bIsDone = True
-                      zwerg = True
+                      hierarchyFound = True
                       Exit For
                     End If
                   Next
-                  If zwerg = True Then
+                  If hierarchyFound = True Then
                     Exit For
                   End If
                 End If
