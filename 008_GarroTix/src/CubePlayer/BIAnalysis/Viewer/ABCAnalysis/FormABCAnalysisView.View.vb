@@ -1,4 +1,4 @@
-' The view's start, state and measure selection, as StaticFormABCAnalysisView.2.vb has them for a
+' The view's start, state and measure selection, as StaticFormABCAnalysisView.View.vb has them for a
 ' static report; here the source is a query's CubePlayerResultsTableSource.
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 Imports GarroTix.Controls.MSOlap80.InteropAdomd
