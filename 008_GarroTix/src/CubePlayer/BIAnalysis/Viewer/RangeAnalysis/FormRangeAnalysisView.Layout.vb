@@ -1,5 +1,5 @@
 ' The layout of FormRangeAnalysisView: the same controls, names and layout as
-' FormRangeAnalysisViewStatic.2.Designer.vb (whose form name is FormRangeAnalysisView), so it reads that form's resources.
+' FormRangeAnalysisViewStatic.Layout.Designer.vb (whose form name is FormRangeAnalysisView), so it reads that form's resources.
 Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
 Partial Public Class FormRangeAnalysisView
   Inherits C1.Win.C1Ribbon.C1RibbonForm

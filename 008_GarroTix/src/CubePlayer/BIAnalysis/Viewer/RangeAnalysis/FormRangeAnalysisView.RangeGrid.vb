@@ -1,4 +1,4 @@
-' The range grid's clicks and the settings panel of the view, as FormRangeAnalysisViewStatic.6.vb (kept
+' The range grid's clicks and the settings panel of the view, as FormRangeAnalysisViewStatic.Run.vb (kept
 ' for the SG4 version only) has them for the Static view.
 Imports C1.Win.C1FlexGrid
 

@@ -1,4 +1,4 @@
-' The run of the query view, its measure menu and axis label format, as FormRangeAnalysisViewStatic.6.vb
+' The run of the query view, its measure menu and axis label format, as FormRangeAnalysisViewStatic.Run.vb
 ' has them for a static report; here the ranges are Range objects and the cells ADOMD.NET or query cells.
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop
 

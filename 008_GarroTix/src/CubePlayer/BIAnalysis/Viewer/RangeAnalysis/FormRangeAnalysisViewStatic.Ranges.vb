@@ -1,5 +1,5 @@
 ' The range grid's ribbon commands and the form's activation, as FormRangeAnalysisView has them for
-' its ranges; CheckValues and InitialiseSelectedItem as FormRangeAnalysisViewStatic.6.vb (its own for
+' its ranges; CheckValues and InitialiseSelectedItem as FormRangeAnalysisViewStatic.Run.vb (its own for
 ' the SG4 version only) has them.
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Ribbon
