@@ -537,7 +537,7 @@ Partial Public Class CPMember
             AllSiblingsMembers = CPOption_Siblings
             coMemberSiblings = CPOption_Siblings
             coHierarchyMemberSiblings = CPOption_Siblings
-            ' Options the solutions part (031) sets that had no value here; each gets its own.
+            ' Options the solutions library (AdomdInterop.Solutions) sets; each gets its own value.
             Ancestor = 167
             Assumptions = 168
             AverageOther = 169
@@ -599,10 +599,10 @@ Partial Public Class CPMember
             ts_Set = 225
             ts_SubTotal_Break_Line = 226
             ts_Tuple = 227
-            ' Names 031 uses for the same values.
+            ' Names the solutions library uses for the same values.
             CURRENT_MEMBER = CPOption_CurrentMember
             DESCENDANTS = CPOption_Descendants
-            ' The name 028 reads for the member that carries its own format and offset (MojFormat, MojPomak).
+            ' The name the query designer reads for the member that carries its own format and offset (MojFormat, MojPomak).
             Format = cpFormatiraj_kao
         End Enum
 
