@@ -37,7 +37,7 @@ Inherits C1RibbonForm
                 QueryContext.GridHelperClass.ClearGrid(GridSegmentData)
                 QueryContext.GridHelperClass.ClearGridStyles(GridSegmentData)
                 GridSegmentData.Styles.Highlight.Clear(C1.Win.C1FlexGrid.StyleElementFlags.All)
-                GridSegmentData.Styles.EmptyArea.BackColor = Color.FromArgb(CInt(255), CInt(193), CInt(219), CInt(255))
+                GridSegmentData.Styles.EmptyArea.BackColor = Color.FromArgb(255, 193, 219, 255)
             Catch ex As Exception
             End Try
             

@@ -102,13 +102,13 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 osValori(mi) = mi
             Next
             For mi = 0 To mj - 1
-                FValoriC(mi) = CDbl(0)
+                FValoriC(mi) = 0
             Next
             For mi = 0 To mj - 1
                 osLabel(mi) = mi
             Next
             For mi = 0 To mj - 1
-                FValoriUC(mi) = CDbl(0)
+                FValoriUC(mi) = 0
             Next
 
             mi = 0
@@ -118,7 +118,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 ' clamped. Values above 1.0E+308, including positive infinity, are capped at
                 ' 1.0E+308. This keeps the running sum and the axis limits finite for infinite
                 ' input.
-                If c.Value < -1.0E+308 Then FValoriC(mi) = CDbl(0) _
+                If c.Value < -1.0E+308 Then FValoriC(mi) = 0 _
                 Else If c.Value > 1.0E+308 Then FValoriC(mi) = CDbl(1.0E+308) _
                 Else FValoriC(mi) = c.Value
 

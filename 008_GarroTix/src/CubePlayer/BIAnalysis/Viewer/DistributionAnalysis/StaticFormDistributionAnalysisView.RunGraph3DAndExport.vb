@@ -451,7 +451,7 @@ Partial Public Class StaticFormDistributionAnalysisView
         End If
 
         ' The first pressed button wins, checked in the order Bar, Line, Area.
-        Select Case CBool(True)
+        Select Case True
             Case Me.RTBGraph2DBarX.Pressed
                 NewGraphType = C1.Win.C1Chart.Chart2DTypeEnum.Bar
 

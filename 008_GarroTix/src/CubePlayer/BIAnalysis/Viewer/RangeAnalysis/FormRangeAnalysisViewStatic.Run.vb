@@ -330,7 +330,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                                 .Max = myMaxValue
                                 .AnnoFormatString = ReturnFormatStringOptimised(.Max, .Min)
 
-                                .MajorGrid.Style.Thickness = CType(1, Single)
+                                .MajorGrid.Style.Thickness = 1
 
                             End With
 
