@@ -321,8 +321,7 @@ Partial Public Class Cube
                         Dim amMjere As Microsoft.AnalysisServices.AdomdClient.MeasureCollection = Me.AdomdCube.Measures
                         For Each amMjera As Microsoft.AnalysisServices.AdomdClient.Measure In amMjere
                             If amMjera.UniqueName = MemberUniqueName Then
-                                Dim AmMjera2 As Microsoft.AnalysisServices.AdomdClient.Measure = amMjera
-                                Return AmMjera2
+                                Return amMjera
                             End If
                         Next
                         Return Nothing
@@ -351,8 +350,7 @@ Partial Public Class Cube
 
                     For Each amMjera As Microsoft.AnalysisServices.AdomdClient.Measure In amMjere
                         If amMjera.UniqueName = MemberUniqueName Then
-                            Dim AmMjera2 As Microsoft.AnalysisServices.AdomdClient.Measure = amMjera
-                            Return AmMjera2
+                            Return amMjera
                         End If
                     Next
 

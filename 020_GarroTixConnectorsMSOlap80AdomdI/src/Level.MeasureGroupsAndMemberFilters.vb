@@ -691,8 +691,7 @@ Partial Public Class Level
     End Function
     Private Function GetAllMembers(ByVal startIx As Long, ByVal MyTotalMembers As Long) As Members
         MessageBox.Show("Not implemented")
-        Dim result As Members = New Members(Me, Nothing)
-        Return result
+        Return New Members(Me, Nothing)
     End Function
 
     ''' <summary>

@@ -519,8 +519,7 @@ ExtractMemberProperties_from_mycube:
 
     Public Function FindMembers(ByRef MySearchConditions As LevelSearchConditions) As Members
         Dim MyLevelSearch As New LevelSearch
-        Dim MySearchResult As Members = LevelSearch.Search(MySearchConditions, False)
-        Return MySearchResult
+        Return LevelSearch.Search(MySearchConditions, False)
     End Function
 
     ''' <summary>

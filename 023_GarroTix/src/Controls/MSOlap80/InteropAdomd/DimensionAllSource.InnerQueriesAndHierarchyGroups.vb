@@ -129,8 +129,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         parentFolder.Nodes.Add(myCaption, caption, 0, 0)
       End If
 
-      Dim result As TreeNode = parentFolder.Nodes(myCaption)
-      Return result
+      Return parentFolder.Nodes(myCaption)
     End Function
 
     ''' <summary>

@@ -235,8 +235,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         End Function
 
         Protected Overridable Function DeleteMeasureGroup(ByRef MyMeasureGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup) As Boolean
-            Dim MyDidSomething As Boolean = False
-            Return MyDidSomething
+            Return False
         End Function
 
         Protected Overridable Function CreateCalculatedMeasure(ByRef MyMeasureGroup As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.CPMeasureGroup) As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
