@@ -79,11 +79,11 @@ Partial Public Class CPMember
                             ' The Member is wrapped as a CPMember first, because ReturnCPmember
                             ' only combines CPMember bases.
                             myMember = New CPMember(mymember1, True, True)
-                            Dim mamams As Object = CType(lview.Items(0).Tag, IHierarchy)
+                            Dim tagHierarchy As Object = CType(lview.Items(0).Tag, IHierarchy)
                             Dim jj As Object = Nothing
                             Dim c As Boolean = False
-                            Dim ss As IHierarchy
-                            ss = CType(mamams, IHierarchy)
+                            Dim memberHierarchy As IHierarchy
+                            memberHierarchy = CType(tagHierarchy, IHierarchy)
 
                             myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
                             s = myMember

@@ -497,13 +497,13 @@ Partial Public Class Client
                 End If
             Else
                 FileName = System.Reflection.Assembly.GetExecutingAssembly.CodeBase
-                Dim test As Integer = FileName.LastIndexOf("///")
-                If test > 0 Then
-                    FileName = FileName.Substring(test + 3)
+                Dim slashPosition As Integer = FileName.LastIndexOf("///")
+                If slashPosition > 0 Then
+                    FileName = FileName.Substring(slashPosition + 3)
                 Else
-                    test = FileName.LastIndexOf("//")
-                    If test > 0 Then
-                        FileName = FileName.Substring(test + 2)
+                    slashPosition = FileName.LastIndexOf("//")
+                    If slashPosition > 0 Then
+                        FileName = FileName.Substring(slashPosition + 2)
                     End If
                 End If
                 FileName = IO.Path.GetDirectoryName(FileName) & "\RegisteredConnections.spm-cfg"

@@ -377,7 +377,7 @@ Partial Public Class Client
                     End If
 
                     If Started Then
-                        Dim ff As Dimensions = MyCube.Dimensions
+                        Dim cubeDimensions As Dimensions = MyCube.Dimensions
                         Return MyCube
                     Else
                         Return Nothing
