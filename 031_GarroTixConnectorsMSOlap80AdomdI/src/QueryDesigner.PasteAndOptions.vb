@@ -163,7 +163,7 @@ Partial Public Class QueryDesigner
 
 
 #End Region
-    Public Sub jojo_QueryDesigner()
+    Public Sub ShowTestMessage()
         MessageBox.Show("QueryDesigner", _
             "CP", _
             MessageBoxButtons.OK, _

@@ -332,7 +332,7 @@ Partial Public Class QueryDesignerDataSource
 
 #Region "Test message"
 
-    Public Sub Jojo()
+    Public Sub ShowTestMessage()
         MessageBox.Show("QueryDesignerDataSource - Tu sam", "CP", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 

@@ -28,7 +28,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' message loop handles the paint, so code right after this call still sees the old
         ''' drawing. Call it from the thread that owns the control.
         ''' </summary>
-        Public Sub HITME()
+        Public Sub InvalidateListView()
             Me.ListViewControl.Invalidate()
         End Sub
 
