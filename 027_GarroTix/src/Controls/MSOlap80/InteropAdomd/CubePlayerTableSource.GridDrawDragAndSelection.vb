@@ -148,7 +148,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         Private Sub GridQueryResults_Keydown1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles GridQueryResults_MULTI.KeyDown
             Dim ss As String = ""
         End Sub
-        Private Sub gvrid_do_drag(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles GridQueryResults_MULTI.AfterDragColumn
+        Private Sub OnGridQueryResultsAfterDragColumn(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles GridQueryResults_MULTI.AfterDragColumn
 
             Dim ss As String = ""
             Dim bs As String = ""
