@@ -221,9 +221,9 @@ Partial Public Class WorkspaceExplorer
     End Sub
 
     ''' <summary>
-    ''' New Parameter of a query's menu (a designer, an editor or its parameters group): part 029's
-    ''' dialog defines the parameter on that query, which registers it, and it gets its node in the
-    ''' query's parameters group.
+    ''' New Parameter of a query's menu (a designer, an editor or its parameters group):
+    ''' DialogCreateQueryParameter defines the parameter on that query, which registers it, and it
+    ''' gets its node in the query's parameters group.
     ''' </summary>
     Friend Overrides Sub CreateNewParameter()
         If mvarSelectedNode Is Nothing Then Exit Sub
