@@ -27,7 +27,7 @@ Namespace GarroTix.CubePlayer.Viewer
                     oCCPV = CType(mvarCurrentPanel.Controls(0), CubePlayerDashboardDataSource)
                 End If
                 If Not oCCPV Is Nothing Then
-                    ClearFuckingMeasureStylesOnHostingPanel(oCCPV)
+                    ClearMeasureStylesOnHostingPanel(oCCPV)
                     If Not oCCPV.QueryDashBoardPanel Is Nothing Then
                         If Not (oCCPV.QueryDashBoardPanel.QueryDashBoard Is Nothing) Then
                             If Not MyItem.ItemName.Equals(oCCPV.QueryDashBoardPanel.ItemName) Then

@@ -362,7 +362,7 @@ Namespace GarroTix.CubePlayer.Viewer
             OnQueryDocumentDataSource(CObj(MyCPPlayer), CubePlayerMultiResultsDataSource.PropertyEnum.Activated, -1, Nothing)
             ' The measure styles of the current result are blanked before the new query is pasted.
             ' If there is no result yet, nothing is cleared.
-            ClearFuckingMeasureStylesOnHostingPanel(MyCPPlayer)
+            ClearMeasureStylesOnHostingPanel(MyCPPlayer)
 
             MyCPPlayer.QueryDashBoardPanel.Paste(MyItem)
             Dim ExecuteWithParameters As Boolean = False
@@ -394,7 +394,7 @@ Namespace GarroTix.CubePlayer.Viewer
             End If
         End Sub
 
-        Private Sub ClearFuckingMeasureStylesOnHostingPanel(ByRef myQueryDocumentDataSource As CubePlayerDashboardDataSource)
+        Private Sub ClearMeasureStylesOnHostingPanel(ByRef myQueryDocumentDataSource As CubePlayerDashboardDataSource)
             If myQueryDocumentDataSource.QueryTableResult Is Nothing Then
                 Exit Sub
             End If
