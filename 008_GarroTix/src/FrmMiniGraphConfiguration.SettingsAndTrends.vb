@@ -304,8 +304,8 @@ Partial Public Class FrmMiniGraphConfiguration
                 ' The table data load below may change the graph range, so both values are saved
                 ' here. They are written back after the load so the preview keeps the configured
                 ' range.
-                Dim dob As Double = CDbl(sampleRenderer.Configuration.GetValue(Of Double)("min_graf_value"))
-                Dim dgor As Double = CDbl(sampleRenderer.Configuration.GetValue(Of Double)("max_graf_value"))
+                Dim dob As Double = sampleRenderer.Configuration.GetValue(Of Double)("min_graf_value")
+                Dim dgor As Double = sampleRenderer.Configuration.GetValue(Of Double)("max_graf_value")
 
                 If tbl Is Nothing = False Then
                     DirectCast(tbl, CubePlayerTableSource).MiniGraph_DataLoad(lstrend)

@@ -126,11 +126,11 @@ Partial Public Class DocumentExplorer
                         ' Looked up by the solution's current name, so this must run before
                         ' RenameSolution. The result of this rename is not checked; only
                         ' RenameSolution decides success below.
-                        FormMain.MainForm.SolutionClient.RenameQueryDynamicDocument(DynamicDocument, CType(e.Label, String), ErrorInfo)
+                        FormMain.MainForm.SolutionClient.RenameQueryDynamicDocument(DynamicDocument, e.Label, ErrorInfo)
                     End If
 
                     ErrorInfo = Nothing
-                    ReturnValue = MySolution.Project.RenameSolution(MySolution, CType(e.Label, String), ErrorInfo)
+                    ReturnValue = MySolution.Project.RenameSolution(MySolution, e.Label, ErrorInfo)
                     If ReturnValue Then
                         ' Only a solution rename saves the start page report; query renames do
                         ' not.
@@ -158,11 +158,11 @@ Partial Public Class DocumentExplorer
                         ErrorInfo = Nothing
                         ' As with solutions, the document copy is renamed first and its result
                         ' ignored; only the solution's rename decides whether the edit is kept.
-                        DynamicDocument.RenameEditorQuery(MyQuery, CType(e.Label, String), ErrorInfo)
+                        DynamicDocument.RenameEditorQuery(MyQuery, e.Label, ErrorInfo)
                     End If
 
                     ErrorInfo = Nothing
-                    ReturnValue = MyQuery.Solution.RenameEditorQuery(MyQuery, CType(e.Label, String), ErrorInfo)
+                    ReturnValue = MyQuery.Solution.RenameEditorQuery(MyQuery, e.Label, ErrorInfo)
                     If ReturnValue Then
                         e.Node.EndEdit(False)
                         Exit Sub

@@ -1632,8 +1632,8 @@ Partial Public Class FormQueryDashboardSource
                             If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.CPGraph2DSetting.CPGraph2DChart.CPGraph2DStyle.CPGraph2DSetting.CPGraph2DChart.CPGraph2DSetting.CPGraph2DVisualEffects.Enabled = True Then
                               If lQueryDashBoardSource.CubePlayerResultsGraph2DSource.Show3D = False Then
                                 .WriteElementString("Enabled", "true")
-                                .WriteElementString("Rotation", CType(0, String))
-                                .WriteElementString("Inclination", CType(0, String))
+                                .WriteElementString("Rotation", "0")
+                                .WriteElementString("Inclination", "0")
                               End If
                               .WriteElementString("DrawingStyle", "Cylinder")
                             End If

@@ -256,13 +256,13 @@ Namespace GarroTix.CubePlayer.Viewer
         Friend Shared Function GetFontHeight(ByVal MyFont As Font) As String
             ' Font.Height is the line spacing in pixels. Two is added and the result is labelled
             ' pt, so a height of 13 gives "15pt".
-            Return CInt(MyFont.Height + 2).ToString + "pt"
+            Return (MyFont.Height + 2).ToString + "pt"
         End Function
 
         Friend Shared Function IsEmptyColor(ByVal MyColor As Color) As Boolean
-            Dim CountRed As Boolean = CBool(MyColor.R = 0)
-            Dim CountGreen As Boolean = CBool(MyColor.G = 0)
-            Dim CountBlue As Boolean = CBool(MyColor.B = 0)
+            Dim CountRed As Boolean = (MyColor.R = 0)
+            Dim CountGreen As Boolean = (MyColor.G = 0)
+            Dim CountBlue As Boolean = (MyColor.B = 0)
 
             ' Only the RGB channels are tested and alpha is ignored, so black and fully
             ' transparent black both count as empty.
