@@ -53,7 +53,7 @@ Partial Public Class FrmMiniGraphConfiguration
         Preview()
     End Sub
 
-    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LabelHight.Click
+    Private Sub LabelHight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LabelHight.Click
 
     End Sub
 
@@ -95,11 +95,11 @@ Partial Public Class FrmMiniGraphConfiguration
         Preview()
     End Sub
 
-    Private Sub chkBarInterPixel(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumBarWidthPixel.ValueChanged
+    Private Sub NumBarWidthPixel_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumBarWidthPixel.ValueChanged
         Preview()
     End Sub
 
-    Private Sub chkOverlap(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumOverlap.ValueChanged
+    Private Sub NumOverlap_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumOverlap.ValueChanged
         Preview()
     End Sub
 
@@ -193,7 +193,7 @@ Partial Public Class FrmMiniGraphConfiguration
         Preview()
     End Sub
 
-    Private Sub ChkNumericValuesFontSize_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles numFontSizeNumbersValues.ValueChanged
+    Private Sub numFontSizeNumbersValues_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles numFontSizeNumbersValues.ValueChanged
         Preview()
     End Sub
 
@@ -237,11 +237,11 @@ Partial Public Class FrmMiniGraphConfiguration
         End If
     End Sub
 
-    Private Sub chkYaxisFont_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumFontSize.ValueChanged
+    Private Sub NumFontSize_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumFontSize.ValueChanged
         Preview()
     End Sub
 
-    Private Sub chkXaxisFont_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumFontSizeX.ValueChanged
+    Private Sub NumFontSizeX_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumFontSizeX.ValueChanged
         Preview()
     End Sub
 
@@ -281,11 +281,11 @@ Partial Public Class FrmMiniGraphConfiguration
         Preview()
     End Sub
 
-    Private Sub numLegend_Size(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumLegendWidth.ValueChanged
+    Private Sub NumLegendWidth_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumLegendWidth.ValueChanged
         Preview()
     End Sub
 
-    Private Sub numLegend_Width(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumLegendFontSize.ValueChanged
+    Private Sub NumLegendFontSize_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumLegendFontSize.ValueChanged
         Preview()
     End Sub
 
