@@ -78,7 +78,7 @@ Partial Public Class CubePlayerBaseSource
         InternalQuery2
         DrillThrough
         HeaderDoubleClick
-        ' Names the files of this part use that were not declared.
+        ' Further names that this project's files use.
         RelationalColumns
         ExecuteBegin
         ExecuteEnd

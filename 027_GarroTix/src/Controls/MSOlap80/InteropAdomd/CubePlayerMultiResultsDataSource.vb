@@ -29,7 +29,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             QueryHeaderClick
             QueryPanelChanged
             QueryHeaderDoubleClick
-            ' Names the files of this part use that were not declared.
+            ' Further names that this project's files use.
             Panel
             Header
             QueryExecuted

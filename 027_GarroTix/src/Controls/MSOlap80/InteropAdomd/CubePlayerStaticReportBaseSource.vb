@@ -52,7 +52,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
         HeaderClick
         HeaderDoubleClick
-        ' Names the files of this part use that were not declared.
+        ' Further names that this project's files use.
         QueryErrors
         GridMode1
         ParseCellSet

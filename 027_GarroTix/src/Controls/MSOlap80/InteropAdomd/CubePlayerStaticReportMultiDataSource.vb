@@ -29,7 +29,7 @@ Public Class CubePlayerStaticReportMultiDataSource
         QueryGraphSource
         QueryHeaderClick
         QueryHeaderDoubleClick
-        ' Names the files of this part use that were not declared.
+        ' Further names that this project's files use.
         ' The report window's names for the events the panels raise as QueryGraphSource and
         ' QueryHeaderClick. QUERY_OPEN, raised by none, keeps the number it had.
         QUERY_RESULTS_GRAPH2D = QueryGraphSource

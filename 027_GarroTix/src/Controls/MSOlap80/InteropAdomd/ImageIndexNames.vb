@@ -1,7 +1,7 @@
 Imports GarroTix.Controls.MSOlap80.AdomdControlBase
 
-' The names this part's files index the shared image lists with. ImageList16Olap holds 019's
-' OlapIcons16 and ImageList16 its GeneralIcons16, so each name takes the index of the icon of
+' The names this project's files index the shared image lists with. ImageList16Olap holds the
+' OlapIcons16 and ImageList16 the GeneralIcons16, so each name takes the index of the icon of
 ' that kind there; hierarchies take the indices CubePlayerTableSource's add-dimension menu gives
 ' them (46 attribute, 47 user-derived, 48 user-defined hierarchy).
 

@@ -3,7 +3,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
     ''' <summary>
     ''' Evaluates an arithmetic formula such as "(5)*(7)+2", throwing when it does not parse or
     ''' compute. DialogMeasureCalculateSimple tests a measure formula with it; the work is done by
-    ''' 017's CalcEngine.
+    ''' the CalcEngine library.
     ''' </summary>
     Public Class SimpleMathEvaluator
 

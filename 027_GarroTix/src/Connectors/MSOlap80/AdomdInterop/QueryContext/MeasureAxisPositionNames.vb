@@ -1,6 +1,6 @@
 Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
-    ' The names this part's files compare MeasuresAxisPosition (QueryResult) and
+    ' The names this project's files compare MeasuresAxisPosition (QueryResult) and
     ' MeasureAxisPosition (QueryStaticResult) with. Both are the index of the axis that holds the
     ' measures: 0 the columns axis, 1 the rows axis (0 also when no axis holds them, "None").
 
