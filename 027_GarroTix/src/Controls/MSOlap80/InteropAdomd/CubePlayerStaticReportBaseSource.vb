@@ -1568,7 +1568,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
                         Dim strH2 As String()
 
-                        strH2 = Split(CStr(strH), "||||")
+                        strH2 = Split(strH, "||||")
                         If strH2.Length < 3 Then Continue For
 
                         If String.IsNullOrEmpty(strH2(2)) Then

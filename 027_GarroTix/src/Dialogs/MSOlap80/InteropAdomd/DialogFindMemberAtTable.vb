@@ -166,7 +166,7 @@ Partial Public Class DialogFindMemberAtTable
         Dim nombre As String = ""
 
         ' Cells with no user data are skipped and never listed.
-        If CType(Me.ggrid.GetUserData(r, c), Object) Is Nothing Then
+        If Me.ggrid.GetUserData(r, c) Is Nothing Then
         Else
             ' The type check is exact, so user data of a subclass of these types is not recognised
             ' and leaves the caption empty.

@@ -33,8 +33,8 @@ Public Class ColumnComparerByMenu
         Dim dblV2 As Double = 0.0#
         ' If a row has no user data, or holds something other than an ADOMD Cell, its value
         ' counts as empty.
-        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
-        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso mvarGrid.GetUserData(Row1, mvarColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso mvarGrid.GetUserData(Row2, mvarColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
 
         ' A date in either row's value decides that the date comparison is used.
         If (blnCell1 AndAlso CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object))) OrElse (blnCell2 AndAlso CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object))) Then Return CompareDateTime(x, y)
@@ -68,8 +68,8 @@ Public Class ColumnComparerByMenu
         Dim dtV1 As Date = Nothing
         Dim dtV2 As Date = Nothing
 
-        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row1, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
-        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso CType(mvarGrid.GetUserData(Row2, mvarColumn), Object).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell1 As Boolean = mvarGrid.GetUserData(Row1, mvarColumn) IsNot Nothing AndAlso mvarGrid.GetUserData(Row1, mvarColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
+        Dim blnCell2 As Boolean = mvarGrid.GetUserData(Row2, mvarColumn) IsNot Nothing AndAlso mvarGrid.GetUserData(Row2, mvarColumn).GetType Is GetType(Microsoft.AnalysisServices.AdomdClient.Cell)
 
         If blnCell1 AndAlso CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV1 = CDate(CType(mvarGrid.GetUserData(Row1, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
         If blnCell2 AndAlso CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object) IsNot Nothing AndAlso IsDate(CType(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value, Object)) Then dtV2 = CDate(CType(mvarGrid.GetUserData(Row2, mvarColumn), Microsoft.AnalysisServices.AdomdClient.Cell).Value)
