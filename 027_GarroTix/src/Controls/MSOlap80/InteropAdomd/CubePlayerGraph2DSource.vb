@@ -1474,8 +1474,7 @@ Public Class CubePlayerGraph2DSource
         Get
             If (menuSelectedMeasure.Tag Is Nothing) Then Return Nothing
             If (menuSelectedMeasure.Tag.GetType() Is GetType(QueryContext.QueryGraph2DAllMember)) = False Then Return Nothing
-            Dim MyQueryGraph2DAllMember = CType(menuSelectedMeasure.Tag, QueryContext.QueryGraph2DAllMember)
-            Return MyQueryGraph2DAllMember
+            Return CType(menuSelectedMeasure.Tag, QueryContext.QueryGraph2DAllMember)
         End Get
     End Property
     ''' <summary>
