@@ -509,14 +509,14 @@ Partial Public Class CubePlayerStaticReportBaseSource
     ''' already assigned are kept.
     ''' </summary>
     Public Sub SetTableExtendedTableProperties()
-        Dim iSTx1a As Integer
-        Dim iSTy1a As Integer
-        Dim iEarlierBHN As Boolean
+        Dim defaultColThreshold As Integer
+        Dim defaultRowThreshold As Integer
+        Dim clientShortHierarchyName As Boolean
         Dim strHN As String = ""
 
-        iEarlierBHN = False
-        iSTx1a = 150
-        iSTy1a = 1000
+        clientShortHierarchyName = False
+        defaultColThreshold = 150
+        defaultRowThreshold = 1000
 
         Try
             Dim sNewReplacementString As String
@@ -546,7 +546,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     Me.QueryStaticResult.bIsShortHierarchyName = MyQSRP.Client.SetIsCubePlayerHeirarchyShortNameValue
                     ' Snapshot of the client's short-hierarchy-name setting. The style check
                     ' further down either overrides it or restores this value.
-                    iEarlierBHN = Me.QueryStaticResult.bIsShortHierarchyName
+                    clientShortHierarchyName = Me.QueryStaticResult.bIsShortHierarchyName
                     Me.QueryStaticResult.bIsBlanksRow = MyQSRP.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsBlanksColumns = MyQSRP.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsSubtotalAtTableTop = MyQSRP.Client.SetCubePlayerUseX5
@@ -565,7 +565,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     Me.QueryStaticResult.ReplacementStringColumnSet = MyQSR.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.ReplacementStringRowSet = MyQSR.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.bIsShortHierarchyName = MyQSR.Client.SetIsCubePlayerHeirarchyShortNameValue
-                    iEarlierBHN = Me.QueryStaticResult.bIsShortHierarchyName
+                    clientShortHierarchyName = Me.QueryStaticResult.bIsShortHierarchyName
                     Me.QueryStaticResult.bIsBlanksRow = MyQSR.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsBlanksColumns = MyQSR.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsSubtotalAtTableTop = MyQSR.Client.SetCubePlayerUseX5
@@ -584,7 +584,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     Me.QueryStaticResult.ReplacementStringColumnSet = MyQD.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.ReplacementStringRowSet = MyQD.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.bIsShortHierarchyName = MyQD.Client.SetIsCubePlayerHeirarchyShortNameValue
-                    iEarlierBHN = Me.QueryStaticResult.bIsShortHierarchyName
+                    clientShortHierarchyName = Me.QueryStaticResult.bIsShortHierarchyName
                     Me.QueryStaticResult.bIsBlanksRow = MyQD.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsBlanksColumns = MyQD.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsSubtotalAtTableTop = MyQD.Client.SetCubePlayerUseX5
@@ -602,7 +602,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
                     Me.QueryStaticResult.ReplacementStringColumnSet = MyQDB.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.ReplacementStringRowSet = MyQDB.Client.SetCubePlayerStringForcedLineBreak
                     Me.QueryStaticResult.bIsShortHierarchyName = MyQDB.Client.SetIsCubePlayerHeirarchyShortNameValue
-                    iEarlierBHN = Me.QueryStaticResult.bIsShortHierarchyName
+                    clientShortHierarchyName = Me.QueryStaticResult.bIsShortHierarchyName
                     Me.QueryStaticResult.bIsBlanksRow = MyQDB.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsBlanksColumns = MyQDB.Client.SetIsCubePlayerUseDoubleBlanksValue
                     Me.QueryStaticResult.bIsSubtotalAtTableTop = MyQDB.Client.SetCubePlayerUseX5
@@ -731,7 +731,7 @@ Partial Public Class CubePlayerStaticReportBaseSource
                 Else
                     ' Without an override, the client value captured earlier is restored. If the
                     ' Tag matched no client, that value is False.
-                    Me.QueryStaticResult.bIsShortHierarchyName = iEarlierBHN
+                    Me.QueryStaticResult.bIsShortHierarchyName = clientShortHierarchyName
                 End If
 
                 ' Subtotal position is only taken from the style when "SubTotalsSelected" is
@@ -764,8 +764,8 @@ Partial Public Class CubePlayerStaticReportBaseSource
 
 
                     Catch ex As Exception
-                        Me.AutoSizeColTreshold = iSTx1a
-                        Me.AutoSizeRowTreshold = iSTy1a
+                        Me.AutoSizeColTreshold = defaultColThreshold
+                        Me.AutoSizeRowTreshold = defaultRowThreshold
 
                         Me.QueryStaticResult.AutoSizeColTreshold = Me.AutoSizeColTreshold
                         Me.QueryStaticResult.AutoSizeRowTreshold = Me.AutoSizeRowTreshold

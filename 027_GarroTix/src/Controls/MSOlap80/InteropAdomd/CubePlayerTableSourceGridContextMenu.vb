@@ -75,12 +75,12 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 			Dim commandChanged As Boolean
 
-			Dim hair = mvarCurrentCube.HeirarchyFromUniqueName(HeirUniname)
-			If (hair Is Nothing) Then
+			Dim selectedHierarchy = mvarCurrentCube.HeirarchyFromUniqueName(HeirUniname)
+			If (selectedHierarchy Is Nothing) Then
 				Exit Sub
 			End If
 
-			With New DialogIsolateDimensionMembers(hair, True)
+			With New DialogIsolateDimensionMembers(selectedHierarchy, True)
 
 				.ImageList16 = Me.ImageList16
 				.ImageList16Olap = Me.ImageList16Olap
@@ -122,7 +122,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 						' the next removal.
 						IsItDesigner = False
 						' Remove measures
-						If hair.UniqueName.ToUpper.StartsWith(Me.measuresHUn.ToUpper) Then Call Me.DesignerCommandClick(sender, Nothing, "RemoveMoreMeasures", False, newMemberExpression, Nothing, "", "", Nothing, Nothing) Else Call Me.DesignerCommandClick(sender, Nothing, "Remove", True, newMemberExpression, Nothing, "99", "", Nothing, Nothing)
+						If selectedHierarchy.UniqueName.ToUpper.StartsWith(Me.measuresHUn.ToUpper) Then Call Me.DesignerCommandClick(sender, Nothing, "RemoveMoreMeasures", False, newMemberExpression, Nothing, "", "", Nothing, Nothing) Else Call Me.DesignerCommandClick(sender, Nothing, "Remove", True, newMemberExpression, Nothing, "99", "", Nothing, Nothing)
 					Catch ex As Exception
 						Global.GarroTix.Orion.Utility.E(ex)
 					End Try
@@ -350,9 +350,9 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 			' Names are set only when the hierarchy differs from its dimension. Otherwise the
 			' history entry keeps its constructed values.
-			If (Not hair.Dimension.UniqueName = hair.UniqueName) Then
-				mvarQueryInternalBase.ShortName = hair.Dimension.Name + "." + hair.Name
-				mvarQueryInternalBase.ItemUniqueName = hair.Dimension.UniqueName + "." + hair.UniqueName
+			If (Not selectedHierarchy.Dimension.UniqueName = selectedHierarchy.UniqueName) Then
+				mvarQueryInternalBase.ShortName = selectedHierarchy.Dimension.Name + "." + selectedHierarchy.Name
+				mvarQueryInternalBase.ItemUniqueName = selectedHierarchy.Dimension.UniqueName + "." + selectedHierarchy.UniqueName
 				mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0013_REMOVE_MEMBER & " (" + mvarQueryInternalBase.ShortName + ")"
 			End If
 

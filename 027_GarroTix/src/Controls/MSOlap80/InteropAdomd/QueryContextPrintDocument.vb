@@ -687,7 +687,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim hCol As Solutions.QueryStaticReportHierarchy
             Dim hFontArea As Style = MyBase.Style
             Dim hCoors As New Collection
-            Dim ficiCol As String
+            Dim hierarchyNames As String
             Dim Item As Integer = 3
             Dim hFont As Style = (New RenderText()).Style
             hFont.AssignNonInheritedFrom(hFontArea)
@@ -713,34 +713,34 @@ Namespace Controls.MSOlap80.InteropAdomd
             t.Cells(2, 0).Style.AssignNonInheritedFrom(hFont)
             t.Cells(2, 1).Text = MyQueryStaticReportPanel.CubeName
 
-            ficiCol = ""
+            hierarchyNames = ""
             ' A column hierarchy prints as Dimension.Hierarchy. When its unique name equals the
             ' dimension's, only the dimension name prints. Rows always print both parts.
             For Each hCol In MyQueryStaticReportPanel.GetColumnHeirarchies(False)
-                If ficiCol.Length > 0 Then ficiCol += ", "
+                If hierarchyNames.Length > 0 Then hierarchyNames += ", "
                 If hCol.DimensionUniqueName <> hCol.HierarchyUniqueName Then
-                    ficiCol += hCol.DimensionName & "." & hCol.HierarchyName
+                    hierarchyNames += hCol.DimensionName & "." & hCol.HierarchyName
                 Else
-                    ficiCol += hCol.DimensionName
+                    hierarchyNames += hCol.DimensionName
                 End If
             Next
 
             t.Cells(Item, 0).Text = "Columns : "
             t.Cells(Item, 0).Style.AssignNonInheritedFrom(hFont)
-            t.Cells(Item, 1).Text = ficiCol
+            t.Cells(Item, 1).Text = hierarchyNames
 
-            ficiCol = ""
+            hierarchyNames = ""
             For Each hCol In MyQueryStaticReportPanel.GetRowHeirarchies(False)
-                If ficiCol.Length > 0 Then ficiCol += ", "
-                ficiCol += hCol.DimensionName & "." & hCol.HierarchyName
+                If hierarchyNames.Length > 0 Then hierarchyNames += ", "
+                hierarchyNames += hCol.DimensionName & "." & hCol.HierarchyName
             Next
 
             Item = Item + 1
             t.Cells(Item, 0).Text = "Rows : "
             t.Cells(Item, 0).Style.AssignNonInheritedFrom(hFont)
-            t.Cells(Item, 1).Text = ficiCol
+            t.Cells(Item, 1).Text = hierarchyNames
 
-            ficiCol = ""
+            hierarchyNames = ""
             hCoors.Clear()
 
 

@@ -161,7 +161,7 @@ Partial Public Class DialogFindMemberAtTable
                                               ByVal cContains As String, _
                                               ByVal cEnds As String)
 
-        Dim addd As Boolean = False
+        Dim captionMatches As Boolean = False
         Dim thisCompare As Boolean
         Dim nombre As String = ""
 
@@ -201,19 +201,19 @@ Partial Public Class DialogFindMemberAtTable
                 ' user data is none of the three member types keep an empty caption and match only
                 ' in that case.
                 If nombre.StartsWith(cStarts) AndAlso nombre.Contains(cContains) AndAlso nombre.EndsWith(cEnds) Then
-                    addd = True
+                    captionMatches = True
                 End If
             Else
 
                 If nombre.ToLower.StartsWith(cStarts.ToLower) AndAlso nombre.ToLower.Contains(cContains.ToLower) AndAlso nombre.ToLower.EndsWith(cEnds.ToLower) Then
-                    addd = True
+                    captionMatches = True
                 End If
             End If
 
             ' The key "row|col" is unique for each cell, and each Find call starts with new
             ' dictionaries, so Add never meets a duplicate key. Find later splits the key back on
             ' the bar.
-            If addd Then gResult.Add(r.ToString + "|" + c.ToString, nombre)
+            If captionMatches Then gResult.Add(r.ToString + "|" + c.ToString, nombre)
             Me.lstResult.View = View.Details
 
         End If

@@ -150,14 +150,14 @@ Public Class DialogOrganizeSearchMembersDT
                 ' "[A].[B], [C].[D]" gives "[A].[B]" and "[C].[D]".
                 Dim loTextODF As String = Me.OriginalFilter
                 loTextODF = loTextODF.Replace("], [", "]@€@||€[")
-                Dim psults() As String = Split(loTextODF, "@€@||€")
+                Dim originalFilterEntries() As String = Split(loTextODF, "@€@||€")
 
                 Dim loTextMOJ As String = Me.MojFilter
                 loTextMOJ = loTextMOJ.Replace("],[", "]@€@||€[")
                 Dim postMOJ() As String = Split(loTextMOJ, "@€@||€")
 
-                Dim renition As String = ""
-                If psults.Length > 0 Then
+                Dim displayText As String = ""
+                If originalFilterEntries.Length > 0 Then
                     ' Entries from MojFilter are listed first and checked. Because mvarFirstPass
                     ' is still True, ItemChecked ignores them, so they are added to the Members
                     ' list here.
@@ -165,14 +165,14 @@ Public Class DialogOrganizeSearchMembersDT
                         If String.IsNullOrEmpty(psult) Then
 
                         Else
-                            renition = psult
-                            renition = Replace(renition, "].[", "   -   ")
+                            displayText = psult
+                            displayText = Replace(displayText, "].[", "   -   ")
                             ' Strips the outer brackets after the "].[" swap, so
                             ' "[Measures].[Sales]" is shown as "Measures   -   Sales". An entry
                             ' shorter than two characters makes Substring throw, and the Catch
                             ' below ends loading with the items added so far.
-                            renition = renition.Substring(1, renition.Length - 2)
-                            MyItem = Me.ListViewControl.Items.Add(renition)
+                            displayText = displayText.Substring(1, displayText.Length - 2)
+                            MyItem = Me.ListViewControl.Items.Add(displayText)
                             MyItem.ImageIndex = 30
                             MyItem.ImageIndex = 31
                             MyItem.Tag = psult
@@ -187,7 +187,7 @@ Public Class DialogOrganizeSearchMembersDT
                     Dim popr As String
                     ' OriginalFilter entries not found in MojFilter (compared case-insensitively)
                     ' are added after them, unchecked, with the raw text as Tag.
-                    For Each pRes In psults
+                    For Each pRes In originalFilterEntries
                         btFound = False
                         For Each popr In postMOJ
                             If popr.ToUpper = pRes.ToUpper Then
@@ -199,10 +199,10 @@ Public Class DialogOrganizeSearchMembersDT
                         If btFound Then
 
                         Else
-                            renition = pRes
-                            renition = Replace(renition, "].[", "   -   ")
-                            renition = renition.Substring(1, renition.Length - 2)
-                            MyItem = Me.ListViewControl.Items.Add(renition)
+                            displayText = pRes
+                            displayText = Replace(displayText, "].[", "   -   ")
+                            displayText = displayText.Substring(1, displayText.Length - 2)
+                            MyItem = Me.ListViewControl.Items.Add(displayText)
                             MyItem.ImageIndex = 30
                             MyItem.ImageIndex = 31
                             MyItem.Tag = pRes

@@ -26,9 +26,9 @@ Namespace Dialogs.MSOlap80.InteropAdomd
                         Return Nothing
                     Else
                         For MyCtr As Integer = 0 To Count - 1
-                            Dim MyActivite As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = Me.Item(MyCtr)
-                            If MyActivite.UniqueName.Equals(Mykey) Then
-                                Return MyActivite
+                            Dim CurrentMeasure As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure = Me.Item(MyCtr)
+                            If CurrentMeasure.UniqueName.Equals(Mykey) Then
+                                Return CurrentMeasure
                             End If
                         Next
                         Return Nothing

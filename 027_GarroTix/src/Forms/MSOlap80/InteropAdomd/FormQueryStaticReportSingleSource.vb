@@ -508,13 +508,13 @@ Public Class FormQueryStaticReportSingleSource
 
         Try
             MyPrintDocument = New GarroTix.Controls.MSOlap80.InteropAdomd.QueryContextPrintDocument
-            Dim MyCurcor As Cursor = Me.GetBaseForm.Cursor
+            Dim MyCursor As Cursor = Me.GetBaseForm.Cursor
             Me.GetBaseForm.Cursor = Cursors.WaitCursor
 
             GeneratePrintDocumentContents(MyPrintDocument)
 
             ' The wait cursor covers only document generation. It is restored before Print runs.
-            Me.GetBaseForm.Cursor = MyCurcor
+            Me.GetBaseForm.Cursor = MyCursor
 
             MyPrintDocument.Print(MyPrintDocument.PageLayout.PageSettings.ToPageSettings.PrinterSettings, True)
 
