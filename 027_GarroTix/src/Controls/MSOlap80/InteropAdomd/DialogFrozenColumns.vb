@@ -231,17 +231,17 @@ Namespace Controls.MSOlap80.InteropAdomd
             Try
                 ' The designer adds no images to ImageList16, so indexes 167–169 throw unless the
                 ' list is filled before this call. The exception is swallowed.
-                ButtonHelp.Image = ImageList16.Images(167)
-                ButtonOk.Image = ImageList16.Images(168)
-                ButtonCancel.Image = ImageList16.Images(169)
+                ButtonHelp.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonHelp)
+                ButtonOk.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonOK)
+                ButtonCancel.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonCancel)
                 Me.Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
             Catch ex As Exception
             End Try
             ' The button texts here are set only if the same image lookups succeed first.
             Try
-                ButtonOk.Image = ImageList16.Images(168)
-                ButtonCancel.Image = ImageList16.Images(169)
-                ButtonHelp.Image = ImageList16.Images(167)
+                ButtonOk.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonOK)
+                ButtonCancel.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonCancel)
+                ButtonHelp.Image = ImageList16.Images(AdomdControlBase.GeneralIcons16.icoButtonHelp)
                 Me.Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
                 ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
                 ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL

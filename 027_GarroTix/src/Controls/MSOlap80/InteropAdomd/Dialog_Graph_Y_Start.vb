@@ -107,8 +107,8 @@ Namespace Controls.MSOlap80.InteropAdomd
         Public Sub SetButtonIcons()
             ' An error at any step skips the rest.
             Try
-                cmdOk.Image = Me.ImageList16.Images.Item(168)
-                cmdCancel.Image = Me.ImageList16.Images.Item(169)
+                cmdOk.Image = Me.ImageList16.Images.Item(AdomdControlBase.GeneralIcons16.icoButtonOK)
+                cmdCancel.Image = Me.ImageList16.Images.Item(AdomdControlBase.GeneralIcons16.icoButtonCancel)
                 Me.Icon = AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
             Catch ExceptionInfo As Exception
             End Try

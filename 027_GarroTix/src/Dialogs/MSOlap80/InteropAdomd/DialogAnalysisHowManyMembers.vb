@@ -662,9 +662,9 @@ Public Class DialogAnalysisHowManyMembers
         Try
             ' Indices 167 to 169 refer to the list the caller assigned to ImageList16. If that
             ' list is missing or shorter, the error is swallowed and the buttons keep no image.
-            Me.ButtonHelp.Image = ImageList16.Images(167)
-            Me.ButtonOk.Image = ImageList16.Images(168)
-            Me.ButtonCancel.Image = ImageList16.Images(169)
+            Me.ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 
             'Set the form icon
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()

@@ -48,8 +48,8 @@ Public Class DialogCellProperties
 
     Public Sub SetButtonIcons()
         Try
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
         Catch ex As Exception
         End Try
     End Sub

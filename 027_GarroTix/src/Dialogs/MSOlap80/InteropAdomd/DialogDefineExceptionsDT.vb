@@ -1009,9 +1009,9 @@ skip_last:
         Try
             ' ImageList16 must hold at least 170 images. With fewer, indexing throws and the Catch
             ' leaves the remaining buttons without images.
-            ButtonHelp.Image = ImageList16.Images(167)
-            ButtonOk.Image = ImageList16.Images(168)
-            ButtonCancel.Image = ImageList16.Images(169)
+            ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 

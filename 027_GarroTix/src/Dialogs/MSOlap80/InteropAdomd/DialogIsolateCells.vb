@@ -753,9 +753,9 @@ Public Class DialogIsolateCells
     Public Sub SetButtonIcons()
         Dim myIcon As System.Drawing.Icon
         Try
-            ButtonHelp.Image = ImageList16.Images.Item(167)
-            ButtonOk.Image = ImageList16.Images.Item(168)
-            ButtonCancel.Image = ImageList16.Images.Item(169)
+            ButtonHelp.Image = ImageList16.Images.Item(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images.Item(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images.Item(ImageIndex.IconCancel)
             myIcon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
             Me.Icon = myIcon
         Catch MyException As Exception

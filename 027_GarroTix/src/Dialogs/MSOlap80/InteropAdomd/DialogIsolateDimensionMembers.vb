@@ -618,9 +618,9 @@ Public Class DialogIsolateDimensionMembers
 
             ' ImageList16 must be assigned by the caller and hold at least 170 images. If not, the
             ' exception is swallowed and the buttons stay without icons.
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception
         End Try

@@ -1620,9 +1620,9 @@ Public Class DialogMeasureCalculateSimple
 		Try
 			' ImageList16 is filled by the caller. If it holds fewer than 170 images, the
 			' exception is swallowed and the buttons keep no icon.
-			ButtonHelp.Image = ImageList16.Images(167)
-			ButtonOk.Image = ImageList16.Images(168)
-			ButtonCancel.Image = ImageList16.Images(169)
+			ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+			ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+			ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 			Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
 		Catch ex As Exception
 		End Try

@@ -336,11 +336,11 @@ Partial Public Class DialogMemberProperties
 
         Try
             ' Import Icons
-            Me.ButtonHelp.Image = ImageList16.Images(167)
+            Me.ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
             ' ImageList16 must hold at least 170 images. Otherwise the error is swallowed and any
             ' icons not yet set stay unset.
-            Me.ButtonOk.Image = ImageList16.Images(168)
-            Me.ButtonCancel.Image = ImageList16.Images(169)
+            Me.ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception

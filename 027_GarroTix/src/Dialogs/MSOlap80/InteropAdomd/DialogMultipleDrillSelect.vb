@@ -219,9 +219,9 @@ Public Class DialogMultipleDrillSelect
     ''' </summary>
     Public Sub SetButtonIcons()
         Try
-            ButtonHelp.Image = ImageList16.Images(167)
-            ButtonOk.Image = ImageList16.Images(168)
-            ButtonCancel.Image = ImageList16.Images(169)
+            ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 
 

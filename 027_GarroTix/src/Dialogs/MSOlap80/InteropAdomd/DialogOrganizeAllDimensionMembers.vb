@@ -489,9 +489,9 @@ Public Class DialogOrganizeAllDimensionMembers
         Try
             ' ImageList16 is public and must already hold at least 170 images. Otherwise the
             ' exception is swallowed and the buttons stay without icons.
-            ButtonHelp.Image = ImageList16.Images.Item(167)
-            ButtonOk.Image = ImageList16.Images.Item(168)
-            ButtonCancel.Image = ImageList16.Images.Item(169)
+            ButtonHelp.Image = ImageList16.Images.Item(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images.Item(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images.Item(ImageIndex.IconCancel)
 
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception

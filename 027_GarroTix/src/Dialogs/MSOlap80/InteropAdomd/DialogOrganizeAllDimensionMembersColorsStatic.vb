@@ -565,9 +565,9 @@ Public Class DialogOrganizeAllDimensionMembersColorsStatic
         Try
             ' These indices must exist in ImageList16. A failure is swallowed, leaving the
             ' remaining icons unset.
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk1.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel1.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk1.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel1.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
 
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 

@@ -729,9 +729,9 @@ Public Class DialogOrganizeDimensionMembers_SetGroups
 #Region " Set button bar icons etc "
     Public Sub SetButtonIcons()
         Try
-            Me.ButtonHelp.Image = Me.ImageList16.Images.Item(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images.Item(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images.Item(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images.Item(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images.Item(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images.Item(ImageIndex.IconCancel)
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
             ' The icon lines above share this Try, so a missing image index skips loading the
             ' group dictionary and d stays Nothing.

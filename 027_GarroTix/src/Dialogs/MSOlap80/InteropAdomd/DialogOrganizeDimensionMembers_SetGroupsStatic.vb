@@ -568,9 +568,9 @@ InvokeCall:
 
       ' ImageList16 must already hold at least 170 images; otherwise the exception is swallowed
       ' and the buttons keep no icon.
-      Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-      Me.ButtonOk.Image = Me.ImageList16.Images(168)
-      Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+      Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+      Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+      Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
 
       Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 

@@ -768,9 +768,9 @@ Public Class DialogOrganizeGraphMeasures
     ''' </summary>
     Public Sub SetButtonIcons()
         Try
-            ButtonHelp.Image = ImageList16.Images(167)
-            ButtonOk.Image = ImageList16.Images(168)
-            ButtonCancel.Image = ImageList16.Images(169)
+            ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()
 

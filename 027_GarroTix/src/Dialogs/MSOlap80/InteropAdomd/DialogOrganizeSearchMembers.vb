@@ -1189,9 +1189,9 @@ done:
             Try
                 ' ImageList16 must hold at least 170 images. Otherwise the exception is swallowed,
                 ' the icons stay unset, and InitColors still runs.
-                ButtonHelp.Image = ImageList16.Images(167)
-                ButtonOk.Image = ImageList16.Images(168)
-                ButtonCancel.Image = ImageList16.Images(169)
+                ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+                ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+                ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
                 Me.Icon = CubePlayerIcon.GetCubePlayerIcon32
             Catch exc As Exception
             End Try

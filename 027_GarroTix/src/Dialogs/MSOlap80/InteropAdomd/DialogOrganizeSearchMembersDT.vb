@@ -825,9 +825,9 @@ Public Class DialogOrganizeSearchMembersDT
             ' ImageList16 must be assigned beforehand and hold at least 170 images. Otherwise the
             ' lookup throws, the Catch swallows it, and the later assignments in the block are
             ' skipped.
-            ButtonHelp.Image = ImageList16.Images(167)
-            ButtonOk.Image = ImageList16.Images(168)
-            ButtonCancel.Image = ImageList16.Images(169)
+            ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 
         Catch ex As Exception

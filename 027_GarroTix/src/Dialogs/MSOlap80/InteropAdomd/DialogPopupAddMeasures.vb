@@ -597,9 +597,9 @@ Public Class DialogPopupAddMeasures : Inherits GarroTix.Forms.FormBase.DialogPop
     Public Sub SetButtonIcons()
 
         Try
-            ButtonHelp.Image = ImageList16.Images(167)
-            ButtonOk.Image = ImageList16.Images(168)
-            ButtonCancel.Image = ImageList16.Images(169)
+            ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
 
             Icon = Global.GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32
         Catch ex As Exception

@@ -1455,9 +1455,9 @@ Public Class DialogPopupAddRemoveMembers
     ''' </summary>
     Public Sub SetButtonIcons()
         Try
-            Me.ButtonHelp.Image = Me.ImageList16.Images.Item(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images.Item(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images.Item(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images.Item(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images.Item(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images.Item(ImageIndex.IconCancel)
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
         Catch ex As Exception
         End Try

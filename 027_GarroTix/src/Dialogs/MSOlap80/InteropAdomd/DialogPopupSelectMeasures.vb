@@ -753,11 +753,11 @@ Public Class DialogPopupSelectMeasures
     Public Sub SetButtonIcons()
         Try
             ' The designer puts no images in ImageList16, so they must be loaded before this call.
-            ' Otherwise Images(167) throws, and the catch skips every following assignment,
+            ' Otherwise Images(ImageIndex.Help16) throws, and the catch skips every following assignment,
             ' leaving the buttons and the icon unset.
-            Me.ButtonHelp.Image = ImageList16.Images(167)
-            Me.ButtonOk.Image = ImageList16.Images(168)
-            Me.ButtonCancel.Image = ImageList16.Images(169)
+            Me.ButtonHelp.Image = ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
         Catch ex As System.Exception
         End Try

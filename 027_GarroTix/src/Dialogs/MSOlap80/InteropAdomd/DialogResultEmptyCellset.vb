@@ -44,7 +44,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
         Public Sub SetButtonIcons()
             ' An error at any step skips the rest.
             Try
-                cmdOk.Image = Me.ImageList16.Images.Item(168)
+                cmdOk.Image = Me.ImageList16.Images.Item(ImageIndex.IconOk)
                 Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
             Catch ExceptionInfo As Exception
             End Try

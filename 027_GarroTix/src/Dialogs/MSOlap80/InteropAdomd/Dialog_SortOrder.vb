@@ -585,9 +585,9 @@ Public Class Dialog_SortOrder
     End Sub
     Public Sub SetButtonIcons()
         Try
-            ButtonHelp.Image = ImageList16.Images.Item(167)
-            ButtonOk.Image = ImageList16.Images.Item(168)
-            ButtonCancel.Image = ImageList16.Images.Item(169)
+            ButtonHelp.Image = ImageList16.Images.Item(ImageIndex.Help16)
+            ButtonOk.Image = ImageList16.Images.Item(ImageIndex.IconOk)
+            ButtonCancel.Image = ImageList16.Images.Item(ImageIndex.IconCancel)
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32
             ' Requires mvarIConfiguration to be set. A missing entry becomes an empty dictionary,
             ' which is written back at the end.

@@ -242,9 +242,9 @@ Public Class FrmHIerarchyTextStyle
         Try
             ' Fixed indexes into ImageList16. Any failure, including a missing image, is swallowed
             ' and leaves the buttons and icon unchanged.
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()
         Catch ex As Exception
         End Try

@@ -97,9 +97,9 @@ Public Class FrmRename
 
             ' ImageList16 starts empty, so the caller must fill it with at least 170 images first;
             ' otherwise this index throws, the error is swallowed and no icon from here on is set.
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = GarroTix.Controls.MSOlap80.AdomdControlBase.CubePlayerIcon.GetCubePlayerIcon32()
 
         Catch ex As Exception

@@ -259,9 +259,9 @@ Public Class FrmSelectColor
         Try
             ' Images 167 to 169 must exist in ImageList16. Any failure here is swallowed and the
             ' buttons keep their default look.
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32()
         Catch ex As Exception
 

@@ -535,9 +535,9 @@ Public Class FrmSingleMGConfiguration
     Public Sub SetButtonIcons()
         Try
 
-            Me.ButtonHelp.Image = Me.ImageList16.Images(167)
-            Me.ButtonOk.Image = Me.ImageList16.Images(168)
-            Me.ButtonCancel.Image = Me.ImageList16.Images(169)
+            Me.ButtonHelp.Image = Me.ImageList16.Images(ImageIndex.Help16)
+            Me.ButtonOk.Image = Me.ImageList16.Images(ImageIndex.IconOk)
+            Me.ButtonCancel.Image = Me.ImageList16.Images(ImageIndex.IconCancel)
 
             Me.Icon = CubePlayerIcon.GetCubePlayerIcon32
 
