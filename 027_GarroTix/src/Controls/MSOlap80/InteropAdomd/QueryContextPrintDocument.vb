@@ -70,7 +70,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' <summary>
         ''' When True, the chart methods show their size calculations in message boxes.
         ''' </summary>
-        Private TestingSelk As Boolean = False
+        Private ShowSizeTrace As Boolean = False
 
 #End Region
 
@@ -1379,8 +1379,8 @@ Namespace Controls.MSOlap80.InteropAdomd
 
             TmpMsg = TmpMsg + "Original chart size check at the end W H > " + chartToRender.Size.Width.ToString + ", " + chartToRender.Size.Height.ToString + vbCrLf
 
-            ' The size trace built up in TmpMsg is shown only when TestingSelk is True.
-            If TestingSelk Then
+            ' The size trace built up in TmpMsg is shown only when ShowSizeTrace is True.
+            If ShowSizeTrace Then
                 MessageBox.Show(TmpMsg)
             End If
             CHT.Dispose()
@@ -1411,7 +1411,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Dim heightFactor As Double = documentHeightInScreenPixels / chartHeightInScreenPixels
             Dim msg As String = ""
 
-            If TestingSelk Then
+            If ShowSizeTrace Then
                 msg = "documentWidthInScreenPixels >     " + documentWidthInScreenPixels.ToString + vbCrLf +
                 "chartWidthInScreenPixels >     " + chartWidthInScreenPixels.ToString + vbCrLf +
                 "widthFactor >     " + widthFactor.ToString + vbCrLf +
@@ -1429,7 +1429,7 @@ Namespace Controls.MSOlap80.InteropAdomd
             Else
                 htmlScaleFactor = heightFactor
             End If
-            If TestingSelk Then
+            If ShowSizeTrace Then
                 msg = msg + vbCrLf + "TotalHightFactor >     " + htmlScaleFactor.ToString
                 MessageBox.Show(msg)
             End If
@@ -1495,7 +1495,7 @@ Namespace Controls.MSOlap80.InteropAdomd
         ''' The weights sum to 1.0, so the result stays between 0 and 255. Alpha is dropped.
         ''' Example: pure red gives 76.5, which CInt rounds to even as 76.
         ''' </summary>
-        Private Function nr_GetGrayscaleFromColor(ByVal oColor As Color) As Color
+        Private Function GetGrayscaleFromColor(ByVal oColor As Color) As Color
             Dim nCol As Integer = CInt(oColor.R * 0.3 + oColor.G * 0.59 + oColor.B * 0.11)
             Return Color.FromArgb(nCol, nCol, nCol)
         End Function
