@@ -181,28 +181,28 @@ Public Class FrmHIerarchyTextStyle
     End Property
 
     Private Sub SelectColor(ByVal IsForeColor As Boolean)
-        Dim ccc As New ColorDialog
+        Dim colorPicker As New ColorDialog
 
         Try
             ' If newStyle is Nothing the exception is swallowed, and the dialog opens on its
             ' default colour.
             Try
-                ccc.FullOpen = True
+                colorPicker.FullOpen = True
                 If IsForeColor Then
-                    ccc.Color = newStyle.ForeColor
+                    colorPicker.Color = newStyle.ForeColor
                 Else
-                    ccc.Color = newStyle.BackColor
+                    colorPicker.Color = newStyle.BackColor
                 End If
             Catch ex As Exception
             End Try
-            If (ccc.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK) Then
+            If (colorPicker.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK) Then
                 If IsForeColor Then
                     ' A fully transparent black (all four ARGB bytes zero) is stored as White for
                     ' the fore colour. Any other colour is kept as chosen.
-                    If ccc.Color.A = 0 AndAlso ccc.Color.B = 0 AndAlso ccc.Color.G = 0 AndAlso ccc.Color.R = 0 Then
+                    If colorPicker.Color.A = 0 AndAlso colorPicker.Color.B = 0 AndAlso colorPicker.Color.G = 0 AndAlso colorPicker.Color.R = 0 Then
                         CellForeColor = Color.White
                     Else
-                        CellForeColor = ccc.Color
+                        CellForeColor = colorPicker.Color
                     End If
                     TextBoxSelectedColor.ForeColor = CellForeColor
                     ' The Cell*Color property is updated even when newStyle is Nothing, so the
@@ -212,10 +212,10 @@ Public Class FrmHIerarchyTextStyle
                 Else
                     ' A fully transparent black (all four ARGB bytes zero) is stored as Black for
                     ' the back colour.
-                    If ccc.Color.A = 0 AndAlso ccc.Color.B = 0 AndAlso ccc.Color.G = 0 AndAlso ccc.Color.R = 0 Then
+                    If colorPicker.Color.A = 0 AndAlso colorPicker.Color.B = 0 AndAlso colorPicker.Color.G = 0 AndAlso colorPicker.Color.R = 0 Then
                         CellBackColor = Color.Black
                     Else
-                        CellBackColor = ccc.Color
+                        CellBackColor = colorPicker.Color
                     End If
 
                     TextBoxSelectedColor.BackColor = CellBackColor
