@@ -542,11 +542,8 @@ Public Class CPAsynQuery
             mvarCommand.Dispose()
         End If
 
-        'PSS: 102385 says: always destroy the connection 
+        'Always destroy the connection
         'if any exceptions are thrown by XMLA method call
-
-        '4-Apr-2011 bug fix #8857
-        'MEssage: MS Thrown for XMLA
 
         If Not mvarConnection Is Nothing AndAlso Me.mvarConnection.State = ConnectionState.Open Then
             ' The connection object is kept but closed, and the next run reopens it through
@@ -789,7 +786,7 @@ Public Class CPAsynQuery
             mvarCommand.Dispose()
         End If
 
-        'PSS: 102385 says: always destroy the connection 
+        'Always destroy the connection
         'if any exceptions are thrown by XMLA method call
 
         If Not mvarConnection Is Nothing AndAlso Me.mvarConnection.State = ConnectionState.Open Then

@@ -60,7 +60,6 @@ Partial Public Class CPMember
         'Create the collection with caption for members
         Dim SetCaption As New CPStrings
         SetCaption.Add(NUNIt & destinationH.Caption)
-        ' start: CR21205
 
         If TypeOf inputH Is LocalCalculatedMember Or TypeOf inputH Is LocalCalculatedSet Then
             If inputH.Caption = "" Then
@@ -74,7 +73,6 @@ Partial Public Class CPMember
         SetCaption.Add(comb2 & curentCaption)
 
 
-        ' start: CR22046
 
         ' 2 component
         'Create the collection of hierarchy
@@ -93,7 +91,6 @@ Partial Public Class CPMember
         Dim TupleWiths As New CPStrings
         TupleWiths.Add(destinationH.WithMemberExpression)
         TupleWiths.Add(inputH.WithMemberExpression)
-        ' end: CR22046
 
 
         ' 1 component
@@ -277,7 +274,6 @@ Partial Public Class CPMember
 
     Public Function SetWithExpressionPack() As String
 
-        ' start: CR22046
         Dim With_ As String = ""
         For Each SetElement As String In TupleWithMemberExpressionStrings
             Dim _expr As String = SetElement
@@ -297,7 +293,6 @@ Partial Public Class CPMember
         ' This removes the final "||||". With no expressions With_ is "", so Substring throws,
         ' and nothing here catches it.
         With_ = With_.Substring(0, With_.Length - 4)
-        ' end: CR22046
 
         Return With_
     End Function
@@ -306,7 +301,6 @@ Partial Public Class CPMember
 
         Dim result As New CPStrings
 
-        ' start: CR22046
         Try
             ' VB Split treats the whole "||||" string as one delimiter. An empty or Nothing
             ' input gives a single empty entry, so the result always has at least one element.
@@ -324,14 +318,12 @@ Partial Public Class CPMember
         Catch ex As System.Exception
 
         End Try
-        ' end: CR22046
 
         Return result
     End Function
 
     Public Shared Function CreateLevel(ByVal destinationH As IHierarchy, ByVal AllMembers As Boolean) As CPMember
 
-        ' start: CR21257
         Dim result As CPMember = Nothing
         If TypeOf destinationH Is Level Then
             Dim curentCaption As String = ""
@@ -433,7 +425,6 @@ Partial Public Class CPMember
             End If
 
         End If
-        ' end: CR21257
 
         If result Is Nothing Then
             Throw New System.Exception("CPMember.CreateSet failed!")
@@ -445,7 +436,6 @@ Partial Public Class CPMember
 
     Public Shared Function CreateCPSet(ByVal destinationH As IHierarchy, ByVal AllMembers As Boolean, Optional ByVal L As Level = Nothing) As CPMember
 
-        ' start: CR21257
         Dim result As CPMember = Nothing
         If TypeOf destinationH Is LocalCalculatedSet Then
             Dim curentCaption As String = ""
@@ -576,7 +566,7 @@ Partial Public Class CPMember
                 Try
                     ' If there is no server parent, the level's first member is used. An empty
                     ' level leaves the member with only its level.
-                    If destinationHCPMemberHierarchiesLevel.MemberCount > 0 Then 'Ovo smo dodali zbog CR 17671
+                    If destinationHCPMemberHierarchiesLevel.MemberCount > 0 Then
                         MemDestH = New Member(destinationHCPMemberHierarchiesLevel)
                         MemDestH.UniqueName = destinationHCPMemberHierarchiesLevel.Members(0).UniqueName
                         MemDestH.Caption = destinationHCPMemberHierarchiesLevel.Members(0).Caption
@@ -596,7 +586,7 @@ Partial Public Class CPMember
                 If Clanica.CPMemberOption = CPOption.CPOption_PreviousYMD Then
                     result = New CPMember(MemDestH, AllMembers, True)
                 ElseIf MemDestH IsNot Nothing Then
-                    result = New CPMember(MemDestH, AllMembers, True) ' CR 18524
+                    result = New CPMember(MemDestH, AllMembers, True)
                 Else
                     result = New CPMember(MemDestH, Clanica, True, True)
                 End If
@@ -616,7 +606,6 @@ Partial Public Class CPMember
             End If
         End If
 
-        ' end: CR21257
 
         If result Is Nothing Then
             Throw New System.Exception("CPMember.CreateSet failed!")
@@ -631,7 +620,6 @@ Partial Public Class CPMember
 
     Public Shared Function CreateCPRangeMember(ByVal destinationH As IHierarchy) As CPMember
 
-        ' start: CR21257
         Dim result As CPMember = Nothing
 
         If TypeOf destinationH Is RangeMember Then
@@ -763,7 +751,6 @@ Partial Public Class CPMember
                 result.TupleWithMemberExpression = destinationH.WithMemberExpression
             End If
         End If
-        ' end: CR21257
 
         If result Is Nothing Then
             Throw New System.Exception("CPMember.CreateSet failed!")

@@ -184,7 +184,6 @@ Public Class CellPropertyRoutines
                             Dim v As Guid = CType(MyCell.Value, Guid)
                             Return v.ToString
                         Case Else
-                            'Ver 4.0, 08 April 2009 ...
                             ' e.g. scientific notation strings -> treat as a double
                             If IsNumeric(MyCell.Value) Then
                                 Dim v As Double = CDbl(MyCell.Value)
@@ -263,7 +262,6 @@ Public Class CellPropertyRoutines
                             Dim v As Guid = CType(MyCell.Value, Guid)
                             Return v.ToString
                         Case Else
-                            'Ver 4.0, 08 April 2009 ...
                             ' e.g. scientific notation strings -> treat as a double
                             If IsNumeric(MyCell.Value) Then
                                 Dim v As Double = CDbl(MyCell.Value)

@@ -313,9 +313,6 @@ Partial Public Class Cube
     ''' Gets the local calculation from the unique name.
     ''' </summary>
     ''' <param name="MyUniqueName">The unique name.</param>
-    ''' <remarks>
-    ''' Legacy - Hack to call old function without affecting entire object.
-    ''' </remarks>
     Public Function LocalCalculatedMemberFromUniqueName(ByVal MyUniqueName As String) As LocalCalculatedMember
 
         ' Names here are compared with case-sensitive StartsWith and Equals, unlike the string
@@ -364,9 +361,6 @@ Partial Public Class Cube
     ''' Gets the local calculation from the unique name.
     ''' </summary>
     ''' <param name="MyUniqueName">The unique name.</param>
-    ''' <remarks>
-    ''' Legacy - Hack to call old function without affecting entire object.
-    ''' </remarks>
     Public Function LocalCalculatedMemberFromUniqueName_Create(ByVal MyUniqueName As String) As LocalCalculatedSet
 
         ' This method searches the local calculated sets of each hierarchy and returns an existing

@@ -390,7 +390,7 @@ GoToReturnNothing:
         Dim MyAdomdPosition As Microsoft.AnalysisServices.AdomdClient.Position
         Try
 
-            ' 08February2018 Bug #1444
+            ' The cache is created on first use.
             If mvarLevelMemberCaches Is Nothing Then mvarLevelMemberCaches = New LevelMemberCaches(Me)
 
             If mvarLevelMemberCaches.Count > 0 Then

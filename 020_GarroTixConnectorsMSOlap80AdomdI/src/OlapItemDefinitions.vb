@@ -259,7 +259,7 @@ Public Enum OlapOriginTypeEnum
     All = 63
     ' Name the upper parts use for a server connection.
     MultiDimensionOnlineAnalyticsProcessor = RegisteredServers
-    ' An origin given by a plain connection string (031's designer queries).
+    ' An origin given by a plain connection string (queries built in a designer).
     ConnectionString = 64
 End Enum
 
