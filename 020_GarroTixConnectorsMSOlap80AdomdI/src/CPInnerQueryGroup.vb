@@ -67,7 +67,7 @@ Public Class CPInnerQueryGroup
 			If Me.Client.RegisteredClient Is Nothing Then Return False
 			If Me.Client.RegisteredClient.UnRegisteredInnerQuery(MyItem) = True Then
 
-				If CInt(Me.CPInnerQueries.Count) > 0 Then Me.CPInnerQueries.Remove(MyItem)
+				If Me.CPInnerQueries.Count > 0 Then Me.CPInnerQueries.Remove(MyItem)
 
 				Return True
 			Else
@@ -106,7 +106,7 @@ Public Class CPInnerQueryGroup
 				' An exception in the duplicate check is swallowed and the edit goes ahead
 				' unchecked.
 				Try
-					If CInt(Me.CPInnerQueries.Count) > 0 Then
+					If Me.CPInnerQueries.Count > 0 Then
 						For Each Item As CPInnerQuery In Me.CPInnerQueries
 							If Item.Name.ToUpper.Equals(MyNewName.ToUpper) = True Then
 								System.Windows.Forms.MessageBox.Show( _
@@ -123,7 +123,7 @@ Public Class CPInnerQueryGroup
 							If OneCPInnerQueryGroup Is Nothing OrElse _
 									OneCPInnerQueryGroup.CPInnerQueries.Count <= 0 Then Continue For
 
-							If CInt(OneCPInnerQueryGroup.CPInnerQueries.Count) > 0 Then
+							If OneCPInnerQueryGroup.CPInnerQueries.Count > 0 Then
 								For Each Item As CPInnerQuery In OneCPInnerQueryGroup.CPInnerQueries
 									If Item.Name.ToUpper.Equals(MyNewName.ToUpper) = True Then
 										System.Windows.Forms.MessageBox.Show( _
@@ -173,7 +173,7 @@ Public Class CPInnerQueryGroup
 			If MyNewExpresssion Is Nothing Then Return Nothing
 			If MyNewExpresssion.Equals(String.Empty) = True Then Return Nothing
 
-			If CInt(Me.CPInnerQueries.Count) > 0 Then
+			If Me.CPInnerQueries.Count > 0 Then
 				For Each Item As CPInnerQuery In Me.CPInnerQueries
 					If Item.Name.ToUpper.Equals(MyNewName.ToUpper) = True Then
 						EditNamedSet = Item
@@ -190,7 +190,7 @@ Public Class CPInnerQueryGroup
 					If OneCPInnerQueryGroup Is Nothing OrElse _
 							OneCPInnerQueryGroup.CPInnerQueries.Count <= 0 Then Continue For
 
-					If CInt(OneCPInnerQueryGroup.CPInnerQueries.Count) > 0 Then
+					If OneCPInnerQueryGroup.CPInnerQueries.Count > 0 Then
 						For Each Item As CPInnerQuery In OneCPInnerQueryGroup.CPInnerQueries
 							If Item.Name.ToUpper.Equals(MyNewName.ToUpper) = True Then
 								EditNamedSet = Item
@@ -222,7 +222,7 @@ Public Class CPInnerQueryGroup
 	Public Function IsInnerQueryPresent(ByVal MyName As String) As Boolean
 
 		Try
-			If CInt(Me.CPInnerQueries.Count) > 0 Then
+			If Me.CPInnerQueries.Count > 0 Then
 				For Each Item As CPInnerQuery In Me.CPInnerQueries
 					If Item.Name.ToUpper.Equals(MyName.ToUpper) = True Then
 						Return True
@@ -241,7 +241,7 @@ Public Class CPInnerQueryGroup
 					If OneCPInnerQueryGroup Is Nothing OrElse _
 							OneCPInnerQueryGroup.CPInnerQueries.Count <= 0 Then Continue For
 
-					If CInt(OneCPInnerQueryGroup.CPInnerQueries.Count) > 0 Then
+					If OneCPInnerQueryGroup.CPInnerQueries.Count > 0 Then
 						For Each Item As CPInnerQuery In OneCPInnerQueryGroup.CPInnerQueries
 							If Item.Name.ToUpper.Equals(MyName.ToUpper) = True Then
 								Return True
@@ -273,7 +273,7 @@ Public Class CPInnerQueryGroup
 			If MyNamedSet.MdxCommand Is Nothing Then Return False
 			If MyNamedSet.MdxCommand.Equals(String.Empty) = True Then Return False
 
-			If CInt(Me.CPInnerQueries.Count) > 0 Then
+			If Me.CPInnerQueries.Count > 0 Then
 				For Each Item As CPInnerQuery In Me.CPInnerQueries
 					If Item.Name.ToUpper.Equals(MyNamedSet.Name.ToUpper) = True Then
 						System.Windows.Forms.MessageBox.Show( _
@@ -294,7 +294,7 @@ Public Class CPInnerQueryGroup
 						If OneCPInnerQueryGroup Is Nothing OrElse _
 								OneCPInnerQueryGroup.CPInnerQueries.Count <= 0 Then Continue For
 
-						If CInt(OneCPInnerQueryGroup.CPInnerQueries.Count) > 0 Then
+						If OneCPInnerQueryGroup.CPInnerQueries.Count > 0 Then
 							For Each Item As CPInnerQuery In OneCPInnerQueryGroup.CPInnerQueries
 								If Item.Name.ToUpper.Equals(MyNamedSet.Name.ToUpper) = True Then
 									System.Windows.Forms.MessageBox.Show( _

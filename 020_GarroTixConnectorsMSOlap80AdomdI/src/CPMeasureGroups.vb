@@ -62,7 +62,7 @@ Public Class CPMeasureGroups
     ''' wins.
     ''' </summary>
     Private Function CheckingExistingItem(ByVal Key As String) As Boolean
-        If CDbl(Count) <= 0 Then
+        If Count <= 0 Then
             Return False
         Else
             Dim counter As Integer

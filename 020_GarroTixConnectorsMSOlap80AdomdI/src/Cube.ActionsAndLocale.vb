@@ -191,11 +191,11 @@ Partial Public Class Cube
                If ServerType = OlapServerType.MSOLAPServer_2000 Then
                    Select Case MyInvocationType
                        Case ActionInvocationTypeEnum.Batch
-                           myRestrictions.Add("INVOCATION", CType(4, String))
+                           myRestrictions.Add("INVOCATION", "4")
                        Case ActionInvocationTypeEnum.Interactive
-                           myRestrictions.Add("INVOCATION", CType(2, String))
+                           myRestrictions.Add("INVOCATION", "2")
                        Case ActionInvocationTypeEnum.CubeOpen
-                           myRestrictions.Add("INVOCATION", CType(1, String))
+                           myRestrictions.Add("INVOCATION", "1")
                    End Select
                Else
                    myRestrictions.Add("INVOCATION", CType(MyInvocationType, String))

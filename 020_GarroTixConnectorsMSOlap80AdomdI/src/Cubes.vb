@@ -270,7 +270,7 @@ Public Class Cubes
     ''' Exact, case-sensitive comparison on Name. An empty collection returns False without looping.
     ''' </summary>
     Private Function CheckingExistingItem(ByVal Key As String) As Boolean
-        If CDbl(Count) <= 0 Then
+        If Count <= 0 Then
             Return False
         Else
             Dim counter As Integer

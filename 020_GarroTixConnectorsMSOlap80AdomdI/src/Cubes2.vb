@@ -40,7 +40,7 @@ Public Class Cubes2
     ''' with a cube's Name.
     ''' </summary>
     Public Function CheckingExistingItem(ByVal Key As String) As Boolean
-        If CDbl(Count) <= 0 Then
+        If Count <= 0 Then
             Return False
         Else
             Dim counter As Integer
@@ -55,7 +55,7 @@ Public Class Cubes2
         End If
     End Function
     Private Function CheckingExistingItem(ByVal MyCategory As Cube) As Boolean
-        If CDbl(Count) <= 0 Then
+        If Count <= 0 Then
             Return False
         Else
             Dim counter As Integer
@@ -75,7 +75,7 @@ Public Class Cubes2
     ''' </summary>
     Default Public Overloads ReadOnly Property Item(ByVal Mykey As String) As Cube
         Get
-            If CDbl(Count) <= 0 Then
+            If Count <= 0 Then
                 Return Nothing
             Else
                 Dim counter As Integer

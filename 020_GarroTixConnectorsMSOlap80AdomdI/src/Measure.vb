@@ -2980,13 +2980,13 @@ Partial Public Class Measure
                 newMeasure.ParallelTimeHierarchy = Me.ParallelTimeHierarchy
 
                 Try
-                    newMeasure.SimpleCalculationValue1Low = CDbl(Me.SimpleCalculationValue1Low)
+                    newMeasure.SimpleCalculationValue1Low = Me.SimpleCalculationValue1Low
 
                 Catch ex As Exception
                 End Try
 
                 Try
-                    newMeasure.SimpleCalculationValue2High = CDbl(Me.SimpleCalculationValue2High)
+                    newMeasure.SimpleCalculationValue2High = Me.SimpleCalculationValue2High
 
                 Catch ex As Exception
                 End Try
