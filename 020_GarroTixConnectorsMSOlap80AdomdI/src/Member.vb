@@ -859,9 +859,7 @@ Public Class Member
     ''' </summary>
     Public ReadOnly Property TrueChildCount() As Integer
         Get
-            Dim CurrentMemberChildrenCount As Integer
-            CurrentMemberChildrenCount = GetTrueChildrenCount()
-            Return CurrentMemberChildrenCount
+            Return GetTrueChildrenCount()
         End Get
     End Property
     ''' <summary>

@@ -550,41 +550,31 @@ Public Class KPI
     ''' </summary>
     Public ReadOnly Property KPIMeasureNameValue As String
         Get
-            Dim MyMeasureName As String
-            MyMeasureName = String.Concat("[Measures].[", Name, " Value]")
-            Return MyMeasureName
+            Return String.Concat("[Measures].[", Name, " Value]")
         End Get
     End Property
 
     Public ReadOnly Property KPIMeasureNameGoal As String
         Get
-            Dim MyMeasureName As String
-            MyMeasureName = String.Concat("[Measures].[", Name, " Goal]")
-            Return MyMeasureName
+            Return String.Concat("[Measures].[", Name, " Goal]")
         End Get
     End Property
 
     Public ReadOnly Property KPIMeasureNameStatus As String
         Get
-            Dim MyMeasureName As String
-            MyMeasureName = String.Concat("[Measures].[", Name, " Status]")
-            Return MyMeasureName
+            Return String.Concat("[Measures].[", Name, " Status]")
         End Get
     End Property
 
     Public ReadOnly Property KPIMeasureNameTrend As String
         Get
-            Dim MyMeasureName As String
-            MyMeasureName = String.Concat("[Measures].[", Name, " Trend]")
-            Return MyMeasureName
+            Return String.Concat("[Measures].[", Name, " Trend]")
         End Get
     End Property
 
     Public ReadOnly Property KPIMeasureNameWeight As String
         Get
-            Dim MyMeasureName As String
-            MyMeasureName = String.Concat("[Measures].[", Name, " Weight]")
-            Return MyMeasureName
+            Return String.Concat("[Measures].[", Name, " Weight]")
         End Get
     End Property
     ' *************************************************************************************
