@@ -133,12 +133,12 @@ Public Class NamedSet
         mvarShortTooltip = ""
         mvarShortTooltip &= "Name                : " & Name & vbCrLf
         If Me.DimensionNames.Count > 0 Then
-            Dim hh As String = String.Empty
+            Dim DimensionList As String = String.Empty
             For i As Integer = 0 To Me.DimensionNames.Count - 1
-                If hh <> "" Then hh &= ","
-                hh &= Me.DimensionNames(i)
+                If DimensionList <> "" Then DimensionList &= ","
+                DimensionList &= Me.DimensionNames(i)
             Next
-            mvarShortTooltip &= "Set Dimensions : " & hh & vbCrLf
+            mvarShortTooltip &= "Set Dimensions : " & DimensionList & vbCrLf
         End If
         mvarShortTooltip &= "Expression        : " & vbCrLf
         If CBool(Me.SetExpression.Length > 100) Then
@@ -363,7 +363,7 @@ Public Class NamedSet
             If mvarShortTooltip.Equals(String.Empty) Then
                 mvarShortTooltip = My.Resources.CubePlayerLocalization.Z00001_NAME & ": " & Me.Name & vbCrLf
                 If Me.DimensionNames.Count > 0 Then
-                    Dim hh As String = String.Empty
+                    Dim DimensionList As String = String.Empty
 
                     For i As Integer = 0 To Me.DimensionNames.Count - 1
                         mvarShortTooltip &= My.Resources.CubePlayerLocalization.Z00001_DIMENSION & "(" & (i + 1).ToString & "): " & Me.DimensionNames(i) & vbCrLf

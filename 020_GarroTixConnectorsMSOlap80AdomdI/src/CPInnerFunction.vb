@@ -252,7 +252,7 @@ Public Class CPInnerFunction
 			If MyStringColl.Count > 0 Then
 				Dim MyLCM As LocalCalculatedMember
 				Dim MyMember As Member
-				Dim MymyLCS As LocalCalculatedSet
+				Dim MyLocalCalcSet As LocalCalculatedSet
 
 				For i = 0 To MyStringColl.Count - 1
 					MyLCM = Nothing
@@ -262,14 +262,14 @@ Public Class CPInnerFunction
 					' member, then a rebuilt member, then a plain unique-name lookup, then the
 					' fixed-position format. Reordering them changes which definition is
 					' emitted when several formats name the same item.
-					MymyLCS = Me.ExtractDefinitionFromHelperString_Newversion_LCS(MyStringColl(i), MyCube)
+					MyLocalCalcSet = Me.ExtractDefinitionFromHelperString_Newversion_LCS(MyStringColl(i), MyCube)
 
-					If MymyLCS IsNot Nothing Then
+					If MyLocalCalcSet IsNot Nothing Then
 						If Not mvarWithExpression = "" Then
 							mvarWithExpression = mvarWithExpression & "|"
 						End If
 
-						mvarWithExpression = mvarWithExpression & MymyLCS.WithMemberExpression
+						mvarWithExpression = mvarWithExpression & MyLocalCalcSet.WithMemberExpression
 					Else
 
 						If True Then

@@ -115,13 +115,13 @@ Public Class CPInnerQuery
 	''' </summary>
 	Public Overrides ReadOnly Property Heirarchy() As Heirarchy Implements IHierarchy.Heirarchy
 		Get
-			Dim SSS As New Client
+			Dim DetachedClient As New Client
 			Dim tmpD As Dimension
 			Dim tmpC As Cube
 			Dim tmpDB As Database
 			Dim tmpSV As Server
 			Dim tmpH As Heirarchy
-			tmpSV = New Server(SSS, "CPInnerQuery", "CPInnerQuery", "CPInnerQuery", "CPInnerQuery", Date.Now, "", OlapOriginTypeEnum.None, "", "", "", "")
+			tmpSV = New Server(DetachedClient, "CPInnerQuery", "CPInnerQuery", "CPInnerQuery", "CPInnerQuery", Date.Now, "", OlapOriginTypeEnum.None, "", "", "", "")
 			tmpDB = New Database(tmpSV)
 			tmpC = New Cube(tmpDB)
 			tmpD = New Dimension(tmpC)

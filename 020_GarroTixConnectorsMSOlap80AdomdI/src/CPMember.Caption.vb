@@ -127,45 +127,45 @@ Partial Public Class CPMember
                                 ' MojPomak must split into at least five parts, because indexes 0
                                 ' to 4 are read. With fewer parts the exception ends in the
                                 ' message box. Upper-casing lets "w" and "q" match "W" and "Q".
-                                Dim adsa = Split(MojPomak.ToUpper, "|")
+                                Dim OffsetParts = Split(MojPomak.ToUpper, "|")
 
                                 ' The patterns are tested in order and the first match wins. These
                                 ' are string comparisons, so "-0" and "+0" are different values.
-                                If adsa(0) = "+0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                If OffsetParts(0) = "+0" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_TODAY + ")"
 
-                                ElseIf adsa(0) = "+0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "-1" Then
+                                ElseIf OffsetParts(0) = "+0" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "-1" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_YESTERDAY + ")"
 
-                                ElseIf adsa(0) = "W" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "-1" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "W" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "-1" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_PREVIOUS_WEEK + ")"
 
-                                ElseIf adsa(0) = "+0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "-1" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "+0" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "-1" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_PREVIOUS_MONTH + ")"
 
-                                ElseIf adsa(0) = "Q" AndAlso adsa(1) = "-1" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "Q" AndAlso OffsetParts(1) = "-1" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_PREVIOUS_QUARTER + ")"
 
-                                ElseIf adsa(0) = "-1" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "-1" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_PREVIOUS_YEAR + ")"
 
-                                ElseIf adsa(0) = "W" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "W" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_WEEK + ")"
 
-                                ElseIf adsa(0) = "+0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "-0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "+0" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "-0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_MONTH + ")"
 
-                                ElseIf adsa(0) = "Q" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "Q" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_QUARTER + ")"
 
-                                ElseIf adsa(0) = "-0" AndAlso adsa(1) = "+0" AndAlso adsa(2) = "+0" AndAlso adsa(3) = "+0" AndAlso adsa(4) = "+0" Then
+                                ElseIf OffsetParts(0) = "-0" AndAlso OffsetParts(1) = "+0" AndAlso OffsetParts(2) = "+0" AndAlso OffsetParts(3) = "+0" AndAlso OffsetParts(4) = "+0" Then
                                     retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_THIS_YEAR + ")"
 
                                 Else
                                     ' Only parts 0, 2 and 4 appear in this fallback. Example:
                                     ' "+1|+0|-2|+0|+3" gives "Name(Year +1, Month -2, Day +3)",
                                     ' with the localized words.
-                                    retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_YEAR + " " + adsa(0) + ", " + My.Resources.CubePlayerLocalization.Z00002_MONTH + " " + adsa(2) + ", " + My.Resources.CubePlayerLocalization.Z00002_DAY + " " + adsa(4) + ")"
+                                    retValue = DateDimName + "(" + My.Resources.CubePlayerLocalization.Z00002_YEAR + " " + OffsetParts(0) + ", " + My.Resources.CubePlayerLocalization.Z00002_MONTH + " " + OffsetParts(2) + ", " + My.Resources.CubePlayerLocalization.Z00002_DAY + " " + OffsetParts(4) + ")"
                                 End If
 
                                 CPYMDcaption = retValue

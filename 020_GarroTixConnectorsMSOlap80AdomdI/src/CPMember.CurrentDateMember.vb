@@ -614,17 +614,17 @@ Partial Public Class CPMember
         Else
 
             Dim SINGLEQ As String = ""
-            Dim LoadTextFormatDoctor As String = "+ Format ( Datepart("
-            Dim strDoctor As String = """)+ Format ( Datepart("
-            Dim SecondLoadTextFormatDoctor As String = "+ Format(1+ABS(Datepart("
+            Dim DatepartFormatPrefix As String = "+ Format ( Datepart("
+            Dim DatepartFormatSeparator As String = """)+ Format ( Datepart("
+            Dim HalfYearFormatPrefix As String = "+ Format(1+ABS(Datepart("
 
-            Dim DoubleDigi = ""
+            Dim DigitFormat = ""
 
             strDateSerial = "DateSerial( "
             strDateSerial = strDateSerial & "Year(now())" & arPomak(0) & ", "
             strDateSerial = strDateSerial & "Month(now())" & arPomak(2) & ", "
             ' The extra closing parenthesis also closes the Datepart( opened by
-            ' LoadTextFormatDoctor and SecondLoadTextFormatDoctor, so this string only fits inside
+            ' DatepartFormatPrefix and HalfYearFormatPrefix, so this string only fits inside
             ' those two templates.
             strDateSerial = strDateSerial & "Day(now())" & arPomak(4) & "))"
 
@@ -648,40 +648,40 @@ Partial Public Class CPMember
                     For i As Integer = 0 To ArrayOfPeriodsFiltration.Length - 1
 
                         If i = 0 Then
-                            SINGLEQ = LoadTextFormatDoctor
+                            SINGLEQ = DatepartFormatPrefix
                         Else
-                            SINGLEQ = LoadTextFormatDoctor
+                            SINGLEQ = DatepartFormatPrefix
                         End If
 
                         If ArrayOfPeriodsFiltration(i).Contains("SINGLEW") Then
-                            DoubleDigi = """#"""
+                            DigitFormat = """#"""
                             cStrToMember = cStrToMember & vbCrLf
                             ' Datepart uses the same shifted date as the plain pieces, so the week
                             ' or quarter belongs to that date.
-                            cStrToMember = cStrToMember & SINGLEQ & """ww""," & strDateSerial & "," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & SINGLEQ & """ww""," & strDateSerial & "," & DigitFormat & ")"
                         ElseIf ArrayOfPeriodsFiltration(i).Contains("DOUBLEW") Then
-                            DoubleDigi = """0#"""
+                            DigitFormat = """0#"""
                             cStrToMember = cStrToMember & vbCrLf
-                            cStrToMember = cStrToMember & SINGLEQ & """ww""," & strDateSerial & "," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & SINGLEQ & """ww""," & strDateSerial & "," & DigitFormat & ")"
                         ElseIf ArrayOfPeriodsFiltration(i).Contains("SINGLEQ") Then
-                            DoubleDigi = """#"""
+                            DigitFormat = """#"""
                             cStrToMember = cStrToMember & vbCrLf
-                            cStrToMember = cStrToMember & SINGLEQ & """q""," & strDateSerial & "," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & SINGLEQ & """q""," & strDateSerial & "," & DigitFormat & ")"
                         ElseIf ArrayOfPeriodsFiltration(i).Contains("DOUBLEQ") Then
-                            DoubleDigi = """0#"""
+                            DigitFormat = """0#"""
                             cStrToMember = cStrToMember & vbCrLf
-                            cStrToMember = cStrToMember & SINGLEQ & """q""," & strDateSerial & "," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & SINGLEQ & """q""," & strDateSerial & "," & DigitFormat & ")"
                         ElseIf ArrayOfPeriodsFiltration(i).Contains("SINGLEH") Then
-                            DoubleDigi = """#"""
+                            DigitFormat = """#"""
                             cStrToMember = cStrToMember & vbCrLf
                             ' Half-year from the quarter. In the MDX engine's VBA functions a true
                             ' comparison is -1, so ABS turns quarters 3 and 4 into 1, giving 1+1 =
                             ' 2. Quarters 1 and 2 give 1+0 = 1.
-                            cStrToMember = cStrToMember & SecondLoadTextFormatDoctor & """q""," & strDateSerial & ">2)," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & HalfYearFormatPrefix & """q""," & strDateSerial & ">2)," & DigitFormat & ")"
                         ElseIf ArrayOfPeriodsFiltration(i).Contains("DOUBLEH") Then
-                            DoubleDigi = """0#"""
+                            DigitFormat = """0#"""
                             cStrToMember = cStrToMember & vbCrLf
-                            cStrToMember = cStrToMember & SecondLoadTextFormatDoctor & """q""," & strDateSerial & ">2)," & DoubleDigi & ")"
+                            cStrToMember = cStrToMember & HalfYearFormatPrefix & """q""," & strDateSerial & ">2)," & DigitFormat & ")"
                         Else
                             cStrToMember = cStrToMember & vbCrLf
                             cStrToMember = cStrToMember & "+"

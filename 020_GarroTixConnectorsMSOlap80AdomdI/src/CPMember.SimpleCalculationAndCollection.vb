@@ -201,9 +201,9 @@ Partial Public Class CPMember
         Private Function ReturnCPmember(ByVal Lview As ListView, ByRef myCPmember As CPMember, ByVal myMemberName As String, ByVal myFormatString As String, ByVal mySolveOrder As String, ByVal myOperator As String) As CPMember
             Dim s As CPMember = Nothing
             Dim nom As CPMember = Nothing
-            Dim kj As String = ".Members"
+            Dim MembersFunction As String = ".Members"
             If IsAllMember = True Then
-                kj = ".AllMembers"
+                MembersFunction = ".AllMembers"
             End If
 
 

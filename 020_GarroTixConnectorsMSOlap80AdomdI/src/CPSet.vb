@@ -112,7 +112,7 @@ Public Class CPParallelPeriod
 	Public Function GetSingleMDX() As String
 		Dim s As String = ""
 		Dim myCPmember As CPMember = Nothing
-		Dim ssss() As String
+		Dim MdxParts() As String
 
 		If mvarStartMember.CPMemberOrigin IsNot Nothing Then
 			myCPmember = mvarStartMember.CPMemberOrigin
@@ -125,8 +125,8 @@ Public Class CPParallelPeriod
 				If myCPmember.ParentCPMember.CPMemberOption = CPMember.CPOption.CPOption_LastPeriods Then
 					If myCPmember.ParentCPMember.ParentCPMember IsNot Nothing Then
 						s &= "LastPeriods" & vbCrLf & "(" & vbCrLf & myCPmember.ParentCPMember.Lag.ToString & "," & vbCrLf
-						ssss = {s, "ParallelPeriod" & vbCrLf & "(" & vbCrLf, mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", myCPmember.ParentCPMember.ParentCPMember.UniqueName, vbCrLf & ")"}
-						s = String.Concat(ssss)
+						MdxParts = {s, "ParallelPeriod" & vbCrLf & "(" & vbCrLf, mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", myCPmember.ParentCPMember.ParentCPMember.UniqueName, vbCrLf & ")"}
+						s = String.Concat(MdxParts)
 						s &= vbCrLf & ")"
 						Return s
 					End If
@@ -136,15 +136,15 @@ Public Class CPParallelPeriod
 
 
 		' Plain form: "ParallelPeriod (level , lag , start )".
-		ssss = {s, "ParallelPeriod (", mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", mvarStartMember.UniqueName, " )"}
-		s = String.Concat(ssss)
+		MdxParts = {s, "ParallelPeriod (", mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", mvarStartMember.UniqueName, " )"}
+		s = String.Concat(MdxParts)
 
 		' With an end member, the two ParallelPeriod calls are joined by ":" to form a range of
 		' members.
 		If mvarEndMember IsNot Nothing Then
 			s &= " : " & vbCrLf
-			ssss = {s, "ParallelPeriod (", mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", mvarEndMember.UniqueName, " )"}
-			s = String.Concat(ssss)
+			MdxParts = {s, "ParallelPeriod (", mvarLevel.UniqueName, " , ", mvarLag.ToString, " , ", mvarEndMember.UniqueName, " )"}
+			s = String.Concat(MdxParts)
 
 		End If
 		Return s

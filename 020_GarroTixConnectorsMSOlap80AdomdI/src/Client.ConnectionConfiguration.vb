@@ -14,7 +14,7 @@ Partial Public Class Client
 
     Private Function ReturnConnectionParameter(ByVal srv As String, ByVal Parameter As String) As String
         Dim Params() As String = Nothing
-        Dim mbuti As String = ""
+        Dim ParameterValue As String = ""
 
         Dim server As String = srv
 
@@ -24,7 +24,7 @@ Partial Public Class Client
             ' "ORACLE;User=a" becomes "User=a".
             server = server.Substring(7)
         End If
-        ' All four passes scan the whole string and each one overwrites mbuti on a match. The
+        ' All four passes scan the whole string and each one overwrites ParameterValue on a match. The
         ' prefixes differ, so at most one pass strips anything, and the value from the last
         ' matching pass is returned.
         Params = Split(server, ";")
@@ -38,7 +38,7 @@ Partial Public Class Client
                     ' Keys match case-insensitively, and the value is trimmed. If no entry
                     ' matches, an empty string is returned.
                     If ParameterItems(0).ToUpper = Parameter.ToUpper Then
-                        mbuti = ParameterItems(1).Trim
+                        ParameterValue = ParameterItems(1).Trim
                         Exit For
                     End If
                 End If
@@ -55,7 +55,7 @@ Partial Public Class Client
                 Dim ParameterItems() As String = Split(selParamter.Trim, "=")
                 If ParameterItems.Length = 2 Then
                     If ParameterItems(0).ToUpper = Parameter.ToUpper Then
-                        mbuti = ParameterItems(1).Trim
+                        ParameterValue = ParameterItems(1).Trim
                         Exit For
                     End If
                 End If
@@ -71,7 +71,7 @@ Partial Public Class Client
                 Dim ParameterItems() As String = Split(selParamter.Trim, "=")
                 If ParameterItems.Length = 2 Then
                     If ParameterItems(0).ToUpper = Parameter.ToUpper Then
-                        mbuti = ParameterItems(1).Trim
+                        ParameterValue = ParameterItems(1).Trim
                         Exit For
                     End If
                 End If
@@ -88,7 +88,7 @@ Partial Public Class Client
                 Dim ParameterItems() As String = Split(selParamter.Trim, "=")
                 If ParameterItems.Length = 2 Then
                     If ParameterItems(0).ToUpper = Parameter.ToUpper Then
-                        mbuti = ParameterItems(1).Trim
+                        ParameterValue = ParameterItems(1).Trim
                         Exit For
                     End If
                 End If
@@ -96,7 +96,7 @@ Partial Public Class Client
 
         End If
 
-        Return mbuti
+        Return ParameterValue
     End Function
 
     Friend ReadOnly Property RegisteredClient() As RegisteredClient
@@ -460,8 +460,8 @@ Partial Public Class Client
                     xSW.Close()
                 End If
             End Try
-            Dim xsm As VirtualErrorInfoBase = Nothing
-            xValue = ReadFile(mvarConnectionFileName, xsm)
+            Dim ReadErrorInfo As VirtualErrorInfoBase = Nothing
+            xValue = ReadFile(mvarConnectionFileName, ReadErrorInfo)
             ' The file just written is read back, so ReadConnectionXML sets
             ' mvarConnectionDocument and mvarConnectionUserNode the same way as for an
             ' existing file.

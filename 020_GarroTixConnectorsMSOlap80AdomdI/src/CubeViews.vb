@@ -177,8 +177,8 @@ Public Class CubeViews
     ''' until the caller saves.
     ''' </summary>
     Private Function m_GetCubeViewsNode(ByVal Document As XmlDocument) As XmlNode
-        Dim New1 As XmlNode = m_GetNode(Document.DocumentElement, "RegisteredServers", "", "")
-        Dim ServerNode = m_GetNode(New1, "Server", "name", mvarCube.Server.DisplayName)
+        Dim RegisteredServersNode As XmlNode = m_GetNode(Document.DocumentElement, "RegisteredServers", "", "")
+        Dim ServerNode = m_GetNode(RegisteredServersNode, "Server", "name", mvarCube.Server.DisplayName)
         Dim DatabasesNode = m_GetNode(ServerNode, "Databases", "", "")
         Dim DatabaseNode = m_GetNode(DatabasesNode, "Database", "name", mvarCube.Database.Name)
         Dim CubesNode = m_GetNode(DatabaseNode, "Cubes", "", "")

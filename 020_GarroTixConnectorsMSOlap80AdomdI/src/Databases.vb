@@ -212,7 +212,7 @@ Public Class Databases
           ' so only that indexer's side effects count.
           If NewNetworkName = "daj_misve_baze_koje_imash_12345" Then
             For Each d As Database In Me
-              Dim zz As Cube = d.Cubes("daj_misve_kocke_koje_imash_12345")
+              Dim DiscardedCube As Cube = d.Cubes("daj_misve_kocke_koje_imash_12345")
             Next
           End If
 

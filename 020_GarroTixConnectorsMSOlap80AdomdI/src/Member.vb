@@ -135,23 +135,23 @@ Public Class Member
     ''' fallback runs.
     ''' </summary>
     Private Sub ExtractAdomdChildrenbyCellSet_Essbase()
-        Dim lmn As String = ""
+        Dim lMdxCommand As String = ""
         Dim lHlpStr As String = "[Measures].[" & GetGUID(False, True) & "]" & "|"
 
-        lmn = lmn & "SELECT" & "|"
-        lmn = lmn & "{}" & "|"
-        lmn = lmn & "ON AXIS(0)," & "|"
-        lmn = lmn & "{" & "|"
-        lmn = lmn & UniqueName & ".CHILDREN" & "|"
-        lmn = lmn & "}" & "|"
+        lMdxCommand = lMdxCommand & "SELECT" & "|"
+        lMdxCommand = lMdxCommand & "{}" & "|"
+        lMdxCommand = lMdxCommand & "ON AXIS(0)," & "|"
+        lMdxCommand = lMdxCommand & "{" & "|"
+        lMdxCommand = lMdxCommand & UniqueName & ".CHILDREN" & "|"
+        lMdxCommand = lMdxCommand & "}" & "|"
 
         Dim lCalculatedProperties As String
         lCalculatedProperties = ""
 
-        lmn = lmn & "ON AXIS(1)" & "|"
-        lmn = lmn & "FROM" & "|"
-        lmn = lmn & "[" & Cube.Name & "]"
-        lmn = CommonRoutines.OptimizeMdxCommand(lmn)
+        lMdxCommand = lMdxCommand & "ON AXIS(1)" & "|"
+        lMdxCommand = lMdxCommand & "FROM" & "|"
+        lMdxCommand = lMdxCommand & "[" & Cube.Name & "]"
+        lMdxCommand = CommonRoutines.OptimizeMdxCommand(lMdxCommand)
         Dim lCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
         Dim lErrorInfo As VirtualErrorInfoBase
         Dim lMember As Member
@@ -162,7 +162,7 @@ Public Class Member
         Try
 
             lErrorInfo = Nothing
-            lCellSet = Cube.ExecuteCellSet(lmn, lErrorInfo)
+            lCellSet = Cube.ExecuteCellSet(lMdxCommand, lErrorInfo)
 
             If lCellSet IsNot Nothing Then
                 If lCellSet IsNot Nothing AndAlso lCellSet.Axes(1) IsNot Nothing AndAlso lCellSet.Axes(1).Positions.Count > 0 Then
@@ -248,12 +248,12 @@ Public Class Member
             If ParentLevel.NextLevel IsNot Nothing AndAlso ParentLevel.NextLevel.LevelProperties.Count > 0 Then
                 ReDim lDimensionProperties(ParentLevel.NextLevel.LevelProperties.Count - 1)
 
-                For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
-                    lDimensionProperties(JJJ) = ""
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & UniqueName & "."
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & "["
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & "]"
+                For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                    lDimensionProperties(PropertyIndex) = ""
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & UniqueName & "."
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "["
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "]"
                 Next
                 ReDim lFilers(0)
                 lFilers(0) = New Microsoft.AnalysisServices.AdomdClient.MemberFilter("UniqueName", "[")
@@ -293,12 +293,12 @@ Public Class Member
                 End If
                 If ParentLevel.NextLevel IsNot Nothing AndAlso ParentLevel.NextLevel.LevelProperties.Count > 0 Then
 
-                    For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                    For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
                         lCustomMemberProperty = New MemberProperty(lMember)
                         lMemberList = ""
                         lMemberList = lMemberList & UniqueName & "."
                         lMemberList = lMemberList & "["
-                        lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
+                        lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
                         lMemberList = lMemberList & "]"
                         lCustomMemberProperty.UniqueName = lMemberList
                         If lLevel.MemberProperties IsNot Nothing Then
@@ -360,7 +360,7 @@ Public Class Member
                 End Try
             End If
 
-            Dim lmn As String
+            Dim lMdxCommand As String
             Dim lHlpStr As String
             ' If reading MemberCount throws, the cached-children return below is skipped. The
             ' extract methods still return at once on a non-empty collection, so cached children
@@ -459,12 +459,12 @@ Public Class Member
                             If ParentLevel.NextLevel.LevelProperties.Count > 0 Then
                                 Dim lCustomMemberProperty As MemberProperty
                                 Dim lMemberList As String
-                                For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                                For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
                                     lCustomMemberProperty = New MemberProperty(lMember)
                                     lMemberList = String.Empty
                                     lMemberList = lMemberList & ParentLevel.NextLevel.UniqueName & "."
                                     lMemberList = lMemberList & "["
-                                    lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
+                                    lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
                                     lMemberList = lMemberList & "]"
                                     lCustomMemberProperty.UniqueName = lMemberList
                                     If Not lLevel.Properties Is Nothing AndAlso lLevel.Properties.Count > 0 Then
@@ -473,7 +473,7 @@ Public Class Member
 
                                             ' A child property matches by plain name equality with
                                             ' the level property's name, not by unique name.
-                                            If lDisplyatineProperty.Name.Equals(ParentLevel.NextLevel.LevelProperties(JJJ).Name) Then
+                                            If lDisplyatineProperty.Name.Equals(ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name) Then
 
                                                 Try
                                                     Dim lPositionInMemberName As Integer
@@ -1036,16 +1036,16 @@ Public Class Member
             Dim intAdded As Integer
             Dim intBlancos As Integer
             Dim strAddBlancos As String
-            Dim strNNN As String
+            Dim strLabel As String
             ' The labels are joined with "||" and split again. A label that itself contains "||"
             ' yields more than five parts, and ShortTooltip then falls back to unpadded labels.
             strOriginal = My.Resources.CubePlayerLocalization.Z00001_NAME + "||" + My.Resources.CubePlayerLocalization.Z00001_DIMENSION + "||" + My.Resources.CubePlayerLocalization.Z00001_HIERARCHY + "||" + My.Resources.CubePlayerLocalization.Z00001_LEVEL + "||" + My.Resources.CubePlayerLocalization.Z00001_UNIQUE_NAME
             strMaxLenStr = ""
             strArray = Split(strOriginal, "||")
 
-            For Each strNNN In strArray
-                If strNNN.Length >= strMaxLenStr.Length Then
-                    strMaxLenStr = strNNN
+            For Each strLabel In strArray
+                If strLabel.Length >= strMaxLenStr.Length Then
+                    strMaxLenStr = strLabel
                 End If
             Next
 
@@ -1324,7 +1324,7 @@ Public Class Member
                     If ParentLevel.NextLevel.LevelProperties.Count > 0 Then
                         Dim lCustomMemberProperty As MemberProperty
                         Dim lMemberList As String
-                        For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                        For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
                             lCustomMemberProperty = New MemberProperty(lMember)
                             lMemberList = String.Empty
                             ' The property unique name is built from this member's unique name, so
@@ -1332,7 +1332,7 @@ Public Class Member
                             ' property Population give [Geo].[Europe].[Population].
                             lMemberList = lMemberList & UniqueName & "."
                             lMemberList = lMemberList & "["
-                            lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
+                            lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
                             lMemberList = lMemberList & "]"
                             Dim lDataSet_Property As DataTable
                             Try
@@ -1346,7 +1346,7 @@ Public Class Member
                                 lRelationRestrictionProperty(4) = Heirarchy.UniqueName
                                 lRelationRestrictionProperty(5) = ParentLevel.NextLevel.UniqueName
                                 lRelationRestrictionProperty(6) = UniqueName
-                                lRelationRestrictionProperty(7) = ParentLevel.NextLevel.LevelProperties(JJJ).Name
+                                lRelationRestrictionProperty(7) = ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name
                                 lRelationRestrictionProperty(8) = Nothing
                                 If MyConnection Is Nothing Then
                                     ' Jumps to the next level property; the member itself is still
@@ -1453,9 +1453,9 @@ exitForm:
             ' Results go to this member's own level's FilteredMembers, and any error there is
             ' ignored.
             If lMembres.Count > 0 AndAlso Level IsNot Nothing Then
-                Dim JJJ As Integer
-                For JJJ = 0 To lMembres.Count - 1
-                    Level.FilteredMembers.AddMember(lMembres.Item(JJJ))
+                Dim MemberIndex As Integer
+                For MemberIndex = 0 To lMembres.Count - 1
+                    Level.FilteredMembers.AddMember(lMembres.Item(MemberIndex))
                 Next
             End If
         Catch ex As Exception
@@ -1503,14 +1503,14 @@ exitForm:
             ' level has any. Otherwise the plain filtered GetChildren overload is used.
             If ParentLevel.NextLevel IsNot Nothing AndAlso ParentLevel.NextLevel.LevelProperties.Count > 0 AndAlso MyInludeMemberProperties Then
                 ReDim lDimensionProperties(ParentLevel.NextLevel.LevelProperties.Count - 1)
-                Dim yyy As Integer
-                For yyy = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
-                    lDimensionProperties(yyy) = ""
+                Dim PropertyIndex As Integer
+                For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                    lDimensionProperties(PropertyIndex) = ""
 
-                    lDimensionProperties(yyy) = lDimensionProperties(yyy) & ParentLevel.NextLevel.UniqueName & "."
-                    lDimensionProperties(yyy) = lDimensionProperties(yyy) & "["
-                    lDimensionProperties(yyy) = lDimensionProperties(yyy) & (ParentLevel.NextLevel.LevelProperties(yyy).Name)
-                    lDimensionProperties(yyy) = lDimensionProperties(yyy) & "]"
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & ParentLevel.NextLevel.UniqueName & "."
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "["
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "]"
                 Next
                 lLevels = MemberDef.GetChildren(0, MyTotalMembers, lDimensionProperties, lFilters)
             Else
@@ -1658,32 +1658,32 @@ exitForm:
         Dim lCubeName As String
         lCubeName = NormalizeOlapItemString(Cube.Name)
         Dim lErrorInfo As VirtualErrorInfoBase
-        Dim lmn As String = ""
-        lmn = lmn & "WITH" & vbCrLf
-        lmn = lmn & "MEMBER" & vbCrLf
-        lmn = lmn & "[Measures].[myChildrenCountMember]" & vbCrLf
-        lmn = lmn & "AS" & vbCrLf
-        lmn = lmn & "'" & vbCrLf
-        lmn = lmn & "Count"
-        lmn = lmn & "(" & vbCrLf
-        lmn = lmn & "AddCalculatedMembers" & vbCrLf
-        lmn = lmn & "(" & vbCrLf
-        lmn = lmn & UniqueName & ".CHILDREN" & vbCrLf
-        lmn = lmn & ")" & vbCrLf
-        lmn = lmn & ")" & vbCrLf
-        lmn = lmn & "'" & vbCrLf
-        lmn = lmn & "SELECT" & vbCrLf
-        lmn = lmn & "{" & vbCrLf
-        lmn = lmn & "[Measures].[myChildrenCountMember]" & vbCrLf
-        lmn = lmn & "}" & vbCrLf
-        lmn = lmn & "ON AXIS(0)" & vbCrLf
-        lmn = lmn & "FROM" & vbCrLf
-        lmn = lmn & lCubeName & vbCrLf
+        Dim lMdxCommand As String = ""
+        lMdxCommand = lMdxCommand & "WITH" & vbCrLf
+        lMdxCommand = lMdxCommand & "MEMBER" & vbCrLf
+        lMdxCommand = lMdxCommand & "[Measures].[myChildrenCountMember]" & vbCrLf
+        lMdxCommand = lMdxCommand & "AS" & vbCrLf
+        lMdxCommand = lMdxCommand & "'" & vbCrLf
+        lMdxCommand = lMdxCommand & "Count"
+        lMdxCommand = lMdxCommand & "(" & vbCrLf
+        lMdxCommand = lMdxCommand & "AddCalculatedMembers" & vbCrLf
+        lMdxCommand = lMdxCommand & "(" & vbCrLf
+        lMdxCommand = lMdxCommand & UniqueName & ".CHILDREN" & vbCrLf
+        lMdxCommand = lMdxCommand & ")" & vbCrLf
+        lMdxCommand = lMdxCommand & ")" & vbCrLf
+        lMdxCommand = lMdxCommand & "'" & vbCrLf
+        lMdxCommand = lMdxCommand & "SELECT" & vbCrLf
+        lMdxCommand = lMdxCommand & "{" & vbCrLf
+        lMdxCommand = lMdxCommand & "[Measures].[myChildrenCountMember]" & vbCrLf
+        lMdxCommand = lMdxCommand & "}" & vbCrLf
+        lMdxCommand = lMdxCommand & "ON AXIS(0)" & vbCrLf
+        lMdxCommand = lMdxCommand & "FROM" & vbCrLf
+        lMdxCommand = lMdxCommand & lCubeName & vbCrLf
 
         lErrorInfo = Nothing
         Dim lCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
 
-        lCellSet = Me.Cube.ExecuteCellSet(lmn, lErrorInfo)
+        lCellSet = Me.Cube.ExecuteCellSet(lMdxCommand, lErrorInfo)
         If Not lCellSet Is Nothing Then
             ' Reads the single cell. When the cell set is Nothing the count is 0.
             Return CInt(lCellSet(0).Value)
@@ -1740,12 +1740,12 @@ exitForm:
             If ParentLevel.NextLevel IsNot Nothing AndAlso ParentLevel.NextLevel.LevelProperties.Count > 0 Then
                 ReDim lDimensionProperties(ParentLevel.NextLevel.LevelProperties.Count - 1)
 
-                For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
-                    lDimensionProperties(JJJ) = ""
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & UniqueName & "."
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & "["
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
-                    lDimensionProperties(JJJ) = lDimensionProperties(JJJ) & "]"
+                For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                    lDimensionProperties(PropertyIndex) = ""
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & UniqueName & "."
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "["
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
+                    lDimensionProperties(PropertyIndex) = lDimensionProperties(PropertyIndex) & "]"
                 Next
                 ReDim lFilers(0)
                 lFilers(0) = New Microsoft.AnalysisServices.AdomdClient.MemberFilter("UniqueName", "[")
@@ -1788,14 +1788,14 @@ exitForm:
                 End If
                 If ParentLevel.NextLevel IsNot Nothing AndAlso ParentLevel.NextLevel.LevelProperties.Count > 0 Then
 
-                    For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+                    For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
                         lCustomMemberProperty = New MemberProperty(lMember)
                         lMemberList = ""
                         ' The property unique name is prefixed with this member's unique name and
                         ' compared with each child property's unique name.
                         lMemberList = lMemberList & UniqueName & "."
                         lMemberList = lMemberList & "["
-                        lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(JJJ).Name)
+                        lMemberList = lMemberList & (ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name)
                         lMemberList = lMemberList & "]"
                         lCustomMemberProperty.UniqueName = lMemberList
                         If Not lLevel.MemberProperties Is Nothing AndAlso lLevel.MemberProperties.Count > 0 Then
@@ -1838,57 +1838,57 @@ exitForm:
     ''' Count &gt; 0 test moves on to its next fallback.
     ''' </summary>
     Private Sub ExtractAdomdChildrenbyCellSet()
-        Dim lmn As String = ""
+        Dim lMdxCommand As String = ""
         ' The calculated measure is named with GetGUID, so each query defines a measure name of
         ' its own. The trailing "|" separates tokens, as in the rest of the text, until
         ' OptimizeMdxCommand processes it.
         Dim lHlpStr As String = "[Measures].[" & GetGUID(False, True) & "]" & "|"
-        lmn = lmn & "WITH" & "|"
-        lmn = lmn & "MEMBER" & "|"
-        lmn = lmn & lHlpStr
-        lmn = lmn & "AS" & "|"
-        lmn = lmn & "'" & "|"
-        lmn = lmn & "IIf" & "|"
-        lmn = lmn & "(" & "|"
+        lMdxCommand = lMdxCommand & "WITH" & "|"
+        lMdxCommand = lMdxCommand & "MEMBER" & "|"
+        lMdxCommand = lMdxCommand & lHlpStr
+        lMdxCommand = lMdxCommand & "AS" & "|"
+        lMdxCommand = lMdxCommand & "'" & "|"
+        lMdxCommand = lMdxCommand & "IIf" & "|"
+        lMdxCommand = lMdxCommand & "(" & "|"
         ' The measure returns the first level property only for members on the next level, and ""
         ' for any other member. Example: next level "Category" with first property Color gives
         ' IIf([H].CurrentMember.Level.Name="Category", [H].CurrentMember.Properties("Color"), "").
-        lmn = lmn & Heirarchy.UniqueName & ".CurrentMember.Level.Name=" & """" & ParentLevel.NextLevel.Name & """,|"
-        lmn = lmn & Heirarchy.UniqueName & ".CurrentMember.Properties(" & """" & ParentLevel.NextLevel.LevelProperties(0).Name & """)," & """""" & "|"
-        lmn = lmn & ")" & "|"
-        lmn = lmn & "|"
-        lmn = lmn & "'" & "|"
-        lmn = lmn & "SELECT" & "|"
-        lmn = lmn & "{" & "|"
-        lmn = lmn & lHlpStr
-        lmn = lmn & "}" & "|"
-        lmn = lmn & "ON AXIS(0)" & "|"
-        lmn = lmn & "," & "|"
-        lmn = lmn & "AddCalculatedMembers|(|"
-        lmn = lmn & "{" & "|"
-        lmn = lmn & UniqueName & ".CHILDREN" & "|"
-        lmn = lmn & "}" & "|"
-        lmn = lmn & ")|"
+        lMdxCommand = lMdxCommand & Heirarchy.UniqueName & ".CurrentMember.Level.Name=" & """" & ParentLevel.NextLevel.Name & """,|"
+        lMdxCommand = lMdxCommand & Heirarchy.UniqueName & ".CurrentMember.Properties(" & """" & ParentLevel.NextLevel.LevelProperties(0).Name & """)," & """""" & "|"
+        lMdxCommand = lMdxCommand & ")" & "|"
+        lMdxCommand = lMdxCommand & "|"
+        lMdxCommand = lMdxCommand & "'" & "|"
+        lMdxCommand = lMdxCommand & "SELECT" & "|"
+        lMdxCommand = lMdxCommand & "{" & "|"
+        lMdxCommand = lMdxCommand & lHlpStr
+        lMdxCommand = lMdxCommand & "}" & "|"
+        lMdxCommand = lMdxCommand & "ON AXIS(0)" & "|"
+        lMdxCommand = lMdxCommand & "," & "|"
+        lMdxCommand = lMdxCommand & "AddCalculatedMembers|(|"
+        lMdxCommand = lMdxCommand & "{" & "|"
+        lMdxCommand = lMdxCommand & UniqueName & ".CHILDREN" & "|"
+        lMdxCommand = lMdxCommand & "}" & "|"
+        lMdxCommand = lMdxCommand & ")|"
         ' The property list is prefixed with the next level's unique name. Example: level
         ' [Product].[Category] with Color and Size gives
         ' "[Product].[Category].[Color],|[Product].[Category].[Size]".
-        lmn = lmn & "DIMENSION PROPERTIES" & "|"
+        lMdxCommand = lMdxCommand & "DIMENSION PROPERTIES" & "|"
         Dim lCalculatedProperties As String
         lCalculatedProperties = ""
         If ParentLevel.NextLevel IsNot Nothing Then
-            For JJJ = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
+            For PropertyIndex = 0 To ParentLevel.NextLevel.LevelProperties.Count - 1
                 If lCalculatedProperties = "" Then
-                    lCalculatedProperties = lCalculatedProperties & ParentLevel.NextLevel.UniqueName & "." & "[" & ParentLevel.NextLevel.LevelProperties(JJJ).Name & "]"
+                    lCalculatedProperties = lCalculatedProperties & ParentLevel.NextLevel.UniqueName & "." & "[" & ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name & "]"
                 Else
-                    lCalculatedProperties = lCalculatedProperties & "," & "|" & ParentLevel.NextLevel.UniqueName & "." & "[" & ParentLevel.NextLevel.LevelProperties(JJJ).Name & "]"
+                    lCalculatedProperties = lCalculatedProperties & "," & "|" & ParentLevel.NextLevel.UniqueName & "." & "[" & ParentLevel.NextLevel.LevelProperties(PropertyIndex).Name & "]"
                 End If
             Next
         End If
-        lmn = lmn & lCalculatedProperties & "|"
-        lmn = lmn & "ON AXIS(1)" & "|"
-        lmn = lmn & "FROM" & "|"
-        lmn = lmn & "[" & Cube.Name & "]"
-        lmn = CommonRoutines.OptimizeMdxCommand(lmn)
+        lMdxCommand = lMdxCommand & lCalculatedProperties & "|"
+        lMdxCommand = lMdxCommand & "ON AXIS(1)" & "|"
+        lMdxCommand = lMdxCommand & "FROM" & "|"
+        lMdxCommand = lMdxCommand & "[" & Cube.Name & "]"
+        lMdxCommand = CommonRoutines.OptimizeMdxCommand(lMdxCommand)
         Dim lCellSet As Microsoft.AnalysisServices.AdomdClient.CellSet
         Dim lErrorInfo As VirtualErrorInfoBase
         Dim lMember As Member
@@ -1898,7 +1898,7 @@ exitForm:
         Dim lPosition As Microsoft.AnalysisServices.AdomdClient.Position
         Try
             lErrorInfo = Nothing
-            lCellSet = Cube.ExecuteCellSet(lmn, lErrorInfo)
+            lCellSet = Cube.ExecuteCellSet(lMdxCommand, lErrorInfo)
             If lCellSet IsNot Nothing Then
                 If lCellSet IsNot Nothing AndAlso lCellSet.Axes(1) IsNot Nothing AndAlso lCellSet.Axes(1).Positions.Count > 0 Then
 

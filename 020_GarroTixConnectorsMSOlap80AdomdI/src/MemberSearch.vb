@@ -65,8 +65,8 @@ Public Class MemberSearch
 
         End Try
 
-        Dim SearchThirtyHeadedMonster As String = ""
-        Dim SearchThirtyHeadedMonsterTrailer As String = ""
+        Dim LcaseOpen As String = ""
+        Dim LcaseClose As String = ""
         Dim FinalResult As Members
 
         ' When the match is not case sensitive, both sides of a text comparison are wrapped in MDX
@@ -75,9 +75,9 @@ Public Class MemberSearch
         ' stay empty and the plain comparison is written.
         If (Not MAtchCase) Then
             ' This opens the Lcase call.
-            SearchThirtyHeadedMonster = "Lcase (" & vbCrLf
-            ' This closes the Lcase call opened by SearchThirtyHeadedMonster.
-            SearchThirtyHeadedMonsterTrailer = vbCrLf & ")" & vbCrLf
+            LcaseOpen = "Lcase (" & vbCrLf
+            ' This closes the Lcase call opened by LcaseOpen.
+            LcaseClose = vbCrLf & ")" & vbCrLf
         End If
 
 
@@ -194,15 +194,15 @@ Public Class MemberSearch
                     Select Case SearchConditions(i).ConditionType
                         Case SearchConditionTypeEnum.Equals
                             If Not isMultiple Then
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= StartMember.Heirarchy.UniqueName
                                 ' PropertyName is written as an unquoted MDX member function, so
                                 ' it must be valid MDX text as given, for example Name or Caption.
-                                SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & "=" & SearchThirtyHeadedMonster
+                                SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & "=" & LcaseOpen
                                 ' The value goes into a double-quoted MDX string literal, and
                                 ' EscapeMdxString doubles any quote inside it. Example: ab"c is
                                 ' written as "ab""c".
-                                SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """" & SearchThirtyHeadedMonsterTrailer
+                                SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """" & LcaseClose
                             Else
                                 ' The multi-value form is one parenthesised group of equality
                                 ' tests joined by OR. Example: "A||B" gives (x = "a" OR x = "b")
@@ -212,16 +212,16 @@ Public Class MemberSearch
                                     ' The first item is written without a leading OR. Every later
                                     ' item starts with " OR ".
                                     If (I3 = 0) Then
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
-                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf & SearchThirtyHeadedMonster
-                                        SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & SearchThirtyHeadedMonsterTrailer & vbCrLf
+                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & "=" & vbCrLf & LcaseOpen
+                                        SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & LcaseClose & vbCrLf
                                     Else
                                         SearchMdx &= " OR " & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
-                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf & SearchThirtyHeadedMonster
-                                        SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & SearchThirtyHeadedMonsterTrailer
+                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & "=" & vbCrLf & LcaseOpen
+                                        SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & LcaseClose
                                     End If
                                 Next
                                 SearchMdx &= ")" & vbCrLf
@@ -229,7 +229,7 @@ Public Class MemberSearch
 
                         Case SearchConditionTypeEnum.BeginsWith
                             If Not isMultiple Then
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= "Left" & vbCrLf
                                 SearchMdx &= "(" & vbCrLf
                                 SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -240,15 +240,15 @@ Public Class MemberSearch
                                 ' has length 3. Len of Nothing is 0.
                                 SearchMdx &= Len(SearchConditions(i).SearchValue).ToString & vbCrLf
                                 SearchMdx &= ")" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseClose & "=" & vbCrLf
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                SearchMdx &= LcaseClose
                             Else
                                 SearchMdx &= "(" & vbCrLf
                                 For I3 = 0 To LenSearchItemsForMultiSearch - 1
                                     If (I3 = 0) Then
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= "Left" & vbCrLf
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
@@ -257,23 +257,23 @@ Public Class MemberSearch
                                         ' Left(name, 3) and Left(name, 2).
                                         SearchMdx &= Len(aSearchItem(I3)).ToString & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseClose & "=" & vbCrLf
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & vbCrLf
+                                        SearchMdx &= LcaseClose & vbCrLf
                                     Else
                                         SearchMdx &= " OR " & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= "Left" & vbCrLf
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
                                         SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & ", " & vbCrLf
                                         SearchMdx &= Len(aSearchItem(I3)).ToString & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseClose & "=" & vbCrLf
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                        SearchMdx &= LcaseClose
                                     End If
                                 Next
                                 SearchMdx &= ")" & vbCrLf
@@ -283,45 +283,45 @@ Public Class MemberSearch
                         ' Right(name, 4) = "burg".
                         Case SearchConditionTypeEnum.EndsWith
                             If Not isMultiple Then
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= "Right" & vbCrLf
                                 SearchMdx &= "(" & vbCrLf
                                 SearchMdx &= StartMember.Heirarchy.UniqueName
                                 SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & ", " & vbCrLf
                                 SearchMdx &= Len(SearchConditions(i).SearchValue).ToString & vbCrLf
                                 SearchMdx &= ")" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseClose & "=" & vbCrLf
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                SearchMdx &= LcaseClose
                             Else
                                 SearchMdx &= "(" & vbCrLf
                                 For I3 = 0 To LenSearchItemsForMultiSearch - 1
                                     If (I3 = 0) Then
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= "Right" & vbCrLf
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
                                         SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & ", " & vbCrLf
                                         SearchMdx &= Len(aSearchItem(I3)).ToString & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseClose & "=" & vbCrLf
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & vbCrLf
+                                        SearchMdx &= LcaseClose & vbCrLf
                                     Else
                                         SearchMdx &= " OR " & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= "Right" & vbCrLf
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
                                         SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & ", " & vbCrLf
                                         SearchMdx &= Len(aSearchItem(I3)).ToString & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer & "=" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseClose & "=" & vbCrLf
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                        SearchMdx &= LcaseClose
                                     End If
                                 Next
                                 SearchMdx &= ")" & vbCrLf
@@ -332,11 +332,11 @@ Public Class MemberSearch
                                 ' InStr returns the 1-based position of the value and 0 when it is
                                 ' not found, so "> 0" means "contains".
                                 SearchMdx &= "InStr" & vbCrLf & "(" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonster
+                                SearchMdx &= LcaseOpen
                                 SearchMdx &= StartMember.Heirarchy.UniqueName
-                                SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & ", " & vbCrLf & SearchThirtyHeadedMonster
+                                SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & ", " & vbCrLf & LcaseOpen
                                 SearchMdx &= """" & EscapeMdxString(SearchConditions(i).SearchValue) & """" & vbCrLf
-                                SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                SearchMdx &= LcaseClose
                                 SearchMdx &= ")" & vbCrLf
                                 SearchMdx &= "> 0" & vbCrLf
                             Else
@@ -347,11 +347,11 @@ Public Class MemberSearch
                                         ' to its own InStr before the OR.
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= "InStr" & vbCrLf & "(" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
-                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & ", " & vbCrLf & SearchThirtyHeadedMonster
+                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & ", " & vbCrLf & LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                        SearchMdx &= LcaseClose
                                         SearchMdx &= ")" & vbCrLf
                                         SearchMdx &= "> 0" & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
@@ -359,11 +359,11 @@ Public Class MemberSearch
                                         SearchMdx &= " OR " & vbCrLf
                                         SearchMdx &= "(" & vbCrLf
                                         SearchMdx &= "InStr" & vbCrLf & "(" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonster
+                                        SearchMdx &= LcaseOpen
                                         SearchMdx &= StartMember.Heirarchy.UniqueName
-                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & SearchThirtyHeadedMonsterTrailer & ", " & vbCrLf & SearchThirtyHeadedMonster
+                                        SearchMdx &= ".CurrentMember." & SearchConditions(i).PropertyName & LcaseClose & ", " & vbCrLf & LcaseOpen
                                         SearchMdx &= """" & EscapeMdxString(aSearchItem(I3)) & """" & vbCrLf
-                                        SearchMdx &= SearchThirtyHeadedMonsterTrailer
+                                        SearchMdx &= LcaseClose
                                         SearchMdx &= ")" & vbCrLf
                                         SearchMdx &= "> 0" & vbCrLf
                                         SearchMdx &= ")" & vbCrLf
