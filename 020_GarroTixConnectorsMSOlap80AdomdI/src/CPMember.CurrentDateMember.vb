@@ -289,11 +289,11 @@ Partial Public Class CPMember
     End Function
 
     ''' <summary>
-    ''' Same kind of expression as DajYMD, built from Me.MojPomak and the format Pero. The member is
+    ''' Same kind of expression as DajYMD, built from Me.MojPomak and the format DateFormat. The member is
     ''' anchored at a level derived from the parent member's path, and half-year tokens are
     ''' supported on the offset path. Returns "" when the parent's level cannot be read.
     ''' </summary>
-    Private Function DajYMD_1(ByVal Pero As String) As String
+    Private Function DajYMD_1(ByVal DateFormat As String) As String
 
         Dim s1 As String
 
@@ -333,7 +333,7 @@ Partial Public Class CPMember
         Dim ZemiByUser As Boolean
         Dim blnSearch As Boolean
 
-        Datum = Pero
+        Datum = DateFormat
         THISCubeP = Me.Parent.Cube.FromUniqueNameParent(Me.Parent.UniqueName)
         Try
             strLevelUniqueNameParent = THISCubeP.LevelUniqueName
