@@ -53,7 +53,7 @@ Partial Public Class Level
         mvarSubType = LevelTypeEnum.All
         mvarNumber = -1
         ' By default, levels with more than 1000 members raise the alert before loading.
-        mvarMemberAlertLimit = 1000
+        mvarMemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
         mvarAdomdLevel = Nothing
         mvarAttributeHeirarchy = Nothing
         mvarAttributeHeirarchyName = ""
@@ -93,7 +93,7 @@ Partial Public Class Level
         mvarLevelType = Microsoft.AnalysisServices.AdomdClient.LevelTypeEnum.All
         mvarSubType = LevelTypeEnum.All
         mvarNumber = MyHeirarchy.Number
-        mvarMemberAlertLimit = 1000
+        mvarMemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
         mvarAttributeHeirarchy = MyHeirarchy.AttributeHeirarchy
         mvarAttributeHeirarchyName = MyHeirarchy.AttributeHeirarchyName
         mvarIsVisble = True
@@ -122,7 +122,7 @@ Partial Public Class Level
         ReturnItem.LevelType = Microsoft.AnalysisServices.AdomdClient.LevelTypeEnum.All
         ReturnItem.SubType = LevelTypeEnum.All
         ReturnItem.Number = MyHeirarchy.Number
-        ReturnItem.MemberAlertLimit = 1000
+        ReturnItem.MemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
         ReturnItem.AttributeHeirarchyName = MyHeirarchy.AttributeHeirarchyName
         ReturnItem.IsVisble = True
         Call initializeLevels()
@@ -818,7 +818,7 @@ Partial Public Class Level
             If Value >= 0 Then
                 mvarMemberAlertLimit = Value
             Else
-                mvarMemberAlertLimit = 1000
+                mvarMemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
             End If
         End Set
     End Property

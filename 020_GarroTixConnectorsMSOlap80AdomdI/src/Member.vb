@@ -34,7 +34,7 @@ Public Class Member
     Public Sub New(ByRef MyLevel As Level)
         MyBase.New(MyLevel)
         mvarLevel = MyLevel
-        mvarMemberAlertLimit = 1000
+        mvarMemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
         mvarChildren = New Members(Level, Me)
         mvarMemberProperties = New MemberProperties(Me)
         mvarCustomMemberProperties = New MemberProperties(Me)
@@ -848,7 +848,7 @@ Public Class Member
             ' A negative value falls back to 1000, the constructor default. Zero is kept, so any
             ' member with at least one child raises the alert.
             If Value < 0 Then
-                mvarMemberAlertLimit = 1000
+                mvarMemberAlertLimit = Globals.DEFAULT_MEMBER_ALERT
             Else
                 mvarMemberAlertLimit = Value
             End If

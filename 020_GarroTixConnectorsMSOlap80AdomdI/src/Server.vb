@@ -978,7 +978,7 @@ Public Class Server
         Dim s As String
 
         myConnProp = Session.ConnectStringBuilder.ParseConnectionString(Me.ConnectionString)
-        mvarTreshold = 100
+        mvarTreshold = Globals.DEFAULT_LARGE_LEVEL_TRESHOLD
         hs = New Hashtable(5)
 
         ' The key match ignores case but needs the exact spelling "Large Level Treshold". For
