@@ -328,7 +328,7 @@ Public Class ParserNonEmptyCrossJoin
                     If MyParserObject.ServerObject Is Nothing = False Then
                         If MyParserObject.ServerObject.GetType Is GetType(Server.RangeMember) = True Then
                             Dim MyRangeMember As Server.RangeMember = CType(MyParserObject.ServerObject, Server.RangeMember)
-                            If CType(MyRangeMember.CPParallelPeriods.Count(), Integer) > 0 Then
+                            If MyRangeMember.CPParallelPeriods.Count() > 0 Then
                                 Dim MyClonedCPParallelPeriods As Server.CPParallelPeriods
                                 ' The periods are cloned before MDX is generated and put back
                                 ' afterwards if the count is unchanged. This keeps the
@@ -343,7 +343,7 @@ Public Class ParserNonEmptyCrossJoin
                                     MyMemberUniqueName = MyRangeMember.PPAggregateName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
-                                If CType(MyRangeMember.CPParallelPeriods.Count(), Integer) = CType(MyClonedCPParallelPeriods.Count(), Integer) Then
+                                If MyRangeMember.CPParallelPeriods.Count() = MyClonedCPParallelPeriods.Count() Then
                                     MyRangeMember.CPParallelPeriods = MyClonedCPParallelPeriods
                                 End If
 
@@ -373,7 +373,7 @@ Public Class ParserNonEmptyCrossJoin
                             ' uses the combined GetMdx. Parallel periods alone follow the
                             ' range member path, and periods-to-date alone use
                             ' GetPeriodsToDateMdx.
-                            If CType(MyRangeMember.CPParallelPeriods.Count(), Integer) > 0 AndAlso CType(MyRangeMember.CPPeriodsToDates.Count(), Integer) > 0 Then
+                            If MyRangeMember.CPParallelPeriods.Count() > 0 AndAlso MyRangeMember.CPPeriodsToDates.Count() > 0 Then
                                 Dim MyClonedCPParallelPeriods As Server.CPParallelPeriods
                                 MyClonedCPParallelPeriods = MyRangeMember.CPParallelPeriods.Clone
 
@@ -383,11 +383,11 @@ Public Class ParserNonEmptyCrossJoin
                                     MyMemberUniqueName = MyRangeMember.PPAggregateUniqueName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
-                                If CType(MyRangeMember.CPParallelPeriods.Count(), Integer) = CType(MyClonedCPParallelPeriods.Count(), Integer) Then
+                                If MyRangeMember.CPParallelPeriods.Count() = MyClonedCPParallelPeriods.Count() Then
                                     MyRangeMember.CPParallelPeriods = MyClonedCPParallelPeriods
                                 End If
 
-                            ElseIf CType(MyRangeMember.CPParallelPeriods.Count(), Integer) > 0 Then
+                            ElseIf MyRangeMember.CPParallelPeriods.Count() > 0 Then
                                 Dim MyClonedCPParallelPeriods As Server.CPParallelPeriods
                                 MyClonedCPParallelPeriods = MyRangeMember.CPParallelPeriods.Clone
 
@@ -396,12 +396,12 @@ Public Class ParserNonEmptyCrossJoin
                                     MyMemberUniqueName = MyRangeMember.PPAggregateName1(True)
                                     WithMemberExpression = MyRangeMember.PPWithMemberExpression1
                                 End If
-                                If CType(MyRangeMember.CPParallelPeriods.Count(), Integer) = CType(MyClonedCPParallelPeriods.Count(), Integer) Then
+                                If MyRangeMember.CPParallelPeriods.Count() = MyClonedCPParallelPeriods.Count() Then
                                     MyRangeMember.CPParallelPeriods = MyClonedCPParallelPeriods
                                 End If
 
                             Else
-                                If CType(MyRangeMember.CPPeriodsToDates.Count(), Integer) > 0 Then
+                                If MyRangeMember.CPPeriodsToDates.Count() > 0 Then
                                     MyMemberUniqueName = MyRangeMember.GetPeriodsToDateMdx(False)
                                 End If
 

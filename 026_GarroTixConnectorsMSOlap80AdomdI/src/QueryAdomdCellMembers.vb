@@ -80,7 +80,7 @@ Public Class QueryAdomdCellMembers : Inherits BaseCollectionObject
             Dim mvarRows As String
             Dim mvarCols As String
 
-            If CStr(mvarShortTooltip) = "" Then
+            If mvarShortTooltip = "" Then
                 If Count > 0 Then
                     mvarRows = ""
                     mvarCols = ""

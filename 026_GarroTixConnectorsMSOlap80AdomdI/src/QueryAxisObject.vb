@@ -129,7 +129,7 @@ Public Class QueryAxisObject
 			mvarSplit = mvarAxisDimensionPropertiesClause.Split(","c)
 			If mvarSplit Is Nothing Then Return aReturn
 			If mvarSplit.Length <= 0 Then Return aReturn
-			For myI = CInt(mvarSplit.GetLowerBound(0)) To CInt(mvarSplit.GetUpperBound(0)) Step 1
+			For myI = mvarSplit.GetLowerBound(0) To mvarSplit.GetUpperBound(0) Step 1
 				' The empty check runs before Trim, so a piece of only spaces is added as an empty
 				' string. "[A].[K], [B].[L]" yields "[A].[K]" and "[B].[L]".
 				If mvarSplit(myI) <> "" Then

@@ -1155,7 +1155,7 @@ Public Class Standard
         On Error Resume Next
         ' Round sends halves to even. RoundTo(17, 5) gives 3.4, rounded to 3, so 15. RoundTo(12.5,
         ' 5) gives 2.5, rounded to 2, so 10.
-        RoundTo = CDbl((Round(dblNumber / dblRoundTo)) * dblRoundTo)
+        RoundTo = (Round(dblNumber / dblRoundTo)) * dblRoundTo
 
     End Function
 

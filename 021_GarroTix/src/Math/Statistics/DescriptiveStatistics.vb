@@ -357,7 +357,7 @@ Namespace Math.Statistics
             VarianceError = SquareSumError / DegreesOfFreedomError
 
             ' Multiply by the number of replicates
-            SquareSumTreatment = CType(SquareSumTreatment * NumberOfRows, Double)
+            SquareSumTreatment = SquareSumTreatment * NumberOfRows
             ' With 2 rows and 3 columns, error DF is 3 * (2 - 1) = 3, treatment DF is 2 and total
             ' DF is 5. Error plus treatment always equals total.
             DegreesOfFreedomTreatment = NumberOfColumns - 1
@@ -367,7 +367,7 @@ Namespace Math.Statistics
             DegreesOfFreedomTotal = NumberOfRows * NumberOfColumns - 1
 
             ' Calculate Total Variance
-            VarianceTotal = CType(SquareSumTotal / (DegreesOfFreedomTotal), Double)
+            VarianceTotal = SquareSumTotal / (DegreesOfFreedomTotal)
 
             ' Retrieve Fisher F-Test Value
             Fisher = VarianceTreatment / VarianceError
@@ -1206,7 +1206,7 @@ Namespace Math.Statistics
             End If
 
             ' StdDev / √n: StdDev 2 over 16 values gives 0.5.
-            mvarStandardMedianError = CType(StdDev / System.Math.Sqrt(mvarCount), Double)
+            mvarStandardMedianError = StdDev / System.Math.Sqrt(mvarCount)
 
         End Sub
 
@@ -1285,7 +1285,7 @@ Namespace Math.Statistics
 
 
             ' Set variables for the data ranges.
-            interval = CType((mvarMaximum - mvarMinimum) / RangeCount, Double)
+            interval = (mvarMaximum - mvarMinimum) / RangeCount
             dmin = mvarMinimum
             dmax = mvarMinimum + interval
 
@@ -1327,7 +1327,7 @@ Namespace Math.Statistics
 
             ' Initialize variables.
             Max = mvarMaximum
-            MyInterval = CType((mvarMaximum - mvarMinimum) / RangeCount, Double)
+            MyInterval = (mvarMaximum - mvarMinimum) / RangeCount
             DMin = mvarMinimum
             DMax = mvarMinimum + MyInterval
 
@@ -1404,7 +1404,7 @@ Namespace Math.Statistics
             sttR = MyStartColor.R And 255
             sttG = MyStartColor.G
             sttB = MyStartColor.B
-            endR = CType(MyEndColor.R And 255, Integer)
+            endR = MyEndColor.R And 255
             endG = MyEndColor.G
             endB = MyEndColor.B
 
