@@ -1079,9 +1079,7 @@ Public Class ParserNonEmptyCrossJoin
     End Function
 
     Public Overridable Function GetMdxCommand(ByVal MyMdxCommand As String, ByRef MyParserFilterMembers As ParserMemberProperties) As String
-        Dim MyCommand As String = ""
-
-        Return MyCommand
+        Return ""
     End Function
 
 #End Region

@@ -132,18 +132,12 @@ Public Class QueryMDXParser
     End Property
 
     Public Function DoubleSquareBrackets_Remove(ByVal s As String) As String
-        Dim strDestination As String = s
-        strDestination = s.Replace("]]", ReplaceDoubleBracketsString)
-
-        Return strDestination
+        Return s.Replace("]]", ReplaceDoubleBracketsString)
     End Function
 
 
     Public Function DoubleSquareBrackets_BringBack(ByVal s As String) As String
-        Dim strDestination As String = s
-        strDestination = s.Replace(ReplaceDoubleBracketsString, "]]")
-
-        Return strDestination
+        Return s.Replace(ReplaceDoubleBracketsString, "]]")
     End Function
 
 

@@ -807,11 +807,7 @@ Partial Public Class QueryResult : Inherits BaseObject : Implements IDisposable,
     ''' be Nothing.
     ''' </summary>
     Public Function DoubleSquareBrackets_Remove(ByVal s As String) As String
-        Dim sHelper As String = s
-
-        sHelper = s.Replace("]]", ReplaceDoubleBracketsString)
-
-        Return sHelper
+        Return s.Replace("]]", ReplaceDoubleBracketsString)
     End Function
 
     ''' <summary>
@@ -819,10 +815,6 @@ Partial Public Class QueryResult : Inherits BaseObject : Implements IDisposable,
     ''' argument must not be Nothing.
     ''' </summary>
     Public Function DoubleSquareBrackets_BringBack(ByVal s As String) As String
-        Dim sHelper As String = s
-
-        sHelper = s.Replace(ReplaceDoubleBracketsString, "]]")
-
-        Return sHelper
+        Return s.Replace(ReplaceDoubleBracketsString, "]]")
     End Function
 End Class

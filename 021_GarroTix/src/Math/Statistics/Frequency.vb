@@ -166,8 +166,7 @@ Public Class Frequency
                             , Optional ByVal DistributionType As Distribution.DistributionTypeEnum = Distribution.DistributionTypeEnum.Normal _
                             , Optional ByVal Parameters() As Double = Nothing) As Double
         Get
-            Dim aError As Double = DataValue - Me.DataFromDistribution(DataValue, DistributionType, Parameters)
-            Return aError
+            Return DataValue - Me.DataFromDistribution(DataValue, DistributionType, Parameters)
         End Get
     End Property
 
@@ -486,8 +485,7 @@ Public Class Frequency
             Dim aFrequency As Double = Me.Frequency(DataValue)
             ' FrequencyIndex returns Integer, so this call resolves to the Index overload of
             ' FrequencyFromDistribution, not the DataValue one.
-            Dim aError As Double = aFrequency - Me.FrequencyFromDistribution(Me.FrequencyIndex(DataValue), DistributionType, Parameters)
-            Return aError
+            Return aFrequency - Me.FrequencyFromDistribution(Me.FrequencyIndex(DataValue), DistributionType, Parameters)
 
         End Get
     End Property
@@ -613,8 +611,7 @@ Public Class Frequency
             ' count, and Y counts bins with the same count, the bin itself included. Example:
             ' counts {2, 5, 5, 9} and a count of 5 give X = 1, Y = 2 and (1 + 1) / 4 * 100 = 50. Y
             ' / 2 is floating division, so an odd number of ties keeps its half.
-            Dim aVal As Double = (X + Y / 2) / Me.FrequencyMemberCount * 100
-            Return aVal
+            Return (X + Y / 2) / Me.FrequencyMemberCount * 100
         End Get
     End Property
 
@@ -633,8 +630,7 @@ Public Class Frequency
                     Y += 1
                 End If
             Next I
-            Dim aVal As Double = (X + Y / 2) / Me.FrequencyMemberCount * 100
-            Return aVal
+            Return (X + Y / 2) / Me.FrequencyMemberCount * 100
         End Get
     End Property
 
@@ -652,8 +648,7 @@ Public Class Frequency
                     Y += 1
                 End If
             Next I
-            Dim aVal As Double = (X + Y / 2) / Me.FrequencyMemberCount * 100
-            Return aVal
+            Return (X + Y / 2) / Me.FrequencyMemberCount * 100
         End Get
     End Property
 
@@ -672,8 +667,7 @@ Public Class Frequency
                     Y += 1
                 End If
             Next I
-            Dim aVal As Double = (X + Y / 2) / Me.FrequencyMemberCount * 100
-            Return aVal
+            Return (X + Y / 2) / Me.FrequencyMemberCount * 100
 
         End Get
     End Property
