@@ -423,10 +423,10 @@ Partial Public Class ParserDesigner
                 i += 1
             Next
             ' Within one property, conditions are joined by each condition's own connector, and
-            ' ParserNone adds nothing. Between properties, the groups are joined with AND. bln
+            ' ParserNone adds nothing. Between properties, the groups are joined with AND. AnyGroupWritten
             ' records whether any group has been written yet.
             mvarMemberPropertyFilterClause = ""
-            Dim bln As Boolean
+            Dim AnyGroupWritten As Boolean
             For Each serverMemberObjectProperty In mvarParserMemberProperties
                 strMemberPropertyFilterClause = ""
                 If Not serverMemberObjectProperty.FilterConditions Is Nothing Then
@@ -472,12 +472,12 @@ Partial Public Class ParserDesigner
                             ' doubled. For example, ab"c becomes "ab""c".
                             strMemberPropertyFilterClause &= " """ & Replace(filterCondition.FilterExpression, """", """""") & """"
                         Next
-                        If Not bln Then
+                        If Not AnyGroupWritten Then
                             mvarMemberPropertyFilterClause &= strMemberPropertyFilterClause
                         Else
                             mvarMemberPropertyFilterClause &= " AND " & strMemberPropertyFilterClause
                         End If
-                        bln = True
+                        AnyGroupWritten = True
                     End If
                 End If
             Next

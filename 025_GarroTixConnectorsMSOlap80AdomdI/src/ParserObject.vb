@@ -574,13 +574,13 @@ Public Class ParserObject
         If MyMeasureGroup.Measures Is Nothing Then Exit Sub
         If MyMeasureGroup.Measures.Count <= 0 Then Exit Sub
 
-        Dim Mes As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
-        Dim PO As ParserObject
-        ' Mes is typed as Measure, so the typed Measure constructor runs, not the late-bound
+        Dim MyMeasure As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Measure
+        Dim MyParserObject As ParserObject
+        ' MyMeasure is typed as Measure, so the typed Measure constructor runs, not the late-bound
         ' Object overload. Invalid children are skipped, the same filter Clone applies.
-        For Each Mes In MyMeasureGroup.Measures
-            PO = New ParserObject(Mes)
-            If PO.IsValidObject Then mvarParserObjects.Add(PO)
+        For Each MyMeasure In MyMeasureGroup.Measures
+            MyParserObject = New ParserObject(MyMeasure)
+            If MyParserObject.IsValidObject Then mvarParserObjects.Add(MyParserObject)
         Next
     End Sub
     ''' <summary>

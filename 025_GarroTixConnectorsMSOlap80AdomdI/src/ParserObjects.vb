@@ -140,23 +140,23 @@ Public Class ParserObjects
                             ' The measure hierarchy match is a case-insensitive substring test on
                             ' the combined tuple hierarchy name, not an exact comparison.
                             If cpMemberItem.TupleHierarchiesUN.ToLower.Contains(measureHUName.ToLower) Then
-                                Dim ttl As Boolean = False
-                                ' ttl is set only while the list is being scanned. If the exact
-                                ' TupleHierarchiesUN is already listed, ttl stays False and the
+                                Dim HierarchyListed As Boolean = False
+                                ' HierarchyListed is set only while the list is being scanned. If the exact
+                                ' TupleHierarchiesUN is already listed, HierarchyListed stays False and the
                                 ' measure members below are still collected.
                                 If Not mvarHierarchyTuplesList.Contains(cpMemberItem.TupleHierarchiesUN) Then
-                                    ttl = False
-                                    For Each _ttl As String In mvarHierarchyTuplesList
-                                        If _ttl.ToLower = cpMemberItem.Heirarchy.UniqueName.ToLower Then
-                                            ttl = True
+                                    HierarchyListed = False
+                                    For Each ListedHierarchy As String In mvarHierarchyTuplesList
+                                        If ListedHierarchy.ToLower = cpMemberItem.Heirarchy.UniqueName.ToLower Then
+                                            HierarchyListed = True
                                             Exit For
                                         End If
                                     Next
-                                    If Not ttl Then mvarHierarchyTuplesList.Add(cpMemberItem.TupleHierarchiesUN)
+                                    If Not HierarchyListed Then mvarHierarchyTuplesList.Add(cpMemberItem.TupleHierarchiesUN)
                                 End If
 
                                 tmpIndex = 0
-                                If Not ttl Then
+                                If Not HierarchyListed Then
                                     ' TupleHierarchiesStrings and TupleMembersStrings are parallel
                                     ' by position. With hierarchies ("[Date]", "[Measures]") and
                                     ' members ("[Date].[Y1]", "[Measures].[Sales]"), only

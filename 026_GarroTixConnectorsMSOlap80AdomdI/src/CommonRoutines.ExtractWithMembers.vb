@@ -292,7 +292,7 @@ Partial Public Class CommonRoutines
 
         Dim V() As String
 
-        Dim Qspl() As String
+        Dim WithKeywords() As String
 
         Dim MyWithMemberStr As String = ""
 
@@ -330,18 +330,18 @@ Partial Public Class CommonRoutines
             MyWithMemberStr = OptimizeMdxCommand(MyWithMemberStr)
 
             '
-            ' Set Qspl When I Should Search With Member Section De La Query and Initialize It
+            ' Set WithKeywords When I Should Search With Member Section De La Query and Initialize It
             '
-            Qspl = New String(3) {}
-            Qspl.SetValue("SET", 0)
-            Qspl.SetValue("MEMBER", 1)
-            Qspl.SetValue("CACHE", 2)
-            Qspl.SetValue("CELL CALCULATION", 3)
+            WithKeywords = New String(3) {}
+            WithKeywords.SetValue("SET", 0)
+            WithKeywords.SetValue("MEMBER", 1)
+            WithKeywords.SetValue("CACHE", 2)
+            WithKeywords.SetValue("CELL CALCULATION", 3)
 
             '
-            ' Split Between MyWithMemberS, Qspl
+            ' Split Between MyWithMemberS, WithKeywords
             '
-            V = SplitStringByTokens(MyWithMemberStr, Qspl)
+            V = SplitStringByTokens(MyWithMemberStr, WithKeywords)
 
             If V IsNot Nothing Then
 

@@ -138,7 +138,7 @@ Partial Public Class CommonRoutines
     ''' </summary>
     Public Shared Sub BubbleSort2DimensionalArray(ByVal MyArrayToSort As System.Array, Optional ByVal MySortOnFirstIndex As Boolean = True, Optional ByVal MyLastElement As Integer = -1, Optional ByVal MySortDescending As Boolean = False)
 
-        Dim Tad As Integer
+        Dim RowIndex As Integer
         Dim Temp As Object = Nothing
         Dim Temp2 As Object = Nothing
         Dim SwapBound As Integer
@@ -158,20 +158,20 @@ Partial Public Class CommonRoutines
                 ' pass stops there. A pass without any swap ends the sort.
                 UboundEqual = SwapBound - 1
                 SwapBound = 0
-                For Tad = LBound(MyArrayToSort, 1) To UboundEqual
-                    Temp = MyArrayToSort.GetValue(Tad, 1)
-                    Temp2 = MyArrayToSort.GetValue(Tad, 2)
+                For RowIndex = LBound(MyArrayToSort, 1) To UboundEqual
+                    Temp = MyArrayToSort.GetValue(RowIndex, 1)
+                    Temp2 = MyArrayToSort.GetValue(RowIndex, 2)
                     ' Xor with MySortDescending inverts the test, so in descending order equal
                     ' values are swapped too. Values must convert with CInt on either column,
                     ' and a failed conversion reaches the caller because this method has no
                     ' handler.
-                    CompareValue = CInt(Temp) > CInt(MyArrayToSort.GetValue(Tad + 1, 1)) Xor MySortDescending
+                    CompareValue = CInt(Temp) > CInt(MyArrayToSort.GetValue(RowIndex + 1, 1)) Xor MySortDescending
                     If CompareValue Then
-                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(Tad + 1, 1), Tad, 1)
-                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(Tad + 1, 2), Tad, 2)
-                        MyArrayToSort.SetValue(Temp, Tad + 1, 1)
-                        MyArrayToSort.SetValue(Temp2, Tad + 1, 2)
-                        SwapBound = Tad
+                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(RowIndex + 1, 1), RowIndex, 1)
+                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(RowIndex + 1, 2), RowIndex, 2)
+                        MyArrayToSort.SetValue(Temp, RowIndex + 1, 1)
+                        MyArrayToSort.SetValue(Temp2, RowIndex + 1, 2)
+                        SwapBound = RowIndex
                     End If
                 Next
             Loop While SwapBound > 0
@@ -181,17 +181,17 @@ Partial Public Class CommonRoutines
             Do
                 UboundEqual = SwapBound - 1
                 SwapBound = 0
-                For Tad = LBound(MyArrayToSort, 1) To UboundEqual
+                For RowIndex = LBound(MyArrayToSort, 1) To UboundEqual
 
-                    Temp = MyArrayToSort.GetValue(Tad, 1)
-                    Temp2 = MyArrayToSort.GetValue(Tad, 2)
-                    CompareValue = CInt(Temp2) > CInt(MyArrayToSort.GetValue(Tad + 1, 2)) Xor MySortDescending
+                    Temp = MyArrayToSort.GetValue(RowIndex, 1)
+                    Temp2 = MyArrayToSort.GetValue(RowIndex, 2)
+                    CompareValue = CInt(Temp2) > CInt(MyArrayToSort.GetValue(RowIndex + 1, 2)) Xor MySortDescending
                     If CompareValue Then
-                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(Tad + 1, 1), Tad, 1)
-                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(Tad + 1, 2), Tad, 2)
-                        MyArrayToSort.SetValue(Temp, Tad + 1, 1)
-                        MyArrayToSort.SetValue(Temp2, Tad + 1, 2)
-                        SwapBound = Tad
+                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(RowIndex + 1, 1), RowIndex, 1)
+                        MyArrayToSort.SetValue(MyArrayToSort.GetValue(RowIndex + 1, 2), RowIndex, 2)
+                        MyArrayToSort.SetValue(Temp, RowIndex + 1, 1)
+                        MyArrayToSort.SetValue(Temp2, RowIndex + 1, 2)
+                        SwapBound = RowIndex
                     End If
                 Next
             Loop While SwapBound > 0
