@@ -235,8 +235,8 @@ Public Class WithMemberExpression
                     'if the argument is an 'as' and there is no an 'as, alias or as alias expression
                     'then create a new as expression
 
-                    If CBool(TypeOf mobjArgument Is KeywordArgumentsExpression And _
-                                mobjArgument.Expression.ToLower = "as") Then
+                    If TypeOf mobjArgument Is KeywordArgumentsExpression And _
+                                mobjArgument.Expression.ToLower = "as" Then
                         ' Each earlier 'as' starts a fresh AsExpression, so only the arguments
                         ' after the last 'as' already held are collected. That 'as' itself
                         ' stays in this expression.
@@ -460,8 +460,8 @@ Public Class WithSetExpression
                     'if the argument is an 'as' and there is no an 'as, alias or as alias expression
                     'then create a new as expression
 
-                    If CBool(TypeOf mobjArgument Is KeywordArgumentsExpression And _
-                                mobjArgument.Expression.ToLower = "as") Then
+                    If TypeOf mobjArgument Is KeywordArgumentsExpression And _
+                                mobjArgument.Expression.ToLower = "as" Then
                         ' Same grouping as in WithMemberExpression: only the arguments after
                         ' the last 'as' already held are collected.
                         mobjAsExpression = New AsExpression(False)
@@ -774,8 +774,8 @@ Public Class WithCellCalculationExpression
                     'if the argument is an 'as' and there is no an 'as, alias or as alias expression
                     'then create a new as expression
 
-                    If CBool(TypeOf mobjArgument Is KeywordArgumentsExpression And _
-                                mobjArgument.Expression.ToLower = "as") Then
+                    If TypeOf mobjArgument Is KeywordArgumentsExpression And _
+                                mobjArgument.Expression.ToLower = "as" Then
                         ' Same grouping as in WithMemberExpression: only the arguments after
                         ' the last 'as' already held are collected.
                         mobjAsExpression = New AsExpression(False)
