@@ -618,7 +618,7 @@ Public Class SuperPanelView
             Next
 
             'Composition of string
-            Dim MyFont As New Font(FontFamilyName, CSng(FontSize), FontStyleEnum, MyGraphicUnit)
+            Dim MyFont As New Font(FontFamilyName, FontSize, FontStyleEnum, MyGraphicUnit)
 
             ' DefinePanelFont stores the font and refreshes mvarTextHeight and the image gaps for
             ' it.
