@@ -147,7 +147,7 @@ Public Class ABCAnalysisMember
         If mvarLevel.IsMeasureLevel = True Then Exit Sub
         Dim MyHit As Boolean = False
         ' Finds this level's index by unique name; after Exit For, MyMemberLevel keeps that index.
-        For MyMemberLevel = 0 To CInt(mvarLevel.Heirarchy.Levels.Count) - 1
+        For MyMemberLevel = 0 To mvarLevel.Heirarchy.Levels.Count - 1
             If mvarLevel.Heirarchy.Levels(MyMemberLevel).UniqueName.Equals(mvarLevel.UniqueName) Then
                 MyHit = True
                 Exit For
@@ -156,8 +156,8 @@ Public Class ABCAnalysisMember
         ' A level not found in its own hierarchy adds nothing.
         If MyHit = False Then Exit Sub
         ' A member on the last level has no descendants, so nothing is added.
-        If MyMemberLevel + 1 <= CInt(mvarLevel.Heirarchy.Levels.Count) - 1 Then
-            For i = MyMemberLevel + 1 To CInt(mvarLevel.Heirarchy.Levels.Count) - 1
+        If MyMemberLevel + 1 <= mvarLevel.Heirarchy.Levels.Count - 1 Then
+            For i = MyMemberLevel + 1 To mvarLevel.Heirarchy.Levels.Count - 1
                 MyDestinationABCAnalysisLevel = New ABCAnalysisDescendantLevel(MyABCAnalysisLevel)
                 MyDestinationABCAnalysisLevel.Level = mvarLevel.Heirarchy.Levels(i)
                 MyABCAnalysisLevel.ABCAnalysisDescendantLevels.Add(MyDestinationABCAnalysisLevel)
