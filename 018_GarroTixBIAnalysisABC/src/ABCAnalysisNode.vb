@@ -655,7 +655,7 @@ Partial Public Class ABCAnalysisNode
         Dim MyForeColor As Color = Me.ForeColor
         Dim MyGradientMode As LinearGradientMode = Me.GradientMode
 
-        Dim MyStrings() As String = CType(MyString.Split(New Char() {";"c}), String())
+        Dim MyStrings() As String = MyString.Split(New Char() {";"c})
         If MyStrings Is Nothing Then
             Return (MyString)
         End If
