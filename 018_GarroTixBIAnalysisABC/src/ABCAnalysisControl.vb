@@ -2862,8 +2862,8 @@ Partial Public Class ABCAnalysisControl
                     MyBooleanResult = True
                     'BackColor1 
                     If MyBooleanResult = MyStringArray(i).Contains("BackColor1:") Then
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace("BackColor1:", ""), String)
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace(";", ""), String)
+                        MyStringArray(i) = MyStringArray(i).Replace("BackColor1:", "")
+                        MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then
                             If MyStringArray(i).ToUpper = "TRANSPARENT" Then
                                 MyBackColor1 = Drawing.Color.Transparent
@@ -2876,8 +2876,8 @@ Partial Public Class ABCAnalysisControl
                         End If
                         'BackColor2
                     ElseIf MyBooleanResult = MyStringArray(i).Contains("BackColor2:") Then
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace("BackColor2:", ""), String)
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace(";", ""), String)
+                        MyStringArray(i) = MyStringArray(i).Replace("BackColor2:", "")
+                        MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then
                             If MyStringArray(i).ToUpper = "TRANSPARENT" Then
                                 MyBackColor2 = Drawing.Color.Transparent
@@ -2887,8 +2887,8 @@ Partial Public Class ABCAnalysisControl
                         End If
                         'Gradient mode
                     ElseIf MyBooleanResult = MyStringArray(i).Contains("GradientMode:") Then
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace("GradientMode:", ""), String)
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace(";", ""), String)
+                        MyStringArray(i) = MyStringArray(i).Replace("GradientMode:", "")
+                        MyStringArray(i) = MyStringArray(i).Replace(";", "")
 
                         If MyStringArray(i) <> "" Then
                             MyTempString = MyStringArray(i).ToUpper
@@ -2906,8 +2906,8 @@ Partial Public Class ABCAnalysisControl
                         End If
                         'SuperNodeSize
                     ElseIf MyBooleanResult = MyStringArray(i).Contains("SuperNodeSize:") Then
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace("SuperNodeSize:", ""), String)
-                        MyStringArray(i) = DirectCast(MyStringArray(i).Replace(";", ""), String)
+                        MyStringArray(i) = MyStringArray(i).Replace("SuperNodeSize:", "")
+                        MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then
                             MyTempString = MyStringArray(i).ToUpper
                             If MyTempString = NodeSizeEnum.Large.ToString.ToUpper Then
