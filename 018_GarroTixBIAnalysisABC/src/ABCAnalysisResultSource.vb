@@ -1118,7 +1118,7 @@ Partial Public Class ABCAnalysisResultSource
 
         Dim _newDrilldownMembers = New ABCAnalysisMembers(ABCAnalysisParameter)
 
-        Select Case CType(mvarMouseNode.NodeType, NodeTypeEnum)
+        Select Case mvarMouseNode.NodeType
             Case NodeTypeEnum.Member
                 If mvarMouseNode.ABCAnalysisLevel.ABCDrilldownMembers Is Nothing Then Exit Select
                 If mvarMouseNode.ABCAnalysisLevel.ABCDrilldownMembers.Count <= 0 Then Exit Select
