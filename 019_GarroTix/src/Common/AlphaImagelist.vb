@@ -12,7 +12,7 @@ Namespace Common
             If MyIcon Is Nothing OrElse MyImageList Is Nothing Then Exit Sub
             Dim sized As Icon = New Icon(MyIcon, MyImageList.ImageSize)
             Using bitmap As Bitmap = sized.ToBitmap()
-                AddFromImage(CType(bitmap, Image), MyImageList)
+                AddFromImage(bitmap, MyImageList)
             End Using
             sized.Dispose()
         End Sub
