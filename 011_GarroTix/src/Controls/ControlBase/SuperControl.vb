@@ -114,8 +114,7 @@ Namespace Controls.ControlBase
         ''' </summary>
         Protected Overrides ReadOnly Property DefaultSize() As Size
             Get
-                Dim NewSize As New Size(200, 100)
-                Return NewSize
+                Return New Size(200, 100)
             End Get
         End Property
 
