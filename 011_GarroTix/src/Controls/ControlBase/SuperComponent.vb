@@ -536,9 +536,7 @@ Namespace Controls.ControlBase
         ''' </summary>
         Protected Overridable ReadOnly Property adjustedCurve() As Integer
             Get
-                Dim l_Value As Integer = 0
-
-                Return l_Value
+                Return 0
             End Get
         End Property
 
