@@ -157,9 +157,7 @@ Namespace Controls.MSOlap80.AdomdControlBase
         ''' the point.
         ''' </summary>
         Protected Overridable Function NodeHitTest(ByVal x As Integer, ByVal y As Integer) As TreeNode
-            Dim myNode As TreeNode
-            myNode = TreeViewControl.GetNodeAt(x, y)
-            Return myNode
+            Return TreeViewControl.GetNodeAt(x, y)
         End Function
 
         ''' <summary>
