@@ -1122,11 +1122,11 @@ Partial Public Class SuperTabStandard
                         ' designer's selected component and is shown, and the loop keeps checking
                         ' the remaining tabs.
                         If rect.Contains(e.X, e.Y) Then
-                            Dim diver As ISelectionService = CType(GetService(GetType(ISelectionService)), ISelectionService)
+                            Dim selectionService As ISelectionService = CType(GetService(GetType(ISelectionService)), ISelectionService)
                             ' Set the selection
                             Dim selection As ArrayList = New ArrayList
                             selection.Add(page)
-                            diver.SetSelectedComponents(selection)
+                            selectionService.SetSelectedComponents(selection)
                             ChangePage(page)
                         End If
                     Next
