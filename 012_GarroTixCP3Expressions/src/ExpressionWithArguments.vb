@@ -494,12 +494,12 @@ Public Class ExpressionWithArguments
               Dim mySequenceExpressionBefore As ExpressionWithArguments
               mySequenceExpressionBefore = CurrentArgument
               If mySequenceExpressionBefore.Arguments.Count > 0 Then
-                Dim bra As Expression
-                bra = mySequenceExpressionBefore.Arguments.Item(mySequenceExpressionBefore.Arguments.Count - 1)
-                If TypeOf bra Is MemberExpression Then
-                  Dim memberBra As MemberExpression
-                  memberBra = bra
-                  memberBra.OnArgument(mySequenceExpression)
+                Dim lastArgument As Expression
+                lastArgument = mySequenceExpressionBefore.Arguments.Item(mySequenceExpressionBefore.Arguments.Count - 1)
+                If TypeOf lastArgument Is MemberExpression Then
+                  Dim lastMember As MemberExpression
+                  lastMember = lastArgument
+                  lastMember.OnArgument(mySequenceExpression)
                 Else
                   mySequenceExpressionBefore.OnArgument(mySequenceExpression)
                 End If
