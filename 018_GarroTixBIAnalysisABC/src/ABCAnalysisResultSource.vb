@@ -170,9 +170,9 @@ Partial Public Class ABCAnalysisResultSource
             If Count <= 0 Then Return False
 
             For Index As Integer = 0 To Count - 1
-                Dim TTT As ABCAnalysisDescendantHeirarchy = Item(Index)
+                Dim existingItem As ABCAnalysisDescendantHeirarchy = Item(Index)
 
-                If TTT.HierarchyUniqueName.Equals(Key) = True Then Return True
+                If existingItem.HierarchyUniqueName.Equals(Key) = True Then Return True
             Next
 
             Return False
