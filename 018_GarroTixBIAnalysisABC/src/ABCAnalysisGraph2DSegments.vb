@@ -213,127 +213,127 @@ Public Class ABCAnalysisGraph2DSegments
 
             If mvarDataPoints > 100000 Then
 
-                Dim intCounter_01, intCounter_02, intCounter_04 As Integer
-                intCounter_02 = 0
-                intCounter_04 = 0
+                Dim pointIndex, pointsSinceLabel, labelCount As Integer
+                pointsSinceLabel = 0
+                labelCount = 0
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
+                For pointIndex = 0 To mvarDataPoints - 1
 
-                    intCounter_02 += 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                    pointsSinceLabel += 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
 
-                    ' intCounter_02 counts up to the step and then restarts at 0. Example with
+                    ' pointsSinceLabel counts up to the step and then restarts at 0. Example with
                     ' step 10: the labels at X = 10, 20, 30 read 10, 20, 30.
-                    If intCounter_02 >= 10000 Then
-                        intCounter_02 = 0
-                        intCounter_04 += 1
-                        vLab3.Text = (intCounter_04 * 10000).ToString
+                    If pointsSinceLabel >= 10000 Then
+                        pointsSinceLabel = 0
+                        labelCount += 1
+                        tickLabel.Text = (labelCount * 10000).ToString
                     Else
-                        vLab3.Text = String.Empty
+                        tickLabel.Text = String.Empty
                     End If
 
                 Next
 
             ElseIf mvarDataPoints > 10000 Then
 
-                Dim intCounter_01, intCounter_02, intCounter_04 As Integer
-                intCounter_02 = 0
-                intCounter_04 = 0
+                Dim pointIndex, pointsSinceLabel, labelCount As Integer
+                pointsSinceLabel = 0
+                labelCount = 0
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
+                For pointIndex = 0 To mvarDataPoints - 1
 
-                    intCounter_02 += 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                    pointsSinceLabel += 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
 
-                    If intCounter_02 >= 1000 Then
-                        intCounter_02 = 0
-                        intCounter_04 += 1
-                        vLab3.Text = (intCounter_04 * 1000).ToString
+                    If pointsSinceLabel >= 1000 Then
+                        pointsSinceLabel = 0
+                        labelCount += 1
+                        tickLabel.Text = (labelCount * 1000).ToString
                     Else
-                        vLab3.Text = String.Empty
+                        tickLabel.Text = String.Empty
                     End If
 
                 Next
 
             ElseIf mvarDataPoints > 1000 Then
 
-                Dim intCounter_01, intCounter_02, intCounter_04 As Integer
-                intCounter_02 = 0
-                intCounter_04 = 0
+                Dim pointIndex, pointsSinceLabel, labelCount As Integer
+                pointsSinceLabel = 0
+                labelCount = 0
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
+                For pointIndex = 0 To mvarDataPoints - 1
 
-                    intCounter_02 += 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                    pointsSinceLabel += 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
 
-                    If intCounter_02 >= 100 Then
-                        intCounter_02 = 0
-                        intCounter_04 += 1
-                        vLab3.Text = (intCounter_04 * 100).ToString
+                    If pointsSinceLabel >= 100 Then
+                        pointsSinceLabel = 0
+                        labelCount += 1
+                        tickLabel.Text = (labelCount * 100).ToString
                     Else
-                        vLab3.Text = String.Empty
+                        tickLabel.Text = String.Empty
                     End If
 
                 Next
 
             ElseIf mvarDataPoints > 500 Then
 
-                Dim intCounter_01, intCounter_02, intCounter_04 As Integer
-                intCounter_02 = 0
-                intCounter_04 = 0
+                Dim pointIndex, pointsSinceLabel, labelCount As Integer
+                pointsSinceLabel = 0
+                labelCount = 0
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
+                For pointIndex = 0 To mvarDataPoints - 1
 
-                    intCounter_02 += 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                    pointsSinceLabel += 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
 
-                    If intCounter_02 >= 50 Then
-                        intCounter_02 = 0
-                        intCounter_04 += 1
-                        vLab3.Text = (intCounter_04 * 50).ToString
+                    If pointsSinceLabel >= 50 Then
+                        pointsSinceLabel = 0
+                        labelCount += 1
+                        tickLabel.Text = (labelCount * 50).ToString
                     Else
-                        vLab3.Text = String.Empty
+                        tickLabel.Text = String.Empty
                     End If
 
                 Next
 
             ElseIf mvarDataPoints > 30 Then
 
-                Dim intCounter_01, intCounter_02, intCounter_04 As Integer
-                intCounter_02 = 0
-                intCounter_04 = 0
+                Dim pointIndex, pointsSinceLabel, labelCount As Integer
+                pointsSinceLabel = 0
+                labelCount = 0
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
+                For pointIndex = 0 To mvarDataPoints - 1
 
-                    intCounter_02 += 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                    pointsSinceLabel += 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
 
-                    If intCounter_02 >= 10 Then
-                        intCounter_02 = 0
-                        intCounter_04 += 1
-                        vLab3.Text = (intCounter_04 * 10).ToString
+                    If pointsSinceLabel >= 10 Then
+                        pointsSinceLabel = 0
+                        labelCount += 1
+                        tickLabel.Text = (labelCount * 10).ToString
                     Else
-                        vLab3.Text = String.Empty
+                        tickLabel.Text = String.Empty
                     End If
 
                 Next
             Else
-                Dim intCounter_01 As Integer
+                Dim pointIndex As Integer
 
-                For intCounter_01 = 0 To mvarDataPoints - 1
-                    Dim vLab3 As ValueLabel = .ValueLabels.AddNewLabel
-                    vLab3.NumericValue = intCounter_01 + 1
-                    vLab3.Text = (intCounter_01 + 1).ToString
+                For pointIndex = 0 To mvarDataPoints - 1
+                    Dim tickLabel As ValueLabel = .ValueLabels.AddNewLabel
+                    tickLabel.NumericValue = pointIndex + 1
+                    tickLabel.Text = (pointIndex + 1).ToString
                 Next
             End If
 
