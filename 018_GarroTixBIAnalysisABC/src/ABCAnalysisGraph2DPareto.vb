@@ -106,7 +106,7 @@ Public Class ABCAnalysisGraph2DPareto
     ''' <param name="MyRows">Rows represent on which row data has to be stored.</param>
     ''' <param name="MyColumns">Columns represent on which column data has to be stored.</param>
     ''' <remarks></remarks>
-    Private Sub PrepareDataArray1(ByVal MyRows As Integer, ByVal MyColumns As Integer)
+    Private Sub PrepareCumulativeDataArray(ByVal MyRows As Integer, ByVal MyColumns As Integer)
         If Not mvarData1 Is Nothing Then
             mvarData1 = Nothing
         End If
@@ -156,7 +156,7 @@ Public Class ABCAnalysisGraph2DPareto
         'Creating a data array for holding the data to be charted
         ' the data arrays are 1 based - not zero
         PrepareDataArray(MyRows, MyColumns)
-        PrepareDataArray1(MyRows, MyColumns)
+        PrepareCumulativeDataArray(MyRows, MyColumns)
 
         ' MyTotal is the running sum of the node values in collection order. The cumulative line
         ' is only a Pareto curve if the nodes are already sorted by descending value.
