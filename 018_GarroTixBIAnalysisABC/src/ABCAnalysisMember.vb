@@ -18,21 +18,21 @@ Public Class ABCAnalysisMember
     ''' field added to the member must be copied in both.
     ''' </summary>
     Public Function Clone() As ABCAnalysisMember
-        Dim MyP As New ABCAnalysisMember(mvarABCAnalysisParameter)
-        MyP.Level = mvarLevel
-        MyP.Caption = mvarCaption
-        MyP.Name = mvarName
-        MyP.UniqueName = mvarUniqueName
-        Return MyP
+        Dim MyClone As New ABCAnalysisMember(mvarABCAnalysisParameter)
+        MyClone.Level = mvarLevel
+        MyClone.Caption = mvarCaption
+        MyClone.Name = mvarName
+        MyClone.UniqueName = mvarUniqueName
+        Return MyClone
     End Function
 
     Public Function GetABCAnalysisFilterMember() As ABCAnalysisFilterMember
-        Dim MyP As New ABCAnalysisFilterMember(mvarABCAnalysisParameter)
-        MyP.Level = mvarLevel
-        MyP.Caption = mvarCaption
-        MyP.Name = mvarName
-        MyP.UniqueName = mvarUniqueName
-        Return MyP
+        Dim MyFilterMember As New ABCAnalysisFilterMember(mvarABCAnalysisParameter)
+        MyFilterMember.Level = mvarLevel
+        MyFilterMember.Caption = mvarCaption
+        MyFilterMember.Name = mvarName
+        MyFilterMember.UniqueName = mvarUniqueName
+        Return MyFilterMember
     End Function
 
     Public Sub New(ByRef MyABCAnalysisParameter As ABCAnalysisParameter)
