@@ -35,11 +35,11 @@ Partial Public Class ABCAnalysisGraph2DSource
             Exit Sub
         End If
 
-        Dim MyP1 As Point = New Point(MyBase.mvarPanelRect.Left, MyBase.mvarPanelRect.Top)
-        Dim MyS1 As Size = New Size(MyBase.mvarPanelRect.Width, MyBase.mvarPanelRect.Height)
+        Dim MyLocation As Point = New Point(MyBase.mvarPanelRect.Left, MyBase.mvarPanelRect.Top)
+        Dim MySize As Size = New Size(MyBase.mvarPanelRect.Width, MyBase.mvarPanelRect.Height)
 
-        GraphControl.Location = MyP1
-        GraphControl.Size = MyS1
+        GraphControl.Location = MyLocation
+        GraphControl.Size = MySize
     End Sub
 
 #End Region
