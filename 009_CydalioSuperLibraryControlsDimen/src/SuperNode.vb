@@ -555,7 +555,6 @@ Imports System.ComponentModel
     ''' </summary>
     Public Function ParseString(ByVal MyString As String) As String
         Dim ResultString() As String = MyString.Split(";"c)
-        Dim IsOK As Boolean
         Dim StrVal As String
         'Defaults:
         Dim FontFamily As String = "Tahoma"
@@ -579,10 +578,9 @@ Imports System.ComponentModel
             ' entry, which the test below skips.
             For Counter As Integer = ResultString.GetLowerBound(0) To ResultString.GetUpperBound(0)
                 If ResultString(Counter) <> "" Then
-                    IsOK = True
                     ' Select Case on True runs the first Case whose Contains test holds,
                     ' checking the keys in the order written.
-                    Select Case IsOK
+                    Select Case True
 
 #Region "Font special conditions ..."
                         Case ResultString(Counter).Contains("FontFamily:")

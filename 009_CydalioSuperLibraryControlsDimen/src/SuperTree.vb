@@ -1524,12 +1524,9 @@ Public Class SuperTree
         Try
             For myIndex As Integer = myItems.GetLowerBound(0) To myItems.GetUpperBound(0)
                 If Not myItems(myIndex) = "" Then
-                    ' The Select below compares each Case result against this True value.
-                    Dim I As Boolean = True
-
                     ' This matches on True, so the first Case whose Contains test succeeds handles
                     ' the item. Keys that contain another key would need to come earlier.
-                    Select Case I
+                    Select Case True
                     Case myItems(myIndex).Contains("BackColor1:")
                         myItems(myIndex) = myItems(myIndex).Replace("BackColor1:", "")
                         myItems(myIndex) = myItems(myIndex).Replace(";", "")

@@ -665,15 +665,13 @@ Partial Public Class ABCAnalysisNode
         Try
             Dim MyFontStyleString, MyGraphicsUnitString, MyLinearGradientMode As String
             Dim i As Integer
-            Dim MyBool As Boolean
             For i = MyStrings.GetLowerBound(0) To MyStrings.GetUpperBound(0)
                 ' The trailing ";" that BuildString writes leaves an empty last segment, which is
                 ' skipped here.
                 If MyStrings(i) <> vbNullString Then
-                    MyBool = True
                     ' Select Case True takes the first Case whose Contains test holds, in the
                     ' order written. A segment is matched on its key appearing anywhere in it.
-                    Select Case MyBool
+                    Select Case True
                         Case MyStrings(i).Contains("FontFamily:")
                             MyStrings(i) = MyStrings(i).Replace("FontFamily:", "")
                             MyStrings(i) = MyStrings(i).Replace(";", "")

@@ -479,7 +479,6 @@ Public Class SuperPanelView
         ' A Nothing argument throws here, before the Try, so the exception reaches the caller.
         Dim MyParts() As String = MyString.Split(";"c)
         Dim TempString As String
-        Dim Tmp As Boolean
         Dim CountIn As Integer
         If MyParts Is Nothing Then
             Return MyString
@@ -507,10 +506,9 @@ Public Class SuperPanelView
             For CountIn = MyParts.GetLowerBound(0) To MyParts.GetUpperBound(0)
 
                 If MyParts(CountIn) <> "" Then
-                    Tmp = True
 
                     'Analize Result
-                    Select Case Tmp
+                    Select Case True
                         Case MyParts(CountIn).Contains("FontFamily:")
                             MyParts(CountIn) = MyParts(CountIn).Replace("FontFamily:", "")
                             MyParts(CountIn) = MyParts(CountIn).Replace(";", "")
