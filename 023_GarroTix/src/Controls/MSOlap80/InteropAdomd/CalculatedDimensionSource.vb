@@ -646,7 +646,7 @@ Public Class CalculatedDimensionSource
 
                 MyMember = mvarSelectedNode.Tag
                 ' A leaf member gets no placeholder, so refresh leaves it unchanged.
-                If CType(MyMember, Member).MemberChildrenCardinality <= 0 Then Exit Sub
+                If MyMember.MemberChildrenCardinality <= 0 Then Exit Sub
 
                 If mvarSelectedNode.GetNodeCount(False) > 0 Then
                     mvarSelectedNode.Nodes.Clear()
@@ -754,7 +754,7 @@ Public Class CalculatedDimensionSource
                 MyMember = mvarSelectedNode.Tag
                 ' A leaf member, or a member whose children are loaded, has its node removed from
                 ' the tree. Only a member with no child nodes gets a placeholder and stays.
-                If CType(MyMember, Member).MemberChildrenCardinality <= 0 Then
+                If MyMember.MemberChildrenCardinality <= 0 Then
                     mvarSelectedNode.Nodes.Clear()
                     Try
                         mvarSelectedNode.Remove()
@@ -916,21 +916,21 @@ Public Class CalculatedDimensionSource
 
                     ' Placeholder members get no node of their own. AddCascadeMembers adds them to
                     ' the selected node.
-                    If CType(ChildMember, Member).MemberIsPlaceholder Then
+                    If ChildMember.MemberIsPlaceholder Then
                         AddCascadeMembers(ChildMember, mvarSelectedNode)
                         Continue For
                     End If
 
                     Dim MyChildNode As TreeNode
-                    If CType(ChildMember, Member).MemberExpression = "" Then
-                        MyChildNode = New TreeNode(CType(ChildMember, Member).MemberCaption, 33, 33)
+                    If ChildMember.MemberExpression = "" Then
+                        MyChildNode = New TreeNode(ChildMember.MemberCaption, 33, 33)
                     Else
-                        MyChildNode = New TreeNode(CType(ChildMember, Member).MemberCaption, 34, 34)
+                        MyChildNode = New TreeNode(ChildMember.MemberCaption, 34, 34)
                     End If
                     MyChildNode.Tag = ChildMember
                     mvarSelectedNode.Nodes.Add(MyChildNode)
 
-                    If CType(ChildMember, Member).MemberChildrenCardinality > 0 Then
+                    If ChildMember.MemberChildrenCardinality > 0 Then
                         Dim MyDummyNode As New TreeNode("_Dummy_node_")
                         MyChildNode.Nodes.Add(MyDummyNode)
                     End If
@@ -961,16 +961,16 @@ Public Class CalculatedDimensionSource
 
                     Dim MyChildNode As TreeNode
 
-                    If CType(MyMember, Member).MemberExpression = "" Then
-                        MyChildNode = New TreeNode(CType(MyMember, Member).MemberCaption, 33, 33)
+                    If MyMember.MemberExpression = "" Then
+                        MyChildNode = New TreeNode(MyMember.MemberCaption, 33, 33)
                     Else
-                        MyChildNode = New TreeNode(CType(MyMember, Member).MemberCaption, 34, 34)
+                        MyChildNode = New TreeNode(MyMember.MemberCaption, 34, 34)
                     End If
 
                     MyChildNode.Tag = MyMember
                     mvarSelectedNode.Nodes.Add(MyChildNode)
 
-                    If CType(MyMember, Member).MemberChildrenCardinality > 0 Then
+                    If MyMember.MemberChildrenCardinality > 0 Then
                         Dim MyDummyNode As New TreeNode("_Dummy_node_")
                         MyChildNode.Nodes.Add(MyDummyNode)
                     End If
