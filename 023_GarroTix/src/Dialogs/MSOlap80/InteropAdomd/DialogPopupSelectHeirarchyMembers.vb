@@ -360,7 +360,7 @@ Public Class DialogPopupSelectHeirarchyMembers
             Else
 
                 Try
-                    If CBool(True = (nodeTmp.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member))) Then
+                    If True = (nodeTmp.Tag.GetType Is GetType(Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member)) Then
                         strTooltip = DirectCast(nodeTmp.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member).ShortTooltip
                     End If
                 Catch ex As Exception
@@ -462,7 +462,7 @@ Public Class DialogPopupSelectHeirarchyMembers
             ' TrueChildCount is read only when MemberChildrenCardinality already exceeds the
             ' threshold. The warning appears only if both exceed it. Levels use >= where members
             ' use >.
-            If CBool(MemberTmp.MemberChildrenCardinality > MemberTmp.Server.LargeLevelTreshold) Then
+            If MemberTmp.MemberChildrenCardinality > MemberTmp.Server.LargeLevelTreshold Then
                 If MemberTmp.TrueChildCount > MemberTmp.Server.LargeLevelTreshold Then
                     MemberListTemp = SelectChildMembers(MemberTmp)
                 Else
@@ -481,7 +481,7 @@ Public Class DialogPopupSelectHeirarchyMembers
 
                         ' Placeholder members get no node of their own. Their children are
                         ' attached directly to this parent node, through AddCascadeMembers.
-                        If CBool(ChildMember.MemberIsPlaceholder) Then
+                        If ChildMember.MemberIsPlaceholder Then
                             AddCascadeMembers(ChildMember, ParentNode)
                         Else
                             Dim TreeNodeTmp As System.Windows.Forms.TreeNode
@@ -526,7 +526,7 @@ Public Class DialogPopupSelectHeirarchyMembers
 
         Dim MyMembers As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Members
 
-        If CBool(MyParentMember.MemberChildrenCardinality > MyParentMember.Server.LargeLevelTreshold) Then
+        If MyParentMember.MemberChildrenCardinality > MyParentMember.Server.LargeLevelTreshold Then
             If MyParentMember.TrueChildCount > MyParentMember.Server.LargeLevelTreshold Then
                 MyMembers = SelectChildMembers(MyParentMember)
             Else
@@ -541,7 +541,7 @@ Public Class DialogPopupSelectHeirarchyMembers
 
                 For Each ChildMember As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member In MyMembers
 
-                    If CBool(ChildMember.MemberIsPlaceholder) Then
+                    If ChildMember.MemberIsPlaceholder Then
                         AddCascadeMembers(ChildMember, MyParentNode)
                     Else
                         Dim TreeNodeTmp As System.Windows.Forms.TreeNode
