@@ -300,7 +300,7 @@ Public Class FrmFindEditor
             Dim tabStd As SuperTabStandard = DirectCast(t.TreeView.Parent.Parent.Parent.Parent, ControlBase.SuperTabStandard)
             ' The tab is switched before the node is selected so the tree is visible when
             ' selection happens.
-            tabStd.SelectedTabPage = DirectCast(tab, ControlBase.SuperTabPage)
+            tabStd.SelectedTabPage = tab
 
             Dim tr As CalculatedDimensionSource = DirectCast(t.TreeView.Parent, CalculatedDimensionSource)
             tr.SelectNode(t)
