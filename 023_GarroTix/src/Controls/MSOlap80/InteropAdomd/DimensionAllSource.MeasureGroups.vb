@@ -137,7 +137,7 @@ Partial Public Class DimensionAllSource
                                                     ' Here each ";"-separated part nests one level
                                                     ' deeper, so "A;B" places the measure under A then
                                                     ' B. Empty parts are skipped.
-                                                    Dim tmpDisplayFolder As String() = CType(currentMeasure, AdomdInterop.Server.BaseMember).DisplayFolder.Split(CType(";", Char))
+                                                    Dim tmpDisplayFolder As String() = CType(currentMeasure, AdomdInterop.Server.BaseMember).DisplayFolder.Split(";"c)
                                                     Dim tmpParent As AdomdControlBase.VisibilitySupportedNode = tmpNode
                                                     ' Measures of "Default Group" stay directly under
                                                     ' the group node.
@@ -268,7 +268,7 @@ Partial Public Class DimensionAllSource
 
                 For Each measureDisplayFolder In currentMeasureGroup.MeasureDisplayFolders
                     For Each tmpSplit As String In Split(CType(measureDisplayFolder, AdomdInterop.Server.BaseObject).Name, ";")
-                        Dim tmpDisplayFolder As String() = tmpSplit.Split(CType("\", Char))
+                        Dim tmpDisplayFolder As String() = tmpSplit.Split("\"c)
                         Dim tmpParent As AdomdControlBase.VisibilitySupportedNode = ParentNode
                         For Each t As String In tmpDisplayFolder
                             ' Matches by Name, which is set on each new folder node below.
