@@ -687,7 +687,7 @@ Imports System.Drawing
             ' The top bit is set with Or &H80000000 rather than by multiplying, which would
             ' overflow Integer. With wLow=1 and wHi=&H8001 it gives &H80010001.
             If wHi And &H8000 Then
-                Return ((wHi And &H7FFF) * &H10000 Or (CInt(wLow And &HFFFF)) Or &H80000000)
+                Return ((wHi And &H7FFF) * &H10000 Or (wLow And &HFFFF) Or &H80000000)
             Else
                 ' With wLow=&H5678 and wHi=&H1234 it gives &H12345678.
                 Return (LoWord(wLow) Or (&H10000 * LoWord(wHi)))
