@@ -211,8 +211,7 @@ namespace GarroTix.Orion {
         public static object Clone( object pObject ) {
             if( pObject != null ) {
                 byte[] buffer = SerializeObject( pObject );
-                object result = DeserializeObject( buffer );
-                return result;
+                return DeserializeObject( buffer );
             } else {
                 return null;
             }
@@ -220,8 +219,7 @@ namespace GarroTix.Orion {
         public static T Clone<T>(T pObject) {
             if (pObject != null) {
                 byte[] buffer = SerializeObject(pObject);
-                T result = (T) DeserializeObject(buffer);
-                return result;
+                return (T) DeserializeObject(buffer);
             } else {
                 return default(T);
             }
@@ -230,8 +228,7 @@ namespace GarroTix.Orion {
         public static object Serializiraj( object pObject ) {
             if( pObject != null ) {
                 byte[] buffer = SerializeObject( pObject );
-                object result = DeserializeObject( buffer );
-                return result;
+                return DeserializeObject( buffer );
             } else {
                 return null;
             }
@@ -437,8 +434,7 @@ namespace GarroTix.Orion {
 
         public static object Load( IFormatter formatter, string fn ) {
             byte[] bin = File.ReadAllBytes( fn );
-            object o = DeserializeObject( formatter, bin );
-            return o;
+            return DeserializeObject( formatter, bin );
         }
 
         public static T Load<T>( string fn ) {
@@ -484,13 +480,11 @@ namespace GarroTix.Orion {
         }
 
         public static T Instanciraj<T>() {
-            T ret = (T)Activator.CreateInstance( typeof( T ) );
-            return ret;
+            return (T)Activator.CreateInstance( typeof( T ) );
         }
 
         public static object Instanciraj( Type t ) {
-            object ret = Activator.CreateInstance( t );
-            return ret;
+            return Activator.CreateInstance( t );
         }
         #endregion
     }

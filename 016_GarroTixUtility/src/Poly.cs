@@ -337,14 +337,12 @@ namespace GarroTix.Utility
 
         public static T Instanciraj<T>()
         {
-            T o = (T)Activator.CreateInstance(typeof(T));
-            return o;
+            return (T)Activator.CreateInstance(typeof(T));
         }
 
         public static Object Instanciraj(Type t)
         {
-            Object o = Activator.CreateInstance(t);
-            return o;
+            return Activator.CreateInstance(t);
         }
     }
 }

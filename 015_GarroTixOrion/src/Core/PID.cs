@@ -61,8 +61,7 @@ namespace GarroTix.Orion.Core {
 		}
 
 		public static PID Any() {
-			PID id = new PID(Guid.Empty);
-			return id;
+			return new PID(Guid.Empty);
 		}
 
 		public static IPID NewPID() {

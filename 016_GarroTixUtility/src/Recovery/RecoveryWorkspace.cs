@@ -153,8 +153,7 @@ namespace GarroTix.Utility.Recovery
 
         private XmlNode GetNode(string xPath)
         {
-            XmlNode node = doc.SelectSingleNode(xPath);
-            return node;
+            return doc.SelectSingleNode(xPath);
         }
 
         public void WriteProject()
