@@ -187,14 +187,14 @@ Public Class DialogSelectInnerQueryGroup
     End Sub
 
     Private Function NodeHitTest(ByVal x As Integer, ByVal y As Integer, ByVal MyListView As ListView) As ListViewItem
-        Dim cpIydjListviewItem As ListViewItem = MyListView.GetItemAt(x, y)
-        If Not (cpIydjListviewItem Is Nothing) Then
+        Dim hitItem As ListViewItem = MyListView.GetItemAt(x, y)
+        If Not (hitItem Is Nothing) Then
             Dim point As New Point
             point.X = x
             point.Y = y
-            Dim itemRect As Rectangle = cpIydjListviewItem.Bounds
+            Dim itemRect As Rectangle = hitItem.Bounds
             If (itemRect.Contains(point)) Then
-                Return cpIydjListviewItem
+                Return hitItem
             End If
         End If
         Return Nothing
