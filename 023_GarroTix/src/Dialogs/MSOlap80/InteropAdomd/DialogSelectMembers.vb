@@ -333,24 +333,24 @@ Public Class DialogSelectMembers
                 maxCount = 2147483646
         End Select
         Me.Cursor = Cursors.WaitCursor
-        Dim tmp_memberPropertyisssss As GarroTix.Strings.StringCollection = Nothing
+        Dim distinctPropertyValues As GarroTix.Strings.StringCollection = Nothing
 
         If Not mvarStartLevel Is Nothing Then
             If mvarStartLevel.ServerType Then
-                tmp_memberPropertyisssss = Me.mvarStartLevel.DistinctLevelPropertyValues(myPropertyName, 0)
+                distinctPropertyValues = Me.mvarStartLevel.DistinctLevelPropertyValues(myPropertyName, 0)
             Else
-                tmp_memberPropertyisssss = Me.mvarStartLevel.DistinctLevelPropertyValues(myPropertyName, 0)
+                distinctPropertyValues = Me.mvarStartLevel.DistinctLevelPropertyValues(myPropertyName, 0)
             End If
         End If
         If Not mvarStartMember Is Nothing Then
             ' On the member path the cap chosen on the General tab limits how many distinct values
             ' are loaded, so change the cap before pressing Load distinct values.
-            tmp_memberPropertyisssss = SelectMemberProperties(mvarStartMember, myPropertyName, maxCount)
+            distinctPropertyValues = SelectMemberProperties(mvarStartMember, myPropertyName, maxCount)
         End If
         ' Nothing when no values came back. The combo is then left empty.
-        If Not tmp_memberPropertyisssss Is Nothing Then
-            For i As Integer = 0 To tmp_memberPropertyisssss.Count - 1 Step 1
-                MemberPropertySearchValue.Items.Add(tmp_memberPropertyisssss(i))
+        If Not distinctPropertyValues Is Nothing Then
+            For i As Integer = 0 To distinctPropertyValues.Count - 1 Step 1
+                MemberPropertySearchValue.Items.Add(distinctPropertyValues(i))
             Next i
         End If
         Me.Cursor = Cursors.Default
