@@ -1198,9 +1198,9 @@ Public Class DialogSelectMembersWarning
                     End If
                 Else
                     '===============================================================
-                    Dim caneclIt As Boolean = False
-                    RaiseEvent OnComplexSearch(mvarStartMember.ObjectType, caneclIt, mvarMembers)
-                    If caneclIt = True Then 'hide the dialog
+                    Dim cancel As Boolean = False
+                    RaiseEvent OnComplexSearch(mvarStartMember.ObjectType, cancel, mvarMembers)
+                    If cancel = True Then 'hide the dialog
                         mvarDialogOk = True
                         If mvarMembers Is Nothing Then mvarMembers = New Members(mvarStartLevel, Nothing)
                     Else ' run default complex search
@@ -1387,9 +1387,9 @@ Public Class DialogSelectMembersWarning
                     End If
                 Else
                     '===============================================================
-                    Dim caneclIt As Boolean = False
-                    RaiseEvent OnComplexSearch(mvarStartMember.ObjectType, caneclIt, mvarMembers)
-                    If caneclIt = True Then 'hide the dialog
+                    Dim cancel As Boolean = False
+                    RaiseEvent OnComplexSearch(mvarStartMember.ObjectType, cancel, mvarMembers)
+                    If cancel = True Then 'hide the dialog
                         mvarDialogOk = True
                         If mvarMembers Is Nothing Then mvarMembers = New Members(mvarStartLevel, Nothing)
                     Else ' run default complex search
