@@ -212,7 +212,7 @@ Public Class RepositoryFolder
     Private Function WriteFile(ByVal Filename As String, ByVal FileData As String) As Boolean
         Dim StreamWriter1 As StreamWriter = Nothing
         Dim FileStream1 As FileStream = Nothing
-        Dim Successs As Boolean = False
+        Dim Success As Boolean = False
         Try
             FileStream1 = System.IO.File.Create(Filename)
             If FileStream1.CanWrite Then
@@ -220,13 +220,13 @@ Public Class RepositoryFolder
                 StreamWriter1.Write(FileData)
             End If
 
-            Successs = True
+            Success = True
         Catch Excep As Exception
         Finally
             If StreamWriter1 IsNot Nothing Then StreamWriter1.Close()
             If FileStream1 IsNot Nothing Then FileStream1.Close()
         End Try
-        Return Successs
+        Return Success
     End Function
 
 End Class
