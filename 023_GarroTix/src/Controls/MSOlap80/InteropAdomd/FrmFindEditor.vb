@@ -152,24 +152,24 @@ Public Class FrmFindEditor
             Dim resultLV As New SortedList(Of String, ListViewGroup)
             Dim groupSource As Boolean = False
             Dim dimGrp As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_DIMENSION)
-            Dim hierGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_HIERARCHY)
-            Dim levelGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LEVEL)
-            Dim measuresGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_MEASURE)
-            Dim kpiGropw As New ListViewGroup("KPI")
-            Dim lcmsGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LCM)
-            Dim lcsGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LCS)
-            Dim NSGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_NS)
-            Dim IQGrop As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_IQ)
+            Dim hierGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_HIERARCHY)
+            Dim levelGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LEVEL)
+            Dim measuresGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_MEASURE)
+            Dim kpiGroup As New ListViewGroup("KPI")
+            Dim lcmsGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LCM)
+            Dim lcsGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_LCS)
+            Dim NSGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_NS)
+            Dim IQGroup As New ListViewGroup(My.Resources.CubePlayerLocalization.Z00018_IQ)
 
             Me.lstResult.Groups.Add(dimGrp)
-            Me.lstResult.Groups.Add(hierGrop)
-            Me.lstResult.Groups.Add(levelGrop)
-            Me.lstResult.Groups.Add(measuresGrop)
-            Me.lstResult.Groups.Add(lcmsGrop)
-            Me.lstResult.Groups.Add(kpiGropw)
-            Me.lstResult.Groups.Add(lcsGrop)
-            Me.lstResult.Groups.Add(NSGrop)
-            Me.lstResult.Groups.Add(IQGrop)
+            Me.lstResult.Groups.Add(hierGroup)
+            Me.lstResult.Groups.Add(levelGroup)
+            Me.lstResult.Groups.Add(measuresGroup)
+            Me.lstResult.Groups.Add(lcmsGroup)
+            Me.lstResult.Groups.Add(kpiGroup)
+            Me.lstResult.Groups.Add(lcsGroup)
+            Me.lstResult.Groups.Add(NSGroup)
+            Me.lstResult.Groups.Add(IQGroup)
 
             ' Only tagged nodes whose tag is one of the types below are listed; untagged nodes and
             ' other tags are skipped.
@@ -206,42 +206,42 @@ Public Class FrmFindEditor
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Heirarchy)).Dimension.Name
                         hier = DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Heirarchy).Name
                         LVText = TkeyValue.Text
-                        grp = hierGrop
+                        grp = hierGroup
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.Level)
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Level)).Dimension.Name
                         hier = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Level)).Heirarchy.Name
                         LVText = TkeyValue.Text
-                        grp = levelGrop
+                        grp = levelGroup
 
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.Measure)
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Measure)).Dimension.Name
                         hier = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.Measure)).Heirarchy.Name
                         LVText = TkeyValue.Text
-                        grp = measuresGrop
+                        grp = measuresGroup
 
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.KPI)
                         ' For a KPI, the Dimension column shows its display folder.
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.KPI)).[DisplayFolder]
                         hier = String.Empty
                         LVText = TkeyValue.Text
-                        grp = kpiGropw
+                        grp = kpiGroup
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember)
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember)).Dimension.Name
                         hier = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedMember)).Heirarchy.Name
                         LVText = TkeyValue.Text
-                        grp = lcmsGrop
+                        grp = lcmsGroup
 
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)
                         [dim] = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)).Dimension.Name
                         hier = (DirectCast(db, Connectors.MSOlap80.AdomdInterop.Server.LocalCalculatedSet)).Heirarchy.Name
                         LVText = TkeyValue.Text
-                        grp = lcsGrop
+                        grp = lcsGroup
 
                     Case dbType Is GetType(Connectors.MSOlap80.AdomdInterop.Server.NamedSet)
                         ' Named sets show no dimension or hierarchy.
                         [dim] = String.Empty
                         hier = String.Empty
-                        grp = NSGrop
+                        grp = NSGroup
                     Case Else
                         Continue For
                 End Select
@@ -261,14 +261,14 @@ Public Class FrmFindEditor
 
             ' Groups without matches are removed so no empty headers are shown.
             If dimGrp.Items.Count < 1 Then Me.lstResult.Groups.Remove(dimGrp)
-            If hierGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(hierGrop)
-            If levelGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(levelGrop)
-            If measuresGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(measuresGrop)
-            If lcmsGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(lcmsGrop)
-            If kpiGropw.Items.Count < 1 Then Me.lstResult.Groups.Remove(kpiGropw)
-            If lcsGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(lcsGrop)
-            If NSGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(NSGrop)
-            If IQGrop.Items.Count < 1 Then Me.lstResult.Groups.Remove(IQGrop)
+            If hierGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(hierGroup)
+            If levelGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(levelGroup)
+            If measuresGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(measuresGroup)
+            If lcmsGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(lcmsGroup)
+            If kpiGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(kpiGroup)
+            If lcsGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(lcsGroup)
+            If NSGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(NSGroup)
+            If IQGroup.Items.Count < 1 Then Me.lstResult.Groups.Remove(IQGroup)
             ' Columns are resized after all items are added so the widths fit the content.
             Me.lstResult.Columns(0).AutoResize(ColumnHeaderAutoResizeStyle.ColumnContent)
             Me.lstResult.Columns(1).AutoResize(ColumnHeaderAutoResizeStyle.ColumnContent)
