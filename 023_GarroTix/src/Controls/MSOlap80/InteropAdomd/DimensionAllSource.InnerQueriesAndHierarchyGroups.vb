@@ -189,14 +189,14 @@ Namespace Controls.MSOlap80.InteropAdomd
                       End If
 
                       If mvarIncludeHierarchyMemberDefinitions Then
-                        Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                        Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
                         ' The Tag holds the collection even when it is unavailable, and the node
                         ' is still added, just empty.
-                        mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                        mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                         If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                          AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                          AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                         End If
-                        MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                        MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                       End If
 
                       If mvarIncludeHierarchySetDefinitions Then
@@ -230,12 +230,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                       End If
 
                       If mvarIncludeHierarchyMemberDefinitions Then
-                        Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
-                        mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                        Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                        mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                         If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                          AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                          AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                         End If
-                        MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                        MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                       End If
 
                       If mvarIncludeHierarchySetDefinitions Then
@@ -267,12 +267,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                       End If
 
                       If mvarIncludeHierarchyMemberDefinitions Then
-                        Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
-                        mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                        Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                        mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                         If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                          AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                          AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                         End If
-                        MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                        MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                       End If
 
                       If mvarIncludeHierarchySetDefinitions Then
@@ -316,12 +316,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
                 If mvarIncludeHierarchyMemberDefinitions Then
-                  Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
-                  mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                  Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                  mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                   If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                    AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                    AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                   End If
-                  MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                  MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                 End If
 
                 If mvarIncludeHierarchySetDefinitions Then
@@ -353,12 +353,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
                 If mvarIncludeHierarchyMemberDefinitions Then
-                  Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
-                  mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                  Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                  mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                   If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                    AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                    AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                   End If
-                  MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                  MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                 End If
 
                 If mvarIncludeHierarchySetDefinitions Then
@@ -390,12 +390,12 @@ Namespace Controls.MSOlap80.InteropAdomd
                 End If
 
                 If mvarIncludeHierarchyMemberDefinitions Then
-                  Dim mvarMemberDefiniionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
-                  mvarMemberDefiniionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
+                  Dim mvarMemberDefinitionsNode As New TreeNode(My.Resources.CubePlayerLocalization.Z00002_MEMBER_DEFINITIONS, 39, 39)
+                  mvarMemberDefinitionsNode.Tag = MyHeirarchy.LocalCalculatedMembers
                   If MyHeirarchy.IsLocalCalculatedMembersAvailable Then
-                    AddLocalCalculatedMembers(mvarMemberDefiniionsNode)
+                    AddLocalCalculatedMembers(mvarMemberDefinitionsNode)
                   End If
-                  MyHeirarchyNode.Nodes.Add(mvarMemberDefiniionsNode)
+                  MyHeirarchyNode.Nodes.Add(mvarMemberDefinitionsNode)
                 End If
 
                 If mvarIncludeHierarchySetDefinitions Then
