@@ -339,7 +339,8 @@ Implements GarroTix.Connectors.MSOlap80.Constants.ILocalization
         mvarTooltip.DelayTime(Win32APIHelper.DELAYTIMECONSTANTS.TTDT_INITIAL) = 500
         mvarTooltip.DelayTime(Win32APIHelper.DELAYTIMECONSTANTS.TTDT_RESHOW) = 4000
 
-        'CROP FIX
+        ' Against a cropped tooltip, a changed text is first cleared and the delays set again before the
+        ' new text goes in.
 
         If ToolTipText <> mvarTooltip.ToolTipText Then
             mvarTooltip.ToolTipText = ""
