@@ -783,7 +783,7 @@ PROC_ERR:
         RegionalDate = Replace(RegionalDate, "D", tDayOfMonth)
 
         ' Chr(35) is #, so the result is tTime enclosed in # marks.
-        RegionalDate = Trim(CStr(Chr(35) & tTime & Chr(35)))
+        RegionalDate = Trim(Chr(35) & tTime & Chr(35))
 
         Return RegionalDate
 
