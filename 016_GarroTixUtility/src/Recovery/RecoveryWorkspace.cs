@@ -78,7 +78,7 @@ namespace GarroTix.Utility.Recovery
             // A solution that already exists must have a Dashboards child, or appending throws.
             XmlNode nodeDashboards = GetDashboardsNode(solutionName);
             XmlNode nodeQD = this.AppendChild(nodeDashboards, "QueryDashBoard");
-            this.AppentAttribute(nodeQD, "name", dashName);
+            this.AppendAttribute(nodeQD, "name", dashName);
         }
 
 
@@ -92,7 +92,7 @@ namespace GarroTix.Utility.Recovery
 
         private XmlNode GetSolutionNode(string name)
         {
-            // A null name matches an empty name attribute, which AppentAttribute writes for a null
+            // A null name matches an empty name attribute, which AppendAttribute writes for a null
             // value.
             string wanted = name ?? "";
             foreach (XmlNode node in doc.SelectNodes("//Project/Solutions/Solution"))
@@ -116,17 +116,17 @@ namespace GarroTix.Utility.Recovery
             // Project/Solutions must already exist.
             XmlNode nodeSolutions = this.GetNode("//Project/Solutions");
             XmlNode nodeSolution = this.AppendChild(nodeSolutions, "Solution");
-            this.AppentAttribute(nodeSolution, "name", name);
-            this.AppentAttribute(nodeSolution, "description", "");
+            this.AppendAttribute(nodeSolution, "name", name);
+            this.AppendAttribute(nodeSolution, "description", "");
 
             XmlNode nodeServer = this.AppendChild(nodeSolution, "Server");
-            this.AppentAttribute(nodeServer, "name", "DB");
+            this.AppendAttribute(nodeServer, "name", "DB");
 
             XmlNode nodeDatabase = this.AppendChild(nodeSolution, "Database");
-            this.AppentAttribute(nodeDatabase, "name", "DB");
+            this.AppendAttribute(nodeDatabase, "name", "DB");
 
             XmlNode nodeCube = this.AppendChild(nodeSolution, "Cube");
-            this.AppentAttribute(nodeCube, "name", "DB");
+            this.AppendAttribute(nodeCube, "name", "DB");
 
             this.AppendChild(nodeSolution, "Designers");
             this.AppendChild(nodeSolution, "Editors");
@@ -142,7 +142,7 @@ namespace GarroTix.Utility.Recovery
             return child;
         }
 
-        private void AppentAttribute(XmlNode node, string name, string value)
+        private void AppendAttribute(XmlNode node, string name, string value)
         {
             XmlAttribute attr = doc.CreateAttribute(name);
             // A null value still adds the attribute, with an empty value.
