@@ -210,7 +210,7 @@ Public Class DialogPopupSelectCube
     ''' This does the same as AddDatabases, but loads every database's cubes at once, choosing the
     ''' loader by server type.
     ''' </summary>
-    Private Sub AddDatabases_Original(ByVal MyServerNode As TreeNode)
+    Private Sub AddDatabasesWithCubes(ByVal MyServerNode As TreeNode)
 
         Dim myDatabase As GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database
 
