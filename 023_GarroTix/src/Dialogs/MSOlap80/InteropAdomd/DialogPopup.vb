@@ -59,7 +59,7 @@ Namespace Dialogs.MSOlap80.InteropAdomd
         Private Sub OnListViewControl(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewControl.Click
             OnselectItem()
         End Sub
-        Private Sub lvwDemo_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListViewControl.KeyDown
+        Private Sub OnListViewControlKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListViewControl.KeyDown
             If e.KeyCode = Keys.Enter Then OnselectItem()
         End Sub
 #End Region
