@@ -87,9 +87,9 @@ Public Class DialogDocumentDirection
             ' Radios share GroupBoxSelect, so checking one clears the other; Else falls back to
             ' the designer default, vertical.
             Select Case True
-                Case CBool(RBVertical.Checked)
+                Case RBVertical.Checked
                     Return QueryDocumentDirection.Vertical
-                Case CBool(RbHorizontal.Checked)
+                Case RbHorizontal.Checked
                     Return QueryDocumentDirection.Horizontal
                 Case Else
                     Return QueryDocumentDirection.Vertical

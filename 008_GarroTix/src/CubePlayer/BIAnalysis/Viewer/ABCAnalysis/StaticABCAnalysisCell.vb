@@ -194,7 +194,7 @@ Public Class StaticABCAnalysisCell
                         Dim oCell As QueryStaticReportCell = DirectCast(CellValue, QueryStaticReportCell)
                         ' This type marks empty cells with CellIsNull rather than a null value.
                         If oCell IsNot Nothing AndAlso oCell.CellIsNull = False Then
-                            MyCellValue = CType(oCell.CellValue, Double)
+                            MyCellValue = oCell.CellValue
 
                         End If
 

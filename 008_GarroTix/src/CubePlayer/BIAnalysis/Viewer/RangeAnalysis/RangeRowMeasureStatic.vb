@@ -70,7 +70,7 @@ Public Class RangeRowMeasureStatic
                     Dim MyCell As SPCN.Solutions.QueryStaticReportCell = CType(CellValue, SPCN.Solutions.QueryStaticReportCell)
                     If Not MyCell Is Nothing Then
                         If MyCell.CellIsNull = False Then
-                            MyValue = CType(MyCell.CellValue, Double)
+                            MyValue = MyCell.CellValue
                         End If
                     End If
             End Select

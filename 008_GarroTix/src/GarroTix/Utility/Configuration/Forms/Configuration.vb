@@ -780,7 +780,7 @@ Public Class Configuration
                 ' before the new content is parsed in.
                 Dim node = Main.GetNode(mainNode, "ExcelFilePath", "name", "ExcelFilePath")
                 node.InnerText = ""
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -789,7 +789,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.DocumentationFilePath) Then
                 Dim node = Main.GetNode(mainNode, "DocumentationFilePath", "name", "DocumentationFilePath")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -798,7 +798,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.Location) Then
                 Dim node = Main.GetNode(mainNode, "Location", "name", "Location")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -806,7 +806,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.DefaultGraphSchema) Then
                 Dim node = Main.GetNode(mainNode, "DefaultGraphSchema", "name", "DefaultGraphSchema")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -814,7 +814,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.VisualStyle) Then
                 Dim node = Main.GetNode(mainNode, "VisualStyle", "name", "VisualStyle")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -822,7 +822,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.QatMenus) Then
                 Dim node = Main.GetNode(mainNode, "QatMenus", "name", "QatMenus")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -834,14 +834,14 @@ Public Class Configuration
                 ' text, which is a run of elements, be stored as real child elements. For the
                 ' plain-text groups it means the text must also be well-formed XML content, or the
                 ' assignment throws.
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
         mainNode = Main.GetNode(root, "ToolTips")
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.ToolTips) Then
-                Main.GetAttribute(mainNode, "value").Value = CType(data.Text, String)
+                Main.GetAttribute(mainNode, "value").Value = data.Text
                 Exit For
             End If
         Next
@@ -849,7 +849,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.QatBelowRibbon) Then
                 Dim node = Main.GetNode(mainNode, "QatBelowRibbon", "name", "QatBelowRibbon")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -857,7 +857,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.Localization) Then
                 Dim node = Main.GetNode(mainNode, "Localization", "name", "Localization")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -865,7 +865,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.RibbonMinimized) Then
                 Dim node = Main.GetNode(mainNode, "RibbonMinimized", "name", "RibbonMinimized")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -873,7 +873,7 @@ Public Class Configuration
         For Each data As ListViewItem In DataCtl.Items
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.CPDockingWindows) Then
                 Dim node = Main.GetNode(mainNode, "CPDockingWindows", "name", "CPDockingWindows")
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -882,7 +882,7 @@ Public Class Configuration
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.ControlPanelDefault) Then
                 Dim node = Main.GetNode(mainNode, "ControlPanel", "name", "ControlPanel")
                 node.InnerText = ""
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
@@ -891,7 +891,7 @@ Public Class Configuration
             If data.Group.Name = Main.GetConfigurationGroupTypeName(Main.ConfigurationTypeEnum.Designer) Then
                 Dim node = Main.GetNode(mainNode, "Designer", "name", "Designer")
                 node.InnerText = ""
-                node.InnerXml = CType(data.Text, String)
+                node.InnerXml = data.Text
                 Exit For
             End If
         Next
