@@ -175,7 +175,7 @@ Public Class FormQueryFilterSource
                                     If Not (MCMember.UniqueName.Equals(mvarDefaultMember)) Then
                                         mvarFilterMember.IsUserDefined = True
 
-                                        'SPCTRS-5499:- Fetch set as Filter KeyMember name from MEMBER_KEY property 
+                                        ' Fetch the filter member's key from its MEMBER_KEY property.
                                         Dim aqObjCubePlayerResulsTableSource As CPAsynQuery = Nothing
                                         Try
                                             If (FormMain.MainForm.QueryResult IsNot Nothing) Then
@@ -247,11 +247,11 @@ Public Class FormQueryFilterSource
                                 If (mvarCPFilterMembers Is Nothing) Then
                                     mvarCPFilterMembers = New CPFilterMembers
                                 End If
-                                'SPCTRS-5832:- If filter is set using CTE expression then do not set any Property either client/server
+                                ' If the filter is set using a CTE expression, set no property, on client or server.
                                 If (mvarFilterMember.IsUserDefined = True AndAlso MyWhereClause.Contains(mvarFilterMember.UniqueName)) Then
                                     mvarCPFilterMembers.AddbyMemberKey(mvarFilterMember)
                                 Else
-                                    'SPCTRS-5832:- Reset the Property
+                                    ' Reset the property.
                                     mvarFilterMember.IsUserDefined = False
                                     mvarCPFilterMembers.AddbyMemberKey(mvarFilterMember)
                                 End If

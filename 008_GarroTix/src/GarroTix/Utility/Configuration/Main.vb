@@ -31,7 +31,6 @@ Public Class Main
 		QatBelowRibbon
 
 
-        'added for version 2.0.0.0
         Localization
         GraphSchema
         DefaultGraphSchema
