@@ -865,12 +865,12 @@ Public Class ConnectionsExplorer
 
                 frm.ShowDialog()
 
-                Dim tescasD As Boolean
+                Dim testResult As Boolean
                 If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
                     ' "*" is the wildcard in ChangeConnections, so it is rejected as a real
                     ' server, database or cube name.
-                    tescasD = (frm.ServerName = "*" Or frm.DatabaseName = "*" Or frm.CubeName = "*")
-                    If tescasD Then
+                    testResult = (frm.ServerName = "*" Or frm.DatabaseName = "*" Or frm.CubeName = "*")
+                    If testResult Then
                         Dim s As String = ""
                         s = "'*' " & My.Resources.CubePlayerLocalization.Z00052_NOT_VALID_NAME & "     " & vbCrLf
                         MessageBox.Show(s, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -895,24 +895,24 @@ Public Class ConnectionsExplorer
                         ss = ss & vbCrLf
                         ss = ss & My.Resources.CubePlayerLocalization.Z00050_CONTINUE_YES_NO & vbCrLf
 
-                        tescasD = (MessageBox.Show(ss, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question)) = Windows.Forms.DialogResult.Yes
-                        If tescasD Then
+                        testResult = (MessageBox.Show(ss, "CubePlayer", MessageBoxButtons.YesNo, MessageBoxIcon.Question)) = Windows.Forms.DialogResult.Yes
+                        If testResult Then
                             For Each v As LocalRepository In FormMain.MainForm.CPConfiguration.LocalRepositories
-                                Dim nn As New TreeNode(v.DisplayLocation, 164, 164)
-                                nn.Tag = v
-                                tescasD = (Not nn.Tag Is Nothing)
-                                If tescasD Then
-                                    If Not nn.Tag Is Nothing Then
+                                Dim repositoryNode As New TreeNode(v.DisplayLocation, 164, 164)
+                                repositoryNode.Tag = v
+                                testResult = (Not repositoryNode.Tag Is Nothing)
+                                If testResult Then
+                                    If Not repositoryNode.Tag Is Nothing Then
                                         If Not v.LocalRepositoryFolders Is Nothing Then
                                             If v.LocalRepositoryFolders.Count > 0 Then
                                                 For Each f As LocalRepositoryFolder In v.LocalRepositoryFolders
                                                     ' Only valid folders of type ControlPanel are
                                                     ' searched for connection references.
                                                     If f.IsValid AndAlso f.FolderType = LocalRepositoryFileEnum.ControlPanel Then
-                                                        Dim nf As New TreeNode(f.DisplayName, 0, 1)
-                                                        nf.Tag = f
+                                                        Dim folderNode As New TreeNode(f.DisplayName, 0, 1)
+                                                        folderNode.Tag = f
 
-                                                        nn.Nodes.Add(nf)
+                                                        repositoryNode.Nodes.Add(folderNode)
                                                         Dim indexC As Integer = 0
                                                         Dim repFile As LocalRepositoryFile = Nothing
                                                         If f.LocalRepositoryFiles.Count > 0 Then
@@ -957,8 +957,8 @@ Public Class ConnectionsExplorer
                                                                         ' holds the display name, and children 2, 4 and 5
                                                                         ' hold server, database and cube. A different
                                                                         ' element layout will not match.
-                                                                        Dim ss1 As String = nodes.Item(i).FirstChild.InnerText
-                                                                        If c.DisplayName.ToUpper.Equals(ss1.ToUpper) Then
+                                                                        Dim storedDisplayName As String = nodes.Item(i).FirstChild.InnerText
+                                                                        If c.DisplayName.ToUpper.Equals(storedDisplayName.ToUpper) Then
                                                                             Dim _newCubeName As String = frm.CubeName
                                                                             Dim _newDBName As String = frm.DatabaseName
                                                                             Dim _newServerName As String = frm.ServerName
@@ -1058,38 +1058,38 @@ Public Class ConnectionsExplorer
             End If
 
             Try
-                Dim cccc As Connections = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections
+                Dim allConnections As Connections = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections
                 Dim con As Connection = Nothing
                 Dim con2 As Connection = Nothing
-                Dim dbname2 As String = ""
-                Dim dbname As String = ""
-                Dim cuname2 As String = ""
-                Dim ccName As String = ""
-                Dim ddbname As String = ""
-                Dim ddd2 As String = ""
-                Dim ccName2 As String = ""
-                Dim dddd As String = ""
+                Dim otherDisplayName As String = ""
+                Dim otherDatabaseName As String = ""
+                Dim otherCubeName As String = ""
+                Dim otherServerName As String = ""
+                Dim selectedDatabaseName As String = ""
+                Dim selectedServerName As String = ""
+                Dim selectedCubeName As String = ""
+                Dim selectedDisplayName As String = ""
 
 
                 con2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex)
-                ddbname = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DatabaseName
-                ccName2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).CubeName
-                ddd2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).ServerName
-                dddd = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DisplayName
+                selectedDatabaseName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DatabaseName
+                selectedCubeName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).CubeName
+                selectedServerName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).ServerName
+                selectedDisplayName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DisplayName
 
                 con = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1)
-                dbname = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).DatabaseName
-                cuname2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).CubeName
-                ccName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).ServerName
-                dbname2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).DisplayName
+                otherDatabaseName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).DatabaseName
+                otherCubeName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).CubeName
+                otherServerName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).ServerName
+                otherDisplayName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex + 1).DisplayName
 
                 ' Step one gives the next connection the selected connection's name, server,
                 ' database and cube, each wrapped in "||||" so that it is marked as the one still
                 ' to be restored.
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con, "||||" & dddd & "||||", Nothing, "||||" & ddd2 & "||||", "||||" & ddbname & "||||", "||||" & ccName2 & "||||")
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con, "||||" & selectedDisplayName & "||||", Nothing, "||||" & selectedServerName & "||||", "||||" & selectedDatabaseName & "||||", "||||" & selectedCubeName & "||||")
                 ' Step two gives the selected connection the next connection's values, which
                 ' completes its half of the swap.
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, dbname2, Nothing, ccName, dbname, cuname2)
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, otherDisplayName, Nothing, otherServerName, otherDatabaseName, otherCubeName)
                 Dim _co As Connection
                 ' Finds the marked connection by its "||||" prefix. If several match, the last one
                 ' wins.
@@ -1101,7 +1101,7 @@ Public Class ConnectionsExplorer
                 Next
                 ' Step three removes every "|" character from the saved values, so a "|" that was
                 ' part of an original name does not survive a move.
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, Replace(dddd, "|", ""), Nothing, Replace(ddd2, "|", ""), Replace(ddbname, "|", ""), Replace(ccName2, "|", ""))
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, Replace(selectedDisplayName, "|", ""), Nothing, Replace(selectedServerName, "|", ""), Replace(selectedDatabaseName, "|", ""), Replace(selectedCubeName, "|", ""))
                 ' The selection follows the moved item to its new index when the list is rebuilt.
                 Me.SelectedItemListView = SelectedConIndex + 1
                 InitailiseConnectionsState_1()
@@ -1139,33 +1139,33 @@ Public Class ConnectionsExplorer
             End If
 
             Try
-                Dim cccc As Connections = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections
+                Dim allConnections As Connections = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections
                 Dim con As Connection = Nothing
                 Dim con2 As Connection = Nothing
-                Dim dbname2 As String = ""
-                Dim dbname As String = ""
-                Dim cuname2 As String = ""
-                Dim ccName As String = ""
-                Dim ddbname As String = ""
-                Dim ddd2 As String = ""
-                Dim ccName2 As String = ""
-                Dim dddd As String = ""
+                Dim otherDisplayName As String = ""
+                Dim otherDatabaseName As String = ""
+                Dim otherCubeName As String = ""
+                Dim otherServerName As String = ""
+                Dim selectedDatabaseName As String = ""
+                Dim selectedServerName As String = ""
+                Dim selectedCubeName As String = ""
+                Dim selectedDisplayName As String = ""
 
 
                 con2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex)
-                ddbname = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DatabaseName
-                ccName2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).CubeName
-                ddd2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).ServerName
-                dddd = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DisplayName
+                selectedDatabaseName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DatabaseName
+                selectedCubeName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).CubeName
+                selectedServerName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).ServerName
+                selectedDisplayName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex).DisplayName
 
                 con = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1)
-                dbname = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).DatabaseName
-                cuname2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).CubeName
-                ccName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).ServerName
-                dbname2 = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).DisplayName
+                otherDatabaseName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).DatabaseName
+                otherCubeName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).CubeName
+                otherServerName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).ServerName
+                otherDisplayName = FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections(SelectedConIndex - 1).DisplayName
 
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con, "||||" & dddd & "||||", Nothing, "||||" & ddd2 & "||||", "||||" & ddbname & "||||", "||||" & ccName2 & "||||")
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, dbname2, Nothing, ccName, dbname, cuname2)
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con, "||||" & selectedDisplayName & "||||", Nothing, "||||" & selectedServerName & "||||", "||||" & selectedDatabaseName & "||||", "||||" & selectedCubeName & "||||")
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, otherDisplayName, Nothing, otherServerName, otherDatabaseName, otherCubeName)
                 Dim _co As Connection
                 For Each _co In FormMain.MainForm.SolutionClient.InteropAdomdServerClient.Connections
                     If _co.DisplayName.StartsWith("||||") Then
@@ -1173,7 +1173,7 @@ Public Class ConnectionsExplorer
                         con2 = _co
                     End If
                 Next
-                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, Replace(dddd, "|", ""), Nothing, Replace(ddd2, "|", ""), Replace(ddbname, "|", ""), Replace(ccName2, "|", ""))
+                FormMain.MainForm.SolutionClient.InteropAdomdServerClient.RenameConnection(con2, Replace(selectedDisplayName, "|", ""), Nothing, Replace(selectedServerName, "|", ""), Replace(selectedDatabaseName, "|", ""), Replace(selectedCubeName, "|", ""))
                 ' The selection follows the moved item to its new index when the list is rebuilt.
                 Me.SelectedItemListView = SelectedConIndex - 1
                 InitailiseConnectionsState_1()
@@ -1253,11 +1253,11 @@ Public Class ConnectionsExplorer
                         ' The selection stays at the same index, or moves one back when the last
                         ' item was removed. Example: with 4 items, deleting index 3 selects index
                         ' 2, and deleting index 1 selects the item that moved into index 1.
-                        Dim kkk As Integer = mvarSelectedListItem.Index
-                        If kkk >= Me.ListViewControl.Items.Count - 1 Then
+                        Dim removedIndex As Integer = mvarSelectedListItem.Index
+                        If removedIndex >= Me.ListViewControl.Items.Count - 1 Then
                             indexx = Me.mvarSelectedListItem.Index - 1
                         Else
-                            indexx = kkk
+                            indexx = removedIndex
                         End If
                         Me.ListViewControl.Items.Remove(Me.mvarSelectedListItem)
 
