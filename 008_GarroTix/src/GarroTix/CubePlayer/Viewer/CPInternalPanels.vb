@@ -129,21 +129,21 @@ Namespace GarroTix.CubePlayer.Viewer
             ' 2, list positions 2 to 4 (entries 3, 4 and 5) go, and entries 1 and 2 stay. With one
             ' entry nothing is dropped.
             If mvarCurrentHistoryIndex < CPInternalQueries.Count AndAlso CPInternalQueries.Count > 1 Then
-               Dim ArraiList1 As New ArrayList
+               Dim entriesToRemove As New ArrayList
                Dim ItemIndex As Integer
 
                ' Entries are collected first and removed afterwards, because removing while
                ' looping by position would shift the later items.
                For ItemIndex = mvarCurrentHistoryIndex To CPInternalQueries.Count - 1
-                  ArraiList1.Add(CPInternalQueries(ItemIndex))
+                  entriesToRemove.Add(CPInternalQueries(ItemIndex))
                Next
 
-               If ArraiList1.Count > 0 Then
+               If entriesToRemove.Count > 0 Then
                   ' If a removal throws, the remaining entries stay, and the new query is still
                   ' added.
                   Try
-                     For ItemIndex = 0 To ArraiList1.Count - 1
-                        CPInternalQueries.Remove(CType(ArraiList1(ItemIndex), CPInternalQuery))
+                     For ItemIndex = 0 To entriesToRemove.Count - 1
+                        CPInternalQueries.Remove(CType(entriesToRemove(ItemIndex), CPInternalQuery))
                      Next
                   Catch ex As Exception
                   End Try
@@ -192,17 +192,17 @@ Namespace GarroTix.CubePlayer.Viewer
          If Not CPInternalQuery Is Nothing Then
             If mvarCurrentHistoryIndex < CPInternalQueries.Count AndAlso CPInternalQueries.Count > 1 Then
 
-               Dim ArraiList1 As New ArrayList
+               Dim entriesToRemove As New ArrayList
                Dim ItemIndex As Integer
 
                For ItemIndex = mvarCurrentHistoryIndex To CPInternalQueries.Count - 1
-                  ArraiList1.Add(CPInternalQueries(ItemIndex))
+                  entriesToRemove.Add(CPInternalQueries(ItemIndex))
                Next
 
-               If ArraiList1.Count > 0 Then
+               If entriesToRemove.Count > 0 Then
                   Try
-                     For ItemIndex = 0 To ArraiList1.Count - 1
-                        CPInternalQueries.Remove(CType(ArraiList1(ItemIndex), CPInternalQuery))
+                     For ItemIndex = 0 To entriesToRemove.Count - 1
+                        CPInternalQueries.Remove(CType(entriesToRemove(ItemIndex), CPInternalQuery))
                      Next
                   Catch ex As Exception
                   End Try

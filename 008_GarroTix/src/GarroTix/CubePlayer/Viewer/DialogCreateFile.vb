@@ -619,14 +619,14 @@ Public Class DialogCreateFile
             If Me.mvarItemLocation.Length > 0 Then
                 ' A location that matches no known folder is added with its full path as the
                 ' caption, so it can still be selected.
-                Dim nil As New LocationMapping(Me.mvarItemLocation, Me.mvarItemLocation)
-                Me.locations.Add(nil)
+                Dim newMapping As New LocationMapping(Me.mvarItemLocation, Me.mvarItemLocation)
+                Me.locations.Add(newMapping)
                 Try
                     cboLocation.DataSource = Nothing
                     Me.cboLocation.DataSource = locations
                 Catch ex As Exception
                 End Try
-                lm = nil
+                lm = newMapping
             End If
 
         End If

@@ -344,23 +344,23 @@ Public Class DialogExportToMasterCatalog1
         mvarItemLocation = txtItemLocation.Text
         Dim indx As Integer = 0
         For Each tt As Object In Me.ComboBoxMasterCatalogs.Items
-            Dim TTS As String = tt.ToString
-            If mvarItemLocation.Contains(TTS) Then
+            Dim catalogPath As String = tt.ToString
+            If mvarItemLocation.Contains(catalogPath) Then
                 ' Setting SelectedItem raises ComboBoxMasterCatalogs_SelectedIndexChanged, which
                 ' replaces mvarItemLocation with this catalog path before the loop below runs.
                 Me.ComboBoxMasterCatalogs.SelectedItem = tt
-                Dim appex As String = ""
-                appex = Me.txtItemLocation.Text
+                Dim locationSuffix As String = ""
+                locationSuffix = Me.txtItemLocation.Text
                 ' The part of the location after the catalog path becomes a suffix for every
                 ' catalog. Example: catalogs "C:\MC" and "D:\MC2" with location "C:\MC\Sales" give
                 ' the suffix "\Sales", so the entries become "C:\MC\Sales" and "D:\MC2\Sales".
                 ' Replace removes every occurrence of the catalog path, not only a leading one.
-                appex = Replace(appex, TTS, "")
+                locationSuffix = Replace(locationSuffix, catalogPath, "")
                 ' The suffix is appended to the texts as they currently stand, so each further
                 ' change of the location extends them again. Both lists were filled using the same
                 ' Directory.Exists filter, so they hold the same number of entries.
                 For indx = 0 To Me.ComboBoxMasterCatalogs.Items.Count - 1
-                    Me.ComboBoxMasterCatalogs.Items(indx) = Me.ComboBoxMasterCatalogs.Items(indx).ToString + appex
+                    Me.ComboBoxMasterCatalogs.Items(indx) = Me.ComboBoxMasterCatalogs.Items(indx).ToString + locationSuffix
                     Me.ListViewMasterCatalogs.ListView.BeginUpdate()
                     Me.ListViewMasterCatalogs.ListView.Items(Me.ComboBoxMasterCatalogs.Items.Count - 1 - indx).Text = Me.ComboBoxMasterCatalogs.Items(indx).ToString
                     Me.ListViewMasterCatalogs.ListView.EndUpdate()

@@ -16,10 +16,10 @@ Public Class DialogSelectProclarityObject
         ButtonOk.Enabled = True
 
         Try
-            Dim _myAss As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+            Dim _myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
             ' This default banner is overwritten below when a renderer-specific bitmap loads. Load
             ' failures are ignored.
-            Dim _myStream As IO.Stream = _myAss.GetManifestResourceStream("Banner_Blue.bmp")
+            Dim _myStream As IO.Stream = _myAssembly.GetManifestResourceStream("Banner_Blue.bmp")
             Dim _bmp As New Bitmap(_myStream)
             If Not _bmp Is Nothing Then PanelTop.PanelBackgroundImage = _bmp
         Catch ex As Exception
@@ -28,23 +28,23 @@ Public Class DialogSelectProclarityObject
         Try
             If True Then
                 If System.Windows.Forms.ToolStripManager.Renderer.GetType() Is GetType(CubesPlayer.Office2007Renderer.Black.Office2007Renderer) Then
-                    Dim _myAss As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                    Dim _myStream As IO.Stream = _myAss.GetManifestResourceStream("Banner_Black.bmp")
+                    Dim _myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+                    Dim _myStream As IO.Stream = _myAssembly.GetManifestResourceStream("Banner_Black.bmp")
                     Dim _bmp As New Bitmap(_myStream)
                     If Not _bmp Is Nothing Then PanelTop.PanelBackgroundImage = _bmp
                 ElseIf System.Windows.Forms.ToolStripManager.Renderer.GetType() Is GetType(CubesPlayer.Office2007Renderer.Office2007Renderer) Then
-                    Dim _myAss As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                    Dim _myStream As IO.Stream = _myAss.GetManifestResourceStream("Banner_Blue.bmp")
+                    Dim _myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+                    Dim _myStream As IO.Stream = _myAssembly.GetManifestResourceStream("Banner_Blue.bmp")
                     Dim _bmp As New Bitmap(_myStream)
                     If Not _bmp Is Nothing Then PanelTop.PanelBackgroundImage = _bmp
                 ElseIf System.Windows.Forms.ToolStripManager.Renderer.GetType() Is GetType(CubesPlayer.Office2007Renderer.Silver.Office2007Renderer) Then
-                    Dim _myAss As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                    Dim _myStream As IO.Stream = _myAss.GetManifestResourceStream("Banner_Silver.bmp")
+                    Dim _myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+                    Dim _myStream As IO.Stream = _myAssembly.GetManifestResourceStream("Banner_Silver.bmp")
                     Dim _bmp As New Bitmap(_myStream)
                     If Not _bmp Is Nothing Then PanelTop.PanelBackgroundImage = _bmp
                 Else
-                    Dim _myAss As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-                    Dim _myStream As IO.Stream = _myAss.GetManifestResourceStream("Banner_Blue.bmp")
+                    Dim _myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
+                    Dim _myStream As IO.Stream = _myAssembly.GetManifestResourceStream("Banner_Blue.bmp")
                     Dim _bmp As New Bitmap(_myStream)
                     If Not _bmp Is Nothing Then PanelTop.PanelBackgroundImage = _bmp
                 End If
@@ -103,9 +103,9 @@ Public Class DialogSelectProclarityObject
             Source = value
             ' Example: "C:\x\report.bbk" gives TextName "report.bbk" and the header "report".
             ' Split always returns at least one element.
-            Dim __mTempAarr() As String = Split(Source, "\")
-            If __mTempAarr.Length > 0 Then
-                TextName = __mTempAarr(__mTempAarr.Length - 1)
+            Dim pathParts() As String = Split(Source, "\")
+            If pathParts.Length > 0 Then
+                TextName = pathParts(pathParts.Length - 1)
                 PanelTop.PanelText = TextName.Replace(".bbk", "")
             End If
         End Set

@@ -110,8 +110,8 @@ Partial Public Class FormMail
 
         Catch fex As System.FormatException
             System.Windows.Forms.MessageBox.Show(fex.Message)
-        Catch sex As System.Net.Mail.SmtpException
-            System.Windows.Forms.MessageBox.Show(sex.Message)
+        Catch smtpEx As System.Net.Mail.SmtpException
+            System.Windows.Forms.MessageBox.Show(smtpEx.Message)
         Catch ex As System.Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try

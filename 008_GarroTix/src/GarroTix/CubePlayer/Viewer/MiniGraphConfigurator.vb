@@ -1048,7 +1048,7 @@ Namespace GarroTix.CubePlayer.Viewer
         ''' </summary>
         Public Shared Function LoadSettings(ByVal paretForm As System.Windows.Forms.Form) As String
 
-            Dim meg As Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting = Nothing
+            Dim chosenSetting As Connectors.MSOlap80.AdomdInterop.Solutions.CPGraph2DSetting = Nothing
             Dim GraphSettingsDialog As New DialogLoadGraph2DSetting
 
             With GraphSettingsDialog
@@ -1059,7 +1059,7 @@ Namespace GarroTix.CubePlayer.Viewer
 
                     ' The setting is taken while the dialog is still open, because the dialog is
                     ' disposed before the conversion at the end runs.
-                    meg = .CPGraph2DSetting()
+                    chosenSetting = .CPGraph2DSetting()
                     ' The owner is recognised by its Name string, and DaliSmoLoadali is set only
                     ' after OK.
                     If paretForm IsNot Nothing AndAlso paretForm.Name = "FrmMiniGraphConfiguration" Then
@@ -1076,10 +1076,10 @@ Namespace GarroTix.CubePlayer.Viewer
                 GraphSettingsDialog = Nothing
 
             End With
-            If meg Is Nothing Then
+            If chosenSetting Is Nothing Then
                 Return Nothing
             Else
-                Return InitializeC1GraphSettingsForMinigraph(meg)
+                Return InitializeC1GraphSettingsForMinigraph(chosenSetting)
             End If
 
 

@@ -138,15 +138,15 @@ Public Class Configuration
                     ' default itself.
                     Dim masterCatalogNode As XmlNode = Main.GetNode(Main.GetNode(userNode, "Configuration"), "MasterCatalog")
                     If masterCatalogNode.InnerText <> "" Then
-                        Dim tempFresh2 As Boolean = True
+                        Dim notListed As Boolean = True
                         For Each li As ListViewItem In DataCtl.Items
                             If li.Text = CheckIfMyDocumentFolderCPfolder(masterCatalogNode.InnerText) Then
                                 mvarDefaultMasterCatalog = li
-                                tempFresh2 = False
+                                notListed = False
                                 Exit For
                             End If
                         Next
-                        If tempFresh2 Then
+                        If notListed Then
                             tempFile = CheckIfMyDocumentFolderCPfolder(masterCatalogNode.InnerText)
                             masterCatalogNode.ChildNodes(0).Value = tempFile
                             Dim data As ListViewItem = New ListViewItem(masterCatalogNode.InnerText)
