@@ -165,13 +165,13 @@ Public Class DialogConfigGraphColors
 
         If Not FormMain.MainForm.SolutionClient.QueryGraphColorSchemas Is Nothing Then
             If FormMain.MainForm.SolutionClient.QueryGraphColorSchemas.Count > 0 Then
-                For Each MyChemas As QueryGraphColorSchema In FormMain.MainForm.SolutionClient.QueryGraphColorSchemas
-                    cboColorSchema.Items.Add(MyChemas.ItemName)
+                For Each colorSchema As QueryGraphColorSchema In FormMain.MainForm.SolutionClient.QueryGraphColorSchemas
+                    cboColorSchema.Items.Add(colorSchema.ItemName)
 
                     ' TextBoxDefault changes only when a scheme has IsDefault set; otherwise it
                     ' keeps its previous text. If several schemes are flagged, the last one in
                     ' collection order is shown.
-                    If MyChemas.IsDefault Then TextBoxDefault.Text = MyChemas.ItemName
+                    If colorSchema.IsDefault Then TextBoxDefault.Text = colorSchema.ItemName
                 Next
             End If
 

@@ -285,11 +285,11 @@ Public Class DialogConfigMasterCatalog
         ' mvarCounter counts only newly created subfolders. The three top-level folders are never
         ' counted. Example: if 5 subfolders are new, the partial branch shows "(10) --> (15)",
         ' since noUpdate = 15 - 5.
-        Dim numTests As Integer = 15 ' noDirectories to be created
+        Dim expectedFolderCount As Integer = 15 ' noDirectories to be created
 
         ' All counted folders new gives the created message, none new gives the OK message, and
         ' anything in between gives the updated message with counts.
-        If (mvarCounter >= numTests) Then
+        If (mvarCounter >= expectedFolderCount) Then
             ' all the directories doesn't exist
             mvarMessage = ""
             mvarMessage &= My.Resources.CubePlayerLocalization.Z00043_MC_CREATED
@@ -302,10 +302,10 @@ Public Class DialogConfigMasterCatalog
             System.Windows.Forms.MessageBox.Show(mvarMessage, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Else
-            Dim noUpdate As Integer = numTests - mvarCounter
+            Dim noUpdate As Integer = expectedFolderCount - mvarCounter
             mvarMessage = ""
             mvarMessage &= My.Resources.CubePlayerLocalization.Z00043_MC_UPDATED & ControlChars.CrLf
-            mvarMessage &= "          (" & noUpdate.ToString & ") --> (" & numTests.ToString & ")"
+            mvarMessage &= "          (" & noUpdate.ToString & ") --> (" & expectedFolderCount.ToString & ")"
             mvarMessage &= ControlChars.CrLf
             System.Windows.Forms.MessageBox.Show(mvarMessage, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If

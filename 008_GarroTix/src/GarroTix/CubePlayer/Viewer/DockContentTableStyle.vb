@@ -81,7 +81,7 @@ Partial Public Class DockContentTableStyle
                 Dim sAlias As String = ""
                 Dim bOverWrite As Boolean = False
                 Dim bOk As Boolean = False
-                Dim lQGP As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = Nothing
+                Dim savedStyle As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryTableSetting = Nothing
                 ' A form shown with ShowDialog is hidden, not disposed, when closed. That is why
                 ' RemoveOwnedForm and Dispose follow once its result is read.
                 Dim dcm As DialogCreateTableStyle = New DialogCreateTableStyle()
@@ -103,14 +103,14 @@ Partial Public Class DockContentTableStyle
                 ' is registered under the name. A Nothing from either ends the request.
                 If (FormMain.MainForm.SolutionClient Is Nothing) Then Exit Sub
                 If bOverWrite Then
-                    lQGP = FormMain.MainForm.SolutionClient.TableStyles(sAlias)
+                    savedStyle = FormMain.MainForm.SolutionClient.TableStyles(sAlias)
                 Else
-                    lQGP = FormMain.MainForm.SolutionClient.RegisterTableStyle(sAlias)
+                    savedStyle = FormMain.MainForm.SolutionClient.RegisterTableStyle(sAlias)
                 End If
 
-                If lQGP Is Nothing Then Exit Sub
+                If savedStyle Is Nothing Then Exit Sub
 
-                MyData = lQGP
+                MyData = savedStyle
 
             ' Only a style picked in a dialog closed with OK is returned.
             Case QueryContextTableProperty.PropertyEnum.LoadStyle
