@@ -97,9 +97,9 @@ Public Class DialogConfigGraphColors
             Me.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
             ' Los botones
-            ButtonHelp.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             ' Icono del formulario
             Me.Icon = GarroTix.CubePlayer.Viewer.FormMain.MainForm.Icon

@@ -39,9 +39,9 @@ Public Class DialogConfigMasterCatalog
             Me.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
             LabelName.Text = My.Resources.CubePlayerLocalization.Z00043_LOCATION
             PanelTop.PanelText = My.Resources.CubePlayerLocalization.Z00043_MASTER_CATALOG
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             ButtonRemove.Image = FormMain.MainForm.ImageList16.Images(28)
             ButtonRemove.Text = My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_DELETE
             SuperHeader1.Text = ""
@@ -539,7 +539,7 @@ Public Class DialogConfigMasterCatalog
 
         For Each mvarMasterCatalogFolder As String In FormMain.MainForm.CPConfiguration.MasterCatalogs
             Dim mvarLVItem As ListViewItem = MasterCatlogExplorer.ListView.Items.Add(mvarMasterCatalogFolder)
-            mvarLVItem.ImageIndex = 203
+            mvarLVItem.ImageIndex = ImageIndexes.ImageIndexMasterCatalog
             mvarLVItem.Tag = mvarMasterCatalogFolder
         Next
 

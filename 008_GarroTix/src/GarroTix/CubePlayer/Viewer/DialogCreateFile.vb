@@ -150,9 +150,9 @@ Public Class DialogCreateFile
             Me.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
 
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexCancel)
 
             Me.Icon = FormMain.MainForm.Icon
 

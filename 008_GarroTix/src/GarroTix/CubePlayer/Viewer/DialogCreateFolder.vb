@@ -67,9 +67,9 @@ Public Class DialogCreateFolder
         ' If any line here throws, every later line is skipped, so the captions and icon keep
         ' their designer values.
         Try
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             'Localized Ui Options
             Me.ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL

@@ -37,9 +37,9 @@ Public Class DialogCreateGraph2dSetting
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception

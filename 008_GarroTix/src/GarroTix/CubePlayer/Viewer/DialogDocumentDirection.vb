@@ -35,9 +35,9 @@ Public Class DialogDocumentDirection
 
             ' Images come from the main form's shared list by fixed index; reordering that list
             ' changes them.
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
 
             Me.Icon = FormMain.MainForm.Icon

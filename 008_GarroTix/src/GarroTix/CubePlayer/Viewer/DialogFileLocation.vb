@@ -55,9 +55,9 @@ Partial Public Class DialogFileLocation
             ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Me.Icon = FormMain.MainForm.Icon
             CheckBoxBorderStyle.Text = My.Resources.CubePlayerLocalization.Z00063_EXCEL_BORDERS
             CheckBox1.Text = My.Resources.CubePlayerLocalization.Z00065_DO_NOT_SPAN_ROWS

@@ -28,9 +28,9 @@ Public Class DialogFunctionGroup
 
         ' If any line here throws, the lines after it are skipped, but the dialog is still built.
         Try
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP

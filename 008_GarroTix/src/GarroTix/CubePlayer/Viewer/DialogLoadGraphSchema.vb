@@ -35,9 +35,9 @@ Public Class DialogLoadGraphSchema
             Me.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
             ' Images
-            Me.ButtonHelp.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = GarroTix.CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Me.Icon = GarroTix.CubePlayer.Viewer.FormMain.MainForm.Icon
         Catch Ex As Exception
         End Try

@@ -33,9 +33,9 @@ Public Class DialogLoadTableStyle
             ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexCancel)
             ButtonExport.Text = My.Resources.CubePlayerLocalization.MENU_EXPORT_TO_CATALOG
             ButtonDelete.Text = My.Resources.CubePlayerLocalization.MAIN_MENU_EDIT_DELETE
 

@@ -33,8 +33,8 @@ Public Class DialogMDXReplaceNewLine
       Try
          cmdOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
          cmdCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
-         cmdOk.Image = FormMain.MainForm.ImageList16.Images(168)
-         cmdCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+         cmdOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+         cmdCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
       Catch ex As Exception
 

@@ -28,9 +28,9 @@ Public Class DialogOptionDockingWindows
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(169)
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(168)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexCancel)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexAccept)
 
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception

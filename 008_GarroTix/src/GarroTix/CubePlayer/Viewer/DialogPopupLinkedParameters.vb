@@ -57,9 +57,9 @@ Public Class DialogPopupLinkedParameters
             Me.ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             Me.ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Me.Icon = FormMain.MainForm.Icon
 
         Catch ex As Exception

@@ -31,9 +31,9 @@ Public Class DialogPopupSelectConnection
 
             ' If the main form or its image list is unavailable, the exception is swallowed and
             ' the designer texts and images stay.
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             Me.Icon = FormMain.MainForm.Icon
 

@@ -25,9 +25,9 @@ Public Class DialogRegisterServer
 		' caption is set, OnButtonOkClick does not treat the dialog as editing.
 		Try
 
-			Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-			Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+			Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+			Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
 			Me.ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
 			Me.ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
@@ -54,9 +54,9 @@ Public Class DialogRegisterServer
 
 		Try
 
-			Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-			Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+			Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+			Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
 			Me.ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
 			Me.ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP

@@ -50,9 +50,9 @@ Public Class DialogSelectDrillThroughItems
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167) 'button_help
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168) 'accept
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169) 'cancel
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp) 'button_help
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept) 'accept
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel) 'cancel
 
             Icon = FormMain.MainForm.Icon
         Catch ex As Exception

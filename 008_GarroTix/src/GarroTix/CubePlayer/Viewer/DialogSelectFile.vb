@@ -89,9 +89,9 @@ Public Class DialogSelectFile
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
             'imagenes
-            ButtonHelp.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(167)
-            ButtonOk.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(168)
-            ButtonCancel.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(169)
+            ButtonHelp.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = CubePlayer.Viewer.FormMain.MainForm.ImageList16.Images.Item(ImageIndexes.ImageIndexCancel)
 
             'icono de la ventana
             Me.Icon = CubePlayer.Viewer.FormMain.MainForm.Icon

@@ -58,8 +58,8 @@ Public Class DialogSelectProclarityObject
             PanelTop.PanelText = TextName
             ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_CANCEL
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Icon = FormMain.MainForm.Icon
             SetEditionRestrictions()
         Catch ex As Exception

@@ -31,8 +31,8 @@ Public Class PopuRSExplorer
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
 
             ButtonFolder.Image = FormMain.MainForm.ImageList16.Images(0)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             Icon = FormMain.MainForm.Icon
         Catch ex As Exception

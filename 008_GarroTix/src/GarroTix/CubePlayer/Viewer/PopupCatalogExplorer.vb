@@ -33,8 +33,8 @@ Public Class PopupCatalogExplorer
             ' Any failure while setting the localized texts, images or icon is swallowed, leaving
             ' the designer defaults in place.
             ButtonFolder.Image = FormMain.MainForm.ImageList16.Images(0)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception
         End Try

@@ -63,9 +63,9 @@ Partial Public Class View
             Me.ButtonCancel.Text = ELEMENT_CANCEL
             Me.ButtonHelp.Text = ELEMENT_HELP
             Me.ButtonOk.Text = ELEMENT_ACCEPT
-            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            Me.ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            Me.ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception
 

@@ -34,8 +34,8 @@ Public Class Views
             ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
             ButtonHelp.Text = My.Resources.CubePlayerLocalization.ELEMENT_HELP
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
             ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(168)
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception
