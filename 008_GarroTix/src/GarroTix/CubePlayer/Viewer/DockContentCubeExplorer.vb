@@ -86,20 +86,20 @@ Public Class DockContentCubeExplorer
                     ' document form never matches. Such cases show no help.
                     If FormMain.MainForm.DockingManager.ActiveDocument.DockHandler.Form.GetType Is GetType(FormQueryDesignerSource) Then
 
-                        Dim tctlstnd As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
+                        Dim superTab As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
 
-                        If DirectCast(tctlstnd, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
+                        If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
                             Return
                         End If
 
-                        If DirectCast(tctlstnd, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
+                        If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
                             Return
                         End If
 
                         ' Indices follow the query designer's tab order: 0 row, 1 column, 2
                         ' filter, 3 result preview, 4 graph preview, 5 MDX command. Reordering the
                         ' tabs requires updating this mapping. Any other index shows nothing.
-                        Select Case tctlstnd.SelectedPageIndex
+                        Select Case superTab.SelectedPageIndex
 
                             Case 0
                                 'ROW DATA
@@ -140,17 +140,17 @@ Public Class DockContentCubeExplorer
                             ' get no help.
                             If FormMain.MainForm.DockingManager.ActiveDocument.DockHandler.Form.GetType Is GetType(FormMDXQuerySource) Then
 
-                                Dim tctlstnd As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
+                                Dim superTab As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
 
-                                If DirectCast(tctlstnd, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
+                                If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
                                     Return
                                 End If
 
-                                If DirectCast(tctlstnd, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
+                                If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
                                     Return
                                 End If
 
-                                Select Case tctlstnd.SelectedPageIndex
+                                Select Case superTab.SelectedPageIndex
 
                                     Case 0
                                         'MDX Command
