@@ -30,10 +30,10 @@ Namespace GarroTix.CubePlayer.Viewer
             End If
         End Sub
 
-        Public Overrides Sub Kiki(ByVal Flagg As Boolean)
+        Public Overrides Sub SyncDAModeButton(ByVal IsDAMode As Boolean)
             Dim Status As String = ""
-            ' Keeps the main form's DA mode menu button in step with Flagg.
-            FormMain.MainForm.MenuDashboardDAmode.Pressed = Flagg
+            ' Keeps the main form's DA mode menu button in step with IsDAMode.
+            FormMain.MainForm.MenuDashboardDAmode.Pressed = IsDAMode
 
         End Sub
 #End Region

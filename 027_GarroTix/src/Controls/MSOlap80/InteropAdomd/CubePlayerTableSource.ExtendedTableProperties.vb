@@ -171,7 +171,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
                         Dim myDimeAsString As String = ""
 
-                        form.Kiki(IsItDAmode)
+                        form.SyncDAModeButton(IsItDAmode)
 
                     Catch ex As Exception
 

@@ -312,7 +312,7 @@ Partial Public Class FormQueryDashBoardSource
 
     End Sub
 
-    Public Overridable Sub Kiki(ByVal Flagg As Boolean)
+    Public Overridable Sub SyncDAModeButton(ByVal IsDAMode As Boolean)
         Dim rr As String = ""
     End Sub
 
