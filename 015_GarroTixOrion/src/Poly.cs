@@ -153,7 +153,7 @@ namespace GarroTix.Orion {
             return ( T )binFormatter.Deserialize( memoryStream );
         }
 
-        public static object UèitajObjekt( string path ) {
+        public static object UčitajObjekt( string path ) {
             byte[] raw = File.ReadAllBytes( path );
             return DeserializeObject( raw );
         }

@@ -57,7 +57,7 @@ namespace GarroTix.Utility
         }
 
 
-        public static object UèitajObjekt(string path)
+        public static object UčitajObjekt(string path)
         {
             byte[] buffer = File.ReadAllBytes(path);
             return DeserializeObject(buffer);
