@@ -166,6 +166,8 @@ Partial Public Class QueryDesignerDataSource
         Dim OldTimeMember As TimeMember
         Dim NewTimeMember As TimeMember
         Dim TimeBaseMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
+        ' Set while a BeginUpdate below has no EndUpdate yet, so the Finally ends only an open update.
+        Dim updateBegun As Boolean = False
 
         If DataType = DataTypeEnum.ColumnData Then
             DataDestination = "COLUMN"
@@ -206,6 +208,7 @@ Partial Public Class QueryDesignerDataSource
                     If MemberItems.Length > 0 Then
 
                         Me.ListViewControl.BeginUpdate()
+                        updateBegun = True
                         For Each MemberItem As String In MemberItems
 
                             ' A trailing "|€||M||€|" yields an empty last entry, which is skipped
@@ -237,6 +240,7 @@ Partial Public Class QueryDesignerDataSource
                             End If
                         Next
                         Me.ListViewControl.EndUpdate()
+                        updateBegun = False
 
                         RaiseEvent PropertyChanged(Me, PropertyEnum.HierarchiesInDesignerColumnList, Nothing)
                         Exit Sub
@@ -284,6 +288,7 @@ Partial Public Class QueryDesignerDataSource
                 If Not SelectedItem.Tag Is Nothing Then
 
                     Me.ListViewControl.BeginUpdate()
+                    updateBegun = True
 
                     ' GetType Is compares exact runtime types, so a subclass of Member or Level
                     ' does not match here and falls to its own branch below. The order of these
@@ -507,6 +512,7 @@ Partial Public Class QueryDesignerDataSource
                     End If
 
                     Me.ListViewControl.EndUpdate()
+                    updateBegun = False
 
                     ' Raised once per replacement, after EndUpdate.
                     RaiseEvent PropertyChanged(Me, PropertyEnum.HierarchiesInDesignerColumnList, Nothing)
@@ -517,7 +523,7 @@ Partial Public Class QueryDesignerDataSource
         Catch ex As Exception
 
         Finally
-            Me.ListViewControl.EndUpdate()
+            If updateBegun Then Me.ListViewControl.EndUpdate()
         End Try
 
         Dim SelectedIndex As Integer = 0
