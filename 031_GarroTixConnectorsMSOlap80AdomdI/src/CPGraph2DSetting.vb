@@ -383,8 +383,6 @@ Public Class CPGraph2DSetting
         mvarItemRoot.InnerXml = MyInnerXml
         Me.ItemName = MyNewName
 
-        SaveDocument()
-
         InitialiseDocument()
     End Sub
 
