@@ -393,8 +393,8 @@ Public Class DialogPopupSelectCube
         If mvarSelectedNode.Tag Is Nothing Then Exit Sub
         If mvarSelectedNode.Tag.GetType() IsNot GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube) _
             AndAlso mvarSelectedNode.Tag.GetType() IsNot GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database) Then Exit Sub
-        Me.ButtonOk.Enabled = mvarSelectedNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube) _
-          Or mvarSelectedNode.Tag.GetType() Is GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Database)
+        ' Only a cube or a database gets past the guard above.
+        Me.ButtonOk.Enabled = True
         ButtonOk_Click(Nothing, EventArgs.Empty)
     End Sub
     ''' <summary>
