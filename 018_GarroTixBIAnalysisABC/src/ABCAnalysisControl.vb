@@ -2858,10 +2858,8 @@ Partial Public Class ABCAnalysisControl
 
                 If MyStringArray(i) <> "" Then
                     Dim MyTempString As String
-                    Dim MyBooleanResult As Boolean
-                    MyBooleanResult = True
                     'BackColor1 
-                    If MyBooleanResult = MyStringArray(i).Contains("BackColor1:") Then
+                    If MyStringArray(i).Contains("BackColor1:") Then
                         MyStringArray(i) = MyStringArray(i).Replace("BackColor1:", "")
                         MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then
@@ -2875,7 +2873,7 @@ Partial Public Class ABCAnalysisControl
                             End If
                         End If
                         'BackColor2
-                    ElseIf MyBooleanResult = MyStringArray(i).Contains("BackColor2:") Then
+                    ElseIf MyStringArray(i).Contains("BackColor2:") Then
                         MyStringArray(i) = MyStringArray(i).Replace("BackColor2:", "")
                         MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then
@@ -2886,7 +2884,7 @@ Partial Public Class ABCAnalysisControl
                             End If
                         End If
                         'Gradient mode
-                    ElseIf MyBooleanResult = MyStringArray(i).Contains("GradientMode:") Then
+                    ElseIf MyStringArray(i).Contains("GradientMode:") Then
                         MyStringArray(i) = MyStringArray(i).Replace("GradientMode:", "")
                         MyStringArray(i) = MyStringArray(i).Replace(";", "")
 
@@ -2905,7 +2903,7 @@ Partial Public Class ABCAnalysisControl
                             End If
                         End If
                         'SuperNodeSize
-                    ElseIf MyBooleanResult = MyStringArray(i).Contains("SuperNodeSize:") Then
+                    ElseIf MyStringArray(i).Contains("SuperNodeSize:") Then
                         MyStringArray(i) = MyStringArray(i).Replace("SuperNodeSize:", "")
                         MyStringArray(i) = MyStringArray(i).Replace(";", "")
                         If MyStringArray(i) <> "" Then

@@ -602,29 +602,28 @@ Public Class DialogMeasureCalculateSimple
 	Public CalculatedMember As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member
 	Public Sub InitColors()
 		Try
-			Dim RendererMatches As Boolean = True
 			' Each branch matches the exact renderer type. The white BackColor set after the chain
 			' applies in every branch.
-			If RendererMatches = (ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Black.Office2007Renderer)) Then
+			If ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Black.Office2007Renderer) Then
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Black
-			ElseIf RendererMatches = (ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Dark.Office2007Renderer)) Then
+			ElseIf ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Dark.Office2007Renderer) Then
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Black
 				PanelTop.BackColor = Color.FromArgb(142, 142, 142)
 				PanelTop.BackColor1 = Color.FromArgb(142, 142, 142)
 				PanelTop.BackColor2 = Color.FromArgb(142, 142, 142)
 				PanelBottom.BackColor = Color.FromArgb(142, 142, 142)
-			ElseIf RendererMatches = (ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Light.Office2007Renderer)) Then
+			ElseIf ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Light.Office2007Renderer) Then
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Silver
 				PanelTop.BackColor = Color.FromArgb(232, 232, 232)
 				PanelTop.BackColor1 = Color.FromArgb(232, 232, 232)
 				PanelTop.BackColor2 = Color.FromArgb(232, 232, 232)
 				PanelTop.PanelForeColor = Color.FromArgb(52, 52, 52)
 				PanelBottom.BackColor = Color.FromArgb(232, 232, 232)
-			ElseIf RendererMatches = (ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Office2007Renderer)) Then
+			ElseIf ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Office2007Renderer) Then
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Blue
 				Me.BackColor = System.Drawing.Color.White
 
-			ElseIf RendererMatches = (ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Silver.Office2007Renderer)) Then
+			ElseIf ToolStripManager.Renderer.GetType Is GetType(CubesPlayer.Office2007Renderer.Silver.Office2007Renderer) Then
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Silver
 			Else
 				Me.VisualStyle = C1.Win.C1Ribbon.VisualStyle.Office2007Blue
