@@ -363,8 +363,6 @@ Public Class NamedSet
             If mvarShortTooltip.Equals(String.Empty) Then
                 mvarShortTooltip = My.Resources.CubePlayerLocalization.Z00001_NAME & ": " & Me.Name & vbCrLf
                 If Me.DimensionNames.Count > 0 Then
-                    Dim DimensionList As String = String.Empty
-
                     For i As Integer = 0 To Me.DimensionNames.Count - 1
                         mvarShortTooltip &= My.Resources.CubePlayerLocalization.Z00001_DIMENSION & "(" & (i + 1).ToString & "): " & Me.DimensionNames(i) & vbCrLf
                     Next

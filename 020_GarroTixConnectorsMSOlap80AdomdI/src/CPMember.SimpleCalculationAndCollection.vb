@@ -79,11 +79,8 @@ Partial Public Class CPMember
                             ' The Member is wrapped as a CPMember first, because ReturnCPmember
                             ' only combines CPMember bases.
                             myMember = New CPMember(mymember1, True, True)
-                            Dim tagHierarchy As Object = CType(lview.Items(0).Tag, IHierarchy)
                             Dim jj As Object = Nothing
                             Dim c As Boolean = False
-                            Dim memberHierarchy As IHierarchy
-                            memberHierarchy = CType(tagHierarchy, IHierarchy)
 
                             myMember = ReturnCPmember(lview, myMember, myMeasureName, myFormat, mySolveOrder, operation)
                             s = myMember
@@ -201,10 +198,6 @@ Partial Public Class CPMember
         Private Function ReturnCPmember(ByVal Lview As ListView, ByRef myCPmember As CPMember, ByVal myMemberName As String, ByVal myFormatString As String, ByVal mySolveOrder As String, ByVal myOperator As String) As CPMember
             Dim s As CPMember = Nothing
             Dim nom As CPMember = Nothing
-            Dim MembersFunction As String = ".Members"
-            If IsAllMember = True Then
-                MembersFunction = ".AllMembers"
-            End If
 
 
             Dim tmpcptype As CPOption = CPOption.CPOption_Math

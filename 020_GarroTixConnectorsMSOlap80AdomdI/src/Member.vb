@@ -360,7 +360,6 @@ Public Class Member
                 End Try
             End If
 
-            Dim lMdxCommand As String
             Dim lHlpStr As String
             ' If reading MemberCount throws, the cached-children return below is skipped. The
             ' extract methods still return at once on a non-empty collection, so cached children
