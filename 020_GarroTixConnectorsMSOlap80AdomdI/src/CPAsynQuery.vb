@@ -542,7 +542,7 @@ Public Class CPAsynQuery
             mvarCommand.Dispose()
         End If
 
-        'Always destroy the connection
+        'Always close the connection, also
         'if any exceptions are thrown by XMLA method call
 
         If Not mvarConnection Is Nothing AndAlso Me.mvarConnection.State = ConnectionState.Open Then
@@ -786,7 +786,7 @@ Public Class CPAsynQuery
             mvarCommand.Dispose()
         End If
 
-        'Always destroy the connection
+        'Always close the connection, also
         'if any exceptions are thrown by XMLA method call
 
         If Not mvarConnection Is Nothing AndAlso Me.mvarConnection.State = ConnectionState.Open Then

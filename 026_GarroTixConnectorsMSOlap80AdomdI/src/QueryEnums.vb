@@ -55,7 +55,7 @@ End Enum
 ''' </summary>
 Public Enum DisplayModeEnum
     Undefined = -1
-    ' The result table's modes: their values are kept as they were there.
+    ' The result table's modes, with the values its files gave them.
     Normal = 0
     Master = 1
     Detailed = 2

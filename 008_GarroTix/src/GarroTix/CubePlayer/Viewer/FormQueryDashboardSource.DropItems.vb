@@ -208,7 +208,7 @@ Namespace GarroTix.CubePlayer.Viewer
                             ' The hosting panel is renamed only when the names differ.
                             ' mvarIsPanelNameChanged records that a rename took place. The parent
                             ' report name is used only when the dialog asked for it and the panel
-                            ' has a parent report. Otherwise the panel keeps its own item name.
+                            ' has a parent report. Otherwise the dropped item's own name is used.
                             Dim MyNewName As String = If(MyUseParentName AndAlso MyItem.QueryStaticReport IsNot Nothing, MyItem.QueryStaticReport.ItemName, MyItem.ItemName)
                             If MyNewName.Equals(MyCPPlayer.QueryDashBoardPanel.ItemName) = False Then
                                 Dim MyError As GarroTix.Connectors.MSOlap80.ErrorInfo.VirtualErrorInfoBase = Nothing
