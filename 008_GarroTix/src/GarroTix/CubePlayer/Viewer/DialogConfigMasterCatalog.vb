@@ -54,7 +54,7 @@ Public Class DialogConfigMasterCatalog
         ButtonCreate.Enabled = FormMain.MainForm.IsMasterLicence
         ButtonCreate.Text = My.Resources.CubePlayerLocalization.Z00041_CREATE
         ' Same image index as the list items use in InitailiseMasterCatalogs.
-        ButtonCreate.Image = FormMain.MainForm.ImageList16.Images(203)
+        ButtonCreate.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexMasterCatalog)
         mvarSelectedListItem = Nothing
 
 

@@ -25,9 +25,9 @@ Partial Public Class DialogPopupChangeConnection
 
             ' Icons are taken by position from the main window's shared 16-pixel image list.
             ' Changing the order of that list changes these buttons.
-            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(167)
-            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(168)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(169)
+            ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
+            ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexCancel)
 
             Me.Text = My.Resources.CubePlayerLocalization.ELEMENT_CHANGE_CONNECTION
             PanelTop.PanelText = My.Resources.CubePlayerLocalization.ELEMENT_CHANGE_CONNECTION

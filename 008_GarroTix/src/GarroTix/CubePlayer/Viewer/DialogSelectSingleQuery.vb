@@ -92,7 +92,7 @@ Public Class DialogSelectSingleQuery
 			Me.ButtonOk.Enabled = False
 			Me.ButtonOk.Visible = False
 			Me.ButtonCancel.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
-			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(168)
+			Me.ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
 		End If
 	End Sub
 

@@ -36,7 +36,7 @@ Public Class Views
             ButtonOk.Text = My.Resources.CubePlayerLocalization.ELEMENT_ACCEPT
             ButtonHelp.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexHelp)
             ButtonOk.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
-            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(168)
+            ButtonCancel.Image = FormMain.MainForm.ImageList16.Images(ImageIndexes.ImageIndexAccept)
             Me.Icon = FormMain.MainForm.Icon
         Catch ex As Exception
 
