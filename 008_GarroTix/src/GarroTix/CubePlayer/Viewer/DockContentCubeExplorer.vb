@@ -88,11 +88,11 @@ Public Class DockContentCubeExplorer
 
                         Dim superTab As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
 
-                        If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
+                        If superTab.SuperTabPages Is Nothing Then
                             Return
                         End If
 
-                        If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
+                        If superTab.SuperTabPages.Count <= 0 Then
                             Return
                         End If
 
@@ -142,11 +142,11 @@ Public Class DockContentCubeExplorer
 
                                 Dim superTab As GarroTix.Controls.ControlBase.SuperTabStandard = Me.Controls(0)
 
-                                If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages Is Nothing Then
+                                If superTab.SuperTabPages Is Nothing Then
                                     Return
                                 End If
 
-                                If DirectCast(superTab, GarroTix.Controls.ControlBase.SuperTabControl).SuperTabPages.Count <= 0 Then
+                                If superTab.SuperTabPages.Count <= 0 Then
                                     Return
                                 End If
 

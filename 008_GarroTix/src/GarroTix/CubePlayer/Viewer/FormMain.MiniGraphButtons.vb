@@ -207,7 +207,7 @@ Partial Public Class FormMain
 
             Dim frm As FrmMiniGraphConfiguration
             ' The selected gallery item's Tag must be a string.
-            frm = New FrmMiniGraphConfiguration(ActiveCubePlayerResultsTableSource, Nothing, renderer, measureDisplay, querymes.FormatString, CStr(DirectCast(gb.SelectedItem, RibbonItem).Tag).ToString, Nothing, "", "", "")
+            frm = New FrmMiniGraphConfiguration(ActiveCubePlayerResultsTableSource, Nothing, renderer, measureDisplay, querymes.FormatString, CStr(DirectCast(gb.SelectedItem, RibbonItem).Tag), Nothing, "", "", "")
             If frm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 querymes.Display = measureDisplay
                 clist.Add(measureDisplay)

@@ -119,7 +119,7 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                 ' 1.0E+308. This keeps the running sum and the axis limits finite for infinite
                 ' input.
                 If c.Value < -1.0E+308 Then FValoriC(mi) = 0 _
-                Else If c.Value > 1.0E+308 Then FValoriC(mi) = CDbl(1.0E+308) _
+                Else If c.Value > 1.0E+308 Then FValoriC(mi) = 1.0E+308 _
                 Else FValoriC(mi) = c.Value
 
                 ABSminimo = Math.Min(ABSminimo, FValoriC(mi))
