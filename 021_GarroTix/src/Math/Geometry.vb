@@ -69,7 +69,7 @@ Namespace Math
         ''' ByRef argument is never assigned.
         ''' </summary>
         Public Shared Function RadiansToDegrees(ByRef Radians As Double) As Double
-            Return Radians * 57.29578
+            Return Radians * Statistics.Standard.MATH_CONSTANT_RADIAN
         End Function
 
         ''' <summary>

@@ -471,7 +471,7 @@ Partial Public Class CubePlayerTableSource
             End If
 
 
-            s = (CDbl(Now.Ticks) - s) / 10000000
+            s = (CDbl(Now.Ticks) - s) / TimeSpan.TicksPerSecond
             QueryTableResult.DisplayTime_SetValue(s)
             SetDisplayTime(QueryTableResult.QueryDisplayTime)
 
