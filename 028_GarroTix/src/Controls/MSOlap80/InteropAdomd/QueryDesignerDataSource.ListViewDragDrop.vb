@@ -684,7 +684,6 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                     ' relative template measure there stops the whole
                                                     ' drop.
                                                     Dim NotSupportedMeasureTupleCP As CPMember = Nothing
-                                                    NotSupportedMeasureTupleCP = Nothing
 
                                                     ' < START Non tuple measure >
 
