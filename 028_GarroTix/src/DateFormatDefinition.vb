@@ -175,11 +175,16 @@ Public Class DateFormatDefinition
         End If
     End Function
 
+    ''' <summary>
+    ''' The file name is Server.Database.Cube.xml, e.g. "srv.Sales.Orders.xml", with a "\" in
+    ''' Server written as "." as the designer does. Save and Load(Server, Database, Cube) both use it.
+    ''' </summary>
+    Private Shared Function FileName(ByVal Server As String, ByVal Database As String, ByVal Cube As String) As String
+        Return Server.Replace("\", ".") & "." & Database & "." & Cube & ".xml"
+    End Function
+
     Public Sub Save(ByVal directory As String)
-        ' The file name is Server.Database.Cube.xml, e.g. "srv.Sales.Orders.xml", with a "\" in
-        ' Server written as "." as the designer does. Load(Server, Database, Cube) builds the same
-        ' name, so the two must change together.
-        Dim fname As String = Me.Server.Replace("\", ".") + "." + Me.Database + "." + Me.Cube + ".xml"
+        Dim fname As String = FileName(Me.Server, Me.Database, Me.Cube)
         Dim fpath As String = directory + "\" + fname
         Dim xmlSerial As XmlSerializer = New XmlSerializer(GetType(DateFormatDefinition))
         ' StreamWriter replaces any existing file at this path.
@@ -221,7 +226,7 @@ Public Class DateFormatDefinition
         ' If the folder is missing, try to create it. If that fails, show the error and return
         ' Nothing without reading anything.
         If (System.IO.Directory.Exists(appDir)) Then
-            appDir = appDir & "\" & Server.Replace("\", ".") & "." & Database & "." & Cube & ".xml"
+            appDir = appDir & "\" & FileName(Server, Database, Cube)
         Else
             Try
                 System.IO.Directory.CreateDirectory(appDir)
@@ -231,7 +236,7 @@ Public Class DateFormatDefinition
             End Try
 
             If (System.IO.Directory.Exists(appDir)) Then
-                appDir = appDir & "\" & Server.Replace("\", ".") & "." & Database & "." & Cube & ".xml"
+                appDir = appDir & "\" & FileName(Server, Database, Cube)
                 ' Create was ok,
             Else
                 MessageBox.Show("Can not create DTF folder > Load." & vbCrLf & vbCrLf & errorInfo.ToString, "CubePlayer", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
