@@ -480,25 +480,32 @@ Partial Public Class Client
     End Function
 
 
+    ''' <summary>
+    ''' A document without Root/Users is replaced by the default. Otherwise only the current
+    ''' user's entry (CurrentUserNode, when it belongs to the document) is replaced by the
+    ''' default's first Root/Users/User, put first, and other users' entries are kept.
+    ''' </summary>
+    Private Shared Sub ReplaceCurrentUserEntry(ByVal myXMLDoc As Orion.Core.CubePlayerXmlDocument, ByVal DefaultXml As String, ByVal CurrentUserNode As XmlNode)
+        Dim myUsersNode As XmlNode = myXMLDoc.SelectSingleNode("Root/Users")
+        If myUsersNode Is Nothing Then
+            myXMLDoc.LoadXml(DefaultXml)
+        Else
+            Dim myDefaultDoc As New Orion.Core.CubePlayerXmlDocument
+            myDefaultDoc.XmlResolver = Nothing
+            myDefaultDoc.LoadXml(DefaultXml)
+            If CurrentUserNode IsNot Nothing AndAlso CurrentUserNode.OwnerDocument Is myXMLDoc Then
+                CurrentUserNode.ParentNode.RemoveChild(CurrentUserNode)
+            End If
+            myUsersNode.PrependChild(myXMLDoc.ImportNode(myDefaultDoc.SelectSingleNode("Root/Users/User"), True))
+        End If
+    End Sub
+
     ' Create a default table style configuration for the user
     Private Sub CreateTableStyleConfigurationFile(ByRef myXMLDoc As Orion.Core.CubePlayerXmlDocument)
         Try
             Dim DefaultTableSetting As String = GetDefaultTableSettingsInnerXML()
 
-            ' A document without Root/Users is replaced by the default. Otherwise only the current
-            ' user's entry is replaced by the default one, and other users' entries are kept.
-            Dim myUsersNode As XmlNode = myXMLDoc.SelectSingleNode("Root/Users")
-            If myUsersNode Is Nothing Then
-                myXMLDoc.LoadXml(DefaultTableSetting)
-            Else
-                Dim myDefaultDoc As New Orion.Core.CubePlayerXmlDocument
-                myDefaultDoc.XmlResolver = Nothing
-                myDefaultDoc.LoadXml(DefaultTableSetting)
-                If mvarRegisteredTableStylesUserNode IsNot Nothing AndAlso mvarRegisteredTableStylesUserNode.OwnerDocument Is myXMLDoc Then
-                    mvarRegisteredTableStylesUserNode.ParentNode.RemoveChild(mvarRegisteredTableStylesUserNode)
-                End If
-                myUsersNode.PrependChild(myXMLDoc.ImportNode(myDefaultDoc.SelectSingleNode("Root/Users/User"), True))
-            End If
+            ReplaceCurrentUserEntry(myXMLDoc, DefaultTableSetting, mvarRegisteredTableStylesUserNode)
 
             ' The default resource must contain a Root/Users/User element with name and account
             ' attributes. Otherwise the lookup yields nothing, and the exception ends the method

@@ -90,21 +90,9 @@ Partial Public Class Client
         Try
             Dim myXMLTemp As String
             Dim nNewUserNode As XmlNode
-            Dim myUsersNode As XmlNode
 
             myXMLTemp = Me.GetDefaultGraphSettingsInnerXML
-            myUsersNode = myXMLDoc.SelectSingleNode("Root/Users")
-            If myUsersNode Is Nothing Then
-                myXMLDoc.LoadXml(myXMLTemp)
-            Else
-                Dim myDefaultDoc As New CubePlayerXmlDocument
-                myDefaultDoc.XmlResolver = Nothing
-                myDefaultDoc.LoadXml(myXMLTemp)
-                If mvarRegisteredGraphSettingsUserNode IsNot Nothing AndAlso mvarRegisteredGraphSettingsUserNode.OwnerDocument Is myXMLDoc Then
-                    mvarRegisteredGraphSettingsUserNode.ParentNode.RemoveChild(mvarRegisteredGraphSettingsUserNode)
-                End If
-                myUsersNode.PrependChild(myXMLDoc.ImportNode(myDefaultDoc.SelectSingleNode("Root/Users/User"), True))
-            End If
+            ReplaceCurrentUserEntry(myXMLDoc, myXMLTemp, mvarRegisteredGraphSettingsUserNode)
             nNewUserNode = myXMLDoc.SelectSingleNode("Root/Users/User")
 
             ' Upper case matches the ToUpper values in the ReadGraphSettingsXML query; without
