@@ -111,6 +111,17 @@ Partial Public Class QueryDesignerDataSource
         End If
     End Sub
 
+    ''' <summary>
+    ''' A local calculated member with a parent is keyed by its parent's unique name plus its
+    ''' bracketed Name: parent "P" and name "X" give "P.[X]". Anything else gives "".
+    ''' </summary>
+    Private Shared Function ParentQualifiedName(ByVal mymem As IBaseOlapElement) As String
+        If TypeOf mymem Is LocalCalculatedMember AndAlso Not CType(mymem, LocalCalculatedMember).ParentMember Is Nothing Then
+            Return CType(mymem, LocalCalculatedMember).ParentMember.UniqueName & ".[" & CType(mymem, LocalCalculatedMember).Name & "]"
+        End If
+        Return ""
+    End Function
+
     Sub OnMenuPushToFilter_External(sender As Object, e As EventArgs, Hun As String, TypeM As String, Optional MyMember As Object = Nothing, Optional MyMemberA As Microsoft.AnalysisServices.AdomdClient.Member = Nothing)
 
         ' Hun must begin with "PushToFilter||", otherwise nothing happens. After the prefix is
@@ -208,10 +219,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim myhier As IHierarchy = LV.Items(lin).Tag
 
-                    mycurrent = ""
-                    If TypeOf mymem Is LocalCalculatedMember AndAlso Not CType(mymem, LocalCalculatedMember).ParentMember Is Nothing Then
-                        mycurrent = CType(mymem, LocalCalculatedMember).ParentMember.UniqueName & ".[" & CType(mymem, LocalCalculatedMember).Name & "]"
-                    End If
+                    mycurrent = ParentQualifiedName(mymem)
 
                     If myhier.Heirarchy.UniqueName = DimAttr AndAlso (mymem.UniqueName = Members Or mycurrent = Members) Then
                         ' The selection is cleared before the match is selected, so only the
@@ -253,10 +261,7 @@ Partial Public Class QueryDesignerDataSource
 
                     Dim myhier As IHierarchy = LV.Items(lin).Tag
 
-                    mycurrent = ""
-                    If TypeOf mymem Is LocalCalculatedMember AndAlso Not CType(mymem, LocalCalculatedMember).ParentMember Is Nothing Then
-                        mycurrent = CType(mymem, LocalCalculatedMember).ParentMember.UniqueName & ".[" & CType(mymem, LocalCalculatedMember).Name & "]"
-                    End If
+                    mycurrent = ParentQualifiedName(mymem)
 
                     If myhier.Heirarchy.UniqueName = DimAttr AndAlso (mymem.UniqueName = Members Or mycurrent = Members) Then
                         LV.SelectedItems.Clear()
