@@ -988,7 +988,7 @@ Public Class Server
         For Each de In myConnProp
             s = de.Key.ToString
             s = UCase(s)
-            Dim ls As String = UCase("Large Level Treshold")
+            Dim ls As String = UCase(Globals.LARGE_LEVEL_TRESHOLD)
             If s = ls Then
                 mvarTreshold = CType(de.Value, Int32)
                 Exit For
