@@ -278,9 +278,12 @@ Partial Public Class DialogTableSettingsExtendedStatic
             'NewUserBusiness
         Else
             Try
-                ' Here no leading "¤" is removed and empty records are not skipped explicitly. A
-                ' record with fewer than six fields falls to the length check.
+                ' As in InitColorsStart, one leading "¤" left by a record that ended with an empty
+                ' field is dropped. A record with fewer than six fields falls to the length check.
                 Dim UserColorSettingsArray As String() = cfg.Replace("||||", "×").Replace("||", "¤").Split(New Char() {"×"c})
+                For i As Integer = 0 To UserColorSettingsArray.Length - 1
+                    If UserColorSettingsArray(i).StartsWith("¤") Then UserColorSettingsArray(i) = UserColorSettingsArray(i).Substring(1, UserColorSettingsArray(i).Length - 1)
+                Next
                 For Each UserColorSettings As String In UserColorSettingsArray
                     Dim UserColorSettingsArray2 As String() = UserColorSettings.Split(New Char() {"¤"c})
                     If UserColorSettingsArray2.Length < 6 Then Continue For
@@ -318,6 +321,9 @@ Partial Public Class DialogTableSettingsExtendedStatic
         Else
             Try
                 Dim UserColorSettingsArray As String() = cfg.Replace("||||", "×").Replace("||", "¤").Split(New Char() {"×"c})
+                For i As Integer = 0 To UserColorSettingsArray.Length - 1
+                    If UserColorSettingsArray(i).StartsWith("¤") Then UserColorSettingsArray(i) = UserColorSettingsArray(i).Substring(1, UserColorSettingsArray(i).Length - 1)
+                Next
                 For Each UserColorSettings As String In UserColorSettingsArray
                     Dim UserColorSettingsArray2 As String() = UserColorSettings.Split(New Char() {"¤"c})
                     If UserColorSettingsArray2.Length < 6 Then Continue For

@@ -226,4 +226,23 @@ Partial Public Class ResultsWindowTests
                 Sub(table) Assert.Equal("2 - starts with ...", Convert.ToString(MyMoved)))
         Next
     End Sub
+
+    ''' <summary>
+    ''' The static table settings' readers of saved row and column rules: two rules as the dialog
+    ''' saves them, each ending with an empty condition text, give both rules (the second began with
+    ''' an empty field, its caption was read as a colour and the reader stopped).
+    ''' </summary>
+    <Fact>
+    Public Sub StaticRuleGrids_ReadEveryRuleAfterAnEmptyLastField()
+        Dim MyDialog As Object = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.DialogTableSettingsExtendedStatic))
+        Dim MySaved As String = String.Join("||||", {"Bikes", "Clothing"}.Select(Function(m) "[Product]||[Product].&[" & m & "]||" & m & "||-16777216||-256||Arial||1 - none ...||"))
+        For Each MyReader As String In {"InitColors", "InitColColors"}
+            Dim MyRules As New Data.DataTable
+            For Each MyColumn As String In {"hierarchy", "member", "mcaption", "fore", "back", "font", "conditions", "conditions_string"}
+                MyRules.Columns.Add(MyColumn, If(MyColumn = "fore" OrElse MyColumn = "back", GetType(Color), GetType(String)))
+            Next
+            GetType(Global.DialogTableSettingsExtendedStatic).GetMethod(MyReader, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(String), GetType(Data.DataTable)}, Nothing).Invoke(MyDialog, {MySaved, MyRules})
+            Assert.Equal({"Bikes", "Clothing"}, MyRules.Rows.Cast(Of Data.DataRow)().Select(Function(r) CStr(r("mcaption"))))
+        Next
+    End Sub
 End Class
