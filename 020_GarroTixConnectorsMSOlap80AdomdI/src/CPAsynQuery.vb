@@ -497,7 +497,9 @@ Public Class CPAsynQuery
                 If Me.Cube.Database.IsConnected Then
                     mvarCellset = mvarCommand.ExecuteCellSet()
                 Else
-                    mvarConnection.Open()
+                    If mvarConnection.State <> ConnectionState.Open Then
+                        mvarConnection.Open()
+                    End If
                     mvarCellset = mvarCommand.ExecuteCellSet()
                 End If
             End If

@@ -44,6 +44,21 @@ Public Class ServerTests
         Assert.IsAssignableFrom(Of IConvertible)(cs.Cells(0).Value)
     End Sub
 
+    ''' <summary>
+    ''' A synchronous run on a connection the caller opened, while the cube's database is not
+    ''' connected: the query runs on that connection.
+    ''' </summary>
+    <Fact>
+    Public Sub AsynQuery_SynchronousRunWhileTheDatabaseIsNotConnected_GivesTheCellset()
+        Dim oCube As New Cube(New Database(mvarServer.SalesCube.Server, "Sales"), "Sales")
+        Dim oConnection As New Microsoft.AnalysisServices.AdomdClient.AdomdConnection("Data Source=http://127.0.0.1:" & mvarServer.Port & "/xmla;Catalog=Sales;User ID=u;Password=p")
+        oConnection.Open()
+        Dim oQuery As New CPAsynQuery(oCube) With {.MdxCommand = "SELECT [Measures].MEMBERS ON 0 FROM [Sales]"}
+        oQuery.ExecuteQuery(oConnection)
+        Assert.Null(oQuery.LastError)
+        Assert.True(oQuery.Cellset.Cells.Count > 0)
+    End Sub
+
     <Fact>
     Public Sub ExecuteCellSet_OnUnknownCube_ReturnsServerError()
         Dim errorInfo As VirtualErrorInfoBase = Nothing
