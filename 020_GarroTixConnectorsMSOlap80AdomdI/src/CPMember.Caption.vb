@@ -206,7 +206,7 @@ Partial Public Class CPMember
                                 Case CPOption.CPOption_None
 
                                 Case CPOption.CPOption_Math
-                                    retValue = MathCaptionByUser
+                                    retValue = tmpCPM.MathCaptionByUser
 
                                 Case CPOption.CPOption_Tuple, CPOption.CPOption_CPTimeMember, CPOption.CPOption_Parallel_Member
                                     retValue = Replace(tmpCPM.TupleCaption, "||", ", ")

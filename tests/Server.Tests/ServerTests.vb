@@ -163,6 +163,13 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub CPMember_ChildrenOfAMathMember_TakeTheMathMembersCaption()
+        Dim oYear As Member = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Year]").Members.Cast(Of Member)().First()
+        Dim oMath As New CPMember(oYear) With {.CPMemberOption = CPMember.CPOption.CPOption_Math, .MathCaptionByUser = "Total"}
+        Assert.Equal("Total, Children", New CPMember(oYear, oMath) With {.CPMemberOption = CPMember.CPOption.CPOption_Children}.Caption)
+    End Sub
+
+    <Fact>
     Public Sub CPMember_SetWithAThirdMember_ListsItsHierarchyAndExpression()
         Dim oQuarters As List(Of Member) = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Quarter]").Members.Cast(Of Member)().ToList()
         Dim oSet As CPMember = CPMember.CreateSet(oQuarters(0), oQuarters(1), True)
