@@ -166,6 +166,9 @@ Public Class Databases
           If MyDataSet Is Nothing Then
             Dim ServerName As String = mvarServer.NetworkName
             If mvarServer.ServerType = OlapServerType.ORACLE Then ServerName = mvarServer.OracleNetworkName
+            ' With no open stored connection, the string the server connected with (its network
+            ' name, user and password) is used, as Cubes does.
+            If AdomdConnStr = "" Then AdomdConnStr = mvarServer.ConnectionString
             Dim k2 As New AdomdConnection(AdomdConnStr)
             k2.Open()
             Try

@@ -283,6 +283,24 @@ Public Class ServerTests
         Assert.Equal({"Road Bike"}, MemberSearch.DistinctSearch(MemberConditions).Cast(Of Member)().Select(Function(m) m.MemberCaption))
     End Sub
 
+    ''' <summary>
+    ''' A database list that holds no open connection of its own reads the database from the server
+    ''' with the string the server connected with.
+    ''' </summary>
+    <Fact>
+    Public Sub DatabasesWithoutAnOpenConnection_FindTheDatabaseOnTheServer()
+        Dim oDatabases As New Databases(mvarServer.SalesCube.Server)
+        ' A failed read shows the program's message box: it is closed, and the lookup gives Nothing.
+        Dim oClose As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler oClose.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(f) f.Close())
+        oClose.Start()
+        Try
+            Assert.Equal("Sales", oDatabases("Sales")?.Name)
+        Finally
+            oClose.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MeasureTemplate305_OnRowsWithOnlyTheRowPart_DefinesTheTotalSetItSumsOver()
         Dim oShare As Measure = mvarServer.SalesCube.Measures(0).MeasureTemplate("305", "", "", "", "", "", "||||||||||[Product].[Product].CurrentMember", "Axis(1)")
