@@ -346,7 +346,8 @@ Public Class LocalCalculatedMember
     End Function
 
     Public Function CloneFromMember(InputLCM As Member, ByVal Mname As String) As LocalCalculatedMember
-        Dim LLA As LocalCalculatedMember
+        Dim LLA As New LocalCalculatedMember(InputLCM)
+        LLA.Name = Mname
         LLA.Caption = InputLCM.Caption
 
         Return LLA

@@ -302,6 +302,15 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub CloneFromMember_IsDeclaredUnderTheMemberWithItsCaptionAndTheGivenName()
+        Dim oBikes As Member = mvarServer.SalesCube.LevelFromUniqueName("[Product].[Product].[Category]").MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]")
+        Dim oCopy As LocalCalculatedMember = New LocalCalculatedMember(oBikes).CloneFromMember(oBikes, "Bikes Copy")
+        Assert.Same(oBikes, oCopy.ParentMember)
+        Assert.Equal("Bikes Copy", oCopy.Name)
+        Assert.Equal(oBikes.Caption, oCopy.Caption)
+    End Sub
+
+    <Fact>
     Public Sub MeasureTemplate305_OnRowsWithOnlyTheRowPart_DefinesTheTotalSetItSumsOver()
         Dim oShare As Measure = mvarServer.SalesCube.Measures(0).MeasureTemplate("305", "", "", "", "", "", "||||||||||[Product].[Product].CurrentMember", "Axis(1)")
         Assert.Contains("[TotalSetOneMeasureOnAxes]", oShare.MemberExpression)
