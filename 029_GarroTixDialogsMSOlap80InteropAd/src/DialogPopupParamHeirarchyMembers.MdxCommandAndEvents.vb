@@ -385,7 +385,7 @@ Partial Public Class DialogPopupParamHeirarchyMembers
         If MyNode Is Nothing Then Exit Sub
         ' A node that still holds only the placeholder after expanding is collapsed again, so the
         ' placeholder row stays hidden.
-        If MyNode.GetNodeCount(False) = 1 And MyNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
+        If MyNode.GetNodeCount(False) = 1 AndAlso MyNode.Nodes(0).Text = DUMMY_NODE_CAPTION Then
             MyNode.Collapse()
         End If
     End Sub

@@ -895,7 +895,7 @@ Public Class CalculatedDimensionSource
 
                 Next
 
-                If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                     mvarSelectedNode.Collapse()
                 Else
                     mvarSelectedNode.Expand()
@@ -935,7 +935,7 @@ Public Class CalculatedDimensionSource
                         MyChildNode.Nodes.Add(MyDummyNode)
                     End If
                 Next
-                If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                     mvarSelectedNode.Collapse()
                 Else
                     mvarSelectedNode.Expand()
@@ -977,7 +977,7 @@ Public Class CalculatedDimensionSource
 
                 Next
 
-                If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                     mvarSelectedNode.Collapse()
                 Else
                     mvarSelectedNode.Expand()

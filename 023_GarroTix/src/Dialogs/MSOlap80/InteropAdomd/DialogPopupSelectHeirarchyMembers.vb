@@ -385,7 +385,7 @@ Public Class DialogPopupSelectHeirarchyMembers
 
         ' The node still holds only the dummy, meaning loading produced no children. Collapsing
         ' keeps it expandable so the user can retry.
-        If NodeTemp.GetNodeCount(False) = 1 And NodeTemp.Nodes(0).Text = DUMMY_NODE_CAPTION Then
+        If NodeTemp.GetNodeCount(False) = 1 AndAlso NodeTemp.Nodes(0).Text = DUMMY_NODE_CAPTION Then
             NodeTemp.Collapse()
         End If
 

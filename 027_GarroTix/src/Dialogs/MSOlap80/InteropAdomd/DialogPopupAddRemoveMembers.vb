@@ -773,7 +773,7 @@ Public Class DialogPopupAddRemoveMembers
     Private Sub TreeViewControl_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewControl.AfterExpand
         Dim MyNode As Windows.Forms.TreeNode = e.Node
         If MyNode Is Nothing Then Return
-        If MyNode.GetNodeCount(False) = 1 And MyNode.Nodes(0).Text = Me.DUMMY_NODE_CAPTION Then
+        If MyNode.GetNodeCount(False) = 1 AndAlso MyNode.Nodes(0).Text = Me.DUMMY_NODE_CAPTION Then
             MyNode.Collapse()
         End If
     End Sub

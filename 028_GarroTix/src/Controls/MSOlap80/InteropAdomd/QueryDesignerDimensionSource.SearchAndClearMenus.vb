@@ -119,7 +119,7 @@ startall:
                             Loop
                             ' Collapse only when the single child is the placeholder. Otherwise
                             ' expand so the new members are visible.
-                            If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                            If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                 mvarSelectedNode.Collapse()
                             Else
                                 mvarSelectedNode.Expand()
@@ -150,7 +150,7 @@ startall:
                                     End If
                                 End If
                             Next
-                            If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                            If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                 mvarSelectedNode.Collapse()
                             Else
                                 mvarSelectedNode.Expand()
@@ -233,7 +233,7 @@ startallmem:
                                             End If
                                         End If
                                     Loop
-                                    If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                                    If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                         mvarSelectedNode.Collapse()
                                     Else
                                         mvarSelectedNode.Expand()
@@ -268,7 +268,7 @@ startallmem:
                                             End If
                                         End If
                                     Next
-                                    If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                                    If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                         mvarSelectedNode.Collapse()
                                     Else
                                         mvarSelectedNode.Expand()
@@ -351,7 +351,7 @@ startallmem:
                                                 End If
                                             Loop
                                             If hLevel Is Nothing Then
-                                                If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                                                If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                                     mvarSelectedNode.Collapse()
                                                 Else
                                                     mvarSelectedNode.Expand()
@@ -374,7 +374,7 @@ startallmem:
                                                     End Try
                                                 End If
                                             Else
-                                                If hLevel.GetNodeCount(False) = 1 And hLevel.Nodes(0).Text = "_Dummy_node_" Then
+                                                If hLevel.GetNodeCount(False) = 1 AndAlso hLevel.Nodes(0).Text = "_Dummy_node_" Then
                                                     hLevel.Collapse()
                                                 Else
                                                     hLevel.Expand()
@@ -419,7 +419,7 @@ startallmem:
                                                 End If
                                             Next
 
-                                            If mvarSelectedNode.GetNodeCount(False) = 1 And mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
+                                            If mvarSelectedNode.GetNodeCount(False) = 1 AndAlso mvarSelectedNode.Nodes(0).Text = "_Dummy_node_" Then
                                                 mvarSelectedNode.Collapse()
                                             Else
                                                 mvarSelectedNode.Expand()
