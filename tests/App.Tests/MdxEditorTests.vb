@@ -138,6 +138,18 @@ Public Class MdxEditorTests
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
 
+    ''' <summary>The reference page named for a function: Error, Except, Exists and Extract are not given DrillupMember's.</summary>
+    <Fact>
+    Public Sub FunctionWebPage_OfErrorExceptExistsExtract_IsNotDrillupMembers()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {} ON 0 FROM [Sales]", area)
+        Dim drillup As Object = MainWindowTests.Invoke(source, "MDXfunctionWebPage", "DRILLUPMEMBER")
+        For Each word As String In {"ERROR", "EXCEPT", "EXISTS", "EXTRACT"}
+            Assert.NotEqual(drillup, MainWindowTests.Invoke(source, "MDXfunctionWebPage", word))
+        Next
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+
     ''' <summary>
     ''' Edit > Find with a word selected that is not the one sought: Replace changes the first match,
     ''' not the selection, and Replace All changes each match once, though the new text holds it.

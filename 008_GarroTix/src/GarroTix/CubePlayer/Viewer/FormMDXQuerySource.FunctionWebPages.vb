@@ -132,14 +132,16 @@ Partial Class FormMDXQuerySource
                 Result = "ms145619.aspx"
             Case "DrillupMember".ToUpper
                 Result = "ms146012.aspx"
+            ' No reference page is listed for these four, so they return empty like a word with
+            ' no Case, not the page of DrillupMember above.
             Case "Error".ToUpper
-                Result = "ms146012.aspx"
+                Result = ""
             Case "Except".ToUpper
-                Result = "ms146012.aspx"
+                Result = ""
             Case "Exists".ToUpper
-                Result = "ms146012.aspx"
+                Result = ""
             Case "Extract".ToUpper
-                Result = "ms146012.aspx"
+                Result = ""
             Case "Filter".ToUpper
                 Result = "ms146037.aspx"
             Case "FirstChild".ToUpper
