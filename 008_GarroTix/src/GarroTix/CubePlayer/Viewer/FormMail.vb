@@ -95,6 +95,11 @@ Partial Public Class FormMail
 
             'Set email subject content
             eMailMsg.Subject = TextBoxSubject.Text.Trim
+            'Recipients (comma-separated) and body as filled in the form; an empty CC or Bcc box adds no one
+            eMailMsg.To.Add(TextBoxTo.Text.Trim)
+            If TextBoxCC.Text.Trim <> "" Then eMailMsg.CC.Add(TextBoxCC.Text.Trim)
+            If TextBoxBCC.Text.Trim <> "" Then eMailMsg.Bcc.Add(TextBoxBCC.Text.Trim)
+            eMailMsg.Body = RTBMessage.Text
             'Create SMTP client object
             Dim SMTPClient As SmtpClient = New SmtpClient
             Using SMTPClient
