@@ -162,10 +162,10 @@ Public Class RepositoryFolder
                             Case "tbdef".ToUpper : FileType1 = FileType.FileTopBottomAnalysis
                             Case "msdef".ToUpper : FileType1 = FileType.FileMeasureStabilityAnalysis
                             Case "rsdef".ToUpper : FileType1 = FileType.FileRankAnalysis
-                            Case "mabc".ToUpper : FileType1 = FileType.FileRankAnalysisResults
-                            Case "mtcf".ToUpper : FileType1 = FileType.FileRankAnalysisResults
-                            Case "mtba".ToUpper : FileType1 = FileType.FileRankAnalysisResults
-                            Case "mmsa".ToUpper : FileType1 = FileType.FileRankAnalysisResults
+                            Case "mabc".ToUpper : FileType1 = FileType.FileAbcAnalysisResults
+                            Case "mtcf".ToUpper : FileType1 = FileType.FileTrendForecastAnalysisResults
+                            Case "mtba".ToUpper : FileType1 = FileType.FileTopBottomAnalysisResults
+                            Case "mmsa".ToUpper : FileType1 = FileType.FileMeasureStabilityAnalysisResults
                             Case "mrsa".ToUpper : FileType1 = FileType.FileRankAnalysisResults
                         End Select
                         RepositoryFile1 = New RepositoryFile(Me, FileInfo1, FileType1, RemoteFile1)

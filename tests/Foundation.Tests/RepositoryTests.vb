@@ -15,9 +15,11 @@ Public Class RepositoryTests
             "<file filename=""Year.dashboard-cfg"" displayName=""Year board"">" & Permissions & "</file>" &
             "<file filename=""Notes.PDF"" displayName=""Notes"">" & Permissions & "</file>" &
             "<file filename=""Gone.mdx"" displayName=""Gone"">" & Permissions & "</file>" &
+            "<file filename=""Run.mabc"" displayName=""Run"">" & Permissions & "</file>" &
             "</files></root>")
         File.WriteAllText(Path.Combine(reports, "Year.dashboard-cfg"), "<x/>")
         File.WriteAllText(Path.Combine(reports, "Notes.PDF"), "%PDF")
+        File.WriteAllText(Path.Combine(reports, "Run.mabc"), "<x/>")
         File.WriteAllText(Path.Combine(reports, "Unlisted.mdx"), "SELECT")
         Try
             Dim repository As New Manager4Repository(root)
@@ -27,9 +29,10 @@ Public Class RepositoryTests
             Assert.Equal(FolderType.FolderCydalioDashboard, folder.FolderType)
             Assert.Equal("Sales", folder.OlapDatabase.Name)
             ' Only listed files that exist are loaded, typed by their extension in any case.
-            Assert.Equal(2, folder.RepositoryFiles.Count)
+            Assert.Equal(3, folder.RepositoryFiles.Count)
             Assert.Equal(FileType.FileCydalioDashboard, folder.RepositoryFiles("Year.dashboard-cfg").FileType)
             Assert.Equal(FileType.FilePdf, folder.RepositoryFiles("Notes.PDF").FileType)
+            Assert.Equal(FileType.FileAbcAnalysisResults, folder.RepositoryFiles("Run.mabc").FileType)
             Assert.Equal("Year board", folder.RepositoryFiles("Year.dashboard-cfg").RemoteFile.DisplayName)
             ' A subfolder takes its parent's type; without a file list it lists no files.
             Assert.Equal(FolderType.FolderCydalioDashboard, folder.SubFolders("Archive").FolderType)
