@@ -1024,8 +1024,8 @@ Public Class SuperTree
                     Next
                 End If
             End If
-            'Raise the level pressed event
-            RaiseEvent SuperLevelDragOver(Me, New SuperLevelDragEventArgs(e, mySuperLevel, mySuperLevel.Bounds, New Point(e.X, e.Y)))
+            'Raise the level drop event
+            RaiseEvent SuperLevelDragDrop(Me, New SuperLevelDragEventArgs(e, mySuperLevel, mySuperLevel.Bounds, New Point(e.X, e.Y)))
         End If
     End Sub
 

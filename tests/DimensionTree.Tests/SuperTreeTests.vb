@@ -75,6 +75,23 @@ Public Class SuperTreeTests
     End Sub
 
     <Fact>
+    Public Sub DropOnALevelOutsideItsNodesRaisesTheLevelDrop()
+        Dim myForm As Form = Nothing
+        Dim myTree As SuperTree = ShowTree(2, 300, myForm)
+        Try
+            Dim myLevel As SuperLevel = myTree.SuperLevels(1)
+            Dim myDropped As SuperLevel = Nothing
+            AddHandler myTree.SuperLevelDragDrop, Sub(s, e) myDropped = e.SuperLevel
+            ' The level's right end, past its two nodes, in screen coordinates as a drop gives them.
+            Dim myPoint As Point = myTree.SuperTreeContainer.PointToScreen(New Point(myLevel.Bounds.Right - 2, Centre(myLevel.Bounds).Y))
+            GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(myTree.SuperTreeContainer, {New DragEventArgs(New DataObject("x"), 0, myPoint.X, myPoint.Y, DragDropEffects.Copy, DragDropEffects.Copy)})
+            Assert.Same(myLevel, myDropped)
+        Finally
+            myForm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NodeStyleSurvivesBuildAndParse()
         Dim myNode As New SuperNode
         myNode.Font = New Font(FontFamily.GenericSansSerif, 10, FontStyle.Bold)
