@@ -181,6 +181,7 @@ Public Class ABCAnalysisClient
                     If MyGroup.ItemParameters Is Nothing Then
                         Return Nothing
                     End If
+                    Dim MyABCParameters As ABCAnalysisParameters = MyGroup.ABCAnalysisParameters
                     Dim MyXmlParameters As XmlElement = mvarABCDocument.CreateElement("ABCParameter")
                     MyGroup.ItemParameters.AppendChild(MyXmlParameters)
                     ' InnerXml is set after the element is attached. Malformed MyInnerXML throws
@@ -193,7 +194,7 @@ Public Class ABCAnalysisClient
                     SaveDocument()
                     MyParameter = New ABCAnalysisParameter(MyGroup, MyXmlParameters)
                     If MyParameter.IsValidDocument = True Then
-                        MyGroup.ABCAnalysisParameters.Add(MyParameter)
+                        MyABCParameters.Add(MyParameter)
                         Return MyParameter
                     End If
 
@@ -615,6 +616,7 @@ Public Class ABCAnalysisClient
                         If MyGroup.ItemParameters Is Nothing Then
                             Return Nothing
                         End If
+                        Dim MyABCParameters As ABCAnalysisParameters = MyGroup.ABCAnalysisParameters
                         Dim MyXmlParameters As XmlElement = mvarABCDocument.CreateElement("ABCParameter")
                         MyGroup.ItemParameters.AppendChild(MyXmlParameters)
 
@@ -650,7 +652,7 @@ Public Class ABCAnalysisClient
                         Me.SaveDocument()
                         MyParameter = New ABCAnalysisParameter(MyGroup, MyXmlParameters)
                         If MyParameter.IsValidDocument = True Then
-                            MyGroup.ABCAnalysisParameters.Add(MyParameter)
+                            MyABCParameters.Add(MyParameter)
                             Return MyParameter
                         End If
 
@@ -684,7 +686,7 @@ Public Class ABCAnalysisClient
                 End If
 
                 If MyGroup Is Nothing Then
-                    MyItemName = Me.GetGroupName(mvarABCAnalysisGroups)
+                    MyItemName = Me.GetGroupName(Me.ABCAnalysisGroups)
 
                     If mvarABCAnalysisGroups.Count > 0 Then
                         MyABCGroup = mvarABCAnalysisGroups.Item(MyItemName)
@@ -712,7 +714,7 @@ Public Class ABCAnalysisClient
                         Me.SaveDocument()
                         MyABCGroup = New ABCAnalysisGroup(Me, MyXmlGroups)
                         If MyABCGroup.IsValidDocument = True Then
-                            Me.ABCAnalysisGroups.Add(MyABCGroup)
+                            mvarABCAnalysisGroups.Add(MyABCGroup)
                             Return MyABCGroup
                         End If
                     Else
@@ -731,6 +733,7 @@ Public Class ABCAnalysisClient
                         If MyGroup.ItemGroups Is Nothing Then
                             Return Nothing
                         End If
+                        Dim MyABCGroups As ABCAnalysisGroups = MyGroup.ABCAnalysisGroups
                         Dim MyXmlGroups As XmlElement = mvarABCDocument.CreateElement("ABCGroup")
                         MyGroup.ItemGroups.AppendChild(MyXmlGroups)
 
@@ -747,7 +750,7 @@ Public Class ABCAnalysisClient
                         Me.SaveDocument()
                         MyABCGroup = New ABCAnalysisGroup(MyGroup, MyXmlGroups)
                         If MyABCGroup.IsValidDocument = True Then
-                            MyGroup.ABCAnalysisGroups.Add(MyABCGroup)
+                            MyABCGroups.Add(MyABCGroup)
                             Return MyABCGroup
                         End If
                     Else

@@ -32,6 +32,25 @@ Public Class ABCSaveTests
         Return Enumerable.Range(1, grid.Rows.Count - 1).Select(Function(r) grid.Rows(r).Caption & "|" & CStr(grid(r, 1)) & "|" & CStr(grid(r, 2)) & "|" & CStr(grid(r, 3))).ToArray()
     End Function
 
+    ''' <summary>
+    ''' The first group of a new file, its first subgroup and its first analysis, as the explorer's
+    ''' New Group and New Analysis make them, are the ones the client lists: each is renamed and
+    ''' then deleted through the item returned, and none is left.
+    ''' </summary>
+    <Fact>
+    Public Sub FirstItems_AreRenamedAndDeletedThroughTheItemsReturned()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")
+        Dim client As New ABCAnalysisClient(mvarServer.AdomdClient, file)
+        Dim group As ABCAnalysisGroup = client.RegisterABCAnalyisisGroup(Nothing)
+        Dim subGroup As ABCAnalysisGroup = client.RegisterABCAnalyisisGroup(group)
+        Dim analysis As ABCAnalysisParameter = client(mvarServer.SalesConnection, group)
+        Assert.True(client.RenameABCAnalysisParameter(analysis, "Regions") AndAlso client.UnRegisterABCAnalysisParameter(analysis), "analysis")
+        Assert.True(client.RenameABCAnalysisGroup(subGroup, "Years") AndAlso client.UnRegisterABCAnalysisGroup(subGroup), "subgroup")
+        Assert.True(client.RenameABCAnalysisGroup(group, "Sales") AndAlso client.UnRegisterABCAnalysisGroup(group), "group")
+        Assert.Equal(0, client.ABCAnalysisGroups.Count)
+        IO.File.Delete(file)
+    End Sub
+
     <Fact>
     Public Sub SavedAnalysis_ReopensWithItsMemberAndSegmentsEachDrilledNode()
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")
