@@ -9,12 +9,22 @@ Public Class SerializationTests
         Dim cfg As New GarroTix.Orion.Configuration.GenericConfiguration
         cfg.SetValue("width", 120)
         cfg.SetValue("color_schema", "Blue")
+        cfg.SetValue("ColumnColors", New Dictionary(Of Integer, Drawing.Color) From {{1, Drawing.Color.Red}})
         Dim text As String = GarroTix.Orion.Poly.ObjectToBase64(cfg)
         Dim back = GarroTix.Orion.Poly.ObjectFromBase64(Of GarroTix.Orion.Configuration.GenericConfiguration)(text)
         Assert.Equal(120, back.GetValue(Of Integer)("width"))
         Assert.Equal("Blue", back.GetValue(Of String)("color_schema"))
+        Assert.Equal(Drawing.Color.Red, back.GetValue(Of Dictionary(Of Integer, Drawing.Color))("ColumnColors")(1))
         Assert.Equal(0, back.GetValue(Of Integer)("missing"))
         Assert.Throws(Of InvalidCastException)(Function() back.GetValue(Of String)("width"))
+    End Sub
+
+    <Fact>
+    Public Sub SavedObjectOfAKindNoFileHoldsIsNotCreated()
+        ' A sorted set whose comparer calls a delegate, as no document or setting of the program holds.
+        Dim text As String = GarroTix.Orion.Poly.ObjectToBase64(New SortedSet(Of String)(Comparer(Of String).Create(AddressOf String.CompareOrdinal)) From {"b", "a"})
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() GarroTix.Orion.Poly.ObjectFromBase64(text))
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() GarroTix.Utility.Poly.ObjectFromBase64(text))
     End Sub
 
     <Fact>
