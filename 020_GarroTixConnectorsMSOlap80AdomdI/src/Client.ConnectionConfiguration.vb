@@ -165,7 +165,17 @@ Partial Public Class Client
                                     Case "UserName"
                                         If Not xNode.ChildNodes.Item(0) Is Nothing Then UserName = xNode.ChildNodes.Item(0).Value
                                     Case "Password"
-                                        If Not xNode.ChildNodes.Item(0) Is Nothing Then Password = xNode.ChildNodes.Item(0).Value
+                                        ' RegisterConnection stores it protected for the current
+                                        ' user; a password saved before in clear text, or one
+                                        ' that does not unprotect, is taken as it stands.
+                                        If Not xNode.ChildNodes.Item(0) Is Nothing Then
+                                            Password = xNode.ChildNodes.Item(0).Value
+                                            Try
+                                                Password = System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(Password), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+                                            Catch ex As FormatException
+                                            Catch ex As System.Security.Cryptography.CryptographicException
+                                            End Try
+                                        End If
                                     Case "RegistrationDate"
                                         ' The date is parsed as local time. Text that
                                         ' XmlConvert cannot parse throws out of this getter.

@@ -76,9 +76,9 @@ Partial Public Class Client
             Dim mvarUn As Xml.XmlElement = mvarConnectionDocument.CreateElement("UserName")
             mvarUn.InnerText = MyConnection.UserName
             mvarFormulaNode.AppendChild(mvarUn)
-            'Password
+            'Password, protected for the current user (read back in Connections)
             Dim mvarPwd As Xml.XmlElement = mvarConnectionDocument.CreateElement("Password")
-            mvarPwd.InnerText = MyConnection.Password
+            If Not String.IsNullOrEmpty(MyConnection.Password) Then mvarPwd.InnerText = Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(MyConnection.Password), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
             mvarFormulaNode.AppendChild(mvarPwd)
             'Registration Date
             Dim mvarRd As Xml.XmlElement = mvarConnectionDocument.CreateElement("RegistrationDate")

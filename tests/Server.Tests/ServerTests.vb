@@ -154,6 +154,25 @@ Public Class ServerTests
         Assert.DoesNotContain("Failed", MyText)
     End Sub
 
+    ''' <summary>
+    ''' A registered connection's password is not written in clear text, and reads back; one saved
+    ''' in clear text before still loads.
+    ''' </summary>
+    <Fact>
+    Public Sub RegisteredPassword_IsNotSavedInClearText_AndReadsBack()
+        Dim MyClient As New Client()
+        Assert.True(MyClient.RegisterConnection(New Connection(MyClient, "WithPassword", "", "http://127.0.0.1:1/xmla", "", "Sales", "Sales", Date.Now, "u", "Secret7"), Nothing))
+        Dim MyText As String = IO.File.ReadAllText(RegisteredConnectionsFile)
+        Assert.DoesNotContain("Secret7", MyText)
+        Dim PasswordOf As Func(Of String) = Function() New Client().Connections.Cast(Of Connection)().Single(Function(c) c.DisplayName = "WithPassword").Password
+        Assert.Equal("Secret7", PasswordOf())
+        Dim MyDocument As New Xml.XmlDocument()
+        MyDocument.LoadXml(MyText)
+        MyDocument.SelectSingleNode("//RegisteredConnection[DisplayName='WithPassword']/Password").InnerText = "Old7"
+        MyDocument.Save(RegisteredConnectionsFile)
+        Assert.Equal("Old7", PasswordOf())
+    End Sub
+
     <Fact>
     Public Sub CPMember_LastPeriodsOfAMembersChildren_IsTakenPerChild()
         Dim oYear As Member = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Year]").Members.Cast(Of Member)().First()
