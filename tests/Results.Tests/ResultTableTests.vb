@@ -463,4 +463,20 @@ Partial Public Class ResultTableTests
         Assert.Equal(MyRows, MyList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
         MyDialog.Close()
     End Sub
+
+    ''' <summary>
+    ''' A cell format, a hidden row and a row hierarchy added through a static result's clone stay
+    ''' out of the result it was cloned from.
+    ''' </summary>
+    <Fact>
+    Public Sub StaticResultClone_KeepsItsOwnCollections()
+        Dim MyResult As New QueryStaticResult(Nothing)
+        Dim MyClone As QueryStaticResult = MyResult.clone()
+        MyClone.CellsFormat.Add("1,1", "#,0")
+        MyClone.HidenRowsList.Add("[Product].[Bikes]", "1")
+        MyClone.RowHeirarchies.Add(New QueryStaticReportHierarchy("Product", "[Product].[Product]", "Product", "[Product]"))
+        Assert.Equal({0, 0, 0}, {MyResult.CellsFormat.Count, MyResult.HidenRowsList.Count, MyResult.RowHeirarchies.Count})
+        Assert.Equal({1, 1, 1}, {MyClone.CellsFormat.Count, MyClone.HidenRowsList.Count, MyClone.RowHeirarchies.Count})
+    End Sub
+
 End Class

@@ -81,11 +81,55 @@ Partial Public Class QueryStaticResult
         Dim DstqsrResult As New QueryStaticResult(mvarQueryStaticReportPanel)
 
         ' MemberwiseClone makes a shallow copy. Value fields such as counts, flags and zoom are
-        ' copied, but every reference field is shared with the source. That covers the panel, the
-        ' hierarchy collections, the measures, every Dictionary, List and Collection field, and
-        ' both bitmaps. Adding a cell format or hidden row through the clone also changes the
-        ' source. Assigning the Object result without a cast compiles only with Option Strict Off.
+        ' copied, and the panel, the data array, the graph members and both bitmaps stay shared
+        ' with the source. The hierarchy collections, the measures and every Dictionary and List
+        ' field are then given to the clone as copies of their own, so adding a cell format or
+        ' hidden row through the clone leaves the source as it was. Assigning the Object result
+        ' without a cast compiles only with Option Strict Off.
         DstqsrResult = Me.MemberwiseClone
+        DstqsrResult.mvarColumnHeirarchies = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHeirarchies
+        DstqsrResult.mvarRowHeirarchies = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHeirarchies
+        DstqsrResult.mvarFilterHeirarchies = New GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHeirarchies
+        For Each MyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHierarchy In mvarColumnHeirarchies
+            DstqsrResult.mvarColumnHeirarchies.Add(MyHeirarchy)
+        Next
+        For Each MyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHierarchy In mvarRowHeirarchies
+            DstqsrResult.mvarRowHeirarchies.Add(MyHeirarchy)
+        Next
+        For Each MyHeirarchy As GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.QueryStaticReportHierarchy In mvarFilterHeirarchies
+            DstqsrResult.mvarFilterHeirarchies.Add(MyHeirarchy)
+        Next
+        If Not mvarQueryMeasures Is Nothing Then
+            DstqsrResult.mvarQueryMeasures = New QueryMeasures
+            For Each MyQueryMeasure As QueryMeasure In mvarQueryMeasures
+                DstqsrResult.mvarQueryMeasures.Add(MyQueryMeasure)
+            Next
+        End If
+        If Not UserGroupsCollection Is Nothing Then DstqsrResult.UserGroupsCollection = New Dictionary(Of String, String)(UserGroupsCollection)
+        If Not ColumnCollection Is Nothing Then DstqsrResult.ColumnCollection = New Dictionary(Of String, String)(ColumnCollection)
+        If Not ColumnOriginalCollection Is Nothing Then DstqsrResult.ColumnOriginalCollection = New Dictionary(Of String, String)(ColumnOriginalCollection)
+        If Not SortOrderColHierarchyCollection Is Nothing Then DstqsrResult.SortOrderColHierarchyCollection = New Dictionary(Of String, String)(SortOrderColHierarchyCollection)
+        If Not SortOrderRowHierarchyCollection Is Nothing Then DstqsrResult.SortOrderRowHierarchyCollection = New Dictionary(Of String, String)(SortOrderRowHierarchyCollection)
+        If Not mvarCellsFormat Is Nothing Then DstqsrResult.mvarCellsFormat = New Dictionary(Of String, String)(mvarCellsFormat)
+        If Not mvarHidenRowsList Is Nothing Then DstqsrResult.mvarHidenRowsList = New Dictionary(Of String, String)(mvarHidenRowsList)
+        If Not mvarHidenColsList Is Nothing Then DstqsrResult.mvarHidenColsList = New Dictionary(Of String, String)(mvarHidenColsList)
+        If Not mvarColumnWidthCollection Is Nothing Then DstqsrResult.mvarColumnWidthCollection = New Dictionary(Of Integer, Integer)(mvarColumnWidthCollection)
+        If Not mvarRowHeightCollection Is Nothing Then DstqsrResult.mvarRowHeightCollection = New Dictionary(Of Integer, Integer)(mvarRowHeightCollection)
+        If Not mvarHierarchyStyleCollection Is Nothing Then DstqsrResult.mvarHierarchyStyleCollection = New Dictionary(Of String, String)(mvarHierarchyStyleCollection)
+        If Not mvarGraphExcludedSeriesList Is Nothing Then DstqsrResult.mvarGraphExcludedSeriesList = New Dictionary(Of Integer, String)(mvarGraphExcludedSeriesList)
+        If Not mvarMG_ManualRowsColumnToMergeCollection Is Nothing Then DstqsrResult.mvarMG_ManualRowsColumnToMergeCollection = New Dictionary(Of String, Integer)(mvarMG_ManualRowsColumnToMergeCollection)
+        If Not mvarGraphColorSchema Is Nothing Then DstqsrResult.mvarGraphColorSchema = New Dictionary(Of Integer, Color)(mvarGraphColorSchema)
+        If Not mvarHierarchyChangedCaptions Is Nothing Then DstqsrResult.mvarHierarchyChangedCaptions = New Dictionary(Of String, String)(mvarHierarchyChangedCaptions)
+        If Not mvarInsertedCellsFormat Is Nothing Then DstqsrResult.mvarInsertedCellsFormat = New Dictionary(Of String, String)(mvarInsertedCellsFormat)
+        If Not mvarInsertedCellsContent Is Nothing Then DstqsrResult.mvarInsertedCellsContent = New Dictionary(Of String, String)(mvarInsertedCellsContent)
+        If Not mvarInsertedRowsList Is Nothing Then DstqsrResult.mvarInsertedRowsList = New Dictionary(Of String, String)(mvarInsertedRowsList)
+        If Not mvarInsertedColsList Is Nothing Then DstqsrResult.mvarInsertedColsList = New Dictionary(Of String, String)(mvarInsertedColsList)
+        If Not mvarColumnHierarchyWidthCollection Is Nothing Then DstqsrResult.mvarColumnHierarchyWidthCollection = New Dictionary(Of String, Integer)(mvarColumnHierarchyWidthCollection)
+        If Not mvarRowHierarchyWidthCollection Is Nothing Then DstqsrResult.mvarRowHierarchyWidthCollection = New Dictionary(Of String, Integer)(mvarRowHierarchyWidthCollection)
+        If Not RangeMinimum Is Nothing Then DstqsrResult.RangeMinimum = New List(Of Double)(RangeMinimum)
+        If Not RangeMaximum Is Nothing Then DstqsrResult.RangeMaximum = New List(Of Double)(RangeMaximum)
+        If Not RangeForeColor Is Nothing Then DstqsrResult.RangeForeColor = New List(Of System.Drawing.Color)(RangeForeColor)
+        If Not RangeBackColor Is Nothing Then DstqsrResult.RangeBackColor = New List(Of System.Drawing.Color)(RangeBackColor)
 
         Return DstqsrResult
     End Function
