@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
@@ -477,6 +478,34 @@ Partial Public Class ResultTableTests
         MyClone.RowHeirarchies.Add(New QueryStaticReportHierarchy("Product", "[Product].[Product]", "Product", "[Product]"))
         Assert.Equal({0, 0, 0}, {MyResult.CellsFormat.Count, MyResult.HidenRowsList.Count, MyResult.RowHeirarchies.Count})
         Assert.Equal({1, 1, 1}, {MyClone.CellsFormat.Count, MyClone.HidenRowsList.Count, MyClone.RowHeirarchies.Count})
+    End Sub
+
+    ''' <summary>
+    ''' The full display's row-wise fill of an OEBU cube, measures on columns, with a server back
+    ''' colour on a measure's cells: those cells take a combined style of their own and the other
+    ''' measure's cells stay plain (the style was added only when it existed, so the colour went
+    ''' into the measure style that both columns share).
+    ''' </summary>
+    <Fact>
+    Public Sub FullDisplay_ServerBackColor_ColoursOnlyItsOwnCells()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyEditor As QueryEditor = NewEditor("WITH MEMBER [Measures].[Red] AS [Measures].[Amount], BACK_COLOR = 255 SELECT {[Measures].[Amount], [Measures].[Red]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] CELL PROPERTIES VALUE, FORMATTED_VALUE, BACK_COLOR")
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        Dim MyServerType As MethodInfo = GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Server).GetMethod("SetServerType", Flags)
+        Dim MyOldType As Object = MyEditor.Cube.ServerType
+        MyServerType.Invoke(MyEditor.Cube.Server, {GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.OEBUCube})
+        Try
+            GetType(QueryTableResult).GetMethods(Flags).First(Function(m) m.Name = "PrepareGridDataArrayFull" AndAlso m.GetParameters().Length = 1).Invoke(MyTable.QueryTableResult, {grid})
+            GetType(QueryTableResult).GetMethod("ShowQueryResultsData", Flags).Invoke(MyTable.QueryTableResult, {grid, True, Nothing, Nothing, True})
+        Finally
+            MyServerType.Invoke(MyEditor.Cube.Server, {MyOldType})
+        End Try
+        ' Amount's own cells stay plain (the shared measure style took the red of the other column's).
+        For r As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
+            Assert.Equal({Color.White.ToArgb(), Color.Red.ToArgb()}, {grid.GetCellStyle(r, 1).BackColor.ToArgb(), grid.GetCellStyle(r, 2).BackColor.ToArgb()})
+        Next
     End Sub
 
 End Class

@@ -489,6 +489,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     End If
 
                                                     If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
+                                                        c_d_cell_style = .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure)
+                                                    Else
                                                         c_d_cell_style = .Styles.Add("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure, c_d_cell_style)
                                                     End If
                                                 End If
