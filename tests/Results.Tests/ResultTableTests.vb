@@ -481,6 +481,33 @@ Partial Public Class ResultTableTests
     End Sub
 
     ''' <summary>
+    ''' Measures on rows of a server of 2008 or later, the middle row's measure not among the
+    ''' result's measures: the fill steps over that row and still writes the last row (it stayed
+    ''' on the middle row to the end).
+    ''' </summary>
+    <Fact>
+    Public Sub MeasuresOnRows_RowWithoutItsMeasure_LeavesTheNextRowsFilled()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyEditor As QueryEditor = NewEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, {[Measures].[Amount], [Measures].[Average Price], [Measures].[Quantity]} ON ROWS FROM [Sales]")
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim MyLast As Integer = grid.Rows.Count - 1
+        Dim MyShown As String = Text(grid, MyLast, grid.Cols.Count - 1)
+        MyTable.QueryTableResult.QueryMeasures.RemoveAt(1)
+        grid(MyLast, grid.Cols.Count - 1) = Nothing
+        Dim MyServerType As MethodInfo = GetType(GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Server).GetMethod("SetServerType", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim MyOldType As Object = MyEditor.Cube.ServerType
+        MyServerType.Invoke(MyEditor.Cube.Server, {GarroTix.Connectors.MSOlap80.AdomdInterop.Server.OlapServerType.OlapServerType_SQL_2008})
+        Try
+            GetType(QueryTableResult).GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic).First(Function(m) m.Name = "ShowQueryResultsDataFast" AndAlso m.GetParameters().Length = 5).Invoke(MyTable.QueryTableResult, {grid, True, Nothing, Nothing, True})
+        Finally
+            MyServerType.Invoke(MyEditor.Cube.Server, {MyOldType})
+        End Try
+        Assert.Equal(MyCellSet.Cells(grid.Cols.Count - 2, 2).FormattedValue, MyShown)
+        Assert.Equal(MyShown, Text(grid, MyLast, grid.Cols.Count - 1))
+    End Sub
+
+    ''' <summary>
     ''' The full display's row-wise fill of an OEBU cube, measures on columns, with a server back
     ''' colour on a measure's cells: those cells take a combined style of their own and the other
     ''' measure's cells stay plain (the style was added only when it existed, so the colour went

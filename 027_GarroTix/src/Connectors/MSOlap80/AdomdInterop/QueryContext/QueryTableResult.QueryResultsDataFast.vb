@@ -192,6 +192,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         MerenaMjera = GetFastQueryMeasure(MyGridControl, startRow, startCol)
 
                                         If MerenaMjera Is Nothing Then
+                                            startRow = startRow + 1
                                         Else
                                             For j = 0 To mvarColumnCount - 1
                                                 MyCell = Nothing
@@ -306,6 +307,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                         MerenaMjera = GetFastQueryMeasure(MyGridControl, startRow, startCol)
 
                                         If MerenaMjera Is Nothing Then
+                                            startCol = startCol + 1
                                         Else
                                             ' Set once per measure column, before its cells are
                                             ' filled.
