@@ -296,8 +296,9 @@ Public Class ParserNonEmptyCrossJoin
 
     ''' <summary>
     ''' Creates one ParserMember per parser object and files it under the hierarchy named by its
-    ''' HierarchyUniqueName. A member is added only when that lookup yields a hierarchy. Must
-    ''' run after ExtractHeirarchies.
+    ''' HierarchyUniqueName. A member is added only when that lookup yields a hierarchy. An object
+    ''' of no type adds none, and a named set with inner members adds those instead. Must run
+    ''' after ExtractHeirarchies.
     ''' </summary>
     Private Sub ExtractMembers()
         If mvarHeirarchies Is Nothing = True Then Exit Sub
@@ -440,8 +441,14 @@ Public Class ParserNonEmptyCrossJoin
                                     MyNamedSetHeirarchy.ParserMembers.Add(NewMyParserMember)
                                 End If
                             Next
+                            ' Its members stand for the set, so no member of the set is added below.
+                            Continue For
                         End If
                     End If
+                    ' A set without inner members is added below under its own name.
+                    MyMemberUniqueName = MyParserObject.UniqueName
+                    MyMemberObjectEnum = MyParserObject.ObjectType
+                    MyMemberObjectID = MyParserObject.ObjectID
                 Case ParserObjectEnum.LocalCalculatedMember
                     MyMemberUniqueName = MyParserObject.UniqueName
                     MyMemberObjectEnum = MyParserObject.ObjectType
@@ -451,7 +458,8 @@ Public Class ParserNonEmptyCrossJoin
                     MyMemberObjectEnum = MyParserObject.ObjectType
                     MyMemberObjectID = MyParserObject.ObjectID
                 Case ParserObjectEnum.Undefined
-
+                    ' An object of no type adds no member.
+                    Continue For
             End Select
 
             Dim NewParserMember As New ParserMember(MyMemberUniqueName, MyMemberObjectEnum, MyMemberObjectID, True, True)

@@ -181,4 +181,11 @@ Public Class QueryContextTests
         Assert.Equal({"[Product].[Product]"}, rows.Cast(Of String)().ToArray())
         Assert.Empty(columns)
     End Sub
+
+    <Fact>
+    Public Sub NonEmptyCrossJoinSlicer_AddsNoMemberForAnObjectOfNoType()
+        Dim bikes As New ParserObject(mvarServer.SalesCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
+        Dim alone As String = New ParserNonEmptyCrossJoin().WhereClause(New ParserObjects From {bikes})
+        Assert.Equal(alone, New ParserNonEmptyCrossJoin().WhereClause(New ParserObjects From {bikes, New ParserObject(CObj("none"))}))
+    End Sub
 End Class
