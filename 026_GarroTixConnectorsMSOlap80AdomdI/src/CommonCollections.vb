@@ -384,8 +384,15 @@ Public Class CPQueryHierarchies
                 End If
             End If
         Next
-        ' The returned text is the one built for the last hierarchy that had matching axis
-        ' members, or empty when no hierarchy had any.
+        ' One hierarchy's members are returned as they are; the sets of two or more are
+        ' cross-joined in order, as CrossJoin(CrossJoin({A},{B}),{C}). Empty when no hierarchy
+        ' had matching axis members.
+        If MyAllCommand.Count > 1 Then
+            MyItemCommand = "{|" & CStr(MyAllCommand(0)) & "}|"
+            For i As Integer = 1 To MyAllCommand.Count - 1
+                MyItemCommand = "CrossJoin|(|" & MyItemCommand & ",|{|" & CStr(MyAllCommand(i)) & "}|)|"
+            Next
+        End If
         Return MyItemCommand
     End Function
     ''' <summary>

@@ -14,6 +14,7 @@ Public Class QueryContextTests
     Implements IClassFixture(Of OlapServerFixture)
 
     Private Const CategoriesByAmount As String = "SELECT {[Measures].[Amount]} ON AXIS(0), {[Product].[Product].[Category].Members} ON AXIS(1) FROM [Sales]"
+    Private Const CategoriesByRegions As String = "SELECT {[Measures].[Amount]} ON AXIS(0), {[Product].[Product].[Category].Members} * {[Region].[Region].[Region].Members} ON AXIS(1) FROM [Sales]"
     Private ReadOnly mvarServer As OlapServerFixture
 
     Public Sub New(ByVal server As OlapServerFixture)
@@ -187,5 +188,15 @@ Public Class QueryContextTests
         Dim bikes As New ParserObject(mvarServer.SalesCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]"))
         Dim alone As String = New ParserNonEmptyCrossJoin().WhereClause(New ParserObjects From {bikes})
         Assert.Equal(alone, New ParserNonEmptyCrossJoin().WhereClause(New ParserObjects From {bikes, New ParserObject(CObj("none"))}))
+    End Sub
+
+    <Fact>
+    Public Sub QueryHierarchies_CrossJoinTheMembersOfEveryHierarchyOnTheAxis()
+        Dim cellSet As Adomd.CellSet = Execute(CategoriesByRegions)
+        Dim hierarchies As New CPQueryHierarchies
+        hierarchies.Add(mvarServer.SalesCube.HeirarchyFromUniqueName("[Product].[Product]"))
+        hierarchies.Add(mvarServer.SalesCube.HeirarchyFromUniqueName("[Region].[Region]"))
+        Dim rows As String = CommonRoutines.OptimizeMdxCommand(hierarchies.GetDimensionMdxCommand(mvarServer.SalesCube, cellSet.Axes(1), False))
+        Assert.Equal(12, Execute("SELECT {[Measures].[Amount]} ON AXIS(0), {" & rows & "} ON AXIS(1) FROM [Sales]").Axes(1).Positions.Count)
     End Sub
 End Class
