@@ -390,6 +390,8 @@ Partial Public Class QueryResult
 
                         Do While myMemberCollectionEnumerator.MoveNext = True
                             myMember = myMemberCollectionEnumerator.Current
+                            ' Each pass takes only the members of its own hierarchy.
+                            If mvarSelectedCube.GetParentHeirarchyUniqueName(myMember).Equals(myQueryTableHierarchy.UniqueName) <> True Then Continue Do
 
                             ' Hierarchy identity comes from
                             ' mvarSelectedCube.GetParentHeirarchyUniqueName for both members, not
@@ -423,6 +425,7 @@ Partial Public Class QueryResult
 
                         Do While myMemberCollectionEnumerator.MoveNext = True
                             myMember = myMemberCollectionEnumerator.Current
+                            If mvarSelectedCube.GetParentHeirarchyUniqueName(myMember).Equals(myQueryTableHierarchy.UniqueName) <> True Then Continue Do
 
                             If mvarSelectedCube.GetParentHeirarchyUniqueName(myMember).Equals(mvarSelectedCube.GetParentHeirarchyUniqueName(MyTableCellMember)) <> True Then
                                 myQueryTableParserMember.Add(myMember)

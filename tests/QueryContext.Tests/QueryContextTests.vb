@@ -199,4 +199,16 @@ Public Class QueryContextTests
         Dim rows As String = CommonRoutines.OptimizeMdxCommand(hierarchies.GetDimensionMdxCommand(mvarServer.SalesCube, cellSet.Axes(1), False))
         Assert.Equal(12, Execute("SELECT {[Measures].[Amount]} ON AXIS(0), {" & rows & "} ON AXIS(1) FROM [Sales]").Axes(1).Positions.Count)
     End Sub
+
+    <Fact>
+    Public Sub IsolateRowMember_OfTwoRowHierarchies_KeepsTheOtherHierarchysMembers()
+        Dim cellSet As Adomd.CellSet = Nothing
+        Dim result As QueryResult = ParsedResult(CategoriesByRegions, cellSet)
+        result.DisplayMode = DisplayModeEnum.SimpleGrid
+        Dim bikes As Adomd.Member = cellSet.Axes(1).Positions(0).Members(0)
+        Dim rows As String = CommonRoutines.OptimizeMdxCommand(result.GetIsolateMdxCommand(bikes, TableAxisIndexEnum.axRowIndex))
+        Dim isolated As Adomd.Axis = Execute("SELECT {[Measures].[Amount]} ON AXIS(0), " & rows & " ON AXIS(1) FROM [Sales]").Axes(1)
+        Assert.Equal({"North", "South", "East", "West"}, isolated.Positions.Cast(Of Adomd.Position)().Select(Function(p) p.Members(1).Caption).ToArray())
+        Assert.All(Captions(isolated), Sub(c) Assert.Equal("Bikes", c))
+    End Sub
 End Class
