@@ -63,9 +63,16 @@ Partial Public Class CubePlayerTableSource
                                     End If
                                     If String.IsNullOrEmpty(HierarchyUN) Or Not HierarchyUN.Contains("||") Then Continue For
                                     If QueryTableResult.ColumnHierarchyWidthCollection.ContainsKey(HierarchyUN) Then
-                                        ' The stored value is assigned as is. The -1/0 mapping
-                                        ' used when saving is not applied here.
-                                        GridQueryControl.Cols(mycc).Width = QueryTableResult.ColumnHierarchyWidthCollection.Item(HierarchyUN)
+                                        ' The stored value is mapped as when saving: -1 hides the
+                                        ' column (width 0) and 0 gives the default width (-1).
+                                        myColumnWidth = QueryTableResult.ColumnHierarchyWidthCollection.Item(HierarchyUN)
+                                        If myColumnWidth = -1 Then
+                                            GridQueryControl.Cols(mycc).Width = 0
+                                        ElseIf myColumnWidth = 0 Then
+                                            GridQueryControl.Cols(mycc).Width = -1
+                                        ElseIf myColumnWidth > 0 Then
+                                            GridQueryControl.Cols(mycc).Width = myColumnWidth
+                                        End If
                                     End If
                                 End If
                             End If

@@ -1,0 +1,61 @@
+Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
+Imports GarroTix.CubePlayer.Viewer
+Imports Xunit
+
+''' <summary>
+''' A query's results window: a header column's width reset in the table's filter view and the
+''' widths applied again.
+''' </summary>
+<Collection("Program")>
+Public Class ResultsTableSourceTests
+    Implements IClassFixture(Of OlapServerFixture), IDisposable
+
+    Private Const QuantityByCategory As String = "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]"
+    Private ReadOnly mvarServer As OlapServerFixture
+    Private ReadOnly mvarProgram As ProgramFixture
+    Private ReadOnly mvarRoot As String = Path.Combine(Path.GetTempPath(), "App.Tests." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal program As ProgramFixture, ByVal server As OlapServerFixture)
+        mvarProgram = program
+        mvarServer = server
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(mvarRoot, True)
+    End Sub
+
+    ''' <summary>The MDX editor's Run of the query: its results window, the result shown.</summary>
+    Private Function RunQuery(ByVal editor As QueryEditor) As FormQueryResultsSource
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim window = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, FormQueryResultsSource)
+        ResultsWindowTests.WaitUntil(Function() window.IsTableDisplayEnabled)
+        Return window
+    End Function
+
+    ''' <summary>
+    ''' In the filter view, a header column (the category level of its hierarchy) whose width is
+    ''' reset keeps its default width when the widths are applied again, and is not hidden.
+    ''' </summary>
+    <Fact>
+    Public Sub FilterView_AResetHeaderWidth_IsAppliedAsTheDefaultWidth()
+        Dim editor As QueryEditor = MainWindowTests.NewEditor(mvarRoot, mvarServer, QuantityByCategory)
+        Dim window As FormQueryResultsSource = RunQuery(editor)
+        Try
+            Dim table = window.CubePlayerResultsTableSource
+            Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = table.GridQueryControl
+            Dim level = editor.Cube.LevelFromUniqueName("[Product].[Product].[Category]")
+            grid.SetUserData(0, 0, level.Heirarchy)
+            grid.SetUserData(1, 0, New QueryTableParserLevel(level))
+            table.DisplayMode = DisplayModeEnum.FilterView
+            GetType(GarroTix.Controls.MSOlap80.InteropAdomd.CubePlayerTableSource).GetMethod("SetTableExtendedTableProperties_SetColumnWidth", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(table, {"FIX", "", 0, 0, True})
+            table.SetTableExtendedTableProperties_SetFixColumnWidth()
+            Assert.Equal(grid.Cols.DefaultSize, grid.Cols(0).Width)
+        Finally
+            window.Close()
+        End Try
+    End Sub
+End Class
