@@ -5,13 +5,14 @@ Imports GarroTix.CubePlayer.Viewer
 Imports Xunit
 
 ''' <summary>
-''' A query's results window: a header column's width reset in the table's filter view and the
-''' widths applied again.
+''' A query's results window: its table re-run with a command of its own, and a header column's
+''' width reset in the table's filter view and the widths applied again.
 ''' </summary>
 <Collection("Program")>
 Public Class ResultsTableSourceTests
     Implements IClassFixture(Of OlapServerFixture), IDisposable
 
+    Private Const QuantityByMonth As String = "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Date].[Date].[Month].Members} ON ROWS FROM [Sales]"
     Private Const QuantityByCategory As String = "SELECT {[Measures].[Quantity]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales]"
     Private ReadOnly mvarServer As OlapServerFixture
     Private ReadOnly mvarProgram As ProgramFixture
@@ -35,6 +36,20 @@ Public Class ResultsTableSourceTests
         ResultsWindowTests.WaitUntil(Function() window.IsTableDisplayEnabled)
         Return window
     End Function
+
+    ''' <summary>A re-run given only its command (no history entry) runs it: the categories replace the months.</summary>
+    <Fact>
+    Public Sub ReExecute_WithoutAHistoryEntry_RunsTheCommand()
+        Dim window As FormQueryResultsSource = RunQuery(MainWindowTests.NewEditor(mvarRoot, mvarServer, QuantityByMonth))
+        Try
+            Dim table = window.CubePlayerResultsTableSource
+            table.OnReExecuteMeasures2(QuantityByCategory)
+            ResultsWindowTests.WaitUntil(Function() table.GridQueryResults.Rows.Count = 4)
+            Assert.Equal(4, table.GridQueryResults.Rows.Count)
+        Finally
+            window.Close()
+        End Try
+    End Sub
 
     ''' <summary>
     ''' In the filter view, a header column (the category level of its hierarchy) whose width is

@@ -436,12 +436,12 @@ Partial Public Class CubePlayerTableSource
             If mvarQueryInternalBase IsNot Nothing Then
                 mvarQueryInternalBase = Nothing
             End If
-            ' HistriSad.Parent is read here without a check, so a history entry must be passed
-            ' whenever a command is found. The unique name is the drill type's first declared name
+            ' Without a history entry the query of this table's histories is the parent, as in
+            ' the other commands that record a step. The unique name is the drill type's first declared name
             ' in brackets, for example DownLastHistory gives "[GoPrevious]", a step a dashboard
             ' panel does not record. The friendly name is the localized Z0032_GOTO text
             ' followed by the entry's name in parentheses.
-            mvarQueryInternalBase = New QueryHistory(HistriSad.Parent, GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.RexecuteBase)
+            mvarQueryInternalBase = New QueryHistory(If(HistriSad IsNot Nothing, HistriSad.Parent, mvarQueryHistories.Parent), GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions.InternalDrillTypeEnum.RexecuteBase)
             mvarQueryInternalBase.ItemName = ""
             mvarQueryInternalBase.FriendlyName = My.Resources.CubePlayerLocalization.Z0032_GOTO + "(" + regularName + ")"
             mvarQueryInternalBase.ItemUniqueName = "[" + GarroTix.Connectors.MSOlap80.Constants.EnumNames.DeclaredName(IDT) + "]"
