@@ -125,6 +125,38 @@ Partial Public Class DesignerWindowTests
         Assert.Equal(30D, MyTable.MiniGraph.GetRenderer(MyTable.GridQueryResults.Rows.Fixed, 1).Configuration.GetValue(Of Decimal)("hight"))
     End Sub
 
+    ''' <summary>
+    ''' Mg type bar for Amount, its Bikes and Clothing cells in North given settings of their own:
+    ''' Bikes' cell menu's clear selected (Accessories' third cell selected), answered Yes, drops
+    ''' Bikes' setting and keeps Clothing's.
+    ''' </summary>
+    <Fact>
+    Public Sub MiniGraphs_ClearSelected_KeepsTheOtherCellsSettings()
+        Dim MyWindow As FormQueryDesignerSource = RunLayout()
+        Dim MyTable As CubePlayerTableSource = CType(MyWindow.CubePlayerResultsTableSource, CubePlayerTableSource)
+        Dim MyMain As FormMain = mvarProgram.MainWindow
+        MyMain.MiniGraph_InitializeMenu()
+        CType(MyMain.MiniGraph_FindGroup("[Measures].[Amount]").Items(0), C1.Win.C1Ribbon.RibbonGallery).SelectedIndex = 1
+        Application.DoEvents()
+        Dim MyRow As Integer = MyTable.GridQueryResults.Rows.Fixed
+        Dim MyKeys As String() = {MyRow, MyRow + 1}.Select(Function(r) CStr(GetType(CubePlayerTableSource).GetMethod("GetRendererCoordinatesAsString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MyTable, {MyTable.MiniGraph.GetRenderer(r, 1)}))).ToArray()
+        For Each MyKey As String In MyKeys
+            MyTable.RenderAdditionalCfg(MyKey) = "note=a;"
+        Next
+        ' The cell clicked (another one selected), then its Minigraph menu as the cell menu's Format adds it (in editions past 2.6).
+        ResultsWindowTests.RightClickCell(MyWindow.CubePlayerResultsTableSource, MyRow, 1)
+        MyTable.GridQueryResults.Select(MyRow + 2, 3)
+        Dim MyMenu As ToolStripMenuItem = CType(GetType(CubePlayerTableSource).GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(m) m.Name = "menuMiniGraphMenuItem" AndAlso m.GetParameters()(0).ParameterType.Name = "Member").Invoke(MyTable, {Nothing, True, True, True}), ToolStripMenuItem)
+        Dim MyClear As ToolStripItem = MenuItems(MyMenu.DropDownItems).First(Function(i) i.Text = "Menu single mg config clear selected")
+        ExplorerMenuTests.AnsweringMessageBoxes("Yes", Sub() MyClear.PerformClick())
+        Assert.Equal({MyKeys(1)}, MyTable.RenderAdditionalCfg.Keys)
+    End Sub
+
+    ''' <summary>The items of a menu and of all its submenus.</summary>
+    Private Shared Function MenuItems(ByVal MyItems As ToolStripItemCollection) As IEnumerable(Of ToolStripItem)
+        Return MyItems.Cast(Of ToolStripItem)().SelectMany(Function(i) {i}.Concat(If(TypeOf i Is ToolStripMenuItem, MenuItems(CType(i, ToolStripMenuItem).DropDownItems), Enumerable.Empty(Of ToolStripItem)())))
+    End Function
+
     ''' <summary>The bar pixels of Amount's North cell in a row, drawn at the cell's size as the grid draws it.</summary>
     Private Shared Function CellBar(ByVal MyTable As CubePlayerTableSource, ByVal MyRow As Integer) As Integer
         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults

@@ -246,7 +246,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                                 Dim ms_ As ToolStripMenuItem
                                                 ms_ = New System.Windows.Forms.ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, _
                                                                                                  Nothing, _
-                                                                                                 New System.EventHandler(AddressOf OnSingleMGconfigClearAll))
+                                                                                                 New System.EventHandler(AddressOf OnSingleMGconfigClearSelected))
                                                 _item_NotSortMeasures.DropDownItems.Add(ms_)
                                                 ms_ = New System.Windows.Forms.ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_ALL, _
                                                                                                  Nothing, _
@@ -649,7 +649,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                                     Dim ms_ As ToolStripMenuItem
                                     ms_ = New System.Windows.Forms.ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, _
                                                                                      Nothing, _
-                                                                                     New System.EventHandler(AddressOf OnSingleMGconfigClearAll))
+                                                                                     New System.EventHandler(AddressOf OnSingleMGconfigClearSelected))
                                     _item_NotSortMeasures.DropDownItems.Add(ms_)
                                     ms_ = New System.Windows.Forms.ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_ALL, _
                                                                                      Nothing, _

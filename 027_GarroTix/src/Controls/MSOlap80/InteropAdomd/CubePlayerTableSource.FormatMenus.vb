@@ -428,7 +428,7 @@ Partial Public Class CubePlayerTableSource
             If Me.RenderAdditionalCfg.Count > 0 Then
                 mnuMG.DropDownItems.Add(New ToolStripSeparator)
 
-                Dim mnuProperties2 As New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, ImageList16.Images(28), AddressOf OnSingleMGconfigClearAll)
+                Dim mnuProperties2 As New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, ImageList16.Images(28), AddressOf OnSingleMGconfigClearSelected)
                 mnuMG.DropDownItems.Add(mnuProperties2)
                 Dim mnuProperties3 As New ToolStripMenuItem(My.Resources.CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_ALL, ImageList16.Images(36), AddressOf OnSingleMGconfigClearAll)
                 mnuMG.DropDownItems.Add(mnuProperties3)

@@ -267,7 +267,7 @@ Namespace Controls.MSOlap80.InteropAdomd
                 result.DropDownItems.Add(mi4)
                 If RenderAdditionalCfg.Count > 0 Then
                     result.DropDownItems.Add(New ToolStripSeparator)
-                    mi3 = New ToolStripMenuItem(CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, ImageList16.Images(28), New EventHandler(AddressOf OnSingleMGconfigClearAll))
+                    mi3 = New ToolStripMenuItem(CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_SELECTED, ImageList16.Images(28), New EventHandler(AddressOf OnSingleMGconfigClearSelected))
                     result.DropDownItems.Add(mi3)
                     mi6 = New ToolStripMenuItem(CubePlayerLocalization.Z0051_MENU_SINGLE_MG_CONFIG_CLEAR_ALL, ImageList16.Images(36), New EventHandler(AddressOf OnSingleMGconfigClearAll))
                     result.DropDownItems.Add(mi6)
