@@ -272,7 +272,7 @@ Partial Public Class CubePlayerStaticReportTableSource
         End If
     End Sub
 
-    Public Overridable Sub OnTableShowAsNormalSubTotal(ByVal sender As Object, ByVal e As EventArgs) Handles menuTableResultsDisplayQueryResults.Click
+    Public Overridable Sub OnTableShowAsNormalSubTotal(ByVal sender As Object, ByVal e As EventArgs)
         If QueryStaticResult Is Nothing Then Exit Sub
         If QueryStaticResult.ColumnHeirarchies Is Nothing Then Exit Sub
         If QueryStaticResult.ColumnHeirarchies.Count <= 0 Then Exit Sub
