@@ -198,4 +198,22 @@ Public Class DialogsTests
             Next
         End Using
     End Sub
+
+    Private Function ProductHierarchy() As Heirarchy
+        For i As Integer = 0 To mvarServer.SalesCube.Dimensions.Count - 1
+            If mvarServer.SalesCube.Dimensions(i).Name = "Product" Then Return mvarServer.SalesCube.Dimensions(i).Heirarchies(0)
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub SelectMembersWarning_SelectAllOverAHierarchy_ReturnsItsMembers()
+        Using dialog As New DialogSelectMembersWarning(ProductHierarchy(), "Designer")
+            dialog.Show()
+            CType(dialog.Controls.Find("rbSelectAll", True)(0), Windows.Forms.RadioButton).Checked = True
+            CType(dialog.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button).PerformClick()
+            Assert.True(dialog.DialogOk)
+            Assert.Contains("Road Bike", dialog.Members.Cast(Of Member)().Select(Function(m) m.MemberCaption))
+        End Using
+    End Sub
 End Class

@@ -954,6 +954,15 @@ Public Class DialogSelectMembersWarning
                     ' MaxUnlimited value) before the members are read.
                     mvarStartLevel.MemberAlertLimit = Integer.MaxValue - 1
                     mvarMembers = mvarStartLevel.AdomdMembers
+                ElseIf mvarStartHeirarchy IsNot Nothing Then
+                    ' A hierarchy has no member list of its own: its members come from the
+                    ' first-N search over the whole hierarchy, with the unlimited count.
+                    Dim lscc As New LevelSearchConditions
+                    Dim lsc As New LevelSearchCondition(mvarStartHeirarchy, SearchOperatorTypeEnum.OperatorNone, SearchConditionTypeEnum.First, " ")
+                    lsc.MaxCount = MaxMembersEnum.MaxUnlimited
+                    lscc.Add(lsc)
+                    mvarMembers = mvarStartHeirarchy.Levels(0).GetMembersByFilterFromHierarchy(lscc, False, True, True, mvarStartHeirarchy)
+                    MdxSearch = mvarStartHeirarchy.Levels(0).SearchMDX
                 Else
                     mvarStartMember.MemberAlertLimit = Integer.MaxValue - 1
                     mvarMembers = mvarStartMember.AdomdChildren
