@@ -216,4 +216,19 @@ Public Class DialogsTests
             Assert.Contains("Road Bike", dialog.Members.Cast(Of Member)().Select(Function(m) m.MemberCaption))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SelectMembers_OkWithTheDefaultCapOf50_SearchesFor50()
+        Using dialog As New DialogSelectMembers(ProductHierarchy().Levels(1))
+            dialog.Show()
+            Dim list = CType(dialog.Controls.Find("ListViewMemberProperties", True)(0), Windows.Forms.ListView)
+            Dim item = list.Items.Cast(Of Windows.Forms.ListViewItem)().First(Function(i) i.Text = "MEMBER_NAME")
+            GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, item.Bounds.X + 2, item.Bounds.Y + item.Bounds.Height \ 2, 0)})
+            dialog.Controls.Find("MemberSearchValue", True)(0).Text = "B"
+            dialog.Controls.Find("MemberPropertySearchValue", True)(0).Text = "B"
+            CType(dialog.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button).PerformClick()
+            Assert.True(dialog.DialogOk)
+            Assert.Contains("," & vbCrLf & "50" & vbCrLf & ")", dialog.MDXSearchCommand)
+        End Using
+    End Sub
 End Class

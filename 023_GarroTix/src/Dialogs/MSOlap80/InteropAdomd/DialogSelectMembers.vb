@@ -531,6 +531,10 @@ Public Class DialogSelectMembers
         Dim tmp_searchValueProperty As String = MemberPropertySearchValue.Text
         Dim tmp_maxCount As Integer
         Select Case MaxMembers.SelectedIndex
+            Case MaxMembersEnum.Max_50
+                tmp_maxCount = 50
+            Case MaxMembersEnum.Max_100
+                tmp_maxCount = 100
             Case MaxMembersEnum.Max_1000
                 tmp_maxCount = 1000
             Case MaxMembersEnum.Max_10000
