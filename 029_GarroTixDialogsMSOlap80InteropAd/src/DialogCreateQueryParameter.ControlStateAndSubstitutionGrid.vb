@@ -125,9 +125,9 @@ Partial Public Class DialogCreateQueryParameter
                 Me.CheckBoxTimeFunction.Checked = True
                 ' Splitting with a count of 2 puts the text before the first separator into
                 ' the criteria and everything after it into the time selector, including any
-                ' further separators.
-                Me.TextBoxCriteria.Text = MyQueryParameter.Criteria.Split(New String() {TIME_SEPARATOR}, 2, StringSplitOptions.RemoveEmptyEntries)(0)
-                Me.TimeSelector1.TimeString = MyQueryParameter.Criteria.Split(New String() {TIME_SEPARATOR}, 2, StringSplitOptions.RemoveEmptyEntries)(1)
+                ' further separators. An empty side stays an empty entry.
+                Me.TextBoxCriteria.Text = MyQueryParameter.Criteria.Split(New String() {TIME_SEPARATOR}, 2, StringSplitOptions.None)(0)
+                Me.TimeSelector1.TimeString = MyQueryParameter.Criteria.Split(New String() {TIME_SEPARATOR}, 2, StringSplitOptions.None)(1)
             Else
 
                 Me.TextBoxCriteria.Text = MyQueryParameter.Criteria

@@ -86,7 +86,7 @@ Namespace Global
                 For Each MyOffset As NumericUpDown In mvarOffsets
                     MyOffset.Value = 0
                 Next
-                For Each MyPiece As String In Replace(If(value, ""), "(", "").Split(")"c)
+                For Each MyPiece As String In If(Replace(value, "(", ""), "").Split(")"c)
                     For i As Integer = 0 To mvarUnits.Length - 1
                         Dim MyNumber As Integer
                         If MyPiece.ToUpper.Contains(mvarUnits(i)) AndAlso Integer.TryParse(MyPiece.ToUpper.Replace(mvarUnits(i), ""), NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, MyNumber) Then

@@ -228,4 +228,15 @@ Public Class ParameterDialogTests
         MyFinder.ResetSearchSettings()
         Assert.Equal(GarroTix.WinForms.ElementFinderFunction.All, MyFinder.FinderFunction)
     End Sub
+
+    ''' <summary>A stored criteria with nothing after the time separator opens in the define dialog.</summary>
+    <Fact>
+    Public Sub EditParameter_CriteriaWithAnEmptyTimePart_Opens()
+        Dim MyParameter As New QueryParameter(NewEditor(BikesByAmount), "Month", "", "", "", "", "", 0)
+        MyParameter.Criteria = "yyyyMM@TIME@"
+        Dim MyEdit As New DialogCreateQueryParameter(MyParameter, DialogCreateQueryParameter.EditModeEnum.EditModeEdit)
+        Assert.Equal("yyyyMM", CType(Find(MyEdit, "TextBoxCriteria"), TextBox).Text)
+        Assert.True(CType(Find(MyEdit, "CheckBoxTimeFunction"), CheckBox).Checked)
+        MyEdit.Close()
+    End Sub
 End Class
