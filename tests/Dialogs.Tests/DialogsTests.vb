@@ -229,6 +229,7 @@ Public Class DialogsTests
             CType(dialog.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button).PerformClick()
             Assert.True(dialog.DialogOk)
             Assert.Contains("," & vbCrLf & "50" & vbCrLf & ")", dialog.MDXSearchCommand)
+            Assert.Equal({"Bikes"}, dialog.Members.Cast(Of Member)().Select(Function(m) m.MemberCaption).ToArray())
         End Using
     End Sub
 End Class

@@ -586,7 +586,7 @@ Public Class DialogSelectMembers
         ' Level path when built from a level, member path when built from a member.
         If Not mvarStartLevel Is Nothing Then
             Dim lses As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchConditions
-            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchCondition(mvarStartLevel, Server.SearchOperatorTypeEnum.OperatorAnd, tmptype, tmp_search_string, tmp_maxCount, mpsps)
+            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearchCondition(mvarStartLevel, Server.SearchOperatorTypeEnum.OperatorNone, tmptype, tmp_search_string, tmp_maxCount, mpsps)
             lsp.MaxCount = tmp_maxCount
             lses.Add(lsp)
             Dim memberPropertySearch As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.LevelSearch
@@ -600,7 +600,7 @@ Public Class DialogSelectMembers
             Me.Cursor = Cursors.Default
         Else
             Dim lses As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchConditions
-            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchCondition(mvarStartMember, Server.SearchOperatorTypeEnum.OperatorAnd, tmptype, tmp_search_string, tmp_maxCount, mpsps)
+            Dim lsp As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearchCondition(mvarStartMember, Server.SearchOperatorTypeEnum.OperatorNone, tmptype, tmp_search_string, tmp_maxCount, mpsps)
             lsp.MaxCount = tmp_maxCount
             lses.Add(lsp)
             Dim memberPropertySearch As New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.MemberSearch
