@@ -286,4 +286,26 @@ Public Class QueryDesignerTests
             Assert.StartsWith("Hierarchize", CStr(MyCombo.SelectedItem))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A rows list member's Prev Member (Clothing's): the row the designer's query brings is the
+    ''' member before it, Bikes (the entry took the hierarchy-loop option and Clothing came back).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_PrevMemberOfAMemberBringsTheMemberBefore()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyCube As Server.Cube = MyDesigner.Cube
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        MyWindow.MeasureDataSource.DropItemOnListView(MyCube.Measures.ItemByUniqueName("[Measures].[Amount]"))
+        Dim MyItem As New ToolStripMenuItem("Prev Member") With {.Tag = MyCube.MemberFromUniqueName("[Product].[Product].[Category].&[Clothing]")}
+        GetType(GarroTix.Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource).GetMethod("PrevMemberMenuClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MyWindow.RowDataSource, {MyItem, EventArgs.Empty})
+        ' The designer's query rebuilt from its lists.
+        MyWindow.ColumnsChanged()
+
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCellSet As Adomd.CellSet = MyCube.ExecuteCellSet(MyDesigner.MdxCommand, MyError)
+        Assert.True(MyCellSet IsNot Nothing, MyDesigner.MdxCommand)
+        Assert.Equal({"Bikes"}, MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
+    End Sub
 End Class

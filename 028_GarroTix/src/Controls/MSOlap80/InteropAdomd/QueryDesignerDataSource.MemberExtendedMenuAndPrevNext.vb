@@ -198,13 +198,13 @@ Namespace Controls.MSOlap80.InteropAdomd
                     Try
 
                         ' Two wraps of the same member: CMember is marked Excluded and becomes the
-                        ' base element of the derived entry, which gets the All_Hierachy_Loop
+                        ' base element of the derived entry, which gets the previous-member
                         ' option.
                         Dim CPParallelPeriod As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
                         Dim CMember As New CPMember(CType(fCMenu.Tag, Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Member), True, True)
 
                         CMember.CPMemberOption = CPMember.CPOption.Excluded
-                        CPParallelPeriod.CPMemberOption = CPMember.CPOption.All_Hierachy_Loop
+                        CPParallelPeriod.CPMemberOption = CPMember.CPOption.CPOption_PrevMember
 
                         IsExistInQuery = False
                         ItemRemoved = Nothing
@@ -270,7 +270,7 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
                         Dim CPParallelPeriod As CPMember = New CPMember(Member, CMPMember, True, True)
-                        CPParallelPeriod.CPMemberOption = CPMember.CPOption.All_Hierachy_Loop
+                        CPParallelPeriod.CPMemberOption = CPMember.CPOption.CPOption_PrevMember
 
                         ListViewControl.BeginUpdate()
 
