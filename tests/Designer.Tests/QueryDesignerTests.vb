@@ -308,4 +308,33 @@ Public Class QueryDesignerTests
         Assert.True(MyCellSet IsNot Nothing, MyDesigner.MdxCommand)
         Assert.Equal({"Bikes"}, MyCellSet.Axes(1).Positions.Cast(Of Adomd.Position).Select(Function(p) p.Members(0).Caption))
     End Sub
+
+    ''' <summary>
+    ''' A hierarchy's Select entry in its extended menu, OK on all members: the hierarchy stands in
+    ''' the rows list (the entry took only a level and did nothing).
+    ''' </summary>
+    <Fact>
+    Public Sub Designer_HierarchySelectEntryAddsTheHierarchy()
+        Dim MyDesigner As QueryDesigner = NewDesigner()
+        Dim MyWindow As New DesignerWindow(MyDesigner)
+        MyWindow.IsAutoExecution = False
+        Dim MyMenu As New ToolStripMenuItem("Add To Rows")
+        GetType(GarroTix.Controls.MSOlap80.InteropAdomd.QueryDesignerDataSource).GetMethod("PrepareExtendedLevelMenuExternal", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(Server.Heirarchy).MakeByRefType(), GetType(ToolStripMenuItem).MakeByRefType()}, Nothing).Invoke(MyWindow.RowDataSource, {MyDesigner.Cube.LevelFromUniqueName("[Product].[Product].[Category]").Heirarchy, MyMenu})
+        Dim MyAnswer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler MyAnswer.Tick, Sub()
+                                      For Each f As Form In Application.OpenForms
+                                          If TypeOf f Is GarroTix.Dialogs.MSOlap80.InteropAdomd.DialogSelectMembersWarning AndAlso f.Visible Then
+                                              MyAnswer.Stop()
+                                              CType(f.Controls.Find("rbSelectAll", True)(0), RadioButton).Checked = True
+                                              CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                              Return
+                                          End If
+                                      Next
+                                  End Sub
+        MyAnswer.Start()
+        MyMenu.DropDownItems(4).PerformClick()
+        MyAnswer.Stop()
+        Assert.Equal(1, MyWindow.RowDataSource.ListViewControl.Items.Count)
+        Assert.Contains("[Product].[Product]", MyDesigner.MdxCommand)
+    End Sub
 End Class

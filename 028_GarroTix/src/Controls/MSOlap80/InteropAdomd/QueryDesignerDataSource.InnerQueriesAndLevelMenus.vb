@@ -233,18 +233,25 @@ Partial Public Class QueryDesignerDataSource
         Dim MyT As ToolStripMenuItem = CType(MySender, ToolStripMenuItem)
         If MyT Is Nothing Then Exit Sub
         If MyT.Tag Is Nothing Then Exit Sub
-        ' Only an exact Level is accepted, and measure levels are excluded below.
-        If MyT.Tag.GetType IsNot GetType(Level) Then Exit Sub
+        ' Only an exact Level or Heirarchy is accepted, and measure levels are excluded below.
+        If MyT.Tag.GetType IsNot GetType(Level) AndAlso MyT.Tag.GetType IsNot GetType(Heirarchy) Then Exit Sub
 
-        Dim MyLevel As Level = DirectCast(MyT.Tag, Level)
+        Dim MyLevel As Level = TryCast(MyT.Tag, Level)
+        ' A hierarchy's entry searches the hierarchy itself.
+        Dim MyH As Heirarchy = If(MyLevel Is Nothing, DirectCast(MyT.Tag, Heirarchy), MyLevel.Heirarchy)
 
-        If MyLevel.IsMeasureLevel = True Then Exit Sub
+        If MyLevel IsNot Nothing AndAlso MyLevel.IsMeasureLevel = True Then Exit Sub
 
         Dim ResultBool As Boolean = False
         Dim ResultObject As Object = Nothing
 
 
-        Dim DialogSelectMembers As New Dialogs.MSOlap80.InteropAdomd.DialogSelectMembersWarning(MyLevel, "")
+        Dim DialogSelectMembers As Dialogs.MSOlap80.InteropAdomd.DialogSelectMembersWarning
+        If MyLevel Is Nothing Then
+            DialogSelectMembers = New Dialogs.MSOlap80.InteropAdomd.DialogSelectMembersWarning(MyH, "")
+        Else
+            DialogSelectMembers = New Dialogs.MSOlap80.InteropAdomd.DialogSelectMembersWarning(MyLevel, "")
+        End If
         DialogSelectMembers.ImageList16 = ImageList16
         DialogSelectMembers.ImageList16Olap = ImageList16Olap
         DialogSelectMembers.AllMembers = True
@@ -263,13 +270,13 @@ Partial Public Class QueryDesignerDataSource
         End If
 
         ' Results are read before the dialog is disposed. The first true option wins: all members
-        ' drops the level itself, while a restriction or complex selection passes on the chosen
-        ' Members.
+        ' drops the level or hierarchy itself, while a restriction or complex selection passes on
+        ' the chosen Members.
         If DialogSelectMembers.DialogOk = True Then
             ResultBool = True
             Select Case True
                 Case DialogSelectMembers.IsAllSelected = True
-                    ResultObject = MyLevel
+                    ResultObject = MyT.Tag
                 Case DialogSelectMembers.IsRestrictionSelected = True
                     ResultObject = DialogSelectMembers.Members
                 Case DialogSelectMembers.IsComplexSelected = True
@@ -288,7 +295,7 @@ Partial Public Class QueryDesignerDataSource
         Dim MyMembers As ArrayList = Nothing
 
         Select Case True
-            Case ResultObject.GetType Is GetType(Level)
+            Case ResultObject.GetType Is GetType(Level), ResultObject.GetType Is GetType(Heirarchy)
 
                 DropItemOnListView(ResultObject, True)
 
@@ -298,7 +305,7 @@ Partial Public Class QueryDesignerDataSource
                 ' it leaves MyMembers as Nothing, so nothing is dropped.
                 If DirectCast(ResultObject, Members).Count > 1 Then
 
-                    Dim DialoPrepare As New Dialogs.MSOlap80.InteropAdomd.DialogOrganizeSearchMembers(MyLevel.Heirarchy, DirectCast(ResultObject, Members), False)
+                    Dim DialoPrepare As New Dialogs.MSOlap80.InteropAdomd.DialogOrganizeSearchMembers(MyH, DirectCast(ResultObject, Members), False)
                     DialoPrepare.ImageList16 = ImageList16
                     DialoPrepare.ImageList16Olap = ImageList16Olap
                     DialoPrepare.SetButtonIcons()
