@@ -337,4 +337,29 @@ Public Class QueryDesignerTests
         Assert.Equal(1, MyWindow.RowDataSource.ListViewControl.Items.Count)
         Assert.Contains("[Product].[Product]", MyDesigner.MdxCommand)
     End Sub
+
+    ''' <summary>
+    ''' The repository finder's result activated: the tree's own node is selected (a detached copy of
+    ''' it was, and the tree's selection stayed as it was).
+    ''' </summary>
+    <Fact>
+    Public Sub FindRepository_ActivatedResultSelectsTheTreeNode()
+        Dim MyTabs As New GarroTix.Controls.ControlBase.SuperTabStandard()
+        Dim MyPage As New GarroTix.Controls.ControlBase.SuperTabPage("Cube")
+        MyTabs.SuperTabPages.Add(MyPage)
+        Dim MyPanel As New Panel()
+        MyPage.Controls.Add(MyPanel)
+        Dim MyTree As New TreeView()
+        MyPanel.Controls.Add(MyTree)
+        Dim MyNode As TreeNode = MyTree.Nodes.Add("Product").Nodes.Add("Category")
+        MyNode.Tag = NewDesigner().Cube.LevelFromUniqueName("[Product].[Product].[Category]")
+        Using MyFind As New GarroTix.Controls.MSOlap80.InteropAdomd.FrmFindRepository(New List(Of TreeView)({MyTree}))
+            MyFind.Show()
+            MyFind.Find()
+            Dim MyList As ListView = CType(MyFind.Controls.Find("lstResult", True)(0), ListView)
+            MyList.Items(0).Selected = True
+            GetType(GarroTix.Controls.MSOlap80.InteropAdomd.FrmFindRepository).GetMethod("lstResult_ItemActivate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MyFind, {MyList, EventArgs.Empty})
+        End Using
+        Assert.Same(MyNode, MyTree.SelectedNode)
+    End Sub
 End Class

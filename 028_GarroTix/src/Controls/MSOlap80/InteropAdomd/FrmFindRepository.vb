@@ -461,7 +461,7 @@ Partial Public Class FrmFindRepository
             Dim tabPage As SuperTabPage = CType(t.TreeView.Parent.Parent, SuperTabPage)
             Dim sT As SuperTabStandard = CType(t.TreeView.Parent.Parent.Parent.Parent, SuperTabStandard)
             sT.SelectedTabPage = tabPage
-            Dim tSelect As TreeNode = CType(t.Clone, TreeNode)
+            Dim tSelect As TreeNode = t
             t.TreeView.Select()
             t.Expand()
             ' Expands every ancestor so the match is visible. After the loop, t is the root node.
