@@ -199,16 +199,9 @@ Public Class DialogsTests
         End Using
     End Sub
 
-    Private Function ProductHierarchy() As Heirarchy
-        For i As Integer = 0 To mvarServer.SalesCube.Dimensions.Count - 1
-            If mvarServer.SalesCube.Dimensions(i).Name = "Product" Then Return mvarServer.SalesCube.Dimensions(i).Heirarchies(0)
-        Next
-        Return Nothing
-    End Function
-
     <Fact>
     Public Sub SelectMembersWarning_SelectAllOverAHierarchy_ReturnsItsMembers()
-        Using dialog As New DialogSelectMembersWarning(ProductHierarchy(), "Designer")
+        Using dialog As New DialogSelectMembersWarning(mvarServer.SalesCube.HeirarchyFromUniqueName("[Product].[Product]"), "Designer")
             dialog.Show()
             CType(dialog.Controls.Find("rbSelectAll", True)(0), Windows.Forms.RadioButton).Checked = True
             CType(dialog.Controls.Find("ButtonOk", True)(0), Windows.Forms.Button).PerformClick()
@@ -219,7 +212,7 @@ Public Class DialogsTests
 
     <Fact>
     Public Sub SelectMembers_OkWithTheDefaultCapOf50_SearchesFor50()
-        Using dialog As New DialogSelectMembers(ProductHierarchy().Levels(1))
+        Using dialog As New DialogSelectMembers(mvarServer.SalesCube.HeirarchyFromUniqueName("[Product].[Product]").Levels(1))
             dialog.Show()
             Dim list = CType(dialog.Controls.Find("ListViewMemberProperties", True)(0), Windows.Forms.ListView)
             Dim item = list.Items.Cast(Of Windows.Forms.ListViewItem)().First(Function(i) i.Text = "MEMBER_NAME")
