@@ -340,8 +340,8 @@ Public Class DialogPopupParamPredefinedList
         m = 0
         Dim MyPos As Microsoft.AnalysisServices.AdomdClient.Position
 
-        ' m advances once per member, not once per position, so oCellSet(m) for the CellValue rule
-        ' lines up with axis position m only while each tuple holds a single member.
+        ' m advances once per position, so oCellSet(m) for the CellValue rule is the cell of axis
+        ' position m however many members its tuple holds.
         For Each MyPos In oCellSet.Axes(0).Positions
 
             Dim MyMember As Member
@@ -450,8 +450,8 @@ Public Class DialogPopupParamPredefinedList
                         End If
                     Case Else
                 End Select
-                m += 1
             Next
+            m += 1
         Next
 
 

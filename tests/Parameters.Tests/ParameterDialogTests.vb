@@ -229,6 +229,28 @@ Public Class ParameterDialogTests
         Assert.Equal(GarroTix.WinForms.ElementFinderFunction.All, MyFinder.FinderFunction)
     End Sub
 
+    ''' <summary>
+    ''' The values popup of a parameter substituted from an MDX query whose column tuples pair a
+    ''' measure with a category shows each tuple's cell, once per member of the tuple.
+    ''' </summary>
+    <Fact>
+    Public Sub SubstitutionMDX_CellValuesOfACrossjoin_FillTheValuesPopup()
+        Const Mdx As String = "SELECT CROSSJOIN({[Measures].[Amount]}, [Product].[Product].[Category].Members) ON COLUMNS FROM [Sales]"
+        Dim MyEditor As QueryEditor = NewEditor(BikesByAmount)
+        Dim MyParameter As New QueryParameter(MyEditor, "Amount", "", "", "", "", "", 0)
+        MyParameter.QueryParameterSubstitutionMDX = New QueryParameterSubstitutionMDX(Mdx, "", MyEditor.ServerName, "Sales", "Sales",
+            New QueryParameterMdxSubstitutionItem(QueryParameterSubstitutionMDXRuleEnumeration.CellValue, QueryParameterSubstitutionMDXRuleEnumeration.CellValue))
+        Dim MyError As VirtualErrorInfoBase = Nothing
+        Dim MyCells As Adomd.CellSet = MyEditor.Cube.ExecuteCellSet(Mdx, MyError)
+        Dim MyExpected As String() = MyCells.Cells.Cast(Of Adomd.Cell)().SelectMany(Function(c) {CStr(c.Value), CStr(c.Value)}).ToArray()
+
+        Dim MyPopup As New DialogPopupParamPredefinedList(MyParameter)
+        MyPopup.InitialiseSubstitutionMDX()
+        Dim MyGrid As Object = Find(MyPopup, "C1FlexSubstitutionList")
+        Assert.Equal(MyExpected, Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) CStr(MyGrid(r, 1))).ToArray())
+        MyPopup.Close()
+    End Sub
+
     ''' <summary>A stored criteria with nothing after the time separator opens in the define dialog.</summary>
     <Fact>
     Public Sub EditParameter_CriteriaWithAnEmptyTimePart_Opens()
