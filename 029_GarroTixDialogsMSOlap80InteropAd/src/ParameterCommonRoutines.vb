@@ -1455,7 +1455,7 @@ Friend Class ParameterCommonRoutines
 
     End Function
 
-    Public Shared Sub GetWithStringFromMDXCommand(ByVal MyMdxCommand As String, Optional ByVal MyWithString As String = "", Optional ByVal MySelectString As String = "", Optional ByVal MyFromString As String = "", Optional ByVal MyWhereString As String = "", Optional ByVal MyCellPropertiesString As String = "")
+    Public Shared Sub GetWithStringFromMDXCommand(ByVal MyMdxCommand As String, Optional ByRef MyWithString As String = "", Optional ByRef MySelectString As String = "", Optional ByRef MyFromString As String = "", Optional ByRef MyWhereString As String = "", Optional ByRef MyCellPropertiesString As String = "")
         Dim Index, Index2 As Integer
 
         ' store of all axes within the "MySelectString"

@@ -251,6 +251,15 @@ Public Class ParameterDialogTests
         MyPopup.Close()
     End Sub
 
+    ''' <summary>The MDX parts routine hands the WITH, SELECT, FROM, WHERE and CELL PROPERTIES parts back to its caller.</summary>
+    <Fact>
+    Public Sub MdxParts_OfACommand_ComeBackToTheCaller()
+        Dim MyRoutines As Type = GetType(DialogPopupParamPredefinedList).Assembly.GetType("GarroTix.Dialogs.MSOlap80.InteropAdomd.ParameterCommonRoutines")
+        Dim MyParts As Object() = {"WITH MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2' " & BikesByAmount.Replace("[Measures].[Amount]", "[Measures].[Twice]") & " WHERE ([Region].[Region].[Region].&[North])", "", "", "", "", ""}
+        MyRoutines.GetMethod("GetWithStringFromMDXCommand").Invoke(Nothing, MyParts)
+        Assert.Equal({"MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2'" & vbCrLf, "{[Measures].[Twice]}," & vbCrLf & "{[Product].[Product].[Category].&[Bikes]}", "[Sales]", "([Region].[Region].[Region].&[North])", ""}, MyParts.Skip(1).Cast(Of String)().ToArray())
+    End Sub
+
     ''' <summary>A stored criteria with nothing after the time separator opens in the define dialog.</summary>
     <Fact>
     Public Sub EditParameter_CriteriaWithAnEmptyTimePart_Opens()
