@@ -1543,8 +1543,10 @@ Friend Class ParameterCommonRoutines
             End If
             MyCellPropertiesString = AppendLeadingSpaces(MyCellPropertiesString)
 
-            ' Get value for where clause
-            If FromStringStartParenthesisPosition > 0 Then
+            ' Get value for where clause, which ends where CELL PROPERTIES begins
+            If FromStringStartParenthesisPosition > 0 And CellPropertiesStringStartParenthesisPosition > FromStringStartParenthesisPosition Then
+                MyWhereString = Trim(Mid(MyMdxCommand, FromStringStartParenthesisPosition + Len("WHERE") + 1, CellPropertiesStringStartParenthesisPosition - FromStringStartParenthesisPosition - Len("WHERE") - 1))
+            ElseIf FromStringStartParenthesisPosition > 0 Then
                 MyWhereString = Trim(Mid(MyMdxCommand, FromStringStartParenthesisPosition + Len("WHERE") + 1))
             Else
                 MyWhereString = ""

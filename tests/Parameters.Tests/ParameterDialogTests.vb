@@ -255,9 +255,9 @@ Public Class ParameterDialogTests
     <Fact>
     Public Sub MdxParts_OfACommand_ComeBackToTheCaller()
         Dim MyRoutines As Type = GetType(DialogPopupParamPredefinedList).Assembly.GetType("GarroTix.Dialogs.MSOlap80.InteropAdomd.ParameterCommonRoutines")
-        Dim MyParts As Object() = {"WITH MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2' " & BikesByAmount.Replace("[Measures].[Amount]", "[Measures].[Twice]") & " WHERE ([Region].[Region].[Region].&[North])", "", "", "", "", ""}
+        Dim MyParts As Object() = {"WITH MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2' " & BikesByAmount.Replace("[Measures].[Amount]", "[Measures].[Twice]") & " WHERE ([Region].[Region].[Region].&[North]) CELL PROPERTIES VALUE", "", "", "", "", ""}
         MyRoutines.GetMethod("GetWithStringFromMDXCommand").Invoke(Nothing, MyParts)
-        Assert.Equal({"MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2'" & vbCrLf, "{[Measures].[Twice]}," & vbCrLf & "{[Product].[Product].[Category].&[Bikes]}", "[Sales]", "([Region].[Region].[Region].&[North])", ""}, MyParts.Skip(1).Cast(Of String)().ToArray())
+        Assert.Equal({"MEMBER [Measures].[Twice] AS '[Measures].[Amount] * 2'" & vbCrLf, "{[Measures].[Twice]}," & vbCrLf & "{[Product].[Product].[Category].&[Bikes]}", "[Sales]", "([Region].[Region].[Region].&[North])", "VALUE"}, MyParts.Skip(1).Cast(Of String)().ToArray())
     End Sub
 
     ''' <summary>A stored criteria with nothing after the time separator opens in the define dialog.</summary>
