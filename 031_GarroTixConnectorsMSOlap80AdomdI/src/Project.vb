@@ -159,7 +159,7 @@ Public Class Project
 
             'Save the data 
             mvarProjectElement.SetAttribute("description", mvarItemDescription)
-            Me.Client.ProjectDocument.Save(Me.Client.ProjectFileName)
+            mvarProjectDocument.Save(mvarItemFile)
 
         End Set
     End Property

@@ -69,6 +69,19 @@ Public Class SolutionFileTests
         Assert.Equal(Mdx, MyReadSolution.QueryEditors(0).MdxCommand)
     End Sub
 
+    ' A description given to a loaded project, as the workspace dialog's edit gives it, is in
+    ' the project file when the project is read again.
+    <Fact>
+    Public Sub ProjectDescriptionIsSavedToTheProjectFile()
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Dim MyProject As New Project(New Client(mvarRoot), MyProjectFile)
+
+        MyProject.ItemDescription = "Monthly sales"
+
+        Assert.Equal("Monthly sales", New Project(New Client(mvarRoot), MyProjectFile).ItemDescription)
+    End Sub
+
     ' The last session's workspace, registered at the next start with no project registered: a
     ' CPRec folder left by an unregistered project keeps its file, and the query goes to CPRec1.
     <Fact>
