@@ -39,17 +39,17 @@ Public Class QueryException
 
     ''' <summary>
     ''' The named Max and Min properties and the Style indexer share these slot objects: max
-    ''' reads slot 1 and min reads slot 3.
+    ''' reads slot 3 (MAXIMUM) and min reads slot 1 (MINIMUM).
     ''' </summary>
     Private ReadOnly Property max As ExceptionStyle
         Get
-            Return Me.exceptionStyles(1)
+            Return Me.exceptionStyles(3)
         End Get
     End Property
 
     Private ReadOnly Property min As ExceptionStyle
         Get
-            Return Me.exceptionStyles(3)
+            Return Me.exceptionStyles(1)
         End Get
     End Property
 
