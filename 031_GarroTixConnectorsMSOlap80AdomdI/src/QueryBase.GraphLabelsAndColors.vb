@@ -233,7 +233,7 @@ Partial Public Class QueryBase
         End Get
         Set(ByVal Value As String)
             If mvarSchemaName Is Nothing Then
-                mvarSchemaName = DirectCast(mvarQueryDocument.CreateElement("GraphLastMeasure"), XmlElement)
+                mvarSchemaName = DirectCast(mvarQueryDocument.CreateElement("GraphSchemaName"), XmlElement)
                 mvarItemRoot.AppendChild(mvarSchemaName)
                 Dim mcs As XmlCDataSection = DirectCast(mvarQueryDocument.CreateCDataSection(Value), XmlCDataSection)
                 mvarSchemaName.AppendChild(mcs)

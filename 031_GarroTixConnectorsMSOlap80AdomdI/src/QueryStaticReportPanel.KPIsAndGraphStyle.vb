@@ -158,7 +158,7 @@ Partial Public Class QueryStaticReportPanel
         End Get
         Set(ByVal Value As String)
             If mvarSchemaName Is Nothing Then
-                mvarSchemaName = QueryStaticReport.QueryDocument.CreateElement("GraphLastMeasure")
+                mvarSchemaName = QueryStaticReport.QueryDocument.CreateElement("GraphSchemaName")
                 mvarItemRoot.AppendChild(mvarSchemaName)
 
                 Dim cData As XmlCDataSection
