@@ -40,9 +40,9 @@ Partial Public Class QueryBase
         End Get
         Set(ByVal Value As String)
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then
-                ' The DataStyle element is created under the root the first time a style is
+                ' The EmptyArea element is created under the root the first time a style is
                 ' set.
-                mvarItemQueryTableEmptyAreaStyle = mvarQueryDocument.CreateElement("DataStyle")
+                mvarItemQueryTableEmptyAreaStyle = mvarQueryDocument.CreateElement("EmptyArea")
                 mvarItemRoot.AppendChild(mvarItemQueryTableEmptyAreaStyle)
                 Dim CData As XmlCDataSection = mvarQueryDocument.CreateCDataSection(Value)
                 mvarItemQueryTableEmptyAreaStyle.AppendChild(CData)

@@ -100,9 +100,9 @@ Partial Public Class QueryStaticReportPanel
             Return MyReturn.Trim
         End Get
         Set(ByVal Value As String)
-            ' A missing DataStyle element is created under the root here.
+            ' A missing EmptyArea element is created under the root here.
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then
-                mvarItemQueryTableEmptyAreaStyle = QueryStaticReport.QueryDocument.CreateElement("DataStyle")
+                mvarItemQueryTableEmptyAreaStyle = QueryStaticReport.QueryDocument.CreateElement("EmptyArea")
                 mvarItemRoot.AppendChild(mvarItemQueryTableEmptyAreaStyle)
                 Dim MyElement As XmlCDataSection = QueryStaticReport.QueryDocument.CreateCDataSection(Value)
                 mvarItemQueryTableEmptyAreaStyle.AppendChild(MyElement)

@@ -284,7 +284,7 @@ Partial Public Class QueryHistory
         End Get
         Set(ByVal Value As String)
             If mvarItemQueryTableEmptyAreaStyle Is Nothing Then
-                mvarItemQueryTableEmptyAreaStyle = CType(Parent.QueryDocument, XmlDocument).CreateElement("DataStyle")
+                mvarItemQueryTableEmptyAreaStyle = CType(Parent.QueryDocument, XmlDocument).CreateElement("EmptyArea")
                 mvarItemRoot.AppendChild(mvarItemQueryTableEmptyAreaStyle)
                 Dim myCdata As XmlCDataSection
                 myCdata = CType(Parent.QueryDocument, XmlDocument).CreateCDataSection(Value)
