@@ -165,6 +165,15 @@ Public Class StatisticsTests
     End Sub
 
     <Fact>
+    Public Sub WeibullGivesItsQuantilesFromScaleAndShape()
+        Dim oWeibull As New Distributions.Weinbull(0, 2, 1)
+        Assert.Equal(2 * System.Math.Log(2), oWeibull.Median, 10)
+        Assert.Equal(2 * System.Math.Log(4 / 3), oWeibull.Quartile1, 10)
+        Assert.Equal(2 * System.Math.Log(4), oWeibull.Quartile3, 10)
+        Assert.Equal(0.5, oWeibull.CDF(oWeibull.Median), 10)
+    End Sub
+
+    <Fact>
     Public Sub Mod10CheckDigitWeighsFromTheRightMostDigit()
         Assert.Equal(1, GarroTix.Math.Utilities.Mod10CheckDigit("400638133393"))
         Assert.Equal(7, GarroTix.Math.Utilities.Mod10CheckDigit("12345"))

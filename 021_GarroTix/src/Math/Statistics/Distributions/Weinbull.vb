@@ -98,8 +98,8 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Median As Double
             Get
-                Dim A As Double = Sqrt((mvarShape - 1) / mvarShape)
-                A = A * Log(2)
+                Dim A As Double = Log(2) ^ (1 / mvarShape)
+                A = A * mvarScale
                 Median = mvarLocation + A
             End Get
         End Property
@@ -168,16 +168,16 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Quartile1 As Double
             Get
-                Dim A As Double = Sqrt((mvarShape - 1) / mvarShape)
-                A = A * Log(4 / 3)
+                Dim A As Double = Log(4 / 3) ^ (1 / mvarShape)
+                A = A * mvarScale
                 Quartile1 = mvarLocation + A
             End Get
         End Property
 
         Public Overrides ReadOnly Property Quartile3 As Double
             Get
-                Dim A As Double = Sqrt((mvarShape - 1) / mvarShape)
-                A = A * Log(4)
+                Dim A As Double = Log(4) ^ (1 / mvarShape)
+                A = A * mvarScale
                 Quartile3 = mvarLocation + A
             End Get
         End Property
