@@ -165,8 +165,10 @@ Public Class StatisticsTests
     End Sub
 
     <Fact>
-    Public Sub WeibullGivesItsQuantilesFromScaleAndShape()
+    Public Sub WeibullGivesItsCharacteristicValuesFromScaleAndShape()
         Dim oWeibull As New Distributions.Weinbull(0, 2, 1)
+        Assert.Equal(2.0, oWeibull.Mean, 10)
+        Assert.Equal(2 * System.Math.Sqrt(0.5), New Distributions.Weinbull(0, 2, 2).Mod, 10)
         Assert.Equal(2 * System.Math.Log(2), oWeibull.Median, 10)
         Assert.Equal(2 * System.Math.Log(4 / 3), oWeibull.Quartile1, 10)
         Assert.Equal(2 * System.Math.Log(4), oWeibull.Quartile3, 10)

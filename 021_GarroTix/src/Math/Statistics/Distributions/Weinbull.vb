@@ -92,7 +92,7 @@ Namespace Math.Statistics.Distributions
 
         Public Overrides ReadOnly Property Mean As Double
             Get
-                Return mvarLocation + (mvarScale * SpecialFunctions.Gamma(mvarShape / (mvarShape - 1)))
+                Return mvarLocation + (mvarScale * SpecialFunctions.Gamma((mvarShape + 1) / mvarShape))
             End Get
         End Property
 
@@ -110,8 +110,8 @@ Namespace Math.Statistics.Distributions
                 If mvarShape <= 1 Then
                     A = mvarLocation
                 Else
-                    A = Sqrt((mvarShape - 1) / mvarShape)
-                    A = A * (mvarScale ^ mvarShape)
+                    A = ((mvarShape - 1) / mvarShape) ^ (1 / mvarShape)
+                    A = A * mvarScale
                     A = A + mvarLocation
                 End If
                 Return A
