@@ -258,7 +258,7 @@ Partial Public Class CPMember
                                     retValue = retValue & "." + My.Resources.CubePlayerLocalization.Z00001_AGGREGATE
 
                                 Case CPOption.CPOption_Aggregate_New
-                                    retValue = retValue & TupleCaption
+                                    retValue = retValue & tmpCPM.TupleCaption
 
                                 Case CPOption.CPOption_Ascendants
                                     retValue = "Ascendants(" & retValue & ")"

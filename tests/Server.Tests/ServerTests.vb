@@ -189,6 +189,13 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub CPMember_ChildrenOfAnAggregate_TakeTheAggregatesCaption()
+        Dim oYear As Member = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Year]").Members.Cast(Of Member)().First()
+        Dim oAggregate As CPMember = CPMember.CreateCPMemberAggregate(New CPMember(oYear) With {.CPMemberOption = CPMember.CPOption.CPOption_Children})
+        Assert.Equal(oAggregate.Caption & ", Children", New CPMember(oYear, oAggregate) With {.CPMemberOption = CPMember.CPOption.CPOption_Children}.Caption)
+    End Sub
+
+    <Fact>
     Public Sub CPMember_SetWithAThirdMember_ListsItsHierarchyAndExpression()
         Dim oQuarters As List(Of Member) = mvarServer.SalesCube.LevelFromUniqueName("[Date].[Date].[Quarter]").Members.Cast(Of Member)().ToList()
         Dim oSet As CPMember = CPMember.CreateSet(oQuarters(0), oQuarters(1), True)
