@@ -547,7 +547,7 @@ Public Class ABCAnalysisClient
                 End If
 
                 If MyGroup Is Nothing Then
-                    MyItemName = Me.GetParameterName(mvarABCAnalysisParameters)
+                    MyItemName = Me.GetParameterName(Me.ABCAnalysisParameters)
 
                     If mvarABCAnalysisParameters.Count > 0 Then
                         MyParameter = mvarABCAnalysisParameters.Item(MyItemName)

@@ -51,6 +51,21 @@ Public Class ABCSaveTests
         IO.File.Delete(file)
     End Sub
 
+    ''' <summary>
+    ''' A new analysis registered on a reopened file before its analyses are listed takes the next
+    ''' free name, and the saved analysis stays in the list.
+    ''' </summary>
+    <Fact>
+    Public Sub NewAnalysis_KeepsTheSavedOnesListed()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")
+        Dim saved As ABCAnalysisParameter = New ABCAnalysisClient(mvarServer.AdomdClient, file).RegisterABCAnalysisParameter(mvarServer.SalesConnection, Nothing)
+        Dim client As New ABCAnalysisClient(mvarServer.AdomdClient, file)
+        Dim added As ABCAnalysisParameter = client(mvarServer.SalesConnection, Nothing)
+        Assert.Equal({"ABCAnalysis", "ABCAnalysis 1"}, client.ABCAnalysisParameters.Cast(Of ABCAnalysisParameter)().Select(Function(p) p.Name).ToArray())
+        Assert.Same(added, client.ABCAnalysisParameters(1))
+        IO.File.Delete(file)
+    End Sub
+
     <Fact>
     Public Sub SavedAnalysis_ReopensWithItsMemberAndSegmentsEachDrilledNode()
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".spm-cfg")
