@@ -28,9 +28,11 @@ Public Class FormSelectMemberPropertyFilter
     ''' </summary>
     Private firstPass As Boolean = True
     ''' <summary>
-    ''' While True, adding rows and cell events do not rebuild the expression or recheck OK.
+    ''' While True, adding rows and cell events do not rebuild the expression or recheck OK. It
+    ''' starts True so that the grid's events while InitializeComponent builds it, before the
+    ''' member property is set, do nothing.
     ''' </summary>
-    Private blockChecking As Boolean = False
+    Private blockChecking As Boolean = True
 
 #End Region
 
@@ -39,6 +41,7 @@ Public Class FormSelectMemberPropertyFilter
     Public Sub New(ByRef MyParserMemberProperty As Parser.ParserMemberProperty)
         MyBase.New()
         InitializeComponent()
+        blockChecking = False
         mvarMemberPropertyList = ""
         mvarParserMemberProperty = MyParserMemberProperty
         ' The controls must exist before this fills them, and mvarMemberPropertyList must already
