@@ -339,6 +339,38 @@ Public Class QueryDesignerTests
     End Sub
 
     ''' <summary>
+    ''' A member property filter loaded from a sheet whose value column has an empty cell: every
+    ''' row comes in, the empty one as an empty value, and the grid draws again (the copy stopped
+    ''' at the empty cell with the grid's redraw off).
+    ''' </summary>
+    <Fact>
+    Public Sub MemberPropertyFilter_SheetWithAnEmptyCellLoadsEveryRow()
+        Using MyForm As New GarroTix.Controls.MSOlap80.InteropAdomd.FormSelectMemberPropertyFilter(New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(New Server.LevelProperty(NewDesigner().Cube.LevelFromUniqueName("[Product].[Product].[Category]"))))
+            Dim MyAnswer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler MyAnswer.Tick, Sub()
+                                          For Each f As Form In Application.OpenForms
+                                              If TypeOf f Is CubesPlayer.FrmLoadFromFileExcel AndAlso f.Visible Then
+                                                  MyAnswer.Stop()
+                                                  Dim MySheet As C1.Win.C1FlexGrid.C1FlexGrid = CType(f, CubesPlayer.FrmLoadFromFileExcel).Grid
+                                                  MySheet.Rows.Count = 4
+                                                  MySheet.Cols.Count = 2
+                                                  MySheet(1, 1) = "Red"
+                                                  MySheet(3, 1) = "Blue"
+                                                  f.DialogResult = DialogResult.OK
+                                                  Return
+                                              End If
+                                          Next
+                                      End Sub
+            MyAnswer.Start()
+            MyForm.LoadFile(Nothing, EventArgs.Empty)
+            MyAnswer.Stop()
+            Dim MyGrid As C1.Win.C1FlexGrid.C1FlexGrid = CType(MyForm.Controls.Find("C1FlexMemberFilter", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+            Assert.Equal({"Red", "", "Blue"}, Enumerable.Range(1, MyGrid.Rows.Count - 1).Select(Function(r) CStr(MyGrid(r, 3)) & "").ToArray())
+            Assert.True(MyGrid.Redraw)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The repository finder's result activated: the tree's own node is selected (a detached copy of
     ''' it was, and the tree's selection stayed as it was).
     ''' </summary>

@@ -701,7 +701,7 @@ Public Class FormSelectMemberPropertyFilter
                     ' expression is built once after the loop.
                     blockChecking = True
                     For n = 1 To gfgLoad.Rows.Count - 1
-                        arrExcelValues(n - 1) = gfgLoad.Item(n, 1).ToString      'Populate the string array with the Excel members
+                        arrExcelValues(n - 1) = CStr(gfgLoad.Item(n, 1))      'Populate the string array with the Excel members
 
                         With C1FlexMemberFilter
                             .Rows.Count += 1
@@ -719,19 +719,19 @@ Public Class FormSelectMemberPropertyFilter
 
                             .Item(MyRow, COLUMN_LOGICAL_CONDITION) = "="
 
-                            .Item(MyRow, COLUMN_PROPERTY_VALUE) = gfgLoad.Item(n, 1).ToString
+                            .Item(MyRow, COLUMN_PROPERTY_VALUE) = CStr(gfgLoad.Item(n, 1))
                             .Row = MyRow
                             .Refresh()
                         End With
                         If n = 1 Then
                             strExcelValues = mvarParserMemberProperty.PropertyUniqueName       'Populate the string with the first member property
-                            strExcelValues &= " = " & gfgLoad.Item(n, 1).ToString
+                            strExcelValues &= " = " & CStr(gfgLoad.Item(n, 1))
                             strExcelValues &= " " & vbCrLf
                         Else
                             strExcelValues &= vbCrLf & "OR" & vbCrLf
                             strExcelValues &= " " & mvarParserMemberProperty.PropertyUniqueName
                             strExcelValues &= " ="
-                            strExcelValues &= " " & gfgLoad.Item(n, 1).ToString
+                            strExcelValues &= " " & CStr(gfgLoad.Item(n, 1))
                         End If
                     Next
                     PrepareFilterExpression()
@@ -753,9 +753,10 @@ Public Class FormSelectMemberPropertyFilter
                 Catch ex As Exception
 
                 End Try
-                ' This sits outside the inner Try, so an exception while copying rows, which is
-                ' swallowed there, does not leave the grid events suppressed.
+                ' These sit outside the inner Try, so an exception while copying rows, which is
+                ' swallowed there, does not leave the grid events suppressed or its redraw off.
                 blockChecking = False
+                C1FlexMemberFilter.Redraw = True
             End If
         Catch ex As Exception
 
