@@ -339,6 +339,28 @@ Public Class QueryDesignerTests
     End Sub
 
     ''' <summary>
+    ''' The organize dialog's Move Down pressed twice on the first of two row hierarchies: the first
+    ''' press moves it below the other, the second finds no item below and leaves the order (it put
+    ''' the item back at the top).
+    ''' </summary>
+    <Fact>
+    Public Sub OrganizeDialog_MoveDownOfTheLastItemLeavesTheOrder()
+        Dim MyCube As Server.Cube = NewDesigner().Cube
+        Using MyForm As New GarroTix.Controls.MSOlap80.InteropAdomd.FormOrganizeDimensions(MyCube, "R")
+            Dim MyNames As New GarroTix.Strings.CPStrings()
+            MyNames.Add("[Product].[Product]")
+            MyNames.Add("[Region].[Region]")
+            MyForm.InitailiseControlState(MyNames)
+            MyForm.Show()
+            Dim MyList As ListView = CType(MyForm.Controls.Find("ListViewControl", True)(0), ListView)
+            Dim MyMoveDown As Button = CType(MyForm.Controls.Find("ButtonMoveDown", True)(0), Button)
+            MyMoveDown.PerformClick()
+            MyMoveDown.PerformClick()
+            Assert.Equal({"[Region].[Region]", "[Product].[Product]"}, MyList.Items.Cast(Of ListViewItem)().Select(Function(i) CType(i.Tag, Server.Heirarchy).UniqueName).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A member property filter loaded from a sheet whose value column has an empty cell: every
     ''' row comes in, the empty one as an empty value, and the grid draws again (the copy stopped
     ''' at the empty cell with the grid's redraw off).

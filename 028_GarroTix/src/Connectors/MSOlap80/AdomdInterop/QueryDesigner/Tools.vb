@@ -10,7 +10,8 @@ Friend Module Tools
 
     ''' <summary>
     ''' Moves the single selected item one step and keeps items that share a hierarchy UniqueName
-    ''' together. Returns False and changes nothing unless exactly one item is selected.
+    ''' together. Returns False and changes nothing unless exactly one item is selected and there
+    ''' is an item to move past.
     ''' </summary>
     Public Function ListItemMoveUpDown(ByVal lst As System.Windows.Forms.ListView, ByVal MoveUp As Boolean) As Boolean
         Dim newLstItem As System.Windows.Forms.ListViewItem = Nothing
@@ -77,11 +78,12 @@ Friend Module Tools
                     End If
                 End If
             Catch ex As Exception
-                ' At the first row, Items(-1) throws and NewIndex keeps 0, so the item goes back
-                ' to the top.
+                ' With no item to move past (Items(-1) at the first row, or past the last), nothing
+                ' moves.
+                Return False
             End Try
-            ' Removal runs even after a caught exception. For upward moves NewIndex is below
-            ' selectedItemIndex, so removing first does not shift it.
+            ' For upward moves NewIndex is below selectedItemIndex, so removing first does not
+            ' shift it.
             lst.Items.Remove(lst.Items.Item(selectedItemIndex))
 
             If MoveUp Then
@@ -179,6 +181,7 @@ Friend Module Tools
                     End If
                 End If
             Catch ex As Exception
+                Return False
             End Try
             lst.Items.Remove(lst.Items.Item(selectedItemIndex))
 
