@@ -140,6 +140,32 @@ Partial Public Class ResultTableTests
     End Sub
 
     ''' <summary>
+    ''' Table Settings' Apply on the data style (ApplayStyleHotFix) writes each exception's grid
+    ''' styles back to the rule: the maximum's style stays the maximum's, the minimum's the minimum's.
+    ''' </summary>
+    <Fact>
+    Public Sub TableSettings_ApplyDataStyle_KeepsTheExceptionsMaximumStyle()
+        Dim MyEditor As QueryEditor = NewEditor(CategoriesByMeasures)
+        Dim MyRule As New QueryMeasure With {.MeasureName = "[Measures].[Amount]", .MeasureCaption = "Amount", .IsExceptionDefined = True,
+            .MinimumValue = 0, .MaximumValue = 100000, .MaximumBackColor = Color.Red, .MaximumForeColor = Color.White, .MinimumBackColor = Color.Blue, .MinimumForeColor = Color.White}
+        Dim MyStyles As C1.Win.C1FlexGrid.CellStyleCollection = New C1.Win.C1FlexGrid.C1FlexGrid().Styles
+        Dim MyMax As C1.Win.C1FlexGrid.CellStyle = MyStyles.Add("Max")
+        MyMax.BackColor = Color.Red : MyMax.ForeColor = Color.White
+        Dim MyMin As C1.Win.C1FlexGrid.CellStyle = MyStyles.Add("Min")
+        MyMin.BackColor = Color.Blue : MyMin.ForeColor = Color.White
+        MyEditor.AddExceptionMember(MyRule, MyMax.BuildString(), MyMin.BuildString(), True, True)
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, Nothing)
+        Dim MyProperties As New QueryContextTableProperty
+        MyProperties.InitialiseControlState(MyTable)
+        GetType(QueryContextTableProperty).GetMethod("ApplayStyleHotFix", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(MyProperties, {MyTable.GridQueryResults.Styles("DataStyle")})
+        Dim MyException As QueryException = MyEditor.QueryExceptions("Amount")
+        MyStyles.Add("ReadMax").ParseString(MyException.MaxStyle)
+        MyStyles.Add("ReadMin").ParseString(MyException.MinStyle)
+        Assert.Equal(Color.Red.ToArgb(), MyStyles("ReadMax").BackColor.ToArgb())
+        Assert.Equal(Color.Blue.ToArgb(), MyStyles("ReadMin").BackColor.ToArgb())
+    End Sub
+
+    ''' <summary>
     ''' The table menu's Sort Ascending on a measure column (SortGridByColumnMenu): a row whose
     ''' cell holds no user data counts as empty, and the other rows still come in value order.
     ''' </summary>
