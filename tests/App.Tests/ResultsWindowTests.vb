@@ -1612,4 +1612,34 @@ Public Class ResultsWindowTests
             results.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Load Table Style: a style clicked and deleted there is no longer the selection, so OK then
+    ''' gives back no style and the buttons that act on a selection are off.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadTableStyle_DeletedStyle_IsNotGivenBackByOk()
+        Dim MyClient As Client = CType(Member(mvarProgram.MainWindow, "SolutionClient"), Client)
+        Dim MyName As String = "Style" & Guid.NewGuid().ToString("N")
+        Assert.NotNull(MyClient.RegisterTableStyle(MyName))
+        Dim MyDialog As New DialogLoadTableStyle()
+        WorkspaceTests.Run(MyDialog, "InitialiseControlState")
+        MyDialog.Show(mvarProgram.MainWindow)
+        Try
+            Dim MyList As ListView = CType(Member(MyDialog, "ListViewControl"), ListView)
+            Dim MyItem As ListViewItem = MyList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = MyName)
+            MyItem.EnsureVisible()
+            WorkspaceTests.Run(MyDialog, "OnListViewControlMouseDown", MyList, New MouseEventArgs(MouseButtons.Left, 1, MyItem.Bounds.X + 2, MyItem.Bounds.Y + MyItem.Bounds.Height \ 2, 0))
+            Assert.True(CType(Member(MyDialog, "ButtonDelete"), Button).Enabled)
+            ExplorerMenuTests.AnsweringMessageBoxes("Yes", Sub() WorkspaceTests.Run(MyDialog, "ButtonDelete_Click", Nothing, EventArgs.Empty))
+            Assert.False(MyClient.TableStyles.CheckingExistingItem(MyName))
+            Assert.False(CType(Member(MyDialog, "ButtonOk"), Button).Enabled)
+            WorkspaceTests.Run(MyDialog, "OnButtonOkClick", Nothing, EventArgs.Empty)
+            Assert.False(MyDialog.DialogOk)
+            Assert.Null(MyDialog.TableStyle)
+        Finally
+            MyDialog.Close()
+            MyDialog.Dispose()
+        End Try
+    End Sub
 End Class

@@ -253,11 +253,16 @@ Public Class DialogLoadTableStyle
             CType(mvarSelectedListItem.Tag, AdomdInterop.Solutions.QueryTableSetting)
         Try
             Dim tmpOk As Boolean = False
-            ' The list is rebuilt only when unregistering reports success. Exceptions are
-            ' swallowed, so a failed delete leaves the list unchanged.
+            ' The list is rebuilt only when unregistering reports success, and the deleted style
+            ' is no longer the selection. Exceptions are swallowed, so a failed delete leaves the
+            ' list unchanged.
             tmpOk = FormMain.MainForm.SolutionClient.UnRegisterTableStyle(myStyle)
             If tmpOk Then
                 InitialiseControlState()
+                mvarSelectedListItem = Nothing
+                Me.ButtonOk.Enabled = False
+                Me.ButtonExport.Enabled = False
+                Me.ButtonDelete.Enabled = False
             End If
 
         Catch ex As Exception
