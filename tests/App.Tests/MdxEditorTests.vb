@@ -150,6 +150,15 @@ Public Class MdxEditorTests
         source.OnClose(Nothing, EventArgs.Empty)
     End Sub
 
+    ''' <summary>The reference page named for Wtd is its own, not Ytd's.</summary>
+    <Fact>
+    Public Sub FunctionWebPage_OfWtd_IsNotYtds()
+        Dim area As TextArea = Nothing
+        Dim source As FormMDXQuerySource = OpenEditor("SELECT {} ON 0 FROM [Sales]", area)
+        Assert.NotEqual(MainWindowTests.Invoke(source, "MDXfunctionWebPage", "YTD"), MainWindowTests.Invoke(source, "MDXfunctionWebPage", "WTD"))
+        source.OnClose(Nothing, EventArgs.Empty)
+    End Sub
+
     ''' <summary>
     ''' Edit > Find with a word selected that is not the one sought: Replace changes the first match,
     ''' not the selection, and Replace All changes each match once, though the new text holds it.

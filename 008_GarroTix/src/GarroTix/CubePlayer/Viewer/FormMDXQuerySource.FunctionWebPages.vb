@@ -345,7 +345,7 @@ Partial Class FormMDXQuerySource
             Case "VisualTotals".ToUpper
                 Result = "ms145527.aspx"
             Case "Wtd".ToUpper
-                Result = "ms146039.aspx"
+                Result = "ms144930.aspx"
             Case "Ytd".ToUpper
                 Result = "ms146039.aspx"
         End Select
