@@ -124,6 +124,40 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>
+    ''' A run of the report's range analysis with no measure chosen fails while styling the results
+    ''' grid: the error is shown and the grid is drawn again (it stayed undrawn, the error dropped).
+    ''' </summary>
+    <Fact>
+    Public Sub RangeAnalysis_RunThatFailsWhileStyling_ShowsTheErrorAndKeepsTheGridDrawn()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim view As New FormRangeAnalysisViewStatic(report.CubePlayerResultsTableSource)
+        view.Show(mvarProgram.MainWindow)
+        Try
+            GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
+            Application.DoEvents()
+            CType(WorkspaceTests.Member(view, "RMSelectedMeasure"), C1.Win.C1Ribbon.RibbonMenu).Tag = Nothing
+            Dim shown As Integer = 0
+            Dim answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                            shown += 1
+                                            f.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            Try
+                RangeAnalysisTests.AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonItem AndAlso CType(t.Tag, C1.Win.C1Ribbon.RibbonItem).ID = "RBRun").PerformClick()
+            Finally
+                answer.Stop()
+            End Try
+            Assert.Equal(1, shown)
+            Assert.True(CType(WorkspaceTests.Member(view, "GridQueryResults"), C1.Win.C1FlexGrid.C1FlexGrid).Redraw)
+        Finally
+            view.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' ABC+ Analysis... of the report names each of its cells by its row's member (All and the
     ''' four regions), not by the member's level.
     ''' </summary>

@@ -189,7 +189,10 @@ Namespace CubePlayer.BIAnalysis.Viewer.RangeAnalysis
                 End With
 
             Catch ex As Exception
-
+                ' Both grids are drawn again and the error is shown; the stages below still run.
+                Me.GridQueryResults.Redraw = True
+                Me.GridRange.Redraw = True
+                MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             ' Each stage has its own Try block. A failure while styling the grid still lets the
