@@ -176,6 +176,39 @@ Public Class StaticReportAnalysisTests
     End Sub
 
     ''' <summary>
+    ''' ABC+ Analysis... of the report: a four-segment simulation applied to Quantity is shown again
+    ''' in the simulation panel when Quantity is chosen again after Amount (it showed the three
+    ''' default segments instead).
+    ''' </summary>
+    <Fact>
+    Public Sub AbcAnalysis_AppliedSimulation_IsShownAgainWhenItsMeasureIsChosenAgain()
+        Dim report As FormQueryStaticReportSingleSource = OpenReport()
+        Dim view As New StaticFormABCAnalysisView(report.CubePlayerResultsTableSource)
+        view.Show(mvarProgram.MainWindow)
+        Try
+            GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {EventArgs.Empty})
+            Application.DoEvents()
+            Dim panel As Func(Of String, Object) = Function(name) WorkspaceTests.Member(WorkspaceTests.Member(view, "StaticSimulationSource"), name)
+            Dim choose As Action(Of String) = Sub(caption) RangeAnalysisTests.AllToolStripItems(view).First(Function(t) TypeOf t.Tag Is C1.Win.C1Ribbon.RibbonButton AndAlso TypeOf CType(t.Tag, C1.Win.C1Ribbon.RibbonButton).Tag Is StaticABCAnalysisMeasure AndAlso t.Text = caption).PerformClick()
+            CType(panel("cboSimulation"), ComboBox).SelectedIndex = 1
+            For Each field As String In {"A", "B", "C", "D"}
+                CType(panel("NUDMembers" & field), NumericUpDown).Value = 25
+                CType(panel("NUDSum" & field), NumericUpDown).Value = 25
+            Next
+            Dim apply As Button = CType(panel("ButtonApply"), Button)
+            Assert.True(apply.Enabled)
+            GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(apply, {EventArgs.Empty})
+            choose("Amount")
+            choose("Quantity")
+            Assert.Equal(1, CType(panel("cboSimulation"), ComboBox).SelectedIndex)
+            Assert.Equal({25D, 25D, 25D, 25D}, {"A", "B", "C", "D"}.Select(Function(f) CType(panel("NUDMembers" & f), NumericUpDown).Value).ToArray())
+            Assert.True(CType(panel("ButtonApply"), Button).Enabled)
+        Finally
+            view.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Distribution Analysis... of the report names each cell of its ranges by its region (the
     ''' member's caption, as the range grid and the chart labels show it), not by the level.
     ''' </summary>

@@ -309,21 +309,22 @@ Namespace CubePlayer.BIAnalysis.Viewer.ABCAnalysis
                         Me.LabelSumF.Visible = True
                 End Select
 
-                ' SET VALUES TO BLANK
-                ' DO SO TO FORCE POTENTIAL VALUE CHANGe
-                ' SO THAT THE  APPLY BUTTON IS DISABLED
-                Me.NUDMembersA.Value = 0
-                Me.NUDMembersB.Value = 0
-                Me.NUDMembersC.Value = 0
-                Me.NUDMembersD.Value = 0
-                Me.NUDMembersE.Value = 0
-                Me.NUDMembersF.Value = 0
-                Me.NUDSumA.Value = 0
-                Me.NUDSumB.Value = 0
-                Me.NUDSumC.Value = 0
-                Me.NUDSumD.Value = 0
-                Me.NUDSumE.Value = 0
-                Me.NUDSumF.Value = 0
+                ' SET VALUES FROM THE MEASURE'S STORED SIMULATION
+                ' A SEGMENT LEFT AT ZERO (D TO F OF A SHORTER TYPE) SHOWS THE FIELD'S MINIMUM
+                With mvarABCAnalysisMeasure.ABCAnalysisSimulation
+                    Me.NUDMembersA.Value = System.Math.Max(.SegmentNumber_A, Me.NUDMembersA.Minimum)
+                    Me.NUDMembersB.Value = System.Math.Max(.SegmentNumber_B, Me.NUDMembersB.Minimum)
+                    Me.NUDMembersC.Value = System.Math.Max(.SegmentNumber_C, Me.NUDMembersC.Minimum)
+                    Me.NUDMembersD.Value = System.Math.Max(.SegmentNumber_D, Me.NUDMembersD.Minimum)
+                    Me.NUDMembersE.Value = System.Math.Max(.SegmentNumber_E, Me.NUDMembersE.Minimum)
+                    Me.NUDMembersF.Value = System.Math.Max(.SegmentNumber_F, Me.NUDMembersF.Minimum)
+                    Me.NUDSumA.Value = System.Math.Max(.SegmentContribution_A, Me.NUDSumA.Minimum)
+                    Me.NUDSumB.Value = System.Math.Max(.SegmentContribution_B, Me.NUDSumB.Minimum)
+                    Me.NUDSumC.Value = System.Math.Max(.SegmentContribution_C, Me.NUDSumC.Minimum)
+                    Me.NUDSumD.Value = System.Math.Max(.SegmentContribution_D, Me.NUDSumD.Minimum)
+                    Me.NUDSumE.Value = System.Math.Max(.SegmentContribution_E, Me.NUDSumE.Minimum)
+                    Me.NUDSumF.Value = System.Math.Max(.SegmentContribution_F, Me.NUDSumF.Minimum)
+                End With
 
 
             Catch ex As Exception

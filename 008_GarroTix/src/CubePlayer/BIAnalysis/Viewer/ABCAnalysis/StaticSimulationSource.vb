@@ -306,19 +306,23 @@ Public Class StaticSimulationSource
                     LabelSumF.Visible = True
             End Select
 
-            NUDMembersA.Value = 0
-            NUDMembersB.Value = 0
-            NUDMembersC.Value = 0
-            NUDMembersD.Value = 0
-            NUDMembersE.Value = 0
-            NUDMembersF.Value = 0
+            ' The fields show the measure's stored simulation; a segment it leaves at zero (D to F
+            ' of a shorter type) shows the field's minimum.
+            With mvarABCAnalysisMeasure.StaticABCAnalysisSimulation
+                NUDMembersA.Value = Math.Max(.SegmentNumber_A, NUDMembersA.Minimum)
+                NUDMembersB.Value = Math.Max(.SegmentNumber_B, NUDMembersB.Minimum)
+                NUDMembersC.Value = Math.Max(.SegmentNumber_C, NUDMembersC.Minimum)
+                NUDMembersD.Value = Math.Max(.SegmentNumber_D, NUDMembersD.Minimum)
+                NUDMembersE.Value = Math.Max(.SegmentNumber_E, NUDMembersE.Minimum)
+                NUDMembersF.Value = Math.Max(.SegmentNumber_F, NUDMembersF.Minimum)
 
-            NUDSumA.Value = 0
-            NUDSumB.Value = 0
-            NUDSumC.Value = 0
-            NUDSumD.Value = 0
-            NUDSumE.Value = 0
-            NUDSumF.Value = 0
+                NUDSumA.Value = Math.Max(.SegmentContribution_A, NUDSumA.Minimum)
+                NUDSumB.Value = Math.Max(.SegmentContribution_B, NUDSumB.Minimum)
+                NUDSumC.Value = Math.Max(.SegmentContribution_C, NUDSumC.Minimum)
+                NUDSumD.Value = Math.Max(.SegmentContribution_D, NUDSumD.Minimum)
+                NUDSumE.Value = Math.Max(.SegmentContribution_E, NUDSumE.Minimum)
+                NUDSumF.Value = Math.Max(.SegmentContribution_F, NUDSumF.Minimum)
+            End With
 
         Catch ex As Exception
             'Use default if there is any error
