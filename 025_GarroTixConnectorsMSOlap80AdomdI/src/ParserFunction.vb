@@ -227,12 +227,13 @@ Public Class ParserFunction
 
 
     ''' <summary>
-    ''' Rebuilds the measure definitions, then appends member definitions for the names listed in
+    ''' Rebuilds the measure definitions, then the member definitions for the names listed in
     ''' the first parameter. It stops early when there is no first parameter or it has no
     ''' expression.
     ''' </summary>
     Public Sub PrepareWithMembers(ByRef MyCube As Cube)
         mvarWithExpression = ""
+        mvarWithMemberExpression = ""
         Me.ExtractWithExpression(MyCube)
         If String.IsNullOrEmpty(mvarWithExpression) Then mvarWithExpression = ""
 
@@ -288,9 +289,7 @@ Public Class ParserFunction
                     ' a definition. Other names are dropped silently.
                     MyLocalCalculatedMember = MyCube.LocalCalculatedMemberFromUniqueName(MyCalculatedMemberExpressionList(i))
                     If Not (MyLocalCalculatedMember Is Nothing) Then
-                        ' Definitions are joined with a single pipe and have no trailing one. This
-                        ' field is not cleared at the start of the method, so each call appends to
-                        ' what it already holds.
+                        ' Definitions are joined with a single pipe and have no trailing one.
                         If mvarWithMemberExpression <> "" Then mvarWithMemberExpression = String.Concat(mvarWithMemberExpression, "|")
                         mvarWithMemberExpression = String.Concat(mvarWithMemberExpression, MyLocalCalculatedMember.WithMemberExpression)
                     End If

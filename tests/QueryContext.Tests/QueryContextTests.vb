@@ -211,4 +211,21 @@ Public Class QueryContextTests
         Assert.Equal({"North", "South", "East", "West"}, isolated.Positions.Cast(Of Adomd.Position)().Select(Function(p) p.Members(1).Caption).ToArray())
         Assert.All(Captions(isolated), Sub(c) Assert.Equal("Bikes", c))
     End Sub
+
+    <Fact>
+    Public Sub FunctionWithMembers_PreparedTwice_DeclaresTheLocalMemberOnce()
+        Dim product As Server.Heirarchy = mvarServer.SalesCube.HeirarchyFromUniqueName("[Product].[Product]")
+        Dim twice As New Server.LocalCalculatedMember(mvarServer.SalesCube.MemberFromUniqueName("[Product].[Product].[Category].&[Bikes]")) With {
+            .Name = "Twice", .UniqueName = "[Product].[Product].[Twice]", .Expression = "[Product].[Product].[Category].&[Bikes] * 2"}
+        product.LocalCalculatedMembers.Add(twice)
+        Try
+            Dim topTwo As New ParserFunction With {.FunctionName = "TopCount"}
+            topTwo.FunctionParameters.Add(New ParserFunctionParameter With {.ParameterExpression = "[Measures].[Amount]", .ParameterMembersExpression = twice.UniqueName})
+            topTwo.PrepareWithMembers(mvarServer.SalesCube)
+            topTwo.PrepareWithMembers(mvarServer.SalesCube)
+            Assert.Equal(twice.WithMemberExpression, topTwo.WithMemberExpression)
+        Finally
+            product.LocalCalculatedMembers.Remove(twice)
+        End Try
+    End Sub
 End Class
