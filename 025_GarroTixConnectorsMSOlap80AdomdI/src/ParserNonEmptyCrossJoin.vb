@@ -974,9 +974,8 @@ Public Class ParserNonEmptyCrossJoin
                             If Me.ParserFunctions(MyCounter).FunctionParameters.Count > 0 Then
                                 MdxCommandPath += ", "
                                 ' For Not, NotIsEmpty and NotNull the condition is built on
-                                ' the members expression, and no comparison value follows. Not
-                                ' still receives " <> " from the operator switch below; the
-                                ' other two receive no operator.
+                                ' the members expression, and no operator or comparison value
+                                ' follows.
                                 If Me.ParserFunctions(MyCounter).FunctionParameters.Item(0).ParameterOperator = ParserParameterOperator.OperatorNot _
                                 Or Me.ParserFunctions(MyCounter).FunctionParameters.Item(0).ParameterOperator = ParserParameterOperator.OperatorNotIsEmpty _
                                 Or Me.ParserFunctions(MyCounter).FunctionParameters.Item(0).ParameterOperator = ParserParameterOperator.OperatorNotNull Then
@@ -986,7 +985,7 @@ Public Class ParserNonEmptyCrossJoin
                                     MdxCommandPath += Me.ParserFunctions(MyCounter).FunctionParameters.Item(0).ParameterTupleExpression
                                 End If
                                 Select Case Me.ParserFunctions(MyCounter).FunctionParameters.Item(0).ParameterOperator
-                                    Case ParserParameterOperator.OperatorNot
+                                    Case ParserParameterOperator.OperatorDifferent
                                         MdxCommandPath += " <> "
                                     Case ParserParameterOperator.OperatorEqual
                                         MdxCommandPath += " = "

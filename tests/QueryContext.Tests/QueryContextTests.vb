@@ -228,4 +228,14 @@ Public Class QueryContextTests
             product.LocalCalculatedMembers.Remove(twice)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub NonEmptyCrossJoinFilter_WithNot_LeavesTheMemberOut()
+        Dim notBikes As New ParserFunction With {.FunctionName = "Filter"}
+        notBikes.FunctionParameters.Add(New ParserFunctionParameter With {.ParameterOperator = ParserParameterOperator.OperatorNot,
+            .ParameterMembersExpression = "NOT ([Product].[Product].CurrentMember IS [Product].[Product].[Category].&[Bikes])"})
+        Dim crossJoin As New ParserNonEmptyCrossJoin With {.ParserFunctions = New ParserFunctions From {notBikes}}
+        Dim rows As String = CommonRoutines.OptimizeMdxCommand(crossJoin.GetSetFunctionMDX("Filter(|{[Product].[Product].[Category].Members}"))
+        Assert.Equal({"Clothing", "Accessories"}, Captions(Execute("SELECT {[Measures].[Amount]} ON AXIS(0), " & rows & " ON AXIS(1) FROM [Sales]").Axes(1)))
+    End Sub
 End Class
