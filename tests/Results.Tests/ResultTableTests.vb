@@ -561,4 +561,27 @@ Partial Public Class ResultTableTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' A server back colour on one cell of a measure, cell properties on: in the default display and
+    ''' in the full one the measure's other cells stay plain (the colour was written onto the
+    ''' measure's style that the other cells' combined styles are made from).
+    ''' </summary>
+    <Fact>
+    Public Sub ServerBackColor_OnOneCell_LeavesTheMeasuresOtherCellsPlain()
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyEditor As QueryEditor = NewEditor("WITH MEMBER [Measures].[Big] AS [Measures].[Amount], BACK_COLOR = IIF([Measures].[Amount] > 100000, 255, NULL) SELECT {[Measures].[Big]} ON COLUMNS, {[Product].[Product].[Category].Members} ON ROWS FROM [Sales] CELL PROPERTIES VALUE, FORMATTED_VALUE, BACK_COLOR")
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(MyEditor, MyCellSet)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = MyTable.GridQueryResults
+        Dim Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        ' Only Bikes passes 100000; Clothing and Accessories get no back colour from the server.
+        Assert.Equal({"255", "", ""}, Enumerable.Range(0, 3).Select(Function(r) Convert.ToString(MyCellSet.Cells(0, r).CellProperties("BACK_COLOR").Value)))
+        For Each MyFull As Boolean In {False, True}
+            If MyFull Then
+                GetType(QueryTableResult).GetMethods(Flags).First(Function(m) m.Name = "PrepareGridDataArrayFull" AndAlso m.GetParameters().Length = 1).Invoke(MyTable.QueryTableResult, {grid})
+                GetType(QueryTableResult).GetMethod("ShowQueryResultsData", Flags).Invoke(MyTable.QueryTableResult, {grid, True, Nothing, Nothing, True})
+            End If
+            Assert.Equal({Color.Red.ToArgb(), Color.White.ToArgb(), Color.White.ToArgb()}, Enumerable.Range(grid.Rows.Fixed, 3).Select(Function(r) grid.GetCellStyle(r, grid.Cols.Fixed).BackColor.ToArgb()))
+        Next
+    End Sub
+
 End Class

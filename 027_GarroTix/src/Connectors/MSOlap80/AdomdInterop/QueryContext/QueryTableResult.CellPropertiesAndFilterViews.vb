@@ -28,26 +28,25 @@ Partial Public Class QueryTableResult
         Dim MyNewStyle As CellStyle
         Dim sStyle As String = ""
         Dim myIndexValue As Integer = 0
+        Dim sFormat As String = ""
         Try
             ' *******  Back color of the cell as sent by the server.
             If ImaLiCellBackColor AndAlso Not (myTableCell.CellProperties(BackColorIndex).Value Is Nothing) Then
                 myIndexValue = CInt(myTableCell.CellProperties(BackColorIndex).Value)
-                tmpStyle.BackColor = VratiServerskuBoju(myTableCell, tmpStyle, BackColorIndex)
                 sStyle &= "B" & myIndexValue.ToString
             End If
             If ImaLiCellForeColor AndAlso Not (myTableCell.CellProperties(ForeColorIndex).Value Is Nothing) Then
                 myIndexValue = CInt(myTableCell.CellProperties(ForeColorIndex).Value)
-                tmpStyle.ForeColor = VratiServerskuBoju(myTableCell, tmpStyle, ForeColorIndex)
                 sStyle &= "F" & myIndexValue.ToString
             End If
             ' *******  Define format string or type
             Try
 
                 If ImaLiCellFormat AndAlso Not (myTableCell.CellProperties(FormatIndex).Value Is Nothing) Then
-                    tmpStyle.Format = ProvjeriFormatQTR( _
+                    sFormat = ProvjeriFormatQTR( _
                                                         CStr(myTableCell.CellProperties(FormatIndex).Value _
                                                     ))
-                    sStyle &= tmpStyle.Format
+                    sStyle &= sFormat
                 End If
             Catch ex As Exception
 
@@ -58,6 +57,11 @@ Partial Public Class QueryTableResult
                 MyNewStyle = MyGridControl.Styles("This_C_P_" & sStyle & "_" & QMname)
             Else
                 MyNewStyle = MyGridControl.Styles.Add("This_C_P_" & sStyle & "_" & QMname, tmpStyle)
+                ' The style passed in is shared by other cells, so only the new style takes the
+                ' cell's colours and format.
+                If ImaLiCellBackColor AndAlso Not (myTableCell.CellProperties(BackColorIndex).Value Is Nothing) Then MyNewStyle.BackColor = VratiServerskuBoju(myTableCell, MyNewStyle, BackColorIndex)
+                If ImaLiCellForeColor AndAlso Not (myTableCell.CellProperties(ForeColorIndex).Value Is Nothing) Then MyNewStyle.ForeColor = VratiServerskuBoju(myTableCell, MyNewStyle, ForeColorIndex)
+                If sFormat <> "" Then MyNewStyle.Format = sFormat
             End If
 
             Return MyNewStyle

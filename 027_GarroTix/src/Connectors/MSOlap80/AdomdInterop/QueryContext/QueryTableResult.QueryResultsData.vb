@@ -228,25 +228,21 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                     '************************************************
 
                                     If ImamLi_Cell_Property Then
-                                        ' c_d_cell_style starts as the same object as
-                                        ' this_c_d_cell_style, so the colour and format
-                                        ' assignments below change that base style itself before a
-                                        ' combined style is found or created.
+                                        ' this_c_d_cell_style is shared by many cells, so the
+                                        ' cell's colours and format go only onto the combined
+                                        ' style found or created below.
                                         c_d_cell_style = this_c_d_cell_style
                                         ThisFormatCell = ""
                                         number = 0
                                         If thiscell IsNot Nothing Then
                                             If thiscell.DaLiImaServerBackColor Then
-                                                c_d_cell_style.BackColor = thiscell.ServerBackColor
                                                 ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                             End If
                                             If thiscell.DaLiImaServerForeColor Then
-                                                c_d_cell_style.ForeColor = thiscell.ServerForeColor
                                                 ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                             End If
                                             If thiscell.DaLiImaServerFormatSingleCell Then
-                                                c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
-                                                ThisFormatCell = ThisFormatCell & c_d_cell_style.Format
+                                                ThisFormatCell = ThisFormatCell & thiscell.ServerFormatPerSingleCell
                                             End If
 
                                             ' Cells with the same back colour, fore colour,
@@ -261,10 +257,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
                                                 c_d_cell_style = .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure)
                                             Else
-                                                ' The new style is based on this_c_d_cell_style,
-                                                ' which already carries any colour and format just
-                                                ' set on it.
+                                                ' The new style is based on this_c_d_cell_style and
+                                                ' then takes the cell's colours and format.
                                                 c_d_cell_style = .Styles.Add("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure, this_c_d_cell_style)
+                                                If thiscell.DaLiImaServerBackColor Then c_d_cell_style.BackColor = thiscell.ServerBackColor
+                                                If thiscell.DaLiImaServerForeColor Then c_d_cell_style.ForeColor = thiscell.ServerForeColor
+                                                If thiscell.DaLiImaServerFormatSingleCell Then c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
                                             End If
                                         End If
                                         ' Without a QueryTableCell the cell keeps the plain data
@@ -406,22 +404,22 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             number = 0
                                             If thiscell IsNot Nothing Then
                                                 If thiscell.DaLiImaServerBackColor Then
-                                                    c_d_cell_style.BackColor = thiscell.ServerBackColor
                                                     ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                 End If
                                                 If thiscell.DaLiImaServerForeColor Then
-                                                    c_d_cell_style.ForeColor = thiscell.ServerForeColor
                                                     ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                 End If
                                                 If thiscell.DaLiImaServerFormatSingleCell Then
-                                                    c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
-                                                    ThisFormatCell = ThisFormatCell & c_d_cell_style.Format
+                                                    ThisFormatCell = ThisFormatCell & thiscell.ServerFormatPerSingleCell
                                                 End If
 
                                                 If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
                                                     c_d_cell_style = .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure)
                                                 Else
                                                     c_d_cell_style = .Styles.Add("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure, this_c_d_cell_style)
+                                                    If thiscell.DaLiImaServerBackColor Then c_d_cell_style.BackColor = thiscell.ServerBackColor
+                                                    If thiscell.DaLiImaServerForeColor Then c_d_cell_style.ForeColor = thiscell.ServerForeColor
+                                                    If thiscell.DaLiImaServerFormatSingleCell Then c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
                                                 End If
                                             End If
                                             this_c_d_cell_style = c_d_cell_style
@@ -476,22 +474,22 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 number = 0
                                                 If thiscell IsNot Nothing Then
                                                     If thiscell.DaLiImaServerBackColor Then
-                                                        c_d_cell_style.BackColor = thiscell.ServerBackColor
                                                         ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerForeColor Then
-                                                        c_d_cell_style.ForeColor = thiscell.ServerForeColor
                                                         ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerFormatSingleCell Then
-                                                        c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
-                                                        ThisFormatCell = ThisFormatCell & c_d_cell_style.Format
+                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerFormatPerSingleCell
                                                     End If
 
                                                     If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
                                                         c_d_cell_style = .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure)
                                                     Else
                                                         c_d_cell_style = .Styles.Add("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure, c_d_cell_style)
+                                                        If thiscell.DaLiImaServerBackColor Then c_d_cell_style.BackColor = thiscell.ServerBackColor
+                                                        If thiscell.DaLiImaServerForeColor Then c_d_cell_style.ForeColor = thiscell.ServerForeColor
+                                                        If thiscell.DaLiImaServerFormatSingleCell Then c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
                                                     End If
                                                 End If
                                                 this_c_d_cell_style = c_d_cell_style
@@ -542,22 +540,22 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 number = 0
                                                 If thiscell IsNot Nothing Then
                                                     If thiscell.DaLiImaServerBackColor Then
-                                                        c_d_cell_style.BackColor = thiscell.ServerBackColor
                                                         ThisFormatCell = ThisFormatCell & "B" & thiscell.ServerBackColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerForeColor Then
-                                                        c_d_cell_style.ForeColor = thiscell.ServerForeColor
                                                         ThisFormatCell = ThisFormatCell & "F" & thiscell.ServerForeColor.ToString
                                                     End If
                                                     If thiscell.DaLiImaServerFormatSingleCell Then
-                                                        c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
-                                                        ThisFormatCell = ThisFormatCell & c_d_cell_style.Format
+                                                        ThisFormatCell = ThisFormatCell & thiscell.ServerFormatPerSingleCell
                                                     End If
 
                                                     If .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure) IsNot Nothing Then
                                                         c_d_cell_style = .Styles.Item("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure)
                                                     Else
                                                         c_d_cell_style = .Styles.Add("This_C_P_" & ThisFormatCell & "_" & thiscell.CellMeasure, c_d_cell_style)
+                                                        If thiscell.DaLiImaServerBackColor Then c_d_cell_style.BackColor = thiscell.ServerBackColor
+                                                        If thiscell.DaLiImaServerForeColor Then c_d_cell_style.ForeColor = thiscell.ServerForeColor
+                                                        If thiscell.DaLiImaServerFormatSingleCell Then c_d_cell_style.Format = thiscell.ServerFormatPerSingleCell
                                                     End If
                                                 End If
                                                 this_c_d_cell_style = c_d_cell_style

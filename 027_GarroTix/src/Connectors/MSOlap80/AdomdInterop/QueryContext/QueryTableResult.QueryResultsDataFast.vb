@@ -243,13 +243,11 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         ' The raw property text, not the resulting colour,
                                                         ' goes into the style key.
                                                         BcString = MyCell.CellProperties.Item(BackColorIndex).Value.ToString
-                                                        NoviMeasureStyle.BackColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, BackColorIndex)
                                                     End If
 
                                                     'get the ForeColor
                                                     If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                         FcString = MyCell.CellProperties.Item(ForeColorIndex).Value.ToString()
-                                                        NoviMeasureStyle.ForeColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, ForeColorIndex)
                                                     End If
 
                                                     '****************New Guy for formating string-
@@ -258,8 +256,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         ' ignored. The cell then keeps the measure format,
                                                         ' and the style key gets no format part.
                                                         If ImaLiCellFormat = True AndAlso Not MyCell.CellProperties.Item(FormatIndex).Value Is Nothing Then
-                                                            NoviMeasureStyle.Format = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
-                                                            FormatanjeBcFc = NoviMeasureStyle.Format
+                                                            FormatanjeBcFc = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
                                                         End If
                                                     Catch ex As Exception
                                                     End Try
@@ -274,7 +271,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     If Not .Styles("This_" + MyMeasureStyle.Name + FormatanjeBcFc + BcString + FcString) Is Nothing Then
                                                         NoviMeasureStyle = .Styles("This_" + MyMeasureStyle.Name + FormatanjeBcFc + BcString + FcString)
                                                     Else
+                                                        ' The base style is shared by other cells, so only the new style takes
+                                                        ' the cell's colours and format.
                                                         NoviMeasureStyle = .Styles.Add("This_" + MyMeasureStyle.Name + FormatanjeBcFc + BcString + FcString, NoviMeasureStyle)
+                                                        If BcString <> "" Then NoviMeasureStyle.BackColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, BackColorIndex)
+                                                        If FcString <> "" Then NoviMeasureStyle.ForeColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, ForeColorIndex)
+                                                        If FormatanjeBcFc <> "" Then NoviMeasureStyle.Format = FormatanjeBcFc
 
                                                     End If
 
@@ -353,21 +355,18 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     'get the BackColor
                                                     If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then
                                                         BcString = MyCell.CellProperties.Item(BackColorIndex).Value.ToString
-                                                        NoviMeasureStyle.BackColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, BackColorIndex)
                                                     End If
 
                                                     'get the ForeColor
                                                     If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                         FcString = MyCell.CellProperties.Item(ForeColorIndex).Value.ToString()
-                                                        NoviMeasureStyle.ForeColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, ForeColorIndex)
                                                     End If
 
 
                                                     '****************New Guy for formating string-
                                                     Try
                                                         If ImaLiCellFormat = True AndAlso Not MyCell.CellProperties.Item(FormatIndex).Value Is Nothing Then
-                                                            NoviMeasureStyle.Format = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
-                                                            FormatanjeBcFc = NoviMeasureStyle.Format
+                                                            FormatanjeBcFc = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
                                                         End If
                                                     Catch ex As Exception
                                                     End Try
@@ -376,6 +375,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                         NoviMeasureStyle = .Styles("This_" + MyMeasureStyle.Name + FormatanjeBcFc + BcString + FcString)
                                                     Else
                                                         NoviMeasureStyle = .Styles.Add("This_" + MyMeasureStyle.Name + FormatanjeBcFc + BcString + FcString, NoviMeasureStyle)
+                                                        If BcString <> "" Then NoviMeasureStyle.BackColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, BackColorIndex)
+                                                        If FcString <> "" Then NoviMeasureStyle.ForeColor = VratiServerskuBoju(MyCell, NoviMeasureStyle, ForeColorIndex)
+                                                        If FormatanjeBcFc <> "" Then NoviMeasureStyle.Format = FormatanjeBcFc
                                                     End If
 
                                                     MyMeasureStyle = NoviMeasureStyle
@@ -549,6 +551,7 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                             If Not MyCell Is Nothing Then
                                                 Dim BcFcTeFormatString As String = ""
                                                 Dim MyBCRGB As Integer = 0
+                                                Dim FormatanjeBcFc As String = ""
 
                                                 If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then
                                                     ' A value that cannot be converted to Integer throws
@@ -556,7 +559,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     ' such a value ends the whole fill through the outer
                                                     ' handler.
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(BackColorIndex).Value, Integer)
-                                                    NoviMeasureStyle.BackColor = Color.FromArgb(MyBCRGB)
                                                     ' The number's text becomes part of the style key,
                                                     ' so cells with equal colours reuse one style.
                                                     BcFcTeFormatString += "B" + MyBCRGB.ToString
@@ -566,15 +568,14 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(ForeColorIndex).Value, Integer)
-                                                    NoviMeasureStyle.ForeColor = Color.FromArgb(MyBCRGB)
                                                     BcFcTeFormatString += "F" + MyBCRGB.ToString
                                                 End If
 
                                                 '****************New Guy for formating string-
                                                 Try
                                                     If ImaLiCellFormat = True AndAlso Not MyCell.CellProperties.Item(FormatIndex).Value Is Nothing Then
-                                                        NoviMeasureStyle.Format = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
-                                                        BcFcTeFormatString += NoviMeasureStyle.Format
+                                                        FormatanjeBcFc = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
+                                                        BcFcTeFormatString += FormatanjeBcFc
                                                     End If
                                                 Catch ex As Exception
                                                 End Try
@@ -586,7 +587,12 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 If Not .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName) Is Nothing Then
                                                     CellPropertiesStyle = .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName)
                                                 Else
+                                                    ' The measure's style is shared by other cells, so only the new style
+                                                    ' takes the cell's colours and format.
                                                     CellPropertiesStyle = .Styles.Add("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName, NoviMeasureStyle)
+                                                    If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then CellPropertiesStyle.BackColor = Color.FromArgb(CType(MyCell.CellProperties.Item(BackColorIndex).Value, Integer))
+                                                    If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then CellPropertiesStyle.ForeColor = Color.FromArgb(MyBCRGB)
+                                                    If FormatanjeBcFc <> "" Then CellPropertiesStyle.Format = FormatanjeBcFc
                                                 End If
                                             End If
                                             MyMeasureStyle = CellPropertiesStyle
@@ -642,10 +648,10 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 Dim NoviMeasureStyle As CellStyle = MyMeasureStyle
                                                 Dim BcFcTeFormatString As String = ""
                                                 Dim MyBCRGB As Integer = 0
+                                                Dim FormatanjeBcFc As String = ""
 
                                                 If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(BackColorIndex).Value, Integer)
-                                                    NoviMeasureStyle.BackColor = Color.FromArgb(MyBCRGB)
                                                     BcFcTeFormatString += "B" + MyBCRGB.ToString
 
                                                 End If
@@ -653,7 +659,6 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
 
                                                 If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then
                                                     MyBCRGB = CType(MyCell.CellProperties.Item(ForeColorIndex).Value, Integer)
-                                                    NoviMeasureStyle.ForeColor = Color.FromArgb(MyBCRGB)
                                                     BcFcTeFormatString += "F" + MyBCRGB.ToString
 
                                                 End If
@@ -661,8 +666,8 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                 '****************New Guy for formating string-
                                                 Try
                                                     If ImaLiCellFormat = True AndAlso Not MyCell.CellProperties.Item(FormatIndex).Value Is Nothing Then
-                                                        NoviMeasureStyle.Format = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
-                                                        BcFcTeFormatString += NoviMeasureStyle.Format
+                                                        FormatanjeBcFc = ProvjeriFormatQTR(CType(MyCell.CellProperties.Item(FormatIndex).Value, String))
+                                                        BcFcTeFormatString += FormatanjeBcFc
                                                     End If
                                                 Catch ex As Exception
                                                 End Try
@@ -671,6 +676,9 @@ Namespace Connectors.MSOlap80.AdomdInterop.QueryContext
                                                     CellPropertiesStyle = .Styles("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName)
                                                 Else
                                                     CellPropertiesStyle = .Styles.Add("This_C_P_" + BcFcTeFormatString + "_" + MeasurPosition.MeasureName, NoviMeasureStyle)
+                                                    If ImaLiCellPropertyBackColor = True AndAlso Not MyCell.CellProperties.Item(BackColorIndex).Value Is Nothing Then CellPropertiesStyle.BackColor = Color.FromArgb(CType(MyCell.CellProperties.Item(BackColorIndex).Value, Integer))
+                                                    If ImaLiCellPropertyForeColor = True AndAlso Not MyCell.CellProperties.Item(ForeColorIndex).Value Is Nothing Then CellPropertiesStyle.ForeColor = Color.FromArgb(MyBCRGB)
+                                                    If FormatanjeBcFc <> "" Then CellPropertiesStyle.Format = FormatanjeBcFc
                                                 End If
                                                 MyMeasureStyle = CellPropertiesStyle
                                             End If
