@@ -209,4 +209,43 @@ Partial Public Class ResultTableTests
         Assert.True(MyAmount.IsExceptionDefined)
     End Sub
 
+    ''' <summary>
+    ''' The main window's side of a designer's results table: it marks the table as a designer's
+    ''' (DesignerCommandCheck) and takes the commands the table forwards (DesignerCommandDispatcher).
+    ''' </summary>
+    Private Class DesignerWindow
+        Inherits Form
+        Public Table As CubePlayerResultsTableSource
+        Public ReadOnly Commands As New List(Of String)
+        Public Function DesignerCommandCheck() As Boolean
+            Table.IsItDesigner = True
+            Return True
+        End Function
+        Public Sub DesignerCommandDispatcher(sender As Object, e As Object, MyCommand As String, MyHierarchy As Object, MyLevel As Object, MyMember As Object, MyMemberA As Object,
+                                             MyMembersAsString As String, MyDDLevel As Object, MySource As String, FunctionType As String, Measure1 As Object, Measure2 As Object)
+            Commands.Add(MyCommand & " " & MyMembersAsString)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A measure's Sum / Average of all in a designer's results table forwards both totals to the
+    ''' designer, the bottom one and the right one (the right one was built and dropped).
+    ''' </summary>
+    <Theory>
+    <InlineData("OnMeasureSumAll", "Sum")>
+    Public Sub AllTotalsInADesigner_ForwardTheBottomAndTheRightTotal(ByVal handler As String, ByVal total As String)
+        Dim MyCellSet As Adomd.CellSet = Nothing
+        Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(ProductsByRegion), MyCellSet)
+        Dim MyDesigner As New DesignerWindow With {.Table = MyTable}
+        Dim MyWindow As Form = MyTable.FindForm()
+        MyWindow.TopLevel = False
+        MyDesigner.Controls.Add(MyWindow)
+        Dim MyAmount As Adomd.Member = MyCellSet.Axes(0).Positions(0).Members(1)
+        Dim MyItem As New ToolStripMenuItem(MyAmount.Caption) With {.Tag = MyAmount}
+        GetType(CubePlayerResultsTableSource).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(MyTable, {MyItem, EventArgs.Empty})
+        Dim MyPayload As String = "[Measures].[Amount]||||Amount||||[Measures]||||"
+        Assert.Equal({total & "Bottom", total & "Right"}, MyDesigner.Commands.Select(Function(c) c.Split(" "c)(0)))
+        Assert.All(MyDesigner.Commands, Sub(c) Assert.StartsWith(MyPayload, c.Split(" "c)(1)))
+    End Sub
+
 End Class

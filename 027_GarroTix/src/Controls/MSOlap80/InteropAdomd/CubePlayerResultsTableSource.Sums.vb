@@ -117,10 +117,14 @@ Partial Class CubePlayerResultsTableSource
 
                         IsItDesigner = False
 
-                        ' In designer mode the designer receives the member payload, and no query
-                        ' is run here. The flag was cleared just before this call and is not set
-                        ' back in this handler.
+                        ' In designer mode the designer receives the member payload, once for the
+                        ' bottom total and once for the right one, and no query is run here. The
+                        ' flag was cleared just before these calls and is not set back in this
+                        ' handler.
                         Me.DesignerCommandClick(sender, Nothing, "SumBottom", False, _
+                                                strUniqueMemberName & "||||" & strCaption & "||||" & H.UniqueName, _
+                                                Nothing, strCaption, TableAxisIndex.ToString, Nothing, Nothing)
+                        Me.DesignerCommandClick(sender, Nothing, "SumRight", False, _
                                                 strUniqueMemberName & "||||" & strCaption & "||||" & H.UniqueName, _
                                                 Nothing, strCaption, TableAxisIndex.ToString, Nothing, Nothing)
 
