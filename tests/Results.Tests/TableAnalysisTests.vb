@@ -233,6 +233,7 @@ Partial Public Class ResultTableTests
     ''' </summary>
     <Theory>
     <InlineData("OnMeasureSumAll", "Sum")>
+    <InlineData("OnMeasureAverageAll", "Avg")>
     Public Sub AllTotalsInADesigner_ForwardTheBottomAndTheRightTotal(ByVal handler As String, ByVal total As String)
         Dim MyCellSet As Adomd.CellSet = Nothing
         Dim MyTable As CubePlayerResultsTableSource = ShowResult(NewEditor(ProductsByRegion), MyCellSet)

@@ -339,14 +339,18 @@ Namespace Controls.MSOlap80.InteropAdomd
 
 
             CheckForDesigner()
-            ' In the designer a single "AvgBottom" command with bTop10 False is forwarded, and the
-            ' table is not rebuilt here.
+            ' In the designer an "AvgBottom" and an "AvgRight" command with bTop10 False are
+            ' forwarded, and the table is not rebuilt here.
             If IsItDesigner Then
                 Try
                     Dim Message As String = "||??||" & TableAxisIndex.ToString & "||||AvgRight||||" & KeyUniqueName & "||||" & Heirarchy.UniqueName & "||||" & KeyCaption
 
                     IsItDesigner = False
                     DesignerCommandClick(sender, Nothing, "AvgBottom", False, _
+                        KeyUniqueName & "||||" & _
+                        KeyCaption & "||||" & _
+                        Heirarchy.UniqueName & "", Nothing, KeyCaption, TableAxisIndex.ToString, Nothing, Nothing)
+                    DesignerCommandClick(sender, Nothing, "AvgRight", False, _
                         KeyUniqueName & "||||" & _
                         KeyCaption & "||||" & _
                         Heirarchy.UniqueName & "", Nothing, KeyCaption, TableAxisIndex.ToString, Nothing, Nothing)
