@@ -272,12 +272,15 @@ Partial Public Class QueryDesigner
             End If
         End Get
         Set(ByVal value As String)
-            ' Every assignment clears the short tooltip, creates the CDATA section if it is
-            ' missing, and saves the whole query document to ItemFile.
+            ' Every assignment clears the short tooltip, creates the CDATA section in the
+            ' QueryCommand element if it is missing, and saves the whole query document to ItemFile.
             MyBase.MdxCommand = value
 
             mvarShortTooltip = ""
-            If mvarItemMdxCommandCData Is Nothing Then mvarItemMdxCommandCData = QueryDocument.CreateCDataSection("QueryCommand")
+            If mvarItemMdxCommandCData Is Nothing Then
+                mvarItemMdxCommandCData = QueryDocument.CreateCDataSection("QueryCommand")
+                QueryDocument.DocumentElement.GetElementsByTagName("QueryCommand").Item(0).AppendChild(mvarItemMdxCommandCData)
+            End If
             mvarItemMdxCommandCData.Value = MyBase.MdxCommand
 
             QueryDocument.Save(Me.ItemFile)

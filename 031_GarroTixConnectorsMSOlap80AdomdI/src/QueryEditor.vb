@@ -113,6 +113,7 @@ Public Class QueryEditor
             If Not HasParameters OrElse MdxCommand = DefaultMdxCommand Then
                 If mvarItemMdxCommandCData Is Nothing Then
                     mvarItemMdxCommandCData = QueryDocument.CreateCDataSection("QueryCommand")
+                    mvarItemMdxCommand.AppendChild(mvarItemMdxCommandCData)
                 End If
                 mvarItemMdxCommandCData.Value = MyBase.MdxCommand
                 QueryDocument.Save(ItemFile)

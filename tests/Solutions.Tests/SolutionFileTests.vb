@@ -250,4 +250,36 @@ Public Class SolutionFileTests
         Assert.Empty(MyReloaded.QueryDesigners)
         Assert.Equal({"Kept"}, MyReloaded.QueryDashboards.Cast(Of QueryDashBoard).Select(Function(q) q.ItemName))
     End Sub
+    ' A query whose file holds an empty QueryCommand element gets the command assigned to it
+    ' into that element, so the query read again from the file has it.
+    <Fact>
+    Public Sub CommandAssignedToAnEmptyQueryCommandIsSaved()
+        Const Mdx As String = "SELECT [Measures].[Amount] ON 0 FROM [Sales]"
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyDocument As New Xml.XmlDocument()
+        MyDocument.Load(MyEditor.ItemFile)
+        MyDocument.SelectSingleNode("//QueryCommand").RemoveAll()
+        MyDocument.Save(MyEditor.ItemFile)
+
+        Dim MyLoaded As New QueryEditor(MyEditor.Solution, MyEditor.ItemFile)
+        MyLoaded.MdxCommand = Mdx
+
+        Dim MyRead As New QueryEditor(MyEditor.Solution, MyEditor.ItemFile)
+        Assert.True(MyRead.IsValidDocument)
+        Assert.Equal(Mdx, MyRead.MdxCommand)
+    End Sub
+
+    ' An editor query of a registered solution, as the import of an MDX file makes it.
+    Private Function NewEditor() As QueryEditor
+        Dim MyProjectFile As String = Path.Combine(mvarRoot, "Sales.project-cfg")
+        File.WriteAllText(MyProjectFile, String.Format("<Project name=""Sales"" location=""{0}"" description=""""><Solutions /></Project>", mvarRoot))
+        Directory.CreateDirectory(Path.Combine(mvarRoot, "Main", "Editors"))
+        Dim MySolution As New Solution(New Project(New Client(mvarRoot), MyProjectFile)) With {.ItemName = "Main", .ServerName = "localhost", .DatabaseName = "SalesDb", .CubeName = "Sales"}
+        Assert.True(MySolution.Project.RegisterSolution(MySolution, Nothing))
+        Dim MyMdxFile As String = Path.Combine(mvarRoot, "Amounts.mdx")
+        File.WriteAllText(MyMdxFile, "SELECT [Measures].[Amount] ON 0 FROM [Sales]", System.Text.Encoding.Unicode)
+        Dim MyTemp As QueryTempEditor = MySolution.ParseManager4Query(MyMdxFile)(0)
+        MyTemp.ServerName = "localhost" : MyTemp.DatabaseName = "SalesDb" : MyTemp.CubeName = "Sales"
+        Return MySolution.AddManager4Query(MyTemp)
+    End Function
 End Class
