@@ -106,12 +106,8 @@ Partial Public Class QueryBase
         If mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") = False Then
             Exit Sub
         End If
-        ' Measures without a defined exception are never stored.
-        If MyMember.IsExceptionDefined = False Then
-            Exit Sub
-        End If
         ' MyReCreate wipes both the in-memory collection and every stored entry before this
-        ' measure is written.
+        ' measure is written, also when the measure has no exception.
         If MyReCreate Then 'sve instance su zaobrisane jel se recreira
             If mvarQueryExceptions Is Nothing = False Then
                 If mvarQueryExceptions.Count > 0 Then
@@ -124,6 +120,10 @@ Partial Public Class QueryBase
                     mvarItemQueryExceptionsStyle.RemoveAll()
                 End If
             End If
+        End If
+        ' Measures without a defined exception are never stored.
+        If MyMember.IsExceptionDefined = False Then
+            Exit Sub
         End If
         nodeList = mvarQueryDocument.SelectNodes(String.Format("//QueryEditor/QueryExceptionsStyles/QueryAxisMember[MemberUniqueName = {0}]", XPathStringLiteral(MyMember.MeasureName)))
         If nodeList.Count > 0 Then 'ima update

@@ -152,8 +152,9 @@ Partial Public Class QueryStaticReportPanel
     End Sub
 
     ''' <summary>
-    ''' The method exits without changes when the styles element is missing, has another name,
-    ''' or the member has no exception defined. Only the document is changed here.
+    ''' The method exits without changes when the styles element is missing or has another name,
+    ''' and after MyReCreate's clearing when the member has no exception defined. Only the
+    ''' document is changed here.
     ''' QueryExceptions reflects the new member after IsExceptionDefined is read.
     ''' </summary>
     Public Sub AddExceptionMember(ByVal MyMember As QueryContext.QueryMeasure, ByVal MyMaxStyle As String, ByVal MyMinStyle As String, _
@@ -161,10 +162,9 @@ Partial Public Class QueryStaticReportPanel
     Implements IQueryTableStyle.AddExceptionMember
         If mvarItemQueryExceptionsStyle Is Nothing Then Exit Sub
         If Not mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") Then Exit Sub
-        If Not MyMember.IsExceptionDefined Then Exit Sub
 
         ' With MyReCreate the collection and all stored members are cleared first, so the call
-        ' leaves exactly one member in the document.
+        ' leaves exactly one member in the document, or none when the member has no exception.
         If MyReCreate Then
             If Not mvarQueryExceptions Is Nothing Then
                 If mvarQueryExceptions.Count > 0 Then
@@ -177,6 +177,7 @@ Partial Public Class QueryStaticReportPanel
                 End If
             End If
         End If
+        If Not MyMember.IsExceptionDefined Then Exit Sub
 
         '(createmember)
 

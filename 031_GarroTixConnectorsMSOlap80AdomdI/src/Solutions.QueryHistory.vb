@@ -329,12 +329,9 @@ Partial Public Class QueryHistory
         ' Entries are added only when the element is the "QueryExceptionsStyles" container. Any
         ' other element leaves the call a no-op.
         If mvarItemQueryExceptionsStyle.Name.Equals("QueryExceptionsStyles") = False Then Exit Sub
-        ' Measures without a defined exception are skipped without error, and nothing is saved for
-        ' them even when mySave is True.
-        If (MyMember.IsExceptionDefined = False) Then Exit Sub
-        ' MyReCreate clears all existing entries first. Passing True on the first call and False
-        ' on the rest rebuilds the list from scratch. There is no duplicate check, so adding the
-        ' same measure twice gives two entries.
+        ' MyReCreate clears all existing entries first, also when this measure has no exception.
+        ' Passing True on the first call and False on the rest rebuilds the list from scratch.
+        ' There is no duplicate check, so adding the same measure twice gives two entries.
         If MyReCreate Then
             If Not mvarItemQueryExceptionsStyle Is Nothing Then
                 If Not mvarItemQueryExceptionsStyle.ChildNodes Is Nothing Then
@@ -344,6 +341,9 @@ Partial Public Class QueryHistory
                 End If
             End If
         End If
+        ' Measures without a defined exception are skipped without error, and nothing is saved for
+        ' them even when mySave is True.
+        If (MyMember.IsExceptionDefined = False) Then Exit Sub
         Dim myItemMember As System.Xml.XmlElement
         Dim myItemElement As System.Xml.XmlElement
         Dim myItemCDATA As System.Xml.XmlCDataSection

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports GarroTix.Connectors.MSOlap80.AdomdInterop.QueryContext
 Imports GarroTix.Connectors.MSOlap80.AdomdInterop.Solutions
 Imports GarroTix.Connectors.MSOlap80.ErrorInfo
 Imports Xunit
@@ -267,6 +268,23 @@ Public Class SolutionFileTests
         Dim MyRead As New QueryEditor(MyEditor.Solution, MyEditor.ItemFile)
         Assert.True(MyRead.IsValidDocument)
         Assert.Equal(Mdx, MyRead.MdxCommand)
+    End Sub
+
+    ' A history step's exceptions rebuilt from a first measure that has no exception (the rebuild
+    ' flag on its call) lose the exception stored before.
+    <Fact>
+    Public Sub HistoryExceptionsRebuiltFromAMeasureWithoutExceptionAreCleared()
+        Dim MyEditor As QueryEditor = NewEditor()
+        Dim MyHistory As New QueryHistory(MyEditor, InternalDrillTypeEnum.Base)
+        Assert.True(MyHistory.CreateXMLNode(MyEditor.MdxCommand))
+        Dim MyAmount As New QueryMeasure With {.MeasureName = "[Measures].[Amount]", .MeasureCaption = "Amount", .IsExceptionDefined = True}
+        MyHistory.AddExceptionMember(MyAmount, "BackColor:Red;", "BackColor:Blue;", True, True)
+        Assert.True(MyHistory.IsExceptionDefined)
+
+        Dim MyQuantity As New QueryMeasure With {.MeasureName = "[Measures].[Quantity]", .MeasureCaption = "Quantity"}
+        MyHistory.AddExceptionMember(MyQuantity, "", "", True, True)
+
+        Assert.False(MyHistory.IsExceptionDefined)
     End Sub
 
     ' An editor query of a registered solution, as the import of an MDX file makes it.
