@@ -208,7 +208,7 @@ Partial Public Class Level
                         ' Unlike the other overload, there is no per-column Try and no Oracle
                         ' check: a missing EXPRESSION, MEMBER_KEY, IS_PLACEHOLDERMEMBER or
                         ' IS_DATAMEMBER column stops the whole loop, and the rows already read
-                        ' stay added.
+                        ' are dropped in the Catch.
                         If IsDBNull(MemberRow("EXPRESSION")) = False Then
                             mvarMember.MemberExpression = Replace(CommonRoutines.OptimizeMdxCommand(MemberRow("EXPRESSION")), vbCrLf, "")
                         End If
@@ -233,7 +233,7 @@ Partial Public Class Level
             End If
 
         Catch exSrv1 As Exception
-
+            mvarMembers.Clear()
 
         Finally
             If MembersDataTable Is Nothing = False Then

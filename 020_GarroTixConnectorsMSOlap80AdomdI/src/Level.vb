@@ -308,9 +308,11 @@ Partial Public Class Level
 
             Catch ex As Exception
 
-                ' If loading from LevelDef fails, the metadata is refreshed, but only on an
-                ' open connection, so that the later loaders read the refreshed schema. Exit
-                ' Try inside Catch still runs the Finally block.
+                ' If loading from LevelDef fails, the members copied so far are dropped and the
+                ' metadata is refreshed, but only on an open connection, so that the later
+                ' loaders read the refreshed schema. Exit Try inside Catch still runs the
+                ' Finally block.
+                mvarMembers.Clear()
                 Dim MyOlapConnection As Microsoft.AnalysisServices.AdomdClient.AdomdConnection
                 MyOlapConnection = Cube.GetOlapConnection()
                 If MyOlapConnection Is Nothing Then
@@ -460,6 +462,9 @@ Partial Public Class Level
 
                 End If
             Catch ex As Exception
+                ' A failure partway through the copy drops the members added before it, so the
+                ' next loader runs instead of a partial list being kept.
+                mvarMembers.Clear()
             Finally
                 If mvarMembers Is Nothing Then
                     mvarMembers = New Members(Me, Nothing)
