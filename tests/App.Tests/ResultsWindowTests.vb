@@ -1642,4 +1642,32 @@ Public Class ResultsWindowTests
             MyDialog.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A row member's caption changed (its change caption action, a menu item tagged with the member)
+    ''' is kept under the member: the caption set for its hierarchy in the header's Format > Rename
+    ''' stays in the header.
+    ''' </summary>
+    <Fact>
+    Public Sub MemberChangeCaption_KeepsItsHierarchysCaption()
+        Dim results As FormQueryResultsSource = RunEditor(CategoriesByMeasures, 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Dim RenameTo = Sub(name As String, command As Action) StaticReportTests.Answering(Of GarroTix.Dialogs.MSOlap80.InteropAdomd.FrmRename)(
+                           Sub(f)
+                               f.Controls.Find("TextBoxNewName", True)(0).Text = name
+                               CType(f.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                           End Sub, command)
+        Try
+            Dim MyFormat As ToolStripMenuItem = RightClickCell(table, 0, 0).Items.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text = "Format")
+            RenameTo("Products", Sub() MyFormat.DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text = "Rename").DropDownItems(0).PerformClick())
+            Assert.Equal("Products|Amount|Quantity", Shown(table)(0))
+            Dim MyItem As New ToolStripMenuItem With {.Tag = table.GridQueryResults.GetUserData(1, 0)}
+            RenameTo("Cycles", Sub() GetType(CubePlayerTableSource).GetMethod("OnMemberChangeCaption", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table, {MyItem, EventArgs.Empty}))
+            Assert.Equal("Products|Amount|Quantity", Shown(table)(0))
+            Assert.Equal("Cycles", table.QueryTableResult.HierarchyChangedCaptions("[Product].[Product].[Category].&[Bikes]"))
+        Finally
+            results.Close()
+        End Try
+    End Sub
+
 End Class

@@ -363,13 +363,12 @@ Partial Public Class CubePlayerTableSource
         MyCaption = Nothing
         If MyActionDiscarded = True Then Return
         If NewHierarchyCaption = "" = False Then
-            If QueryTableResult.HierarchyChangedCaptions.ContainsKey(HierarchyUniqueName) = True Then
-                QueryTableResult.HierarchyChangedCaptions.Remove(HierarchyUniqueName)
+            If QueryTableResult.HierarchyChangedCaptions.ContainsKey(ElementUniqueName) = True Then
+                QueryTableResult.HierarchyChangedCaptions.Remove(ElementUniqueName)
             End If
-            ' Member captions go into the same HierarchyChangedCaptions dictionary and are keyed
-            ' by the hierarchy unique name. Renaming a member therefore replaces any caption
-            ' already stored for its hierarchy, and a later hierarchy rename replaces it in turn.
-            QueryTableResult.HierarchyChangedCaptions.Add(HierarchyUniqueName, NewHierarchyCaption)
+            ' Member captions go into the same HierarchyChangedCaptions dictionary, keyed by the
+            ' member unique name, so the caption stored for its hierarchy stays.
+            QueryTableResult.HierarchyChangedCaptions.Add(ElementUniqueName, NewHierarchyCaption)
             IQueryTableStyle.SetValue("DoIHierarchyChangedCaption", True)
             IQueryTableStyle.SetValue("HierarchyChangedCaption", QueryTableResult.HierarchyChangedCaptions)
             QueryTableResult.DoIHierarchyChangedCaption = True
