@@ -1670,4 +1670,22 @@ Public Class ResultsWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Measures added as the member properties' measures are (AddMemberProperties) to a result whose
+    ''' measures are on its rows beside the categories: each comes as a row of its own, under the
+    ''' categories' default member, before the rows there were.
+    ''' </summary>
+    <Fact>
+    Public Sub AddMemberProperties_WithMeasuresOnRows_AddsTheirRows()
+        Dim results As FormQueryResultsSource = RunEditor("SELECT {[Region].[Region].[Region].Members} ON COLUMNS, CrossJoin({[Product].[Product].[Category].Members}, {[Measures].[Amount]}) ON ROWS FROM [Sales]", 4)
+        Dim table As CubePlayerResultsTableSource = TableOf(results)
+        Try
+            Dim MyMeasures As New ArrayList From {CType(Member(table, "mvarCurrentCube"), GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Cube).Measures.ItemByUniqueName("[Measures].[Quantity]")}
+            ExplorerMenuTests.AnsweringMessageBoxes("OK", Sub() GetType(CubePlayerTableSource).GetMethod("AddMemberProperties", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table, {MyMeasures}))
+            WaitForResult(table, 5)
+            Assert.Equal({"All|Quantity|576|589|577|576", "Bikes|Amount|211,200.00|216,800.00|216,800.00|218,800.00"}, Shown(table).Skip(1).Take(2))
+        Finally
+            results.Close()
+        End Try
+    End Sub
 End Class

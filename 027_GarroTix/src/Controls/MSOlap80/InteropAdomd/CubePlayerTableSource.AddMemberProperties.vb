@@ -122,7 +122,7 @@ Partial Public Class CubePlayerTableSource
 								myMeasureUniqueNames += "," & CType(MyArrayList(imem), Measure).UniqueName
 							End If
 						Next
-						Dim MeasureHIerarchyCount As Integer = QueryTableResult.CPColumnQueryHierarchies.Count
+						Dim MeasureHIerarchyCount As Integer = QueryTableResult.CPRowQueryHierarchies.Count
 						If MeasureHIerarchyCount = 1 Then
 							Dim InCrossJoin As Boolean = False
 							DefaultMembers = myMeasureUniqueNames
@@ -141,25 +141,25 @@ Partial Public Class CubePlayerTableSource
 						ElseIf MeasureHIerarchyCount = 2 Then
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							DefaultMembers = "CrossJoin(" & vbCrLf
-							Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(0)
+							Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPRowQueryHierarchies(0)
 							If thisHierarchy.IsMeasureHierarchy Then
-								DefaultMembers += myMeasureUniqueNames & vbCrLf & "," & QueryTableResult.CPColumnQueryHierarchies(1).DefaultMember
+								DefaultMembers += myMeasureUniqueNames & vbCrLf & "," & QueryTableResult.CPRowQueryHierarchies(1).DefaultMember
 							Else
-								DefaultMembers += QueryTableResult.CPColumnQueryHierarchies(0).DefaultMember & vbCrLf & "," & myMeasureUniqueNames
+								DefaultMembers += QueryTableResult.CPRowQueryHierarchies(0).DefaultMember & vbCrLf & "," & myMeasureUniqueNames
 							End If
 							DefaultMembers += ")"
 						ElseIf MeasureHIerarchyCount > 2 Then
 							myMeasureUniqueNames = "{" & vbCrLf & myMeasureUniqueNames & vbCrLf & "}"
 							For ii As Integer = 0 To MeasureHIerarchyCount - 2
 								DefaultMembers += "CrossJoin(" & vbCrLf
-								Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPColumnQueryHierarchies(ii)
+								Dim thisHierarchy As Global.GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Heirarchy = QueryTableResult.CPRowQueryHierarchies(ii)
 								If thisHierarchy.IsMeasureHierarchy Then
 									DefaultMembers += myMeasureUniqueNames & vbCrLf & ","
 								Else
 									DefaultMembers += thisHierarchy.DefaultMember & vbCrLf & ","
 								End If
 							Next
-							With QueryTableResult.CPColumnQueryHierarchies(MeasureHIerarchyCount - 1)
+							With QueryTableResult.CPRowQueryHierarchies(MeasureHIerarchyCount - 1)
 								If .IsMeasureHierarchy Then
 									DefaultMembers += myMeasureUniqueNames & vbCrLf
 								Else
