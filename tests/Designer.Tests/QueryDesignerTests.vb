@@ -393,6 +393,36 @@ Public Class QueryDesignerTests
     End Sub
 
     ''' <summary>
+    ''' Values loaded from a sheet and accepted without an edit: the expression the designer's list
+    ''' gets keeps each value in quotes (the loaded values' text had none).
+    ''' </summary>
+    <Fact>
+    Public Sub MemberPropertyFilter_SheetValuesKeepTheirQuotesInTheExpression()
+        Dim MyProperty As New Server.LevelProperty(NewDesigner().Cube.LevelFromUniqueName("[Product].[Product].[Category]")) With {.Name = "Colour", .UniqueName = "[Product].[Product].[Category].[Colour]"}
+        Using MyForm As New GarroTix.Controls.MSOlap80.InteropAdomd.FormSelectMemberPropertyFilter(New GarroTix.Connectors.MSOlap80.AdomdInterop.Parser.ParserMemberProperty(MyProperty))
+            Dim MyAnswer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler MyAnswer.Tick, Sub()
+                                          For Each f As Form In Application.OpenForms
+                                              If TypeOf f Is CubesPlayer.FrmLoadFromFileExcel AndAlso f.Visible Then
+                                                  MyAnswer.Stop()
+                                                  Dim MySheet As C1.Win.C1FlexGrid.C1FlexGrid = CType(f, CubesPlayer.FrmLoadFromFileExcel).Grid
+                                                  MySheet.Rows.Count = 3
+                                                  MySheet.Cols.Count = 2
+                                                  MySheet(1, 1) = "Red"
+                                                  MySheet(2, 1) = "Blue"
+                                                  f.DialogResult = DialogResult.OK
+                                                  Return
+                                              End If
+                                          Next
+                                      End Sub
+            MyAnswer.Start()
+            MyForm.LoadFile(Nothing, EventArgs.Empty)
+            MyAnswer.Stop()
+            Assert.Equal("[Product].[Product].[Category].[Colour] = ""Red""   OR  [Product].[Product].[Category].[Colour] = ""Blue""", MyForm.FilterExpression)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The repository finder's result activated: the tree's own node is selected (a detached copy of
     ''' it was, and the tree's selection stayed as it was).
     ''' </summary>

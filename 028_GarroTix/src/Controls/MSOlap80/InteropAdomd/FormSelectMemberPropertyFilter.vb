@@ -724,14 +724,14 @@ Public Class FormSelectMemberPropertyFilter
                             .Refresh()
                         End With
                         If n = 1 Then
-                            strExcelValues = mvarParserMemberProperty.PropertyUniqueName       'Populate the string with the first member property
-                            strExcelValues &= " = " & CStr(gfgLoad.Item(n, 1))
+                            strExcelValues = If(mvarParserMemberProperty.Level.Heirarchy.IsParentChildHierarchy, mvarParserMemberProperty.HierarchyUniqueName & ".[" & mvarParserMemberProperty.Name & "]", mvarParserMemberProperty.PropertyUniqueName)       'Populate the string with the first member property
+                            strExcelValues &= " = """ & CStr(gfgLoad.Item(n, 1)) & """"
                             strExcelValues &= " " & vbCrLf
                         Else
                             strExcelValues &= vbCrLf & "OR" & vbCrLf
-                            strExcelValues &= " " & mvarParserMemberProperty.PropertyUniqueName
+                            strExcelValues &= " " & If(mvarParserMemberProperty.Level.Heirarchy.IsParentChildHierarchy, mvarParserMemberProperty.HierarchyUniqueName & ".[" & mvarParserMemberProperty.Name & "]", mvarParserMemberProperty.PropertyUniqueName)
                             strExcelValues &= " ="
-                            strExcelValues &= " " & CStr(gfgLoad.Item(n, 1))
+                            strExcelValues &= " """ & CStr(gfgLoad.Item(n, 1)) & """"
                         End If
                     Next
                     PrepareFilterExpression()
@@ -740,10 +740,8 @@ Public Class FormSelectMemberPropertyFilter
                     C1FlexMemberFilter.Redraw = True
                     Me.LabelRemoveFilter.Enabled = True
                     Me.LabelClearAllFilters.Enabled = True
-                    ' This replaces the text PrepareFilterExpression just produced. After a load
-                    ' the box shows the form built in the loop: PropertyUniqueName on every row
-                    ' and no quotes around values. It keeps that form until the next cell event
-                    ' rebuilds it.
+                    ' This replaces the text PrepareFilterExpression just produced with the form
+                    ' built in the loop, which names the property and quotes the values as it does.
                     txtExpression.Text = strExcelValues.Trim
                     ' The loaded values also become the drop-down choices of the value column
                     ' through BeforeEdit. ComboList splits on "|", so a value containing "|" shows
