@@ -163,6 +163,77 @@ Public Class ReportServerTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Run on a report's data set ends the session it opened on the OLAP server once its results
+    ''' window is open: the data source names a relay to the stand-in that keeps the requests.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetRun_EndsItsServerSession()
+        Dim MyRelay As New Net.HttpListener()
+        Dim MyProbe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        MyProbe.Start()
+        Dim MyPort As Integer = CType(MyProbe.LocalEndpoint, Net.IPEndPoint).Port
+        MyProbe.Stop()
+        MyRelay.Prefixes.Add("http://127.0.0.1:" & MyPort & "/")
+        MyRelay.Start()
+        Dim MyBodies As New Concurrent.ConcurrentQueue(Of String)
+        Dim MyForward As New Threading.Thread(Sub()
+                                                  Do
+                                                      Dim c As Net.HttpListenerContext
+                                                      Try
+                                                          c = MyRelay.GetContext()
+                                                      Catch ex As Exception
+                                                          Return
+                                                      End Try
+                                                      Dim MyBody As String = New StreamReader(c.Request.InputStream).ReadToEnd()
+                                                      MyBodies.Enqueue(MyBody)
+                                                      Using MyClient As New Net.WebClient()
+                                                          MyClient.Headers("Content-Type") = c.Request.ContentType
+                                                          MyClient.Headers("SOAPAction") = c.Request.Headers("SOAPAction")
+                                                          MyClient.Headers("Authorization") = "Basic dTpw"
+                                                          Dim MyAnswer As Byte() = MyClient.UploadData("http://127.0.0.1:" & mvarServer.Port & "/xmla", Encoding.UTF8.GetBytes(MyBody))
+                                                          c.Response.ContentType = MyClient.ResponseHeaders("Content-Type")
+                                                          c.Response.OutputStream.Write(MyAnswer, 0, MyAnswer.Length)
+                                                      End Using
+                                                      c.Response.Close()
+                                                  Loop
+                                              End Sub) With {.IsBackground = True}
+        MyForward.Start()
+        Dim MyRdl As String = "<Report xmlns=""http://schemas.microsoft.com/sqlserver/reporting/2008/01/reportdefinition""><DataSources><DataSource Name=""DS1""><ConnectionProperties><DataProvider>OLEDB</DataProvider>" &
+            "<ConnectString>Provider=MSOLAP;Data Source=http://127.0.0.1:" & MyPort & "/xmla;Initial Catalog=Sales;User ID=u;Password=p</ConnectString></ConnectionProperties></DataSource></DataSources>" &
+            "<DataSets><DataSet Name=""Set1""><Query><CommandText>SELECT {[Measures].[Amount]} ON COLUMNS, {[Region].[Region].[Region].Members} ON ROWS FROM [Sales]</CommandText><DataSourceName>DS1</DataSourceName></Query></DataSet></DataSets>" &
+            "<Body><ReportItems/><Height>1cm</Height></Body></Report>"
+        Dim MyAdmin As New RS.Server("Admin", mvarReports.Url)
+        MyAdmin.Connect(Nothing, Nothing)
+        MyAdmin.CreateReport("Sessions", "/", False, Encoding.UTF8.GetBytes(MyRdl), Nothing)
+
+        Dim MyExplorer As Object = Explorer()
+        PrintTests.Run(MyExplorer, "InitialiseControlState")
+        Dim MyTree As TreeView = CType(MyExplorer.GetType().GetProperty("TreeViewControl", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(MyExplorer), TreeView)
+        Dim MyServerNode As TreeNode = SelectNode(MyExplorer, MyTree.Nodes(0).Nodes, mvarName)
+        PrintTests.Run(MyExplorer, "OnMenuConnect", Nothing, EventArgs.Empty)
+        Dim MyReportNode As TreeNode = SelectNode(MyExplorer, MyServerNode.Nodes, "Sessions")
+        MyReportNode.Expand()
+        mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient, "Relay " & MyPort, "", "http://127.0.0.1:" & MyPort & "/xmla", "", "Sales", "Sales", Date.Now, "u"), Nothing)
+        mvarProgram.MainWindow.Show()
+        SelectNode(MyExplorer, MyReportNode.Nodes, "Set1")
+        Try
+            OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(MyExplorer, "OnMenuExecute", Nothing, EventArgs.Empty))
+            Dim results = Assert.IsType(Of GarroTix.CubePlayer.Viewer.FormQueryResultsSource)(mvarProgram.MainWindow.DockingManager.ActiveDocument)
+            Try
+                ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
+                Assert.Equal(221655.0, CDbl(results.CubePlayerResultsTableSource.GridQueryControl(1, 1)))
+                ' The session that ran the data set's query, ended.
+                Dim MySession As String = Text.RegularExpressions.Regex.Match(MyBodies.First(Function(b) b.Contains("ON ROWS FROM [Sales]</Statement>")), "SessionId=""([^""]+)""").Groups(1).Value
+                Assert.Contains(MyBodies, Function(b) b.Contains("<EndSession") AndAlso b.Contains("SessionId=""" & MySession & """"))
+            Finally
+                results.Close()
+            End Try
+        Finally
+            MyRelay.Stop()
+        End Try
+    End Sub
+
     Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function

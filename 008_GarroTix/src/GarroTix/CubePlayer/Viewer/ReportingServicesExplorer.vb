@@ -964,6 +964,7 @@ Cleanup:
 
         ' ADOMD errors and all other exceptions in this method are swallowed without a message.
         ' The user only sees that no window opened.
+        Dim MyAdomdConnection As AdomdConnection = Nothing
         Try
 
             Dim MyConnectionString As String = ""
@@ -1026,7 +1027,7 @@ Cleanup:
             Dim MyResultValue As String = ""
             Dim ii As Integer = 0
 
-            Dim MyAdomdConnection As New AdomdConnection
+            MyAdomdConnection = New AdomdConnection
             ' The connection uses the full connection string stored in the report's data source,
             ' not the server and database parsed above.
             MyAdomdConnection.ConnectionString = MyQuery.ReportDataSource.ConnectionString
@@ -1278,6 +1279,8 @@ Cleanup:
 
         Catch ex As Exception
 
+        Finally
+            If Not MyAdomdConnection Is Nothing Then MyAdomdConnection.Close()
         End Try
     End Sub
 
@@ -1559,6 +1562,7 @@ Cleanup:
                                           ByVal MyParams As ReportingServices.ObjectModel.ReportParameters, _
                                           ByVal MydataSources As ReportingServices.ObjectModel.ReportDataSources)
 
+        Dim MyAdomdConnection As AdomdConnection = Nothing
         Try
 
             Dim MyConnectionString As String = ""
@@ -1613,7 +1617,7 @@ Cleanup:
             Dim MyResultValue As String = ""
             Dim ii As Integer = 0
 
-            Dim MyAdomdConnection As New AdomdConnection
+            MyAdomdConnection = New AdomdConnection
             MyAdomdConnection.ConnectionString = MyQuery.ReportDataSource.ConnectionString
             MyAdomdConnection.Open()
             If MyAdomdConnection.State = ConnectionState.Open Then
@@ -1821,6 +1825,8 @@ Cleanup:
 
         Catch ex As Exception
 
+        Finally
+            If Not MyAdomdConnection Is Nothing Then MyAdomdConnection.Close()
         End Try
     End Sub
 
