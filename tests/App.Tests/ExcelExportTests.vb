@@ -63,4 +63,46 @@ Public Class ExcelExportTests
             Assert.Equal(RangeAnalysisTests.QuantityOfMonth(m), Double.Parse(sheet.GetRow(m + 1).GetCell(1).ToString(), Globalization.CultureInfo.InvariantCulture))
         Next
     End Sub
+    ''' <summary>
+    ''' A dashboard panel's own Export to Excel whose workbook cannot be written (its folder is gone)
+    ''' says so in a message instead of ending as if the file were written.
+    ''' </summary>
+    <Fact>
+    Public Sub DashboardPanelExport_ThatCannotWrite_ShowsTheError()
+        Dim editor As QueryEditor = RangeAnalysisTests.NewEditor(mvarRoot, mvarServer, QuantityByMonth)
+        Assert.NotNull(OlapServerFixture.WithPasswordAnswered(Function() editor.Cube))
+        Dim MyClient = mvarProgram.MainWindow.SolutionClient.InteropAdomdServerClient
+        MyClient.RegisterConnection(New GarroTix.Connectors.MSOlap80.AdomdInterop.Server.Connection(MyClient, "Sales " & mvarServer.Port, "", editor.ServerName, "", "Sales", "Sales", Date.Now, "u"), Nothing)
+        mvarProgram.MainWindow.Show()
+        PrintTests.Run(mvarProgram.MainWindow, "RunItem", editor)
+        Dim results = CType(mvarProgram.MainWindow.DockingManager.ActiveDocument, GarroTix.CubePlayer.Viewer.FormQueryResultsSource)
+        Dim dashboard As GarroTix.CubePlayer.Viewer.FormQueryDashboardSource = Nothing
+        Dim MyShown As New List(Of String)
+        Dim MyBoxes As New Timer With {.Interval = 200}
+        AddHandler MyBoxes.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name.Contains("MessageBox")).ToList()
+                                         MyShown.Add(String.Join("|", f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
+                                         f.Close()
+                                     Next
+                                 End Sub
+        Try
+            ResultsWindowTests.WaitUntil(Function() results.IsTableDisplayEnabled)
+            Dim report = CType(PrintTests.Run(results, "GetStaticReport", "DB" & Guid.NewGuid().ToString("N").Substring(0, 8), ""), QueryStaticReport)
+            OlapServerFixture.WithPasswordAnswered(Function() PrintTests.Run(WorkspaceTests.Member(WorkspaceTests.Member(mvarProgram.MainWindow, "DCProjectExplorer"), "DashBoardExplorerControl"), "AddExistingDashBoard", report, False))
+            dashboard = mvarProgram.MainWindow.DockingManager.Documents.OfType(Of GarroTix.CubePlayer.Viewer.FormQueryDashboardSource)().Last()
+            ResultsWindowTests.WaitUntil(Function() dashboard.IsTableDisplayEnabled)
+            MyBoxes.Start()
+            StaticReportTests.Answering(Of GarroTix.CubePlayer.Viewer.DialogFileLocation)(Sub(d)
+                                                                                              CType(WorkspaceTests.Member(d, "txtItemName"), TextBox).Text = "Months"
+                                                                                              CType(WorkspaceTests.Member(d, "txtItemLocation"), TextBox).Text = Path.Combine(mvarRoot, "Gone")
+                                                                                              CType(WorkspaceTests.Member(d, "CheckBoxOpen"), CheckBox).CheckState = CheckState.Unchecked
+                                                                                              CType(WorkspaceTests.Member(d, "ButtonOk"), Button).PerformClick()
+                                                                                          End Sub, Sub() dashboard.OnMenuExportToExcel(Nothing, EventArgs.Empty))
+        Finally
+            MyBoxes.Stop()
+            If dashboard IsNot Nothing Then dashboard.Close()
+            results.Close()
+        End Try
+        Assert.Contains(MyShown, Function(t) t.Contains("Error during export"))
+    End Sub
 End Class

@@ -336,8 +336,8 @@ Namespace GarroTix.CubePlayer.Viewer
             Return ""
         End Function
         ''' <summary>
-        ''' Menu export of the displayed table only, and only when table display is enabled. Errors
-        ''' are swallowed without a message.
+        ''' Menu export of the displayed table only, and only when table display is enabled. An error
+        ''' is shown in a message, as in ExportToExcel.
         ''' </summary>
         Public Overrides Sub OnMenuExportToExcel(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -388,7 +388,7 @@ Namespace GarroTix.CubePlayer.Viewer
             Catch ex As Exception
                 FormMain.MainForm.SetPanelStatus("")
                 FormMain.MainForm.Cursor = Cursors.Default
-
+                MessageBox.Show("Error during export" + vbCrLf + vbCrLf + ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 FormMain.MainForm.SetPanelStatus("")
                 FormMain.MainForm.Cursor = Cursors.Default
