@@ -17,7 +17,7 @@ Partial Public Class DialogPopupChangeConnection
 
     ''' <summary>
     ''' Each item category below runs in its own Try, so a failure in one category does not stop the
-    ''' later ones. Errors are swallowed, and the dialog still reports success.
+    ''' later ones. Each error is shown in a message before the next category is tried.
     ''' </summary>
     Private Sub ButtonOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
         'Close Connection
@@ -60,6 +60,7 @@ Partial Public Class DialogPopupChangeConnection
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -74,6 +75,7 @@ Partial Public Class DialogPopupChangeConnection
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -110,6 +112,7 @@ Partial Public Class DialogPopupChangeConnection
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
       
         Try
@@ -124,6 +127,7 @@ Partial Public Class DialogPopupChangeConnection
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -133,6 +137,7 @@ Partial Public Class DialogPopupChangeConnection
                 ChangeLocalFiles(Nothing)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -140,6 +145,7 @@ Partial Public Class DialogPopupChangeConnection
                 ChangeSelectedlFiles(Nothing)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -147,6 +153,7 @@ Partial Public Class DialogPopupChangeConnection
                 ChangeABCAnalysisFiles(Nothing)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
@@ -161,6 +168,7 @@ Partial Public Class DialogPopupChangeConnection
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "CubePlayer", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         ' Set only after every category has been attempted, whatever failed inside them.
