@@ -700,6 +700,8 @@ Public Class FormSelectMemberPropertyFilter
                     ' Keeps CellChanged and the other handlers quiet while rows are filled. The
                     ' expression is built once after the loop.
                     blockChecking = True
+                    ' The loop's text names the property as PrepareFilterExpression does.
+                    Dim MyPropertyName As String = If(mvarParserMemberProperty.Level.Heirarchy.IsParentChildHierarchy, mvarParserMemberProperty.HierarchyUniqueName & ".[" & mvarParserMemberProperty.Name & "]", mvarParserMemberProperty.PropertyUniqueName)
                     For n = 1 To gfgLoad.Rows.Count - 1
                         arrExcelValues(n - 1) = CStr(gfgLoad.Item(n, 1))      'Populate the string array with the Excel members
 
@@ -724,12 +726,12 @@ Public Class FormSelectMemberPropertyFilter
                             .Refresh()
                         End With
                         If n = 1 Then
-                            strExcelValues = If(mvarParserMemberProperty.Level.Heirarchy.IsParentChildHierarchy, mvarParserMemberProperty.HierarchyUniqueName & ".[" & mvarParserMemberProperty.Name & "]", mvarParserMemberProperty.PropertyUniqueName)       'Populate the string with the first member property
+                            strExcelValues = MyPropertyName       'Populate the string with the first member property
                             strExcelValues &= " = """ & CStr(gfgLoad.Item(n, 1)) & """"
                             strExcelValues &= " " & vbCrLf
                         Else
                             strExcelValues &= vbCrLf & "OR" & vbCrLf
-                            strExcelValues &= " " & If(mvarParserMemberProperty.Level.Heirarchy.IsParentChildHierarchy, mvarParserMemberProperty.HierarchyUniqueName & ".[" & mvarParserMemberProperty.Name & "]", mvarParserMemberProperty.PropertyUniqueName)
+                            strExcelValues &= " " & MyPropertyName
                             strExcelValues &= " ="
                             strExcelValues &= " """ & CStr(gfgLoad.Item(n, 1)) & """"
                         End If
